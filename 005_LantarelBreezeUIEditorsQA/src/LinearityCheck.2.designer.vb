@@ -1,0 +1,75 @@
+Namespace Lantarel.Breeze.UI.Editors.QA
+Partial Class LinearityCheck
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents tbcLinearity As System.Windows.Forms.TabControl
+    Friend WithEvents tabSummary As System.Windows.Forms.TabPage
+    Friend WithEvents tlpSummaryPage As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents pnlComment As System.Windows.Forms.Panel
+    Friend WithEvents txtComment As System.Windows.Forms.TextBox
+    Friend WithEvents lblComment As System.Windows.Forms.Label
+    Friend WithEvents tlpSummary As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents pnlSummaryLeft As System.Windows.Forms.Panel
+    Friend WithEvents txtBeginTime As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestResult As System.Windows.Forms.TextBox
+    Friend WithEvents txtTestNumber As System.Windows.Forms.TextBox
+    Friend WithEvents txtUSP As System.Windows.Forms.TextBox
+    Friend WithEvents lblBeginTime As System.Windows.Forms.Label
+    Friend WithEvents lblTestResult As System.Windows.Forms.Label
+    Friend WithEvents lblTestNumber As System.Windows.Forms.Label
+    Friend WithEvents lblUSP As System.Windows.Forms.Label
+    Friend WithEvents pnlSummaryRight As System.Windows.Forms.Panel
+    Friend WithEvents cboTestReason As System.Windows.Forms.ComboBox
+    Friend WithEvents chkGracePeriod As System.Windows.Forms.CheckBox
+    Friend WithEvents txtEndTime As System.Windows.Forms.TextBox
+    Friend WithEvents txtSpanCode As System.Windows.Forms.TextBox
+    Friend WithEvents txtComponent As System.Windows.Forms.TextBox
+    Friend WithEvents lblEndTime As System.Windows.Forms.Label
+    Friend WithEvents lblGracePeriod As System.Windows.Forms.Label
+    Friend WithEvents lblTestReason As System.Windows.Forms.Label
+    Friend WithEvents lblSpan As System.Windows.Forms.Label
+    Friend WithEvents lblComponent As System.Windows.Forms.Label
+    Friend WithEvents tabLow As System.Windows.Forms.TabPage
+    Friend WithEvents tlpLowGasLevelPage As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents tlpInjections As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents pnlTimes As System.Windows.Forms.Panel
+    Friend WithEvents txtLowTime3 As System.Windows.Forms.TextBox
+    Friend WithEvents txtLowTime2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtLowTime1 As System.Windows.Forms.TextBox
+    Friend WithEvents lblMean As System.Windows.Forms.Label
+    Friend WithEvents lblTimes As System.Windows.Forms.Label
+    Friend WithEvents pnlReferences As System.Windows.Forms.Panel
+    Friend WithEvents txtLowReferenceMean As System.Windows.Forms.TextBox
+    Friend WithEvents txtLowReference3 As System.Windows.Forms.TextBox
+    Friend WithEvents txtLowReference2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtLowReference1 As System.Windows.Forms.TextBox
+    Friend WithEvents lblReferenceValue As System.Windows.Forms.Label
+    Friend WithEvents pnlMeasureds As System.Windows.Forms.Panel
+    Friend WithEvents txtLowMeasuredMean As System.Windows.Forms.TextBox
+    Friend WithEvents txtLowMeasured3 As System.Windows.Forms.TextBox
+    Friend WithEvents txtLowMeasured2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtLowMeasured1 As System.Windows.Forms.TextBox
+    Friend WithEvents lblMeasuredValue As System.Windows.Forms.Label
+    Friend WithEvents fraErrors As System.Windows.Forms.GroupBox
+    Friend WithEvents tlpError As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents pnlErrors As System.Windows.Forms.Panel
+    Friend WithEvents lblLE As System.Windows.Forms.Label
+    Friend WithEvents lblMeanError As System.Windows.Forms.Label
+    Friend WithEvents pnlErrorValues As System.Windows.Forms.Panel
+    Friend WithEvents txtLowLE As System.Windows.Forms.TextBox
+    Friend WithEvents txtLowMeanError As System.Windows.Forms.TextBox
+    Friend WithEvents lblErrorValue As System.Windows.Forms.Label
+    Friend WithEvents pnlErrorLimits As System.Windows.Forms.Panel
+    Friend WithEvents txtLowLELimit As System.Windows.Forms.TextBox
+    Friend WithEvents txtLowMeanLimit As System.Windows.Forms.TextBox
+    Friend WithEvents lblLELimit As System.Windows.Forms.Label
+    Friend WithEvents lblMeanLimit As System.Windows.Forms.Label
+    Friend WithEvents lblErrorLimit As System.Windows.Forms.Label
+    Friend WithEvents tlpResults As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents pnlError As System.Windows.Forms.Panel
+    Friend WithEvents txtLowError As System.Windows.Forms.TextBox
+    Friend WithEvents lblError As System.Windows.Forms.Label
+    Friend WithEvents pnlAPS As System.Windows.Forms.Panel
+    Friend WithEvents lblAPS As System.Windows.Forms.Label
+End Class
+End Namespace

@@ -1,0 +1,6 @@
+namespace ZaltaDex
+{
+    internal static partial class UtilityFunctions
+    {
+    }
+}

@@ -1,0 +1,35 @@
+''' <summary>
+''' Lower numbers mean more serious. IsError and IsSeriousError compare numerically, so the
+''' ordering must be kept.
+''' </summary>
+Public Enum SeverityLevel
+    ' Levels for Logging or Console
+    ' Levels for including additional user information (priority)
+
+    'Range ZeroX
+    MaxX = 0
+    'Range One
+    SeriousError = (1 * 10)
+    CodeError = (2 * 10)
+    ConfigFatalError = (3 * 10)
+    [Error] = (4 * 10)
+    'Range Two
+    ConfigError = (5 * 10)
+    SevereWarning = (6 * 10)
+    ConfigSevereWarning = (7 * 10)
+    Warning = (8 * 10)
+    ConfigWarning = (9 * 10)
+    'Range Three
+    InfoOnly = 100
+    Progress = 110
+    LogOnly = 120
+    ''' <summary>
+    ''' Trace levels start at 201, leaving a gap after LogOnly.
+    ''' </summary>
+    Trace = 201
+    TraceDeep1 = 202
+    TraceDeep2 = 203
+
+    'Range Zero
+    MinX = ConfigFatalError
+End Enum

@@ -1,0 +1,20 @@
+Namespace Lantarel.Common.General
+    ''' <summary>
+    ''' Message severity levels. In popup priority order.
+    ''' </summary>
+    Public Enum SeverityLevel
+        ''' <summary>
+        ''' Members take implicit values in declaration order, from MaxX = 0 to MinX = 7. Inserting
+        ''' a member renumbers those after it.
+        ''' </summary>
+        MaxX
+        Serious
+        CodeError
+        [Error]
+        Warning
+        InfoOnly
+        LogOnly
+        MinX
+    End Enum
+
+End Namespace

@@ -1,0 +1,8 @@
+using System.Windows.Forms;
+
+namespace ZaltaDex
+{
+    static partial class UtilityFunctions
+    {
+    }
+}
