@@ -4,6 +4,7 @@ Option Infer Off
 
 Imports System.IO
 Imports System.Text
+Imports DPAContinuityType = Lantarel.Common.General.DataContinuity
 
 Namespace Lantarel.Common.General
 

@@ -317,7 +317,14 @@ Namespace Lantarel.Common.General
         ''' <summary>
         ''' Sets the value at the specified timestamp.
         ''' </summary>
-        Public Sub SetValue(ByVal tstamp As Date, ByVal value As TermiteDecimal) Implements IDPANumeric.SetValue
+        Public Overloads Sub SetValue(ByVal tstamp As Date, ByVal value As TermiteDecimal) Implements IDPANumeric.SetValue
+            SetValueN(IndexForTimestamp(tstamp), value)
+        End Sub
+
+        ''' <summary>
+        ''' Sets the value at the specified timestamp.
+        ''' </summary>
+        Public Sub SetValueN(ByVal tstamp As Date, ByVal value As TermiteDecimal)
             SetValueN(IndexForTimestamp(tstamp), value)
         End Sub
 

@@ -15,6 +15,7 @@ Namespace Lantarel.Common.General
         InfoOnly
         LogOnly
         MinX
+        SeriousError = Serious
     End Enum
 
 End Namespace

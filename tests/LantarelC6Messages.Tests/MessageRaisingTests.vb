@@ -1,0 +1,32 @@
+Imports Lantarel.C6.Messages
+
+Public Class MessageRaisingTests
+
+    <Fact>
+    Public Sub RaiseMessageReachesHandlerWithJoinedDetails()
+        Dim received As New List(Of MessageEventArgs)
+        Dim handler As MessageRaising.LantarelMessageEventHandler = Sub(s, e) received.Add(e)
+        AddHandler MessageRaising.LantarelMessage, handler
+        Try
+            MessageRaising.RaiseMessage(SeverityLevel.ConfigError, "C6-1", "Bad setting", "a", "b")
+        Finally
+            RemoveHandler MessageRaising.LantarelMessage, handler
+        End Try
+        Assert.Single(received)
+        Assert.Equal("Bad setting", received(0).BasicText)
+        Assert.Equal("a; b", received(0).DetailText)
+        Assert.Equal(UserDisplayLevel.No, received(0).DisplayToUser)
+    End Sub
+
+    <Fact>
+    Public Sub ErrorRangesFollowSeverityOrder()
+        Dim serious As New MessageEventArgs(SeverityLevel.SeriousError, UserDisplayLevel.No, "x", "t", "")
+        Dim plain As New MessageEventArgs(SeverityLevel.Error, UserDisplayLevel.No, "x", "t", "")
+        Dim warning As New MessageEventArgs(SeverityLevel.Warning, UserDisplayLevel.No, "x", "t", "")
+        Assert.True(serious.IsSeriousError)
+        Assert.False(plain.IsSeriousError)
+        Assert.True(plain.IsError)
+        Assert.False(warning.IsError)
+    End Sub
+
+End Class
