@@ -32,4 +32,15 @@ Public Enum SeverityLevel
 
     'Range Zero
     MinX = ConfigFatalError
+    Err = [Error]
+    ErrorLevel = [Error]
+    ErrorMessage = [Error]
+    Error0040_UnrecoverableException = [Error]
+    Impact = [Error]
+    Warn = Warning
+    NotExpected = Warning
+    InformationLevel = InfoOnly
+    Info0100_Informational = InfoOnly
+    Debug = Trace
+    Trace2 = TraceDeep1
 End Enum

@@ -90,6 +90,19 @@ Namespace Lantarel.Common.General
             MC_LowestPriorityGood = 0                   '   This always is 0 of course.
             MC_LowestPriorityDown = 13                  '   This is process down code.
             MC_LowestPriorityInvalid = 18               '   Whatever is above this is Invalid or OOR etc.
+            HourBeforeHourAfterAverage = MC_Substitute_AvgHBHA
+            InitialAverage = MC_Substitute_75Initial
+            Lookback90thPercentile = MC_Substitute_75_90Percent
+            Lookback95thPercentile = MC_Substitute_75_95Percent
+            LookbackMaximum = MC_Substitute_75LookBackMax
+            LookbackAverage = MC_Substitute_75LookBackAvg
+            MaximumValue = MC_Substitute_MaxPotential
+            MaximumExpectedConcentration = MC_Substitute_75MaxControlled
+            LookbackMaximumX125 = MC_Substitute_75LookBackMaxX125
+            MATSInvalid = MC_DataNotQA
+            OtherSubstitute = MC_Substitute_Other
+            OverRange200Percent = MC_200PctValue
+            ZeroLoadInvalid = MC_DataNotQA
         End Enum
 
         ''' <summary>

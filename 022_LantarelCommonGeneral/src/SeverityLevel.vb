@@ -16,6 +16,11 @@ Namespace Lantarel.Common.General
         LogOnly
         MinX
         SeriousError = Serious
+        Info = InfoOnly
+        Critical = Serious
+        ErrorSevereModerate = [Error]
+        DebugOnly = LogOnly
+        Exception = CodeError
     End Enum
 
 End Namespace

@@ -10,5 +10,6 @@ Namespace Lantarel.Common.General
         [Yes] = 1
         [YesWithEmphasis] = 2
         [YesWithMsgBox] = 3
+        User = [Yes]
     End Enum
 End Namespace

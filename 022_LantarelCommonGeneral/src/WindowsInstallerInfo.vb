@@ -106,6 +106,7 @@ Namespace Lantarel.Common.General
             Breeze = 3
             breez75X = 4
             Cedar5 = 5
+            ApplicationBreeze = Breeze
         End Enum
 
 #End Region

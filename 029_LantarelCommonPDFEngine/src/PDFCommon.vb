@@ -28,6 +28,11 @@ Public Module PDFCommon
         Font_TimesBI = 11
         Font_Symbol = 12
         Font_Ding = 13
+        Courier = Font_Courier
+        Helvetica = Font_Helvetica
+        Helvetica_Bold = Font_HelveticaB
+        Times_Roman = Font_Times
+        Times_Bold = Font_TimesB
     End Enum
 
     ''' <summary>Structure for PDF rectangle defined in terms of PDF coordinate system.</summary>
@@ -162,6 +167,8 @@ Public Module PDFCommon
         LeftToRight = 0
         TopToBottom = 1
         BottomToTop = 2
+        Rotate_90 = BottomToTop
+        VerticalAsian = BottomToTop
     End Enum
 
     Public Enum CPLineDashStyle
@@ -169,6 +176,8 @@ Public Module PDFCommon
         LongDashes = 1
         MediumDashes = 2
         ShortDashes = 3
+        Dot = ShortDashes
+        Fine_Dots = ShortDashes
     End Enum
 
     Public Enum CPLineCapStyle

@@ -7,6 +7,10 @@ Module Main
     Const cExitCode_InputError As Integer = 1
     Const cExitCode_SendError As Integer = 2
 
+    Sub Main()
+        Execute()
+    End Sub
+
     <STAThread>
     Sub Execute()
         Dim args() As String = Environment.GetCommandLineArgs()
