@@ -21,6 +21,11 @@ Namespace Lantarel.Common.General
         ErrorSevereModerate = [Error]
         DebugOnly = LogOnly
         Exception = CodeError
+        Fatal = Serious
+        Debug = LogOnly
+        Notice = InfoOnly
+        Warn = Warning
+        Err = [Error]
     End Enum
 
 End Namespace

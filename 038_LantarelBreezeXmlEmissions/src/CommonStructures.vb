@@ -139,6 +139,13 @@ Public Enum DerivedHourlyParameterCodeType
     
     '''<remarks/>
     SO2R
+
+    ' Caller spellings of the members above.
+    CO2HCA = CO2
+    HIA = HI
+    CO2_MASS = CO2
+    CO2_PCT = CO2C
+    SO2RMXP = SO2R
 End Enum
 
 '''<remarks/>
@@ -328,6 +335,9 @@ Public Enum HourlyOperatingFuelCodeType
     
     '''<remarks/>
     WL
+
+    ' Caller spellings of the members above.
+    LowMassSO2ReleaseRate = MIX
 End Enum
 
 '''<remarks/>
@@ -361,6 +371,15 @@ Public Enum HourlyParameterFuelFlowParameterCodeType
     
     '''<remarks/>
     SULFUR
+
+    ' Caller spellings of the members above.
+    CO2_RATE = CO2
+    DENSITY = DENSOIL
+    FD_OR_FC_FACTOR = FC
+    NOXRATEAEPERFUELTYPE = NOXR
+    SO2_DEFAULT_RATE = SO2R
+    SO2_GAS_RATE = SO2
+    SULFURCONTENT = SULFUR
 End Enum
 
 '''<remarks/>
@@ -425,6 +444,19 @@ Public Enum HourlyParameterFuelFlowUnitsOfMeasureCodeType
     
     '''<remarks/>
     TNHR
+
+    ' Caller spellings of the members above.
+    Undefined = novalue
+    BTUPSCF = BTUHSCF
+    KSCF = BTUSCF
+    KGAL = BTUGAL
+    TBH = BTUBBL
+    TM3 = BTUM3
+    LBPHR = LBHR
+    MMBTUPHR = MMBTUHR
+    PCTWT = PCT
+    SCFMMBTU = SCFCBTU
+    TONPHR = TNHR
 End Enum
 
 '''<remarks/>
@@ -443,6 +475,14 @@ Public Enum IndicatorType
     '''<remarks/>
     <System.Xml.Serialization.XmlEnumAttribute("1")> _
     value1 = 1
+
+    ' Caller spellings of the members above.
+    Item0 = value0
+    Item1 = value1
+    OffLine = value0
+    OnLine = value1
+    Pass = value0
+    Fail = value1
 End Enum
 
 '''<remarks/>
@@ -527,6 +567,10 @@ Public Enum MATSDerivedHourlyParameterCodeType
     
     '''<remarks/>
     SO2RH
+
+    ' Caller spellings of the members above.
+    SO2_LME_MASS = SO2RH
+    SO2_MATS_HOUR_REP = SO2RE
 End Enum
 
 '''<remarks/>
@@ -558,6 +602,13 @@ Public Enum MATSStartupShutdownFlagType
     
     '''<remarks/>
     U
+
+    ' Caller spellings of the members above.
+    Item = novalue
+    None = novalue
+    Operating = novalue
+    Shutdown = D
+    Startup = U
 End Enum
 
 '''<remarks/>
@@ -752,6 +803,34 @@ Public Enum MODCCodeType
     '''<remarks/>
     <System.Xml.Serialization.XmlEnumAttribute("55")> _
     modc55
+
+    ' Caller spellings of the members above.
+    Item0 = novalue
+    MOD1 = modc01
+    MOD2 = modc02
+    MOD3 = modc03
+    MOD4 = modc04
+    MOD14 = modc14
+    MOD16 = modc16
+    MOD17 = modc17
+    Item17 = modc17
+    MOD18 = modc18
+    MOD19 = modc19
+    MOD20 = modc20
+    MOD21 = modc21
+    MOD22 = modc22
+    MOD53 = modc53
+    MOD54 = modc54
+    ValueAdjustedtoSubstitutetoData = modc21
+    RATARelativeAccuracyTestAuditPeriod = modc06
+    FailureofRAQAAFailureofRATAasrequiredbyQA = modc07
+    FailureofRACGAFailureof7DayPurgeCheck = modc08
+    Failureof7DayCal = modc09
+    InabilitytoValidateRATAorSAQA = modc10
+    Inabilitytovalidatedataforsubstitution = modc11
+    DataInvalidbecauseoftheeffectsofNOxw2 = modc12
+    Pollutantratedataorcorrectionfactornotavailable = modc13
+    FailureofDataInvalidationPeriodinitiatedbyanyotherPollutantMonitoringSystem = modc15
 End Enum
 
 '''<remarks/>
@@ -768,6 +847,12 @@ Public Enum MoistureBasisType
     
     '''<remarks/>
     W
+
+    ' Caller spellings of the members above.
+    Item = novalue
+    Unknown = novalue
+    Dry = D
+    Wet = W
 End Enum
 
 '''<remarks/>
@@ -792,4 +877,494 @@ Public Enum MonitorHourlyParameterCodeType
     
     '''<remarks/>
     SO2C
+
+    ' Caller spellings of the members above.
+    CO2 = CO2C
+    CO2_PCT = CO2C
+    FlowRate = FLOW
+    Moisture = H2O
+    NOX = NOXC
+    O2 = O2C
+    SO2 = SO2C
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum MonthType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("1")> _
+    Item1 = 1
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("2")> _
+    Item2 = 2
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("3")> _
+    Item3 = 3
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("4")> _
+    Item4 = 4
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("5")> _
+    Item5 = 5
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("6")> _
+    Item6 = 6
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("7")> _
+    Item7 = 7
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("8")> _
+    Item8 = 8
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("9")> _
+    Item9 = 9
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("10")> _
+    Item10 = 10
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("11")> _
+    Item11 = 11
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("12")> _
+    Item12 = 12
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum NSPS4TCO2EmissionRateUOMCodeType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    novalue
+    
+    '''<remarks/>
+    KgPerMegawattHour
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum NSPS4TElectricalLoadCodeType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    novalue
+    
+    '''<remarks/>
+    N
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum NSPS4TEmissionStandardCodeType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    novalue
+    
+    '''<remarks/>
+    T12OM
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum NSPS4TMODUSUOMCodeType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    novalue
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum OperatingConditionCodeType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    novalue
+    
+    '''<remarks/>
+    E
+    
+    '''<remarks/>
+    M
+    
+    '''<remarks/>
+    N
+    
+    '''<remarks/>
+    U
+    
+    '''<remarks/>
+    W
+    
+    '''<remarks/>
+    X
+    
+    '''<remarks/>
+    Y
+    
+    '''<remarks/>
+    Z
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum QuarterType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("1")> _
+    Q1 = 1
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("2")> _
+    Q2 = 2
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("3")> _
+    Q3 = 3
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("4")> _
+    Q4 = 4
+
+    ' Caller spellings of the members above.
+    Quarter1 = Q1
+    Quarter2 = Q2
+    Quarter3 = Q3
+    Quarter4 = Q4
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum SamplingRateUOMCodeType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    novalue
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum SODMassCodeType As Integer
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    novalue = -1
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("0")> _
+    Item0 = 0
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("1")> _
+    Item1 = 1
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("2")> _
+    Item2 = 2
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("3")> _
+    Item3 = 3
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("4")> _
+    Item4 = 4
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("5")> _
+    Item5 = 5
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("6")> _
+    Item6 = 6
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("7")> _
+    Item7 = 7
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("8")> _
+    Item8 = 8
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("9")> _
+    Item9 = 9
+
+    ' Caller spellings of the members above.
+    FuelAnalysisCalculatedfromHourlyMassMeasurement = Item2
+    DefaultValueorlookuptableorfixedvalue = Item4
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum SODVolumetricCodeType As Integer
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    novalue = -1
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("0")> _
+    Item0 = 0
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("1")> _
+    Item1 = 1
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("2")> _
+    Item2 = 2
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("3")> _
+    Item3 = 3
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("4")> _
+    Item4 = 4
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("5")> _
+    Item5 = 5
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("6")> _
+    Item6 = 6
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("7")> _
+    Item7 = 7
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("8")> _
+    Item8 = 8
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("9")> _
+    Item9 = 9
+
+    ' Caller spellings of the members above.
+    None_Code0 = Item0
+    FuelAnalysisCalculatedfromHourlyMassMeasurement = Item2
+    DefaultValueorlookuptableorfixedvalue = Item4
+    FuelUseAndMonitorCertification_Code6 = Item6
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum SorbentTrapAPSCodeType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    novalue
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum SpanScaleCodeType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    Blank
+    
+    '''<remarks/>
+    H
+    
+    '''<remarks/>
+    L
+
+    ' Caller spellings of the members above.
+    HIGH = H
+    LOW = L
+    HighConcScale = H
+    LowConcScale = L
+    NA = Blank
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum SummaryValueParameterCodeType
+    
+    '''<remarks/>
+    CO2M
+    
+    '''<remarks/>
+    CO2MS
+    
+    '''<remarks/>
+    HIT
+    
+    '''<remarks/>
+    MATS_TEST_REPORTED
+    
+    '''<remarks/>
+    NOXM
+    
+    '''<remarks/>
+    NOXR
+    
+    '''<remarks/>
+    OPMASS
+    
+    '''<remarks/>
+    OPTIME
+    
+    '''<remarks/>
+    SO2M
+
+    ' Caller spellings of the members above.
+    CO2 = CO2M
+    co2bio = CO2MS
+    HEAT = HIT
+    H2MR = HIT
+    hi = HIT
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum TestResultCodeType
+    
+    '''<remarks/>
+    ABORTED
+    
+    '''<remarks/>
+    FAILED
+    
+    '''<remarks/>
+    FAILEDOOC
+    
+    '''<remarks/>
+    INC
+    
+    '''<remarks/>
+    PASSAPS
+    
+    '''<remarks/>
+    PASSED
+
+    ' Caller spellings of the members above.
+    AbortedTestPassing = ABORTED
+    Fail = FAILED
+    FailureOneOrMoreGases = FAILED
+    Invalid = INC
+    NotComplete = INC
+    AccuracyAndAPS = PASSAPS
+    Failure20PercentReadingOrGreater = PASSAPS
+    Pass = PASSED
+    PassOnInitialTest = PASSED
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum TestTypeCodeType
+    
+    '''<remarks/>
+    DAYCAL
+    
+    '''<remarks/>
+    INTCHK
+
+    ' Caller spellings of the members above.
+    CAL = DAYCAL
+    Item0 = DAYCAL
+    LinearityCheck = DAYCAL
+    Item2 = INTCHK
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum TrainQAStatusCodeType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    novalue
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum UpscaleGasCodeType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    Blank
+    
+    '''<remarks/>
+    HIGH
+    
+    '''<remarks/>
+    MID
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute(), _
+ System.Xml.Serialization.XmlTypeAttribute(IncludeInSchema:=False)> _
+Public Enum USPIDChoiceType
+    
+    '''<remarks/>
+    StackPipeID
+    
+    '''<remarks/>
+    UnitID
+End Enum
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
+ System.SerializableAttribute()> _
+Public Enum VolumetricUnitsOfMeasureType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("")> _
+    novalue
+    
+    '''<remarks/>
+    BBLHR
+    
+    '''<remarks/>
+    GALHR
+    
+    '''<remarks/>
+    HSCF
+    
+    '''<remarks/>
+    M3HR
+    
+    '''<remarks/>
+    SCF
+    
+    '''<remarks/>
+    SCFH
+
+    ' Caller spellings of the members above.
+    Undefined = novalue
 End Enum

@@ -336,6 +336,423 @@ Public Class DailyTestSummaryData
 End Class
 
 ''' <summary>
+''' The zero and upscale injections of one daily calibration, one item of
+''' DailyTestSummaryData.DailyCalibrationData. Injection times are kept as date, hour and minute
+''' elements, and values as text; the members ending in an underscore convert them.
+''' </summary>
+<System.Serializable(), _
+ System.CodeDom.Compiler.GeneratedCode("xsd", "2.0.50727.3038"), _
+ System.Diagnostics.DebuggerStepThrough(), _
+ System.ComponentModel.DesignerCategory("code"), _
+ System.Xml.Serialization.XmlType(AnonymousType:=True), _
+ System.Xml.Serialization.XmlRoot([Namespace]:="", IsNullable:=False)> _
+Public Class DailyCalibrationData
+
+    Private onLineOffLineIndicatorField As IndicatorType
+    Private upscaleGasCodeField As UpscaleGasCodeType
+    Private zeroInjectionDateField As Date
+    Private zeroInjectionHourField As String
+    Private zeroInjectionMinuteField As String
+    Private upscaleInjectionDateField As Date
+    Private upscaleInjectionHourField As String
+    Private upscaleInjectionMinuteField As String
+    Private zeroMeasuredValueField As String
+    Private upscaleMeasuredValueField As String
+    Private zeroAPSIndicatorField As IndicatorType
+    Private upscaleAPSIndicatorField As IndicatorType
+    Private zeroCalibrationErrorField As String
+    Private upscaleCalibrationErrorField As String
+    Private zeroReferenceValueField As String
+    Private upscaleReferenceValueField As String
+    Private upscaleGasTypeCodeField As String
+    Private vendorIdentifierField As String
+    Private cylinderIdentifierField As String
+    Private expirationDateField As String
+    Private injectionProtocolCodeField As InjectionProtocolCodeType
+
+    Public Function AreEnumValuesOK_(Optional ByVal errorDesc As String = Nothing) As Boolean
+        Dim rc As Boolean = True
+
+        If Not System.Enum.IsDefined(GetType(IndicatorType), OnLineOffLineIndicator) Then
+            MessageRaising.RaiseMessage(SeverityLevel.Error, "BXEM-0043", _
+                                        String.Format("OnLineOffLineIndicator has illegal value '{0}'.", OnLineOffLineIndicator), _
+                                        Me.GetType().Name, errorDesc)
+            rc = False
+        End If
+
+        If Not System.Enum.IsDefined(GetType(UpscaleGasCodeType), UpscaleGasCode) Then
+            MessageRaising.RaiseMessage(SeverityLevel.Error, "BXEM-0044", _
+                                        String.Format("UpscaleGasCode has illegal value '{0}'.", UpscaleGasCode), _
+                                        Me.GetType().Name, errorDesc)
+            rc = False
+        End If
+
+        If Not System.Enum.IsDefined(GetType(IndicatorType), ZeroAPSIndicator) Then
+            MessageRaising.RaiseMessage(SeverityLevel.Error, "BXEM-0045", _
+                                        String.Format("ZeroAPSIndicator has illegal value '{0}'.", ZeroAPSIndicator), _
+                                        Me.GetType().Name, errorDesc)
+            rc = False
+        End If
+
+        If Not System.Enum.IsDefined(GetType(IndicatorType), UpscaleAPSIndicator) Then
+            MessageRaising.RaiseMessage(SeverityLevel.Error, "BXEM-0046", _
+                                        String.Format("UpscaleAPSIndicator has illegal value '{0}'.", UpscaleAPSIndicator), _
+                                        Me.GetType().Name, errorDesc)
+            rc = False
+        End If
+
+        If Not System.Enum.IsDefined(GetType(InjectionProtocolCodeType), InjectionProtocolCode) Then
+            MessageRaising.RaiseMessage(SeverityLevel.Error, "BXEM-0025", _
+                                        String.Format("InjectionProtocolCode has illegal value '{0}'.", InjectionProtocolCode), _
+                                        Me.GetType().Name, errorDesc)
+            rc = False
+        End If
+
+        Return rc
+
+    End Function
+
+    ''' <summary>
+    ''' True when OnLineOffLineIndicator is 1 (online); setting it writes 1 or 0.
+    ''' </summary>
+    <System.Xml.Serialization.XmlIgnoreAttribute()> _
+    Public Property IsOnlineCal_() As Boolean
+        Get
+            Return OnLineOffLineIndicator = IndicatorType.value1
+        End Get
+        Set(ByVal value As Boolean)
+            OnLineOffLineIndicator = If(value, IndicatorType.value1, IndicatorType.value0)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' True when the zero injection passed by the alternative performance specification.
+    ''' </summary>
+    <System.Xml.Serialization.XmlIgnoreAttribute()> _
+    Public Property ZeroAPS_() As Boolean
+        Get
+            Return ZeroAPSIndicator = IndicatorType.value1
+        End Get
+        Set(ByVal value As Boolean)
+            ZeroAPSIndicator = If(value, IndicatorType.value1, IndicatorType.value0)
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlIgnoreAttribute()> _
+    Public Property UpscaleAPS_() As Boolean
+        Get
+            Return UpscaleAPSIndicator = IndicatorType.value1
+        End Get
+        Set(ByVal value As Boolean)
+            UpscaleAPSIndicator = If(value, IndicatorType.value1, IndicatorType.value0)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Joins date, hour and minute as DailyTestSummaryData.DateHourMinute_ does; an empty hour or
+    ''' minute counts as 0.
+    ''' </summary>
+    <System.Xml.Serialization.XmlIgnoreAttribute()> _
+    Public Property ZeroInjectionDateHourMinute_() As Date
+        Get
+            Return JoinDateHourMinute(ZeroInjectionDate, ZeroInjectionHour, ZeroInjectionMinute)
+        End Get
+        Set(ByVal value As Date)
+            ZeroInjectionDate = value.Date
+            ZeroInjectionHour = CStr(value.Hour)
+            ZeroInjectionMinute = CStr(value.Minute)
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlIgnoreAttribute()> _
+    Public Property UpscaleInjectionDateHourMinute_() As Date
+        Get
+            Return JoinDateHourMinute(UpscaleInjectionDate, UpscaleInjectionHour, UpscaleInjectionMinute)
+        End Get
+        Set(ByVal value As Date)
+            UpscaleInjectionDate = value.Date
+            UpscaleInjectionHour = CStr(value.Hour)
+            UpscaleInjectionMinute = CStr(value.Minute)
+        End Set
+    End Property
+
+    Private Shared Function JoinDateHourMinute(ByVal dt As Date, ByVal hour As String, ByVal minute As String) As Date
+        Dim Hr As Integer = 0
+        Dim Min As Integer = 0
+        Integer.TryParse(hour, Hr)
+        Integer.TryParse(minute, Min)
+        Return dt.AddHours(Hr).AddMinutes(Min)
+    End Function
+
+    ''' <summary>
+    ''' Empty or non-numeric text gives Nothing.
+    ''' </summary>
+    <System.Xml.Serialization.XmlIgnoreAttribute()> _
+    Public ReadOnly Property ZeroMeasuredValue_() As Nullable(Of Decimal)
+        Get
+            Return ToDecimal(ZeroMeasuredValue)
+        End Get
+    End Property
+
+    <System.Xml.Serialization.XmlIgnoreAttribute()> _
+    Public ReadOnly Property UpscaleMeasuredValue_() As Nullable(Of Decimal)
+        Get
+            Return ToDecimal(UpscaleMeasuredValue)
+        End Get
+    End Property
+
+    <System.Xml.Serialization.XmlIgnoreAttribute()> _
+    Public ReadOnly Property ZeroReferenceValue_() As Nullable(Of Decimal)
+        Get
+            Return ToDecimal(ZeroReferenceValue)
+        End Get
+    End Property
+
+    <System.Xml.Serialization.XmlIgnoreAttribute()> _
+    Public ReadOnly Property UpscaleReferenceValue_() As Nullable(Of Decimal)
+        Get
+            Return ToDecimal(UpscaleReferenceValue)
+        End Get
+    End Property
+
+    Private Shared Function ToDecimal(ByVal text As String) As Nullable(Of Decimal)
+        If IsNumeric(text) Then
+            Return CDec(text)
+        Else
+            Return Nothing
+        End If
+    End Function
+
+    ''' <summary>
+    ''' The cylinder expiration date, kept in ExpirationDate as yyyy-MM-dd text.
+    ''' </summary>
+    <System.Xml.Serialization.XmlIgnoreAttribute()> _
+    Public Property ExpirationDate_() As Nullable(Of Date)
+        Get
+            Dim dt As Date
+            If Date.TryParseExact(ExpirationDate, "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, dt) Then
+                Return dt
+            Else
+                Return Nothing
+            End If
+        End Get
+        Set(ByVal value As Nullable(Of Date))
+            If value.HasValue Then
+                ExpirationDate = value.Value.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
+            Else
+                ExpirationDate = Nothing
+            End If
+        End Set
+    End Property
+
+    Public Property OnLineOffLineIndicator() As IndicatorType
+        Get
+            Return Me.onLineOffLineIndicatorField
+        End Get
+        Set(ByVal value As IndicatorType)
+            Me.onLineOffLineIndicatorField = value
+        End Set
+    End Property
+
+    Public Property UpscaleGasCode() As UpscaleGasCodeType
+        Get
+            Return Me.upscaleGasCodeField
+        End Get
+        Set(ByVal value As UpscaleGasCodeType)
+            Me.upscaleGasCodeField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(DataType:="date")> _
+    Public Property ZeroInjectionDate() As Date
+        Get
+            Return Me.zeroInjectionDateField
+        End Get
+        Set(ByVal value As Date)
+            Me.zeroInjectionDateField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(DataType:="integer")> _
+    Public Property ZeroInjectionHour() As String
+        Get
+            Return If(Me.zeroInjectionHourField Is Nothing, "", Me.zeroInjectionHourField)
+        End Get
+        Set(ByVal value As String)
+            Me.zeroInjectionHourField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=False)> _
+    Public Property ZeroInjectionMinute() As String
+        Get
+            Return If(Me.zeroInjectionMinuteField Is Nothing, "", Me.zeroInjectionMinuteField)
+        End Get
+        Set(ByVal value As String)
+            Me.zeroInjectionMinuteField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(DataType:="date")> _
+    Public Property UpscaleInjectionDate() As Date
+        Get
+            Return Me.upscaleInjectionDateField
+        End Get
+        Set(ByVal value As Date)
+            Me.upscaleInjectionDateField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(DataType:="integer")> _
+    Public Property UpscaleInjectionHour() As String
+        Get
+            Return If(Me.upscaleInjectionHourField Is Nothing, "", Me.upscaleInjectionHourField)
+        End Get
+        Set(ByVal value As String)
+            Me.upscaleInjectionHourField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=False)> _
+    Public Property UpscaleInjectionMinute() As String
+        Get
+            Return If(Me.upscaleInjectionMinuteField Is Nothing, "", Me.upscaleInjectionMinuteField)
+        End Get
+        Set(ByVal value As String)
+            Me.upscaleInjectionMinuteField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=False)> _
+    Public Property ZeroMeasuredValue() As String
+        Get
+            Return If(Me.zeroMeasuredValueField Is Nothing, "", Me.zeroMeasuredValueField)
+        End Get
+        Set(ByVal value As String)
+            Me.zeroMeasuredValueField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=False)> _
+    Public Property UpscaleMeasuredValue() As String
+        Get
+            Return If(Me.upscaleMeasuredValueField Is Nothing, "", Me.upscaleMeasuredValueField)
+        End Get
+        Set(ByVal value As String)
+            Me.upscaleMeasuredValueField = value
+        End Set
+    End Property
+
+    Public Property ZeroAPSIndicator() As IndicatorType
+        Get
+            Return Me.zeroAPSIndicatorField
+        End Get
+        Set(ByVal value As IndicatorType)
+            Me.zeroAPSIndicatorField = value
+        End Set
+    End Property
+
+    Public Property UpscaleAPSIndicator() As IndicatorType
+        Get
+            Return Me.upscaleAPSIndicatorField
+        End Get
+        Set(ByVal value As IndicatorType)
+            Me.upscaleAPSIndicatorField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=False)> _
+    Public Property ZeroCalibrationError() As String
+        Get
+            Return If(Me.zeroCalibrationErrorField Is Nothing, "", Me.zeroCalibrationErrorField)
+        End Get
+        Set(ByVal value As String)
+            Me.zeroCalibrationErrorField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=False)> _
+    Public Property UpscaleCalibrationError() As String
+        Get
+            Return If(Me.upscaleCalibrationErrorField Is Nothing, "", Me.upscaleCalibrationErrorField)
+        End Get
+        Set(ByVal value As String)
+            Me.upscaleCalibrationErrorField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=False)> _
+    Public Property ZeroReferenceValue() As String
+        Get
+            Return If(Me.zeroReferenceValueField Is Nothing, "", Me.zeroReferenceValueField)
+        End Get
+        Set(ByVal value As String)
+            Me.zeroReferenceValueField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=False)> _
+    Public Property UpscaleReferenceValue() As String
+        Get
+            Return If(Me.upscaleReferenceValueField Is Nothing, "", Me.upscaleReferenceValueField)
+        End Get
+        Set(ByVal value As String)
+            Me.upscaleReferenceValueField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=False)> _
+    Public Property UpscaleGasTypeCode() As String
+        Get
+            Return If(Me.upscaleGasTypeCodeField Is Nothing, "", Me.upscaleGasTypeCodeField)
+        End Get
+        Set(ByVal value As String)
+            Me.upscaleGasTypeCodeField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=False)> _
+    Public Property VendorIdentifier() As String
+        Get
+            Return If(Me.vendorIdentifierField Is Nothing, "", Me.vendorIdentifierField)
+        End Get
+        Set(ByVal value As String)
+            Me.vendorIdentifierField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=False)> _
+    Public Property CylinderIdentifier() As String
+        Get
+            Return If(Me.cylinderIdentifierField Is Nothing, "", Me.cylinderIdentifierField)
+        End Get
+        Set(ByVal value As String)
+            Me.cylinderIdentifierField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=False)> _
+    Public Property ExpirationDate() As String
+        Get
+            Return If(Me.expirationDateField Is Nothing, "", Me.expirationDateField)
+        End Get
+        Set(ByVal value As String)
+            Me.expirationDateField = value
+        End Set
+    End Property
+
+    Public Property InjectionProtocolCode() As InjectionProtocolCodeType
+        Get
+            Return Me.injectionProtocolCodeField
+        End Get
+        Set(ByVal value As InjectionProtocolCodeType)
+            Me.injectionProtocolCodeField = value
+        End Set
+    End Property
+
+End Class
+
+''' <summary>
 ''' One derived hourly value. The numeric values are kept as text for XML, and the members ending in
 ''' an underscore expose them as nullable decimals.
 ''' </summary>
@@ -833,6 +1250,18 @@ Public Class Emissions
         V16 = 16
         V17 = 17
         V18 = 18
+
+        ' Caller spellings of the members above.
+        Item10 = V10
+        Item11 = V11
+        Item12 = V12
+        Item13 = V13
+        Item14 = V14
+        Item15 = V15
+        Item16 = V16
+        Item17 = V17
+        Item18 = V18
+        version_3_0 = V18
     End Enum
 
     <System.Xml.Serialization.XmlIgnoreAttribute()> _

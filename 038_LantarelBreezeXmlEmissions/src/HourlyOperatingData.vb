@@ -767,3 +767,170 @@ Public Class MonitorHourlyValueData
     End Property
 
 End Class
+
+''' <summary>
+''' One MATS monitored value for the hour, one item of
+''' HourlyOperatingData.MATSMonitorHourlyValueData. Values are kept as text.
+''' </summary>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true),  _
+ System.Xml.Serialization.XmlRootAttribute([Namespace]:="", IsNullable:=false)>  _
+Public Class MATSMonitorHourlyValueData
+
+    Private parameterCodeField As MATSMonitorHourlyParameterCodeType
+
+    Private unadjustedHourlyValueField As String
+
+    Private mODCCodeField As MODCCodeType
+
+    Private monitoringSystemIDField As String
+
+    Private componentIDField As String
+
+    Private percentAvailableField As String
+
+    Public Property ParameterCode() As MATSMonitorHourlyParameterCodeType
+        Get
+            Return Me.parameterCodeField
+        End Get
+        Set(ByVal value As MATSMonitorHourlyParameterCodeType)
+            Me.parameterCodeField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=false)>  _
+    Public Property UnadjustedHourlyValue() As String
+        Get
+            If unadjustedHourlyValueField Is Nothing Then Return ""
+            Return Me.unadjustedHourlyValueField
+        End Get
+        Set(ByVal value As String)
+            Me.unadjustedHourlyValueField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=false)>  _
+    Public Property MODCCode() As MODCCodeType
+        Get
+            Return Me.mODCCodeField
+        End Get
+        Set(ByVal value As MODCCodeType)
+            Me.mODCCodeField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=false)>  _
+    Public Property MonitoringSystemID() As String
+        Get
+            If monitoringSystemIDField Is Nothing Then Return ""
+            Return Me.monitoringSystemIDField
+        End Get
+        Set(ByVal value As String)
+            Me.monitoringSystemIDField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=false)>  _
+    Public Property ComponentID() As String
+        Get
+            If componentIDField Is Nothing Then Return ""
+            Return Me.componentIDField
+        End Get
+        Set(ByVal value As String)
+            Me.componentIDField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=false)>  _
+    Public Property PercentAvailable() As String
+        Get
+            If percentAvailableField Is Nothing Then Return ""
+            Return Me.percentAvailableField
+        End Get
+        Set(ByVal value As String)
+            Me.percentAvailableField = value
+        End Set
+    End Property
+
+End Class
+
+''' <summary>
+''' One MATS derived value for the hour, one item of
+''' HourlyOperatingData.MATSDerivedHourlyValueData. The value is kept as text, often in
+''' scientific notation such as "1.23E+3".
+''' </summary>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true),  _
+ System.Xml.Serialization.XmlRootAttribute([Namespace]:="", IsNullable:=false)>  _
+Public Class MATSDerivedHourlyValueData
+
+    Private parameterCodeField As MATSDerivedHourlyParameterCodeType
+
+    Private unadjustedHourlyValueField As String
+
+    Private mODCCodeField As MODCCodeType
+
+    Private formulaIdentifierField As String
+
+    Public Property ParameterCode() As MATSDerivedHourlyParameterCodeType
+        Get
+            Return Me.parameterCodeField
+        End Get
+        Set(ByVal value As MATSDerivedHourlyParameterCodeType)
+            Me.parameterCodeField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=false)>  _
+    Public Property UnadjustedHourlyValue() As String
+        Get
+            If unadjustedHourlyValueField Is Nothing Then Return ""
+            Return Me.unadjustedHourlyValueField
+        End Get
+        Set(ByVal value As String)
+            Me.unadjustedHourlyValueField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=false)>  _
+    Public Property MODCCode() As MODCCodeType
+        Get
+            Return Me.mODCCodeField
+        End Get
+        Set(ByVal value As MODCCodeType)
+            Me.mODCCodeField = value
+        End Set
+    End Property
+
+    <System.Xml.Serialization.XmlElementAttribute(IsNullable:=false)>  _
+    Public Property FormulaIdentifier() As String
+        Get
+            If formulaIdentifierField Is Nothing Then Return ""
+            Return Me.formulaIdentifierField
+        End Get
+        Set(ByVal value As String)
+            Me.formulaIdentifierField = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Empty or non-numeric text gives Nothing; "1.23E+3" gives 1230.
+    ''' </summary>
+    <Xml.Serialization.XmlIgnoreAttribute()> _
+    Public ReadOnly Property UnadjustedHourlyValue_() As System.Nullable(Of Decimal)
+        Get
+            If IsNumeric(UnadjustedHourlyValue) Then
+                Return CType(UnadjustedHourlyValue, Decimal)
+            Else
+                Return CType(Nothing, Decimal?)
+            End If
+        End Get
+    End Property
+
+End Class

@@ -1,7 +1,7 @@
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute()>  _
-Public Enum HourlyParameterFuelFlowSampleTypeCodeType As Integer
+Public Enum SulfurSampleTypeCodeType As Integer
     
     '''<remarks/>
     <System.Xml.Serialization.XmlEnumAttribute("")>  _
@@ -50,4 +50,7 @@ Public Enum HourlyParameterFuelFlowSampleTypeCodeType As Integer
     '''<remarks/>
     <System.Xml.Serialization.XmlEnumAttribute("10")>  _
     code10 = 10
+
+    ' Caller spelling: a missing-data substitute sample.
+    Invalid = code7
 End Enum
