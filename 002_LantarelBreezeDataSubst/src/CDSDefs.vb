@@ -4,6 +4,7 @@ Public Module CDSDefs
         Part75Standard = 0
         Part75OzoneOnly = 1
         Part75Ozone = 2
+        Rule_98AOSC = Part75Standard
     End Enum
 
     Public Enum CDSSubstitutionRules
@@ -30,6 +31,21 @@ Public Module CDSDefs
         OzoneOnlyO2 = 20
         OzoneNonOzoneO2 = 21
         StandardHg = 22
+        ' Numbered spellings: 1 to 9 as above; from 13 on one higher than the values here, so
+        ' that 7, 8, 9, 13, 14, 21 and 22 are the seven ozone rules.
+        Rule1 = StandardSO2
+        Rule2 = StandardO2
+        Rule3 = StandardFuel
+        Rule4 = ReplaceWithMax
+        Rule5 = CoFireNOx
+        Rule6 = NonCoFireNOx
+        Rule7 = OzoneOnlyNOx
+        Rule8 = OzoneNonOzoneNOx
+        Rule9 = OzoneOnlyFuel
+        Rule13 = OzoneOnlySO2
+        Rule14 = OzoneNonOzoneSO2
+        Rule21 = OzoneOnlyO2
+        Rule22 = OzoneNonOzoneO2
     End Enum
 
     Public Enum CDSValidityTags
@@ -37,6 +53,14 @@ Public Module CDSDefs
         Invalid = 1
         Down = 2
         NonReplacable = 3
+        Missing = Invalid
+        NonReplaceable = NonReplacable
+        IsValid_SubstitutionAllowed_0 = Good
+        IsValid_Normal_1 = Invalid
+        IsNotValid_DownTimeTransient_2 = Down
+        ' Hours already holding a manually substituted value: not valid data, never replaced.
+        ManualSub = NonReplacable
+        None = Good
     End Enum
 
     Public Enum CDSReplaceTags
@@ -58,6 +82,24 @@ Public Module CDSDefs
         LookBackMaxTimes125 = 20
         MaxValueAddOnControlsNotOperating = 21
         LookBackMaxControlled_ImplementedAsLookbackMax = 22
+        LookbackPeriodAverage = HourBeforeAfter
+        LookBackMaxControlledOff = LookBackMaxControlled_ImplementedAsLookbackMax
+        ' The maximum of the next higher load bin, carried into an empty bin.
+        LookBack10th = LookBackMax
+        ' Spellings that carry the reported MODC: 6 to 11, 12 (three), 13 (two), 15, 10.
+        NOX_CONC_AT_THIS_LOAD_LOWEST_IN_1YR_BACKFILL_CMS = HourBeforeAfter
+        NOX_CONC_AT_THIS_LOAD_LOWEST_IN_1YR = Initial
+        NOX_CONC_AT_THIS_LOAD_MED_IN_1YR_BACKFILL_CMS = LookBack90th
+        CO2_VALUE_USED_BACKFILL_CMS = LookBack95th
+        NOX_CONC_AT_THIS_LOAD_HIGHEST_IN_1YR_BACKFILL_CMS = LookBackMax
+        NOX_CONC_AT_THIS_LOAD_HIGHEST_IN_6MOS_REPLACEMENT_XLS_4l7 = LookBackAvg
+        NOX_CONC_AT_THIS_LOAD_HIGHEST_IN_1YR_REPLACEMENT_XLS_4l1 = MaxValue
+        NOX_CONC_AT_THIS_LOAD_HIGHEST_IN_1YR_REPLACEMENT_XLS_4l2 = MaxValueInitial
+        NOX_CONC_AT_THIS_LOAD_HIGHEST_IN_1YR_COLUMN_L = MaxValueAddOnControlsNotOperating
+        NOX_CONC_AT_THIS_LOAD_HIGHEST_IN_6MOS_BACKFILL_CMS = MaxControlledValueInitial
+        NOX_CONC_AT_THIS_LOAD_HIGHEST_IN_1YR_COLUMN_T = MaxControlledValue
+        NOX_CONC_AT_THIS_LOAD_HIGHEST_IN_1YR_COLUMN_L2 = LookBackMaxTimes125
+        NOX_CONC_AT_THIS_LOAD_HIGHEST_IN_1YR_BACKFILL_CMS_2 = LookBackMaxControlled_ImplementedAsLookbackMax
     End Enum
 
 
@@ -97,6 +139,10 @@ Public Enum CDSMessageTypes
     ''' This value stands apart from the 0 to 2 severity levels.
     ''' </summary>
     InformationDisplayToUser = 10
+    Error_ = [Error]
+    Warning_ = Warning
+    Info_ = Information
+    InfoLimitedDisplay = InformationDisplayToUser
 End Enum
 
 Friend Structure CDSStatusBlockData
@@ -104,4 +150,19 @@ Friend Structure CDSStatusBlockData
     Dim intBlockSize As Integer
     Dim intValidity As CDSValidityTags
     Dim intStartIndexOfLookbackPeriod As Integer
+
+    Enum CDSBlockValidityStatus
+        GoodData = CDSValidityTags.Good
+    End Enum
 End Structure
+
+''' <summary>
+''' Tags of the hour before/after value that mark it as no measured average: Reale when no valid
+''' hour was found on either side (the maximum), Partial for an initial maximum.
+''' </summary>
+Friend Module DPCInterface
+    Friend Enum OpTagValues
+        Reale = CDSReplaceTags.MaxValue
+        [Partial] = CDSReplaceTags.MaxValueInitial
+    End Enum
+End Module

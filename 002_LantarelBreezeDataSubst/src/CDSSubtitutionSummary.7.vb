@@ -189,27 +189,27 @@ Partial Public Class CDSSubtitutionSummary
     End Function
 
     ''' <summary>
-    ''' Returns the nearest block at or before intBlockIndex whose validity is Invalid, or 0
+    ''' Returns the nearest block at or before intBlockIndex whose validity is Good, or 0
     ''' when none is found.
     ''' </summary>
     Private Function FindFirstValidBlockBefore(ByVal intBlockIndex As Integer) As Integer
         Dim intIndex As Integer
         intIndex = intBlockIndex
-        Do While intIndex > 0 AndAlso _sbaStatusBlocks(intIndex).intValidity <> CDSValidityTags.Invalid
+        Do While intIndex > 0 AndAlso _sbaStatusBlocks(intIndex).intValidity <> CDSValidityTags.Good
             intIndex -= 1
         Loop
         Return intIndex
     End Function
 
     ''' <summary>
-    ''' Returns the nearest Invalid block after intBlockIndex. When none exists, or
+    ''' Returns the nearest Good block after intBlockIndex. When none exists, or
     ''' intBlockIndex is the last block, the last block is returned whatever its validity.
     ''' </summary>
     Private Function FindFirstValidBlockAfter(ByVal intBlockIndex As Integer) As Integer
         Dim intIndex As Integer
         intIndex = intBlockIndex + 1
         If intIndex >= _sbaStatusBlocks.Length Then intIndex = _sbaStatusBlocks.Length - 1
-        Do While intIndex < _sbaStatusBlocks.Length - 1 AndAlso _sbaStatusBlocks(intIndex).intValidity <> CDSValidityTags.Invalid
+        Do While intIndex < _sbaStatusBlocks.Length - 1 AndAlso _sbaStatusBlocks(intIndex).intValidity <> CDSValidityTags.Good
             intIndex += 1
         Loop
         Return intIndex
@@ -345,9 +345,9 @@ Partial Public Class CDSSubtitutionSummary
 
     ''' <summary>
     ''' A block that is not Invalid gives the next Invalid block at or after it, or the last
-    ''' block. From an Invalid block that does not start a quarter, the search steps back to the
-    ''' nearest earlier Invalid block. If it first meets a block starting a quarter, it goes
-    ''' forward again from there to the first Invalid block.
+    ''' block. From an Invalid block that does not start a quarter, the search steps back over
+    ''' Invalid and Down blocks to the nearest Good block or block starting a quarter, then goes
+    ''' forward again from there to the first Invalid block of the run.
     ''' </summary>
     Private Function FindFirstInvalidBlockBefore(ByVal intBlockIndex As Integer) As Integer
         Dim intIndex As Integer
@@ -391,7 +391,7 @@ Partial Public Class CDSSubtitutionSummary
             intIndex -= 1
             If intIndex < 0 Then
                 blnAlreadyValid = True
-            ElseIf _sbaStatusBlocks(intIndex).intValidity = CDSValidityTags.Invalid Then
+            ElseIf _sbaStatusBlocks(intIndex).intValidity = CDSValidityTags.Good Then
                 blnAlreadyValid = True
             Else
                 If UseRawDataSetup() Then
@@ -432,7 +432,7 @@ Partial Public Class CDSSubtitutionSummary
 
     ''' <summary>
     ''' A block that is not Invalid is returned as is. From an Invalid block, the scan moves
-    ''' forward over non-Invalid blocks. It stops before the next Invalid block, before a
+    ''' forward over Invalid and Down blocks. It stops before the next Good block, before a
     ''' quarter start, or at the last block. The final loop then steps back to the nearest
     ''' Invalid block no earlier than intBlockIndex.
     ''' </summary>
@@ -451,9 +451,9 @@ Partial Public Class CDSSubtitutionSummary
             If intIndex > _sbaStatusBlocks.Length - 1 Then
                 blnAlreadyValid = True
                 intIndex -= 1
-            ElseIf _sbaStatusBlocks(intIndex).intValidity = CDSValidityTags.Invalid Then
+            ElseIf _sbaStatusBlocks(intIndex).intValidity = CDSValidityTags.Good Then
                 blnAlreadyValid = True
-                ' Stepping back keeps the next Invalid block out of the result.
+                ' Stepping back keeps the Good block out of the result.
                 intIndex -= 1
             Else
                 If UseRawDataSetup() Then

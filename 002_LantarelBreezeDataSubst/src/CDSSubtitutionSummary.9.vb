@@ -6,7 +6,6 @@ Imports Lantarel.Breeze.DataSubst.OutlierReference
 Partial Public Class CDSSubtitutionSummary
 #Region " Private Variables "
 
-    Private _intaSubstitutedMODs()() As CDSReplaceTags
 #End Region
 
 #Region " Private Methods "
