@@ -4,8 +4,8 @@ Imports System.Xml.Serialization
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
- System.Xml.Serialization.XmlRootAttribute("Tier1FuelDetails", Namespace:="http://www.vendor.example/schema/ghg", IsNullable:=False), _
- System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/schema/ghg")> _
+ System.Xml.Serialization.XmlRootAttribute("Tier1FuelDetails", Namespace:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False), _
+ System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class Tier1FuelDetailsDataType
     Inherits TierFuelNameDateDetailsDataType
 
@@ -88,7 +88,7 @@ End Class
 <System.SerializableAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.Diagnostics.DebuggerStepThroughAttribute()> _
 Public Class EmissionsDetailsNodeDataType
 
@@ -165,7 +165,7 @@ End Class
 '		</xs:sequence>
 '	</xs:complexType>
 <System.SerializableAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code")> _
@@ -226,7 +226,7 @@ End Class
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class SmallUnitAggregationDetailsDataType
 
     Private useIvtIndicatorField As IndicatorDataType
@@ -267,7 +267,7 @@ End Class
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class SmallUnitAggregationDetailsDataTypeHighestMaxRatedheatInputCapacity
     Inherits MeasurementDetailsDataType
 
@@ -320,7 +320,7 @@ End Class
 '		</xs:sequence>
 '	</xs:complexType>
 <System.SerializableAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.Diagnostics.DebuggerStepThroughAttribute()> _
@@ -378,7 +378,7 @@ Public Class OperatingHoursDetailsDataType
     End Property
 End Class
 <System.SerializableAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code")> _
@@ -400,7 +400,7 @@ End Class
 <System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.ComponentModel.DesignerCategoryAttribute("code")> _
 Public Class OperatingHoursDetailsDataTypeOperatingHoursStackGasFlowRateSubstituted
 
@@ -418,7 +418,7 @@ Public Class OperatingHoursDetailsDataTypeOperatingHoursStackGasFlowRateSubstitu
 
 End Class
 <System.SerializableAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code")> _
@@ -458,7 +458,7 @@ End Class
 <System.SerializableAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.Diagnostics.DebuggerStepThroughAttribute()> _
 Public Class AppendixDGMethodDetailsDataType
 
@@ -495,7 +495,7 @@ End Class
 <System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.ComponentModel.DesignerCategoryAttribute("code")> _
 Public Class AppendixDGMethodDetailsDataTypeOperatingHoursFuelFlowRate
 
@@ -514,7 +514,7 @@ Public Class AppendixDGMethodDetailsDataTypeOperatingHoursFuelFlowRate
 End Class
 <System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code")> _
 Public Class AppendixDGMethodDetailsDataTypeOperatingHoursHHVSubstituted
@@ -533,7 +533,7 @@ Public Class AppendixDGMethodDetailsDataTypeOperatingHoursHHVSubstituted
 
 End Class
 <System.SerializableAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code")> _
@@ -566,7 +566,7 @@ End Class
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class UnitsCDetailsDataTypeCO2EmissionsAllFossilFuelsCombined
     Inherits CalculatedDetailsDataType
 
@@ -593,7 +593,7 @@ Public Class UnitsCDetailsDataTypeCO2EmissionsAllFossilFuelsCombined
 End Class
 <System.SerializableAttribute(), _
 System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
 System.ComponentModel.DesignerCategoryAttribute("code"), _
 System.Diagnostics.DebuggerStepThroughAttribute()> _
 Public Class UnitsCDetailsDataTypeCO2EmissionsAllBiomassFuelsCombined
@@ -623,7 +623,7 @@ End Class
 
 <System.SerializableAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")> _
 Public Class CO2EmissionsGeneratedUsingSorbentInjectionDetailsDataTypeTotalAmountOfSorbentUsed
@@ -664,7 +664,7 @@ End Class
 
 <System.SerializableAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.Diagnostics.DebuggerStepThroughAttribute()> _
 Public Class TierFuelDetailsDataTypeFuelType
@@ -684,7 +684,7 @@ Public Class TierFuelDetailsDataTypeFuelType
 End Class
 <System.SerializableAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.Diagnostics.DebuggerStepThroughAttribute()> _
 Public Class TierFuelDetailsDataTypeOtherFuelName
@@ -705,7 +705,7 @@ End Class
 <System.SerializableAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.Diagnostics.DebuggerStepThroughAttribute()> _
 Public Class TierFuelDetailsDataTypeOtherBlendFuelType
 
@@ -724,7 +724,7 @@ Public Class TierFuelDetailsDataTypeOtherBlendFuelType
 End Class
 
 <System.SerializableAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.Diagnostics.DebuggerStepThroughAttribute()> _
@@ -795,7 +795,7 @@ End Class
 <System.SerializableAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.ComponentModel.DesignerCategoryAttribute("code")> _
 Public Class EmissionsDetailsNodeDataTypeTotalCO2CombustionEmissions
     Inherits CalculatedDetailsDataType
@@ -825,7 +825,7 @@ Public Class EmissionsDetailsNodeDataTypeTotalCO2CombustionEmissions
 End Class
 <System.SerializableAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.Diagnostics.DebuggerStepThroughAttribute()> _
 Public Class EmissionsDetailsNodeDataTypeTotalCH4CombustionEmissions
@@ -854,7 +854,7 @@ Public Class EmissionsDetailsNodeDataTypeTotalCH4CombustionEmissions
     End Property
 End Class
 <System.SerializableAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.Diagnostics.DebuggerStepThroughAttribute()> _
@@ -885,7 +885,7 @@ Public Class EmissionsDetailsNodeDataTypeTotalN2OCombustionEmissions
 
 End Class
 <System.SerializableAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code")> _
@@ -916,7 +916,7 @@ Public Class EmissionsDetailsNodeDataTypeCH4EmissionsCO2Equivalent
 
 End Class
 <System.SerializableAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.Diagnostics.DebuggerStepThroughAttribute()> _
@@ -947,7 +947,7 @@ Public Class EmissionsDetailsNodeDataTypeN2OEmissionsCO2Equivalent
 
 End Class
 <System.SerializableAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code")> _
@@ -981,7 +981,7 @@ End Class
 <System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.vendor.example/schema/ghg"), _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, Namespace:="http://www.ccdsupport.com/schema/ghg"), _
  System.ComponentModel.DesignerCategoryAttribute("code")> _
 Public Class Part75EmissionsDetailsNodeDataTypeN2OEmissionsCO2Equivalent
     Inherits CalculatedDetailsDataType

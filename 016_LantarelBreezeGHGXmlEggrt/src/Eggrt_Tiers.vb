@@ -11,7 +11,7 @@ Imports System.Xml.Serialization
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class CommonStackCEMSDetailsDataTypeTotalNumberProcessUnits
     
     ''' <summary>
@@ -39,7 +39,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class CommonStackCEMSDetailsDataTypeTotalNumberStationaryCombustionUnits
     
     ''' <summary>
@@ -63,7 +63,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class CommonStackCEMSDetailsDataTypeProcessUnitType
     
     Private valueField As UnitType
@@ -91,8 +91,8 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghg-schema.example/schema/ghg"),  _
-System.Xml.Serialization.XmlRootAttribute("TierFuelCEMSDetails", [Namespace]:="http://www.ghg-schema.example/schema/ghg", IsNullable:=false)>  _
+System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+System.Xml.Serialization.XmlRootAttribute("TierFuelCEMSDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=false)>  _
 Public Class TierFuelCEMSDetailsDataType
     
     ''' <summary>
@@ -148,7 +148,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class TierFuelCEMSDetailsDataTypeFuelType
     
     Private valueField As SPCFuelList
@@ -172,7 +172,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class TierFuelCEMSDetailsDataTypeOtherFuelName
     
     Private valueField As String
@@ -192,7 +192,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class TierFuelCEMSDetailsDataTypeBlendFuelName
     
     Private valueField As String
@@ -216,8 +216,8 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghg-schema.example/schema/ghg"),  _
-System.Xml.Serialization.XmlRootAttribute("Tier4Details", [Namespace]:="http://www.ghg-schema.example/schema/ghg", IsNullable:=false)>  _
+System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+System.Xml.Serialization.XmlRootAttribute("Tier4Details", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=false)>  _
 Public Class Tier4DetailsDataType
     
     Private annualCO2EmissionsField As Tier4DetailsDataTypeAnnualCO2Emissions
@@ -272,7 +272,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class Tier4DetailsDataTypeAnnualCO2Emissions
     Inherits MeasurementDetailsDataType
     
@@ -309,7 +309,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class Tier4DetailsDataTypeAnnualBiogenicCO2Emissions
     Inherits MeasurementDetailsDataType
     
@@ -334,8 +334,8 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghg-schema.example/schema/ghg"),  _
-System.Xml.Serialization.XmlRootAttribute("Tier4FTDetails", [Namespace]:="http://www.ghg-schema.example/schema/ghg", IsNullable:=false)>  _
+System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+System.Xml.Serialization.XmlRootAttribute("Tier4FTDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=false)>  _
 Public Class Tier4FTDetailsDataType
     
     Private fuelTypeField As Tier4FTDetailsDataTypeFuelType
@@ -390,7 +390,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class Tier4FTDetailsDataTypeFuelType
     
     Private valueField As String
@@ -410,8 +410,8 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghg-schema.example/schema/ghg"),  _
-System.Xml.Serialization.XmlRootAttribute("GHGasDetails", [Namespace]:="http://www.ghg-schema.example/schema/ghg", IsNullable:=false)>  _
+System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+System.Xml.Serialization.XmlRootAttribute("GHGasDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=false)>  _
 Public Class GHGasDetailsDataType
     
     ''' <summary>
@@ -458,7 +458,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class GHGasDetailsDataTypeGHGName
     
     Private valueField As String
@@ -478,7 +478,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class GHGasDetailsDataTypeAnnualGHGEmissionsQuantity
     Inherits MeasurementDetailsDataType
     
@@ -512,7 +512,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class GHGasDetailsDataTypeAnnualCO2eEmissionsQuantity
     Inherits MeasurementDetailsDataType
     
@@ -546,8 +546,8 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghg-schema.example/schema/ghg"),  _
-System.Xml.Serialization.XmlRootAttribute("FossilFuelUnit", [Namespace]:="http://www.ghg-schema.example/schema/ghg", IsNullable:=false)>  _
+System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+System.Xml.Serialization.XmlRootAttribute("FossilFuelUnit", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=false)>  _
 Public Class FossilFuelUnitDataType
     
     ''' <summary>
@@ -585,7 +585,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class FossilFuelUnitDataTypeAnnualQuantityOfFossilFuel
     Inherits MeasurementDetailsDataType
     
@@ -648,8 +648,8 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghg-schema.example/schema/ghg"),  _
-System.Xml.Serialization.XmlRootAttribute("Tier2HighHeatDetails", [Namespace]:="http://www.ghg-schema.example/schema/ghg", IsNullable:=false)>  _
+System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+System.Xml.Serialization.XmlRootAttribute("Tier2HighHeatDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=false)>  _
 Public Class Tier2HighHeatDetailsDataType
     
     Private dateofHighHeatValueField As Tier2HighHeatDetailsDataTypeDateofHighHeatValue
@@ -679,7 +679,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class Tier2HighHeatDetailsDataTypeDateofHighHeatValue
     
     ''' <summary>
@@ -707,7 +707,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class Tier2HighHeatDetailsDataTypeHighHeatValue
     Inherits MeasurementDetailsDataType
     
@@ -745,8 +745,8 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghg-schema.example/schema/ghg"),  _
-System.Xml.Serialization.XmlRootAttribute("Tier3FuelSamplingDetails", [Namespace]:="http://www.ghg-schema.example/schema/ghg", IsNullable:=false)>  _
+System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+System.Xml.Serialization.XmlRootAttribute("Tier3FuelSamplingDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=false)>  _
 Public Class Tier3FuelSamplingDetailsDataType
     
     Private monthNameField As Tier3FuelSamplingDetailsDataTypeMonthName
@@ -798,7 +798,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class Tier3FuelSamplingDetailsDataTypeMonthName
     
     ''' <summary>
@@ -821,7 +821,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class Tier3FuelSamplingDetailsDataTypeTotalQuantityofFuel
     Inherits MeasurementDetailsDataType
     
@@ -854,7 +854,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class Tier3FuelSamplingDetailsDataTypeMolecularWeightofFuel
     Inherits MeasurementDetailsDataType
     
@@ -888,7 +888,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class Tier3FuelSamplingDetailsDataTypeCarbonContent
     Inherits MeasurementDetailsDataType
     
@@ -926,8 +926,8 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghg-schema.example/schema/ghg"),  _
-System.Xml.Serialization.XmlRootAttribute("Tier3CCDetails", [Namespace]:="http://www.ghg-schema.example/schema/ghg", IsNullable:=false)>  _
+System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+System.Xml.Serialization.XmlRootAttribute("Tier3CCDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=false)>  _
 Public Class Tier3CCDetailsDataType
     
     Private dateofMeasurementField As Tier3CCDetailsDataTypeDateofMeasurement
@@ -968,7 +968,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class Tier3CCDetailsDataTypeDateofMeasurement
     
     ''' <summary>
@@ -996,7 +996,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class Tier3CCDetailsDataTypeMolecularWeightofFuel
     Inherits MeasurementDetailsDataType
     
@@ -1029,7 +1029,7 @@ End Class
 System.SerializableAttribute(),  _
 System.Diagnostics.DebuggerStepThroughAttribute(),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
-System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghg-schema.example/schema/ghg")>  _
+System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Class Tier3CCDetailsDataTypeCarbonContent
     Inherits MeasurementDetailsDataType
     

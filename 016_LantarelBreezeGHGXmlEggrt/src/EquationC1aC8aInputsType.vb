@@ -2,7 +2,7 @@
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghgschema.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Partial Public Class EquationC1aC8aInputsType
     
     Private naturalGasUsageField As EquationC1aC8aInputsTypeNaturalGasUsage
@@ -28,7 +28,7 @@ End Class
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghgschema.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Partial Public Class EquationC1aC8aInputsTypeNaturalGasUsage
     
     ''' <summary>

@@ -5,7 +5,7 @@ Imports System.Collections.Generic
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghgschema.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Partial Public Class EquationC2cC9bInputsType
     
     ''' <summary>
@@ -78,7 +78,7 @@ End Class
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghgschema.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Partial Public Class EquationC2cInputsTypeEquationC2cMonthlyInputs
     
     Private monthField As MonthNameList
@@ -116,7 +116,7 @@ End Class
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghgschema.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Partial Public Class EquationC2cInputsTypeEquationC2cMonthlyInputsValues
     
     Private massOfSteamField As EquationC2cInputsTypeEquationC2cMonthlyInputsValuesMassOfSteam

@@ -11,8 +11,8 @@ Imports System.Xml.Serialization
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg"),  _
- System.Xml.Serialization.XmlRootAttribute("FacilitySiteIdentity", [Namespace]:="http://www.schemahost.example/schema/ghg", IsNullable:=false)> _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+ System.Xml.Serialization.XmlRootAttribute("FacilitySiteIdentity", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=false)> _
 Public Class FacilitySiteIdentityDataType
     Inherits Object
 
@@ -49,10 +49,10 @@ End Class
 ''' as nested inside a larger one.
 ''' </summary>
 <System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
- System.Xml.Serialization.XmlRootAttribute("LocationAddress", [Namespace]:="http://www.schemahost.example/schema/ghg", IsNullable:=False),  _
+ System.Xml.Serialization.XmlRootAttribute("LocationAddress", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False),  _
 System.Diagnostics.DebuggerStepThroughAttribute()> _
 Public Class LocationAddressDataType
 
@@ -151,10 +151,10 @@ Public Class LocationAddressDataType
 End Class
 
 <System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
- System.Xml.Serialization.XmlRootAttribute("StateIdentity", [Namespace]:="http://www.schemahost.example/schema/ghg", IsNullable:=False), _
+ System.Xml.Serialization.XmlRootAttribute("StateIdentity", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False), _
  System.Diagnostics.DebuggerStepThroughAttribute()> _
 Public Class StateIdentityDataType
     Inherits System.Object
@@ -172,10 +172,10 @@ Public Class StateIdentityDataType
 End Class
 
 <System.SerializableAttribute(),  _
-System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg"),  _
+System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
 System.ComponentModel.DesignerCategoryAttribute("code"),  _
 System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
-System.Xml.Serialization.XmlRootAttribute("AddressPostalCode", [Namespace]:="http://www.schemahost.example/schema/ghg", IsNullable:=False),  _
+System.Xml.Serialization.XmlRootAttribute("AddressPostalCode", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False),  _
 System.Diagnostics.DebuggerStepThroughAttribute()> _
 Public Class AddressPostalCodeDataType
 

@@ -6,7 +6,7 @@
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class FacilitySiteInfoDetails
     Inherits System.Object
 
@@ -275,7 +275,7 @@ End Class
 ''' WasBAMMUsed is free text, not a Boolean, and this class does not restrict it.
 ''' </summary>
 <System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.Diagnostics.DebuggerStepThroughAttribute()> _

@@ -568,12 +568,15 @@ Public Class GHGWrapper
                 .PlantCode = plantCode
 
                 .IndividualUnitDetails_ = New IndividualUnitDetailsDataType
+                .IndividualUnitDetails_.MaxRatedheatInputCapacity = New IndividualUnitDetailsDataTypeMaxRatedheatInputCapacity
                 .IndividualUnitDetails_.MaxRatedheatInputCapacity.MeasureValue = 0
                 .IndividualUnitDetails_.MaxRatedheatInputCapacity.heatUOM = heatUOM2.mmBtuhr
 
+                .SorbentCO2EmissionsQuantity = New UnitsCDetailsDataTypeSorbentCO2EmissionsQuantity
                 .SorbentCO2EmissionsQuantity.CalculatedValue = 0
                 .SorbentCO2EmissionsQuantity.massUOM = massUOM.MetricTons
 
+                .CO2EmissionsAllBiomassFuelsCombined = New UnitsCDetailsDataTypeCO2EmissionsAllBiomassFuelsCombined
                 .CO2EmissionsAllBiomassFuelsCombined.CalculatedValue = 0
                 .CO2EmissionsAllBiomassFuelsCombined.massUOM = massUOM.MetricTons
 
@@ -588,22 +591,29 @@ Public Class GHGWrapper
                 tier.Tier2FuelDetails = New Tier2FuelDetailsDataType
                 tier.Tier2FuelDetails.TierName = SPCTierNamesList.Tier2EquationC2a
 
+                tier.Tier2FuelDetails.TierMethodologyStartDate = New TierMethodologyStartDate
+                tier.Tier2FuelDetails.TierMethodologyEndDate = New TierMethodologyEndDate
                 tier.Tier2FuelDetails.TierMethodologyStartDate.Value = ghgField.FacilitySiteInformation(0).StartDate
                 tier.Tier2FuelDetails.TierMethodologyEndDate.Value = ghgField.FacilitySiteInformation(0).EndDate
                 tier.Tier2FuelDetails.FrequencyofHighHeatValueDetermination.Value = SPCFrequencyList.Uponadditionofoiltothestoragetank
 
+                tier.Tier2FuelDetails.EmissionsDetailsNode.TotalCO2CombustionEmissions = New EmissionsDetailsNodeDataTypeTotalCO2CombustionEmissions
                 tier.Tier2FuelDetails.EmissionsDetailsNode.TotalCO2CombustionEmissions.CalculatedValue = 0
                 tier.Tier2FuelDetails.EmissionsDetailsNode.TotalCO2CombustionEmissions.massUOM = massUOM.MetricTons
 
+                tier.Tier2FuelDetails.EmissionsDetailsNode.TotalCH4CombustionEmissions = New EmissionsDetailsNodeDataTypeTotalCH4CombustionEmissions
                 tier.Tier2FuelDetails.EmissionsDetailsNode.TotalCH4CombustionEmissions.CalculatedValue = 0
                 tier.Tier2FuelDetails.EmissionsDetailsNode.TotalCH4CombustionEmissions.massUOM = massUOM.MetricTons
 
+                tier.Tier2FuelDetails.EmissionsDetailsNode.TotalN2OCombustionEmissions = New EmissionsDetailsNodeDataTypeTotalN2OCombustionEmissions
                 tier.Tier2FuelDetails.EmissionsDetailsNode.TotalN2OCombustionEmissions.CalculatedValue = 0
                 tier.Tier2FuelDetails.EmissionsDetailsNode.TotalN2OCombustionEmissions.massUOM = massUOM.MetricTons
 
+                tier.Tier2FuelDetails.EmissionsDetailsNode.CH4EmissionsCO2Equivalent = New EmissionsDetailsNodeDataTypeCH4EmissionsCO2Equivalent
                 tier.Tier2FuelDetails.EmissionsDetailsNode.CH4EmissionsCO2Equivalent.CalculatedValue = 0
                 tier.Tier2FuelDetails.EmissionsDetailsNode.CH4EmissionsCO2Equivalent.massUOM = massUOM.MetricTons
 
+                tier.Tier2FuelDetails.EmissionsDetailsNode.N2OEmissionsCO2Equivalent = New EmissionsDetailsNodeDataTypeN2OEmissionsCO2Equivalent
                 tier.Tier2FuelDetails.EmissionsDetailsNode.N2OEmissionsCO2Equivalent.CalculatedValue = 0
                 tier.Tier2FuelDetails.EmissionsDetailsNode.N2OEmissionsCO2Equivalent.massUOM = massUOM.MetricTons
 
@@ -729,7 +739,7 @@ Public Class GHGWrapper
                 Next
                 ' Gas totals are cleared, but the gas entries themselves are kept.
                 ' SetupGHGasInfoDetails will therefore not add them again.
-                For Each ghg In site.FacilitySiteDetails.SubPartInformation.SubPartC.GHGasInfoDetails
+                For Each ghg As GHGasInfoDetailsDataType In site.FacilitySiteDetails.SubPartInformation.SubPartC.GHGasInfoDetails
                     ghg.GHGasQuantity.CalculatedValue_ = Nothing
                 Next
             End If
@@ -767,7 +777,7 @@ Public Class GHGWrapper
                         Next
                     End If
                 Next
-                For Each ghg In site.FacilitySiteDetails.SubPartInformation.SubPartD.GHGasInfoDetails
+                For Each ghg As GHGasInfoDetailsDataType In site.FacilitySiteDetails.SubPartInformation.SubPartD.GHGasInfoDetails
                     ghg.GHGasQuantity.CalculatedValue_ = Nothing
                 Next
             End If

@@ -9,7 +9,7 @@ Imports System.Xml.Serialization
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum carboncontentUOM
 
     '''<remarks/>
@@ -33,7 +33,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum factorUOM
 
     '''<remarks/>
@@ -53,7 +53,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum fractionUOM
 
     '''<remarks/>
@@ -121,7 +121,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum ThermsPerYearUOM
 
     '''<remarks/>
@@ -137,7 +137,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum energyUOM
 
     '''<remarks/>
@@ -155,7 +155,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum YesNoNATypeList
 
     '''<remarks/>
@@ -166,14 +166,18 @@ Public Enum YesNoNATypeList
 
     '''<remarks/>
     [NA]
+    ' Spellings used by the GHG program; XmlIgnore keeps them out of the XML mapping.
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("Y")> Yes = Y
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("N")> No = N
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("NA")> NotApplicable = NA
 End Enum
 
 
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg"),  _
- System.Xml.Serialization.XmlRootAttribute("TribalLandIndicator", [Namespace]:="http://www.schemahost.example/schema/ghg", IsNullable:=False)>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+ System.Xml.Serialization.XmlRootAttribute("TribalLandIndicator", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False)>  _
 Public Enum TribalLandIndicatorDataType
 
     '''<remarks/>
@@ -199,8 +203,8 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.SerializableAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg"), _
- System.Xml.Serialization.XmlRootAttribute("RevisionIndicator", [Namespace]:="http://www.schemahost.example/schema/ghg", IsNullable:=False)> _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"), _
+ System.Xml.Serialization.XmlRootAttribute("RevisionIndicator", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False)> _
 Public Enum RevisionIndicatorDataType
 
     '''<remarks/>
@@ -224,7 +228,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum massUOM
 
     '''<remarks/>
@@ -250,13 +254,18 @@ Public Enum massUOM
 
     '''<remarks/>
     mtons
+    ' Spellings used by the GHG program; XmlIgnore keeps them out of the XML mapping.
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("Metric Tons")> MT = MetricTons
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("Short Tons")> ST = ShortTons
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("Short Tons")> Item_short_ton = ShortTons
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("Short Tons")> Item2000pounds = ShortTons
 End Enum
 
 
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum UnitType
 
     '''<remarks/>
@@ -473,7 +482,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum SubpartCUnitType
 
     '''<remarks/>
@@ -641,7 +650,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum heatUOM
 
     '''<remarks/>
@@ -681,7 +690,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum heatUOM2
 
     '''<remarks/>
@@ -700,7 +709,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum SPCFrequencyList
 
     '''<remarks/>
@@ -738,7 +747,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum SPCFuelList
 
     '''<remarks/>
@@ -990,7 +999,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum SPCTierNamesList
 
     '''<remarks/>
@@ -1034,7 +1043,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum StateTerritoryList
 
     '''<remarks/>
@@ -1261,7 +1270,7 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum QuarterNameList
 
     '''<remarks/>
@@ -1285,8 +1294,8 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg"),  _
- System.Xml.Serialization.XmlRootAttribute("SICPrimaryIndicator", [Namespace]:="http://www.schemahost.example/schema/ghg", IsNullable:=False)>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+ System.Xml.Serialization.XmlRootAttribute("SICPrimaryIndicator", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False)>  _
 Public Enum SICPrimaryIndicatorDataType
 
     '''<remarks/>

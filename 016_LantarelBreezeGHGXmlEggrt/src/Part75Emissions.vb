@@ -9,7 +9,7 @@ Imports System.ComponentModel
 ''' </summary>
 <System.SerializableAttribute(),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code")>  _
 Public Class Part75EmissionsDetailsNodeDataType
@@ -266,7 +266,7 @@ End Class
 <System.SerializableAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
  System.Diagnostics.DebuggerStepThroughAttribute()> _
 Public Class Part75DetailsDataType
 

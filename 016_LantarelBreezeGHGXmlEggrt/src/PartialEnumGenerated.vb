@@ -45,6 +45,9 @@ Public Enum IndicatorDataType
 
     '''<remarks/>
     N
+    ' Spellings used by the GHG program; XmlIgnore keeps them out of the XML mapping.
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("Y")> Yes = Y
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("N")> No = N
 End Enum
 
 ''' <summary>

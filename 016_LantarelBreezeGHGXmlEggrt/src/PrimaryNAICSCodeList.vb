@@ -2,7 +2,7 @@ Imports System.Xml.Serialization
 
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghgschema.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Public Enum PrimaryNAICSCodeList
     
     '''<remarks/>

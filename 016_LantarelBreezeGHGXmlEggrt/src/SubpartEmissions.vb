@@ -5,7 +5,7 @@
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemahost.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class FacilitySiteAllDetailsCogenerationUnitEmissionsIndicator
     Inherits System.Object
 
@@ -33,7 +33,7 @@ End Class
 
 
 <System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemahost.example/schema/ghg"),  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.Diagnostics.DebuggerStepThroughAttribute()>  _
@@ -59,7 +59,7 @@ End Class
 ''' the first.
 ''' </summary>
 <System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemahost.example/schema/ghg"),  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.Diagnostics.DebuggerStepThroughAttribute()>  _
@@ -85,7 +85,7 @@ End Class
 ''' values.
 ''' </summary>
 <System.SerializableAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemahost.example/schema/ghg"),  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.Diagnostics.DebuggerStepThroughAttribute()> _

@@ -8,7 +8,7 @@ Imports System.Collections.Generic
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghgschema.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Partial Public Class TierFuelNameDateDetailsDataType
     
     ''' <summary>
@@ -75,8 +75,8 @@ End Class
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghgschema.example/schema/ghg"),  _
- System.Xml.Serialization.XmlRootAttribute("Tier2FuelDetails", [Namespace]:="http://www.ghgschema.example/schema/ghg", IsNullable:=false)>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+ System.Xml.Serialization.XmlRootAttribute("Tier2FuelDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=false)>  _
 Partial Public Class Tier2FuelDetailsDataType
     Inherits TierFuelNameDateDetailsDataType
     
@@ -182,8 +182,8 @@ End Class
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghgschema.example/schema/ghg"),  _
- System.Xml.Serialization.XmlRootAttribute("Tier2MonthlyHHVDetails", [Namespace]:="http://www.ghgschema.example/schema/ghg", IsNullable:=false)>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
+ System.Xml.Serialization.XmlRootAttribute("Tier2MonthlyHHVDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=false)>  _
 Partial Public Class Tier2MonthlyHHVDetailsDataType
     
     ''' <summary>
@@ -221,7 +221,7 @@ End Class
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghgschema.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Partial Public Class Tier2MonthlyHHVDetailsDataTypeMonthName
     
     Private valueField As MonthNameList
@@ -249,7 +249,7 @@ End Class
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghgschema.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Partial Public Class Tier2MonthlyHHVDetailsDataTypeHighHeatValue
     Inherits MeasurementDetailsDataType2
     
@@ -265,7 +265,7 @@ End Class
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ghgschema.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Partial Public Class MeasurementDetailsDataType2
     
     Private isSubstitutedIndicatorField As IndicatorDataType
@@ -301,7 +301,7 @@ End Class
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghgschema.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Partial Public Class Tier2FuelDetailsDataTypeFrequencyofHighHeatValueDetermination
     
     Private valueField As SPCFrequencyList
@@ -329,7 +329,7 @@ End Class
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ghgschema.example/schema/ghg")>  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.ccdsupport.com/schema/ghg")>  _
 Partial Public Class Tier2FuelDetailsDataTypeOtherFrequencyofHighHeatValueDetermination
     
     Private valueField As String

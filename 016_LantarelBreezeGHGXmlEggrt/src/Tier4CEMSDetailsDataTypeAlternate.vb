@@ -6,8 +6,8 @@ Imports System.Xml.Serialization
 <System.SerializableAttribute(),  _
         System.ComponentModel.DesignerCategory("code"),  _
         System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
-        System.Xml.Serialization.XmlRootAttribute("Tier4CEMSDetails", [Namespace]:="http://www.schemahost.example/schema/ghg", IsNullable:=False),  _
-        System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemahost.example/schema/ghg"),  _
+        System.Xml.Serialization.XmlRootAttribute("Tier4CEMSDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False),  _
+        System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"),  _
         System.Diagnostics.DebuggerStepThroughAttribute()>  _
 Public Class SubpartTier4CEMSDetailsDataType
     Inherits Tier4CEMSDetailsDataType
@@ -37,7 +37,7 @@ End Class
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemahost.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class UnitNamesDataTypeUnitName
     Inherits System.Object
 

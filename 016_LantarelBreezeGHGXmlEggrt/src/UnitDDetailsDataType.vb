@@ -4,8 +4,8 @@ Imports Lantarel.Common.General
 <System.SerializableAttribute(), _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://schemas.example/schema/ghg"), _
- System.Xml.Serialization.XmlRootAttribute("UnitDDetails", [Namespace]:="http://schemas.example/schema/ghg", IsNullable:=False)> _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"), _
+ System.Xml.Serialization.XmlRootAttribute("UnitDDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False)> _
 Public Class UnitDDetailsDataType
 
 #Region "UI-Only Data Elements"

@@ -9,8 +9,8 @@ Imports System.Xml.Serialization
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlRootAttribute("StateReportingDataDetails", [Namespace]:="http://www.schemas.example/schema/ghg", IsNullable:=False), _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemas.example/schema/ghg")> _
+ System.Xml.Serialization.XmlRootAttribute("StateReportingDataDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False), _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class StateReportingDataDetailsDataType
     ''' <summary>
     ''' Root element StateReportingDataDetails in the ghg namespace. Each property becomes a
@@ -180,7 +180,7 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemas.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class StateReportingDataDetailsDataTypeTotalAnnualCO2RecycledForAllTowers
     Inherits MeasurementDetailsDataType
 
@@ -225,8 +225,8 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemas.example/schema/ghg"), _
- System.Xml.Serialization.XmlRootAttribute("CogenerationUnitsDetails", [Namespace]:="http://www.schemas.example/schema/ghg", IsNullable:=False)> _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"), _
+ System.Xml.Serialization.XmlRootAttribute("CogenerationUnitsDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False)> _
 Public Class CogenerationUnitsDetailsDataType
 
     ''' <summary>
@@ -285,7 +285,7 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemas.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class CogenerationUnitsDetailsDataTypeUsefulThermalOutput
     Inherits MeasurementDetailsDataType
 
@@ -328,8 +328,8 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemas.example/schema/ghg"), _
- System.Xml.Serialization.XmlRootAttribute("SupplementalEnergyDetails", [Namespace]:="http://www.schemas.example/schema/ghg", IsNullable:=False)> _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"), _
+ System.Xml.Serialization.XmlRootAttribute("SupplementalEnergyDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False)> _
 Public Class SupplementalEnergyDetailsDataType
 
     ''' <summary>
@@ -385,7 +385,7 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemas.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class SupplementalEnergyDetailsDataTypeSteamQuantity
     Inherits MeasurementDetailsDataType
 
@@ -428,7 +428,7 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemas.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class SupplementalEnergyDetailsDataTypeHeatInput
     Inherits MeasurementDetailsDataType
 
@@ -469,8 +469,8 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemas.example/schema/ghg"), _
- System.Xml.Serialization.XmlRootAttribute("FacilityCogenerationDetails", [Namespace]:="http://www.schemas.example/schema/ghg", IsNullable:=False)> _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"), _
+ System.Xml.Serialization.XmlRootAttribute("FacilityCogenerationDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False)> _
 Public Class FacilityCogenerationDetailsDataType
 
     ''' <summary>
@@ -516,8 +516,8 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemas.example/schema/ghg"), _
- System.Xml.Serialization.XmlRootAttribute("FiringFuelDetails", [Namespace]:="http://www.schemas.example/schema/ghg", IsNullable:=False)> _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"), _
+ System.Xml.Serialization.XmlRootAttribute("FiringFuelDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False)> _
 Public Class FiringFuelDetailsDataType
     ''' <summary>
     ''' Nothing here requires exactly one of FuelVolume or FuelMass. Each one set is written,
@@ -569,7 +569,7 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemas.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class FiringFuelDetailsDataTypeFuelVolume
     Inherits MeasurementDetailsDataType
 
@@ -612,7 +612,7 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemas.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class FiringFuelDetailsDataTypeFuelMass
     Inherits MeasurementDetailsDataType
 
@@ -653,7 +653,7 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemas.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class StateReportingDataDetailsDataTypeAnnualHFCFugitiveEmmissionsFromCoolingUnits
     Inherits MeasurementDetailsDataType
 
@@ -694,8 +694,8 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemas.example/schema/ghg"), _
- System.Xml.Serialization.XmlRootAttribute("FacilityCoalStorageDetails", [Namespace]:="http://www.schemas.example/schema/ghg", IsNullable:=False)> _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"), _
+ System.Xml.Serialization.XmlRootAttribute("FacilityCoalStorageDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False)> _
 Public Class FacilityCoalStorageDetailsDataType
 
     ''' <summary>
@@ -753,7 +753,7 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemas.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class FacilityCoalStorageDetailsDataTypeTotalCH4Emissions
     Inherits MeasurementDetailsDataType
 
@@ -794,7 +794,7 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemas.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class FacilityCoalStorageDetailsDataTypeCoalPurchases
     Inherits MeasurementDetailsDataType
 
@@ -835,8 +835,8 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.schemas.example/schema/ghg"), _
- System.Xml.Serialization.XmlRootAttribute("CoalSourceDetails", [Namespace]:="http://www.schemas.example/schema/ghg", IsNullable:=False)> _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ccdsupport.com/schema/ghg"), _
+ System.Xml.Serialization.XmlRootAttribute("CoalSourceDetails", [Namespace]:="http://www.ccdsupport.com/schema/ghg", IsNullable:=False)> _
 Public Class CoalSourceDetailsDataType
 
     ''' <summary>
@@ -889,7 +889,7 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemas.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class StateReportingDataDetailsDataTypeCarbonAccountedForElsewhere
     Inherits MeasurementDetailsDataType
 
@@ -931,7 +931,7 @@ End Class
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.ComponentModel.DesignerCategoryAttribute("code"), _
- System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.schemas.example/schema/ghg")> _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.ccdsupport.com/schema/ghg")> _
 Public Class StateReportingDataDetailsDataTypeIndirectEnergyUse
     Inherits MeasurementDetailsDataType
 

@@ -19,6 +19,9 @@ Public Enum PartCO2MethodList
 
     <System.Xml.Serialization.XmlEnumAttribute("CEMS calculation method--- § 98.33(a)(5)(iii)")> _
     CEMScalculationmethod9833a5iii
+    ' Spellings used by the GHG program; XmlIgnore keeps them out of the XML mapping.
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("Appendix D and G calculation method--- § 98.33(a)(5)(i)")> AppendixG = AppendixDandGcalculationmethod9833a5i
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("CEMS calculation method--- § 98.33(a)(5)(iii)")> CEMS_ = CEMScalculationmethod9833a5iii
 End Enum
 
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
@@ -114,6 +117,9 @@ Public Enum Part75MethodologyList
 
     <System.Xml.Serialization.XmlEnumAttribute("LME (§75.19(c)(4)(iii))")> _
     LME7519c4iii
+    ' Spellings used by the GHG program; XmlIgnore keeps them out of the XML mapping.
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("CEMS")> CEM = CEMS
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("Appendix G, Equation G-4")> G4 = AppendixGEquationG4
 End Enum
 
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
@@ -131,4 +137,6 @@ Public Enum Part75HeatInputMethodList
     ''' Like the CEMS member above, this one serializes as its own name.
     ''' </summary>
     CEMS
+    ' Spellings used by the GHG program; XmlIgnore keeps them out of the XML mapping.
+    <System.Xml.Serialization.XmlIgnore(), System.Xml.Serialization.XmlEnum("CEMS")> CEM = CEMS
 End Enum
