@@ -7,4 +7,11 @@ Public Enum AlarmSeverityEnum
     Info = 2
     Warning = 3
     Serious = 4
+    [Event] = LogOnly
+    Information = Info
+    Medium = Warning
+    [Error] = Serious
+    Alarm = Serious
+    High = Serious
+    Emergency = Serious
 End Enum

@@ -14,6 +14,9 @@ Public Class AsyncCallResult
         SqlError = -2
         SqlLockout = -3
         SqlCallException = -4
+        ''' <summary>The sync was locked by another run, so the call did nothing.</summary>
+        NoWorkToDo = SqlLockout
+        ExceptionErrorInStoredProcedure = SqlCallException
     End Enum
 
 

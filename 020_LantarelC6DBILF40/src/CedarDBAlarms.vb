@@ -4,7 +4,7 @@ Option Infer Off
 
 
 Imports System.Data
-Imports Lantarel.C6.Messages.F40
+Imports Lantarel.C6.Messages
 
 
 ''' <summary>

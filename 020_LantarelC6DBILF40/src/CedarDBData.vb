@@ -1,4 +1,4 @@
-Imports Lantarel.C6.Messages.F40
+Imports Lantarel.C6.Messages
 Imports System
 Imports System.Collections.Generic
 Imports System.Text
@@ -32,6 +32,7 @@ Public Class CedarDBData
     Public Enum QATableEnum
         QADaily
         QATests
+        Tests = QATests
     End Enum
 
 #Region " GetQARecordsAsXml  "
@@ -492,7 +493,7 @@ Public Class CedarDBDataShortTerm
                 ' Precision 19 and scale 7 allow 12 digits before the point and 7 after, as in
                 ' 123456789012.1234567. The nullable value is passed with no replacement
                 ' option.
-                .AddNewParameter("@nValue", DbType.Decimal, nValue, 19, 7, ParameterDirection.Input)
+                .AddNewParameter("@nValue", DbType.Decimal, nValue, CByte(19), CByte(7), ParameterDirection.Input)
                 .AddNewParameter("@xValue", DbType.AnsiString, -1, xValue, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceEmptyStringWithNull)
             End With
 

@@ -3,7 +3,7 @@ Imports System.Collections.Generic
 Imports System.Data
 Imports System.Data.SqlClient
 
-Imports Lantarel.C6.Messages.F40
+Imports Lantarel.C6.Messages
 
 ''' <summary>
 ''' Data access for the realtime database. Each public method opens its own connection, runs one
@@ -234,7 +234,7 @@ Public Class CedarDBRealtime
         Return GetCurrentHealthRecordsCore(siteID, dtmDummy, 0)
     End Function
 
-    Public Function GetCurrentHealthRecords(ByVal siteID As String, <System.Runtime.InteropServices.Out()> ByRef serverClock As Date, ByVal overrideConnectTimeout As Integer) As System.Collections.Generic.IDictionary(Of String, RealtimeCurrentHealthBasic)
+    Public Function GetCurrentHealthRecords(ByVal siteID As String, ByRef serverClock As Date, ByVal overrideConnectTimeout As Integer) As System.Collections.Generic.IDictionary(Of String, RealtimeCurrentHealthBasic)
         Return GetCurrentHealthRecordsCore(siteID, serverClock, overrideConnectTimeout)
     End Function
 
@@ -512,6 +512,8 @@ Public Class CedarDBRealtime
         State = 1
         ResponseXValue = 2
         Both = 3
+        Xvalue = ResponseXValue
+        Result = ResponseXValue
     End Enum
 
     '''--------------------------------------------------------------------------
@@ -1542,11 +1544,11 @@ Public Class CedarDBRealtime
     ''' </summary>
     ''' <param name="siteID">[in] SiteID for site to run data sync compare master on</param>
     ''' <param name="forceUserConfigSync">[in] Force a sync (even if we are done)</param>
-    ''' <param name="commandTimeout">[in,optional] How many seconds to allow the SQL command to run (or Nothing for default)</param>
+    ''' <param name="timeoutSeconds">[in,optional] How many seconds to allow the SQL command to run (or Nothing for default)</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
     <DebuggerStepThrough()> _
-    Public Async Function RunDataSyncCompareMasterStoredProcAsync(siteID As String, forceUserConfigSync As Boolean, Optional commandTimeout As Integer? = Nothing) As Task(Of AsyncCallResult)
+    Public Async Function RunDataSyncCompareMasterStoredProcAsync(siteID As String, forceUserConfigSync As Boolean, Optional timeoutSeconds As Integer? = Nothing) As Task(Of AsyncCallResult)
         Dim sqlCmd As SqlClient.SqlCommand
         Dim connStr As String
         Dim ret1 As Object
@@ -1570,11 +1572,11 @@ Public Class CedarDBRealtime
             .AddNewParameter("@forceUserConfigSync", DbType.Boolean, forceUserConfigSync, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceMinDateWithNull)
 
             ' ResetCommandTimeout restores the SqlCommand default of 30 seconds before any
-            ' override is applied. A negative or missing commandTimeout keeps that default. A
+            ' override is applied. A negative or missing timeoutSeconds keeps that default. A
             ' value of 0 means no time limit in ADO.NET.
             .ResetCommandTimeout()
-            If commandTimeout.HasValue AndAlso commandTimeout >= 0 Then
-                .CommandTimeout = commandTimeout.GetValueOrDefault()
+            If timeoutSeconds.HasValue AndAlso timeoutSeconds >= 0 Then
+                .CommandTimeout = timeoutSeconds.GetValueOrDefault()
             End If
         End With
 
@@ -1620,11 +1622,11 @@ Public Class CedarDBRealtime
     ''' Static method for running the data sync merge master stored procedure.
     ''' </summary>
     ''' <param name="siteID">[in] SiteID for site to run data sync merge master on</param>
-    ''' <param name="commandTimeout">[in,optional] How many seconds to allow the SQL command to run (or Nothing for default)</param>
+    ''' <param name="timeoutSeconds">[in,optional] How many seconds to allow the SQL command to run (or Nothing for default)</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
     <DebuggerStepThrough()> _
-    Public Async Function RunDataSyncMergeStoredProcAsync(siteID As String, Optional commandTimeout As Integer? = Nothing) As Task(Of AsyncCallResult)
+    Public Async Function RunDataSyncMergeStoredProcAsync(siteID As String, Optional timeoutSeconds As Integer? = Nothing) As Task(Of AsyncCallResult)
         Dim sqlCmd As SqlClient.SqlCommand
         Dim connStr As String
         Dim ret1 As Object
@@ -1648,8 +1650,8 @@ Public Class CedarDBRealtime
             ' Same timeout rule as the compare call: reset to the 30-second default, then override
             ' only with a non-negative value, where 0 means unlimited.
             .ResetCommandTimeout()
-            If commandTimeout.HasValue AndAlso commandTimeout >= 0 Then
-                .CommandTimeout = commandTimeout.GetValueOrDefault()
+            If timeoutSeconds.HasValue AndAlso timeoutSeconds >= 0 Then
+                .CommandTimeout = timeoutSeconds.GetValueOrDefault()
             End If
         End With
 

@@ -1,5 +1,5 @@
 Imports System.Xml
-Imports Lantarel.C6.Messages.F40
+Imports Lantarel.C6.Messages
 
 Public Class ConfigIO6Device
 

@@ -1,4 +1,4 @@
-Imports Lantarel.C6.Messages.F40
+Imports Lantarel.C6.Messages
 
 ''' <summary>
 ''' Caches lookup records per site, table and class in one dictionary that holds both the loaded

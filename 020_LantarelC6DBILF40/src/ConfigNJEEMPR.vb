@@ -3,7 +3,7 @@ Option Explicit On
 Option Strict On
 Option Infer Off
 
-Imports Lantarel.C6.Messages.F40
+Imports Lantarel.C6.Messages
 
 ''' <summary>
 ''' Equipment command settings for a site, filled from an XML string by SetupInstanceUsingXValue.

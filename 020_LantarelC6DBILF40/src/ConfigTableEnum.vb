@@ -4,4 +4,6 @@
 Public Enum ConfigTableEnum
     ConfigTable = 0
     UserConfigTable = 1
+    Cedar = ConfigTable
+    UserConfig = UserConfigTable
 End Enum

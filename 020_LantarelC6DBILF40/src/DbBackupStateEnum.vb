@@ -21,4 +21,10 @@ Public Enum DbBackupStateEnum
 
     ''' <summary>SQL Exception thrown</summary>
     ErrorOther = -93
+
+    Undetermined = Unknown
+    NotInProgress = SqlBackupNotInProgress
+    Idle = SqlBackupNotInProgress
+    InProgress = SqlBackupInProgress
+    BackupInProgress = SqlBackupInProgress
 End Enum

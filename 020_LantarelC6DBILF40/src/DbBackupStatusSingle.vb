@@ -1,4 +1,4 @@
-Imports Lantarel.C6.Messages.F40
+Imports Lantarel.C6.Messages
 Imports System.Data
 
 

@@ -1,5 +1,5 @@
 Imports System.Text.RegularExpressions
-Imports Lantarel.C6.Messages.F40
+Imports Lantarel.C6.Messages
 
 ''' <summary>
 ''' Module to inspect and if necessary, modify an ADO.NET style connection string.

@@ -1,5 +1,5 @@
 Imports System.Data.SqlClient
-Imports Lantarel.C6.Messages.F40
+Imports Lantarel.C6.Messages
 
 ''' <summary>
 ''' Shared helpers only; the private constructor prevents instances. Failures are reported through

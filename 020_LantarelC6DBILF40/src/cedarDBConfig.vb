@@ -3,7 +3,7 @@ Option Strict On
 
 Imports System.IO
 Imports System.Text
-Imports Lantarel.C6.Messages.F40
+Imports Lantarel.C6.Messages
 
 ''' <summary>
 ''' Reads and writes the configuration database through stored procedures. Each call opens its
@@ -921,7 +921,7 @@ Public Class CedarDBConfig
                                     ByVal strItemName As String,
                                     ByVal strItemValue As String,
                                     Optional ByVal strItemDescription As String = Nothing,
-                                    Optional ByVal blnOverwriteExistingValue As Boolean = True
+                                    Optional ByVal overwritingExistingRecord As Boolean = True
                                     ) As Boolean
 
         'Initialize
@@ -967,7 +967,7 @@ Public Class CedarDBConfig
             myItem.ItemDescription = strItemDescription
 
             'Save the item
-            Return Me.SaveLookupRecord(lngTable, strConfigClass, myItem, blnOverwriteExistingValue)
+            Return Me.SaveLookupRecord(lngTable, strConfigClass, myItem, overwritingExistingRecord)
 
         Catch ex As Exception
             MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0090", String.Format("Cannot save '{0}' record", strConfigClass), ex)

@@ -222,6 +222,23 @@ Public Class DBILMain
           strDataShortTermConnectionString, strRealtimeConnectionString, False, False)
     End Function
 
+    ''' <summary>
+    ''' The connection strings by their newer names. A required realtime database must have a
+    ''' connection string. This layer holds no AutoOutput database tables, so addTablesForAutoOutputDB
+    ''' adds nothing.
+    ''' </summary>
+    Public Function SetupSiteID(ByVal siteID As String, ByVal connstrConfigDB As String, ByVal connstrAlarmsDB As String,
+          ByVal connstrDataDB As String, ByVal connstrDataDB_ShortTerm As String, ByVal connstrRealtimeDB As String,
+          ByVal realtimeDatabaseRequired As Boolean, ByVal addTablesForAutoOutputDB As Boolean,
+          Optional ByVal blnIsNoninteractiveProcess As Boolean = False) As Boolean
+        If realtimeDatabaseRequired AndAlso String.IsNullOrEmpty(connstrRealtimeDB) Then
+            MessageRaising.RaiseMessage(SeverityLevel.Err, "C6DBIL-0018", "Cannot setup RealtimeDB connection string")
+            Return False
+        End If
+        Return SetupSiteID(siteID, connstrConfigDB, connstrAlarmsDB, connstrDataDB, connstrDataDB_ShortTerm, connstrRealtimeDB,
+          blnIsNoninteractiveProcess, False)
+    End Function
+
     Public Function SetupSiteID(ByVal siteID As String, ByVal strConfigConnectionString As String, _
           ByVal strAlarmsConnectionString As String, ByVal strDataConnectionString As String, _
           ByVal strDataShortTermConnectionString As String, ByVal strRealtimeConnectionString As String, _
@@ -299,7 +316,7 @@ Public Class DBILMain
 
         If blnSetupWasUnsuccessful Then
             MessageRaising.RaiseMessage(SeverityLevel.Err, "C6DBIL-0024", "Found problem(s) with connection string(s)")
-            Return True
+            Return False
         End If
 
         SetupSiteID2_AddConnStrToDict(mConnectionStrings_ConfigDB, "ConfigDB", siteID, strConfigConnectionString)
@@ -399,23 +416,25 @@ Public Class DBILMain
         Return GetConnectionStringCore(mConnectionStrings_RealtimeDB, "RealtimeDB", siteID, maxConnectTimeout)
     End Function
 
-    Public Function TestConnections2(Optional ByVal siteID As String = Nothing, Optional ByVal testReadWriteConnections As Boolean = True, Optional ByVal testConfigDBConnection As Boolean = True, Optional ByVal testAlarmDBConnection As Boolean = True, Optional ByVal testDataDBConnection As Boolean = True, Optional ByVal testDataSTDBConnection As Boolean = True, Optional ByVal testRealtimeDBConnection As Boolean = True) As Boolean
+    Public Function TestConnections2(Optional ByVal siteID As String = Nothing, Optional ByVal testReadWriteConnections As Boolean = True, Optional ByVal configRequired As Boolean = True, Optional ByVal alarmsRequired As Boolean = True, Optional ByVal dataRequired As Boolean = True, Optional ByVal dataShortTermRequired As Boolean = True, Optional ByVal realtimeRequired As Boolean = True, Optional ByVal attemptReconnection As Boolean = False) As Boolean
         Dim result As Boolean = True
 
         Try
 
             If Not String.IsNullOrEmpty(siteID) Then
-                result = result And TestConnections_OneSiteID(siteID, testReadWriteConnections, testConfigDBConnection, testAlarmDBConnection, testDataDBConnection, testDataSTDBConnection, testRealtimeDBConnection)
+                result = result And TestConnections_OneSiteID(siteID, testReadWriteConnections, configRequired, alarmsRequired, dataRequired, dataShortTermRequired, realtimeRequired)
             Else
                 ' Test all connections for all Sites.
                 For Each s As String In mConnectionStrings_ConfigDB.Keys
-                    result = result And TestConnections_OneSiteID(s, testReadWriteConnections, testConfigDBConnection, testAlarmDBConnection, testDataDBConnection, testDataSTDBConnection, testRealtimeDBConnection)
+                    result = result And TestConnections_OneSiteID(s, testReadWriteConnections, configRequired, alarmsRequired, dataRequired, dataShortTermRequired, realtimeRequired)
                 Next
             End If
         Catch ex As Exception
             MessageRaising.RaiseMessage(SeverityLevel.Err, "C6DBIL-0030", "Error testing connection string(s)", ex)
         End Try
 
+        ' A failed test is made once more when the caller asks for a reconnection attempt.
+        If Not result AndAlso attemptReconnection Then Return TestConnections2(siteID, testReadWriteConnections, configRequired, alarmsRequired, dataRequired, dataShortTermRequired, realtimeRequired, False)
         Return result
     End Function
 

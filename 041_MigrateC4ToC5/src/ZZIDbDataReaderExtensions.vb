@@ -10,7 +10,7 @@ Module ZZIDbDataReaderExtensions
 
     'These routines are used to access Data Reader values.  If reader cannot
     'convert DB value to target type a severe error message is raised.
-    <DebuggerStepThrough()> _
+    <DebuggerStepThrough(), Runtime.CompilerServices.Extension()> _
     Public Function GetGuidSafe(ByVal dr As IDataReader, ByVal fieldIndex As Integer) As Guid?
         Dim result As Guid?
 
@@ -27,7 +27,7 @@ Module ZZIDbDataReaderExtensions
         Return result
     End Function
 
-    <DebuggerStepThrough()> _
+    <DebuggerStepThrough(), Runtime.CompilerServices.Extension()> _
     Public Function GetStringSafe(ByVal dr As IDataReader, ByVal fieldIndex As Integer) As String
         Dim result As String
 
@@ -45,7 +45,7 @@ Module ZZIDbDataReaderExtensions
         Return result
     End Function
 
-    <DebuggerStepThrough()> _
+    <DebuggerStepThrough(), Runtime.CompilerServices.Extension()> _
     Public Function GetInt32Safe(ByVal dr As IDataReader, ByVal fieldIndex As Integer) As Integer?
 
         Dim result As Integer?
@@ -64,7 +64,7 @@ Module ZZIDbDataReaderExtensions
         Return result
     End Function
 
-    <DebuggerStepThrough()> _
+    <DebuggerStepThrough(), Runtime.CompilerServices.Extension()> _
     Public Function GetBooleanSafe(ByVal dr As IDataReader, ByVal fieldIndex As Integer) As Boolean?
         Dim result As Boolean?
 
@@ -81,7 +81,7 @@ Module ZZIDbDataReaderExtensions
         Return result
     End Function
 
-    <DebuggerStepThrough()> _
+    <DebuggerStepThrough(), Runtime.CompilerServices.Extension()> _
     Public Function GetFloatSafe(ByVal dr As IDataReader, ByVal fieldIndex As Integer) As Single?
         Dim result As Single?
 
@@ -98,7 +98,7 @@ Module ZZIDbDataReaderExtensions
         Return result
     End Function
 
-    <DebuggerStepThrough()> _
+    <DebuggerStepThrough(), Runtime.CompilerServices.Extension()> _
     Public Function GetDecimalSafe(ByVal dr As IDataReader, ByVal fieldIndex As Integer) As Decimal?
         Dim result As Decimal?
 
@@ -115,7 +115,7 @@ Module ZZIDbDataReaderExtensions
         Return result
     End Function
 
-    <DebuggerStepThrough()> _
+    <DebuggerStepThrough(), Runtime.CompilerServices.Extension()> _
     Public Function GetDateTimeSafe(ByVal dr As IDataReader, ByVal fieldIndex As Integer) As Date?
         Dim result As Date?
 
