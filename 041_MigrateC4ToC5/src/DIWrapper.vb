@@ -1,7 +1,7 @@
 #If OnC4 Then
 Imports C4ApplicationBase
 #Else
-Imports CCAComUtil
+Imports Lantarel.Common.General
 Imports System.Windows
 #End If
 Imports System.Exception

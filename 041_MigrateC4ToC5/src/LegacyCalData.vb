@@ -1,6 +1,6 @@
 Imports System.Data
 Imports System.Text
-Imports DataConnectivity
+Imports Lantarel.Common.General
 
 ''' <summary>
 ''' Shared reader for calibration rows in the legacy Jet database; it is never instantiated and
