@@ -26,6 +26,14 @@ Namespace Lantarel.Common.General
         Notice = InfoOnly
         Warn = Warning
         Err = [Error]
+        FatalError = Serious
+        SevereError = Serious
+        ErrorMsg = [Error]
+        Command = LogOnly
+        MsgOnly = InfoOnly
+        Errors = [Error]
+        Impact = [Error]
+        Warning_A = Warning
     End Enum
 
 End Namespace

@@ -11,5 +11,6 @@ Namespace Lantarel.Common.General
         [YesWithEmphasis] = 2
         [YesWithMsgBox] = 3
         User = [Yes]
+        All = [Yes]
     End Enum
 End Namespace

@@ -107,6 +107,7 @@ Namespace Lantarel.Common.General
             breez75X = 4
             Cedar5 = 5
             ApplicationBreeze = Breeze
+            QACert = Breeze
         End Enum
 
 #End Region

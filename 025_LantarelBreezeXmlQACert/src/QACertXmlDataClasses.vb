@@ -857,6 +857,15 @@ Namespace Lantarel.Breeze.XmlQACert
         '''<remarks/>
         <System.Xml.Serialization.XmlEnumAttribute("3B")>  _
         Item3B
+
+        ' Caller spellings of the members above.
+        NA = Blank
+        M3 = Item3
+        M3A = Item3A
+        M3B = Item3B
+        None = Blank
+        NOTSET = Blank
+        _0 = Blank
     End Enum
 
     '''<summary>
@@ -895,6 +904,9 @@ Namespace Lantarel.Breeze.XmlQACert
 
         '''<remarks/>
         LBSCF
+
+        ' Caller spellings of the members above.
+        Not_Used = Blank
     End Enum
 
     '''<summary>
@@ -954,6 +966,9 @@ Namespace Lantarel.Breeze.XmlQACert
         
         '''<remarks/>
         N
+
+        ' Caller spellings of the members above.
+        UNKNOWN = Blank
     End Enum
 
     '''<summary>
@@ -1002,6 +1017,12 @@ Namespace Lantarel.Breeze.XmlQACert
         '''<remarks/>
         <System.Xml.Serialization.XmlEnumAttribute("9")>  _
         Item9
+
+        ' Caller spellings of the members above.
+        None = Blank
+        NullValue = Blank
+        NoCodeApplies = Blank
+        _UNDEFINED = Blank
     End Enum
 
     '''<summary>
@@ -1050,6 +1071,20 @@ Namespace Lantarel.Breeze.XmlQACert
 
         '''<remarks/>
         BTULB
+
+        ' Caller spellings of the members above.
+        Fuel_Btu_Load_kbtu = BTUKBTU
+        MMBtuperMMBtu = BTUKBTU
+        Fuel_Btu_Load_KW = BTUKWH
+        kWh = BTUKWH
+        kBtuPerkWh = BTUKWH
+        Fuel_Btu_Load_lb = BTULB
+        kBtuPerlb = BTULB
+        MMBtuPerHr_KlbPerHr = BTULB
+        None = Blank
+        NullValue = Blank
+        NoCodeApplies = Blank
+        _UNDEFINED = Blank
     End Enum
 
     '''<summary>
@@ -1067,6 +1102,11 @@ Namespace Lantarel.Breeze.XmlQACert
 
         '''<remarks/>
         MID
+
+        ' Caller spellings of the members above.
+        CAL_H = HIGH
+        CAL_L = LOW
+        CAL_M = MID
     End Enum
 
     '''<summary>
@@ -1087,6 +1127,24 @@ Namespace Lantarel.Breeze.XmlQACert
         '''<remarks/>
         <System.Xml.Serialization.XmlEnumAttribute("1")>  _
         Item1
+
+        ' Caller spellings of the members above.
+        X0 = Item0
+        N = Item0
+        No = Item0
+        [False] = Item0
+        Passed = Item0
+        _1 = Item1
+        X1 = Item1
+        Indicator_1 = Item1
+        Y = Item1
+        Yes = Item1
+        [True] = Item1
+        Failed = Item1
+        NA = Blank
+        NoCodeApplies = Blank
+        NoValue = Blank
+        Missing = Blank
     End Enum
 
     '''<summary>
@@ -1155,6 +1213,16 @@ Namespace Lantarel.Breeze.XmlQACert
 
         '''<remarks/>
         N
+
+        ' Caller spellings of the members above.
+        High = H
+        HighRange = H
+        Low = L
+        LowRange = L
+        Mid = M
+        Medium = M
+        Normal = N
+        NormalLoad = N
     End Enum
 
     '''<summary>
@@ -1176,6 +1244,10 @@ Namespace Lantarel.Breeze.XmlQACert
 
         '''<remarks/>
         MECH
+
+        ' Caller spellings of the members above.
+        InclinedMan = FLUID
+        Unknown = Blank
     End Enum
 
     '''<summary>
@@ -1209,6 +1281,11 @@ Namespace Lantarel.Breeze.XmlQACert
         '''<remarks/>
         <System.Xml.Serialization.XmlEnumAttribute("TYPE-SM")>  _
         TYPESM
+
+        ' Caller spellings of the members above.
+        SA = TYPESA
+        SM = TYPESM
+        NotApplicable = Blank
     End Enum
 
 End Namespace

@@ -141,6 +141,7 @@ Public Class QualityAssuranceAndCert
         V11 = 11
         V12 = 12
         V13 = 13
+        x1_3 = V13
     End Enum
 End Class
 

@@ -339,6 +339,43 @@ Namespace Lantarel.Breeze.XmlQACert
         
         '''<remarks/>
         OH
+        <System.Xml.Serialization.XmlEnumAttribute("2H")> Item2H
+        <System.Xml.Serialization.XmlEnumAttribute("20,19")> Item2019
+        <System.Xml.Serialization.XmlEnumAttribute("7,19")> Item719
+        <System.Xml.Serialization.XmlEnumAttribute("7A,19")> Item7A19
+        <System.Xml.Serialization.XmlEnumAttribute("7C,19")> Item7C19
+        <System.Xml.Serialization.XmlEnumAttribute("7D,19")> Item7D19
+        <System.Xml.Serialization.XmlEnumAttribute("7E,19")> Item7E19
+
+        ' Caller spellings of the members above.
+        NA = Blank
+        CO2O2 = Item2F
+        CO2O2HF = Item2FH
+        CO2O2LF = Item2FJ
+        CO2O2M2 = Item2G
+        CO2O2HB = Item2GH
+        CO2O2LB = Item2GJ
+        M2 = Item2
+        M2F = Item2F
+        M2FH = Item2FH
+        M2FJ = Item2FJ
+        M2G = Item2G
+        M2GH = Item2GH
+        M2GJ = Item2GJ
+        M2J = Item2J
+        M3 = Item3
+        M3A = Item3A
+        M3B = Item3B
+        M4 = Item4
+        M6C = Item6C
+        M6C3A = Item6C3A
+        M7E = Item7E
+        M20M3A = Item203A
+        ItemM2H = M2H
+        ItemD2H = D2H
+        None = Blank
+        NOTSET = Blank
+        _0 = Blank
     End Enum
     
     '''<remarks/>
@@ -421,6 +458,41 @@ Namespace Lantarel.Breeze.XmlQACert
         
         '''<remarks/>
         UNITDEF
+
+        ' Daily calibration codes of the emissions file, which shares this type.
+        DAYCAL
+        INTCHK
+
+        ' Caller spellings of the members above.
+        CAL = DAYCAL
+        Item0 = DAYCAL
+        LinearityCheck = DAYCAL
+        Item2 = INTCHK
+        Linearity = LINE
+        LINEAR = LINE
+        LinearityTest = LINE
+        StackFlowToLoadCheck = F2LCHK
+        C06_STACK_FLOW_TO_LOAD_CHECK = F2LCHK
+        SFT = F2LCHK
+        C12_0_STACK_FLOW_TO_LOAD_REF = F2LREF
+        FlowToLoadReference = F2LREF
+        SFTL = F2LREF
+        C22_0_RATA = RATA
+        FuelFlow2LoadCheck = FF2LTST
+        FuelFlowtoLoadCheck = FF2LTST
+        FFTL = FF2LTST
+        FuelFlowToLoad = FF2LTST
+        FuelFlow2LoadBaseline = FF2LBAS
+        FuelFlowtoLoadBaseline = FF2LBAS
+        FFTLBaseline = FF2LBAS
+        FFTLB = FF2LBAS
+        Baseline_Fuel_Flow_to_Load = FF2LBAS
+        FuelFlowmeterAccuracy = FFACC
+        FuelFlowAccuracy = FFACC
+        FuelFlowmeterAccuracyTest = FFACC
+        FuelFlowmeteronCenterlinePEIAccuracy = PEI
+        AppECorrelationTest = APPE
+        UnitDefaultTest = UNITDEF
     End Enum
     
     '''<remarks/>
@@ -443,6 +515,19 @@ Namespace Lantarel.Breeze.XmlQACert
         
         '''<remarks/>
         RECERT
+
+        ' Caller spellings of the members above.
+        Quality_Assurance = QA
+        C4_RECERTIFICATION = RECERT
+        Item = Blank
+        NA = Blank
+        None = Blank
+        NOTSET = Blank
+        NoValue = Blank
+        NullValue = Blank
+        NoCodeApplies = Blank
+        Unknown = Blank
+        Missing = Blank
     End Enum
     
     '''<remarks/>
@@ -459,6 +544,21 @@ Namespace Lantarel.Breeze.XmlQACert
         
         '''<remarks/>
         Q
+
+        ' Caller spellings of the members above.
+        HR = H
+        C01_GROSS_HEAT_RATE = H
+        GrossHeatRateRatio = H
+        HeatRateRatio = H
+        FLOW = Q
+        C02_FLOW_TO_LOAD_RATIO = Q
+        FuelFlowToLoadRatio = Q
+        FuelFlowToLoad = Q
+        NA = Blank
+        None = Blank
+        NullValue = Blank
+        UNKNOWN = Blank
+        _UNDEFINED = Blank
     End Enum
     
     '''<remarks/>
@@ -475,6 +575,12 @@ Namespace Lantarel.Breeze.XmlQACert
         
         '''<remarks/>
         RUNUSED
+
+        ' Caller spellings of the members above.
+        USED = RUNUSED
+        Accepted = RUNUSED
+        Rejected = NOTUSED
+        None = Blank
     End Enum
     
     '''<remarks/>
@@ -506,6 +612,26 @@ Namespace Lantarel.Breeze.XmlQACert
         
         '''<remarks/>
         PASSED
+        INC
+        IGNORED
+
+        ' Caller spellings of the members above.
+        ABORT = ABORTED
+        ABT = ABORTED
+        PA = ABORTED
+        Fail = FAILED
+        C03_FAILED = FAILED
+        PS = PASSED
+        INCOMPLETE = INC
+        FewerThan168Hours = FEW168H
+        BaselineInProgress = INPROG
+        NA = Blank
+        None = Blank
+        NoCodeApplies = Blank
+        NullValue = Blank
+        Unknown = Blank
+        _UNDEFINED = Blank
+        __ = Blank
     End Enum
     
     '''<remarks/>
@@ -544,6 +670,9 @@ Namespace Lantarel.Breeze.XmlQACert
         
         '''<remarks/>
         SCF
+
+        ' Caller spellings of the members above.
+        Not_Used = Blank
     End Enum
     
     '''<remarks/>
@@ -560,6 +689,26 @@ Namespace Lantarel.Breeze.XmlQACert
         
         '''<remarks/>
         L
+
+        ' Caller spellings of the members above.
+        HIGH = H
+        LOW = L
+        HighConcScale = H
+        LowConcScale = L
+        HighScale = H
+        HighSpan = H
+        _1 = H
+        _2 = L
+        DualRange_LowConcScale = L
+        Item = Blank
+        NA = Blank
+        None = Blank
+        _NONE = Blank
+        _0 = Blank
+        NoCodeApplies = Blank
+        NullValue = Blank
+        Unknown = Blank
+        DUAL = Blank
     End Enum
     
     '''<remarks/>
@@ -588,6 +737,16 @@ Namespace Lantarel.Breeze.XmlQACert
         
         '''<remarks/>
         OS
+
+        ' Caller spellings of the members above.
+        TWOQUARTERS = Item2QTRS
+        FOURQUARTERS = Item4QTRS
+        EIGHTQUARTERS = Item8QTRS
+        Biennial = Item8QTRS
+        AnnualSingleLoad = ALTSL
+        OzoneSeasonOnlyRATA = OS
+        None = Blank
+        _0 = Blank
     End Enum
     
     '''<remarks/>
@@ -877,6 +1036,11 @@ Namespace Lantarel.Breeze.XmlQACert
         
         '''<remarks/>
         SLC
+
+        ' Caller spellings of the members above.
+        NormalLoadExempt = NLE
+        OpRangeExempt = ORE
+        SINGLELOAD = SLC
     End Enum
     
     '''<remarks/>

@@ -1186,29 +1186,6 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.SerializableAttribute()> _
-Public Enum SpanScaleCodeType
-    
-    '''<remarks/>
-    <System.Xml.Serialization.XmlEnumAttribute("")> _
-    Blank
-    
-    '''<remarks/>
-    H
-    
-    '''<remarks/>
-    L
-
-    ' Caller spellings of the members above.
-    HIGH = H
-    LOW = L
-    HighConcScale = H
-    LowConcScale = L
-    NA = Blank
-End Enum
-
-'''<remarks/>
-<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.SerializableAttribute()> _
 Public Enum SummaryValueParameterCodeType
     
     '''<remarks/>
@@ -1284,58 +1261,11 @@ End Enum
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
  System.SerializableAttribute()> _
-Public Enum TestTypeCodeType
-    
-    '''<remarks/>
-    DAYCAL
-    
-    '''<remarks/>
-    INTCHK
-
-    ' Caller spellings of the members above.
-    CAL = DAYCAL
-    Item0 = DAYCAL
-    LinearityCheck = DAYCAL
-    Item2 = INTCHK
-End Enum
-
-'''<remarks/>
-<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.SerializableAttribute()> _
 Public Enum TrainQAStatusCodeType
     
     '''<remarks/>
     <System.Xml.Serialization.XmlEnumAttribute("")> _
     novalue
-End Enum
-
-'''<remarks/>
-<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.SerializableAttribute()> _
-Public Enum UpscaleGasCodeType
-    
-    '''<remarks/>
-    <System.Xml.Serialization.XmlEnumAttribute("")> _
-    Blank
-    
-    '''<remarks/>
-    HIGH
-    
-    '''<remarks/>
-    MID
-End Enum
-
-'''<remarks/>
-<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
- System.SerializableAttribute(), _
- System.Xml.Serialization.XmlTypeAttribute(IncludeInSchema:=False)> _
-Public Enum USPIDChoiceType
-    
-    '''<remarks/>
-    StackPipeID
-    
-    '''<remarks/>
-    UnitID
 End Enum
 
 '''<remarks/>

@@ -1,5 +1,8 @@
 Imports System.IO
 Imports Lantarel.Breeze.XmlEmissions
+Imports TestTypeCodeType = Lantarel.Breeze.XmlQACert.TestTypeCodeType
+Imports SpanScaleCodeType = Lantarel.Breeze.XmlQACert.SpanScaleCodeType
+Imports UpscaleGasCodeType = Lantarel.Breeze.XmlQACert.UpscaleGasCodeType
 
 Public Class EmissionsWrapperTests
     Implements IDisposable
