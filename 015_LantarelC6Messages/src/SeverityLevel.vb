@@ -43,4 +43,24 @@ Public Enum SeverityLevel
     Info0100_Informational = InfoOnly
     Debug = Trace
     Trace2 = TraceDeep1
+    CODE_ERROR = CodeError
+    CONFIGERR = ConfigError
+    Critical = SeriousError
+    Fault = [Error]
+    MajorFunctionality = [Error]
+    errorMsg = [Error]
+    errorMsgToUserAndLog = [Error]
+    Moderate = Warning
+    Info = InfoOnly
+    Information = InfoOnly
+    Informational = InfoOnly
+    NOTICE = InfoOnly
+    SystemMessage = InfoOnly
+    INFO_TRACE_GENERAL = InfoOnly
+    Summary = LogOnly
+    INFO_TRACE_NORMAL = Trace
+    Diagnostic = Trace
+    INFO_TRACE_DETAIL = TraceDeep1
+    Diagnostic_Detail5 = TraceDeep2
+    Debug3 = TraceDeep2
 End Enum

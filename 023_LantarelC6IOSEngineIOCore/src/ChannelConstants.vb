@@ -60,4 +60,17 @@ Public Enum IOSChannelAlarmAttribute
     Alarm0CommWarning = 22
     Alarm0CommInfo = 23
     Alarm0CommLogOnly = 24
+
+    Alarm1 = AlarmCemsSerious
+    Alarm2 = AlarmCemsWarning
+    Alarm3 = AlarmCemsInfo
+    Alarm4 = AlarmCemsLogOnly
+    Alarm5 = AlarmStatusSerious
+    Alarm6 = AlarmStatusWarning
+    Alarm7 = AlarmStatusInfo
+    Alarm8 = AlarmStatusLogOnly
+    Alarm9 = AlarmCommSerious
+    Alarm10 = AlarmCommWarning
+    Alarm11 = AlarmCommInfo
+    Alarm12 = AlarmCommLogOnly
 End Enum

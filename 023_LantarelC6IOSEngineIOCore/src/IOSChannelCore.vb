@@ -480,14 +480,14 @@ Public Class IOSChannelCore
     End Property
 
 
-    Public ReadOnly Property HWAddress() As String
+    Public ReadOnly Property HWAddress() As String Implements IRequestItem.HWAddress
         <DebuggerStepThrough()>
         Get
             Return mHWAddress
         End Get
     End Property
 
-    Public ReadOnly Property HWQty() As Integer
+    Public ReadOnly Property HWQty() As Integer Implements IRequestItem.HWQty
         <DebuggerStepThrough()>
         Get
             Return mHWQty
@@ -501,14 +501,14 @@ Public Class IOSChannelCore
         End Get
     End Property
 
-    Public ReadOnly Property HWDataType() As HardwareDataTypeID
+    Public ReadOnly Property HWDataType() As HardwareDataTypeID Implements IRequestItem.HWDataType
         <DebuggerStepThrough()>
         Get
             Return mHWDataType
         End Get
     End Property
 
-    Public ReadOnly Property DASDataType() As HardwareDataTypeID
+    Public ReadOnly Property DASDataType() As HardwareDataTypeID Implements IRequestItem.DASDataType
         <DebuggerStepThrough()>
         Get
             Return mDASDataType
@@ -979,7 +979,7 @@ Public Class IOSChannelCore
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Friend Property CommVendorTag() As Object
+    Friend Property CommVendorTag() As Object Implements IRequestItem.CommVendorTag
         <DebuggerStepThrough()>
         Get
             Return mDriverTag

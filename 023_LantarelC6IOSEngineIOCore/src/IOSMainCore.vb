@@ -425,7 +425,7 @@ Public Class IOSMainCore
         Dim nowTime As Date = ZZDateMethods.NowLocal()
 
         ' An item with no values is written to clear the AllCommsOk record.
-        CurrentIOXmlMethods.WriteOneItem(xmw, "IOS6.AllCommsOk", nowTime, Nothing, Nothing)
+        CurrentIOXmlMethods.WriteOneItem(xmw, "IOS6.AllCommsOk", nowTime)
 
         tw.Flush()
         ms.Position = 0

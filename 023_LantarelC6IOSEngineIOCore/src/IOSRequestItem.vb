@@ -53,25 +53,25 @@ Public Class IOSRequestItem
         End Get
     End Property
 
-    Private ReadOnly Property IDASDataType() As HardwareDataTypeID
+    Private ReadOnly Property IDASDataType() As HardwareDataTypeID Implements IRequestItem.DASDataType
         <DebuggerStepThrough()> Get
             Return DASDataType
         End Get
     End Property
 
-    Private ReadOnly Property IHWAddress() As String
+    Private ReadOnly Property IHWAddress() As String Implements IRequestItem.HWAddress
         <DebuggerStepThrough()> Get
             Return HWAddress
         End Get
     End Property
 
-    Private ReadOnly Property IHWQty() As Integer
+    Private ReadOnly Property IHWQty() As Integer Implements IRequestItem.HWQty
         <DebuggerStepThrough()> Get
             Return HWQty
         End Get
     End Property
 
-    Private ReadOnly Property IHWDataType() As HardwareDataTypeID
+    Private ReadOnly Property IHWDataType() As HardwareDataTypeID Implements IRequestItem.HWDataType
         <DebuggerStepThrough()> Get
             Return HWDataType
         End Get
@@ -83,7 +83,7 @@ Public Class IOSRequestItem
         End Get
     End Property
 
-    Private Property ICommVendorTag() As Object
+    Private Property ICommVendorTag() As Object Implements IRequestItem.CommVendorTag
         <DebuggerStepThrough()> Get
             Return mCommVendorTag
         End Get

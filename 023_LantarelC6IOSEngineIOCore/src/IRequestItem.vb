@@ -8,6 +8,15 @@ Public Interface IRequestItem
 
     ReadOnly Property Value() As IOSDataClass
 
+    ReadOnly Property HWAddress() As String
+    ReadOnly Property HWQty() As Integer
+    ReadOnly Property HWDataType() As HardwareDataTypeID
+    ReadOnly Property DASDataType() As HardwareDataTypeID
+    ''' <summary>
+    ''' The driver's own item for this request item; set by the engine when a request is built.
+    ''' </summary>
+    Property CommVendorTag() As Object
+
     Sub OnRequestComplete(ByVal tstamp As DateTime, ByVal succeeded As Boolean)
 
     ''' <summary>

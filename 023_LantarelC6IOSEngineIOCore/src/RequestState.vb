@@ -25,4 +25,7 @@ Public Enum RequestState
     Done_CancelledDuplicateWrite
     Done_CancelledAfterIO
 
+    Done_Failed = Done_IOFailed
+    Done_IOError = Done_IOFailed
+
 End Enum

@@ -11,4 +11,7 @@ Public Enum WatchdogState
     OKButMostRecentReadFailed = 5
     Frozen = 6
     ReadAttemptsFailed = 8
+
+    NotKnownValid = Unknown
+    InUnknownState = UnknownWaitingForFirstRead
 End Enum

@@ -4,7 +4,7 @@ Option Explicit On
 ''' <summary>
 ''' Holds only Shared members; the private constructor keeps it from being instantiated.
 ''' </summary>
-Friend Class ZZDateMethods
+Public Class ZZDateMethods
     Private Sub New()
     End Sub
 
