@@ -20,7 +20,7 @@ Namespace Lantarel.Common.General
         ''' <param name="firstDateInQuarter">Beginning date of DPA.</param>
         ''' <param name="key">Key value identifying the DPA.</param>
         ''' <remarks>Length and interval parameters are set for hourly data for the quarter in which firstDateInQuarter belongs.</remarks>
-        Public Sub New(ByVal description As String, ByVal firstDateInQuarter As Date, ByVal key As String)
+        Public Sub New(ByVal description As String, ByVal firstDateInQuarter As Date, Optional ByVal key As String = Nothing)
             ' Delegates to the generic constructor with one point per hour, where the count comes
             ' from CalendarRoutines.GetHoursInQuarter for the quarter holding firstDateInQuarter.
             Me.New(description, firstDateInQuarter, _
@@ -37,7 +37,7 @@ Namespace Lantarel.Common.General
         ''' <param name="count">Number of timestamp/datapoint pairs.</param>
         ''' <param name="interval">Interval between timestamps. Can be any positive time interval, including subsecond intervals. </param>
         ''' <param name="key">Key value identifying the DPA.</param>
-        Public Sub New(ByVal description As String, ByVal beginDate As Date, ByVal count As Integer, ByVal interval As TimeInterval, ByVal key As String)
+        Public Sub New(ByVal description As String, ByVal beginDate As Date, ByVal count As Integer, ByVal interval As TimeInterval, Optional ByVal key As String = Nothing)
             MyBase.New(description, beginDate, count, interval, key)
         End Sub
 #End Region

@@ -22,7 +22,7 @@ Imports System.Xml.Serialization
  System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True), _
  System.Xml.Serialization.XmlRootAttribute([Namespace]:="", IsNullable:=False)> _
 Public Class StackPipeData
-    Implements Lantarel.Breeze.General.IUnitStackPipe
+    Implements IUnitStackPipe
 
     Private activeDateField As Date
 
@@ -249,11 +249,11 @@ Public Class StackPipeData
     ''' Fixed answers let a caller holding only an IUnitStackPipe tell a stack or pipe from a unit
     ''' without a type check.
     ''' </summary>
-    Private Function IUnitStackPipe_IsStackPipe_() As Boolean Implements Lantarel.Breeze.General.IUnitStackPipe.IsStackPipe_
+    Private Function IUnitStackPipe_IsStackPipe_() As Boolean Implements IUnitStackPipe.IsStackPipe_
         Return True
     End Function
 
-    Private Function IUnitStackPipe_IsUnit_() As Boolean Implements Lantarel.Breeze.General.IUnitStackPipe.IsUnit_
+    Private Function IUnitStackPipe_IsUnit_() As Boolean Implements IUnitStackPipe.IsUnit_
         Return False
     End Function
 #End Region
@@ -268,7 +268,7 @@ Public Class StackPipeData
     ''' </summary>
     ''' <param name="oilFuelCode">Oil-fuel code as string. May not be empty</param>
     ''' <returns>True if found. False otheriwse.</returns>
-    Public Function IsOilMassFlowReported_(ByVal oilFuelCode As String, ByVal beginTStamp As Date, ByVal endTStamp As Date) As Boolean
+    Public Function IsOilMassFlowReported_(ByVal oilFuelCode As String, ByVal beginTStamp As Date, ByVal endTStamp As Date) As Boolean Implements IUnitStackPipe.IsOilMassFlowReported_
         Return UnitStackPipeSharedMethods.IsOilMassFlowReported_(Me, oilFuelCode, beginTStamp, endTStamp)
     End Function
     ''' <summary>
@@ -279,7 +279,7 @@ Public Class StackPipeData
                                        ByVal beginTStamp As Date, _
                                        ByVal endTStamp As Date, _
                                        Optional ByVal moistureBasis As BasisCodeType = BasisCodeType.novalue) _
-                                      As Boolean
+                                      As Boolean Implements IUnitStackPipe.IsComponentActive_
 
         Return UnitStackPipeSharedMethods.IsComponentActive_(Me, componentTypeCode, beginTStamp, endTStamp, moistureBasis)
     End Function
@@ -298,7 +298,7 @@ Public Class StackPipeData
                                                ByVal fuelCode As String, _
                                                ByVal beginTStamp As Date, _
                                                ByVal endTStamp As Date) _
-                                              As Boolean
+                                              As Boolean Implements IUnitStackPipe.IsMonitoringSystemDefined_
 
         Return UnitStackPipeSharedMethods.IsMonitoringSystemDefined_(Me, systemTypeCode, fuelCode, beginTStamp, endTStamp)
     End Function
@@ -309,7 +309,7 @@ Public Class StackPipeData
     ''' </summary>
     ''' <param name="cid">ID of component</param>
     ''' <returns>ComponentData if found, Nothing otherwise.</returns>
-    Public Function FindComponent_(ByVal cid As String) As ComponentData
+    Public Function FindComponent_(ByVal cid As String) As ComponentData Implements IUnitStackPipe.FindComponent_
 
         ' The two FindComponent_ overloads are chosen by argument type. A String searches by ID
         ' with no time, while a ComponentTypeCodeType also needs a time.
@@ -322,7 +322,7 @@ Public Class StackPipeData
     ''' <param name="componentTypeCode">Type to look for.</param>
     ''' <param name="tstamp">Should be hour. Cannot be hour "0" for version 3 and later.</param>
     ''' <returns>ComponentData if found. Null otherwise.</returns>
-    Public Function FindComponent_(ByVal componentTypeCode As ComponentTypeCodeType, ByVal tstamp As DateTime) As ComponentData
+    Public Function FindComponent_(ByVal componentTypeCode As ComponentTypeCodeType, ByVal tstamp As DateTime) As ComponentData Implements IUnitStackPipe.FindComponent_
 
         Return UnitStackPipeSharedMethods.FindComponent_(Me, componentTypeCode, tstamp)
     End Function
@@ -337,7 +337,7 @@ Public Class StackPipeData
     ''' </summary>
     ''' <param name="mid">ID to search for.</param>
     ''' <returns>MonitoringSystemData if found. Nullreference otherwise.</returns>
-    Public Function FindMonSystem_(ByVal mid As String) As MonitoringSystemData
+    Public Function FindMonSystem_(ByVal mid As String) As MonitoringSystemData Implements IUnitStackPipe.FindMonSystem_
         Return UnitStackPipeSharedMethods.FindMonSystem_(Me, mid)
     End Function
 
@@ -346,7 +346,7 @@ Public Class StackPipeData
     ''' Finds references to MonitoringSystems given an DPA of their IDs. The order of the IDs will be preserved.
     ''' </summary>
     ''' <returns>Returns a DPA of references to Monitoring systems. Will be Nothing if fails. DPA will be short if some cannot be found</returns>
-    Public Function FindMonSystemsDPA_(ByVal MIDs As C.DPA(Of String)) As C.DPA(Of MonitoringSystemData)
+    Public Function FindMonSystemsDPA_(ByVal MIDs As C.DPA(Of String)) As C.DPA(Of MonitoringSystemData) Implements IUnitStackPipe.FindMonSystemsDPA_
         Return UnitStackPipeSharedMethods.FindMonSystemsDPA_(Me, MIDs)
     End Function
 
@@ -356,7 +356,7 @@ Public Class StackPipeData
     ''' <param name="systype">System type to look for. I.e. FG for Flow</param>
     ''' <param name="tstamp">TimeStamp must identify an hour (for versions >= 3). Must not be default element with (minutes=0).</param>
     ''' <returns>MonitoringSystemData if found. Nothing if not found.</returns>
-    Public Function FindPrimaryMonSystem_(ByVal systype As SystemTypeCodeType, ByVal tstamp As Date) As MonitoringSystemData
+    Public Function FindPrimaryMonSystem_(ByVal systype As SystemTypeCodeType, ByVal tstamp As Date) As MonitoringSystemData Implements IUnitStackPipe.FindPrimaryMonSystem_
         ' This overload takes no fuel and makes a separate shared call. It is not the same query
         ' as passing an empty fuelCode to the overload below.
         Return UnitStackPipeSharedMethods.FindPrimaryMonSystem_(Me, systype, tstamp)
@@ -370,7 +370,7 @@ Public Class StackPipeData
     ''' <param name="tstamp">TimeStamp must identify an hour (for versions >= 3). Must not be default element with (minutes=0).</param>
     ''' <param name="fuelCode">Fuel code if applicable to system type. Else use EmptyString. null is same as EmptyString.</param>
     ''' <returns>MonitoringSystemData if found. Nothing if not found.</returns>
-    Public Function FindPrimaryMonSystem_(ByVal systype As SystemTypeCodeType, ByVal tstamp As Date, ByVal fuelCode As String) As MonitoringSystemData
+    Public Function FindPrimaryMonSystem_(ByVal systype As SystemTypeCodeType, ByVal tstamp As Date, ByVal fuelCode As String) As MonitoringSystemData Implements IUnitStackPipe.FindPrimaryMonSystem_
 
         Return UnitStackPipeSharedMethods.FindPrimaryMonSystem_(Me, systype, tstamp, fuelCode)
     End Function
@@ -381,7 +381,7 @@ Public Class StackPipeData
     ''' <param name="systype">Monitoring system type</param>
     ''' <param name="tstamp">Time must specify an hour after V2. hour 0 is no longer valid</param>
     ''' <returns>Bypass MonSystem if found. Null Reference if not.</returns>
-    Public Function FindPrimaryBypassMonSystem_(ByVal systype As SystemTypeCodeType, ByVal tstamp As DateTime) As MonitoringSystemData
+    Public Function FindPrimaryBypassMonSystem_(ByVal systype As SystemTypeCodeType, ByVal tstamp As DateTime) As MonitoringSystemData Implements IUnitStackPipe.FindPrimaryBypassMonSystem_
 
         Return UnitStackPipeSharedMethods.FindPrimaryBypassMonSystem_(Me, systype, tstamp)
 
@@ -394,7 +394,7 @@ Public Class StackPipeData
     ''' <param name="mid">String ID of monitoring system.</param>
     ''' <param name="tstamp">Time to look for. Should specify an hour. Unreliable if default date.</param>
     ''' <returns>Array of Components found. Array length is 0 if none found.</returns>
-    Public Function FindComponentsInMonSystem_(ByVal mid As String, ByVal tstamp As Date) As ComponentData()
+    Public Function FindComponentsInMonSystem_(ByVal mid As String, ByVal tstamp As Date) As ComponentData() Implements IUnitStackPipe.FindComponentsInMonSystem_
 
         Return UnitStackPipeSharedMethods.FindComponentsInMonSystem_(Me, mid, tstamp)
     End Function
@@ -405,7 +405,7 @@ Public Class StackPipeData
     ''' <param name="tstamp">Must identify a clock hour after v2.</param>
     ''' <param name="componentType">Type to look for.</param>
     ''' <returns>Array of ComponentData objects.  Length will be zero if none are found.</returns>
-    Public Function FindComponentsInUse_(ByVal tstamp As Date, ByVal componentType As ComponentTypeCodeType) As ComponentData()
+    Public Function FindComponentsInUse_(ByVal tstamp As Date, ByVal componentType As ComponentTypeCodeType) As ComponentData() Implements IUnitStackPipe.FindComponentsInUse_
 
         Return UnitStackPipeSharedMethods.FindComponentsInUse_(Me, tstamp, componentType)
     End Function
@@ -413,7 +413,7 @@ Public Class StackPipeData
     ''' <summary>
     ''' Same function as FindComponentsInUse_() but finds components over a range of time.
     ''' </summary>
-    Public Function FindComponentsInUse_(ByVal tstampFirst As Date, ByVal tstampLast As Date, ByVal componentType As ComponentTypeCodeType) As ComponentData()
+    Public Function FindComponentsInUse_(ByVal tstampFirst As Date, ByVal tstampLast As Date, ByVal componentType As ComponentTypeCodeType) As ComponentData() Implements IUnitStackPipe.FindComponentsInUse_
 
         ' The order here is first time, last time, then type. Both times are Date, so swapping
         ' them still compiles.
@@ -436,7 +436,7 @@ Public Class StackPipeData
                                          ByVal componentType As ComponentTypeCodeType, _
                                          ByVal findDryBasis As Boolean, _
                                          ByVal findWetBasis As Boolean, _
-                                         ByVal findNonBasis As Boolean) As ComponentData()
+                                         ByVal findNonBasis As Boolean) As ComponentData() Implements IUnitStackPipe.FindComponentsInUse_
 
         Return UnitStackPipeSharedMethods.FindComponentsInUse_(Me, tstamp, componentType, findDryBasis, findWetBasis, findNonBasis)
     End Function
@@ -455,7 +455,7 @@ Public Class StackPipeData
     Public Function FindSpan_(ByVal componentTypeCode As SpanComponentTypeCodeType, _
                               ByVal spanScaleCode As SpanScaleCodeType, _
                               ByVal tstamp As Date) _
-                             As MonitoringSpanData
+                             As MonitoringSpanData Implements IUnitStackPipe.FindSpan_
 
         Return UnitStackPipeSharedMethods.FindSpan_(Me, componentTypeCode, spanScaleCode, tstamp)
     End Function
@@ -464,7 +464,7 @@ Public Class StackPipeData
     ''' Finds references to Span Records on the InspectionPlan of a given version that match a given code.
     ''' </summary>
     ''' <param name="componentTypeCode">Code to look for.</param>
-    Public Function FindSpans_(ByVal componentTypeCode As SpanComponentTypeCodeType) As Generic.List(Of MonitoringSpanData)
+    Public Function FindSpans_(ByVal componentTypeCode As SpanComponentTypeCodeType) As Generic.List(Of MonitoringSpanData) Implements IUnitStackPipe.FindSpans_
 
         Return UnitStackPipeSharedMethods.FindSpans_(Me, componentTypeCode)
     End Function
@@ -474,7 +474,7 @@ Public Class StackPipeData
     ''' Uses record begin/end date to filter results.
     ''' </summary>
     ''' <param name="componentTypeCode">Code to look for.</param>
-    Public Function FindSpans_(ByVal componentTypeCode As SpanComponentTypeCodeType, ByVal tstamp As Date) As Generic.List(Of MonitoringSpanData)
+    Public Function FindSpans_(ByVal componentTypeCode As SpanComponentTypeCodeType, ByVal tstamp As Date) As Generic.List(Of MonitoringSpanData) Implements IUnitStackPipe.FindSpans_
 
         Return UnitStackPipeSharedMethods.FindSpans_(Me, componentTypeCode, tstamp)
     End Function
@@ -500,7 +500,7 @@ Public Class StackPipeData
                       ByVal firstTStamp As Date, _
                       ByVal lastTStamp As Date, _
                       Optional ByVal lookForDefaultHighRange As Boolean = False) _
-                    As Boolean
+                    As Boolean Implements IUnitStackPipe.IsSpanDefined_
 
         Return UnitStackPipeSharedMethods.IsSpanDefined_(Me, componentTypeCode, spanScaleCode, firstTStamp, lastTStamp, lookForDefaultHighRange)
     End Function
@@ -573,7 +573,7 @@ Public Class StackPipeData
     ''' Decided purely from the ID text, not from any plan record. The result therefore depends on
     ''' PostConstructorFixup_ having set the ID.
     ''' </summary>
-    Public Function IsLoadBased_() As Boolean
+    Public Function IsLoadBased_() As Boolean Implements IUnitStackPipe.IsLoadBased_
 
         Return UnitStackPipeIDFunctions.IsStackID(ID_())
 
@@ -583,7 +583,7 @@ Public Class StackPipeData
     ''' Look for a given formula in effect at a given time. Both flavors call the same internal code.
     ''' </summary>
     ''' <param name="tstamp">Time stamp to look for. Not a default date.</param>
-    Function IsFormulaDefined_(ByVal category As FormulaCategory, ByVal tstamp As Date) As Boolean
+    Function IsFormulaDefined_(ByVal category As FormulaCategory, ByVal tstamp As Date) As Boolean Implements IUnitStackPipe.IsFormulaDefined_
         Return UnitStackPipeSharedMethods.IsFormulaDefined_(Me, category, tstamp)
     End Function
 
@@ -596,7 +596,7 @@ Public Class StackPipeData
     Function IsFormulaDefined_(ByVal category As FormulaCategory, _
                                ByVal firstTStamp As Date, _
                                ByVal lastTStamp As Date) _
-                              As Boolean
+                              As Boolean Implements IUnitStackPipe.IsFormulaDefined_
 
         Return UnitStackPipeSharedMethods.IsFormulaDefined_(Me, category, firstTStamp, lastTStamp)
 
@@ -607,7 +607,7 @@ Public Class StackPipeData
     ''' Look for a given formula in effect at a given time. Both flavors call the same internal code.
     ''' </summary>
     ''' <param name="tstamp">Time stamp to look for. Not a default date. Hours to exact minute must be significant.</param>
-    Function IsFormulaDefined_(ByVal equationCode As EquationCodeType, ByVal tstamp As DateTime) As Boolean
+    Function IsFormulaDefined_(ByVal equationCode As EquationCodeType, ByVal tstamp As DateTime) As Boolean Implements IUnitStackPipe.IsFormulaDefined_
 
         ' In VB, Date and DateTime are the same type. The IsFormulaDefined_ overloads are
         ' therefore told apart only by the type of the first argument (FormulaCategory or
@@ -622,7 +622,7 @@ Public Class StackPipeData
     ''' <param name="beginTStamp">Time stamp to look for. Not a default date. Hours to exact minute must be significant.</param>
     ''' <param name="endTStamp">Last time stamp to look for. Not a default date. Should be >= first time. 
     ''' Hours to exact minute must be significant.</param>
-    Function IsFormulaDefined_(ByVal equationCode As EquationCodeType, ByVal beginTStamp As DateTime, ByVal endTStamp As Date) As Boolean
+    Function IsFormulaDefined_(ByVal equationCode As EquationCodeType, ByVal beginTStamp As DateTime, ByVal endTStamp As Date) As Boolean Implements IUnitStackPipe.IsFormulaDefined_
 
         Return UnitStackPipeSharedMethods.IsFormulaDefined_(Me, equationCode, beginTStamp, endTStamp)
 
@@ -632,7 +632,7 @@ Public Class StackPipeData
     ''' When FormulaParam.Blank (0), looks for ANY param for the sereies code passed in.
     ''' </param>
     ''' <param name="tstamp">Time stamp to look for. Not a default date. Hours to exact minute must be significant.</param>
-    Function IsFormulaDefined_(ByVal equationCode As EquationCodeType, ByVal parameterCode As FormulaParameterCodeType, ByVal tstamp As DateTime) As Boolean
+    Function IsFormulaDefined_(ByVal equationCode As EquationCodeType, ByVal parameterCode As FormulaParameterCodeType, ByVal tstamp As DateTime) As Boolean Implements IUnitStackPipe.IsFormulaDefined_
 
         Return UnitStackPipeSharedMethods.IsFormulaDefined_(Me, equationCode, parameterCode, tstamp)
 
@@ -649,7 +649,7 @@ Public Class StackPipeData
                                ByVal parameterCode As FormulaParameterCodeType, _
                                ByVal beginTStamp As DateTime, _
                                ByVal endTStamp As Date) _
-                              As Boolean
+                              As Boolean Implements IUnitStackPipe.IsFormulaDefined_
 
         Return UnitStackPipeSharedMethods.IsFormulaDefined_(Me, equationCode, parameterCode, beginTStamp, endTStamp)
 
@@ -659,7 +659,7 @@ Public Class StackPipeData
     ''' A String here is a formula ID and takes no time. The EquationCodeType overloads below also
     ''' need a time stamp.
     ''' </summary>
-    Function FindFormula_(ByVal formulaID As String) As MonitoringFormulaData
+    Function FindFormula_(ByVal formulaID As String) As MonitoringFormulaData Implements IUnitStackPipe.FindFormula_
 
         Return UnitStackPipeSharedMethods.FindFormula_(Me, formulaID)
 
@@ -668,7 +668,7 @@ Public Class StackPipeData
 
     ''' <param name="tstamp">Time stamp to look for. 
     ''' Should specify an hour. Unreliable if default date.</param>
-    Function FindFormula_(ByVal equationCode As EquationCodeType, ByVal tstamp As Date) As MonitoringFormulaData
+    Function FindFormula_(ByVal equationCode As EquationCodeType, ByVal tstamp As Date) As MonitoringFormulaData Implements IUnitStackPipe.FindFormula_
 
         Return UnitStackPipeSharedMethods.FindFormula_(Me, equationCode, tstamp)
 
@@ -683,7 +683,7 @@ Public Class StackPipeData
     Function FindFormula_(ByVal equationCode As EquationCodeType, _
                           ByVal parameterCode As FormulaParameterCodeType, _
                           ByVal tstamp As Date) _
-                         As MonitoringFormulaData
+                         As MonitoringFormulaData Implements IUnitStackPipe.FindFormula_
 
         Return UnitStackPipeSharedMethods.FindFormula_(Me, equationCode, parameterCode, tstamp)
 
@@ -698,7 +698,7 @@ Public Class StackPipeData
     ''' </summary>
     ''' <param name="tstamp">Cannot be the default date.</param>
     ''' <returns>Returns a bitfield of CO2ConcUsage enumerators indicating the found usage found at the input time.</returns>
-    Public Function GetCO2Usage_(ByVal tstamp As Date) As CO2ConcUsage
+    Public Function GetCO2Usage_(ByVal tstamp As Date) As CO2ConcUsage Implements IUnitStackPipe.GetCO2Usage_
 
         Return UnitStackPipeSharedMethods.GetCO2Usage_(Me, tstamp)
     End Function
@@ -706,7 +706,7 @@ Public Class StackPipeData
     ''' <summary>
     ''' Like the form above, but checks for use over a range of times (days).
     ''' </summary>
-    Public Function GetCO2Usage_(ByVal firstTStamp As Date, ByVal lastTStamp As Date) As CO2ConcUsage
+    Public Function GetCO2Usage_(ByVal firstTStamp As Date, ByVal lastTStamp As Date) As CO2ConcUsage Implements IUnitStackPipe.GetCO2Usage_
 
         Return UnitStackPipeSharedMethods.GetCO2Usage_(Me, firstTStamp, lastTStamp)
 
@@ -714,7 +714,7 @@ Public Class StackPipeData
 
 
     ''' <param name="tstamp">Cannot be the default date.</param>
-    Public Function GetO2Usage_(ByVal tstamp As Date) As O2ConcUsage
+    Public Function GetO2Usage_(ByVal tstamp As Date) As O2ConcUsage Implements IUnitStackPipe.GetO2Usage_
 
         Return UnitStackPipeSharedMethods.GetO2Usage_(Me, tstamp)
     End Function
@@ -722,7 +722,7 @@ Public Class StackPipeData
     ''' <summary>
     ''' Like the form above, but checks for use over a range of times (days).
     ''' </summary>
-    Public Function GetO2Usage_(ByVal firstTStamp As Date, ByVal lastTStamp As Date) As O2ConcUsage
+    Public Function GetO2Usage_(ByVal firstTStamp As Date, ByVal lastTStamp As Date) As O2ConcUsage Implements IUnitStackPipe.GetO2Usage_
 
         Return UnitStackPipeSharedMethods.GetO2Usage_(Me, firstTStamp, lastTStamp)
     End Function
@@ -739,7 +739,7 @@ Public Class StackPipeData
     <NonSerialized()> _
     Protected mStackPipeID As String
 
-    Function MDPStartDates_() As MDPStartDates
+    Function MDPStartDates_() As MDPStartDates Implements IUnitStackPipe.MDPStartDates_
         Return Me.mMDPStartDates
     End Function
 
@@ -750,7 +750,7 @@ Public Class StackPipeData
     ''' contents rather than replace it.
     ''' </summary>
     <XmlIgnore()> _
-    Public ReadOnly Property CustomConfiguredItems_() As System.Collections.Generic.Dictionary(Of USPCustomConfiguration_Category, USPCustomConfiguration_Data)
+    Public ReadOnly Property CustomConfiguredItems_() As System.Collections.Generic.Dictionary(Of USPCustomConfiguration_Category, USPCustomConfiguration_Data) Implements IUnitStackPipe.CustomConfiguredItems_
         Get
             Return Me.mConfiguredItems
         End Get
@@ -761,20 +761,20 @@ Public Class StackPipeData
     Public Function GetMonitoringSystemFuelFlowDataDPAForQuarter( _
                                         ByVal fuelCode As String, _
                                         ByVal anyDateInQtr As DateTime) _
-                                        As C.DPA(Of MonitoringSystemFuelFlowData)
+                                        As C.DPA(Of MonitoringSystemFuelFlowData) Implements IUnitStackPipe.GetMonitoringSystemFuelFlowDataDPAForQuarter
 
         Return UnitStackPipeSharedMethods.GetMonitoringSystemFuelFlowDataDPAForQuarter(Me, fuelCode, anyDateInQtr)
 
     End Function
 
     ''' <param name="tstamp">TStamp cannot be Default date at 00:00.</param>
-    Public Function IsADUsedForFuel_(ByVal fuelCode As String, ByVal tstamp As Date) As Boolean
+    Public Function IsADUsedForFuel_(ByVal fuelCode As String, ByVal tstamp As Date) As Boolean Implements IUnitStackPipe.IsADUsedForFuel_
 
         Return UnitStackPipeSharedMethods.IsADUsedForFuel(Me, fuelCode, tstamp)
     End Function
 
 
-    Public Function IsFuelForIgnitionOnly_(ByVal fuelCode As String, ByVal tstamp As Date) As Boolean
+    Public Function IsFuelForIgnitionOnly_(ByVal fuelCode As String, ByVal tstamp As Date) As Boolean Implements IUnitStackPipe.IsFuelForIgnitionOnly_
 
         Return UnitStackPipeSharedMethods.IsFuelForIgnitionOnly(Me, fuelCode, tstamp)
     End Function
@@ -786,7 +786,7 @@ Public Class StackPipeData
     ''' <param name="category">Category of method being searched for.</param>
     ''' <param name="tstamp">Date to validate.</param>
     Public Function IsMonMethodDefined_(ByVal category As MonMethodCategory, _
-                                        ByVal tstamp As Date) As Boolean
+                                        ByVal tstamp As Date) As Boolean Implements IUnitStackPipe.IsMonMethodDefined_
 
         Return UnitStackPipeSharedMethods.IsMonMethodDefined_(Me, category, tstamp)
     End Function
@@ -797,7 +797,7 @@ Public Class StackPipeData
     ''' <param name="category">Category of method being searched for.</param>
     Public Function IsMonMethodDefined_(ByVal category As MonMethodCategory, _
                                         ByVal firstTStamp As Date, _
-                                        ByVal lastTStamp As Date) As Boolean
+                                        ByVal lastTStamp As Date) As Boolean Implements IUnitStackPipe.IsMonMethodDefined_
 
         Return UnitStackPipeSharedMethods.IsMonMethodDefined_(Me, category, firstTStamp, lastTStamp)
     End Function
@@ -813,7 +813,7 @@ Public Class StackPipeData
     Public Function IsMonMethodDefined_(ByVal paramCode As MethodParameterCodeType, _
                                         ByVal methodCode As MethodCodeType, _
                                         ByVal firstTStamp As Date, _
-                                        ByVal lastTStamp As Date) As Boolean
+                                        ByVal lastTStamp As Date) As Boolean Implements IUnitStackPipe.IsMonMethodDefined_
 
         Return UnitStackPipeSharedMethods.IsMonMethodDefined_(Me, paramCode, methodCode, firstTStamp, lastTStamp)
     End Function
@@ -840,7 +840,7 @@ Public Class StackPipeData
               ByVal fuelCode As String, _
               ByVal purposeCode As DefaultPurposeCodeType?, _
               ByVal operatingConditionCode As OperatingConditionCodeType?) _
-              As MonitoringDefaultData
+              As MonitoringDefaultData Implements IUnitStackPipe.GetMonitoringDefault_
 
         ' Unlike the quarter search and IsMonitoringDefaultDefined_, this call passes the fuel
         ' code through as the raw string. Those other calls convert it with
@@ -866,7 +866,7 @@ Public Class StackPipeData
                     ByVal fuelCode As String, _
                     ByVal purposeCode As DefaultPurposeCodeType?, _
                     ByVal operatingConditionCode As OperatingConditionCodeType?) _
-                    As C.DPA(Of MonitoringDefaultData)
+                    As C.DPA(Of MonitoringDefaultData) Implements IUnitStackPipe.GetMonitoringDefaultDPAForQuarter_
 
         ' The fuel text is converted here, so the shared method receives a fuel code type, not the
         ' string.
@@ -889,7 +889,7 @@ Public Class StackPipeData
                                                 ByVal purposeCode As DefaultPurposeCodeType?, _
                                                 ByVal operatingConditionCode As OperatingConditionCodeType?, _
                                                 ByVal tstamp As Date) _
-                                               As Boolean
+                                               As Boolean Implements IUnitStackPipe.IsMonitoringDefaultDefined_
 
         ' The single time is passed as both begin and end, making this the range overload narrowed
         ' to one instant. Keep the two overloads in step.
@@ -914,7 +914,7 @@ Public Class StackPipeData
                                                ByVal purposeCode As DefaultPurposeCodeType?, _
                                                ByVal operatingConditionCode As OperatingConditionCodeType?, _
                                                ByVal beginTStamp As Date, ByVal endTStamp As Date) _
-                                              As Boolean
+                                              As Boolean Implements IUnitStackPipe.IsMonitoringDefaultDefined_
 
         Return UnitStackPipeSharedMethods.IsMonitoringDefaultDefined_(Me, parameterCode, _
                                                                      FuelCodes.StringToFuelCodeType(fuelCode), _
@@ -940,7 +940,7 @@ Public Class StackPipeData
     ''' </returns>
     Public Function GetMonitoringSpanDPAForQuarter_(ByVal anyDateInQtr As Date, _
                                                     ByVal componentType As ComponentTypeCodeType, _
-                                                    ByVal scaleCode As SpanScaleCodeType) As C.DPA(Of MonitoringSpanData)
+                                                    ByVal scaleCode As SpanScaleCodeType) As C.DPA(Of MonitoringSpanData) Implements IUnitStackPipe.GetMonitoringSpanDPAForQuarter_
 
         ' Both overloads take a Date, an enum and a SpanScaleCodeType. Only the enum type of the
         ' second argument (ComponentTypeCodeType here, SpanComponentTypeCodeType below) chooses
@@ -958,7 +958,7 @@ Public Class StackPipeData
     ''' </returns>
     Public Function GetMonitoringSpanDPAForQuarter_(ByVal anyDateInQtr As Date, _
                                                     ByVal parameterCode As SpanComponentTypeCodeType, _
-                                                    ByVal scaleCode As SpanScaleCodeType) As C.DPA(Of MonitoringSpanData)
+                                                    ByVal scaleCode As SpanScaleCodeType) As C.DPA(Of MonitoringSpanData) Implements IUnitStackPipe.GetMonitoringSpanDPAForQuarter_
 
         Return UnitStackPipeSharedMethods.GetMonitoringSpanDPAForQuarter_(Me, anyDateInQtr, parameterCode, scaleCode)
 
@@ -968,12 +968,12 @@ Public Class StackPipeData
 #End Region
 
 
-    Public Function FindMonitorLoad_(ByVal tstamp As Date) As MonitoringLoadData
+    Public Function FindMonitorLoad_(ByVal tstamp As Date) As MonitoringLoadData Implements IUnitStackPipe.FindMonitorLoad_
 
         Return UnitStackPipeSharedMethods.FindMonitorLoad_(Me, tstamp)
     End Function
 
-    Public Function GetMonitoringLoadDPAForQuarter_(ByVal anyDateInQtr As DateTime) As C.DPA(Of MonitoringLoadData)
+    Public Function GetMonitoringLoadDPAForQuarter_(ByVal anyDateInQtr As DateTime) As C.DPA(Of MonitoringLoadData) Implements IUnitStackPipe.GetMonitoringLoadDPAForQuarter_
 
         Return UnitStackPipeSharedMethods.GetMonitoringLoadDPAForQuarter_(Me, anyDateInQtr)
 
@@ -988,7 +988,7 @@ Public Class StackPipeData
                                                        ByVal monSysFilter As MonSysFilter, _
                                                        ByVal componentType As ComponentTypeCodeType, _
                                                        ByVal componentBasis As BasisCodeType?) _
-                                                      As Boolean
+                                                      As Boolean Implements IUnitStackPipe.DoesMonSystemTypeUseComponentType_
 
         Return UnitStackPipeSharedMethods.DoesMonSystemTypeUseComponentType_(Me, anyDateInQtr, monSysType,
                                                                              monSysFilter, componentType, componentBasis)
@@ -1005,7 +1005,7 @@ Public Class StackPipeData
     Public Function GetFuelsInMonitorDefaultData_(ByVal parameterCode As DefaultParameterCodeType, _
                                                   ByVal purposeCode As DefaultPurposeCodeType?, _
                                                   ByVal opConditionCode As OperatingConditionCodeType?) _
-                                               As System.Collections.Generic.List(Of String)
+                                               As System.Collections.Generic.List(Of String) Implements IUnitStackPipe.GetFuelsInMonitorDefaultData_
 
         Return UnitStackPipeSharedMethods.GetFuelsInMonitoringDefaultData_(Me, parameterCode, purposeCode, opConditionCode)
     End Function
@@ -1018,7 +1018,7 @@ Public Class StackPipeData
                                                   ByVal parameterCode As DefaultParameterCodeType, _
                                                   ByVal purposeCode As DefaultPurposeCodeType?, _
                                                   ByVal opConditionCode As OperatingConditionCodeType?) _
-                                               As System.Collections.Generic.List(Of String)
+                                               As System.Collections.Generic.List(Of String) Implements IUnitStackPipe.GetFuelsInMonitorDefaultData_
 
         Return UnitStackPipeSharedMethods.GetFuelsInMonitoringDefaultData_(Me, tstamp, parameterCode, purposeCode, opConditionCode)
     End Function
@@ -1032,7 +1032,7 @@ Public Class StackPipeData
                                                   ByVal parameterCode As DefaultParameterCodeType, _
                                                   ByVal purposeCode As DefaultPurposeCodeType?, _
                                                   ByVal opConditionCode As OperatingConditionCodeType?) _
-                                               As System.Collections.Generic.List(Of String)
+                                               As System.Collections.Generic.List(Of String) Implements IUnitStackPipe.GetFuelsInMonitorDefaultData_
 
         ' The two times come before the codes in this overload. Both are DateTime, so swapping
         ' them still compiles.
@@ -1046,7 +1046,7 @@ Public Class StackPipeData
     Public Function IsNonGasOilFuelMissingDataDefaultDefined_( _
                                         ByVal beginTStamp As DateTime, _
                                         ByVal endTStamp As DateTime) _
-                                       As Boolean
+                                       As Boolean Implements IUnitStackPipe.IsNonGasOilFuelMissingDataDefaultDefined_
 
         Return UnitStackPipeSharedMethods.IsNonGasOilFuelMissingDataDefaultDefined_(Me, beginTStamp, endTStamp)
 

@@ -318,7 +318,7 @@ Public Class UnitData
     'reported within the given timerange, that may also imply that a mass flow monitoring
     'method code was in effect, even though the monitoring method may not explicitly be
     'recorded within the XML.
-    Public Function IsOilMassFlowReported_(ByVal oilFuelCode As String, ByVal beginTStamp As DateTime, ByVal endTStamp As DateTime) As Boolean
+    Public Function IsOilMassFlowReported_(ByVal oilFuelCode As String, ByVal beginTStamp As DateTime, ByVal endTStamp As DateTime) As Boolean Implements IUnitStackPipe.IsOilMassFlowReported_
         ' Like most queries below, this forwards Me as the IUnitStackPipe argument to
         ' UnitStackPipeSharedMethods and returns its answer unchanged.
         Return UnitStackPipeSharedMethods.IsOilMassFlowReported_(Me, oilFuelCode, beginTStamp, endTStamp)
@@ -339,7 +339,7 @@ Public Class UnitData
     ''' <returns></returns>
     Public Function IsComponentActive_(ByVal componentTypeCode As ComponentTypeCodeType,
                                   ByVal beginTStamp As Date, ByVal endTStamp As Date,
-                                  Optional ByVal moistureBasis As BasisCodeType = BasisCodeType.novalue) As Boolean
+                                  Optional ByVal moistureBasis As BasisCodeType = BasisCodeType.novalue) As Boolean Implements IUnitStackPipe.IsComponentActive_
         ' When the caller gives no basis, moistureBasis defaults to BasisCodeType.novalue.
         Return UnitStackPipeSharedMethods.IsComponentActive_(Me, componentTypeCode, beginTStamp, endTStamp, moistureBasis)
     End Function
@@ -359,7 +359,7 @@ Public Class UnitData
     ''' <param name="endTStamp"></param>
     ''' <returns>True if the system is active during the given time interval.</returns>
     Public Function IsMonitoringSystemDefined_(ByVal systemTypeCode As SystemTypeCodeType, ByVal fuelCode As String,
-                                             ByVal beginTStamp As DateTime, ByVal endTStamp As DateTime) As Boolean
+                                             ByVal beginTStamp As DateTime, ByVal endTStamp As DateTime) As Boolean Implements IUnitStackPipe.IsMonitoringSystemDefined_
 
         Return UnitStackPipeSharedMethods.IsMonitoringSystemDefined_(Me, systemTypeCode, fuelCode, beginTStamp, endTStamp)
     End Function
@@ -371,7 +371,7 @@ Public Class UnitData
     ''' associated with each stack pipe.  This method will
     ''' never return component data for a bogus unit.
     ''' </summary>
-    Public Function FindComponent_(ByVal cid As String) As ComponentData
+    Public Function FindComponent_(ByVal cid As String) As ComponentData Implements IUnitStackPipe.FindComponent_
         Return UnitStackPipeSharedMethods.FindComponent_(Me, cid)
     End Function
 
@@ -387,19 +387,19 @@ Public Class UnitData
     ''' without specifying a basis, specify the code O2 for wet basis, dry basis, or unknown basis
     ''' components.
     ''' </summary>
-    Public Function FindComponent_(ByVal componentTypeCode As ComponentTypeCodeType, ByVal tstamp As DateTime) As ComponentData
+    Public Function FindComponent_(ByVal componentTypeCode As ComponentTypeCodeType, ByVal tstamp As DateTime) As ComponentData Implements IUnitStackPipe.FindComponent_
         Return UnitStackPipeSharedMethods.FindComponent_(Me, componentTypeCode, tstamp)
     End Function
 
 
-    Public Function FindMonSystem_(ByVal mid As String) As MonitoringSystemData
+    Public Function FindMonSystem_(ByVal mid As String) As MonitoringSystemData Implements IUnitStackPipe.FindMonSystem_
         Return UnitStackPipeSharedMethods.FindMonSystem_(Me, mid)
     End Function
 
     'Create and return a DPA containing the MonitoringSystemData objects associated with the given MIDs.
     'If a MID is not associated with a MonSys or if the MonSys is defined only in a stack or pipe plan,
     'then the DPA value for the corresponding MIDdoes not change.
-    Public Function FindMonSystemsDPA_(ByVal MIDs As Lantarel.Common.General.DPA(Of String)) As Lantarel.Common.General.DPA(Of MonitoringSystemData)
+    Public Function FindMonSystemsDPA_(ByVal MIDs As Lantarel.Common.General.DPA(Of String)) As Lantarel.Common.General.DPA(Of MonitoringSystemData) Implements IUnitStackPipe.FindMonSystemsDPA_
         Return UnitStackPipeSharedMethods.FindMonSystemsDPA_(Me, MIDs)
     End Function
 
@@ -414,7 +414,7 @@ Public Class UnitData
     ''' <param name="systype"></param>
     ''' <param name="tstamp"></param>
     ''' <returns></returns>
-    Public Function FindPrimaryMonSystem_(ByVal systype As SystemTypeCodeType, ByVal tstamp As DateTime) As MonitoringSystemData
+    Public Function FindPrimaryMonSystem_(ByVal systype As SystemTypeCodeType, ByVal tstamp As DateTime) As MonitoringSystemData Implements IUnitStackPipe.FindPrimaryMonSystem_
 
         Return UnitStackPipeSharedMethods.FindPrimaryMonSystem_(Me, systype, tstamp)
 
@@ -429,7 +429,7 @@ Public Class UnitData
     ''' <param name="tstamp">The timestamp for the request.</param>
     ''' <param name="fuelCode">The fuel code for the request.</param>
     ''' <returns>MonitoringSystemData object as defined in this UnitData.</returns>
-    Public Function FindPrimaryMonSystem_(ByVal systype As SystemTypeCodeType, ByVal tstamp As DateTime, ByVal fuelCode As String) As MonitoringSystemData
+    Public Function FindPrimaryMonSystem_(ByVal systype As SystemTypeCodeType, ByVal tstamp As DateTime, ByVal fuelCode As String) As MonitoringSystemData Implements IUnitStackPipe.FindPrimaryMonSystem_
         Return UnitStackPipeSharedMethods.FindPrimaryMonSystem_(Me, systype, tstamp, fuelCode)
     End Function
 
@@ -444,33 +444,33 @@ Public Class UnitData
     ''' <param name="systype"></param>
     ''' <param name="tstamp"></param>
     ''' <returns></returns>
-    Public Function FindPrimaryBypassMonSystem_(ByVal systype As SystemTypeCodeType, ByVal tstamp As DateTime) As MonitoringSystemData
+    Public Function FindPrimaryBypassMonSystem_(ByVal systype As SystemTypeCodeType, ByVal tstamp As DateTime) As MonitoringSystemData Implements IUnitStackPipe.FindPrimaryBypassMonSystem_
 
         Return UnitStackPipeSharedMethods.FindPrimaryBypassMonSystem_(Me, systype, tstamp)
 
     End Function
 
-    Public Function FindComponentsInMonSystem_(ByVal mid As String, ByVal tstamp As DateTime) As ComponentData()
+    Public Function FindComponentsInMonSystem_(ByVal mid As String, ByVal tstamp As DateTime) As ComponentData() Implements IUnitStackPipe.FindComponentsInMonSystem_
 
         Return UnitStackPipeSharedMethods.FindComponentsInMonSystem_(Me, mid, tstamp)
 
     End Function
 
 
-    Public Function FindComponentsInUse_(ByVal tstamp As DateTime, ByVal componentType As ComponentTypeCodeType) As ComponentData()
+    Public Function FindComponentsInUse_(ByVal tstamp As DateTime, ByVal componentType As ComponentTypeCodeType) As ComponentData() Implements IUnitStackPipe.FindComponentsInUse_
 
         Return UnitStackPipeSharedMethods.FindComponentsInUse_(Me, tstamp, componentType)
 
     End Function
 
 
-    Public Function FindComponentsInUse_(ByVal tstampFirst As DateTime, ByVal tstampLast As DateTime, ByVal componentType As ComponentTypeCodeType) As ComponentData()
+    Public Function FindComponentsInUse_(ByVal tstampFirst As DateTime, ByVal tstampLast As DateTime, ByVal componentType As ComponentTypeCodeType) As ComponentData() Implements IUnitStackPipe.FindComponentsInUse_
 
         Return UnitStackPipeSharedMethods.FindComponentsInUse_(Me, tstampFirst, tstampLast, componentType)
 
     End Function
     Public Function FindComponentsInUse_(ByVal tstamp As DateTime, ByVal componentType As ComponentTypeCodeType,
-                                          ByVal findDryBasis As Boolean, ByVal findWetBasis As Boolean, ByVal findNonBasis As Boolean) As ComponentData()
+                                          ByVal findDryBasis As Boolean, ByVal findWetBasis As Boolean, ByVal findNonBasis As Boolean) As ComponentData() Implements IUnitStackPipe.FindComponentsInUse_
 
         Return UnitStackPipeSharedMethods.FindComponentsInUse_(Me, tstamp, componentType, findDryBasis, findWetBasis, findNonBasis)
 
@@ -483,7 +483,7 @@ Public Class UnitData
     ''' either the given span component type is not defined, at the given 
     ''' time.
     ''' </summary>
-    Public Function FindSpan_(ByVal componentTypeCode As SpanComponentTypeCodeType, ByVal spanScaleCode As SpanScaleCodeType, ByVal tstamp As DateTime) As MonitoringSpanData
+    Public Function FindSpan_(ByVal componentTypeCode As SpanComponentTypeCodeType, ByVal spanScaleCode As SpanScaleCodeType, ByVal tstamp As DateTime) As MonitoringSpanData Implements IUnitStackPipe.FindSpan_
 
         Return UnitStackPipeSharedMethods.FindSpan_(Me, componentTypeCode, spanScaleCode, tstamp)
 
@@ -493,13 +493,13 @@ Public Class UnitData
     ''' <summary>
     ''' Given a parameter code, answer the possibility of span information matches.
     ''' </summary>
-    Public Function FindSpans_(ByVal componentTypeCode As SpanComponentTypeCodeType) As List(Of MonitoringSpanData)
+    Public Function FindSpans_(ByVal componentTypeCode As SpanComponentTypeCodeType) As List(Of MonitoringSpanData) Implements IUnitStackPipe.FindSpans_
 
         Return UnitStackPipeSharedMethods.FindSpans_(Me, componentTypeCode)
 
     End Function
 
-    Public Function FindSpans_(ByVal componentTypeCode As SpanComponentTypeCodeType, ByVal tstamp As DateTime) As List(Of MonitoringSpanData)
+    Public Function FindSpans_(ByVal componentTypeCode As SpanComponentTypeCodeType, ByVal tstamp As DateTime) As List(Of MonitoringSpanData) Implements IUnitStackPipe.FindSpans_
 
         Return UnitStackPipeSharedMethods.FindSpans_(Me, componentTypeCode, tstamp)
 
@@ -509,13 +509,13 @@ Public Class UnitData
     ''' The overloads taking a String search by component ID, while those taking a
     ''' SpanComponentTypeCodeType search by span component type.
     ''' </summary>
-    Public Function FindSpans_(ByVal componentID As String) As List(Of MonitoringSpanData)
+    Public Function FindSpans_(ByVal componentID As String) As List(Of MonitoringSpanData) Implements IUnitStackPipe.FindSpans_
 
         Return UnitStackPipeSharedMethods.FindSpans_(Me, componentID)
 
     End Function
 
-    Public Function FindSpans_(ByVal componentID As String, ByVal tstamp As DateTime) As List(Of MonitoringSpanData)
+    Public Function FindSpans_(ByVal componentID As String, ByVal tstamp As DateTime) As List(Of MonitoringSpanData) Implements IUnitStackPipe.FindSpans_
 
         Return UnitStackPipeSharedMethods.FindSpans_(Me, componentID, tstamp)
 
@@ -527,7 +527,7 @@ Public Class UnitData
     ''' for this unit for the given parameter code, over the
     ''' given date/time range.
     ''' </summary>
-    Public Function IsSpanDefined_(ByVal componentTypeCode As SpanComponentTypeCodeType, ByVal spanScaleCode As SpanScaleCodeType, ByVal firstTStamp As DateTime, ByVal lastTStamp As DateTime, Optional ByVal lookForDefaultHighRange As Boolean = False) As Boolean
+    Public Function IsSpanDefined_(ByVal componentTypeCode As SpanComponentTypeCodeType, ByVal spanScaleCode As SpanScaleCodeType, ByVal firstTStamp As DateTime, ByVal lastTStamp As DateTime, Optional ByVal lookForDefaultHighRange As Boolean = False) As Boolean Implements IUnitStackPipe.IsSpanDefined_
         Return UnitStackPipeSharedMethods.IsSpanDefined_(Me, componentTypeCode, spanScaleCode, firstTStamp, lastTStamp, lookForDefaultHighRange)
     End Function
 
@@ -591,7 +591,7 @@ Public Class UnitData
     ''' Answer whether the monitoring plan reflects a load-based 
     ''' unit or NOT. 
     ''' </summary>
-    Public Function IsLoadBased_() As Boolean
+    Public Function IsLoadBased_() As Boolean Implements IUnitStackPipe.IsLoadBased_
         ' Only IndicatorType.Value1 marks a unit as non-load-based. Every other indicator value
         ' counts as load-based.
         Return (Me.NonLoadBasedIndicator <> IndicatorType.Value1)
@@ -606,7 +606,7 @@ Public Class UnitData
     ''' is a given formula defined for some (aka, any) parameter code within the 
     ''' given category at a given time.
     ''' </summary>
-    Public Function IsFormulaDefined_(ByVal category As FormulaCategory, ByVal tstamp As DateTime) As Boolean
+    Public Overloads Function IsFormulaDefined_(ByVal category As FormulaCategory, ByVal tstamp As DateTime) As Boolean Implements IUnitStackPipe.IsFormulaDefined_
 
         Return UnitStackPipeSharedMethods.IsFormulaDefined_(Me, category, tstamp)
 
@@ -616,7 +616,7 @@ Public Class UnitData
     ''' is a given formula defined for some (aka, any) parameter code within the 
     ''' given category at any time within the given time range.
     ''' </summary>
-    Public Function IsFormulaDefined_(ByVal category As FormulaCategory, ByVal firstTStamp As DateTime, ByVal lastTStamp As DateTime) As Boolean
+    Public Overloads Function IsFormulaDefined_(ByVal category As FormulaCategory, ByVal firstTStamp As DateTime, ByVal lastTStamp As DateTime) As Boolean Implements IUnitStackPipe.IsFormulaDefined_
 
         Return UnitStackPipeSharedMethods.IsFormulaDefined_(Me, category, firstTStamp, lastTStamp)
 
@@ -633,7 +633,7 @@ Public Class UnitData
     ''' <param name="equationCode"></param>
     ''' <param name="tstamp"></param>
     ''' <returns></returns>
-    Public Overloads Function IsFormulaDefined_(ByVal equationCode As EquationCodeType, ByVal tstamp As DateTime) As Boolean
+    Public Overloads Function IsFormulaDefined_(ByVal equationCode As EquationCodeType, ByVal tstamp As DateTime) As Boolean Implements IUnitStackPipe.IsFormulaDefined_
 
         Return UnitStackPipeSharedMethods.IsFormulaDefined_(Me, equationCode, tstamp)
 
@@ -650,7 +650,7 @@ Public Class UnitData
     ''' <param name="equationCode"></param>
     ''' <returns></returns>
     Public Overloads Function IsFormulaDefined_(ByVal equationCode As EquationCodeType,
-                                                ByVal beginTStamp As DateTime, ByVal endTStamp As DateTime) As Boolean
+                                                ByVal beginTStamp As DateTime, ByVal endTStamp As DateTime) As Boolean Implements IUnitStackPipe.IsFormulaDefined_
 
         Return UnitStackPipeSharedMethods.IsFormulaDefined_(Me, equationCode, beginTStamp, endTStamp)
 
@@ -668,7 +668,7 @@ Public Class UnitData
     ''' <param name="tstamp"></param>
     ''' <returns></returns>
     Public Overloads Function IsFormulaDefined_(ByVal equationCode As EquationCodeType,
-                                                       ByVal parameterCode As FormulaParameterCodeType, ByVal tstamp As DateTime) As Boolean
+                                                       ByVal parameterCode As FormulaParameterCodeType, ByVal tstamp As DateTime) As Boolean Implements IUnitStackPipe.IsFormulaDefined_
 
         Return UnitStackPipeSharedMethods.IsFormulaDefined_(Me, equationCode, parameterCode, tstamp)
 
@@ -685,14 +685,14 @@ Public Class UnitData
     ''' <returns></returns>
     Public Overloads Function IsFormulaDefined_(ByVal equationCode As EquationCodeType,
                                                        ByVal parameterCode As FormulaParameterCodeType,
-                                                       ByVal beginTStamp As DateTime, ByVal endTStamp As DateTime) As Boolean
+                                                       ByVal beginTStamp As DateTime, ByVal endTStamp As DateTime) As Boolean Implements IUnitStackPipe.IsFormulaDefined_
 
         Return UnitStackPipeSharedMethods.IsFormulaDefined_(Me, equationCode, parameterCode, beginTStamp, endTStamp)
 
     End Function
 
 
-    Public Function FindFormula_(ByVal formulaID As String) As MonitoringFormulaData
+    Public Overloads Function FindFormula_(ByVal formulaID As String) As MonitoringFormulaData Implements IUnitStackPipe.FindFormula_
 
         Return UnitStackPipeSharedMethods.FindFormula_(Me, formulaID)
 
@@ -705,7 +705,7 @@ Public Class UnitData
     ''' equation code is used at all within the unit, but should not 
     ''' be used (alone) to test whether a given particular formula is used.
     ''' </summary>
-    Public Overloads Function FindFormula_(ByVal equationCode As EquationCodeType, ByVal tstamp As DateTime) As MonitoringFormulaData
+    Public Overloads Function FindFormula_(ByVal equationCode As EquationCodeType, ByVal tstamp As DateTime) As MonitoringFormulaData Implements IUnitStackPipe.FindFormula_
 
         Return UnitStackPipeSharedMethods.FindFormula_(Me, equationCode, tstamp)
 
@@ -717,28 +717,28 @@ Public Class UnitData
     ''' equation is used at all within the unit, but should not 
     ''' be used (alone) to test whether a given particular formula is actively used.
     ''' </summary>
-    Public Overloads Function FindFormula_(ByVal equationCode As EquationCodeType, ByVal parameterCode As FormulaParameterCodeType, ByVal tstamp As DateTime) As MonitoringFormulaData
+    Public Overloads Function FindFormula_(ByVal equationCode As EquationCodeType, ByVal parameterCode As FormulaParameterCodeType, ByVal tstamp As DateTime) As MonitoringFormulaData Implements IUnitStackPipe.FindFormula_
 
         Return UnitStackPipeSharedMethods.FindFormula_(Me, equationCode, parameterCode, tstamp)
 
     End Function
 
-    Public Function GetCO2Usage_(ByVal tstamp As DateTime) As CO2ConcUsage
+    Public Function GetCO2Usage_(ByVal tstamp As DateTime) As CO2ConcUsage Implements IUnitStackPipe.GetCO2Usage_
 
         Return UnitStackPipeSharedMethods.GetCO2Usage_(Me, tstamp)
     End Function
 
-    Public Function GetCO2Usage_(ByVal firstTStamp As DateTime, ByVal lastTStamp As DateTime) As CO2ConcUsage
+    Public Function GetCO2Usage_(ByVal firstTStamp As DateTime, ByVal lastTStamp As DateTime) As CO2ConcUsage Implements IUnitStackPipe.GetCO2Usage_
 
         Return UnitStackPipeSharedMethods.GetCO2Usage_(Me, firstTStamp, lastTStamp)
     End Function
 
-    Public Function GetO2Usage_(ByVal tstamp As DateTime) As O2ConcUsage
+    Public Function GetO2Usage_(ByVal tstamp As DateTime) As O2ConcUsage Implements IUnitStackPipe.GetO2Usage_
 
         Return UnitStackPipeSharedMethods.GetO2Usage_(Me, tstamp)
     End Function
 
-    Public Function GetO2Usage_(ByVal firstTStamp As DateTime, ByVal lastTStamp As DateTime) As O2ConcUsage
+    Public Function GetO2Usage_(ByVal firstTStamp As DateTime, ByVal lastTStamp As DateTime) As O2ConcUsage Implements IUnitStackPipe.GetO2Usage_
 
         Return UnitStackPipeSharedMethods.GetO2Usage_(Me, firstTStamp, lastTStamp)
     End Function
@@ -751,14 +751,14 @@ Public Class UnitData
     ' NOTE that currently, this routine is ONLY used by the UnitData class to find out the first
     ' accepted certification event date for the unit from within the benchmark and/or parent IN plan.
     ' Note that stack/pipe plans do not have MDP start values.
-    Public Function MDPStartDates_() As MDPStartDates
+    Public Function MDPStartDates_() As MDPStartDates Implements IUnitStackPipe.MDPStartDates_
         ' This returns the object held in mMDPStartDates, not a copy, so changes a caller makes to
         ' it are seen by this unit. The value is not read from the XML.
         Return Me.mMDPStartDates
     End Function
 
     <Xml.Serialization.XmlIgnore()>
-    Public ReadOnly Property CustomConfiguredItems_() As Dictionary(Of USPCustomConfiguration_Category, USPCustomConfiguration_Data)
+    Public ReadOnly Property CustomConfiguredItems_() As Dictionary(Of USPCustomConfiguration_Category, USPCustomConfiguration_Data) Implements IUnitStackPipe.CustomConfiguredItems_
         Get
             ' This returns the live dictionary rather than a copy, so entries a caller adds or
             ' removes change this unit's configuration.
@@ -770,7 +770,7 @@ Public Class UnitData
     ''' This implemented as a thin wrapper for another, overloaded method.
     ''' </summary>
     ''' <remarks></remarks>
-    Public Function IsADUsedForFuel_(ByVal fuelCode As String, ByVal tstamp As Date) As Boolean
+    Public Function IsADUsedForFuel_(ByVal fuelCode As String, ByVal tstamp As Date) As Boolean Implements IUnitStackPipe.IsADUsedForFuel_
         Return UnitStackPipeSharedMethods.IsADUsedForFuel(Me, fuelCode, tstamp)
     End Function
     ''' <summary>
@@ -779,7 +779,7 @@ Public Class UnitData
     ''' This implemented as a thin wrapper for another, overloaded method.
     ''' </summary>
     ''' <remarks></remarks>
-    Public Function IsFuelForIgnitionOnly_(ByVal fuelCode As String, ByVal tstamp As DateTime) As Boolean
+    Public Function IsFuelForIgnitionOnly_(ByVal fuelCode As String, ByVal tstamp As DateTime) As Boolean Implements IUnitStackPipe.IsFuelForIgnitionOnly_
 
         Return UnitStackPipeSharedMethods.IsFuelForIgnitionOnly(Me, fuelCode, tstamp)
 
@@ -898,7 +898,7 @@ Public Class UnitData
     End Function
 
     Public Function GetMonitoringSystemFuelFlowDataDPAForQuarter(ByVal fuelCode As String, ByVal anyDateInQtr As DateTime _
-    ) As Lantarel.Common.General.DPA(Of MonitoringSystemFuelFlowData)
+    ) As Lantarel.Common.General.DPA(Of MonitoringSystemFuelFlowData) Implements IUnitStackPipe.GetMonitoringSystemFuelFlowDataDPAForQuarter
 
         ' fuelCode is forwarded unconverted, as a string.
         Return UnitStackPipeSharedMethods.GetMonitoringSystemFuelFlowDataDPAForQuarter(Me, fuelCode, anyDateInQtr)
@@ -906,19 +906,19 @@ Public Class UnitData
     End Function
 
 
-    Public Function IsMonMethodDefined_(ByVal category As MonMethodCategory, ByVal tstamp As DateTime) As Boolean
+    Public Function IsMonMethodDefined_(ByVal category As MonMethodCategory, ByVal tstamp As DateTime) As Boolean Implements IUnitStackPipe.IsMonMethodDefined_
 
         Return UnitStackPipeSharedMethods.IsMonMethodDefined_(Me, category, tstamp)
 
     End Function
 
-    Public Function IsMonMethodDefined_(ByVal category As MonMethodCategory, ByVal firstTStamp As DateTime, ByVal lastTStamp As DateTime) As Boolean
+    Public Function IsMonMethodDefined_(ByVal category As MonMethodCategory, ByVal firstTStamp As DateTime, ByVal lastTStamp As DateTime) As Boolean Implements IUnitStackPipe.IsMonMethodDefined_
 
         Return UnitStackPipeSharedMethods.IsMonMethodDefined_(Me, category, firstTStamp, lastTStamp)
 
     End Function
 
-    Public Function IsMonMethodDefined_(ByVal paramCode As MethodParameterCodeType, ByVal methodCode As MethodCodeType, ByVal firstTStamp As DateTime, ByVal lastTStamp As DateTime) As Boolean
+    Public Function IsMonMethodDefined_(ByVal paramCode As MethodParameterCodeType, ByVal methodCode As MethodCodeType, ByVal firstTStamp As DateTime, ByVal lastTStamp As DateTime) As Boolean Implements IUnitStackPipe.IsMonMethodDefined_
 
         Return UnitStackPipeSharedMethods.IsMonMethodDefined_(Me, paramCode, methodCode, firstTStamp, lastTStamp)
 
@@ -926,7 +926,7 @@ Public Class UnitData
 
     Public Function GetMonitoringDefault_(ByVal tstamp As DateTime, ByVal parameterCode As DefaultParameterCodeType, ByVal fuelCode As String _
                     , ByVal purposeCode As System.Nullable(Of DefaultPurposeCodeType) _
-                    , ByVal operatingConditionCode As System.Nullable(Of OperatingConditionCodeType)) As MonitoringDefaultData
+                    , ByVal operatingConditionCode As System.Nullable(Of OperatingConditionCodeType)) As MonitoringDefaultData Implements IUnitStackPipe.GetMonitoringDefault_
 
         ' fuelCode goes through as a string here, while the quarter overload and the defined
         ' checks convert it to a fuel code type first.
@@ -936,7 +936,7 @@ Public Class UnitData
     Public Function GetMonitoringDefaultDPAForQuarter_(ByVal anyDateInQtr As DateTime, ByVal parameterCode As DefaultParameterCodeType _
                             , ByVal fuelCode As String _
                             , ByVal purposeCode As System.Nullable(Of DefaultPurposeCodeType) _
-                            , ByVal operatingConditionCode As System.Nullable(Of OperatingConditionCodeType)) As Lantarel.Common.General.DPA(Of MonitoringDefaultData)
+                            , ByVal operatingConditionCode As System.Nullable(Of OperatingConditionCodeType)) As Lantarel.Common.General.DPA(Of MonitoringDefaultData) Implements IUnitStackPipe.GetMonitoringDefaultDPAForQuarter_
 
         ' The fuel code string is converted with StringToFuelCodeType, a different conversion from
         ' the StringToUnitFuelCodeType used by FindFuel_. Nothing here catches a failure of that
@@ -947,7 +947,7 @@ Public Class UnitData
     Public Function IsMonitoringDefaultDefined_(ByVal parameterCode As DefaultParameterCodeType, ByVal fuelCode As String _
          , ByVal purposeCode As System.Nullable(Of DefaultPurposeCodeType) _
          , ByVal operatingConditionCode As System.Nullable(Of OperatingConditionCodeType) _
-         , ByVal tstamp As DateTime) As Boolean
+         , ByVal tstamp As DateTime) As Boolean Implements IUnitStackPipe.IsMonitoringDefaultDefined_
 
         ' One timestamp is passed as both begin and end, which turns the point query into a range
         ' query covering a single instant.
@@ -958,7 +958,7 @@ Public Class UnitData
     Public Function IsMonitoringDefaultDefined_(ByVal parameterCode As DefaultParameterCodeType, ByVal fuelCode As String _
          , ByVal purposeCode As System.Nullable(Of DefaultPurposeCodeType) _
          , ByVal operatingConditionCode As System.Nullable(Of OperatingConditionCodeType) _
-         , ByVal beginTStamp As DateTime, ByVal endTStamp As DateTime) As Boolean
+         , ByVal beginTStamp As DateTime, ByVal endTStamp As DateTime) As Boolean Implements IUnitStackPipe.IsMonitoringDefaultDefined_
 
         ' Fuel code is used as a qualifier for the default.  Most defaults do not require a fuel code, but
         ' when they do, adding fuel code as an optional qualifier is useful in cases where it is known.  
@@ -976,7 +976,7 @@ Public Class UnitData
 
 
     Public Function GetMonitoringSpanDPAForQuarter_(ByVal anyDateInQtr As DateTime _
-                , ByVal componentType As ComponentTypeCodeType, ByVal scaleCode As SpanScaleCodeType) As Lantarel.Common.General.DPA(Of MonitoringSpanData)
+                , ByVal componentType As ComponentTypeCodeType, ByVal scaleCode As SpanScaleCodeType) As Lantarel.Common.General.DPA(Of MonitoringSpanData) Implements IUnitStackPipe.GetMonitoringSpanDPAForQuarter_
 
         ' This overload and the next differ only in the enum type of the second argument:
         ' ComponentTypeCodeType here, SpanComponentTypeCodeType in the next. The argument's
@@ -985,14 +985,14 @@ Public Class UnitData
 
     End Function
     Public Function GetMonitoringSpanDPAForQuarter_(ByVal anyDateInQtr As DateTime _
-                , ByVal parameterCode As SpanComponentTypeCodeType, ByVal scaleCode As SpanScaleCodeType) As Lantarel.Common.General.DPA(Of MonitoringSpanData)
+                , ByVal parameterCode As SpanComponentTypeCodeType, ByVal scaleCode As SpanScaleCodeType) As Lantarel.Common.General.DPA(Of MonitoringSpanData) Implements IUnitStackPipe.GetMonitoringSpanDPAForQuarter_
 
         Return UnitStackPipeSharedMethods.GetMonitoringSpanDPAForQuarter_(Me, anyDateInQtr, parameterCode, scaleCode)
 
     End Function
 
 
-    Public Function FindMonitorLoad_(ByVal tstamp As DateTime) As MonitoringLoadData
+    Public Function FindMonitorLoad_(ByVal tstamp As DateTime) As MonitoringLoadData Implements IUnitStackPipe.FindMonitorLoad_
 
         Return UnitStackPipeSharedMethods.FindMonitorLoad_(Me, tstamp)
 
@@ -1000,7 +1000,7 @@ Public Class UnitData
 
 
     Public Function GetMonitoringLoadDPAForQuarter_(ByVal anyDateInQtr As DateTime _
-                    ) As Lantarel.Common.General.DPA(Of MonitoringLoadData)
+                    ) As Lantarel.Common.General.DPA(Of MonitoringLoadData) Implements IUnitStackPipe.GetMonitoringLoadDPAForQuarter_
 
         Return UnitStackPipeSharedMethods.GetMonitoringLoadDPAForQuarter_(Me, anyDateInQtr)
 
@@ -1049,7 +1049,7 @@ Public Class UnitData
             , ByVal monSysType As SystemTypeCodeType, ByVal monSysFilter As MonSysFilter _
             , ByVal componentType As ComponentTypeCodeType _
             , ByVal componentBasis As System.Nullable(Of BasisCodeType) _
-                ) As Boolean
+                ) As Boolean Implements IUnitStackPipe.DoesMonSystemTypeUseComponentType_
 
         Return UnitStackPipeSharedMethods.DoesMonSystemTypeUseComponentType_(Me, anyDateInQtr, monSysType, monSysFilter, componentType, componentBasis)
 
@@ -1058,7 +1058,7 @@ Public Class UnitData
     Public Function GetFuelsInMonitorDefaultData_(ByVal parameterCode As Lantarel.Breeze.XmlMonPlan.DefaultParameterCodeType _
                 , ByVal purposeCode As System.Nullable(Of DefaultPurposeCodeType) _
                 , ByVal opConditionCode As System.Nullable(Of OperatingConditionCodeType) _
-                ) As List(Of String)
+                ) As List(Of String) Implements IUnitStackPipe.GetFuelsInMonitorDefaultData_
 
         Return UnitStackPipeSharedMethods.GetFuelsInMonitoringDefaultData_(Me, parameterCode, purposeCode, opConditionCode)
 
@@ -1067,7 +1067,7 @@ Public Class UnitData
                     , ByVal parameterCode As Lantarel.Breeze.XmlMonPlan.DefaultParameterCodeType _
                     , ByVal purposeCode As System.Nullable(Of DefaultPurposeCodeType) _
                     , ByVal opConditionCode As System.Nullable(Of OperatingConditionCodeType) _
-                    ) As List(Of String)
+                    ) As List(Of String) Implements IUnitStackPipe.GetFuelsInMonitorDefaultData_
 
         Return UnitStackPipeSharedMethods.GetFuelsInMonitoringDefaultData_(Me, tstamp, parameterCode, purposeCode, opConditionCode)
 
@@ -1076,13 +1076,13 @@ Public Class UnitData
                     , ByVal parameterCode As Lantarel.Breeze.XmlMonPlan.DefaultParameterCodeType _
                     , ByVal purposeCode As System.Nullable(Of DefaultPurposeCodeType) _
                     , ByVal opConditionCode As System.Nullable(Of OperatingConditionCodeType) _
-                    ) As List(Of String)
+                    ) As List(Of String) Implements IUnitStackPipe.GetFuelsInMonitorDefaultData_
 
         Return UnitStackPipeSharedMethods.GetFuelsInMonitoringDefaultData_(Me, beginTStamp, endTStamp, parameterCode, purposeCode, opConditionCode)
 
     End Function
 
-    Public Function IsNonGasOilFuelMissingDataDefaultDefined_(ByVal beginTStamp As DateTime, ByVal endTStamp As DateTime) As Boolean
+    Public Function IsNonGasOilFuelMissingDataDefaultDefined_(ByVal beginTStamp As DateTime, ByVal endTStamp As DateTime) As Boolean Implements IUnitStackPipe.IsNonGasOilFuelMissingDataDefaultDefined_
         Return UnitStackPipeSharedMethods.IsNonGasOilFuelMissingDataDefaultDefined_(Me, beginTStamp, endTStamp)
     End Function
 End Class

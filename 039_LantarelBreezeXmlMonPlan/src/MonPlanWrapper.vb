@@ -1,0 +1,140 @@
+Option Explicit On
+Option Strict On
+
+Imports System.Xml
+Imports System.Xml.Serialization
+Imports System.IO
+Imports Lantarel.Common.General
+
+''' <summary>
+''' Holds one monitoring plan and moves it between a file and memory. The written file starts
+''' with two header comments.
+''' </summary>
+Public Class MonPlanWrapper
+
+    Private mRawMP As MonitoringPlan
+
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
+    Public Sub New(ByVal mp As MonitoringPlan)
+        Me.New()
+        mRawMP = mp
+    End Sub
+
+    Public ReadOnly Property RawMP() As MonitoringPlan
+        Get
+            Return mRawMP
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Returns True only when the plan was read. Each unit and stack/pipe is then given its ID
+    ''' from its location, which the XML holds beside it rather than inside it.
+    ''' </summary>
+    Public Function ReadFromFile(ByVal filename As String, Optional ByVal raiseErrorMsgs As Boolean = True) As Boolean
+        Dim fs As FileStream = Nothing
+        Dim rdr As XmlReader = Nothing
+        Dim mpSerializer As XmlSerializer
+
+        Try
+            ' A failed read leaves RawMP as Nothing, not the plan of an earlier read.
+            Me.mRawMP = Nothing
+
+            If Not File.Exists(filename) Then
+                If raiseErrorMsgs Then
+                    RaiseMessage(SeverityLevel.Warn, "BXMP-0003", "Can't deserialize monitoring plan. File does not exist.", New String() {"File=" & filename})
+                End If
+                Return False
+            End If
+
+            fs = New FileStream(filename, FileMode.Open, FileAccess.Read)
+            rdr = XmlReader.Create(fs, New XmlReaderSettings)
+
+            mpSerializer = New XmlSerializer(GetType(MonitoringPlan))
+            If Not mpSerializer.CanDeserialize(rdr) Then
+                If raiseErrorMsgs Then
+                    RaiseMessage(SeverityLevel.Warn, "BXMP-0004", "Can't deserialize monitoring plan.", New String() {"Source=" & filename})
+                End If
+                Return False
+            End If
+
+            If raiseErrorMsgs Then
+                AddHandler mpSerializer.UnknownNode, AddressOf DeserializationEventHandler_UnknownNode
+                RaiseMessage(SeverityLevel.Info, "BXMP-0005", String.Format("Deserializing monitoring plan from '{0}'...", filename))
+            End If
+
+            Dim mp As MonitoringPlan = DirectCast(mpSerializer.Deserialize(rdr), MonitoringPlan)
+            For Each location As MonitoringLocationData In mp.MonitoringLocationData
+                For Each ud As UnitData In location.UnitData
+                    ud.PostConstructorFixup_(location.USPID)
+                Next
+                For Each spd As StackPipeData In location.StackPipeData
+                    spd.PostConstructorFixup_(location.USPID)
+                Next
+            Next
+            Me.mRawMP = mp
+
+            If raiseErrorMsgs Then
+                RemoveHandler mpSerializer.UnknownNode, AddressOf DeserializationEventHandler_UnknownNode
+            End If
+            Return True
+
+        Catch ex As Exception
+            If raiseErrorMsgs Then
+                RaiseMessage(SeverityLevel.Critical, UserDisplayLevel.All, "BXMP-0006", "Can't deserialize (read) monitoring plan. " & ex.Message, New String() {"Source=" & filename})
+            End If
+            Return False
+
+        Finally
+            If rdr IsNot Nothing Then rdr.Close()
+            If fs IsNot Nothing Then fs.Close()
+        End Try
+    End Function
+
+    Private Sub DeserializationEventHandler_UnknownNode(ByVal sender As Object, ByVal e As XmlNodeEventArgs)
+        RaiseMessage(SeverityLevel.Info, "BXMP-0007", "Found unknown XML node.", _
+                     New String() {"NodeName=" & e.Name, "NodeType=" & e.NodeType.ToString, "NodeText=" & e.Text, _
+                                   "Line=" & e.LineNumber, "Col=" & e.LinePosition})
+    End Sub
+
+    Public Function WriteToFile(ByVal filename As String) As Boolean
+        Dim fs As FileStream = Nothing
+
+        ' With no plan, nothing is written and no message is raised.
+        If Me.mRawMP Is Nothing Then
+            Return False
+        End If
+
+        Dim installer As New WindowsInstallerInfo(WindowsInstallerInfo.ProductEnum.Breeze)
+        Dim installerVerText As String
+        If Not installer.IsInstalled Then
+            installerVerText = "(not installed)"
+        Else
+            installerVerText = installer.InstalledProductName
+        End If
+
+        Try
+            fs = New FileStream(filename, FileMode.Create, FileAccess.Write, FileShare.Read)
+            Dim mpSerializer As New XmlSerializer(GetType(MonitoringPlan))
+            Dim xwriter As New XmlTextWriter(fs, System.Text.Encoding.UTF8)
+            xwriter.Formatting = Formatting.Indented
+            xwriter.WriteStartDocument()
+            xwriter.WriteComment(String.Format(" Generated by {0} version {1} (assembly {2}). ", _
+                    My.Application.Info.ProductName, installerVerText, My.Application.Info.Version.ToString))
+            xwriter.WriteComment(String.Format(" Generated at {0}. ", Date.Now.ToString))
+            mpSerializer.Serialize(xwriter, Me.mRawMP)
+            xwriter.Close()
+            Return True
+
+        Catch ex As Exception
+            RaiseMessage(SeverityLevel.Critical, UserDisplayLevel.All, "BXMP-0001", "Can't serialize (write) monitoring plan to file. " & ex.Message, New String() {"Dest=" & filename})
+            RaiseMessage(SeverityLevel.Info, "BXMP-0002", ex.Message, New String() {ex.StackTrace})
+            Return False
+        Finally
+            If fs IsNot Nothing Then fs.Close()
+        End Try
+    End Function
+
+End Class

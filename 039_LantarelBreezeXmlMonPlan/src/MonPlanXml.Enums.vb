@@ -1,0 +1,1065 @@
+Option Strict On
+Option Explicit On
+
+' Code types of the monitoring plan schema. Where a code is not a plain name, XmlEnum gives
+' the text the plan file holds.
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum AcquisitionMethodCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    CF
+    DAHS
+    GF
+    PEI
+    PT
+    ' Caller spellings of the members above.
+    AutomatedDataAcquisitionandHandlingSystem = DAHS
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum AnalyzerRangeCodeType
+    H
+    L
+    DUAL
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum BasisCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    B
+    D
+    W
+    ' Caller spellings with no code of their own above.
+    H
+    DefaultNoMissing
+    ' Caller spellings of the members above.
+    none = novalue
+    UNDEFINED = novalue
+    NotSet = novalue
+    NULL = novalue
+    Unknown = novalue
+    NA = novalue
+    NA_ = novalue
+    _NONE = novalue
+    BOTH = B
+    DryAndWet = B
+    WetDry = B
+    DRY = D
+    DryBasis = D
+    WET = W
+    WetBasis = W
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum BypassApproachCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    BYMAX
+    BYMAXFS
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum CalibrationSourceCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum CalibrationStandardCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum ComponentTypeCodeType
+    CO2
+    DAHS
+    DL
+    DP
+    FLOW
+    GFFM
+    H2O
+    HCL
+    HF
+    HG
+    NOX
+    O2
+    OFFM
+    OP
+    PM
+    PRB
+    SO2
+    TEMP
+    ' Caller spellings with no code of their own above.
+    CO
+    NH3
+    SO3
+    ACAS
+    DARS
+    DILUENT
+    DILUENTGASFLOW
+    F
+    FF
+    FLOWTEMPERATURE
+    FUELCO2FQ
+    GC
+    HGKS
+    LOAD
+    LOADLEVEL
+    NOXR
+    NonStandard
+    O2Wet
+    OtherFlowMonitor
+    REC
+    REC_OUT
+    SO2_OUT
+    THERMTBD
+    CO2Concentration
+    CarbonDioxide
+    DELTA_P
+    DeltaP_H2O
+    FlowRate
+    FuelFlow
+    MoistureMonitor
+    NOXConcentration
+    O2Concentration
+    Oxygen
+    PARTICULATE
+    PARTICULATE_MATTER
+    SO2Concentration
+    StackFlow
+    SulfurDioxide
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum ControlCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    DLNB
+    H2O
+    NH3
+    SCR
+    SNCR
+    STM
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum DefaultParameterCodeType
+    BFF
+    BOF
+    CO2N
+    CO2X
+    H2O
+    H2ON
+    H2OX
+    MNHI
+    MNNX
+    MNOF
+    MXHI
+    NOCX
+    NORX
+    NOX
+    NOXR
+    O2N
+    O2X
+    SO2X
+    ' Caller spellings with no code of their own above.
+    CO2CAP
+    DM
+    GFF
+    HIF
+    MAFLG_ORCOMASSEMIRATE_DILUENTCAP
+    MER
+    MercuryEmissionRate
+    MNH2O
+    MOIS
+    MOIST_ANNFS
+    MOISTDEFAULT
+    MOS
+    MXH2O
+    O2CAP
+    OILM
+    SO2
+    NOxConcentration
+    NOxRate
+    StackFlow
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum DefaultPurposeCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    DC
+    F23
+    LM
+    MD
+    MO
+    PC
+    PM
+    ' Caller spellings with no code of their own above.
+    BACKUP
+    DATASUB
+    DFF
+    MATS
+    MATSTACK
+    MEC
+    MS
+    MXEM
+    Maximum
+    NoReplacementAvail
+    UseAtAllTimes
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum DefaultSourceCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum DefaultUnitsOfMeasureCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum EquationCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> Blank
+    <System.Xml.Serialization.XmlEnumAttribute("19-1")> Item191
+    <System.Xml.Serialization.XmlEnumAttribute("19-2")> Item192
+    <System.Xml.Serialization.XmlEnumAttribute("19-3")> Item193
+    <System.Xml.Serialization.XmlEnumAttribute("19-3D")> Item193D
+    <System.Xml.Serialization.XmlEnumAttribute("19-4")> Item194
+    <System.Xml.Serialization.XmlEnumAttribute("19-5")> Item195
+    <System.Xml.Serialization.XmlEnumAttribute("19-5D")> Item195D
+    <System.Xml.Serialization.XmlEnumAttribute("19-6")> Item196
+    <System.Xml.Serialization.XmlEnumAttribute("19-7")> Item197
+    <System.Xml.Serialization.XmlEnumAttribute("19-8")> Item198
+    <System.Xml.Serialization.XmlEnumAttribute("19-9")> Item199
+    <System.Xml.Serialization.XmlEnumAttribute("D-2")> D2
+    <System.Xml.Serialization.XmlEnumAttribute("D-3")> D3
+    <System.Xml.Serialization.XmlEnumAttribute("D-4")> D4
+    <System.Xml.Serialization.XmlEnumAttribute("D-5")> D5
+    <System.Xml.Serialization.XmlEnumAttribute("D-6")> D6
+    <System.Xml.Serialization.XmlEnumAttribute("D-8")> D8
+    <System.Xml.Serialization.XmlEnumAttribute("E-2")> E2
+    <System.Xml.Serialization.XmlEnumAttribute("F-1")> F1
+    <System.Xml.Serialization.XmlEnumAttribute("F-2")> F2
+    <System.Xml.Serialization.XmlEnumAttribute("F-5")> F5
+    <System.Xml.Serialization.XmlEnumAttribute("F-6")> F6
+    <System.Xml.Serialization.XmlEnumAttribute("F-7A")> F7A
+    <System.Xml.Serialization.XmlEnumAttribute("F-8")> F8
+    <System.Xml.Serialization.XmlEnumAttribute("F-11")> F11
+    <System.Xml.Serialization.XmlEnumAttribute("F-14A")> F14A
+    <System.Xml.Serialization.XmlEnumAttribute("F-14B")> F14B
+    <System.Xml.Serialization.XmlEnumAttribute("F-15")> F15
+    <System.Xml.Serialization.XmlEnumAttribute("F-16")> F16
+    <System.Xml.Serialization.XmlEnumAttribute("F-17")> F17
+    <System.Xml.Serialization.XmlEnumAttribute("F-18")> F18
+    <System.Xml.Serialization.XmlEnumAttribute("F-19")> F19
+    <System.Xml.Serialization.XmlEnumAttribute("F-19V")> F19V
+    <System.Xml.Serialization.XmlEnumAttribute("F-20")> F20
+    <System.Xml.Serialization.XmlEnumAttribute("F-21D")> F21D
+    <System.Xml.Serialization.XmlEnumAttribute("F-23")> F23
+    <System.Xml.Serialization.XmlEnumAttribute("F-24A")> F24A
+    <System.Xml.Serialization.XmlEnumAttribute("F-26A")> F26A
+    <System.Xml.Serialization.XmlEnumAttribute("F-26B")> F26B
+    <System.Xml.Serialization.XmlEnumAttribute("F-31")> F31
+    <System.Xml.Serialization.XmlEnumAttribute("G-4")> G4
+    <System.Xml.Serialization.XmlEnumAttribute("G-4A")> G4A
+    <System.Xml.Serialization.XmlEnumAttribute("M-1K")> M1K
+    <System.Xml.Serialization.XmlEnumAttribute("S-2")> S2
+    <System.Xml.Serialization.XmlEnumAttribute("S-3")> S3
+    <System.Xml.Serialization.XmlEnumAttribute("S-4")> S4
+    ' Caller spellings with no code of their own above.
+    F4_CO2
+    F5_CO2
+    F6_CO2
+    F7_CO2
+    F7F
+    F51A
+    F51B
+    F1_HI
+    F2_HI
+    PM1
+    PM2
+    PM3
+    EmissionRateDefault
+    EmissionRateDefaultNaturalGasSO2
+    EmissionRateMolWtRICH
+    HeatInputFlow
+    HeatInputRateFromFuelFlow
+    F_21D_CommonPipeHeatInput_Appor_UnitLevelFuel_Flow_Meas
+    ' Caller spellings of the members above.
+    Null = Blank
+    F1996_19_6 = Item196
+    F1996_19_7 = Item197
+    F1996_19_8 = Item198
+    F19_6 = Item196
+    F19_7 = Item197
+    F19_8 = Item198
+    F_24A = F24A
+    F_26A = F26A
+    F_26B = F26B
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum FormulaParameterCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> none
+    CO2
+    CO2C
+    FC
+    FD
+    FW
+    H2O
+    HI
+    NOX
+    NOXR
+    PMRE
+    PMRH
+    SO2
+    SO2RE
+    SO2RH
+    ' Caller spellings with no code of their own above.
+    F25
+    F26
+    LBMMBTU
+    LBMWH
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum FuelCodeType
+    NFS
+    BFG
+    BUT
+    C
+    CDG
+    COG
+    CRF
+    DGG
+    DSL
+    LFG
+    LPG
+    MSW
+    NNG
+    OGS
+    OIL
+    OOL
+    OSF
+    PDG
+    PNG
+    PRG
+    PRP
+    PRS
+    PTC
+    R
+    RFG
+    SRG
+    TDF
+    W
+    WL
+    MIX
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum IndicatorCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    E
+    I
+    P
+    S
+    ' Caller spellings with no code of their own above.
+    HighMass
+    LowMass
+    OperatedSeparately_1
+    Units_13a2iMonitoringMethodNotPlanned
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum IndicatorType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue = -1
+    <System.Xml.Serialization.XmlEnumAttribute("0")> Value0 = 0
+    <System.Xml.Serialization.XmlEnumAttribute("1")> Value1
+    ' Caller spellings of the members above.
+    Blank = novalue
+    OffLine = Value0
+    Pass = Value0
+    OnLine = Value1
+    Fail = Value1
+    Item0 = Value0
+    [FALSE] = Value0
+    No = Value0
+    N = Value0
+    Item1 = Value1
+    [TRUE] = Value1
+    Yes = Value1
+    Y = Value1
+    _1 = Value1
+    Indicator_1 = Value1
+    Rhinit = Value1
+    OperatingHourOutsideDHR = Value1
+    Used = Value1
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum LevelCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    H
+    L
+    M
+    ' Caller spellings with no code of their own above.
+    ZERO
+    Normal
+    NormalLoad
+    ' Caller spellings of the members above.
+    None = novalue
+    NotDefined = novalue
+    NotApplicable = novalue
+    HIGH = H
+    HIGH_LEVEL = H
+    HighLevel = H
+    LOW = L
+    LOW_LEVEL = L
+    LowLevel = L
+    Medium = M
+    Mid = M
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum MaterialCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    BRICK
+    CONC
+    CONCR
+    COAL
+    OTHER
+    STEEL
+    ' Caller spellings of the members above.
+    NOTSET = novalue
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum MATSLEEParameterCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    HCL
+    HF
+    HG
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum MaximumLoadUnitsOfMeasureCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    KLBHR
+    MMBTUHR
+    MW
+    ' Caller spellings with no code of their own above.
+    _UNDEFINED
+    Blank
+    CFACTSUSD
+    kg_per_hr
+    klbperhr
+    LBSPH
+    LoadinMeasureofElectricalOutput_MW
+    MaximumAmpacityMeasure_amps
+    MBTUperhr
+    Mlb_hr
+    MMBTU
+    mmBtuperhr
+    MMBTUPH
+    MWe
+    MWH
+    NA
+    NoCodeApplies
+    NONE
+    SteamLoad_KRB
+    Undefined
+    Undetermined
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum MaxRateSourceCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    ADMIN
+    URV
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum MethodCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    AD
+    ADCALC
+    AE
+    AMS
+    CALC
+    CEM
+    CEMF23
+    F23
+    LME
+    MDF
+    MMS
+    MTB
+    MWD
+    NOXR
+    PEM
+    ' Caller spellings with no code of their own above.
+    CALC_NOXR
+    HG_SORBENT_MONITOR
+    NOx
+    AD4
+    CPMS
+    CS
+    DAHPF
+    EMAF
+    F61
+    HG
+    HGS
+    PMS
+    Read_Directly_0
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum MethodParameterCodeType
+    CO2
+    CO2M
+    H2O
+    HCLRE
+    HCLRH
+    HFRE
+    HFRH
+    HGRE
+    HGRH
+    HI
+    HIT
+    NOX
+    NOXM
+    NOXR
+    OP
+    PMRE
+    PMRH
+    SO2
+    SO2M
+    SO2RE
+    SO2RH
+    ' Caller spellings with no code of their own above.
+    EP
+    F21
+    F22
+    GLBPSIA
+    GLOAD
+    INLHT2OA
+    INLSPDA
+    LBPSIA
+    LOAD
+    Load_Flow_9
+    NOXC
+    NOXS
+    PM
+    PMC
+    PMR
+    PM_CFR98_53_CORR_30BLR_OP
+    PM_RATE_CFR98_53_CORR
+    SO2C
+    SO2MASS
+    SO2PmassRate_T
+    SO2R
+    SO2_MATS
+    ' Caller spellings of the members above.
+    HEAT_INPUT = HI
+    MOIS = H2O
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum OperatingConditionCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    A
+    B
+    C
+    E
+    M
+    N
+    P
+    U
+    W
+    X
+    ' Caller spellings with no code of their own above.
+    MAX
+    MCR
+    NOR
+    ' Caller spellings of the members above.
+    NotNull = novalue
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum QualDataTypeCodeType
+    A
+    D
+    P
+    ' Caller spellings of the members above.
+    Actual = A
+    Projected = P
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum QualLEEUnitsOfMeasureCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    LBMMBTU
+    LBMWH
+    LBTBTU
+    LBGWH
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum QualTestCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    INITIAL
+    RETEST
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum QualTypeCodeType
+    COMPLEX
+    GF
+    HGAVG
+    LEEG
+    LEECON
+    LMEA
+    LMES
+    PK
+    SK
+    ' Caller spellings with no code of their own above.
+    C18
+    C1A
+    C6A
+    CONVERT
+    Equivalency
+    Frequent_Ops
+    HgSorbentFiring
+    LMEDesign
+    LMEOperating
+    LMEQA
+    LMETEST
+    ParameterWindBack
+    PEAK_ONLY_BACKUP_SYSTEM
+    PM
+    ' Caller spellings of the members above.
+    GasFiring = GF
+    PEAK = PK
+    Peaking = PK
+    Seasonal = SK
+    SeasonalPeaking = SK
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum ShapeCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    CIRCLE
+    RECT
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum SpanComponentTypeCodeType
+    CO2
+    FLOW
+    HCL
+    HF
+    HG
+    NOX
+    O2
+    PM
+    SO2
+    ' Caller spellings with no code of their own above.
+    LELNoSystems
+    OpacityNoSystems
+    Pressure
+    FT
+    DILUENT
+    ' Caller spellings of the members above.
+    O2dry = O2
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum SpanMethodCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    DEF
+    FSR
+    HHV
+    MAX
+    MEC
+    MHHV
+    MPC
+    MPF
+    OTHER
+    TR
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum SpanUnitsOfMeasureCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    ACFH
+    ACFM
+    AFPM
+    AMSEC
+    GRSCF
+    INH2O
+    KACFH
+    KACFM
+    KAFPM
+    KSCFH
+    KSCFM
+    KSFPM
+    LBHR
+    LBMMBTU
+    MACFH
+    MGSCM
+    MSCFH
+    NGSCM
+    PCT
+    PPB
+    PPM
+    SCFH
+    SCFM
+    SFPM
+    SMSEC
+    UGSCM
+    UGWSCM
+    ' Caller spellings with no code of their own above.
+    AFSEC
+    KPPM
+    MGM3
+    MGNM3
+    PPMV
+    UGM3
+    UGNM3
+    ' Caller spellings of the members above.
+    _NONE = novalue
+    H2O_NULL = novalue
+    Delta_P_in_H2O = INH2O
+    PERCENT = PCT
+    VOLP = PCT
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum SubstituteDataCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    FSP75
+    FSP75C
+    MHHI
+    NLB
+    NLBOP
+    OZN75
+    REV75
+    SPTS
+    ' Caller spellings with no code of their own above.
+    AV
+    CEM
+    F21
+    F23
+    F3
+    MS
+    SO2
+    MDS_75_GroupA_Rev2
+    Standard75PercentPlusSpanCheck
+    STANDARD75ROUTINES
+    NotLoadBasedMissDataProcSec2_4_2_3_AndApprovedBinsAlt_5
+    NotLoadBasedMissDataProcSec2_4_2_4
+    StdMissDataRtnMsgSftwr_8
+    ' Caller spellings of the members above.
+    Blank = novalue
+    NULL = novalue
+    None = novalue
+    NotSet = novalue
+    NotRequired_0 = novalue
+    undefined = novalue
+    Unknown = novalue
+    Standard_75 = SPTS
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum SupplementalMATSMethodCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum SupplementalMATSParameterCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum SystemDesignationCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    B
+    CI
+    DB
+    DP
+    P
+    PB
+    RB
+    RM
+    ' Caller spellings with no code of their own above.
+    AFM
+    AMS
+    BackupNonRedundant
+    BAK
+    BypassApproach
+    BYP
+    C
+    CEM
+    CEMNitricAcid
+    DAHS
+    DAS
+    DefaultHiGas
+    DPH
+    DPL
+    DPO
+    F
+    FSAV
+    G
+    IFG
+    LME
+    LMEImplicitReporting
+    NB
+    OT
+    PEFS
+    PRM
+    SI
+    SOT
+    ReservePrimaryGasFlowMoni
+    ' Caller spellings of the members above.
+    Null = novalue
+    NONE = novalue
+    NotSet = novalue
+    undefined = novalue
+    Unknown = novalue
+    Primary = P
+    PRIMARYBYPASS = PB
+    PrimaryBackup = PB
+    RedundantBackup = RB
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum SystemFuelCodeType
+    NFS
+    BFG
+    BUT
+    C
+    CDG
+    COG
+    CRF
+    DGG
+    DSL
+    LFG
+    LPG
+    MSW
+    NNG
+    OGS
+    OIL
+    OOL
+    OSF
+    PDG
+    PNG
+    PRG
+    PRP
+    PRS
+    PTC
+    R
+    RFG
+    SRG
+    TDF
+    W
+    WL
+    MIX
+    ' Caller spellings with no code of their own above.
+    DFO
+    DistillateOil
+    None
+    OtherOil
+    OtherSolidFuel
+    Residual
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum SystemFuelFlowUOMCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    BBLHR
+    GALHR
+    HSCF
+    LBHR
+    M3HR
+    SCFH
+    ' Caller spellings of the members above.
+    Bbl_hr = BBLHR
+    Gal_hr = GALHR
+    Lb_hr = LBHR
+    M3_hr = M3HR
+    Scf_hr = SCFH
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum SystemTypeCodeType
+    CO2
+    FLOW
+    GAS
+    H2O
+    H2OM
+    H2OT
+    HCL
+    HF
+    HG
+    LTGS
+    LTOL
+    NOX
+    NOXC
+    NOXE
+    NOXP
+    O2
+    OILM
+    OILV
+    OP
+    PM
+    SO2
+    ST
+    ' Caller spellings with no code of their own above.
+    _36
+    ADDITIONAL_CO2
+    AE
+    AFM
+    ASCII
+    BFL
+    BYPASS
+    CEM
+    CEMS_HCL
+    CEMS_HF
+    CH4
+    CO2Diluent
+    CO2Stack
+    DIL
+    DILUENT
+    DP
+    FD
+    FFM_Thermal
+    FFM_Volume
+    FG
+    FLOWRATE
+    FUEL_FLOW
+    FuelFlowMeter
+    FuelFlowMeterBoilerOpState
+    FuelFlowMeterTurbineOpState
+    GAD
+    GFM_UncertifiedGCV_ParametricMonitoring
+    HI
+    Mass_Oil_Feed_Rate
+    MFM
+    MoistureAM
+    MoistureDM
+    MoistureRM
+    MS
+    MTC
+    NA
+    NH3
+    NOX_RATE
+    NOXR
+    NOXR_PEI
+    O2Diluent
+    O2Stack
+    OIL
+    OIL_VOLUMETRIC_FLOW_SYSTEM
+    OilFlow
+    OPACITY
+    OPC
+    P
+    Primary_Pilot_Fuel_Flow_16
+    RATA
+    Secondary_Backup_Fuel_Flow_17
+    SO2AndNOX
+    SO2HIGH
+    SO2LOW
+    SO2R
+    THERMTBD
+    THG
+    Volumetric_Oil_Feed_Rate
+    WATERTBD
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum UnitControlParameterCodeType
+    HG
+    HCL
+    NOX
+    PM
+    SO2
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum UnitFuelCodeType
+    BFG
+    BUT
+    C
+    CDG
+    COG
+    CRF
+    DGG
+    DSL
+    LFG
+    LPG
+    MSW
+    NNG
+    OGS
+    OIL
+    OOL
+    OSF
+    PDG
+    PNG
+    PRG
+    PRP
+    PRS
+    PTC
+    R
+    RFG
+    SRG
+    TDF
+    W
+    WL
+End Enum
+
+'''<remarks/>
+<System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
+Public Enum WAFMethodCodeType
+    <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    AT
+    FT
+End Enum
