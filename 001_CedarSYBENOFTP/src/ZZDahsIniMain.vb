@@ -7,8 +7,10 @@ Imports System.Collections.ObjectModel
 
 ''' <summary>
 ''' Loads the DAHS sections of Cedar5.INI, keeps the valid ones, and exposes the settings of one
-''' selected entry. The selected entry's working folders are created.
+''' selected entry. The selected entry's working folders are created. Late-bound callers create
+''' it as "C5Strings.DahsIniMain".
 ''' </summary>
+<ProgId("C5Strings.DahsIniMain")>
 Public Class ZZDahsIniMain
 
 

@@ -328,6 +328,19 @@ Public Enum COMWrapperVersion
     Unknown
     Cedar4Wrapper
     Cedar5Wrapper
+    C4_Wrapped = Cedar4Wrapper
+    AccessDB = Cedar4Wrapper
+    CeDAR4 = Cedar4Wrapper
+    eDIWrapperv1_0 = Cedar4Wrapper
+    C5_Wrapped = Cedar5Wrapper
+    CedsDInterface = Cedar5Wrapper
+    CemsLTS1 = Cedar5Wrapper
+    VB6COM = Cedar5Wrapper
+    WrapperNew = Cedar5Wrapper
+    CeDAR5 = Cedar5Wrapper
+    eDIWrapperv2_0 = Cedar5Wrapper
+    RG3 = Cedar5Wrapper
+    CedarAxBridge20 = Cedar5Wrapper
 End Enum
 
 #End Region

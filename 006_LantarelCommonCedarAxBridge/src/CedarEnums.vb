@@ -7,12 +7,17 @@ Public Enum C5AlarmSeverityEnum
     Info = 2
     Warning = 3
     Serious = 4
+    CheckLog = Warning    ' 001: a failed submission the operator should look up in the log
+    Notice = Info
 End Enum
 
 Public Enum CalGasLevel 'For backwards compatibility only
     Zero = 0
     Mid = 1
     High = 2
+    ReferenceZero = Zero
+    ReferenceMidscale = Mid
+    ReferenceUpscale = High
 End Enum
 
 Public Enum CalAnalyzerScale 'For backwards compatibility only
@@ -59,6 +64,7 @@ Public Enum OccurrenceExclusionRetrievalOptions
     ShowAllOccurrences
     ShowOnlyExcludableOccurrences
     ShowOnlyNonExcludableOccurrences
+    BothInclusionAndExclusion = ShowAllOccurrences
 End Enum
 
 ''' <summary>
@@ -117,6 +123,8 @@ Public Enum ParameterTypeEnum
     RTUAlarm = 66  ' ADD AlarmType = 6 for Negative Value.
     ProratedValue = 67  ' Prorate Value New CEDARS Parameter
 
+    SYBENOFTP = FormatDataSYBENO
+    SC_DecimalBinary = Occurrence  ' 007 reads downtime/exceedance PIDs from this list, as 026 does from type 31
 End Enum
 
 Public Enum CGALinTestTypeEnum
@@ -140,6 +148,7 @@ Public Enum CGALinAnalyzerScaleEnum
     LOW = 2 'for cga, also : set this code if you set the analyzer scale, null otherwise
     MID = 3
     HIGH = 4
+    Dual = [SINGLE]  ' 011: the scale is taken from the plan's analyzer range
 End Enum
 
 Public Enum CGALinGasLevelEnum
@@ -147,6 +156,7 @@ Public Enum CGALinGasLevelEnum
     LOW = 1
     MID = 2
     HIGH = 3
+    Invalid = UNKNOWN
 End Enum
 
 Public Enum CGALinTestReasonEnum
@@ -155,6 +165,7 @@ Public Enum CGALinTestReasonEnum
     DIAG = 2
     QA = 3
     RECERT = 4
+    DIAGNOSTIC = DIAG
 End Enum
 
 Public Enum DailyQATestRegulationsEnum
@@ -213,4 +224,10 @@ Public Enum SpecialValueIntegerEnum
     EMCChannel = -127
     EMCChannelName = -329
     CSV = -330
+    Interval_TimeSec = Interval
+    SPEC_PID_REP_TYPE = -3  ' occurrence type, 3 exceedance or 4 downtime, as 026 reads it
+    SPEC_PID_SOURCE_ID = EmissionPID  ' 007: the PID an occurrence parameter watches
+    UserSpare2 = -42
+    UserSpare3 = -43
+    viCALID = -58
 End Enum

@@ -275,4 +275,161 @@ Public Class QARecordWrapper
 
 End Class
 
+''' <summary>
+''' Reads and writes one field of a late-bound record by name; a failure is reported under the
+''' caller's code, and a failed read gives Nothing.
+''' </summary>
+Friend Module LateBoundField
+    Friend Function GetField(ByVal obj As Object, ByVal name As String, ByVal code As String) As Object
+        Try
+            Return CallByName(obj, name, CallType.Get)
+        Catch ex As Exception
+            MessageRaising.RaiseMessage(SeverityLevel.Error, code, "Failed late bound call.", ex.Message)
+            Return Nothing
+        End Try
+    End Function
+
+    Friend Sub SetField(ByVal obj As Object, ByVal name As String, ByVal value As Object, ByVal code As String)
+        Try
+            CallByName(obj, name, CallType.Let, value)
+        Catch ex As Exception
+            MessageRaising.RaiseMessage(SeverityLevel.Error, code, "Failed late bound call.", ex.Message)
+        End Try
+    End Sub
+End Module
+
+
+''' <summary>
+''' Wraps a late-bound AER2 configuration record (one per approval, station and record type).
+''' Read failures are reported as messages and give 0, "" or Nothing instead of throwing.
+''' </summary>
+Public Class AER2RecordWrapper
+    Friend mcomAER2Wrapper As Object
+
+    Private Sub New()
+    End Sub
+    Public Sub New(ByVal obj As Object)
+        If obj Is Nothing Then Throw New ArgumentNullException
+        mcomAER2Wrapper = obj
+    End Sub
+
+    Private Function GetField(ByVal name As String, ByVal code As String) As Object
+        Return LateBoundField.GetField(mcomAER2Wrapper, name, code)
+    End Function
+
+    ''' <summary>
+    ''' Nothing when the record leaves the field empty or holds no number.
+    ''' </summary>
+    Private Function GetInteger(ByVal name As String, ByVal code As String) As Integer?
+        Dim obj As Object = GetField(name, code)
+        If IsNumeric(obj) Then Return CInt(obj)
+        Return Nothing
+    End Function
+
+    Public ReadOnly Property ApprovalID() As Integer
+        Get
+            Return GetInteger("ApprovalID", "CCAXB-0350").GetValueOrDefault
+        End Get
+    End Property
+
+    Public ReadOnly Property StationID() As Integer
+        Get
+            Return GetInteger("StationID", "CCAXB-0351").GetValueOrDefault
+        End Get
+    End Property
+
+    Public ReadOnly Property RecordType() As String
+        Get
+            Return CStr(GetField("RecordType", "CCAXB-0352"))
+        End Get
+    End Property
+
+    Public ReadOnly Property ReportPID() As Integer?
+        Get
+            Return GetInteger("ReportPID", "CCAXB-0353")
+        End Get
+    End Property
+
+    Public ReadOnly Property AvailPID() As Integer?
+        Get
+            Return GetInteger("AvailPID", "CCAXB-0354")
+        End Get
+    End Property
+
+    Public ReadOnly Property ReportVMVCode() As Integer?
+        Get
+            Return GetInteger("ReportVMVCode", "CCAXB-0355")
+        End Get
+    End Property
+
+    Public ReadOnly Property AvailVMVCode() As Integer?
+        Get
+            Return GetInteger("AvailVMVCode", "CCAXB-0356")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Codes separated by ";".
+    ''' </summary>
+    Public ReadOnly Property ReportSamplingCodes() As String
+        Get
+            Return CStr(GetField("ReportSamplingCodes", "CCAXB-0357"))
+        End Get
+    End Property
+
+    Public ReadOnly Property AvailSamplingCodes() As String
+        Get
+            Return CStr(GetField("AvailSamplingCodes", "CCAXB-0358"))
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Further settings separated by ";".
+    ''' </summary>
+    Public ReadOnly Property Extra() As String
+        Get
+            Return CStr(GetField("Extra", "CCAXB-0359"))
+        End Get
+    End Property
+End Class
+
+
+''' <summary>
+''' Wraps a late-bound BreezeECMPS configuration record: which DAHS item feeds which Breeze item.
+''' </summary>
+Public Class BreezeECMPSRecordWrapper
+    Friend mcomBreezeWrapper As Object
+
+    Private Sub New()
+    End Sub
+    Public Sub New(ByVal obj As Object)
+        If obj Is Nothing Then Throw New ArgumentNullException
+        mcomBreezeWrapper = obj
+    End Sub
+
+    Public ReadOnly Property ItemName() As String
+        Get
+            Dim res As String = ""
+            Try
+                res = CStr(mcomBreezeWrapper.ItemName)
+            Catch ex As Exception
+                MessageRaising.RaiseMessage(SeverityLevel.Error, "CCAXB-0360", "Failed late bound call.", ex.Message)
+            End Try
+            Return res
+        End Get
+    End Property
+
+    Public ReadOnly Property DataSource() As String
+        Get
+            Dim res As String = ""
+            Try
+                res = CStr(mcomBreezeWrapper.DataSource)
+            Catch ex As Exception
+                MessageRaising.RaiseMessage(SeverityLevel.Error, "CCAXB-0361", "Failed late bound call.", ex.Message)
+            End Try
+            Return res
+        End Get
+    End Property
+End Class
+
 #End Region

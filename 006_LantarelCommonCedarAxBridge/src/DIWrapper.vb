@@ -1343,7 +1343,7 @@ Public Class DIWrapper
                                         ByVal periodStart As Date, _
                                         ByVal count As Integer, _
                                         ByVal interval As TimeInterval, _
-                                        ByVal key As String _
+                                        Optional ByVal key As String = "" _
                                         ) As DPAFromPID(Of TermiteStringMC)
 
         If mIsDisposed Then
@@ -2376,6 +2376,10 @@ Public Class DIWrapper
     Public Enum DataPointTableEnum
         LongTerm = 0
         ShortTerm = 1
+        MAIN_TABLE = LongTerm
+        ST_TABLE = ShortTerm
+        DataPointInLTA = LongTerm
+        DataPointInMIN = ShortTerm
     End Enum
 
     ''' <summary>
@@ -2387,6 +2391,8 @@ Public Class DIWrapper
         ValueOnly = 1
         MCOnly = 2
         Both = 3
+        ValueEdit = ValueOnly
+        MCEdit = MCOnly
     End Enum
 
     ''' <summary>
@@ -2857,6 +2863,33 @@ Public Class DIWrapper
             MessageRaising.RaiseMessage(SeverityLevel.FatalError, "CCAXB-0309", "Can't get Data Points.", ex.Message)
             Return Nothing
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Writes the XValue of a data point back to a pid and interval, in the table GetDataPoints
+    ''' reads it from.
+    ''' </summary>
+    ''' <returns>True if the point was written, False otherwise.</returns>
+    Public Function UpdateDataPointXValue(ByVal dpb As DataPointBasicWrapper, ByVal tagID As Integer, ByVal intervalDef As String, Optional ByVal table As DataPointTableEnum = DataPointTableEnum.LongTerm) As Boolean
+        If mIsDisposed Then
+            Throw New ObjectDisposedException(TypeName(Me))
+        End If
+
+        If mDIWrapperCOM Is Nothing OrElse dpb Is Nothing Then Return False
+
+        Try
+            Select Case table
+                Case DataPointTableEnum.LongTerm
+                    Return CBool(mDIWrapperCOM.UpdateLongTermDataPointXValue(dpb.mcomDPSWrapper, tagID, intervalDef))
+                Case DataPointTableEnum.ShortTerm
+                    Return CBool(mDIWrapperCOM.UpdateShortTermDataPointXValue(dpb.mcomDPSWrapper, tagID, intervalDef))
+            End Select
+        Catch ex As Exception
+            MessageRaising.RaiseMessage(SeverityLevel.FatalError, "CCAXB-0377", "Can't update Data Point.", ex.Message, "PID=" & PIDToStr(tagID))
+        Finally
+            ProcessNewDIMessages()
+        End Try
+        Return False
     End Function
 
     ''' <summary>

@@ -414,3 +414,23 @@ Public Class LTSMainWrapper : Implements IDisposable
    End Function
 
 End Class
+
+''' <summary>
+''' One lookup-table item. The values are held here; LTSMainWrapper.SaveItem writes them to the
+''' table and RefreshItem reads them back.
+''' </summary>
+Public Class LTSItemRecord
+   Friend mLTSMainWrapper As LTSMainWrapper
+
+   Public Property SiteID As String = ""
+   Public Property ItemName As String = ""
+   Public Property ItemValue As String = ""
+   Public Property ItemDescription As String = ""
+
+   ''' <summary>
+   ''' Binds the record to the wrapper whose table it belongs to.
+   ''' </summary>
+   Public Sub Setup(ByVal objLTSMainWrapper As LTSMainWrapper)
+      mLTSMainWrapper = objLTSMainWrapper
+   End Sub
+End Class

@@ -27,6 +27,9 @@ Public Class PIDFunctions
         PIDPart_TimeType = 5        ' One digit
         PIDPart_Regs = 4            ' Two digits
         PIDPart_GroupItem = 3       ' Two digits
+        UnitID = PIDPart_Unit
+        UnitNum = PIDPart_Unit
+        TimeInterval_ = PIDPart_TimeType
     End Enum
 
     Public Enum PIDTimeTypeEnum

@@ -19,7 +19,7 @@ Public Class frmProgress
         ' Repaints now instead of waiting for the message loop.
         prgStep.Refresh()
     End Sub
-    Public Sub UpdateProgress(ByVal currentProgress As Integer, ByVal maxProgress As Integer, ByVal description As String) Implements Common.General.IProgress.UpdateProgress
+    Public Sub UpdateProgress(ByVal currentProgress As Integer, ByVal maxProgress As Integer, ByVal description As String) Implements IProgress.UpdateProgress
         Me.lblStep.Text = description
         Me.lblStep.Refresh()
         prgStep.Maximum = maxProgress

@@ -178,6 +178,53 @@ Public Class frmMain
         AddHandler Me.FormClosing, AddressOf frmMain_FormClosing
     End Sub
 
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        mMessageWindow = New MessageWindow
+        AddHandler MessageRaising.LantarelMessage, AddressOf mMessageWindow.AddCalranexEventMessage
+
+        Dim dahsID As Integer = 0
+        Try
+            mSSWrapper = New Lantarel.Common.CedarAxBridge.StringServerWrapper(Lantarel.Common.CedarAxBridge.COMWrapperVersion.Cedar5Wrapper)
+            If mSSWrapper.SetupIsOK Then mSSWrapper.GetDahsIDFromUser(0, dahsID)
+            mREWrapper = New RGEngWrapper
+            If mREWrapper.SetupDAHS(dahsID) Then SetParamDictionaries()
+        Catch ex As Exception
+            MessageRaising.RaiseMessage(SeverityLevel.Error, "LANNELIA-0013", ex.Message)
+        End Try
+        If mdicUnitParams Is Nothing Then
+            cmdCreate.Enabled = False
+            If Not mSuppressMsgBox Then MsgBox("Unable to load CeDAR.", MsgBoxStyle.Critical)
+            Return
+        End If
+
+        ' The unit tabs go before the facility tab, which CreateReport expects last.
+        For Each unit As Integer In mdicUnitParams.Keys
+            Dim tp As TabPage = NewUnitTabPage(unit)
+            Dim cpp As ctrlParameterPerfomance = CType(tp.Controls(0), ctrlParameterPerfomance)
+            If mdicDowntimeParams.ContainsKey(unit) Then cpp.DowntimePID = mdicDowntimeParams(unit)(0).ParamID
+            If mdicExceedParams.ContainsKey(unit) Then cpp.ExceedencePID = mdicExceedParams(unit)(0).ParamID
+            tbcUnits.TabPages.Insert(tbcUnits.TabPages.Count - 1, tp)
+        Next
+        ' Mono shows the facility page under the first tab after the inserts until the selection
+        ' changes.
+        tbcUnits.SelectedTab = tbpFacility
+        tbcUnits.SelectedIndex = 0
+        ctrlImports.SetDisplayedReportList(mlstQuarterlyReports)
+    End Sub
+
+    Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+        If mMessageWindow IsNot Nothing Then
+            RemoveHandler MessageRaising.LantarelMessage, AddressOf mMessageWindow.AddCalranexEventMessage
+            mMessageWindow.Close()
+        End If
+        Try
+            If mREWrapper IsNot Nothing AndAlso mREWrapper.SetupIsOK Then mREWrapper.TearDown()
+        Catch ex As Exception
+            MessageRaising.RaiseMessage(SeverityLevel.Error, "LANNELIA-0015", ex.Message)
+        End Try
+        If mSSWrapper IsNot Nothing Then mSSWrapper.Dispose()
+    End Sub
+
     Private Function GetQuarterStart() As Nullable(Of DateTime)
         Dim rtn As Nullable(Of DateTime)
         rtn = Nothing
@@ -717,7 +764,7 @@ Public Class frmMain
                 For Each f As String In dicAttch.Keys
                     If FileIO.FileSystem.FileExists(f) Then
                         fsPDF = File.OpenRead(f)
-                        ReDim btData(CInt(fsPDF.Length))
+                        ReDim btData(CInt(fsPDF.Length) - 1)
                         fsPDF.Read(btData, 0, CInt(fsPDF.Length))
                         fsPDF.Close()
 
