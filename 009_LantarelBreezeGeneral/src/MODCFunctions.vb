@@ -67,6 +67,8 @@ Public Class MODCFunctions
         NOxRateChoose_SubstMainOrSubstPB9903
         NOxRateChoose_ValidMainOrSubstPB9904
         NOxRateChoose_ValidPBOrSubstMain9905
+        LMEI = AvailableButNotUsed47
+        LMEI_III = MissingButNotUsed48
     End Enum
 
 

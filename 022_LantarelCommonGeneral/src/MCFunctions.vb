@@ -103,6 +103,14 @@ Namespace Lantarel.Common.General
             OtherSubstitute = MC_Substitute_Other
             OverRange200Percent = MC_200PctValue
             ZeroLoadInvalid = MC_DataNotQA
+            Primary = MC_Normal
+            SubstitutedData = MC_Substitute_Other
+            SubstitutedData_NONUMC = MC_Substitute_Other
+            Invalid45_DAHS = MC_DarsMalf
+            NullValue = MC_DataDoesNotExistInDB
+            DataPartiallyAvailable = MC_InsufficientData
+            Unavailable_CEMNotRequired = MC_DataDoesNotExistInDBValid
+            NAReportedCombustionBtuFuelMC = MC_DataDoesNotExistInDBValid
         End Enum
 
         ''' <summary>

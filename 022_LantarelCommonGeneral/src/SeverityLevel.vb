@@ -34,6 +34,18 @@ Namespace Lantarel.Common.General
         Errors = [Error]
         Impact = [Error]
         Warning_A = Warning
+        Verbose = LogOnly
+        MinorFeature = InfoOnly
+        Severe = Serious
+        Feedback = InfoOnly
+        Error_NoEmissions = [Error]
+        WarningMinor = Warning
+        WarningMajor = Warning
+        ExportWarning = Warning
+        ExportError = [Error]
+        ExportInfo = InfoOnly
+        Information = InfoOnly
+        SuccessNotice = InfoOnly
     End Enum
 
 End Namespace

@@ -12,5 +12,17 @@ Namespace Lantarel.Common.General
         [YesWithMsgBox] = 3
         User = [Yes]
         All = [Yes]
+        Normal = [Yes]
+        Administrator = [Yes]
+        None = [No]
+        Developer = [No]
+        ReferenceStandard = [Yes]
+        UserActionRequired = [YesWithEmphasis]
+        High = [YesWithEmphasis]
+        BothUserAndAuditor = [Yes]
+        Always = [Yes]
+        Technical = [No]
+        Advanced = [No]
+        NMY = [No]
     End Enum
 End Namespace

@@ -493,6 +493,14 @@ Namespace Lantarel.Breeze.XmlQACert
         FuelFlowmeteronCenterlinePEIAccuracy = PEI
         AppECorrelationTest = APPE
         UnitDefaultTest = UNITDEF
+        RELAT = RATA
+        MULTI = HGLINE
+        FFACC07 = FFACCTT
+        LINI = LINE
+        GAS2 = OTHER
+        LBAF = OTHER
+        BiasTest = OTHER
+        ProtocolGasVerification = OTHER
     End Enum
     
     '''<remarks/>

@@ -112,7 +112,7 @@ Public Class frmMain
 
     Public Sub ClearMsgWindow()
         If mMsgWindow IsNot Nothing Then
-            mMsgWindow.ClearEntries()
+            mMsgWindow.ClearMessages()
         End If
     End Sub
 

@@ -268,7 +268,7 @@ Namespace Lantarel.Breeze.OfficialData
                                                 setQtr.Value <= 4 Then
 
                                 mORIS = setYear.Value
-                                mFirstDateInQuarter = CalendarRoutines.GetFirstDateInQuarter(setOris.Value, setQtr.Value)
+                                mFirstDateInQuarter = CalendarRoutines.GetFirstDateInQuarter(New Date(setOris.Value, setQtr.Value * 3, 1))
                             End If
                         Else
                             passedVal = False

@@ -84,8 +84,9 @@ Namespace Lantarel.Breeze.OfficialData
                     If mEmissionFiles.ContainsKey(objEmissionsFile.Key) Then
                         RaiseMessage(SeverityLevel.Warning, "BOD-0116", "Duplicate file found in official data folder.", New String() {"Folder=" & mFolderName, "File=" & strFileName, "Key=" & objEmissionsFile.Key})
                         bolSuccess = False
+                    Else
+                        mEmissionFiles.Add(objEmissionsFile.Key, objEmissionsFile)
                     End If
-                    mEmissionFiles.Add(objEmissionsFile.Key, objEmissionsFile)
                 End If
                 If objEmissionsFile.FileFormat = HistoryFileFormatVersion.Unknown Then
                     Dim objQACertFile As New HistoryQACertFile(strFileName)

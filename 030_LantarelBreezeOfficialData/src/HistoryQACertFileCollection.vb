@@ -30,6 +30,10 @@ Namespace Lantarel.Breeze.OfficialData
             ReturnAll
             ReturnEarliest
             ReturnLatest
+            AllTests = ReturnAll
+            AllVersions = ReturnAll
+            ReferenceTests = ReturnAll
+            PerformanceSpecTestRequiredOnly = ReturnAll
         End Enum
 
         ''' <summary>

@@ -34,7 +34,7 @@ Partial Class MainForm
         Me.SubpartAReportInfo1 = New Lantarel.BreezeGHG.UI.SubpartAReportInfo
         Me.SubpartAFacilityInfo1 = New Lantarel.BreezeGHG.UI.SubpartAFacilityInfo
         Me.TextViewer1 = New Lantarel.BreezeGHG.UI.TextViewer
-        Me.TitlePanel1 = New Lantarel.BreezeGHG.UI.TitlePanel
+        Me.TitlePanel1 = New Lantarel.Breeze.UI.TitlePanel
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog
         Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog
         Me.ReportYear2013Notice1 = New Lantarel.BreezeGHG.UI.ReportYear2013Notice
@@ -212,7 +212,7 @@ Partial Class MainForm
     Private WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Private WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
     Private WithEvents WorkspacePanel As System.Windows.Forms.Panel
-    Private WithEvents TitlePanel1 As Lantarel.BreezeGHG.UI.TitlePanel
+    Private WithEvents TitlePanel1 As Lantarel.Breeze.UI.TitlePanel
     Private WithEvents TextViewer1 As Lantarel.BreezeGHG.UI.TextViewer
     Private WithEvents SubpartAFacilityInfo1 As Lantarel.BreezeGHG.UI.SubpartAFacilityInfo
     Private WithEvents SubpartAReportInfo1 As Lantarel.BreezeGHG.UI.SubpartAReportInfo

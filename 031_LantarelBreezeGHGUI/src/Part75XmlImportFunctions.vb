@@ -280,14 +280,12 @@ Public Module Part75XmlImportFunctions
     Private Function GetFuelFcFactor(ByVal fuelcode As String) As Decimal
         If [Enum].IsDefined(GetType(HourlyFuelFlowFuelCodeType), fuelcode) Then
             Select Case CInt([Enum].Parse(GetType(HourlyFuelFlowFuelCodeType), fuelcode))
-                Case HourlyFuelFlowFuelCodeType.DSL, HourlyFuelFlowFuelCodeType.KER, HourlyFuelFlowFuelCodeType.JF
+                Case HourlyFuelFlowFuelCodeType.DSL, HourlyFuelFlowFuelCodeType.OOL
                     Return 1420
-                Case HourlyFuelFlowFuelCodeType.Butane, HourlyFuelFlowFuelCodeType.Ethane, HourlyFuelFlowFuelCodeType.LPG, _
-                     HourlyFuelFlowFuelCodeType.Isobutane, HourlyFuelFlowFuelCodeType.Propane
+                Case HourlyFuelFlowFuelCodeType.BUT, HourlyFuelFlowFuelCodeType.OGS, HourlyFuelFlowFuelCodeType.LPG, _
+                     HourlyFuelFlowFuelCodeType.PRP
                     Return 1040
-                Case HourlyFuelFlowFuelCodeType.BIT
-                    Return 1250
-                Case HourlyFuelFlowFuelCodeType.RFO
+                Case HourlyFuelFlowFuelCodeType.OIL
                     Return 1190
                 Case Else
                     Return 0

@@ -577,7 +577,7 @@ Public Class SubpartCType6
                         ' Rounded to one decimal, for example 1234.56 to 1234.6. A code present
                         ' with no value stores "0".
                         mSubpartCUnit.Part75Details.UIAnnualCO2EmissionsMonitoredLocationShortTons_ = CStr(System.Decimal.Round(ecmpsSummaryValues(code).GetValueOrDefault(), 1))
-                    Case Breeze.XmlEmissions.SummaryValueParameterCodeType.CO2M
+                    Case Breeze.XmlEmissions.SummaryValueParameterCodeType.CO2MS
                         foundBiogenicCO2ParameterCode = True
                         mSubpartCUnit.Part75Details.UIAnnualBiogenicCO2ShortTons_ = CStr(System.Decimal.Round(ecmpsSummaryValues(code).GetValueOrDefault(), 1))
                     Case Breeze.XmlEmissions.SummaryValueParameterCodeType.HIT
