@@ -490,6 +490,12 @@ Public Class RG2OccRptDataWrapper
 
         DOOcc_PrintDuration = 1024
         DOOcc_RestartAtMidnight = 2048
+
+        ' 047's spellings: downtime (DT) and exceedance summaries, with excludable states left out or kept.
+        dtXNot_Performing_Scheduled_Service_Diagnostic_Audit_Calibration_Calibration_Before_Calibration_Zer = DOOcc_DowntimeRpt Or DOOcc_DetailOnly Or DOOcc_PrintExcludes Or DOOcc_CombineConsecutive
+        dtAllDiscreteStates_Before_Calibration_Zer = DOOcc_DowntimeRpt Or DOOcc_DetailOnly Or DOOcc_CombineConsecutive
+        dtXNot_Performing_Scheduled_Service_Diagnostic_Audit_Calibration_Calibration = DOOcc_ExcessRpt Or DOOcc_DetailOnly Or DOOcc_PrintExcludes Or DOOcc_CombineConsecutive
+        dtAllDiscreteStates = DOOcc_ExcessRpt Or DOOcc_DetailOnly Or DOOcc_CombineConsecutive
     End Enum
 
     Public Function GetDetailData(ByVal occurrencePID As Integer, _

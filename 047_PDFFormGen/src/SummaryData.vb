@@ -97,7 +97,7 @@ Public Class SummaryData
     ''' <summary>
     ''' A missing key returns Nothing instead of throwing.
     ''' </summary>
-    Default Public ReadOnly Property SummaryItem(ByVal Key As String) As SummaryItem
+    Default Public ReadOnly Property Item(ByVal Key As String) As SummaryItem
         Get
             If mSummaryItemDictionary.Contains(Key) Then
                 Return mSummaryItemDictionary.Item(Key)
