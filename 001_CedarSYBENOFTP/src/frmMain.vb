@@ -150,9 +150,9 @@ Public Class frmMain
             msgcolor = Drawing.Color.Red
         Else
             Select Case e.Severity
-                Case Lantarel.Common.General.MessageSeverity.Unusual, Lantarel.Common.General.MessageSeverity.CheckLog
+                Case Lantarel.Common.General.SeverityLevel.Warning, Lantarel.Common.General.SeverityLevel.Error
                     msgcolor = Drawing.Color.Gold
-                Case Lantarel.Common.General.MessageSeverity.Serious
+                Case Lantarel.Common.General.SeverityLevel.Serious
                     msgcolor = Drawing.Color.Red
             End Select
         End If
