@@ -63,4 +63,15 @@ Public Enum SeverityLevel
     INFO_TRACE_DETAIL = TraceDeep1
     Diagnostic_Detail5 = TraceDeep2
     Debug3 = TraceDeep2
+    ERR_SYSTEM_ERROR = SeriousError
+    ERR_LOW_LEVEL = [Error]
+    DIRECTIVE_ERROR = ConfigError
+    [System] = InfoOnly
+    Important = InfoOnly
+    MiscInfo = InfoOnly
+    Detailed = Trace
+    Verbose = TraceDeep1
+    UnusualEvent = TraceDeep1
+    DataTrace = TraceDeep2
+    Message = InfoOnly
 End Enum

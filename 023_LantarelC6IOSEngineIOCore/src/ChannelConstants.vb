@@ -73,4 +73,17 @@ Public Enum IOSChannelAlarmAttribute
     Alarm10 = AlarmCommWarning
     Alarm11 = AlarmCommInfo
     Alarm12 = AlarmCommLogOnly
+    ALARM13 = Alarm0CemsSerious
+    ALARM14 = Alarm0CemsWarning
+    ALARM15 = Alarm0CemsInfo
+    ALARM16 = Alarm0CemsLogOnly
+    ALARM17 = Alarm0StatusSerious
+    ALARM18 = Alarm0StatusWarning
+    ALARM19 = Alarm0StatusInfo
+    ALARM20 = Alarm0StatusLogOnly
+    ALARM21 = Alarm0CommSerious
+    ALARM22 = Alarm0CommWarning
+    ALARM23 = Alarm0CommInfo
+    ALARM24 = Alarm0CommLogOnly
+    Unknown = None
 End Enum

@@ -408,6 +408,8 @@ Public Class ChannelListRefreshRequestCore
         ''' constructor.
         ''' </summary>
         DoneFailure
+        Done = DoneSuccess
+        DoneAborted = DoneFailure
     End Enum
 
 #End Region

@@ -53,6 +53,8 @@ Public MustInherit Class IOSChannelsManagerBase
         AllChannels = 0
         OnlyChannelsInList = 1
         OnlyChannelsWithChangedData = 2
+        SelectedChannelsOnly = OnlyChannelsInList
+        SpecialChannelsOnly = OnlyChannelsWithChangedData
     End Enum
 
     ''' <summary>

@@ -28,6 +28,8 @@ Public Class IOSMainCore
         HDRCals
         HDREmissionsData
         HDRAll
+        ioNone = AllData
+        ioEraseHours = AllData
     End Enum
 #End Region
 
@@ -41,6 +43,9 @@ Public Class IOSMainCore
         NotHealthy = 0
         WaitingForInitialReads = 1
         Healthy = 2
+        AllCommsOK = Healthy
+        InitialValueAwaitingReads = WaitingForInitialReads
+        Unknown = NotHealthy
     End Enum
 
     Public Sub New(ByVal intervals As Lantarel.C6.Clock.ClockIntervals)

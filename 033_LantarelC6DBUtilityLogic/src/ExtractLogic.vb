@@ -151,7 +151,7 @@ Public Class Extract
                 ' Assemble the full path for the files being extracted, extraction folder and batch file and generic names for extracting data files and format files.
                 ' For example the full path for extraction folder = "D:\CeDARV6Tools\TempExtractData1" and 
                 '             full path for batch file root path = "D:\CeDARV6Tools\TempExtractData1\Lookup.cmd"
-                DBUtilityFunctions.AssembleFullPathForFiles(fileName, directory, extractFolderPath, batchFilePath, genericFormatFileName, genericDataFileName, ForOneDayBackup)
+                DBUtilityFunctions.AssembleFullPathForFiles(fileName, directory, extractFolderPath, batchFilePath, genericDataFileName, genericFormatFileName, ForOneDayBackup)
 
                 ' Make the full path directory, if it is not existing.
                 If Not DBUtilityFunctions.DirectoryDoesExist(extractFolderPath) Then

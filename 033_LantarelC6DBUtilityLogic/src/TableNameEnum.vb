@@ -26,5 +26,6 @@ Public Enum TableNameEnum As Integer
     Messages                        ' shared memory (R/W)
     UIMCPCDef
     UITagDef
+    AuditTrailByTime = Messages
 
 End Enum

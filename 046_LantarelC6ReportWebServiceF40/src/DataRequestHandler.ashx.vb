@@ -34,7 +34,7 @@ Public Class DataRequestHandler
             ' AllErrors is never Nothing here, because every path that returns False from
             ' GetDataToShow adds at least one error first.
             For Each Err As Exception In context.AllErrors()
-                AddExceptionToStringBuilder(sb, Err, "")
+                ZZStringMethods.AddExceptionToStringBuilder(sb, Err, "")
             Next
             errors = sb.ToString
             sb = Nothing

@@ -1,7 +1,8 @@
+Imports System.Runtime.CompilerServices
 Imports System.Xml
 
 Friend Module ZZXmlNodeExtensions
-    <DebuggerStepThrough()>
+    <DebuggerStepThrough(), Extension()>
     Public Function GetAttributeAsString(ByVal node As XmlNode, ByVal attributeName As String) As String
 
         ' The node must be an element; for other node types Attributes is Nothing and this
@@ -16,7 +17,7 @@ Friend Module ZZXmlNodeExtensions
         End If
 
     End Function
-    <DebuggerStepThrough()>
+    <DebuggerStepThrough(), Extension()>
     Public Function GetAttributeAsStringOrNothing(ByVal node As XmlNode, ByVal attributeName As String) As String
 
         Dim attr As XmlAttribute = node.Attributes(attributeName)
@@ -27,7 +28,7 @@ Friend Module ZZXmlNodeExtensions
         End If
 
     End Function
-    <DebuggerStepThrough()>
+    <DebuggerStepThrough(), Extension()>
     Public Function GetAttributeAsDate(ByVal node As XmlNode, ByVal attributeName As String) As Date?
         Dim attr As XmlAttribute = node.Attributes(attributeName)
 
@@ -45,7 +46,7 @@ Friend Module ZZXmlNodeExtensions
             End If
         End If
     End Function
-    <DebuggerStepThrough()>
+    <DebuggerStepThrough(), Extension()>
     Public Function GetAttributeAsBoolean(ByVal node As XmlNode, ByVal attributeName As String) As Boolean?
         Dim attr As XmlAttribute = node.Attributes(attributeName)
 
@@ -66,7 +67,7 @@ Friend Module ZZXmlNodeExtensions
             End If
         End If
     End Function
-    <DebuggerStepThrough()>
+    <DebuggerStepThrough(), Extension()>
     Public Function GetElementAsString(ByVal node As XmlNode, ByVal elementName As String) As String
 
         ' elementName is an XPath expression relative to node; only the first match is used.
