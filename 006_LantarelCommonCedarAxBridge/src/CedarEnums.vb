@@ -18,6 +18,9 @@ Public Enum CalGasLevel 'For backwards compatibility only
     ReferenceZero = Zero
     ReferenceMidscale = Mid
     ReferenceUpscale = High
+    ' 011's spellings: the upscale gas, and a low-range upscale gas.
+    Upscale = High
+    Low = Mid
 End Enum
 
 Public Enum CalAnalyzerScale 'For backwards compatibility only
@@ -29,6 +32,15 @@ Public Enum CalAnalyzerScale 'For backwards compatibility only
     RecordValue = 5
     IntfCheck = 6
     PM = 14
+    ' 011's spellings. A dual-range (multi) analyzer is a scale this host does not report.
+    Span_Low = Low
+    Span_High = High
+    Span_Autorange = SingleScale
+    Span_Pref = Mid
+    Interference = IntfCheck
+    Span_Dual = 20
+    Dual_Range = Span_Dual
+    MULTI = Span_Dual
 End Enum
 
 ''' <summary>
@@ -38,6 +50,8 @@ Public Enum CalOnlineStatus
     Unknown = -1
     Online = 14
     Offline = 29
+    NA = Unknown
+    Periodic = 44   ' 011's spelling of a status this host does not report
 End Enum
 
 ''' <summary>
@@ -194,6 +208,19 @@ Public Enum DailyQATestScaleEnum
     HGWEEKLY = 9 'C5 Mercury systems to differentiate between RM-44 2X daily check and Mercury Weekly Check
     HGWEEKLYLOW = 10 'CDMA built-in string. C5 Mercury systems (low)
     HGWEEKLYHIGH = 11 'CDMA built-in string. C5 Mercury systems (high)
+    ' 011's spellings. The test kinds from 20 on are not reported by this host as a scale.
+    Span_Low = LOW
+    Span_High = HIGH
+    Span_Autorange_Auto = [SINGLE]
+    Span_Autorange_Manual = MID
+    Interference = INTFCHECK
+    DailyCalReponseCheck = 20
+    Linearity = 21
+    Calibration = 22
+    SystemIntegrity = 23
+    ThreePoint = 24
+    ThreePointLowScale = 25
+    RataSingleLevel = 26
 End Enum
 
 ''' <summary>
@@ -205,6 +232,10 @@ Public Enum DailyQATestGasLevelEnum
     ZERO = 1
     MID = 2
     HIGH = 3
+    NA = UNKNOWN
+    GAS_ZERO = ZERO
+    GAS_MID = MID
+    GAS_HIGH = HIGH
 End Enum
 
 ''' <summary>

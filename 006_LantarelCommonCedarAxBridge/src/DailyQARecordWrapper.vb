@@ -12,6 +12,8 @@ Public Class DailyQARecordWrapper
 		NA = 0
 		Zero = 1
 		Upscale = 2
+		StartLevel = Zero
+		UpperLevel = Upscale
 	End Enum
 
 	'   this is the instance of the com object

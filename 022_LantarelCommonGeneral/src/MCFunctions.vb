@@ -111,6 +111,44 @@ Namespace Lantarel.Common.General
             DataPartiallyAvailable = MC_InsufficientData
             Unavailable_CEMNotRequired = MC_DataDoesNotExistInDBValid
             NAReportedCombustionBtuFuelMC = MC_DataDoesNotExistInDBValid
+            InstrumentAverage = MC_Substitute_AvgHBHA
+            InstrumentInitialValue = MC_Substitute_75Initial
+            InstrumentSubstitution90th = MC_Substitute_75_90Percent
+            InstrumentSubstitution95th = MC_Substitute_75_95Percent
+            LookbackMaxPercentage = MC_Substitute_75LookBackMax
+            MaxPotentialSubstituion = MC_Substitute_MaxPotential
+            PSEUDO0 = MC_DBSubstitute_Derived
+            PSEUDO1 = MC_BadODBCData
+            SourceSpecificOtherStd = MC_Substitute_Other
+            CalibrationDrift = MC_Calibration
+            RangeChange = MC_Calibration
+            UpscaleSpan = MC_Calibration
+            PEMSMaintenance = MC_PrevMaint
+            CEMSMaintenance = MC_CorrMaint
+            DrifUp = MC_PrimaryDrift
+            DriftDown = MC_AncillaryDrift
+            PEMSAlarmFail = MC_PrimaryMalf
+            CEMSAlarmFail = MC_AncillaryMalf
+            ISODOWN = MC_SampleMalf
+            SampleSystemMalf = MC_SampleMalf
+            TimeChng = MC_DarsMalf
+            TimeChngUTC = MC_DarsMalf
+            UndefinedFuel = MC_DarsMalf
+            DAHSMalf = MC_DarsMalf
+            SourceSpecificOtherStdDown = MC_SampleMalf
+            Calibration = MC_Calibration
+            BiasCheck = MC_Calibration
+            CalFailure = MC_OOC4xPS
+            CalZeroCO2Failure = MC_OOC4xPS
+            BypassFailure = MC_OOC4xPS
+            MEqPurge = MC_Backflush
+            AutoCalOutsDL = MC_PrimaryDrift
+            AutoCalIntBias = MC_AncillaryDrift
+            OnRunMeter = MC_Timeshare
+            DA_1_CED = MC_Substitute_AvgHBHA
+            DA_2_CED = MC_Substitute_AvgXHrsBA
+            DA_3_CED = MC_Substitute_Other
+            DA_4_CED = MC_Substitute_Manual
         End Enum
 
         ''' <summary>

@@ -41,6 +41,23 @@ Namespace Lantarel.Common.General
             ''' Example: PC_Startup, 3, becomes 103.
             ''' </summary>
             PC_HDROffset = 100              ' Adding this to the 2 digit PC value will get you the 3 digit value used by the CEM DB.
+            standard_stack_flow = PC_Normal
+            derived_stack_flow = PC_Normal
+            startup = PC_Startup
+            shutdown = PC_Shutdown
+            fuel_change = PC_ChangingFuels
+            controlequip_malf = PC_ControlEquipMalf
+            level_control_change = PC_ChangingLevel
+            cleaning_procequip = PC_CleanProcessEquip
+            cleaning_controlequip = PC_CleanControlEquip
+            other = PC_Other
+            OutOfControl = PC_ControlEquipMalf
+            ScheduledMaintenance = PC_CleanProcessEquip
+            ManualTransition = PC_ChangingLevel
+            CalTransition = PC_ChangingLevel
+            NodataError = PC_Other
+            ShutdownSequence = PC_Other90
+            AutoCalTransitionToNOx = PC_Other91
         End Enum
 
         Private Const cPriorityForNonexistentPC As Integer = 299

@@ -46,6 +46,11 @@ Namespace Lantarel.Common.General
         ExportInfo = InfoOnly
         Information = InfoOnly
         SuccessNotice = InfoOnly
+        Problem = [Error]
+        Unexpected = CodeError
+        levError = [Error]
+        Comment = InfoOnly
+        High = Serious
     End Enum
 
 End Namespace

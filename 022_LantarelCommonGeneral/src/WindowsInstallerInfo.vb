@@ -108,6 +108,8 @@ Namespace Lantarel.Common.General
             Cedar5 = 5
             ApplicationBreeze = Breeze
             QACert = Breeze
+            PADEPEDRUtility = CommonFiles
+            Cedar_7_5 = Cedar5
         End Enum
 
 #End Region

@@ -237,9 +237,9 @@ Namespace Lantarel.Breeze.DataImport
                 ' A system active at the first timestamp, or failing that at the last timestamp,
                 ' satisfies the check. Only these two instants are tested, not the hours between
                 ' them.
-                Dim fs As MonSystemData = usp.FindPrimaryMonSystem_(SystemTypeCodeType.FLOWRATE, firstTStamp)
+                Dim fs As MonitoringSystemData = usp.FindPrimaryMonSystem_(SystemTypeCodeType.FLOW, firstTStamp)
                 If fs Is Nothing Then
-                    fs = usp.FindPrimaryMonSystem_(SystemTypeCodeType.FLOWRATE, lastTStamp)
+                    fs = usp.FindPrimaryMonSystem_(SystemTypeCodeType.FLOW, lastTStamp)
                 End If
                 If fs Is Nothing Then
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0097", _
@@ -381,7 +381,7 @@ Namespace Lantarel.Breeze.DataImport
 
             'Check for a CO2 monitoring system:
             If co2MIDNeeded Then
-                Dim c As MonSystemData = usp.FindPrimaryMonSystem_(SystemTypeCodeType.CO2, firstTStamp)
+                Dim c As MonitoringSystemData = usp.FindPrimaryMonSystem_(SystemTypeCodeType.CO2, firstTStamp)
                 If c Is Nothing Then c = usp.FindPrimaryMonSystem_(SystemTypeCodeType.CO2, lastTStamp)
                 If c Is Nothing Then
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0106", _
@@ -618,10 +618,10 @@ Namespace Lantarel.Breeze.DataImport
             'Check For an O2 DRY monitoring system:
             If o2Usage.IsO2DryUsedForHeatInput AndAlso Not o2Usage.IsO2DryUsedForCO2Conc AndAlso Not o2Usage.IsO2DryUsedForNOxRate AndAlso _
                Not o2Usage.IsO2DryUsedForSO2Rate AndAlso Not o2Usage.IsUsedForMoisture Then
-                ' Looks for a DILUENT system type at the first timestamp, then at the last one if
+                ' Looks for an O2 system type at the first timestamp, then at the last one if
                 ' none is found.
-                Dim monSys = usp.FindPrimaryMonSystem_(SystemTypeCodeType.DILUENT, firstTStamp)
-                If monSys Is Nothing Then monSys = usp.FindPrimaryMonSystem_(SystemTypeCodeType.DILUENT, lastTStamp)
+                Dim monSys = usp.FindPrimaryMonSystem_(SystemTypeCodeType.O2, firstTStamp)
+                If monSys Is Nothing Then monSys = usp.FindPrimaryMonSystem_(SystemTypeCodeType.O2, lastTStamp)
                 If monSys Is Nothing Then
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0116", _
                         "An O2 monitoring system is needed, but the monitoring plan does not include an O2 monitoring system for the unit/stack.", _

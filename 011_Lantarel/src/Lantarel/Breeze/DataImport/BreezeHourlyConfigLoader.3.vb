@@ -667,26 +667,26 @@ Partial Public Class BreezeHourlyConfigLoader
             usp.MDPStartDates_.Moisture.Add(rec.DataSourceDate)
         End If
 
-        ' Moisture use also requires a primary moisture system of type MoistureRM, MoistureDM or
-        ' MoistureAM at the first or last hour. The search stops at the first type found.
+        ' Moisture use also requires a primary moisture system of type H2O, H2OM or
+        ' H2OT at the first or last hour. The search stops at the first type found.
         If isUsed Then
             ' Check that a moisture system exists
             Dim isMoisture As Boolean = False
-            If (usp.FindPrimaryMonSystem_(SystemTypeCodeType.MoistureRM, firstTStamp) IsNot Nothing OrElse _
-                usp.FindPrimaryMonSystem_(SystemTypeCodeType.MoistureRM, lastTStamp) IsNot Nothing) Then
+            If (usp.FindPrimaryMonSystem_(SystemTypeCodeType.H2O, firstTStamp) IsNot Nothing OrElse _
+                usp.FindPrimaryMonSystem_(SystemTypeCodeType.H2O, lastTStamp) IsNot Nothing) Then
                 isMoisture = True
             End If
 
             If Not isMoisture Then
-                If usp.FindPrimaryMonSystem_(SystemTypeCodeType.MoistureDM, firstTStamp) IsNot Nothing OrElse _
-                     usp.FindPrimaryMonSystem_(SystemTypeCodeType.MoistureDM, lastTStamp) IsNot Nothing Then
+                If usp.FindPrimaryMonSystem_(SystemTypeCodeType.H2OM, firstTStamp) IsNot Nothing OrElse _
+                     usp.FindPrimaryMonSystem_(SystemTypeCodeType.H2OM, lastTStamp) IsNot Nothing Then
                     isMoisture = True
                 End If
             End If
 
             If Not isMoisture Then
-                If usp.FindPrimaryMonSystem_(SystemTypeCodeType.MoistureAM, firstTStamp) IsNot Nothing OrElse _
-                     usp.FindPrimaryMonSystem_(SystemTypeCodeType.MoistureAM, lastTStamp) IsNot Nothing Then
+                If usp.FindPrimaryMonSystem_(SystemTypeCodeType.H2OT, firstTStamp) IsNot Nothing OrElse _
+                     usp.FindPrimaryMonSystem_(SystemTypeCodeType.H2OT, lastTStamp) IsNot Nothing Then
                     isMoisture = True
                 End If
             End If

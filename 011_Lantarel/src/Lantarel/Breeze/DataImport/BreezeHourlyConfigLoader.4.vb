@@ -359,9 +359,9 @@ Namespace Lantarel.Breeze.DataImport
                         If XmlMonPlan.FuelCodes.IsOil(unitFuelRecord.FuelCode_) AndAlso _
                            unitFuelRecord.IndicatorCode = XmlMonPlan.IndicatorCodeType.P Then
                             'does the unit have no fuel flow system for this fuel?
-                            If Not unitData.IsMonitoringSystemDefined_(XmlMonPlan.SystemTypeCodeType.AFM, unitFuelRecord.FuelCode_, firstTStamp, lastTStamp) AndAlso _
-                               Not unitData.IsMonitoringSystemDefined_(XmlMonPlan.SystemTypeCodeType.MFM, unitFuelRecord.FuelCode_, firstTStamp, lastTStamp) Then
-                                ' The final True marks a fuel with no AFM or MFM system in the
+                            If Not unitData.IsMonitoringSystemDefined_(XmlMonPlan.SystemTypeCodeType.OILV, unitFuelRecord.FuelCode_, firstTStamp, lastTStamp) AndAlso _
+                               Not unitData.IsMonitoringSystemDefined_(XmlMonPlan.SystemTypeCodeType.OILM, unitFuelRecord.FuelCode_, firstTStamp, lastTStamp) Then
+                                ' The final True marks a fuel with no OILV or OILM system in the
                                 ' period, unlike the per-system call above. As there, And keeps
                                 ' checking every fuel after a failure.
                                 ok = ok And CheckRecords_Oil_OneMonSystem(records, mp, firstTStamp, lastTStamp, unitStackPipe, unitFuelRecord.FuelCode_, isVolFCMUsed, isMassFCMUsed, True)

@@ -135,8 +135,8 @@ Partial Public Class BreezeHourlyConfigLoader
             record.SetParameterToUnknown()
         End If
 
-        Dim isMassFlow As Boolean = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.Mass_Oil_Feed_Rate, fuelCode, firstTStamp, lastTStamp)
-        Dim isVolFlow As Boolean = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.Volumetric_Oil_Feed_Rate, fuelCode, firstTStamp, lastTStamp)
+        Dim isMassFlow As Boolean = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.OILM, fuelCode, firstTStamp, lastTStamp)
+        Dim isVolFlow As Boolean = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.OILV, fuelCode, firstTStamp, lastTStamp)
         ' This is informational only. It leaves ok unchanged and lets the ignition-only case
         ' bypass the missing-system error below.
         If isIgnitionFuelWithoutMonSystem Then

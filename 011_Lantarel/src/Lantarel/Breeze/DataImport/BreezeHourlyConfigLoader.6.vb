@@ -337,8 +337,8 @@ Partial Public Class BreezeHourlyConfigLoader
 			' exists at both window ends. A flow system present at only one end does not make it
 			' required.
 			If (noxBypassExpected) Then
-				Dim priFlow1 As XmlMp.MonitoringSystem = usp.FindPrimaryMonSystem_(XmlMp.SystemTypeCodeType.FLOW, firstTStamp)
-				Dim priFlow2 As XmlMp.MonitoringSystem = usp.FindPrimaryMonSystem_(XmlMp.SystemTypeCodeType.FLOW, lastTStamp)
+				Dim priFlow1 As XmlMp.MonitoringSystemData = usp.FindPrimaryMonSystem_(XmlMp.SystemTypeCodeType.FLOW, firstTStamp)
+				Dim priFlow2 As XmlMp.MonitoringSystemData = usp.FindPrimaryMonSystem_(XmlMp.SystemTypeCodeType.FLOW, lastTStamp)
 				If (priFlow1 IsNot Nothing) AndAlso (priFlow2 IsNot Nothing) Then
 					expected = True
 				End If

@@ -76,10 +76,10 @@ Namespace Lantarel.Breeze.DataImport
          End If
 
          If is_mon Then
-            Dim ms_first As IMonitoringSystemData
-            ms_first = usp.FindPrimaryMonSystem_(SystemTypeCodeType.NOXR, firstTStamp)
-            Dim ms_last As IMonitoringSystemData
-            ms_last = usp.FindPrimaryMonSystem_(SystemTypeCodeType.NOXR, lastTStamp)
+            Dim ms_first As MonitoringSystemData
+            ms_first = usp.FindPrimaryMonSystem_(SystemTypeCodeType.NOX, firstTStamp)
+            Dim ms_last As MonitoringSystemData
+            ms_last = usp.FindPrimaryMonSystem_(SystemTypeCodeType.NOX, lastTStamp)
             ' A system is looked for only at the first and the last timestamp. The warning is
             ' raised only when both lookups return Nothing, so a system active only between the
             ' two dates is not seen.
@@ -115,10 +115,10 @@ Namespace Lantarel.Breeze.DataImport
          is_mon = False
 
          If isNOxRateMonitoredWithCEM Then
-            Dim ms_first As IMonitoringSystemData
-            ms_first = usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOXR, firstTStamp)
-            Dim ms_last As IMonitoringSystemData
-            ms_last = usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOXR, lastTStamp)
+            Dim ms_first As MonitoringSystemData
+            ms_first = usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstTStamp)
+            Dim ms_last As MonitoringSystemData
+            ms_last = usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastTStamp)
             ' Either end of the period is enough to make the bypass records needed.
             is_mon = ((ms_first IsNot Nothing) OrElse (ms_last IsNot Nothing))
          End If
@@ -175,10 +175,10 @@ Namespace Lantarel.Breeze.DataImport
 
          '------ Needed?
          If isNeeded Then
-            Dim ms_first As IMonitoringSystemData
-            ms_first = usp.FindPrimaryMonSystem_(SystemTypeCodeType.NOXR_PEI, firstTStamp)
-            Dim ms_last As IMonitoringSystemData
-            ms_last = usp.FindPrimaryMonSystem_(SystemTypeCodeType.NOXR_PEI, lastTStamp)
+            Dim ms_first As MonitoringSystemData
+            ms_first = usp.FindPrimaryMonSystem_(SystemTypeCodeType.NOXE, firstTStamp)
+            Dim ms_last As MonitoringSystemData
+            ms_last = usp.FindPrimaryMonSystem_(SystemTypeCodeType.NOXE, lastTStamp)
             If (Not (ms_first IsNot Nothing)) AndAlso (Not (ms_last IsNot Nothing)) Then
                MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0069", "NOx emission rate is reported under Appendix E, but the monitoring plan does not include an Appendix E NOx emission rate monitoring system for the unit.", _
                             New String() {"ORIS=" & mp.ORISCode_, _
@@ -522,9 +522,9 @@ Namespace Lantarel.Breeze.DataImport
          ' At this point foundRecord refers to the SUBSTITUTION record, so a substitution record
          ' alone also triggers the SO2 system check.
          If foundRecord OrElse isCEMNeeded Then
-            Dim ms_first As IMonitoringSystemData
+            Dim ms_first As MonitoringSystemData
             ms_first = usp.FindPrimaryMonSystem_(SystemTypeCodeType.SO2, firstTStamp)
-            Dim ms_last As IMonitoringSystemData
+            Dim ms_last As MonitoringSystemData
             ms_last = usp.FindPrimaryMonSystem_(SystemTypeCodeType.SO2, lastTStamp)
             If (Not (ms_first IsNot Nothing)) AndAlso (Not (ms_last IsNot Nothing)) Then
                MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0086", "SO2 is needed, but the monitoring plan does not include an SO2 monitoring system for the unit/stack.", _

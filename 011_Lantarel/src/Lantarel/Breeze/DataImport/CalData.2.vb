@@ -4,6 +4,7 @@ Imports Lantarel.Breeze.General
 Imports Lantarel.Common.CedarAxBridge
 Imports System.Text.RegularExpressions
 Imports Lantarel.Common.General
+Imports Lantarel.Breeze.XmlQACert
 
 
 Namespace Lantarel.Breeze.DataImport
@@ -51,7 +52,7 @@ Partial Public Class CalData
     ' injection end times below. The span lookups in FinishDailyCalTestSummary use it as their
     ' date.
     dailyCalTest.DateHourMinute_ = calrec.TStamp
-    dailyCalTest.TestTypeCode = CType(0, TestTypeCodeType)
+    dailyCalTest.TestTypeCode = TestTypeCodeType.Item0
 
     dailyCalTest.UnitStackPipeID_ = FindUnitStackPipeIDForCID(mp, calrec.CID)
     If dailyCalTest.UnitStackPipeID_ Is Nothing Then
@@ -349,10 +350,11 @@ Partial Public Class CalData
   ''' </returns>
   Private Shared Function GetCalsForQuarter_GetCalPIDs(ByVal mp As MonitoringPlan, 
                                                        ByVal di As DIWrapper, 
-                                                       ByVal breezeConfig As BreezeHourlyConfigDictionary) As Integer()
+                                                       ByVal breezeConfig As BreezeHourlyConfigDictionary,
+                                                       Optional ByVal interferenceChecks As Boolean = False) As Integer()
 
     Dim midList As New List(Of Integer)()
-    Dim midArray As Integer() = di.GetListOf75CalPIDs()
+    Dim midArray As Integer() = If(interferenceChecks, di.GetListOf75IntfCheckPIDs(), di.GetListOf75CalPIDs())
     ' Nothing is returned both here and when no PID qualifies, never an empty array, so callers
     ' must check for Nothing.
     If midArray Is Nothing Then

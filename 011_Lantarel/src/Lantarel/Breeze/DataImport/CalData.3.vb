@@ -75,24 +75,24 @@ Partial Public Class CalData
     ''' Determines if a Breeze daily cal is high scale or low scale.
     ''' </summary>
     Private Shared Function FinishDailyCalTestSummary_DetermineSpanScale(ByVal dailyCalTest As Lantarel.Breeze.XmlEmissions.DailyTestSummaryData, ByVal comp As Lantarel.Breeze.XmlMonPlan.ComponentData, ByVal cedarCalRecord As Lantarel.Common.CedarAxBridge.CalRecord, ByVal isDefaultHighRangeDefined As Boolean, ByVal isHighRangeDefined As Boolean, ByVal isLowRangeDefined As Boolean, ByVal instSpanH As Nullable(Of Decimal), ByVal instSpanL As Nullable(Of Decimal)) As Boolean
-        Dim spanScale As Lantarel.Breeze.XmlEmissions.SpanScaleCodeType
+        Dim spanScale As Lantarel.Breeze.XmlQACert.SpanScaleCodeType
 
         ' Hg always gets BLANK, whatever the record's analyzer scale. BLANK is not LOW, so Hg
         ' results are computed against the high span.
         If comp.ComponentTypeCode = Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.Hg Then
-            spanScale = Lantarel.Breeze.XmlEmissions.SpanScaleCodeType.BLANK
+            spanScale = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.BLANK
         Else
             Select Case cedarCalRecord.AnalyzerScale
                 Case CalAnalyzerScale.Dual_Range
                     If isHighRangeDefined = True Then
-                        spanScale = Lantarel.Breeze.XmlEmissions.SpanScaleCodeType.HIGH
+                        spanScale = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.HIGH
 
                         If isLowRangeDefined = True Then
                             ' Both spans go through CInt, which rounds to the nearest whole number
                             ' with halves to even. A low span of 99.6 therefore matches a record
                             ' span of 100.4, because both become 100.
                             If instSpanL.HasValue AndAlso cedarCalRecord.InstrumentSpan.HasValue AndAlso CInt(instSpanL.Value) = CInt(cedarCalRecord.InstrumentSpan.Value) Then
-                                spanScale = Lantarel.Breeze.XmlEmissions.SpanScaleCodeType.LOW
+                                spanScale = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.LOW
                             End If
 
                             ' This warning is raised whether or not the low span matched, so a
@@ -101,7 +101,7 @@ Partial Public Class CalData
                         End If
 
                     ElseIf isLowRangeDefined = True Then
-                        spanScale = Lantarel.Breeze.XmlEmissions.SpanScaleCodeType.LOW
+                        spanScale = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.LOW
                     End If
 
                 Case CalAnalyzerScale.High
@@ -109,9 +109,9 @@ Partial Public Class CalData
                     ' a low range, and no warning is raised. Only a plan with a high range and no
                     ' low range warns.
                     If isLowRangeDefined Then
-                        spanScale = Lantarel.Breeze.XmlEmissions.SpanScaleCodeType.LOW
+                        spanScale = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.LOW
                     ElseIf isHighRangeDefined Then
-                        spanScale = Lantarel.Breeze.XmlEmissions.SpanScaleCodeType.HIGH
+                        spanScale = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.HIGH
 
                         RaiseMessage(SeverityLevel.Warning, "BDI-0267", String.Format("Analyzer scale '{0}' in cal record is not consistent with monitor plan. Mon plan defines a high range but no low range. Software will report span scale '{1}'.", cedarCalRecord.AnalyzerScale.ToString, spanScale.ToString), New String() {"CID=" & comp.CID_, "ComponentType=" & comp.ComponentTypeCode.ToString, "TStamp=" & cedarCalRecord.TStamp.ToString, "CalRecordID=" & CStr(cedarCalRecord.RecordID)})
                     End If
@@ -120,13 +120,13 @@ Partial Public Class CalData
                     ' A record marked Low is reported on the high scale without a warning when the
                     ' plan defines a non-default high range.
                     If isHighRangeDefined Then
-                        spanScale = Lantarel.Breeze.XmlEmissions.SpanScaleCodeType.HIGH
+                        spanScale = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.HIGH
                     ElseIf isDefaultHighRangeDefined Then
                         ' With only a default high range, the record can be reported only if its
                         ' instrument span matches the low span. Otherwise False is returned and no
                         ' span scale is set.
                         If instSpanL.HasValue AndAlso cedarCalRecord.InstrumentSpan.HasValue AndAlso CInt(instSpanL.Value) = CInt(cedarCalRecord.InstrumentSpan.Value) Then
-                            spanScale = Lantarel.Breeze.XmlEmissions.SpanScaleCodeType.LOW
+                            spanScale = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.LOW
 
                             RaiseMessage(SeverityLevel.Warning, "BDI-0268", String.Format("Analyzer scale '{0}' in cal record is not consistent with monitor plan. Mon plan defines a default high range and a low range. Software will report span scale '{1}'.", cedarCalRecord.AnalyzerScale.ToString, spanScale.ToString), New String() {"CID=" & comp.CID_, "ComponentType=" & comp.ComponentTypeCode.ToString, "CalRecordID=" & CStr(cedarCalRecord.RecordID)})
                         Else
@@ -161,7 +161,7 @@ Partial Public Class CalData
         Dim bAPS_Zero As Boolean
 
         ' LOW uses the low span; HIGH and BLANK both use the high span.
-        If dailyCalTest.SpanScaleCode = Lantarel.Breeze.XmlEmissions.SpanScaleCodeType.LOW Then
+        If dailyCalTest.SpanScaleCode = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.LOW Then
             _calSpan = monSpanL.SpanValue_
         Else
             _calSpan = monSpanH.SpanValue_

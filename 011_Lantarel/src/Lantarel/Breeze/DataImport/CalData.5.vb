@@ -1,6 +1,7 @@
 Imports System.Globalization
 Imports Lantarel.Breeze
 Imports Lantarel.Breeze.XmlEmissions
+Imports Lantarel.Breeze.XmlQACert
 
 Imports Lantarel.Common
 
@@ -27,7 +28,7 @@ Partial Public Class CalData
         Dim optimeDPAItemName As String = HourlyParameterFunctions.AssembleItemName(br.ORIS, br.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time)
         optimeDPA = TryCast(rawHourlyData.ItemOrNothing(optimeDPAItemName), IDPANumeric)
         If optimeDPA Is Nothing Then
-            MessageRaising.RaiseMessage(General.SeverityLevel.Error, General.UserDisplayLevel.Advanced, "BDI-0360", _
+            MessageRaising.RaiseMessage(SeverityLevel.Error, UserDisplayLevel.Advanced, "BDI-0360", _
                        "Can't determine hourly cal status. Can't find unit op-time.", _
                            {"Key=" + optimeDPAItemName})
             returnValue = False
@@ -36,7 +37,7 @@ Partial Public Class CalData
         cidDPA = TryCast(rawHourlyData.ItemOrNothing(br.ItemName), DPA(Of String))
         If cidDPA Is Nothing Then
             'This shouldn't happen.
-            MessageRaising.RaiseMessage(General.SeverityLevel.Error, General.UserDisplayLevel.Advanced, "BDI-0342", _
+            MessageRaising.RaiseMessage(SeverityLevel.Error, UserDisplayLevel.Advanced, "BDI-0342", _
                        "Can't determine hourly cal status. Can't find CID data.", _
                            {"Key=" + br.ItemName})
             Return False
@@ -245,7 +246,7 @@ Partial Public Class CalData
       Dim calStatusItemName_O2Wet As String = Nothing
 
       Select Case compInfo.ComponentTypeCode
-        Case Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.NOXConcentration
+        Case Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.NOX
           ' Any span scale other than L uses the high range series.
           If dts.SpanScaleCode = SpanScaleCodeType.L Then
             calStatusItemName = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), dts.UnitStackPipeID_, BreezeHourlyParameterEnum.NOxppm_QACalStatusLowRange, Nothing)
@@ -253,14 +254,14 @@ Partial Public Class CalData
             calStatusItemName = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), dts.UnitStackPipeID_, BreezeHourlyParameterEnum.NOxppm_QACalStatusHighRange, Nothing)
           End If
 
-        Case Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.SO2Concentration
+        Case Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.SO2
           If dts.SpanScaleCode = SpanScaleCodeType.L Then
             calStatusItemName = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), dts.UnitStackPipeID_, BreezeHourlyParameterEnum.SO2ppm_QACalStatusLowRange, Nothing)
           Else
             calStatusItemName = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), dts.UnitStackPipeID_, BreezeHourlyParameterEnum.SO2ppm_QACalStatusHighRange, Nothing)
           End If
 
-        Case Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.CO2Concentration
+        Case Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.CO2
           If dts.SpanScaleCode = SpanScaleCodeType.L Then
             calStatusItemName = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), dts.UnitStackPipeID_, BreezeHourlyParameterEnum.CO2_QACalStatusLowRange, Nothing)
           Else
@@ -272,7 +273,7 @@ Partial Public Class CalData
           calStatusItemName = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), dts.UnitStackPipeID_, BreezeHourlyParameterEnum.Flow_QACalStatus, Nothing)
           intfStatusItemName = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), dts.UnitStackPipeID_, BreezeHourlyParameterEnum.Flow_QAIntfCheckStatus, Nothing)
 
-        Case Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.O2Concentration
+        Case Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.O2
           Select Case compInfo.BasisCode
             Case Lantarel.Breeze.XmlMonPlan.BasisCodeType.Dry
               If dts.SpanScaleCode = SpanScaleCodeType.L Then
@@ -297,7 +298,7 @@ Partial Public Class CalData
               End If
             Case Else
               'Couldn't determine basis.  Skip this component.
-              MessageRaising.RaiseMessage(General.SeverityLevel.Warning, General.UserDisplayLevel.Advanced, "BDI-0356",
+              MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Advanced, "BDI-0356",
                          String.Format("Can't determine hourly cal status for CID '{0}'. Can't determine analyzer moisture basis.", dts.CID_()))
               ' The names stay Nothing here, so no series are created for this component.
               Exit Select
@@ -318,7 +319,7 @@ Partial Public Class CalData
       Return returnValue
 
     Catch ex As Exception
-      MessageRaising.RaiseMessage(General.SeverityLevel.Warning, "BDI-0357", _
+      MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0357", _
                   String.Format("Can't determine hourly cal status for CID '{0}'.", dts.CID_()), ex)
       Return Nothing
     End Try

@@ -166,11 +166,11 @@ Partial Public Class CalData
                                 currentParamName = "SO2 ppm"
                                 currentComponentTypeCode = thisCD.ComponentTypeCode
 
-                            Case ComponentTypeCodeType.PARTICULATE_MATTER
+                            Case ComponentTypeCodeType.PM
                                 currentParamName = "PM mgscm"
                                 currentComponentTypeCode = thisCD.ComponentTypeCode
 
-                            Case ComponentTypeCodeType.DELTA_P
+                            Case ComponentTypeCodeType.DP
                                 currentParamName = "DeltaP ""H2O"
                                 currentComponentTypeCode = thisCD.ComponentTypeCode
 

@@ -92,16 +92,16 @@ Partial Public Class CalData
                   Case ComponentTypeCodeType.PM
                      paramName = "PM mgscm"
                      calType = component.ComponentTypeCode
-                  Case ComponentTypeCodeType.DeltaP_H2O
+                  Case ComponentTypeCodeType.DP
                      paramName = "DeltaP ""H2O"
                      calType = component.ComponentTypeCode
-                  Case ComponentTypeCodeType.StackFlow
+                  Case ComponentTypeCodeType.FLOW
                      paramName = "Stack Flow"
                      calType = component.ComponentTypeCode
-                     ' Every FT span in effect at TestTime appends its unit. Two spans give e.g.
+                     ' Every flow span in effect at TestTime appends its unit. Two spans give e.g.
                      ' "Stack Flow scfh kscfh", no spans leave "Stack Flow", and an unlisted unit
                      ' code appends nothing.
-                     Dim ftSpans As List(Of MonitoringSpanData) = monitoredStack.FindSpans_(SpanComponentTypeCodeType.FT, dailyQARecord.TestTime.GetValueOrDefault())
+                     Dim ftSpans As List(Of MonitoringSpanData) = monitoredStack.FindSpans_(SpanComponentTypeCodeType.FLOW, dailyQARecord.TestTime.GetValueOrDefault())
                      If ftSpans IsNot Nothing Then
                         For Each ftSpan As MonitoringSpanData In ftSpans
                            Select Case ftSpan.SpanUnitsOfMeasureCode

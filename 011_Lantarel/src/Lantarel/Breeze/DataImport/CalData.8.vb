@@ -6,6 +6,7 @@ Imports Lantarel.Breeze.XmlQACert
 Imports Lantarel.Common.General
 
 Imports Lantarel.Breeze.General.CylinderIDUtilities
+Imports IndicatorType = Lantarel.Breeze.XmlEmissions.IndicatorType
 
 Namespace Lantarel.Breeze.DataImport
 
@@ -35,7 +36,7 @@ Partial Public Class CalData
             ' high only when DefaultHighRange_ has no value; otherwise it is ignored. The first
             ' span of each kind wins, and later duplicates only raise a warning.
             For Each s As MonitoringSpanData In spanList
-                If s.SpanScaleCode = XmlMonPlan.SpanScaleCodeType.DualRange_LowConcScale Then
+                If s.SpanScaleCode = XmlQACert.SpanScaleCodeType.DualRange_LowConcScale Then
                     If spanLow Is Nothing Then
                         spanLow = s
                     Else
@@ -242,8 +243,8 @@ Partial Public Class CalData
                             If iqa.ComponentType.HasValue Then
                                 ' Moisture, flow, NonStandard and components with no type keep
                                 ' HIGH whatever the reference value.
-                                If iqa.ComponentType.Value <> XmlMonPlan.ComponentTypeCodeType.MoistureMonitor AndAlso _
-                                   iqa.ComponentType.Value <> XmlMonPlan.ComponentTypeCodeType.FlowRate AndAlso _
+                                If iqa.ComponentType.Value <> XmlMonPlan.ComponentTypeCodeType.H2O AndAlso _
+                                   iqa.ComponentType.Value <> XmlMonPlan.ComponentTypeCodeType.FLOW AndAlso _
                                    iqa.ComponentType.Value <> XmlMonPlan.ComponentTypeCodeType.NonStandard Then
                                     If cal.UpscaleReferenceValue_.GetValueOrDefault < monitoringSpan.SpanValue_.GetValueOrDefault * 0.7D Then
                                         MessageRaising.RaiseMessage(SeverityLevel.ExportWarning, "BDI-0482", String.Format("Upscale reference value ({0}) for cal check at {1} is less than 70% of instrument span ({2}).  Software will report MID instead of HIGH.", cal.UpscaleReferenceValue_.GetValueOrDefault, iqa.RecordTime.ToString(), monitoringSpan.SpanValue_.GetValueOrDefault))
@@ -281,7 +282,7 @@ Partial Public Class CalData
             dts.DateHourMinute_ = iqa.SummaryTime
             dts.MonitoringSystemID = ""
             dts.ComponentID = iqa.CID
-            dts.TestTypeCode = XmlEmissions.TestTypeCodeType.LinearityCheck
+            dts.TestTypeCode = XmlQACert.TestTypeCodeType.LinearityCheck
             If result.HasValue Then
                 dts.TestResultCode = result.GetValueOrDefault
             Else
@@ -291,18 +292,18 @@ Partial Public Class CalData
             dts.CedarCalTimestamp_ = iqa.RecordTime
 
             ' Flow and moisture report NA no matter which range was selected.
-            If (iqa.ComponentType.GetValueOrDefault = XmlMonPlan.ComponentTypeCodeType.FlowRate OrElse _
-                iqa.ComponentType.GetValueOrDefault = XmlMonPlan.ComponentTypeCodeType.MoistureMonitor) Then
-                dts.SpanScaleCode = XmlEmissions.SpanScaleCodeType.NA
+            If (iqa.ComponentType.GetValueOrDefault = XmlMonPlan.ComponentTypeCodeType.FLOW OrElse _
+                iqa.ComponentType.GetValueOrDefault = XmlMonPlan.ComponentTypeCodeType.H2O) Then
+                dts.SpanScaleCode = XmlQACert.SpanScaleCodeType.NA
             ElseIf monitoringSpan IsNot Nothing Then
                 ' Is compares references, so the scale code follows which variable supplied
                 ' monitoringSpan.
                 If monitoringSpan Is spanHigh Then
-                    dts.SpanScaleCode = XmlEmissions.SpanScaleCodeType.HighConcScale
+                    dts.SpanScaleCode = XmlQACert.SpanScaleCodeType.HighConcScale
                 ElseIf monitoringSpan Is spanLow Then
-                    dts.SpanScaleCode = XmlEmissions.SpanScaleCodeType.LowConcScale
+                    dts.SpanScaleCode = XmlQACert.SpanScaleCodeType.LowConcScale
                 Else
-                    dts.SpanScaleCode = XmlEmissions.SpanScaleCodeType.NA
+                    dts.SpanScaleCode = XmlQACert.SpanScaleCodeType.NA
                     success = False
                 End If
             End If

@@ -566,7 +566,7 @@ Partial Public Class CalData
 #Region "Properties - CID"
 
 
-        Public Property Injection_CID(ByVal injLvl As IDailyQAData.InjectionLevelEnum) As String
+        Public Property Injection_CID(ByVal injLvl As IDailyQAData.InjectionLevelEnum) As String Implements IDailyQAData.Injection_CID
             Get
                 Return mRecordData.Injection_CID(GasLevelEnumConversion(injLvl))
             End Get

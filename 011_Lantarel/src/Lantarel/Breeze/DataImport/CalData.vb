@@ -2,6 +2,7 @@ Option Explicit On
 Option Strict On
 
 Imports Lantarel.Breeze.XmlEmissions
+Imports Lantarel.Breeze.XmlQACert
 Imports ccb = Lantarel.Common.CedarAxBridge
 Imports Lantarel.Common.General
 Imports MonPlan = Lantarel.Breeze.XmlMonPlan

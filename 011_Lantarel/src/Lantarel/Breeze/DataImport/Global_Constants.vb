@@ -36,6 +36,12 @@ Namespace Lantarel.Breeze.DataImport
         Constant = 5
         NumberList = 6
         StringList = 7
+        ' Caller spellings of the members above.
+        Cedar = PID
+        CEM = PID
+        InstrumentTag = PID
+        IOPID = PID
+        MiscConstant = Constant
     End Enum
 
 End Namespace

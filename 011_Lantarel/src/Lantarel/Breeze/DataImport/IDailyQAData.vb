@@ -74,6 +74,7 @@ Namespace Lantarel.Breeze.DataImport
         Property Injection_ReferenceValue(ByVal injLvl As InjectionLevelEnum) As Nullable(Of Decimal)
         Property Injection_MeasuredValue(ByVal injLvl As InjectionLevelEnum) As Nullable(Of Decimal)
 
+        Property Injection_CID(ByVal injLvl As InjectionLevelEnum) As String
         Property Injection_GasLevel(ByVal injLvl As InjectionLevelEnum) As GasLevelEnum
         Property Injection_AllowableDrift(ByVal injLvl As InjectionLevelEnum) As Nullable(Of Decimal)
 

@@ -4,6 +4,7 @@ Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Common.General
 Imports Lantarel.Common.CedarAxBridge
 Imports Lantarel.Breeze.General
+Imports IndicatorType = Lantarel.Breeze.XmlQACert.IndicatorType
 
 Namespace Lantarel.Breeze.DataImport
     Public Class LinearityData
@@ -82,7 +83,7 @@ Namespace Lantarel.Breeze.DataImport
                         tsdLin.Year = ""
                         tsdLin.Quarter = ""
                         tsdLin.TestComment = ""
-                        tsdLin.TestTypeCode = TestTypeCodeType.LEE
+                        tsdLin.TestTypeCode = TestTypeCodeType.LINE
 
                         Dim uspThis As XmlMonPlan.IUnitStackPipe = Nothing
                         Dim sUSPID As String = ""
@@ -455,7 +456,7 @@ Namespace Lantarel.Breeze.DataImport
                     tsdLin.Year = ""
                     tsdLin.Quarter = ""
                     tsdLin.TestComment = ""
-                    tsdLin.TestTypeCode = TestTypeCodeType.LEE
+                    tsdLin.TestTypeCode = TestTypeCodeType.LINE
 
                     Dim uspThis As XmlMonPlan.IUnitStackPipe = Nothing
                     ' Only PIDs that passed the plan check above are in the dictionary. Any other
@@ -842,7 +843,7 @@ Namespace Lantarel.Breeze.DataImport
 
             If (linearities IsNot Nothing) Then
                 For Each tsdLin As TestSummaryData In linearities
-                    If (tsdLin IsNot Nothing) AndAlso (tsdLin.TestTypeCode = TestTypeCodeType.LEE) Then
+                    If (tsdLin IsNot Nothing) AndAlso (tsdLin.TestTypeCode = TestTypeCodeType.LINE) Then
                         If (cn Is Nothing) Then
                             ' VB's And evaluates both sides, so each test is still saved after an
                             ' earlier one has failed. AndAlso would skip the rest.
@@ -884,7 +885,7 @@ Namespace Lantarel.Breeze.DataImport
             If (linearity Is Nothing) Then
                 MessageRaising.RaiseMessage(SeverityLevel.WarningMajor, "BDI-0308", "Cannot save Linearity test, no linearity supplied")
                 bRetVal = False
-            ElseIf (linearity.TestTypeCode <> TestTypeCodeType.LEE) Then
+            ElseIf (linearity.TestTypeCode <> TestTypeCodeType.LINE) Then
                 MessageRaising.RaiseMessage(SeverityLevel.WarningMajor, "BDI-0309", String.Format("Cannot save Linearity data for test of type '{0}'.", linearity.TestTypeCode.ToString))
                 bRetVal = False
             ElseIf Not (IsNumeric(linearity.Tag) AndAlso CInt(linearity.Tag) > 0) Then
@@ -951,7 +952,7 @@ Namespace Lantarel.Breeze.DataImport
             If (linearity Is Nothing) Then
                 MessageRaising.RaiseMessage(SeverityLevel.WarningMajor, "BDI-0498", "Cannot save Linearity test, no linearity supplied")
                 bRetVal = False
-            ElseIf (linearity.TestTypeCode <> TestTypeCodeType.LEE) Then
+            ElseIf (linearity.TestTypeCode <> TestTypeCodeType.LINE) Then
                 MessageRaising.RaiseMessage(SeverityLevel.WarningMajor, "BDI-0499", String.Format("Cannot save Linearity data for test of type '{0}'.", linearity.TestTypeCode.ToString))
                 bRetVal = False
             Else
@@ -1194,7 +1195,7 @@ Namespace Lantarel.Breeze.DataImport
             Dim strSQL As String = Nothing
             Dim iLinRecID As Integer
 
-            If (tsd Is Nothing) OrElse (tsd.TestTypeCode <> TestTypeCodeType.LEE) Then
+            If (tsd Is Nothing) OrElse (tsd.TestTypeCode <> TestTypeCodeType.LINE) Then
                 MessageRaising.RaiseMessage(SeverityLevel.WarningMajor, "BDI-0314", "Cannot create update query for saving Linearity changes for a non-Linearity type test.")
                 Return strSQL
             End If

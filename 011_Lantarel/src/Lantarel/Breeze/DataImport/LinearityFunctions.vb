@@ -1,9 +1,9 @@
 Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Breeze.XmlQACert
 
-Namespace Lantarel.Breeze.QACertMain
+Namespace Lantarel.Breeze.DataImport
 
-Module LinearityFunctions
+Public Module LinearityFunctions
 
     Public Class LinearityInjectionSummaryResult
         Private mRefMean As Nullable(Of Decimal) = Nothing
@@ -378,7 +378,7 @@ Module LinearityFunctions
                 pass = pass AndAlso r.Passes
 
                 ' This is set when a level passes only on absolute error. That turns an otherwise
-                ' passing test into PEND.
+                ' passing test into PASSAPS.
                 If (Not r.PassesLE()) And (r.PassesAPS()) Then
                     userc3 = True
                 End If
@@ -402,7 +402,7 @@ Module LinearityFunctions
         If Not pass Then
             res = TestSummaryTestResultCodeType.FAILED
         ElseIf userc3 Then
-            res = TestSummaryTestResultCodeType.PEND
+            res = TestSummaryTestResultCodeType.PASSAPS
         Else
             res = TestSummaryTestResultCodeType.PASSED
         End If

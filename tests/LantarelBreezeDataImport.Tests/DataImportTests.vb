@@ -1,0 +1,182 @@
+Imports DIWrapper = Lantarel.Common.CedarAxBridge.DIWrapper
+Imports Lantarel.Breeze.XmlEmissions
+Imports Lantarel.Breeze.XmlQACert
+Imports IndicatorType = Lantarel.Breeze.XmlQACert.IndicatorType
+
+''' <summary>
+''' The data import jobs against the host stand-in, as the emissions and hourly data programs run
+''' them. One collection, since the host folder is named by an environment variable.
+''' </summary>
+<Collection("Host")>
+Public Class DataImportTests
+    Implements IDisposable
+
+    Private Const cSO2 As Integer = 130120001    ' CeDAR unit 1, group 301
+    Private ReadOnly mPlant As New PlantFixture()
+    Private ReadOnly mQuarter As New Date(2020, 1, 1)
+    Private ReadOnly mQuarterEnd As Date = CalendarRoutines.GetLastDateTimeInQuarter(New Date(2020, 1, 1))
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mPlant.Dispose()
+    End Sub
+
+    Private Shared Function Row(ByVal ParamArray fields As String()) As String
+        Return String.Join(vbTab, fields)
+    End Function
+
+    ''' <summary>
+    ''' Hourly op time 1 for the quarter of unit 1, as the import reads it before the cals.
+    ''' </summary>
+    Private Function OpTimes() As DPADictionary
+        Dim key As String = HourlyParameterFunctions.AssembleItemName(1234, "1", BreezeHourlyParameterEnum.Unit_Time)
+        Dim opTime As New DPANumeric(Of TermiteDecimal)("op", mQuarter, key)
+        opTime.SetAllValues(New TermiteDecimal(1D))
+        Dim raw As New DPADictionary
+        raw.Add(key, opTime)
+        Return raw
+    End Function
+
+    <Fact>
+    Public Sub HourlyConfigurationFromTheHostIsCheckedAgainstThePlan()
+        mPlant.WriteTable("breezeecmps",
+            Row("ID=1", "ItemName=001234.1.UNIT.TIME", "DataSource=1-405-2-00-01"),
+            Row("ID=2", "ItemName=001234.1.UNIT.LOAD", "DataSource=1-406-2-00-01"),
+            Row("ID=3", "ItemName=001234.1.NOXRATE.MID", "DataSource=NOX1"),
+            Row("ID=4", "ItemName=009999.1.UNIT.TIME", "DataSource=1-405-2-00-01"),
+            Row("ID=5", "ItemName=001234.1.GAS.TIME", "DataSource=1-405-2-00-02"))
+        Dim records As BreezeHourlyConfigDictionary
+        Using di As DIWrapper = mPlant.OpenDI()
+            records = BreezeHourlyConfigLoader.LoadRecords(di, 1234, New List(Of String) From {"1", "CS001"})
+        End Using
+
+        ' Another plant's record is skipped; a gas record without its fuel type is refused.
+        Assert.Equal({"001234.1.NOXRATE.MID", "001234.1.UNIT.LOAD", "001234.1.UNIT.TIME"}, records.Keys.ToArray())
+        Assert.True(mPlant.HasMessage("BDI-0011", "001234.1.GAS.TIME"))
+        Dim opTime As BreezeHourlyConfigRecord = records.Item(1234, "1", BreezeHourlyParameterEnum.Unit_Time)
+        Assert.True(opTime.IsUSPOpTime AndAlso opTime.CanLoadDPAForQuarter)
+        Assert.Equal(140520001, opTime.DataSourcePID)
+
+        ' The stack has no UNIT.TIME: a fault. NOx rate is not in the plan: that record is dropped.
+        Assert.False(BreezeHourlyConfigLoader.CheckRecords(records, mPlant.Plan, mQuarter, mQuarterEnd, False))
+        Assert.True(mPlant.HasMessage("BDI-0188", "USP ID=CS001"))
+        Assert.False(mPlant.HasMessage("BDI-0188", "USP ID=1"))
+        Assert.True(mPlant.HasMessage("BDI-0055", "001234.1.NOXRATE.MID"))
+        Assert.False(records.ItemExists("001234.1.NOXRATE.MID"))
+        Assert.True(records.ItemExists("001234.1.UNIT.TIME"))
+
+        ' UNIT.LOAD reads a PID the DAHS does not have: reported and dropped.
+        mPlant.WriteTable("params", Row("PID=140520001", "Name=Op time"))
+        Using di As DIWrapper = mPlant.OpenDI()
+            Assert.False(BreezeHourlyConfigLoader.CheckRecordsAgainstCedarConfig(records, mPlant.Plan, di, mQuarter, mQuarterEnd))
+        End Using
+        Assert.True(mPlant.HasMessage("BDI-0598", "001234.1.UNIT.LOAD"))
+        Assert.Equal({"001234.1.UNIT.TIME"}, records.Keys.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub HourlyDataIsReadWithItsOverridePeriods()
+        Dim records As New BreezeHourlyConfigDictionary
+        Dim opTime As New BreezeHourlyConfigRecord("001234.1.UNIT.TIME", "1-405-2-00-01")
+        records.Add(opTime.ItemName, opTime)
+        Dim period As New Lantarel.Breeze.General.BreezeConfigFacilityUnitDataImportOverridePeriod With {
+            .BreezeHourlyConfigItemName = "001234.1.unit.time", .FirstDateHour = mQuarter.AddHours(1), .LastDateHour = mQuarter.AddHours(2), .OverrideValue = "0.5"}
+        Dim stray As New Lantarel.Breeze.General.BreezeConfigFacilityUnitDataImportOverridePeriod With {
+            .BreezeHourlyConfigItemName = "001234.1.UNIT.LOAD", .FirstDateHour = mQuarter, .LastDateHour = mQuarter, .OverrideValue = "1"}
+        ' A period naming a record that does not exist is reported; the others still attach.
+        Assert.False(BreezeHourlyConfigLoader.LoadDataImportOverridePeriods(records, {period, stray}, mQuarter, mQuarterEnd))
+        Assert.True(mPlant.Messages.Any(Function(m) m.SourceLocation = "BDI-0505" AndAlso m.BasicText.Contains("001234.1.UNIT.LOAD")))
+
+        Dim dpa As IDPANumeric
+        Using di As DIWrapper = mPlant.OpenDI()
+            For hour As Integer = 0 To 3
+                di.Param_WriteVMC_Real(140520001, mQuarter.AddHours(hour), 0.6 + hour / 10, MCFunctions.MCEnum.MC_Normal)
+            Next
+            dpa = DirectCast(opTime.GetDPAForQuarter(mPlant.Plan, mQuarter, di, False, True), IDPANumeric)
+        End Using
+        Assert.Equal("001234.1.UNIT.TIME", dpa.Key)
+        ' Op times come rounded to the quarter hour; the override sets hours 1 and 2.
+        Assert.Equal({0.5D, 0.5D, 0.5D, 1D}, Enumerable.Range(0, 4).Select(Function(i) dpa.GetValue_Decimal(i).Value).ToArray())
+        Assert.False(dpa.GetValue_Decimal(4).HasValue)
+    End Sub
+
+    <Fact>
+    Public Sub AQuartersDailyCalibrationsAreReadAndMarkTheirHour()
+        mPlant.WriteTable("params", Row("PID=" & cSO2, "Name=SO2 Cal", "Lists=75Cal"))
+        Dim injection As Func(Of String, String, String, String, String) =
+            Function(level, gas, endTime, values) Row(level & "=1", level & ".AffectedPID=" & cSO2, level & ".CalibrationPID=" & cSO2,
+                level & ".ComponentID=A01", level & ".AnalyzerScale=HIGH", level & ".GasLevel=" & gas, level & ".OnlineStatus=ONLINE",
+                level & ".TStamp=2020-02-10T08:00:00", level & ".InjectionEndTime=" & endTime, level & ".InstrumentSpan=500", values)
+        mPlant.WriteTable("dailyqa", Row("ID=1",
+            injection("Zero", "ZERO", "2020-02-10T08:05:00", Row("Zero.ReferenceValue=0", "Zero.MeasuredValue=2")),
+            injection("Upscale", "HIGH", "2020-02-10T08:12:00", Row("Upscale.ReferenceValue=400", "Upscale.MeasuredValue=405"))))
+        Dim config As New BreezeHourlyConfigDictionary
+        Dim calStatus As New BreezeHourlyConfigRecord("001234.1.SO2PPM.QACALSTATUSHIGHRANGE", "FROMCALDATA")
+        config.Add(calStatus.ItemName, calStatus)
+        Dim raw As DPADictionary = OpTimes()
+        Dim cals As New List(Of DailyTestSummaryData)
+
+        Using di As DIWrapper = mPlant.OpenDI()
+            Assert.True(CalData.GetCalsForQuarterC5(cals, mPlant.Plan, di, config, New Date(2020, 2, 1), raw))
+        End Using
+
+        Dim cal As DailyTestSummaryData = Assert.Single(cals)
+        Assert.Equal("A01", cal.CID_)
+        Assert.Equal(New Date(2020, 2, 10, 8, 12, 0), cal.DateHourMinute_)
+        Assert.Equal(TestResultCodeType.PASSED, cal.TestResultCode)
+        Assert.Equal(2D, cal.DailyCalibrationData_.ZeroMeasuredValue_.Value)
+        Assert.Equal(405D, cal.DailyCalibrationData_.UpscaleMeasuredValue_.Value)
+
+        ' The cal (zero injection to upscale injection) marks its hour, and the
+        ' hours-since-online-cal counter restarts there.
+        Assert.True(CalData.GetHourlyCalStatusDataForQuarter(mPlant.Plan, config, mQuarter, cals, raw))
+        Dim status As IDPA = raw.ItemOrNothing(calStatus.ItemName)
+        Dim hour As New Date(2020, 2, 10, 8, 0, 0)
+        Dim parsed As CalData.HourlyCalStatusInfo = CalData.ParseCalStatusString(CStr(status.GetValue(hour)))
+        Dim one As CalData.OneCalResult = Assert.Single(parsed.CalsInHour)
+        Assert.Equal(New TimeSpan(8, 5, 0), one.CalStartTime.TimeOfDay)
+        Assert.Equal(New TimeSpan(8, 12, 0), one.CalEndTime.TimeOfDay)
+        Assert.False(one.Failed OrElse one.IsOffline)
+        Dim sinceCal As IDPANumeric = DirectCast(raw.ItemOrNothing("001234.1.SO2PPM.QAHRSSINCEONLINECALHIGHRANGE"), IDPANumeric)
+        Assert.Equal(1D, sinceCal.GetValue_Decimal(hour).Value)
+        Assert.Equal(2D, sinceCal.GetValue_Decimal(hour.AddHours(1)).Value)
+    End Sub
+
+    <Fact>
+    Public Sub ALinearityTestIsReadWithItsSummaryComputed()
+        mPlant.WriteTable("params", Row("PID=" & cSO2, "Name=SO2 Lin", "Lists=75Linearity"))
+        Dim injections As New List(Of String)
+        Dim levels = {Tuple.Create("LOW", 50D, 53D), Tuple.Create("MID", 250D, 252D), Tuple.Create("HIGH", 400D, 402D)}
+        For Each level In levels
+            For run As Integer = 0 To 2
+                Dim idx As Integer = injections.Count
+                injections.Add(Row("Inj" & idx & "=1", "Inj" & idx & ".GasLevel=" & level.Item1,
+                    "Inj" & idx & ".InjectionTime=2020-02-15T10:" & (10 + idx * 5).ToString("00") & ":00",
+                    "Inj" & idx & ".ReferenceValue=" & level.Item2.ToString(Globalization.CultureInfo.InvariantCulture),
+                    "Inj" & idx & ".CEMSResponse=" & level.Item3.ToString(Globalization.CultureInfo.InvariantCulture)))
+            Next run
+        Next level
+        mPlant.WriteTable("cgalin", Row("ID=1", "CGALinPID=" & cSO2, "TStamp=2020-02-15T10:00:00", "ComponentID=A01",
+                                        "AnalyzerScale=HIGH", "Reasons=QA", String.Join(vbTab, injections)))
+
+        Dim tests As List(Of TestSummaryData)
+        Using di As DIWrapper = mPlant.OpenDI()
+            tests = LinearityData.GetLinearitiesForQuarter(mPlant.Plan, di, New Date(2020, 2, 1))
+        End Using
+
+        Dim test As TestSummaryData = Assert.Single(tests)
+        Assert.Equal("1", test.USPID)
+        Assert.Equal("A01", test.ComponentID)
+        ' The low level misses the 5% error limit (6.0%) but is within 5 ppm of its reference.
+        Assert.Equal(TestSummaryTestResultCodeType.PASSAPS, test.TestResultCode)
+        Assert.Equal(New Date(2020, 2, 15, 10, 10, 0), test.BeginDateTime_.Value)
+        Assert.Equal(New Date(2020, 2, 15, 10, 50, 0), test.EndDateTime_.Value)
+        Dim low As LinearitySummaryData = test.GetLinearityGasSummary_(GasLevelCodeType.CAL_L)
+        Assert.Equal(53D, low.MeanMeasuredValue_.Value)
+        Assert.Equal(IndicatorType.Y, low.APSIndicator)
+        Assert.Equal("3", low.PercentError)
+        Dim mid As LinearitySummaryData = test.GetLinearityGasSummary_(GasLevelCodeType.CAL_M)
+        Assert.Equal(IndicatorType.N, mid.APSIndicator)
+        Assert.Equal(0.8D, mid.PercentError_.Value)
+    End Sub
+
+End Class
