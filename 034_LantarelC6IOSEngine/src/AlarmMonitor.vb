@@ -13,7 +13,7 @@ Public Class AlarmMonitor
 
   Private mAlarmDescription As String
   Private mAlarmCategory As String
-  Private mAlarmSeverity As DBIL.AlarmSeverityEnum
+  Private mAlarmSeverity As DBIL.F40.AlarmSeverityEnum
   Private mAlarmGroup As String
   Private mAlarmSource As String
   Private mAlarmWhenTrue As Boolean
@@ -26,7 +26,7 @@ Public Class AlarmMonitor
   ''' <summary>
   ''' Nothing means no open alarm record; IsAlarmActive is derived from this field alone.
   ''' </summary>
-  Private mActiveAlarm As DBIL.Alarm
+  Private mActiveAlarm As DBIL.F40.Alarm
 
   Public Sub New(ByVal parent As IOSMain, Optional ByVal alarmWhenTrue As Boolean = True)
     mParent = parent
@@ -113,13 +113,13 @@ Public Class AlarmMonitor
   ''' <remarks>
   ''' Note that alarm severity is not configurable, but alarm level is.  Alarm levels are checked before any alarm is raised to the local data historian.
   ''' </remarks>
-  Public Property AlarmSeverity() As DBIL.AlarmSeverityEnum
+  Public Property AlarmSeverity() As DBIL.F40.AlarmSeverityEnum
     <System.Diagnostics.DebuggerStepThrough()> _
     Get
       Return mAlarmSeverity
     End Get
     <System.Diagnostics.DebuggerStepThrough()> _
-    Set(ByVal value As DBIL.AlarmSeverityEnum)
+    Set(ByVal value As DBIL.F40.AlarmSeverityEnum)
       mAlarmSeverity = value
     End Set
   End Property

@@ -27,4 +27,31 @@ Friend Module IOSConstants
 
     Public Const clngReadAuditDefinitionsOffset As Integer = 2220
 
+  ''' <summary>
+  ''' Severity of an application error that needs a response (the INI wrapper's load failure).
+  ''' </summary>
+  Public Const msgAppErrorResponseRequired As Lantarel.C6.Messages.SeverityLevel = Lantarel.C6.Messages.SeverityLevel.Error
+
+  ''' <summary>
+  ''' Element names of the I/O audit XML (the audit group info and the audit data points).
+  ''' </summary>
+  Public Class CedarElementNames
+    Public Const AuditInfo As String = "AuditInfo"
+    Public Const Desc As String = "Desc"
+    Public Const CallerSourceID As String = "CallerSourceID"
+    Public Const IOChannel As String = "IOChannel"
+    Public Const IO As String = "IO"
+    Public Const IOX As String = "IOX"
+    Public Const TextValue As String = "TextValue"
+  End Class
+
+  ''' <summary>
+  ''' Attribute names of the IOChannel elements.
+  ''' </summary>
+  Public Class AttributeNames
+    Public Const id As String = "id"
+    Public Const name As String = "name"
+    Public Const unitid As String = "unitid"
+  End Class
+
 End Module

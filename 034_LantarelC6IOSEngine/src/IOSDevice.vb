@@ -7,12 +7,12 @@ Public Class IOSDevice
 
   Private mParent As IOSMain
 
-  Private mCommFaultAlarm As DBIL.Alarm
+  Private mCommFaultAlarm As DBIL.F40.Alarm
   Private mCommFaultAlarmLockObject As Object
 
 #Region "- - - - - - -    Constructor   - - - - - - - - - - "
 
-  Friend Sub New(ByVal parent As IOSMain, ByVal configRecord As DBIL.ConfigIO6Device)
+  Friend Sub New(ByVal parent As IOSMain, ByVal configRecord As DBIL.F40.ConfigIO6Device)
     MyBase.New(parent, configRecord.DeviceID, configRecord.DeviceName, configRecord.DriverName, configRecord.PLCType, configRecord.Connection, configRecord.WatchdogTimeout, configRecord.Failover)
     mParent = parent
     ' Created before the handlers are attached, so the lock object exists before any event can
@@ -33,11 +33,11 @@ Public Class IOSDevice
         ' is logged as an event whose end time equals its start time and is not kept.
         If e.IsSerious Then
           MessageRaising.RaiseMessage(SeverityLevel.ERR_LOW_LEVEL, "C6IOS-0359", "New comm fault alarm for device " & DeviceID & " '" & DeviceName & "': " & e.Message)
-          mCommFaultAlarm = mParent.DBIL.CedarDBAlarms.CreateNewAlarmRecord(mParent.SiteID, "COMM", DBIL.AlarmSeverityEnum.Alarm, e.Message, timestamp, Nothing, Nothing, Nothing, e.LocationID)
+          mCommFaultAlarm = mParent.DBIL.CedarDBAlarms.CreateNewAlarmRecord(mParent.SiteID, "COMM", DBIL.F40.AlarmSeverityEnum.Alarm, e.Message, timestamp, Nothing, Nothing, Nothing, e.LocationID)
         Else
 
           MessageRaising.RaiseMessage(SeverityLevel.ERR_LOW_LEVEL, "C6IOS-0360", "New comm fault alarm for device " & DeviceID & " '" & DeviceName & "': " & e.Message)
-          mParent.DBIL.CedarDBAlarms.CreateNewAlarmRecord(mParent.SiteID, "COMM", DBIL.AlarmSeverityEnum.Event, e.Message, timestamp, timestamp, Nothing, Nothing, e.LocationID)
+          mParent.DBIL.CedarDBAlarms.CreateNewAlarmRecord(mParent.SiteID, "COMM", DBIL.F40.AlarmSeverityEnum.Event, e.Message, timestamp, timestamp, Nothing, Nothing, e.LocationID)
         End If
 
       End SyncLock
@@ -87,7 +87,7 @@ Public Class IOSDevice
 
   Private Sub DeviceClockChangedHandler(ByVal sender As Object, ByVal e As IOCore.IOSDeviceCore.DeviceClockChangedEventArgs) Handles MyBase.DeviceClockChanged
     ' Clock changes are written to the alarm log as events only; no open alarm record is kept.
-    mParent.DBIL.CedarDBAlarms.WriteStrToAlarmLog(mParent.SiteID, ZZDateMethods.NowLocal(), e.Msg, "COMM", DBIL.AlarmSeverityEnum.Event, Nothing, e.MsgSource)
+    mParent.DBIL.CedarDBAlarms.WriteStrToAlarmLog(mParent.SiteID, ZZDateMethods.NowLocal(), e.Msg, "COMM", DBIL.F40.AlarmSeverityEnum.Event, Nothing, e.MsgSource)
   End Sub
 
   Public Sub EraseHDR()

@@ -105,7 +105,7 @@ Public Class IOSMain
                         String.Format("Processing command: {0}", node.OuterXml))
 
         Dim strAction As String = String.Empty
-        Dim attr As XmlAttribute = node.Attributes.Item("action")
+        Dim attr As XmlAttribute = node.Attributes.ItemOf("action")
         If attr IsNot Nothing Then strAction = attr.Value
 
         Select Case strAction

@@ -1,4 +1,3 @@
-#If (DEBUG) Then
 Imports Lantarel.C6.Clock
 Imports Lantarel.C6.DataObjects
 Imports Lantarel.C6.Messages
@@ -7,7 +6,6 @@ Imports Lantarel.CemsDbApi
 Imports Lantarel.C6.IOS.DataObjects
 Imports Lantarel.C6.IOS.Engine.IOCore
 Imports Lantarel.C6.IOS.Engine.ZZStringMethods
-#End If
 
 ''' <summary>
 ''' Holds only Shared helpers, and the Private constructor keeps callers from creating

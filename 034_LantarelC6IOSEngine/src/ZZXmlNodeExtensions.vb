@@ -1,3 +1,4 @@
+Imports System.Runtime.CompilerServices
 Imports System.Xml
 
 ''' <summary>
@@ -8,7 +9,7 @@ Module ZZXmlNodeExtensions
     ''' <summary>
     ''' Returns the value of the specified attribute as a string; returns an empty string if the attribute is not found
     ''' </summary>
-    <DebuggerStepThrough()> _
+    <DebuggerStepThrough(), Extension()> _
     Public Function GetAttributeAsString(node As XmlNode, attributeName As String) As String
         ' node must have an Attributes collection. For non-element nodes, such as text nodes,
         ' Attributes is Nothing and this lookup throws NullReferenceException. Attribute names
@@ -24,7 +25,7 @@ Module ZZXmlNodeExtensions
     ''' <summary>
     ''' Returns the value of the specified attribute as a string, or returns Nothing if the attribute isn't found
     ''' </summary>
-    <DebuggerStepThrough()> _
+    <DebuggerStepThrough(), Extension()> _
     Public Function GetAttributeAsStringOrNothing(node As XmlNode, attributeName As String) As String
         Dim attr As XmlAttribute
         attr = node.Attributes(attributeName)
@@ -35,7 +36,7 @@ Module ZZXmlNodeExtensions
     ''' <summary>
     ''' Returns the value of the specified attribute as a date; returns Nothing if the attribute is not found or cannot be parsed as a date
     ''' </summary>
-    <DebuggerStepThrough()> _
+    <DebuggerStepThrough(), Extension()> _
     Public Function GetAttributeAsDate(node As XmlNode, attributeName As String) As Nullable(Of Date)
         Dim attr As XmlAttribute
         Dim theDate As Date
@@ -51,7 +52,7 @@ Module ZZXmlNodeExtensions
     ''' <summary>
     ''' Returns the value of the specified attribute as a boolean; returns Nothing if the attribute is not found, or value is neither an integer nor "True" or "False".
     ''' </summary>
-    <DebuggerStepThrough()> _
+    <DebuggerStepThrough(), Extension()> _
     Public Function GetAttributeAsBoolean(node As XmlNode, attributeName As String) As Nullable(Of Boolean)
         Dim attr As XmlAttribute
         Dim intValue As Integer
@@ -69,7 +70,7 @@ Module ZZXmlNodeExtensions
     ''' <summary>
     ''' Returns the string value of an element, typically of the format &lt;ElementName&gt;Value&lt;/ElementName&gt;
     ''' </summary>
-    <DebuggerStepThrough()> _
+    <DebuggerStepThrough(), Extension()> _
     Public Function GetElementAsString(node As XmlNode, elementName As String) As String
         Dim element As XmlNode
         ' elementName is an XPath expression relative to node, so a plain name finds the first
