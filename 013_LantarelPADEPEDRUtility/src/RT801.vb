@@ -1,5 +1,5 @@
-Imports Lantarel.Common.RecordFieldUtilities
-Imports Lantarel.Common.RecordsBase
+Imports Lantarel.PADEPEDRUtility.RecordFieldUtilities
+Imports Lantarel.PADEPEDRUtility.RecordsBase
 Imports Lantarel.Common.General
 
 
@@ -67,7 +67,7 @@ Public Class RT801 : Implements IComparable(Of IRT), IRT
     End Get
   End Property
 
-  Public ReadOnly Property EDRVersion As Decimal
+  Public ReadOnly Property EDRVersion As Decimal Implements IRT.EDRVersion
     Get
       Return cEDRVersion
     End Get

@@ -99,13 +99,13 @@ Public Class RT802
     End Sub
 
     ' Properties
-    Public ReadOnly Property RTC() As Integer
+    Public ReadOnly Property RTC() As Integer Implements IRT.RTC
         Get
             Return cRTC
         End Get
     End Property
 
-    Public ReadOnly Property EDRVersion() As Decimal
+    Public ReadOnly Property EDRVersion() As Decimal Implements IRT.EDRVersion
         Get
             Return cEDRVersion
         End Get

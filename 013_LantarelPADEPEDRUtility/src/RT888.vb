@@ -66,7 +66,7 @@ Public Class RT888
     ''' <summary>
     ''' EDR Version
     ''' </summary>
-    Public ReadOnly Property EDRVersion() As Decimal
+    Public ReadOnly Property EDRVersion() As Decimal Implements RecordsBase.IRT.EDRVersion
         Get
             Return RT888.mEDRVersion
         End Get

@@ -84,7 +84,7 @@ Public Class RT892
         End Get
     End Property
 
-    Public ReadOnly Property EDRVersion() As Decimal
+    Public ReadOnly Property EDRVersion() As Decimal Implements IRT.EDRVersion
         Get
             Return mEDRVersion
         End Get

@@ -81,7 +81,7 @@ Public Class RT896
         End Get
     End Property
 
-    Public ReadOnly Property EDRVersion() As Decimal
+    Public ReadOnly Property EDRVersion() As Decimal Implements IRT.EDRVersion
         Get
             Return mEDRVersion
         End Get

@@ -168,6 +168,18 @@ Public Module RecordFieldUtilities
     Public Class RTFieldDefs
         Inherits Generic.List(Of RTFieldDef)
 
+        ' Field IDs (start columns) that RT880 and RT884 name.
+        Public Const RTCFieldID As Integer = 1
+        Public Const EDRVersionFieldID As Integer = 4
+        Public Const EmissionResultIDFieldID As Integer = 8
+        Public Const DateFieldID As Integer = 17
+        Public Const NameofPDFFieldID As Integer = 25
+        Public Const HourFieldID As Integer = 25
+        Public Const HourValueFieldID As Integer = 27
+        Public Const PCFieldID As Integer = 40
+        Public Const MCFieldID As Integer = 42
+        Public Const MODCFieldID As Integer = 44
+
         ''' <summary>
         ''' Default and declared Overloads with the same Integer signature as List.Item, so defs(n)
         ''' runs this lookup and n is a start column, not a list index. The scan is linear and

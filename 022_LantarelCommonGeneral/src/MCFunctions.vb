@@ -149,6 +149,20 @@ Namespace Lantarel.Common.General
             DA_2_CED = MC_Substitute_AvgXHrsBA
             DA_3_CED = MC_Substitute_Other
             DA_4_CED = MC_Substitute_Manual
+            missing = MC_DataDoesNotExistInDB
+            RelativeAccuracyTestAudit_35 = MC_200PctValue
+            QualityAssuranceCalibration_36 = MC_200PctValueHistData
+            ScaleExceeded_29 = MC_CalAndDown
+            CalibrationError = MC_200PctValue
+            MaintenanceOrRepair = MC_200PctValueHistData
+            FlowBelowSO2Limit = MC_200PctValue
+            LoadBelowSO2Limit = MC_200PctValueHistData
+            Span21TestPassFailAdjustmentInProgress = MC_200PctValue
+            Span22TestPassFailAdjustmentNotInProgress = MC_200PctValueHistData
+            LikeKindAnalyzers = MC_200PctValue
+            LikeKindAnalyzersNV = MC_200PctValueHistData
+            GoodStartupShutdown = MC_Substitute_Other
+            StartupShutdownGOOD23F = MC_DownHistData
         End Enum
 
         ''' <summary>

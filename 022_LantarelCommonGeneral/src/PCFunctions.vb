@@ -58,6 +58,7 @@ Namespace Lantarel.Common.General
             NodataError = PC_Other
             ShutdownSequence = PC_Other90
             AutoCalTransitionToNOx = PC_Other91
+            None = PC_ProcessDown
         End Enum
 
         Private Const cPriorityForNonexistentPC As Integer = 299

@@ -51,6 +51,27 @@ Namespace Lantarel.Common.General
         levError = [Error]
         Comment = InfoOnly
         High = Serious
+        ProgErr = CodeError
+        ErrorSkipItem = [Error]
+        Error_ = [Error]
+        Debug_ = LogOnly
+        SoftwareException = CodeError
+        Detail = LogOnly
+        CanNotComplete = [Error]
+        Moderate = Warning
+        Important = Warning
+        Progress = InfoOnly
+        ErrorSevere = [Error]
+        CRITICALERROR = Serious
+        Alert = Warning
+        Status = InfoOnly
+        Minor = Warning
+        Caution = Warning
+        Advisory = Warning
+        SystemException = CodeError
+        InfoWarning = Warning
+        FYI = InfoOnly
+        Benign = InfoOnly
     End Enum
 
 End Namespace
