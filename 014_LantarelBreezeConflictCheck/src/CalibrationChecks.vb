@@ -2109,9 +2109,8 @@ Public Module CalibrationChecks
                         Dim cylIDExpected As Boolean = True
                         If String.IsNullOrEmpty(qaCal.Cylinder_ID(IDailyQAData.InjectionLevelEnum.Upscale)) Then
                             If Not String.IsNullOrEmpty(qaCal.Cylinder_GasTypeCode(IDailyQAData.InjectionLevelEnum.Upscale)) Then
-                                ' The gas code is upper-cased before it is compared with the Hg
-                                ' enum name.
-                                If qaCal.Cylinder_GasTypeCode(IDailyQAData.InjectionLevelEnum.Upscale).ToUpper = GasTypeCodeUtilities.CylinderGasComponentsEnum.Hg.ToString Then
+                                ' The gas code is upper-cased before it is compared with HG.
+                                If qaCal.Cylinder_GasTypeCode(IDailyQAData.InjectionLevelEnum.Upscale).ToUpper = "HG" Then
                                     ' Blank Cyl ID is accepted.
                                     cylIDExpected = False
                                 End If
@@ -2170,12 +2169,12 @@ Public Module CalibrationChecks
                         ' or O4 names. The comparison is case-sensitive with no trimming.
                         Dim gasType As String = qaCal.Cylinder_GasTypeCode(IDailyQAData.InjectionLevelEnum.Upscale)
                         ' blank Cyl vendor is accepted.
-                        If gasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.Hg.ToString _
-                        OrElse gasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.N1.ToString _
-                        OrElse gasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.N2.ToString _
-                        OrElse gasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.O1.ToString _
+                        If gasType = "HG" _
+                        OrElse gasType = "N1" _
+                        OrElse gasType = "N2" _
+                        OrElse gasType = "O1" _
                         OrElse gasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.O2.ToString _
-                        OrElse gasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.O4.ToString Then
+                        OrElse gasType = "O4" Then
                             cylVendorExpected = False
                         End If
                         If Not cylVendorExpected Then
@@ -2345,7 +2344,7 @@ Public Module CalibrationChecks
                         Dim gasType As String = qaCal.Cylinder_GasTypeCode(IDailyQAData.InjectionLevelEnum.Upscale)
                         ' This is an exact, case-sensitive match, unlike the cylinder ID check,
                         ' which upper-cases the code.
-                        If gasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.Hg.ToString Then
+                        If gasType = "HG" Then
                             ' Blank Cylinder expiration date is accepted.
                             certDateExpected = False
                         End If

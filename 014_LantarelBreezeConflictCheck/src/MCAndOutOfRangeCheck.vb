@@ -2,6 +2,7 @@ Imports Lantarel.Breeze.DataImport
 Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Common.General
 Imports Lantarel.Breeze.General
+Imports SpanScaleCodeType = Lantarel.Breeze.XmlQACert.SpanScaleCodeType
 
 ''' <summary>
 ''' Conflict checks on hourly monitor codes and values against unit op-time and monitoring plan

@@ -396,7 +396,7 @@ Module MIDandCIDCheck
             Case BreezeHourlyParameterEnum.LoadLevel
                 retval = (c.ComponentTypeCode = ComponentTypeCodeType.LOAD) OrElse (c.ComponentTypeCode = ComponentTypeCodeType.LOADLEVEL)
             Case BreezeHourlyParameterEnum.SampleFlow, BreezeHourlyParameterEnum.FilterDP
-                retval = (c.ComponentTypeCode = ComponentTypeCodeType.PARTICULATE)
+                retval = (c.ComponentTypeCode = ComponentTypeCodeType.PM)
             Case BreezeHourlyParameterEnum.CO2ConcM2, BreezeHourlyParameterEnum.CO2ConcM3, _
                  BreezeHourlyParameterEnum.O2ConcM2, BreezeHourlyParameterEnum.O2ConcM3
                 retval = (c.ComponentTypeCode = ComponentTypeCodeType.FLOWTEMPERATURE)
@@ -520,7 +520,7 @@ Module MIDandCIDCheck
                         BreezeHourlyParameterEnum.BypassFlowTWF21001, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
                         unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.BYPASS, _
-                            MonSysFilter.System21001, ComponentTypeCodeType.PARTICULATE, Nothing) Then
+                            MonSysFilter.System21001, ComponentTypeCodeType.PM, Nothing) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
@@ -528,7 +528,7 @@ Module MIDandCIDCheck
                         BreezeHourlyParameterEnum.HFrate, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
                         unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.CEMS_HF, _
-                            MonSysFilter.Default, ComponentTypeCodeType.PARTICULATE, Nothing) Then
+                            MonSysFilter.Default, ComponentTypeCodeType.PM, Nothing) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
@@ -537,7 +537,7 @@ Module MIDandCIDCheck
                         BreezeHourlyParameterEnum.BypassFlowTWF21004, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
                         unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.BYPASS, _
-                            MonSysFilter.System21004, ComponentTypeCodeType.PARTICULATE, Nothing) Then
+                            MonSysFilter.System21004, ComponentTypeCodeType.PM, Nothing) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If

@@ -447,11 +447,11 @@ Module UnitRangeCheck
 
         'get the min Acceptible HI rate which is: minAcceptable * unitOpTime
         'get the max Acceptible HI rate which is the unit's capacity
-        Dim dpaMinHIRate As New Common.General.DPANumeric(Of Common.General.TermiteDecimal)("[BCC-0190]", dpaUnitTime.BeginDate, dpaUnitTime.Count, dpaUnitTime.Interval)
+        Dim dpaMinHIRate As New Common.General.DPANumeric(Of Common.General.TermiteDecimal)("[BCC-0190]", dpaUnitTime.BeginDate, dpaUnitTime.Count, dpaUnitTime.Interval, Nothing)
         ' Every hour gets the same minimum of 0.1, whatever its op time.
         Const cMinAcceptableHIRate As Decimal = 0.1D
         dpaMinHIRate.SetAllValues(cMinAcceptableHIRate, False)
-        Dim dpaMaxHIRate As New Common.General.DPANumeric(Of Common.General.TermiteDecimal)("[BCC-0191]", dpaUnitTime.BeginDate, dpaUnitTime.Count, dpaUnitTime.Interval)
+        Dim dpaMaxHIRate As New Common.General.DPANumeric(Of Common.General.TermiteDecimal)("[BCC-0191]", dpaUnitTime.BeginDate, dpaUnitTime.Count, dpaUnitTime.Interval, Nothing)
         ' If the unit has no capacity record, the maximum stays null for every hour. The range
         ' check below still runs, and the function returns False.
         recOK = recOK And GetMaxExpectedHIRate(mp, hirateBreezeRec, dpaMaxHIRate)

@@ -16,6 +16,12 @@ Partial Public Class CalData
         OOC_ProbableNSD = 5
         OOC_Dual = 6
         NA_DefaultHighRange = 7
+        DualRangeAfterFailedCal = OOC_Dual
+        [True] = OOC_Expired
+        TrueWithInvalidCycles = OOC_Expired_NoSGP
+        InvalidAfterFailedCal = OOC_Failed
+        NotSufficientData = OOC_NSD
+        ProbablyNSD = OOC_ProbableNSD
     End Enum
 
     Partial Public Class RawAccessDBDailyQAData

@@ -26,6 +26,8 @@ Namespace Lantarel.Breeze.DataImport
         ''' does not include it.
         ''' </summary>
         CTOUT = 5050 'monitoring plan fields using CT chain schema
+        VerbatimPassThruNoDefaultForDryBasisFactors = 5051 ' caller spelling: the record's data source text names it
+        cInputLoadNonLoadBased = 5052 ' caller spelling: the record's data source text names it
     End Enum
     Public Enum DataSourceTypeEnum As Integer
         Unknown = 0
@@ -42,6 +44,9 @@ Namespace Lantarel.Breeze.DataImport
         InstrumentTag = PID
         IOPID = PID
         MiscConstant = Constant
+        Gaps = PID
+        Operating = PID
+        cMATS = 8 ' a MATS (LME) source; no data source text gives it
     End Enum
 
 End Namespace

@@ -55,6 +55,7 @@ Namespace Lantarel.Breeze.DataImport
             NA = 0
             Zero = 1
             Upscale = 2
+            InterferenceZero = Zero
         End Enum
 
         ''' <summary>

@@ -1,0 +1,171 @@
+Imports DIWrapper = Lantarel.Common.CedarAxBridge.DIWrapper
+Imports Lantarel.Breeze.XmlMonPlan
+
+''' <summary>
+''' The hourly and calibration conflict checks, run as the emissions program runs them on a
+''' quarter's data. One collection, since the host folder is named by an environment variable.
+''' </summary>
+<Collection("Host")>
+Public Class ConflictCheckTests
+    Implements IDisposable
+
+    Private Const cSO2 As Integer = 130120001    ' CeDAR unit 1, group 301
+    Private ReadOnly mPlant As New PlantFixture()
+    Private ReadOnly mQuarter As New Date(2020, 1, 1)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mPlant.Dispose()
+    End Sub
+
+    Private Shared Function Row(ByVal ParamArray fields As String()) As String
+        Return String.Join(vbTab, fields)
+    End Function
+
+    Private Function Key(ByVal param As BreezeHourlyParameterEnum) As String
+        Return HourlyParameterFunctions.AssembleItemName(1234, "1", param)
+    End Function
+
+    ''' <summary>
+    ''' Unit 1 runs every hour; its SO2 reads 100 ppm (span 500) and its NOx add-on controls run.
+    ''' </summary>
+    Private Sub CleanHourlyData(ByRef records As BreezeHourlyConfigDictionary, ByRef raw As DPADictionary)
+        records = New BreezeHourlyConfigDictionary
+        raw = New DPADictionary
+        For Each rec As BreezeHourlyConfigRecord In {New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.SO2_LBH), "1-405-2-00-02"),
+                                                    New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.Unit_NOxControlStatus), "1-405-2-00-03")}
+            records.Add(rec.ItemName, rec)
+        Next
+        For Each param As BreezeHourlyParameterEnum In {BreezeHourlyParameterEnum.Unit_Time, BreezeHourlyParameterEnum.UNIT_OP_TIME, BreezeHourlyParameterEnum.Unit_NOxControlStatus}
+            Dim dpa As New DPANumeric(Of TermiteDecimal)("test", mQuarter, Key(param))
+            dpa.SetAllValues(New TermiteDecimal(1D))
+            raw.Add(dpa.Key, dpa)
+        Next
+        Dim so2 As New DPANumeric(Of TermiteDecimalMC)("test", mQuarter, Key(BreezeHourlyParameterEnum.SO2_LBH))
+        so2.SetAllValues(New TermiteDecimalMC(100D, MCFunctions.MCEnum.MC_Normal))
+        raw.Add(so2.Key, so2)
+    End Sub
+
+    <Fact>
+    Public Sub HourlyConflictsAreFoundInTheQuartersData()
+        Dim records As BreezeHourlyConfigDictionary = Nothing, raw As DPADictionary = Nothing
+        Dim conflicts As ConflictCollection = Nothing
+        CleanHourlyData(records, raw)
+        Assert.True(ConflictChecksMain.FindHourlyConflicts(Nothing, mPlant.Plan, records, raw, mPlant.Root, Nothing, Nothing, conflicts))
+        Assert.Empty(conflicts.Select(Function(c) c.SourceLocation & " " & c.Desc))
+
+        ' SO2 above the full-scale range; the NOx add-on controls off one hour, not reported another.
+        Dim hour As Date = mQuarter.AddHours(10)
+        DirectCast(raw.ItemOrNothing(Key(BreezeHourlyParameterEnum.SO2_LBH)), IDPANumeric).SetVMC(hour, New TermiteDecimalMC(600D, MCFunctions.MCEnum.MC_Normal))
+        Dim status As IDPANumeric = DirectCast(raw.ItemOrNothing(Key(BreezeHourlyParameterEnum.Unit_NOxControlStatus)), IDPANumeric)
+        status.SetValue(hour.AddHours(1), New TermiteDecimal(0D))
+        status.SetValue(hour.AddHours(2), TermiteDecimal.Null)
+        Assert.True(ConflictChecksMain.FindHourlyConflicts(Nothing, mPlant.Plan, records, raw, mPlant.Root, Nothing, Nothing, conflicts))
+
+        Assert.Equal({"BCC-0113 " & hour.ToString("yyyyMMddHH"), "BCC-0482 " & hour.AddHours(1).ToString("yyyyMMddHH"), "BCC-0481 " & hour.AddHours(2).ToString("yyyyMMddHH")},
+                     conflicts.OrderBy(Function(c) c.TStamp).Select(Function(c) c.SourceLocation & " " & c.TStamp.ToString("yyyyMMddHH")).ToArray())
+        Dim outOfRange As OneConflict = conflicts.First()
+        Assert.Equal("1.SO2.LBH (600) is greater than the full-scale high range (500).", outOfRange.Desc)
+        Assert.Equal(ConflictSeverity.OnlineWarning, outOfRange.Severity)
+    End Sub
+
+    <Fact>
+    Public Sub OutOfControlHoursWithValidSO2DataAreSerious()
+        Dim records As New BreezeHourlyConfigDictionary
+        Dim calStatusRec As New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.So2Rate_LBPerHour_QualifierCalStatus_VMC22007), "FROMCALDATA")
+        records.Add(calStatusRec.ItemName, calStatusRec)
+        Dim raw As New DPADictionary
+        Dim opTime As New DPANumeric(Of TermiteDecimal)("test", mQuarter, Key(BreezeHourlyParameterEnum.UnitOperationHours_Hours_CalculatedQuality_UnitOpTime_VMC1001))
+        opTime.SetAllValues(New TermiteDecimal(1D))
+        Dim so2 As New DPANumeric(Of TermiteDecimalMC)("test", mQuarter, Key(BreezeHourlyParameterEnum.So2Rate_LBPerHour_CalculatedQuality_VMC22001))
+        so2.SetAllValues(New TermiteDecimalMC(100D, MCFunctions.MCEnum.MC_Normal))
+        ' The cal status text as the data import writes it: out of control after an expired cal in
+        ' a unit's first hours, after a failed cal, and a cal failing in the hour.
+        Dim calStatus As New DPA(Of String)("test", mQuarter, calStatusRec.ItemName)
+        calStatus.SetValue(mQuarter.AddHours(5), "OOC-expired-noSGP")
+        calStatus.SetValue(mQuarter.AddHours(6), "OOC-failed")
+        calStatus.SetValue(mQuarter.AddHours(7), "07:05-07:12 Fail")
+        For Each dpa As IDPA In {opTime, so2, calStatus}
+            raw.Add(dpa.Key, dpa)
+        Next
+        Dim conflicts As ConflictCollection = Nothing
+
+        Assert.True(ConflictChecksMain.FindHourlyConflicts(Nothing, mPlant.Plan, records, raw, mPlant.Root, Nothing, Nothing, conflicts))
+
+        Assert.Equal({"BCC-0225 05 Serious", "BCC-0234 05 Info", "BCC-0226 06 Serious", "BCC-0227 06 Info", "BCC-0222 07 OnlineWarning"},
+                     conflicts.Select(Function(c) c.SourceLocation & " " & c.TStamp.ToString("HH") & " " & c.Severity.ToString()).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' One daily cal of SO2 analyzer A01 in the host's data: online, zero then upscale injection
+    ''' (reference 400, measured as given), with its upscale cylinder.
+    ''' </summary>
+    Private Function DailyCal(ByVal id As Integer, ByVal day As Integer, ByVal upscaleMeasured As String, ByVal cylinderExpires As String) As String
+        Dim tstamp As String = String.Format("2020-02-{0:00}T08:", day)
+        Dim injection As Func(Of String, String, String, String) =
+            Function(level, gas, values) Row(level & "=1", level & ".AffectedPID=" & cSO2, level & ".CalibrationPID=" & cSO2,
+                level & ".ComponentID=A01", level & ".AnalyzerScale=HIGH", level & ".GasLevel=" & gas, level & ".OnlineStatus=ONLINE",
+                level & ".TStamp=" & tstamp & "00:00", level & ".InstrumentSpan=500", values)
+        Return Row("ID=" & id,
+            injection("Zero", "ZERO", Row("Zero.InjectionEndTime=" & tstamp & "05:00", "Zero.ReferenceValue=0", "Zero.MeasuredValue=2")),
+            injection("Upscale", "HIGH", Row("Upscale.InjectionEndTime=" & tstamp & "12:00", "Upscale.ReferenceValue=400", "Upscale.MeasuredValue=" & upscaleMeasured,
+                "Upscale.CylinderID=CC1234", "Upscale.CylinderVendorID=V1", "Upscale.GasTypeCode=SO2,BALN", "Upscale.CylinderExpirationDate=" & cylinderExpires)))
+    End Function
+
+    ''' <summary>
+    ''' The quarter's cals read from the host and checked in the order the emissions program runs
+    ''' the calibration checks.
+    ''' </summary>
+    Private Function FindCalConflicts() As CalConflictList
+        Dim config As New BreezeHourlyConfigDictionary
+        Dim calStatus As New BreezeHourlyConfigRecord("001234.1.SO2PPM.QACALSTATUSHIGHRANGE", "FROMCALDATA")
+        config.Add(calStatus.ItemName, calStatus)
+        Dim raw As New DPADictionary
+        For Each usp As String In {"1", "CS001"}
+            Dim opTime As New DPANumeric(Of TermiteDecimal)("test", mQuarter, HourlyParameterFunctions.AssembleItemName(1234, usp, BreezeHourlyParameterEnum.UnitOperatingTime))
+            opTime.SetAllValues(New TermiteDecimal(1D))
+            raw.Add(opTime.Key, opTime)
+        Next
+        Dim rawCalData As List(Of IDailyQAData)
+        Using di As DIWrapper = mPlant.OpenDI()
+            rawCalData = CalData.GetRawDailyQADataForQuarter(mPlant.Plan, di, config, mQuarter)
+        End Using
+        Dim mp As MonitoringPlan = mPlant.Plan
+        Dim calConflicts As New CalConflictList
+        Dim allOK As Boolean = True
+        allOK = allOK And CalibrationChecks.CIDCheck_Run(mp, Nothing, rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.DuplicateCheck_Run(rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.OnlineStatusCheck_Run(mp, mQuarter, rawCalData, raw, calConflicts)
+        allOK = allOK And CalibrationChecks.InstrumentSpanCheck_Run(mp, rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.ReferenceGasCheck_Run(mp, rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.GasLevelCheck_Run(mp, rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.MeasuredResponseCheck_Run(rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.FailedCalibrationCheck_Run(mp, rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.IncompleteCalibrationCheck_Run(rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.InjectionTimesCheck_Run(rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.CylinderIDCheck_Run(rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.CylinderVendorCheck_Run(rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.CylinderGasCodeCheck_Run(rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.CylinderExpirationCheck_Run(rawCalData, calConflicts)
+        allOK = allOK And CalibrationChecks.CylinderDuplicateCheck_Run(rawCalData, calConflicts)
+        Assert.True(allOK)
+        Assert.Equal(2, rawCalData.Count)
+        Return calConflicts
+    End Function
+
+    <Fact>
+    Public Sub CalibrationConflictsAreFoundInTheQuartersCals()
+        mPlant.WriteTable("params", Row("PID=" & cSO2, "Name=SO2 Cal", "Lists=75Cal"))
+        mPlant.WriteTable("dailyqa", DailyCal(1, 10, "405", "2022-01-01"), DailyCal(2, 11, "402", "2022-01-01"))
+        Dim conflicts As CalConflictList = FindCalConflicts()
+        Assert.Empty(conflicts.Select(Function(c) c.SourceLocation & " " & c.Desc))
+
+        ' The first cal's cylinder expired before it; the second one's upscale response is 40 off.
+        mPlant.WriteTable("dailyqa", DailyCal(1, 10, "405", "2020-02-09"), DailyCal(2, 11, "440", "2022-01-01"))
+        conflicts = FindCalConflicts()
+        ' The one cylinder now shows two expiration dates, which both cals are told of.
+        Assert.Equal({"BCC-0403 11", "BCC-0424 10", "BCC-0425 10", "BCC-0425 11"}, conflicts.Select(Function(c) c.SourceLocation & " " & c.TestSummary.SummaryTime.Day).ToArray())
+        Assert.Equal(CalAffectedEntry.UpscaleFail, Assert.Single(conflicts(0).AffectedEntries))
+        Assert.Equal(CalConflictSeverity.Warning, conflicts(1).Severity)
+    End Sub
+
+End Class
