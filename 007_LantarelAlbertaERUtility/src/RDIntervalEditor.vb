@@ -1075,6 +1075,7 @@ Public Class RDIntervalEditor
     End Sub
 
     Public Function SaveEdits() As Boolean Implements ControlInterfaces.IAEREditableControl.SaveEdits
-        Return False
+        ToolStripButton1_Click(Me, EventArgs.Empty)
+        Return Not HasUnsavedEdits
     End Function
 End Class

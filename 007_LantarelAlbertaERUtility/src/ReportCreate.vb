@@ -270,7 +270,7 @@ Public Class ReportCreate
 
     ''' <summary>
     ''' Builds records in a fixed order: HH header, SS station statuses, RD interval data with
-    ''' availability per detail, then the FT trailer. Returns True only when every record was added.
+    ''' availability per detail, then the EOF trailer. Returns True only when every record was added.
     ''' report is set to Nothing on failures that end the build, and the caller treats Nothing as
     ''' "no file".
     ''' </summary>
@@ -769,7 +769,7 @@ Public Class ReportCreate
 
             ' The trailer must be the last record added; it needs no fields set.
             Try
-                With report.AddNew(AERReportDefs.TransactionTypeEnum.FT)
+                With report.AddNew(AERReportDefs.TransactionTypeEnum.EOF)
                 End With
             Catch ex As Exception
                 Common.General.MessageRaising.RaiseMessage(Common.General.SeverityLevel.Critical, "AER-0024", ex.Message)

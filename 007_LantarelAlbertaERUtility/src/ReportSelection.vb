@@ -90,11 +90,11 @@ Public Class ReportSelection
         End If
     End Sub
 
-    Private Sub cmbApproval_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbApproval.TextChanged
+    Private Sub cmbApproval_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbApproval.SelectedIndexChanged
         RaiseEvent SelectionChanged(Me, New EventArgs())
     End Sub
 
-    Private Sub cmbMonth_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbMonth.TextChanged
+    Private Sub cmbMonth_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbMonth.SelectedIndexChanged
         RaiseEvent SelectionChanged(Me, New EventArgs())
     End Sub
 

@@ -74,4 +74,8 @@ Public Enum SeverityLevel
     UnusualEvent = TraceDeep1
     DataTrace = TraceDeep2
     Message = InfoOnly
+    ExtraTrace = TraceDeep1
+    Application = InfoOnly
+    Alert = SeriousError
+    [Exception] = [Error]
 End Enum

@@ -1,7 +1,7 @@
 using System;
 
 using Lantarel.C6.DBIL.F40;
-using Lantarel.C6.Messages.F40;
+using Lantarel.C6.Messages;
 
 using StringComparison = System.StringComparison;
 

@@ -50,7 +50,7 @@ internal class ZZCurrentHealthXmlMethods
     }
 
     // //
-    internal static void WriteOneItem(XmlWriter xmlwriter, string itemName, bool affectsSiteHealth, bool? isOk, string itemValue, int expirationTimeout)
+    internal static void WriteOneItem(XmlWriter xmlwriter, string itemName, bool affectsSiteHealth, bool? isOk, string itemValue = null, int expirationTimeout = 0)
     {
         // A null isOk maps to NA, so no ok attribute is written; true maps to "1" and false to
         // "0".

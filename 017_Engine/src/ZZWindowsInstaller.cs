@@ -1,5 +1,5 @@
 using System;
-using Lantarel.C6.Messages.F40;
+using Lantarel.C6.Messages;
 
 internal static class ZZWindowsInstaller
 {

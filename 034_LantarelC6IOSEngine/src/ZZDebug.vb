@@ -165,7 +165,7 @@ End Class
 ''' Copies station settings out of the COM INI reader once, in the constructor. After that the
 ''' object only exposes read-only copies of them.
 ''' </summary>
-Friend Class ZZIniFileWrapper
+Public Class ZZIniFileWrapper
     Public Sub New(dahsID As Integer)
         Me.New(dahsID, False, AppCategoryProcessorAffinity.NotApplicable, False)
     End Sub
@@ -252,6 +252,9 @@ Friend Class ZZIniFileWrapper
                 mAutoOutputEnabled = .AutoOutputEnabled
                 mHDREnabled = .HDREnabled
                 mExtraTraceMsgsEnabled = .ExtraTraceMsgsEnabled
+                ' The COM reader does not hold the redundancy entries: they are read from the same
+                ' section of the INI file it found.
+                ReadRedundancyEntries(.ActualCedarINI, "Dahs" & mDahsID)
 
             End With
 
@@ -438,6 +441,71 @@ Friend Class ZZIniFileWrapper
     Private mExtraTraceMsgsEnabled As Boolean
 
     Private mIniSuccessfullyLoaded As Boolean
+
+#Region "Redundant DAS"
+    ''' <summary>
+    ''' This DAHS's part in a redundant pair (INI entry RedundantDasRole); Standalone when the entry is
+    ''' missing or not one of these names.
+    ''' </summary>
+    Public Enum RedundantDasRoleOptions
+        Standalone = 0
+        Primary = 1
+        Secondary = 2
+    End Enum
+
+    Public ReadOnly Property RedundantDasRole As RedundantDasRoleOptions
+    Public ReadOnly Property RedundantDASSyncStagingEnabled As Boolean
+    Public ReadOnly Property RedundantDASSyncCompareEnabled As Boolean
+    Public ReadOnly Property RedundantDASSyncMergeEnabled As Boolean
+
+    Private Declare Auto Function GetPrivateProfileString Lib "kernel32" (ByVal lpSectionName As String, ByVal lpKeyName As String, ByVal lpDefault As String,
+        ByVal lpReturnedString As System.Text.StringBuilder, ByVal nSize As Int32, ByVal lpFileName As String) As Int32
+
+    Private Shared Function ReadIniEntry(iniFile As String, section As String, key As String) As String
+        Dim sbText As New System.Text.StringBuilder(New String(" "c, 255))
+        GetPrivateProfileString(section, key, "", sbText, sbText.Length, iniFile)
+        Return sbText.ToString.Trim
+    End Function
+
+    ''' <summary>
+    ''' The sync entries are on unless the INI turns them off, as its other flags: a number (0 is off)
+    ''' or "NO".
+    ''' </summary>
+    Private Shared Function ReadIniFlag(iniFile As String, section As String, key As String) As Boolean
+        Dim text As String = ReadIniEntry(iniFile, section, key)
+        If IsNumeric(text) Then Return CBool(text)
+        Return StrComp(text, "NO", CompareMethod.Text) <> 0
+    End Function
+
+    Private Sub ReadRedundancyEntries(iniFile As String, section As String)
+        Dim role As RedundantDasRoleOptions
+        If [Enum].TryParse(ReadIniEntry(iniFile, section, "RedundantDasRole"), True, role) AndAlso [Enum].IsDefined(GetType(RedundantDasRoleOptions), role) Then _RedundantDasRole = role
+        _RedundantDASSyncStagingEnabled = ReadIniFlag(iniFile, section, "RedundantDASSyncStagingEnabled")
+        _RedundantDASSyncCompareEnabled = ReadIniFlag(iniFile, section, "RedundantDASSyncCompareEnabled")
+        _RedundantDASSyncMergeEnabled = ReadIniFlag(iniFile, section, "RedundantDASSyncMergeEnabled")
+    End Sub
+
+    ''' <summary>
+    ''' One wrapper for each DAHS section of the INI file, in DAHS ID order; empty when the INI file
+    ''' cannot be read. The INI file is only read (readOnly). displayDahsLoadedMsg raises a message for
+    ''' each section loaded.
+    ''' </summary>
+    Public Shared Function LoadAllDefinedDahsEntries([readOnly] As Boolean, displayDahsLoadedMsg As Boolean) As IReadOnlyList(Of ZZIniFileWrapper)
+        Dim result As New List(Of ZZIniFileWrapper)
+        Dim activeXControl As Object = CreateObject("C5Strings.DahsIniMain")
+        If activeXControl.ReadCedarINI3(CInt(AppCategoryProcessorAffinity.NotApplicable), False, True) Then
+            For Each dahsEntry As Object In activeXControl.DahsEntries
+                Dim wrapper As New ZZIniFileWrapper(CInt(dahsEntry.DahsID))
+                If displayDahsLoadedMsg Then
+                    RaiseMessage(SeverityLevel.InfoOnly, "ZZ-0242", String.Format("Loaded DAHS {0}: SiteID '{1}', DahsComputerName '{2}', RedundantDasRole {3}",
+                                                                           wrapper.DahsID, wrapper.SiteID, wrapper.DahsComputerName, wrapper.RedundantDasRole))
+                End If
+                result.Add(wrapper)
+            Next
+        End If
+        Return result
+    End Function
+#End Region
 
 #Region "Process CPU affinity"
     ''' <summary>

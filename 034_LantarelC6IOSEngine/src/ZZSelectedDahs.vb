@@ -7,7 +7,7 @@ Imports Lantarel.C6.Clock
 ''' Snapshot of one site's settings. The constructor reads each value from the ini wrapper once, and
 ''' only UserName can change afterwards.
 ''' </summary>
-Friend Class ZZSelectedDahs
+Public Class ZZSelectedDahs
 
   ''' <summary>
   ''' This flag has no public property, so only derived classes can see whether the ini file loaded.
@@ -62,6 +62,14 @@ Friend Class ZZSelectedDahs
   End Sub
 
   ''' <summary>
+  ''' Throws when the INI file cannot be read or has no section for dahsID. The INI file is only read
+  ''' (readOnly); nothing here writes it.
+  ''' </summary>
+  Public Sub New(ByVal dahsID As Integer, ByVal [readOnly] As Boolean)
+    Me.New(New ZZIniFileWrapper(dahsID, False, ZZIniFileWrapper.AppCategoryProcessorAffinity.NotApplicable, True))
+  End Sub
+
+  ''' <summary>
   ''' Leaves the clock estimator as Nothing.
   ''' </summary>
   <System.Diagnostics.DebuggerStepThrough()>
@@ -98,6 +106,10 @@ Friend Class ZZSelectedDahs
     mAutoOutputEnabled = iniWrapper.AutoOutputEnabled
     mHDREnabled = iniWrapper.HDREnabled
     mExtraTraceMsgsEnabled = iniWrapper.ExtraTraceMsgsEnabled
+    RedundantDasRole = iniWrapper.RedundantDasRole
+    RedundantDASSyncStagingEnabled = iniWrapper.RedundantDASSyncStagingEnabled
+    RedundantDASSyncCompareEnabled = iniWrapper.RedundantDASSyncCompareEnabled
+    RedundantDASSyncMergeEnabled = iniWrapper.RedundantDASSyncMergeEnabled
     ' Only the UserName setter changes this. It stays Nothing for objects that never get a user.
     mUserName = Nothing
     ' May be Nothing, because the one-argument overloads pass Nothing.
@@ -225,6 +237,11 @@ Friend Class ZZSelectedDahs
       Return mExtraTraceMsgsEnabled
     End Get
   End Property
+
+  Public ReadOnly Property RedundantDasRole As ZZIniFileWrapper.RedundantDasRoleOptions
+  Public ReadOnly Property RedundantDASSyncStagingEnabled As Boolean
+  Public ReadOnly Property RedundantDASSyncCompareEnabled As Boolean
+  Public ReadOnly Property RedundantDASSyncMergeEnabled As Boolean
 
   ''' <summary>
   ''' The only writable member. Code reading it must handle Nothing.

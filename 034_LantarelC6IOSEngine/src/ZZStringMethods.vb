@@ -6,7 +6,7 @@ Imports System.Text
 ''' <summary>
 ''' Shared helpers only. The private constructor stops instances from being created.
 ''' </summary>
-Friend Class ZZStringMethods
+Public Class ZZStringMethods
 
   Private Sub New()
     'prevents accidental instantiation of object

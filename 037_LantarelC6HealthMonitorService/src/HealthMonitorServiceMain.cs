@@ -1,5 +1,5 @@
 using Lantarel.C6.HealthMonitor.Engine;
-using Lantarel.C6.Messages.F40;
+using Lantarel.C6.Messages;
 using System;
 using System.ComponentModel;
 using System.Diagnostics;

@@ -95,6 +95,15 @@ namespace Xceed.Grid
         public virtual void BeginEdit() { IsBeingEdited = true; }
         public virtual void EndEdit() { IsBeingEdited = false; Changed(); }
 
+        /// <summary>Raised before the row enters edit; cancelling keeps it out of edit.</summary>
+        public event CancelEventHandler BeginningEdit;
+        public event CancelEventHandler EndingEdit;
+        public event EventHandler EditEnded;
+
+        internal void OnBeginningEdit(CancelEventArgs e) => BeginningEdit?.Invoke(this, e);
+        internal void OnEndingEdit(object sender, CancelEventArgs e) => EndingEdit?.Invoke(sender, e);
+        internal void OnEditEnded(object sender) => EditEnded?.Invoke(sender, EventArgs.Empty);
+
         public override int GetFittedHeight(AutoHeightMode mode)
         {
             int height = DefaultHeight;
@@ -140,9 +149,6 @@ namespace Xceed.Grid
         /// <summary>None and RowHeight keep Height; other modes fit the row to its text.</summary>
         public AutoHeightMode AutoHeightMode { get; set; }
 
-        public event CancelEventHandler EndingEdit;
-        public event EventHandler EditEnded;
-
         internal object DataItem { get; set; }
         internal bool IsBound => DataItem != null && ParentGrid?.Binding != null;
         private DataRow Template => ParentGrid?.DataRowTemplate == this ? null : ParentGrid?.DataRowTemplate;
@@ -152,6 +158,9 @@ namespace Xceed.Grid
         public override void BeginEdit()
         {
             if (IsBeingEdited) return;
+            var e = new CancelEventArgs();
+            OnBeginningEdit(e);
+            if (e.Cancel) return;
             base.BeginEdit();
             (DataItem as IEditableObject)?.BeginEdit();
         }
@@ -164,8 +173,8 @@ namespace Xceed.Grid
         {
             if (!IsBeingEdited) return true;
             var e = new CancelEventArgs();
-            EndingEdit?.Invoke(this, e);
-            Template?.EndingEdit?.Invoke(this, e);
+            OnEndingEdit(this, e);
+            Template?.OnEndingEdit(this, e);
             if (e.Cancel) return false;
             base.EndEdit();
             if (DataItem is IEditableObject item)
@@ -174,8 +183,8 @@ namespace Xceed.Grid
                 try { item.EndEdit(); }
                 finally { ParentGrid?.Binding?.Resume(); }
             }
-            EditEnded?.Invoke(this, EventArgs.Empty);
-            Template?.EditEnded?.Invoke(this, EventArgs.Empty);
+            OnEditEnded(this);
+            Template?.OnEditEnded(this);
             return true;
         }
 

@@ -1,5 +1,5 @@
 using Lantarel.C6.DBIL.F40;
-using Lantarel.C6.Messages.F40;
+using Lantarel.C6.Messages;
 
 namespace Lantarel.C6.HealthMonitor.Engine
 {
@@ -137,9 +137,9 @@ namespace Lantarel.C6.HealthMonitor.Engine
         /// <summary>Indicates whether a database backup is currently in progress .</summary>
         internal bool IsDbBackupInProgress
         {
-            // True only within 9.5 minutes of the last seen backup and after at least 10 updates
-            // in a row without one (the long count is compared with 9.50).
-            get { return (System.Math.Abs(ActiveBackupTimestamp.Subtract(System.DateTime.Now).TotalMinutes) <= 9.50) && (InactiveBackupUpdateCounter > 9.50); }
+            // True within 9.5 minutes of the last seen backup, until 10 updates in a row have not
+            // seen one.
+            get { return (System.Math.Abs(ActiveBackupTimestamp.Subtract(System.DateTime.Now).TotalMinutes) <= 9.50) && (InactiveBackupUpdateCounter < 9.50); }
         }
 
         /// <summary>Alarm created if a database backup is in progress.</summary>

@@ -1,7 +1,7 @@
 using System;
 
 using Lantarel.C6.DBIL.F40;
-using Lantarel.C6.Messages.F40;
+using Lantarel.C6.Messages;
 
 namespace Lantarel.C6.HealthMonitor.Engine
 {
@@ -9,19 +9,19 @@ namespace Lantarel.C6.HealthMonitor.Engine
     internal class HMDelayedAlarm : IDisposable
     {
         // //
-        internal HMDelayedAlarm(string alarmDescription, DBILMain dbil, string siteID,
-            int initialDelaySeconds, int resetIntervalSeconds, string category, AlarmSeverityEnum severity, string alarmMsg
+        internal HMDelayedAlarm(string nameForMessages, DBILMain dbil, string siteID,
+            int initialDelay, int reRepeatDelay, string source, AlarmSeverityEnum severity, string alarmDesc
             )
         {
-            AlarmDescription = alarmDescription;  // fixed
+            AlarmDescription = nameForMessages;  // fixed
             this.DBIL = dbil;  // fixed
             this.SiteID = siteID;  // fixed
-            this.InitialDelaySeconds = initialDelaySeconds;  // fixed
-            this.ResetIntervalSeconds = resetIntervalSeconds; // fixed
-            this.Category = category;  // fixed
+            this.InitialDelaySeconds = initialDelay;  // fixed
+            this.ResetIntervalSeconds = reRepeatDelay; // fixed
+            this.Category = source;  // fixed
             this.Severity = severity;  // fixed
             // Not marked fixed: Update can replace the message while the condition is active.
-            this.AlarmMsg = alarmMsg;
+            this.AlarmMsg = alarmDesc;
 
             //
             AlarmConditionActiveStartTime = DateTime.MinValue;
