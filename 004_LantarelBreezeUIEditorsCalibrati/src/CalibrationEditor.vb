@@ -783,6 +783,12 @@ Friend Class CalibrationEditor
             CylinderID
             CylinderExpiration
             CylinderGasCode
+            Zero_InjectionTime
+            Upscale_InjectionTime
+            Zero_ReferenceValue = ZeroReference
+            Upscale_ReferenceValue = UpscaleReference
+            CylinderVendor = CylinderVender
+            CylinderGasTypeCode = CylinderGasCode
         End Enum
 
         Public Function ContainsEdit(ByVal key As CalEditField) As Boolean

@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 Option Infer On
 
-Friend Module ColorFunctions
+Public Module ColorFunctions
 
 	''' <summary>
 	''' The weights add up to 1, so the result stays within 0..255. Alpha is kept. Example: pure red

@@ -6,7 +6,7 @@ Option Infer On
 ''' Public fields, not constants: any code in the assembly can reassign them. They are computed
 ''' once, when the module is first used.
 ''' </summary>
-Friend Module CommonColors
+Public Module CommonColors
 
     ''' <summary>
     ''' Example: PaleGreen (152,251,152) lightened by 40% gives (193,253,193).

@@ -5,6 +5,7 @@ Imports System.Windows.Forms
 Imports System.ComponentModel
 Imports Lantarel.Breeze.ConflictCheck
 Imports Lantarel.Breeze.XmlMonPlan
+Imports Lantarel.Breeze.XmlQACert
 Imports Lantarel.Breeze.DataImport
 Imports Lantarel.Common.General
 Imports Lantarel.Breeze.UI.Editors.CalibrationData.EditorData.ColumnData
@@ -131,7 +132,7 @@ Partial Class EditorData
                             If xrow.Conflicts Is Nothing Then
                                 xrow.Conflicts = New CalConflictList
                             End If
-                            xrow.Conflicts.Add(xConflict)
+                            DirectCast(xrow.Conflicts, List(Of OneCalConflict)).Add(xConflict)
                         End If
                     End If
                 End If
@@ -217,7 +218,7 @@ Partial Class EditorData
                 For Each onecr As OneCalConflict In conflicts
                     If onecr.AffectedEntries.Contains(CalAffectedEntry.ZeroDuplicate) OrElse onecr.AffectedEntries.Contains(CalAffectedEntry.SpanDuplicate) Then
                         ' special conflict for the cals only
-                        miscConflicts.Add(onecr)
+                        DirectCast(miscConflicts, List(Of OneCalConflict)).Add(onecr)
                     End If
                     ' Either pass entry, good or bad, puts the warning icon in the pass cell.
                     If onecr.AffectedEntries.Contains(CalAffectedEntry.BadPass_3_1_2) OrElse onecr.AffectedEntries.Contains(CalAffectedEntry.Pass_3_1_2) Then

@@ -6,6 +6,7 @@ Imports Microsoft.VisualBasic
 Imports Xceed.Grid
 Imports System.Linq
 Imports Lantarel.Breeze.XmlMonPlan
+Imports CalData = Lantarel.Breeze.DataImport.CalData
 
 Partial Friend Class EditorData
     Inherits System.Windows.Forms.UserControl

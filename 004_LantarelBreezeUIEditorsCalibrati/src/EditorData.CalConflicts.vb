@@ -444,7 +444,7 @@ Partial Friend Class EditorData
 
                 If cc.DuplicateTests IsNot Nothing Then
                     Dim idx As Integer
-                    For Each crud As RawAccessDBDailyQAData In cc.DuplicateTests
+                    For Each crud As IDailyQAData In cc.DuplicateTests
                         If crud IsNot Nothing AndAlso calToGCIndexDict.ContainsKey(crud) Then
                             idx = calToGCIndexDict(crud)
                             If Not indexesToSelect.Contains(idx) Then indexesToSelect.Add(idx)

@@ -1,7 +1,7 @@
 Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Breeze.DataImport
 Imports Lantarel.Breeze.ConflictCheck
-Imports Lantarel.Breeze.UI.CalibrationEditor.CalibrationFieldEdits
+Imports Lantarel.Breeze.UI.Editors.CalibrationData.CalibrationEditor.CalibrationFieldEdits
 Imports Lantarel.Common.CedarAxBridge
 Imports Lantarel.Common.General
 
@@ -12,6 +12,9 @@ Partial Class EditorData
     '=============================== Global Data ========================================
 
     'Caches the monitoring plan associated with this set of calibrations.
+
+    ' Set once the user asks not to be told again why a cell can't be edited.
+    Private CalBailOut As Boolean = False
 
 #Region " Row Selection Combobox "
 #End Region

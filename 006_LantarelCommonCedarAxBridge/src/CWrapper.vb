@@ -341,6 +341,8 @@ Public Enum COMWrapperVersion
     eDIWrapperv2_0 = Cedar5Wrapper
     RG3 = Cedar5Wrapper
     CedarAxBridge20 = Cedar5Wrapper
+    Access2000_XP_Version = Cedar4Wrapper
+    Access2007_AccDB_Version = Cedar5Wrapper
 End Enum
 
 #End Region

@@ -31,7 +31,7 @@ Module BiasFactorCheck
                     Case BreezeHourlyParameterEnum.O2Bias, BreezeHourlyParameterEnum.Co2bias, BreezeHourlyParameterEnum.AdjO2H, BreezeHourlyParameterEnum.AdjCo2h
 
                         ' Need corresponding op-time item.
-                        Dim opTimeKey As String = HourlyParameterFunctions.AssembleItemName(biasBreezeRec.ORIS, biasBreezeRec.UnitStackPipeID, BreezeHourlyParameterEnum.OpTime, Nothing)
+                        Dim opTimeKey As String = HourlyParameterFunctions.AssembleItemName(biasBreezeRec.ORIS, biasBreezeRec.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)
                         ' The op-time DPA is reused across records and reloaded only when the
                         ' unit key changes. If a lookup fails it stays Nothing, so the next
                         ' record tries the lookup again.

@@ -30,4 +30,23 @@ Public Enum CalAffectedEntry
     UpscaleCylID
     UpscaleCylExpiration
     UpscaleCylGasType
+    Analyte = General
+    USP_ID = ZeroCID
+    BAD_USP_ID = UpscaleCID
+    SpanValue = ZeroSpan
+    DefaultHighRange = UpscaleSpan
+    Pass_3_1_2 = ZeroFail
+    BadPass_3_1_2 = UpscaleFail
+    OnlineOffline = ZeroOnline
+    BadOnlineOffline = UpscaleOnline
+    ZeroMeasurement = ZeroMeasured
+    ZeroTime = ZeroInjTime
+    SpanMeasurement = UpscaleMeasured
+    SpanReference = UpscaleReference
+    SpanDuplicate = UpscaleDuplicate
+    SpanTime = UpscaleInjTime
+    SpanCylinderID = UpscaleCylID
+    SpanCylinderVendor = UpscaleCylVendor
+    SpanCylinderGasType = UpscaleCylGasType
+    GasExpiration = UpscaleCylExpiration
 End Enum

@@ -156,7 +156,7 @@ Public Module CalibrationChecks
 
             ' When a unit's operating-time series is missing or not numeric, the unit is left out
             ' of opTimeDict. Every QA record for that unit then raises BCC-0351 below.
-            Dim key As String = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.UnitOperatingTime, Nothing)
+            Dim key As String = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.Unit_Time, Nothing)
             If rawHourlyData.ContainsKey(key) AndAlso Not rawHourlyData.ItemOrNothing(key) Is Nothing Then
                 Dim valueSet As IDPANumeric = TryCast(rawHourlyData(key), IDPANumeric)
                 If valueSet Is Nothing Then

@@ -64,7 +64,7 @@ Public Class LKAnalyzerCheck
             ' Note - FlowUnit parameters don't have corresponding analyzer time DPAs
             Dim keyForOpTime As String = HourlyParameterFunctions.AssembleItemName( _
                                     breezeRec.ORIS, breezeRec.UnitStackPipeID, _
-                                    BreezeHourlyParameterEnum.OpTime_hr, Nothing)
+                                    BreezeHourlyParameterEnum.Unit_Time, Nothing)
             ' Find the op time DPA if necessary
             If dpaOpTime Is Nothing OrElse dpaOpTime.Key <> keyForOpTime Then
                 dpaOpTime = TryCast(rawHourlyData.ItemOrNothing(keyForOpTime), IDPANumeric)

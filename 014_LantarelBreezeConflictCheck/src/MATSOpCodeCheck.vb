@@ -40,7 +40,7 @@ Module MATSOpCodeCheck
             AndAlso br.CanLoadDPAForQuarter = True Then
 
                 Dim ok2 As Boolean = True
-                uopTimeKey = HourlyParameterFunctions.AssembleItemName(br.ORIS, br.UnitStackPipeID, BreezeHourlyParameterEnum.UnitOperatingTime, Nothing)
+                uopTimeKey = HourlyParameterFunctions.AssembleItemName(br.ORIS, br.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)
                 uopCodeKey = HourlyParameterFunctions.AssembleItemName(br.ORIS, br.UnitStackPipeID, BreezeHourlyParameterEnum.UnitOperatingCode, Nothing)
                 ' TryCast also gives Nothing when the item is not IDPANumeric, so that case is
                 ' reported below as missing data too.

@@ -81,7 +81,7 @@ Module MCAndOutOfRangeCheck
                         Dim isGoodToGo As Boolean = True
 
                         'Get the op-time DPA. Keep track of the last one so we can speed things up if there are a lot of these DPAs
-                        Dim opTimeItemName As String = HourlyParameterFunctions.AssembleItemName(breezeRecordMain.ORIS, breezeRecordMain.UnitStackPipeID, BreezeHourlyParameterEnum.UNIT_OP_TIME, Nothing)
+                        Dim opTimeItemName As String = HourlyParameterFunctions.AssembleItemName(breezeRecordMain.ORIS, breezeRecordMain.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)
                         ' The cached op-time DPA is reused only while consecutive records share
                         ' the same unit op-time key, so the saving depends on the enumeration
                         ' order of breezeRecords. After a failed lookup the cache is Nothing, so

@@ -72,7 +72,7 @@ Module MIDandCIDCheck
                     ' The op-time key is built from the record's own plant and unit, so records of
                     ' different units read different op-time series.
                     Dim currentOpTimeValue As String = HourlyParameterFunctions.AssembleItemName( _
-                        brChdc.ORIS, brChdc.UnitStackPipeID, BreezeHourlyParameterEnum.OperatingTime, Nothing)
+                        brChdc.ORIS, brChdc.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)
 
                     ' 38863 - I noticed we were using a little too much memory.  There's no need to
                     '   load up the optime DPA for every record, one DPA will do.

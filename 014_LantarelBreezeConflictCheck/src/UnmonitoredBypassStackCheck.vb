@@ -33,7 +33,7 @@ Friend Class UnmonitoredBypassStackCheck
           ' Do not bother if this is the same pipe as last time
 
           ' Requirement: 1 of 2: Gather UnitOpTime DPA from the hourly records
-          Dim dpaKey = HourlyParameterFunctions.AssembleItemName(record.ORIS, record.UnitStackPipeID, BreezeHourlyParameterEnum.OperatingTime_PercentLoad, Nothing)
+          Dim dpaKey = HourlyParameterFunctions.AssembleItemName(record.ORIS, record.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)
           ' Reuses the op-time DPA while consecutive status records share a unit, stack or pipe. A
           ' failed lookup leaves it Nothing, so the next record tries again.
           If dpaEligibleOpTime Is Nothing OrElse Not dpaEligibleOpTime.Key = dpaKey Then

@@ -163,6 +163,10 @@ Namespace Lantarel.Common.General
             LikeKindAnalyzersNV = MC_200PctValueHistData
             GoodStartupShutdown = MC_Substitute_Other
             StartupShutdownGOOD23F = MC_DownHistData
+            Invalid = MC_LowestPriorityInvalid
+            Valid_Section = MC_LowestPriorityGood
+            Down_Section = MC_LowestPriorityDown
+            Invalid_Section = MC_LowestPriorityInvalid
         End Enum
 
         ''' <summary>

@@ -59,6 +59,9 @@ Namespace Lantarel.Common.General
             ShutdownSequence = PC_Other90
             AutoCalTransitionToNOx = PC_Other91
             None = PC_ProcessDown
+            NormalOperation = PC_Normal
+            OutOfService = PC_Startup
+            Inside_OOS_Operation = PC_Shutdown
         End Enum
 
         Private Const cPriorityForNonexistentPC As Integer = 299

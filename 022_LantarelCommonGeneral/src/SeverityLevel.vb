@@ -72,6 +72,7 @@ Namespace Lantarel.Common.General
         InfoWarning = Warning
         FYI = InfoOnly
         Benign = InfoOnly
+        Major = [Error]
     End Enum
 
 End Namespace

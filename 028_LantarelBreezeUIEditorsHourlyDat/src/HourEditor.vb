@@ -150,7 +150,7 @@ Friend Class HourEditor
                 prevUSPPCID = configRec.UnitStackPipeID
                 prevFuelType = configRec.FuelType
             End If
-            If addSeparatorRow Then AddSeparatorRow(rp, mergedHdrCells)
+            If addSeparatorRow Then Me.AddSeparatorRow(rp, mergedHdrCells)
 
             ' Displayed values come from the first affected timestamp only.
             AddRow(rp, rp, unsavedEdits, affectedTStamps(0), True)
@@ -245,7 +245,7 @@ Friend Class HourEditor
         If Not alsoAddUnderlyingPIDs Then paramName = "     " & paramName
         If rp.IsVisibleInMainGrid Then
             Dim configRec As BreezeHourlyConfigRecord = CType(rp.ValueColumn.Tag, ColumnTag).ConfigRec
-            paramName &= configRec.UserFriendlyItemName(mMonPlan, GetLastDateTimeInQuarter(mFirstDateInQuarter))
+            paramName &= configRec.UserFriendlyItemName
         Else
             Dim unitID As Integer = GetPIDPart(rp.PID, PIDPartEnum.UnitID)
             Dim visibleUnitID As Integer = GetPIDPart(visibleRP.PID, PIDPartEnum.UnitID)

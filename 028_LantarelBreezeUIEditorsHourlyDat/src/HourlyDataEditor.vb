@@ -4,6 +4,7 @@ Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Breeze.DataImport
 Imports Lantarel.Breeze.General
 Imports Lantarel.Common.General
+Imports CalData = Lantarel.Breeze.DataImport.CalData
 
 Namespace Lantarel.Breeze.UI.Editors.HourlyData
 Partial Public Class HourlyDataEditor

@@ -123,7 +123,7 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 
                         Dim normals As New List(Of Integer)
                         For Each ie As PCFunctions.PCEnum In [Enum].GetValues(GetType(PCFunctions.PCEnum))
-                            If ie <> PCFunctions.PCEnum.BLANK Then
+                            If PCFunctions.IsProcessCode(ie) Then
                                 ' Enum.GetValues returns every member, including aliases that
                                 ' share a value, so Contains keeps each numeric code once. Codes
                                 ' in the startup or shutdown lists are left out, so each code
@@ -170,7 +170,7 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
                     Case GridPCGrouping.Permit
                         Dim pcs As New List(Of PCFunctions.PCEnum)
                         For Each ie As PCFunctions.PCEnum In [Enum].GetValues(GetType(PCFunctions.PCEnum))
-                            If ie <> PCFunctions.PCEnum.BLANK Then
+                            If PCFunctions.IsProcessCode(ie) Then
                                 ' Aliased enum members share a value, and this check keeps each
                                 ' code to a single item.
                                 If Not pcs.Contains(ie) Then

@@ -71,6 +71,8 @@ namespace Xceed.Grid
         public CellViewerManager CellViewerManager { get; set; }
 
         public bool IsBeingEdited => GridControl != null && GridControl.EditingCell == this;
+        /// <summary>The cell's area in its grid's client coordinates.</summary>
+        public Rectangle GetDisplayRectangle() => GridControl == null ? Rectangle.Empty : GridControl.GetCellBounds(this);
         public bool IsCurrent => GridControl != null && GridControl.CurrentCell == this;
 
         /// <summary>Opens the cell's editor. Returns False when the cell can't be edited or an

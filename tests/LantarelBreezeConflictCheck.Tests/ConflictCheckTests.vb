@@ -35,7 +35,7 @@ Public Class ConflictCheckTests
                                                     New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.Unit_NOxControlStatus), "1-405-2-00-03")}
             records.Add(rec.ItemName, rec)
         Next
-        For Each param As BreezeHourlyParameterEnum In {BreezeHourlyParameterEnum.Unit_Time, BreezeHourlyParameterEnum.UNIT_OP_TIME, BreezeHourlyParameterEnum.Unit_NOxControlStatus}
+        For Each param As BreezeHourlyParameterEnum In {BreezeHourlyParameterEnum.Unit_Time, BreezeHourlyParameterEnum.Unit_NOxControlStatus}
             Dim dpa As New DPANumeric(Of TermiteDecimal)("test", mQuarter, Key(param))
             dpa.SetAllValues(New TermiteDecimal(1D))
             raw.Add(dpa.Key, dpa)
@@ -121,7 +121,7 @@ Public Class ConflictCheckTests
         config.Add(calStatus.ItemName, calStatus)
         Dim raw As New DPADictionary
         For Each usp As String In {"1", "CS001"}
-            Dim opTime As New DPANumeric(Of TermiteDecimal)("test", mQuarter, HourlyParameterFunctions.AssembleItemName(1234, usp, BreezeHourlyParameterEnum.UnitOperatingTime))
+            Dim opTime As New DPANumeric(Of TermiteDecimal)("test", mQuarter, HourlyParameterFunctions.AssembleItemName(1234, usp, BreezeHourlyParameterEnum.Unit_Time))
             opTime.SetAllValues(New TermiteDecimal(1D))
             raw.Add(opTime.Key, opTime)
         Next

@@ -28,6 +28,7 @@ Namespace Lantarel.Breeze.DataImport
         CTOUT = 5050 'monitoring plan fields using CT chain schema
         VerbatimPassThruNoDefaultForDryBasisFactors = 5051 ' caller spelling: the record's data source text names it
         cInputLoadNonLoadBased = 5052 ' caller spelling: the record's data source text names it
+        USPOpSuccessCountContingent = 5053 ' caller spelling (028's ColumnTag): the record's data source text names it
     End Enum
     Public Enum DataSourceTypeEnum As Integer
         Unknown = 0
@@ -47,6 +48,7 @@ Namespace Lantarel.Breeze.DataImport
         Gaps = PID
         Operating = PID
         cMATS = 8 ' a MATS (LME) source; no data source text gives it
+        DIValue = Constant ' caller spelling (028's ColumnTag)
     End Enum
 
 End Namespace

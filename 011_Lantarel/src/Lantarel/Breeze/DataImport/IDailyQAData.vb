@@ -56,6 +56,8 @@ Namespace Lantarel.Breeze.DataImport
             Zero = 1
             Upscale = 2
             InterferenceZero = Zero
+            ZeroLevel = Zero
+            SpanLevel = Upscale
         End Enum
 
         ''' <summary>

@@ -91,6 +91,18 @@ Partial Public Class CalData
         End Property
 
         ''' <summary>
+        ''' The Calibration table's record ID of the level's injection (004 updates and deletes by
+        ''' it); Nothing without a record.
+        ''' </summary>
+        Public ReadOnly Property Injection_RecordID(ByVal injLvl As IDailyQAData.InjectionLevelEnum) As Integer?
+            Get
+                Dim rec As CalRecord = FindInjectionRecord(injLvl)
+                If rec Is Nothing Then Return Nothing
+                Return rec.RecordID
+            End Get
+        End Property
+
+        ''' <summary>
         ''' Reads the record of the level; a missing record reads as Nothing (or False) and a
         ''' write to it is dropped with a warning.
         ''' </summary>
