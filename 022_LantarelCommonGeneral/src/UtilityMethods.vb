@@ -9,9 +9,9 @@ Namespace Lantarel.Common.General
         ''' <remarks>If app for file cannot be found, shows windows dialog</remarks>
         Public Shared Function OpenFileWithApp(ByVal filename As String, Optional ByVal hwnd As Integer = 0) As Boolean
             Dim iRetVal As Integer
-            ' A null operation makes ShellExecute use the file's default action, which opens it in
-            ' its associated application.
-            iRetVal = APIShellExecute(hwnd, vbNullString, filename, vbNullString, vbNullString, vbNormalFocus)
+            ' An empty operation makes ShellExecute use the file's default action, which opens it in
+            ' its associated application. Empty rather than null strings: Mono cannot pass a null by reference.
+            iRetVal = APIShellExecute(hwnd, "", filename, "", "", vbNormalFocus)
             ' Return values below 32 are ShellExecute error codes.
             Return (iRetVal >= 32)
         End Function
