@@ -158,13 +158,13 @@ Public Class Main
 
         Select Case CalendarRoutines.GetQuarterNumber(InputOptions.FirstDateInQuarter)
             Case 1
-                mEmissionsData.Quarter = QuarterType.Quarter1
+                mEmissionsData.Quarter = XmlEmissions.QuarterType.Quarter1
             Case 2
-                mEmissionsData.Quarter = QuarterType.Quarter2
+                mEmissionsData.Quarter = XmlEmissions.QuarterType.Quarter2
             Case 3
-                mEmissionsData.Quarter = QuarterType.Quarter3
+                mEmissionsData.Quarter = XmlEmissions.QuarterType.Quarter3
             Case 4
-                mEmissionsData.Quarter = QuarterType.Quarter4
+                mEmissionsData.Quarter = XmlEmissions.QuarterType.Quarter4
         End Select
 
         mEmissionsData.Version_ = Emissions.EmissionsSchemaVersionType_.version_3_0
@@ -503,7 +503,7 @@ Public Class Main
             ' Severity Error_ counts as serious and Warning as non-serious. Any other severity is
             ' neither counted nor reported.
             For Each conflict As OneCalConflict In calConflicts
-                If conflict.Severity = CalConflictSeverity.Error_ Then
+                If conflict.Severity = CalConflictSeverity.Serious Then
                     seriousConflictCount += 1
                     totalConflictCount += 1
 
@@ -616,7 +616,7 @@ Public Class Main
                     ' in the log.
                     RaiseMessage(SeverityLevel.Error_, conflict.SourceLocation, String.Format("{0,-13}  {1} [{2}]", conflict.TStampString(), conflict.Desc, "BEM-0060"))
                 End If
-            ElseIf (conflict.Severity = ConflictSeverity.UnverifiedData) OrElse (conflict.Severity = ConflictSeverity.Warning) Then
+            ElseIf (conflict.Severity = ConflictSeverity.OfflineWarning) OrElse (conflict.Severity = ConflictSeverity.OnlineWarning) Then
                 totalConflictCount += 1
                 If raiseMsgsForWarningConflicts Then
                     RaiseMessage(SeverityLevel.Warning, conflict.SourceLocation, String.Format("{0,-13}  {1} [{2}]", conflict.TStampString(), conflict.Desc, "BEM-0061"))
@@ -1321,7 +1321,7 @@ Public Class Main
     Private Function GetKeysForOnlineIndicatorDPAs1(ByVal dpaDict As DPADictionary, ByVal keyPrefixToIgnore As String) As IList(Of String)
         Dim keys As New List(Of String)
         For Each t As IDPA In dpaDict.Values
-            If HourlyParameterFunctions.ParseItemName(Replace(t.Key, keyPrefixToIgnore, "")) = HourlyParameterEnum.Cdas_Online Then
+            If HourlyParameterFunctions.ParseItemName(Replace(t.Key, keyPrefixToIgnore, "")) = BreezeHourlyParameterEnum.Unit_Time Then
                 keys.Add(t.Key)
             End If
         Next

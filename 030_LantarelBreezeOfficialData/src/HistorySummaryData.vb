@@ -157,6 +157,8 @@ Namespace Lantarel.Breeze.OfficialData
     Gas_FlowRateMax
     Gas_HIRate
     Gas_Time
+    NOxRate_ValueRawWithMC
+    NOxRate_AppEMER
 
   End Enum
 

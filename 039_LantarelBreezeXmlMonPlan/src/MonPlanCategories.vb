@@ -38,17 +38,6 @@ Public Enum FormulaCategory
     PMRateUsingO2Dry
     PMRateUsingO2Wet
     ' Further caller spellings; the queries treat them as matching nothing.
-    FC_WET_WO_UBIASED_OXYGEN
-    FD_WET_WO_UBIASED_OXYGEN
-    Fc_CO2
-    Fc_NOx
-    Fc_SO2
-    Fd_CO2
-    Fd_NOx
-    Fd_O2
-    Fd_SO2
-    O2DryHIR
-    UnitHIR
     ' Caller spellings of the members above.
     CO2MassFromF2 = CO2MassUsingF2
     CO2MassFromF11 = CO2MassUsingF11
@@ -58,6 +47,17 @@ Public Enum FormulaCategory
     FCfactor = AnyFormulaUsingFcFactor
     FDfactor = AnyFormulaUsingFdFactor
     FW_WET = AnyFormulaUsingFwFactor
+    Fc_CO2 = AnyFormulaUsingFcFactor
+    Fc_NOx = AnyFormulaUsingFcFactor
+    Fc_SO2 = AnyFormulaUsingFcFactor
+    Fd_CO2 = AnyFormulaUsingFdFactor
+    Fd_NOx = AnyFormulaUsingFdFactor
+    Fd_O2 = AnyFormulaUsingFdFactor
+    Fd_SO2 = AnyFormulaUsingFdFactor
+    FD_WET_WO_UBIASED_OXYGEN = AnyFormulaUsingFdFactor
+    FC_WET_WO_UBIASED_OXYGEN = AnyFormulaUsingFcFactor
+    UnitHIR = HeatInputUsingCO2
+    O2DryHIR = HeatInputUsingO2Dry
 End Enum
 
 '''<remarks/>
@@ -110,8 +110,6 @@ Public Enum MonMethodCategory
     CEMCO2
     CEMMoisture_MeasuredValue
     CEMS
-    CO2Mass
-    DHV
     EqP19
     Est_AppendixD_SO2
     Est_gasline
@@ -123,27 +121,18 @@ Public Enum MonMethodCategory
     F5_DilCEM
     F5_DiluentProxy
     F5_SpecialProceduresMode
-    FFacHIHODeriv_AppendixD
-    FFacHIStackEmissRateDeriv_BypassApproach
-    Flow
-    FlowDCS
     FUEL_FLOW
     FuelFlowAD
     FuelFlowAppD
     FuelFlowDefaultGasOil
     FuelFlowFCM
-    FuelFlowID
     FuelFlowLTFF
     FuelFlowMeasGas
     FuelFlowMeasOil
     FuelFlowMFM
     FuelFlowVFM
-    FuelSpecificNOxMERForUnmonitoredStack
     GasHeatInput
     GasOilAdjust
-    GasRate
-    HEAT
-    HeatInput
     HourlyFuelFlow
     HourlyHeatInputRate_HIT
     HourlyOilFlow
@@ -152,12 +141,8 @@ Public Enum MonMethodCategory
     LMEAppE
     LMEAppEEndOfPipe
     LMEImplicitReporting_SO2ppm_Flow
-    LTFF_APPENDIX_D
     MassFlowRate
-    MEASURED_HOURLY
-    MEASURED_HOURLY_NO_FLOW
     MethodEmployed
-    MHV
     MODC08
     MODC09
     MODC11
@@ -172,59 +157,74 @@ Public Enum MonMethodCategory
     MoistureFromDefaults
     MoistureMeas
     MonitoringMATSSUSDFlag
-    NO_APPENDIX_E_9_4
-    NO_APPENDIX_E_9_5
     NOx_PBA
     NOX_RATE
     NOx_UMB
-    NOxConc
     NOxConcAndEquationsOr_NOxFlowAndFuelFlow
-    NOxConcentration
-    NOxEmissionRate
-    NOxMass
-    NOxMassRate
-    NOxMERForUnmonitoredStack
-    NOxRATE
-    NOxRateAE
-    NOxRateWithUnmonitoredBypass
     OP_BINS
-    OP_RATE_CEMS
-    Part75HIT
     PercentMonitorAvailability
     PMF_PMR
-    RateAppendixE
-    SO2
-    SO2_EmissionsUsingF1andFlow
-    SO2_EmissionsUsingF23andFlow
-    SO2_EmissionsUsingF2andFlow
     SO2_F_Equation
-    SO2_MANUAL_Methods
     SO2_Rate
-    SO2_SORBTRAP_Methods
-    SO2Conc
-    SO2ConcCEM
     SO2ConcOnly
     SO2LTom7
-    SO2Mass
-    SO2PmassRateMEC
-    SO2PmassRateMEC_AND_SO2PmassRateCEM
     SO2PmassRateMEC_Annual
-    SO2ppm_AND_CO2percent_AND_Flow_F1
-    SO2ppm_AND_CO2percent_AND_Flow_MeasF2
-    SO2R
-    SO2RateF23
-    SO2RTom
     StackCorr2StdMET
     StackFlowAndH2OValue
-    StackFlowHourly
     StackFlowMoistureO2
     SulfurDioxide
-    TotalNOx
-    TotalNOx_AE
-    UnitStackPipeHIRate
     ' Caller spellings of the members above.
     NOxMassRATO = NOxMass_CEM
     FlowRATO = Flow_CEM
+    Flow = Flow_CEM
+    StackFlowHourly = Flow_CEM
+    SO2 = SO2_any
+    SO2Mass = SO2_any
+    SO2Conc = SO2_CEM
+    SO2ConcCEM = SO2_CEM
+    SO2RateF23 = SO2_CEMF23
+    SO2_EmissionsUsingF1andFlow = SO2_CEM
+    SO2_EmissionsUsingF2andFlow = SO2_CEMF23
+    SO2_EmissionsUsingF23andFlow = SO2_F23
+    NOxEmissionRate = NOxRate_CEM
+    TotalNOx = NOxRate_CEM
+    NOxRATE = NOxRate_any
+    TotalNOx_AE = NOxRate_AE
+    NOxRateAE = NOxRate_AE
+    RateAppendixE = NOxRate_AE
+    NOxConcentration = NOxMass_CEM
+    NOxMass = NOxMass_any
+    NOxMassRate = NOxMass_any
+    NOxConc = NOxMass_CEM
+    CO2Mass = CO2_any
+    MHV = CO2_CEM
+    DHV = CO2_any
+    HEAT = HI_any
+    HeatInput = HI_any
+    UnitStackPipeHIRate = HI_any
+    Part75HIT = HI_CEM
+    SO2ppm_AND_CO2percent_AND_Flow_F1 = SO2_CEM
+    SO2ppm_AND_CO2percent_AND_Flow_MeasF2 = SO2_CEM
+    SO2PmassRateMEC = SO2_CEMF23
+    SO2PmassRateMEC_AND_SO2PmassRateCEM = SO2_CEMF23
+    SO2_MANUAL_Methods = SO2BypassData_MPC
+    SO2_SORBTRAP_Methods = SO2BypassData_MPCFuelSpecific
+    NOxRateWithUnmonitoredBypass = NOxBypassData_MER
+    NOxMERForUnmonitoredStack = NOxBypassData_MER
+    FuelSpecificNOxMERForUnmonitoredStack = NOxBypassData_MERFuelSpecific
+    SO2R = SO2_CEM
+    SO2RTom = SO2_CEMF23
+    NO_APPENDIX_E_9_4 = SO2BypassData_MPC
+    OP_RATE_CEMS = SO2BypassData_MPCFuelSpecific
+    NO_APPENDIX_E_9_5 = NOxBypassData_MER
+    MEASURED_HOURLY = NOxBypassData_MERFuelSpecific
+    MEASURED_HOURLY_NO_FLOW = NOxBypassData_MPC
+    LTFF_APPENDIX_D = NOxBypassData_MPCFuelSpecific
+    GasRate = NOxRate_CEM
+    FlowDCS = CO2_CEM
+    FuelFlowID = CO2_AD
+    FFacHIHODeriv_AppendixD = HI_CEM
+    FFacHIStackEmissRateDeriv_BypassApproach = HI_any
 End Enum
 
 '''<remarks/>

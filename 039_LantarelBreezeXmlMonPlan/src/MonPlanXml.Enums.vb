@@ -277,6 +277,8 @@ Public Enum EquationCodeType
     <System.Xml.Serialization.XmlEnumAttribute("S-2")> S2
     <System.Xml.Serialization.XmlEnumAttribute("S-3")> S3
     <System.Xml.Serialization.XmlEnumAttribute("S-4")> S4
+    <System.Xml.Serialization.XmlEnumAttribute("D-12")> D12
+    <System.Xml.Serialization.XmlEnumAttribute("D-15A")> D15A
     ' Caller spellings with no code of their own above.
     F4_CO2
     F5_CO2
@@ -776,20 +778,6 @@ Public Enum SubstituteDataCodeType
     OZN75
     REV75
     SPTS
-    ' Caller spellings with no code of their own above.
-    AV
-    CEM
-    F21
-    F23
-    F3
-    MS
-    SO2
-    MDS_75_GroupA_Rev2
-    Standard75PercentPlusSpanCheck
-    STANDARD75ROUTINES
-    NotLoadBasedMissDataProcSec2_4_2_3_AndApprovedBinsAlt_5
-    NotLoadBasedMissDataProcSec2_4_2_4
-    StdMissDataRtnMsgSftwr_8
     ' Caller spellings of the members above.
     Blank = novalue
     NULL = novalue
@@ -799,6 +787,19 @@ Public Enum SubstituteDataCodeType
     undefined = novalue
     Unknown = novalue
     Standard_75 = SPTS
+    AV = FSP75
+    CEM = SPTS
+    F21 = NLB
+    F23 = FSP75
+    F3 = FSP75C
+    MS = SPTS
+    SO2 = SPTS
+    MDS_75_GroupA_Rev2 = SPTS
+    Standard75PercentPlusSpanCheck = SPTS
+    STANDARD75ROUTINES = SPTS
+    NotLoadBasedMissDataProcSec2_4_2_3_AndApprovedBinsAlt_5 = NLBOP
+    NotLoadBasedMissDataProcSec2_4_2_4 = NLB
+    StdMissDataRtnMsgSftwr_8 = SPTS
 End Enum
 
 '''<remarks/>

@@ -48,12 +48,12 @@ Public Class AppendixDCommon
       ' If the MDP start falls after the period, no hour may carry op time. If it falls inside the
       ' period, only the hours before it are zeroed.
       If earliestMDPStart > .EndDate Then
-        .SetAllValues(0)
+        .SetAllValues(0, False)
       ElseIf earliestMDPStart > .BeginDate Then
         ' Ends one hour before the MDP start, so the MDP start hour keeps its op time. For
         ' example, with a period starting Jan 1 00:00 and an MDP start of Feb 1 00:00, hours
         ' through Jan 31 23:00 are zeroed.
-        .SetValues(.BeginDate, earliestMDPStart.AddHours(-1), 0)
+        .SetValues(.BeginDate, earliestMDPStart.AddHours(-1), 0, False)
       End If
     End With
 
@@ -276,9 +276,9 @@ Public Class AppendixDCommon
     reportFuelFlowCodeDPA = New DPANumeric(Of Integer)("BEM-0127", reportFuelTimeDPA.BeginDate, reportFuelFlowCodeKey)
     ' Every hour starts at code 0. For ignition fuel without a monitoring system, every hour,
     ' burned or not, becomes code 6.
-    reportFuelFlowCodeDPA.SetAllValues(SODVolumetricCodeType.None_Code0)
+    reportFuelFlowCodeDPA.SetAllValues(SODVolumetricCodeType.None_Code0, False)
     If isIgnitionFuelWithoutMonSystem Then
-      reportFuelFlowCodeDPA.SetAllValues(SODVolumetricCodeType.FuelUseAndMonitorCertification_Code6)
+      reportFuelFlowCodeDPA.SetAllValues(SODVolumetricCodeType.FuelUseAndMonitorCertification_Code6, False)
     End If
     Dim numSubstDefaultFuelFlowRate As Integer
     With reportFuelFlowRateDPA
@@ -728,14 +728,14 @@ Public Class AppendixDCommon
                             ' Gas uses FLGC, primary oil (system type 16) uses FLCA, and secondary
                             ' oil (system type 17) uses FLCB.
                             If monsystemdata.IsGasFlowSystem_ Then
-                                knownFuelFlowHourlyID = HistoryLoadableHourlyParameter.FLGCHR
-                                knownMaxFuelFlowHourlyID = HistoryLoadableHourlyParameter.FLGCMaxHR
+                                knownFuelFlowHourlyID = HistoryLoadableHourlyParameter.Gas_FlowRate
+                                knownMaxFuelFlowHourlyID = HistoryLoadableHourlyParameter.Gas_FlowRateMax
                             ElseIf monsystemdata.SystemTypeCode = SystemTypeCodeType.Primary_Pilot_Fuel_Flow_16 Then
-                                knownFuelFlowHourlyID = HistoryLoadableHourlyParameter.FLCAHr
-                                knownMaxFuelFlowHourlyID = HistoryLoadableHourlyParameter.FLCAMaxHr
+                                knownFuelFlowHourlyID = HistoryLoadableHourlyParameter.Oil_MassFlowRate
+                                knownMaxFuelFlowHourlyID = HistoryLoadableHourlyParameter.Oil_MassFlowRateMax
                             ElseIf monsystemdata.SystemTypeCode = SystemTypeCodeType.Secondary_Backup_Fuel_Flow_17 Then
-                                knownFuelFlowHourlyID = HistoryLoadableHourlyParameter.FLCBHr
-                                knownMaxFuelFlowHourlyID = HistoryLoadableHourlyParameter.FLCBMaxHr
+                                knownFuelFlowHourlyID = HistoryLoadableHourlyParameter.Oil_VolFlowRate
+                                knownMaxFuelFlowHourlyID = HistoryLoadableHourlyParameter.Oil_VolFlowRateMax
                             Else
                                 'In this code we don't know the HistoryLoadableHourlyParameters for any type of fuel flow other than gas and oil (Pri and Sec) 
                                 knownFuelFlowHourlyID = Nothing
@@ -847,7 +847,7 @@ Public Class AppendixDCommon
         ' Unit load bins are keyed on the target usp with no fuel code.
         If isBinDataNeeded Then
             Dim keyForDataWeWantUnitLoadBin As String
-            keyForDataWeWantUnitLoadBin = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.UnitBin, Nothing)
+            keyForDataWeWantUnitLoadBin = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.Unit_LoadBin, Nothing)
             usUnitHourly = history.MDAHistoryHourlyData.ItemOrNothing(keyForDataWeWantUnitLoadBin)
         End If
         ' The checks run in order: hourly fuel flow, then max fuel flow, then load bins when

@@ -698,14 +698,14 @@ Public Class AppendixDGas
         Public Function Setup(ByVal mp As MonitoringPlan, ByVal usp As IUnitStackPipe, ByVal fuelCode As String, ByVal firstDateInQuarter As Date, ByVal rawHourlyData As DPADictionary, ByVal useDefaultSO2Rate As Boolean, ByVal useSulfurContent As Boolean) As Boolean
             Dim thereIsNoProblem As Boolean = True
 
-            keyTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasUsage, fuelCode)
-            keyMID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasMID, fuelCode)
-            keyGasFlowRate = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasFlowRate, fuelCode)
-            keyUncertifiedGasFlowRate = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasFlowRateUncertified, fuelCode)
-            keyGCV = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasGCV, fuelCode)
-            keyGCVCode = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasGCVCode, fuelCode)
-            keyFdFactor = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasFd, fuelCode)
-            keyFcFactor = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasFc, fuelCode)
+            keyTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_Time, fuelCode)
+            keyMID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_MID, fuelCode)
+            keyGasFlowRate = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_FlowVMC, fuelCode)
+            keyUncertifiedGasFlowRate = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_UncertifiedFlowVMC, fuelCode)
+            keyGCV = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_GCV, fuelCode)
+            keyGCVCode = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_GCVSource, fuelCode)
+            keyFdFactor = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_FdFactor, fuelCode)
+            keyFcFactor = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_FcFactor, fuelCode)
 
             dpaTime = rawHourlyData.ItemOrNothing(keyTime)
             dpaMID = rawHourlyData.ItemOrNothing(keyMID)
@@ -745,9 +745,9 @@ Public Class AppendixDGas
                 thereIsNoProblem = False
             End If
 
-            keySO2DefaultRate = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasSO2_DefaultSO2Rate, fuelCode)
-            keySulfurContent = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasSO2_SulfurContent, fuelCode)
-            keySulfurContentSOD = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasSO2_SulfurContentSOD, fuelCode)
+            keySO2DefaultRate = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_SO2DefaultRate, fuelCode)
+            keySulfurContent = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_Sulfur, fuelCode)
+            keySulfurContentSOD = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_SulfurSource, fuelCode)
 
             ' The SO2 DPAs are always looked up, but a missing one is an error only for the method
             ' in use. Step 1 passes False for both methods.

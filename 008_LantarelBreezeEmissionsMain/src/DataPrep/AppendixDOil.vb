@@ -77,7 +77,7 @@ Public Class AppendixDOil
             keyTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
              usp.ID_, BreezeHourlyParameterEnum.Oil_Time_30001, fuelCode)
             keyMID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
-             usp.ID_, BreezeHourlyParameterEnum.MID_30005, fuelCode)
+             usp.ID_, BreezeHourlyParameterEnum.Oil_MID, fuelCode)
             keyOilMassFlowRate = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
              usp.ID_, BreezeHourlyParameterEnum.Oil_MassFlow_30002, fuelCode)
             keyGCV = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
@@ -85,17 +85,17 @@ Public Class AppendixDOil
             keyGCVCode = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
              usp.ID_, BreezeHourlyParameterEnum.Oil_GCVCode_30007, fuelCode)
             keyFdFactor = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
-             usp.ID_, BreezeHourlyParameterEnum.Fd30013, fuelCode)
+             usp.ID_, BreezeHourlyParameterEnum.Oil_FdFactor, fuelCode)
             keyFcFactor = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
-             usp.ID_, BreezeHourlyParameterEnum.Fc_30014, fuelCode)
+             usp.ID_, BreezeHourlyParameterEnum.Oil_FcFactor, fuelCode)
             keyOilVolFlowRate = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
-             usp.ID_, BreezeHourlyParameterEnum.OilFlowVolumetric_30003, fuelCode)
+             usp.ID_, BreezeHourlyParameterEnum.Oil_VolFlowVMC, fuelCode)
             keyOilVolFlowUOM = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
-             usp.ID_, BreezeHourlyParameterEnum.OilFlowUOM_30004, fuelCode)
+             usp.ID_, BreezeHourlyParameterEnum.Oil_VolFlowUOM, fuelCode)
             keyOilDensity = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
-             usp.ID_, BreezeHourlyParameterEnum.OilDensity_30008, fuelCode)
+             usp.ID_, BreezeHourlyParameterEnum.Oil_Density, fuelCode)
             keyOilDensityCode = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
-             usp.ID_, BreezeHourlyParameterEnum.OilDensityCode_30009, fuelCode)
+             usp.ID_, BreezeHourlyParameterEnum.Oil_DensitySource, fuelCode)
 
             '--- Setup DPAs ---
             dpaTime = CType(rawHourlyData.ItemOrNothing(keyTime), IDPANumeric)
@@ -169,9 +169,9 @@ Public Class AppendixDOil
 
             '--- Define keys ---
             keySulfurContent = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
-             usp.ID_, BreezeHourlyParameterEnum.OilSO2_SulfurContent_30010, fuelCode)
+             usp.ID_, BreezeHourlyParameterEnum.Oil_Sulfur, fuelCode)
             keySulfurContentSOD = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, _
-             usp.ID_, BreezeHourlyParameterEnum.OilSO2_SulfurContentSODCode_30011, fuelCode)
+             usp.ID_, BreezeHourlyParameterEnum.Oil_SulfurSource, fuelCode)
             '--- Set DPAs ---
             dpaSulfurContent = CType(rawHourlyData.ItemOrNothing( _
              keySulfurContent), IDPANumeric)
@@ -781,7 +781,7 @@ Public Class AppendixDOil
                     Dim unit As UnitData = CType(usp, UnitData)
                     For Each uf As UnitFuelData In unit.UnitFuelData
                         Dim delimitedFuel As String = "-" & uf.FuelCode_ & "-"
-                        If FuelCodes.IsOil(uf.FuelCode_) AndAlso _
+                        If XmlMonPlan.FuelCodes.IsOil(uf.FuelCode_) AndAlso _
                          uf.BeginDate <= lastDateTimeInQuarter AndAlso _
                          uf.EndDateHour_ >= firstDateInQuarter AndAlso _
                          processedFuels.IndexOf(delimitedFuel) < 0 Then
@@ -836,7 +836,7 @@ Public Class AppendixDOil
                 isIgnitionOnly = True
                 Dim key As String = _
                  HourlyParameterFunctions.AssembleItemName( _
-                 mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.OilFlowVolumetric_30003, _
+                 mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Oil_VolFlowVMC, _
                  fuelCode)
                 If rawHourlyData.ContainsKey(key) Then
                     isFlowMeasuredInVol = True
@@ -979,7 +979,7 @@ Public Class AppendixDOil
          Of TermiteDecimal)("BEM-0211", reportKD.dpaTime.BeginDate, _
           reportKD.keyOilFlowUOMCode)
         ' Hours without usage keep this initial value. Usage hours are overwritten below.
-        reportKD.dpaOilFlowUOMCode.SetAllValues(SystemFuelFlowUOMCodeType.LBHR)
+        reportKD.dpaOilFlowUOMCode.SetAllValues(SystemFuelFlowUOMCodeType.LBHR, False)
 
         '... Data comes from ignition oil raw data ...
         If usp.IsFuelForIgnitionOnly_(fuelCode, reportKD.dpaTime.BeginDate) OrElse _
@@ -1193,7 +1193,7 @@ Public Class AppendixDOil
         '--- Setup units of measure DPA ---
         reportKD.dpaOilDensityUOMCode = New DPANumeric( _
          Of TermiteDecimal)("BEM-0214", reportKD.dpaTime.BeginDate, reportKD.keyOilDensityUOMCode)
-        reportKD.dpaOilDensityUOMCode.SetAllValues(HourlyParameterFuelFlowUnitsOfMeasureCodeType.Undefined)
+        reportKD.dpaOilDensityUOMCode.SetAllValues(HourlyParameterFuelFlowUnitsOfMeasureCodeType.Undefined, False)
 
         '=== Substitute defaults ===
         '--- Do each hour ---
@@ -1347,7 +1347,7 @@ Public Class AppendixDOil
             '...GCV is for mass flow ...
             '--- Set all values to BTULB ---
             reportKD.dpaGCVUOMCode.SetAllValues( _
-             HourlyParameterFuelFlowUnitsOfMeasureCodeType.BTULB)
+             HourlyParameterFuelFlowUnitsOfMeasureCodeType.BTULB, False)
         Else
             '...GCV is for volumetric flow ...
             '--- Translate uoms to BTULB ---
@@ -1433,7 +1433,7 @@ Public Class AppendixDOil
                         ' Unlike step 1, fuels from the unit list are chosen by the ignition-only
                         ' test at the start or end of the quarter, with no check of the fuel
                         ' record's own dates.
-                        If FuelCodes.IsOil(uf.FuelCode_) AndAlso _
+                        If XmlMonPlan.FuelCodes.IsOil(uf.FuelCode_) AndAlso _
                          processedFuels.IndexOf(delimitedFuel) = -1 Then
 
                             '--- Make sure oil is used for ignition only ---
@@ -1486,7 +1486,7 @@ Public Class AppendixDOil
              usp.IsFuelForIgnitionOnly_(fuelCode, lastDateTimeInQuarter) Then
                 Dim key As String = _
                  HourlyParameterFunctions.AssembleItemName( _
-                 mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.OilFlowVolumetric_30003, _
+                 mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Oil_VolFlowVMC, _
                  fuelCode)
                 If rawHourlyData.ContainsKey(key) Then
                     isFlowMeasuredInVol = True
@@ -1787,7 +1787,7 @@ Public Class AppendixDOil
                     Dim unit As UnitData = CType(usp, UnitData)
                     For Each uf As UnitFuelData In unit.UnitFuelData
                         Dim delimitedFuel As String = "-" & uf.FuelCode_ & "-"
-                        If FuelCodes.IsOil(uf.FuelCode_) AndAlso _
+                        If XmlMonPlan.FuelCodes.IsOil(uf.FuelCode_) AndAlso _
                          processedFuels.IndexOf(delimitedFuel) = -1 Then
 
                             '--- Make sure oil is used for ignition only ---
@@ -1841,7 +1841,7 @@ Public Class AppendixDOil
              usp.IsFuelForIgnitionOnly_(fuelCode, lastDateTimeInQuarter) Then
                 Dim key As String = _
                  HourlyParameterFunctions.AssembleItemName( _
-                 mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.OilFlowVolumetric_30003, _
+                 mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Oil_VolFlowVMC, _
                  fuelCode)
                 If rawHourlyData.ContainsKey(key) Then
                     isFlowMeasuredInVol = True

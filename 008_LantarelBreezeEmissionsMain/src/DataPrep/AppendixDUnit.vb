@@ -41,8 +41,8 @@ Public Class AppendixDUnit
 
         For Each usp As IUnitStackPipe In mp.UnitsStacksPipes_
 
-            If usp.IsMonMethodDefined_(HEAT_INPUT_APP_D_FUEL_TYPE, firstDateInQuarter, lastDateInQuarter) _
-                    OrElse usp.IsMonMethodDefined_(HEAT_INPUT_AND_RATE_TOTAL_HOUR_CEM_OR_APPD, firstDateInQuarter, lastDateInQuarter) Then
+            If usp.IsMonMethodDefined_(HI_AD, firstDateInQuarter, lastDateInQuarter) _
+                    OrElse usp.IsMonMethodDefined_(HI_ADCALC, firstDateInQuarter, lastDateInQuarter) Then
 
                 ' VB's And does not short-circuit, so every unit is processed even after an
                 ' earlier failure. The max check must come second: it reloads the unit HI rate DPA
@@ -127,13 +127,13 @@ Public Class AppendixDUnit
             ByVal rawHourlyData As DPADictionary) As Boolean
 
         Dim success As Boolean = True
-        Dim useAppD = usp.IsMonMethodDefined_(HEAT_INPUT_RATE_AND_TOTAL_APP_D_DATA_SOURCE, _
+        Dim useAppD = usp.IsMonMethodDefined_(HI_AD, _
                 unitKD.dpaUnitTime.BeginDate, unitKD.dpaUnitTime.EndDate)
-        Dim useCems = usp.IsMonMethodDefined_(MONITORING_OF_FUELS_USED_TO_DETERMINE_HEAT_INPUT_RATE, _
+        Dim useCems = usp.IsMonMethodDefined_(HI_ADCALC, _
                 unitKD.dpaUnitTime.BeginDate, unitKD.dpaUnitTime.EndDate)
-        Dim CEM = usp.IsMonMethodDefined_(HEAT_INPUT_AND_RATE_TOTAL_HOUR_CEM_OR_APPD, _
+        Dim CEM = usp.IsMonMethodDefined_(HI_ADCALC, _
                 unitKD.dpaUnitTime.BeginDate, unitKD.dpaUnitTime.EndDate)
-        Dim useF21D = usp.IsFormulaDefined_(HEAT_INPUT_RATE_MASS_FLOWRATE, _
+        Dim useF21D = usp.IsFormulaDefined_(F21D, _
                 unitKD.dpaUnitTime.BeginDate, unitKD.dpaUnitTime.EndDate)
         Dim fuelKDs As IList(Of FuelKeysAndDPAs) = Nothing
         If useAppD Or useCems Then
@@ -186,12 +186,12 @@ Public Class AppendixDUnit
                 Dim unitTimestamp As DateTime = unitKD.dpaUnitTime.TimestampForIndex(i)
                 Dim unitOpTime As TermiteDecimal = unitKD.dpaUnitTime.GetValue_Decimal(i)
 
-                Dim thisMethodIsActive As Boolean = usp.IsMonMethodDefined_(HEAT_INPUT_RATE_AND_TOTAL_APP_D_DATA_SOURCE, unitTimestamp) _
-                        OrElse usp.IsMonMethodDefined_(MONITORING_OF_FUELS_USED_TO_DETERMINE_HEAT_INPUT_RATE, unitTimestamp)
+                Dim thisMethodIsActive As Boolean = usp.IsMonMethodDefined_(HI_AD, unitTimestamp) _
+                        OrElse usp.IsMonMethodDefined_(HI_ADCALC, unitTimestamp)
 
                 ' The quarter-wide checks above only decide what to load. Whether F-21D applies is
                 ' decided again for each hour.
-                Dim thisMethodUsesF21D As Boolean = useF21D AndAlso usp.IsFormulaDefined_(HEAT_INPUT_RATE_MASS_FLOWRATE, unitTimestamp)
+                Dim thisMethodUsesF21D As Boolean = useF21D AndAlso usp.IsFormulaDefined_(F21D, unitTimestamp)
 
                 ' F-21D by itself makes the hour count as calculated here, even without an
                 ' Appendix D method in effect for that hour.
@@ -202,7 +202,7 @@ Public Class AppendixDUnit
                 ' A CEM heat input method in the same hour is reported as an error, but the
                 ' Appendix D calculation still proceeds for the hour.
                 If thisMethodIsActive Then
-                    If usp.IsMonMethodDefined_(HEAT_INPUT_RATE_AND_TOTAL_CEM, unitTimestamp) Then
+                    If usp.IsMonMethodDefined_(HI_CEM, unitTimestamp) Then
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0354", _
                                 "The monitoring plan indicates that heat input is determined using both " _
                                 + "Appendix D and CEM. Software is not prepared to handle this.", _
@@ -290,7 +290,7 @@ Public Class AppendixDUnit
                             totalUnitHIForTheHour.Value += unitFuelHI.Value
                             ' This F-21D formula ID takes priority. D-15A only fills the ID when
                             ' it is still empty.
-                            heatInputFormulaID = usp.FindFormula_(HEAT_INPUT_RATE_MASS_FLOWRATE, unitTimestamp).FormulaID
+                            heatInputFormulaID = usp.FindFormula_(F21D, unitTimestamp).FormulaID
 
                             Dim fFlowVolSODC As TermiteDecimal = TermiteDecimal.Null
                             Dim fFlowMassSODC As TermiteDecimal = TermiteDecimal.Null
@@ -370,7 +370,7 @@ Public Class AppendixDUnit
 
                         ' The D-15A formula ID is used only if F-21D did not already set one.
                         ' "???" marks hours where no formula was found.
-                        Dim fml As MonitoringFormulaData = usp.FindFormula_(HEAT_INPUT_RATE_HOURS_MULTI_FUEL, unitTimestamp)
+                        Dim fml As MonitoringFormulaData = usp.FindFormula_(D15A, unitTimestamp)
                         If fml IsNot Nothing Then
                             If String.IsNullOrEmpty(heatInputFormulaID) Then
                                 heatInputFormulaID = fml.FormulaID
@@ -424,7 +424,7 @@ Public Class AppendixDUnit
         ' expected to exist by now.
         success = success And unitKD.Setup(mp, usp, reportHourlyData, True, Nothing)
 
-        Dim usedApD = usp.IsMonMethodDefined_(HEAT_INPUT_RATE_AND_TOTAL_APP_D_DATA_SOURCE, _
+        Dim usedApD = usp.IsMonMethodDefined_(HI_AD, _
                 unitKD.dpaUnitTime.BeginDate, unitKD.dpaUnitTime.EndDate)
         ' The check against max heat input applies only when the Appendix D data source method is
         ' defined in the period.
@@ -506,7 +506,7 @@ Public Class AppendixDUnit
         End If
 
         If unitMaxHIRateExceededWithoutSubCount > 0 Then
-            MessageRaising.RaiseMessage(SeverityLevel.Error, MessageRaising.UserDisplayLevel.Basic, "BEM-0359", $"Hourly heat input rate exceeds the max unit heat input capacity defined in the monitoring plan for {unitMaxHIRateExceededWithoutSubCount} hours. The monitoring plan may need to be updated.", _
+            MessageRaising.RaiseMessage(SeverityLevel.Error, UserDisplayLevel.Basic, "BEM-0359", $"Hourly heat input rate exceeds the max unit heat input capacity defined in the monitoring plan for {unitMaxHIRateExceededWithoutSubCount} hours. The monitoring plan may need to be updated.", _
                     "Key=" & unitKD.dpaUnitHIRate.Key)
         End If
 
@@ -598,12 +598,12 @@ Public Class AppendixDUnit
         '    Skip this unit if we aren't supposed to be
         '    using this method to calculate the F-factor.
         ' ------------------------------------------------
-        Dim paramCode As BreezeHourlyParameterEnum = BreezeHourlyParameterEnum.UnitFdFactorCode
+        Dim paramCode As BreezeHourlyParameterEnum = BreezeHourlyParameterEnum.Unit_FdFactor
         Dim unitFFactor As IDPANumeric = Nothing
         Dim unitFFactorItemKey As String = Nothing
 
         If calcFdFactors Then
-            paramCode = BreezeHourlyParameterEnum.UnitFdFactorCode
+            paramCode = BreezeHourlyParameterEnum.Unit_FdFactor
             unitFFactor = unitKD.dpaUnitFdFactor
             unitFFactorItemKey = unitKD.keyUnitFdFactor
         End If
@@ -611,7 +611,7 @@ Public Class AppendixDUnit
         ' If both flags were True, the Fc settings would win here. The fuel Setup, though, rejects
         ' that combination.
         If calcFcFactors Then
-            paramCode = BreezeHourlyParameterEnum.UnitFcFactorCode
+            paramCode = BreezeHourlyParameterEnum.Unit_FcFactor
             unitFFactor = unitKD.dpaUnitFcFactor
             unitFFactorItemKey = unitKD.keyUnitFcFactor
         End If
@@ -638,9 +638,9 @@ Public Class AppendixDUnit
         '    Does the monitoring plan enable the
         '    Appendix D unit F-factor method?
         ' ---------------------------------------
-        Dim udpaUnitHIRateAndTotal As Boolean = usp.IsMonMethodDefined_(HEAT_INPUT_RATE_AND_TOTAL_APP_D_DATA_SOURCE, _
+        Dim udpaUnitHIRateAndTotal As Boolean = usp.IsMonMethodDefined_(HI_AD, _
             unitKD.dpaUnitTime.BeginDate, unitKD.dpaUnitTime.EndDate) _
-            OrElse usp.IsMonMethodDefined_(MONITORING_OF_FUELS_USED_TO_DETERMINE_HEAT_INPUT_RATE, _
+            OrElse usp.IsMonMethodDefined_(HI_ADCALC, _
             unitKD.dpaUnitTime.BeginDate, unitKD.dpaUnitTime.EndDate)
 
 
@@ -650,7 +650,7 @@ Public Class AppendixDUnit
         '    its solely responsible pipes (if Appendix D 
         '    common pipe/stack method is enabled).
         ' ----------------------------------------------------
-        Dim udpaFFactorFromFuel As Boolean = usp.IsFormulaDefined_(HEAT_INPUT_RATE_MASS_FLOWRATE, _
+        Dim udpaFFactorFromFuel As Boolean = usp.IsFormulaDefined_(F21D, _
                 unitKD.dpaUnitTime.BeginDate, unitKD.dpaUnitTime.EndDate)
         ' A common stack ID switches on the multiple-unit stack path, which reads the fuel DPAs of
         ' every unit on the stack.
@@ -757,8 +757,8 @@ Public Class AppendixDUnit
                     Dim udpaUnitFFactorByFormula As Boolean = False
                     ' An F-8 formula for the hour turns on prorating by heat input. Without one,
                     ' each hour reports the highest F-factor of the active fuels.
-                    udpaUnitFFactorByFormula = (calcFdFactors AndAlso usp.IsFormulaDefined_(COMBINED_UNIT_FF, timestamp)) _
-                            OrElse (calcFcFactors AndAlso usp.IsFormulaDefined_(COMBINED_UNIT_FC, timestamp))
+                    udpaUnitFFactorByFormula = (calcFdFactors AndAlso usp.IsFormulaDefined_(FdFactorProration, timestamp)) _
+                            OrElse (calcFcFactors AndAlso usp.IsFormulaDefined_(FcFactorProration, timestamp))
 
                     If Not udpaUnitFFactorByFormula AndAlso Not multiFFactorLastMessageIssued Then
                         MessageRaising.RaiseMessage(SeverityLevel.FYI, "BEM-0364", _
@@ -1050,7 +1050,7 @@ Public Class AppendixDUnit
 
         For Each usp As IUnitStackPipe In mp.UnitsStacksPipes_
 
-            If usp.IsMonMethodDefined_(AppD_SO2_MASS_RATE, firstDateInQuarter, lastDateInQuarter) Then
+            If usp.IsMonMethodDefined_(SO2_AD, firstDateInQuarter, lastDateInQuarter) Then
 
                 success = success And PrepareSO2MassRate_OneUnit(mp, usp, breezeHourlyConfigRecords, reportHourlyData)
 
@@ -1099,14 +1099,14 @@ Public Class AppendixDUnit
 
                 ' The quarter-level check picked the unit, while this one decides each hour. Hours
                 ' without the method keep the DPA's initial values.
-                Dim thisMethodIsActive As Boolean = usp.IsMonMethodDefined_(AppD_SO2_MASS_RATE, unitTimestamp)
+                Dim thisMethodIsActive As Boolean = usp.IsMonMethodDefined_(SO2_AD, unitTimestamp)
 
                 ' A CEM SO2 method in the same hour is reported as an error, but the Appendix D
                 ' value is still calculated.
                 If thisMethodIsActive Then
-                    If usp.IsMonMethodDefined_(ME_SO2_RATE, unitTimestamp) _
-                            OrElse usp.IsMonMethodDefined_(ME_SO2_RATE_BOTH, unitTimestamp) _
-                            OrElse usp.IsMonMethodDefined_(ME_SO2_RATE_BOTH_ALT, unitTimestamp) Then
+                    If usp.IsMonMethodDefined_(SO2_CEM, unitTimestamp) _
+                            OrElse usp.IsMonMethodDefined_(SO2_CEMF23, unitTimestamp) _
+                            OrElse usp.IsMonMethodDefined_(SO2_F23, unitTimestamp) Then
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0470", _
                                 "The monitoring plan indicates that SO2 is determined using both " _
                                 + "Appendix D and CEM. Software is not prepared to handle this.", _
@@ -1163,7 +1163,7 @@ Public Class AppendixDUnit
                         ' nonzero divisor.
                         unitSO2MassRate.Value = fuelSO2MassRateSum.Value / unitOpTime.Value
 
-                        Dim fml As MonitoringFormulaData = usp.FindFormula_(SO2_MASS_EMISSION_RATE, unitTimestamp) 'd12
+                        Dim fml As MonitoringFormulaData = usp.FindFormula_(D12, unitTimestamp) 'd12
                         If fml IsNot Nothing Then
                             unitSO2MassRateFormulaID = fml.FormulaID
                         Else
@@ -1224,7 +1224,7 @@ Public Class AppendixDUnit
 
         For Each usp As IUnitStackPipe In mp.UnitsStacksPipes_
 
-            If usp.IsMonMethodDefined_(HEAT_INPUT_APP_D_FUEL_TYPE, firstDateInQuarter, lastDateInQuarter) Then
+            If usp.IsMonMethodDefined_(HI_AD, firstDateInQuarter, lastDateInQuarter) Then
 
                 success = success And PrepareUnitFuelCodeData_OneUnit(mp, usp, breezeHourlyConfigRecords, reportHourlyData)
 
@@ -1242,7 +1242,7 @@ Public Class AppendixDUnit
             ByVal reportHourlyData As DPADictionary) As Boolean
 
         Dim success As Boolean = True
-        Dim breezeHourlyConfigRecord As BreezeHourlyConfigRecord = breezeHourlyConfigRecords.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.UnitFuelTypeCode, Nothing)
+        Dim breezeHourlyConfigRecord As BreezeHourlyConfigRecord = breezeHourlyConfigRecords.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_Fuel, Nothing)
         ' The unit's fuel type config record must choose Appendix D. Otherwise the unit is skipped
         ' quietly.
         If breezeHourlyConfigRecord Is Nothing OrElse breezeHourlyConfigRecord.DataSourceConstant <> BreezeHourlyDataSource.AppendixD Then Return success ' This method isn't selected, so no message is raised.
@@ -1948,8 +1948,8 @@ Public Class AppendixDUnit
 
             If FuelCodes.IsGas(fuel) Then
 
-                keyFuelTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasFuelTimeUsage, fuel)
-                keyFuelFlow = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.GasFuelFlowActualVolume, fuel)
+                keyFuelTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_Time, fuel)
+                keyFuelFlow = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_FlowVMC, fuel)
 
             ElseIf FuelCodes.IsOil(fuel) Then
 
@@ -1957,11 +1957,11 @@ Public Class AppendixDUnit
                 ' when a volumetric oil flow system is defined in the quarter, and the mass one
                 ' otherwise.
                 If usp.IsMonitoringSystemDefined_(SystemTypeCodeType.OIL_VOLUMETRIC_FLOW_SYSTEM, fuel, firstDateInQuarter, CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)) Then
-                    keyFuelTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.OilFuelTimeUsage, fuel)
-                    keyFuelFlow = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.OilFuelFlowActualVolume, fuel)
+                    keyFuelTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Oil_Time, fuel)
+                    keyFuelFlow = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Oil_VolFlowVMC, fuel)
                 Else
-                    keyFuelTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.OilFuelTimeUsage, fuel)
-                    keyFuelFlow = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.OilFuelFlowActualMass, fuel)
+                    keyFuelTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Oil_Time, fuel)
+                    keyFuelFlow = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Oil_MassFlowVMC, fuel)
                 End If
 
             Else
@@ -2252,7 +2252,7 @@ Finished:
             For Each pipe As IUnitStackPipe In pipes
                 If UnitStackPipeIDFunctions.IsCommonPipeID(pipe.ID_) Then
 
-                    For Each system In pipe.MonitoringSystemData
+                    For Each system As MonitoringSystemData In pipe.MonitoringSystemData
                         If system.IsSystemActive(firstDateInQuarter, lastDateInQuarter) Then
                             If system.IsGasFlowSystem_ OrElse system.IsOilFlowSystem_ Then
 

@@ -5,6 +5,7 @@ Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Common.CedarAxBridge
 Imports Lantarel.Common.General
 Imports Lantarel.Breeze.DataImport
+Imports Lantarel.Breeze.XmlQACert
 Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
     ''' <summary>
@@ -105,7 +106,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             reportKD.dpaValue.RoundAllValues()
             ' Every hour starts as not from O2. The O2 step below sets -1 where it applies.
             reportKD.dpaIsFromO2 = New DPANumeric(Of Integer)("BEM-0508", reportKD.dpaUnitTime.BeginDate, reportKD.keyIsFromO2)
-            reportKD.dpaIsFromO2.SetAllValues(0)
+            reportKD.dpaIsFromO2.SetAllValues(0, False)
 
             'MODC
             reportKD.dpaMODC = New DPANumeric(Of Integer)("BEM-0509", reportKD.dpaUnitTime.BeginDate, reportKD.keyMODC)
@@ -346,7 +347,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 reportKD.dpaValue = New DPANumeric(Of TermiteDecimal)("BEM-0955", reportKD.dpaUnitTime.BeginDate, reportKD.keyValue)
                 reportKD.dpaValue.RoundingDigits = 1
                 ' Values stay Null until step 2A computes them from O2.
-                reportKD.dpaValue.SetAllValues(TermiteDecimal.Null)
+                reportKD.dpaValue.SetAllValues(TermiteDecimal.Null, False)
             End If
 
             'Ensure that a IsFromO2 DPA exists
@@ -358,7 +359,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             'Set "isFromO2" flag for hours where CO2 is is calculated from O2
             If isCO2ConcFromO2ConcEntirePeriod = True Then
                 'Special case of F14A, in which the value during the entire year is from O2
-                reportKD.dpaIsFromO2.SetAllValues(-1)
+                reportKD.dpaIsFromO2.SetAllValues(-1, False)
             Else
                 With reportKD
                     For ndx As Integer = 0 To .dpaUnitTime.Count - 1
@@ -806,7 +807,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' hours unsubstituted and returns False.
                 If subCode = SubstituteDataCodeType.STANDARD75ROUTINES Then
                     ok = ok And DataSubst.PreparePMAAndSubstituteData_CO2_Standard75(mp, usp, reportKD.dpaUnitTime, reportKD.dpaPMA, reportKD.dpaValue, reportKD.dpaMODC, history, _
-                                                                                 HistoryLoadableHourlyParameter.rcs_cems_col_21_co2_pct_000, mdpStartDate, findInvalidHour)
+                                                                                 HistoryLoadableHourlyParameter.CO2_ValueWithMC, mdpStartDate, findInvalidHour)
                 Else
                     'We won't set all CO2 data to MODC 46 for F14A and F14B result
                     'BEM-0523
@@ -946,15 +947,15 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 Dim co2Usage As New CO2ConcUsage(usp, firstDateInQuarter, lastDateTimeInQuarter)
                 ' In the bypass pass, the VMC and other-stack keys swap and CID uses the bypass
                 ' analyzer ID. The CO2 and NOx rate MID keys do not change.
-                keyVMC = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.BreezeCO2VolumePercentWet)
-                keyVMC_OtherStack = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2VolumePercentWet)
-                keyCID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2VolumePercentWetAnalyzerID)
-                keyCO2MID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2VolumePercentWetMonitoringSystemID)
-                keyNOxRateMID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxRateLBHRMonitoringSystemID)
+                keyVMC = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2_VMC)
+                keyVMC_OtherStack = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2_PB_VMC)
+                keyCID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2_CID)
+                keyCO2MID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2_MID)
+                keyNOxRateMID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxRate_MID)
                 If usePBData = True Then
-                    keyVMC = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2VolumePercentWet)
-                    keyVMC_OtherStack = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.BreezeCO2VolumePercentWet)
-                    keyCID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2VolumePercentWetBypassAnalyzerID)
+                    keyVMC = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2_PB_VMC)
+                    keyVMC_OtherStack = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2_VMC)
+                    keyCID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2_PB_CID)
                 End If
                 dpaVMC = DirectCast(rawHourlyData.ItemOrNothing(keyVMC), IDPANumeric)
                 dpaVMC_OtherStack = DirectCast(rawHourlyData.ItemOrNothing(keyVMC_OtherStack), IDPANumeric)

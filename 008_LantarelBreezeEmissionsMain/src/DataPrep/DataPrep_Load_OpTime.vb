@@ -92,7 +92,7 @@ Public Class UnitOpTime
                     'Set all data to zero
                     reportDpa.SetAllValues(0, False)
 
-                    MessageRaising.RaiseMessage(SeverityLevel.Info, 1, "BEM-0001", _
+                    MessageRaising.RaiseMessage(SeverityLevel.Info, UserDisplayLevel.Yes, "BEM-0001", _
                     String.Format("The earliest MDPSTART date defined in the {0} configuration table is {1}. However, this quarter starts on {2}. {0} will not report any hourly data for this quarter for unit '{3}'.", _
                     My.Application.Info.ProductName, _
                     earliestMDPStartDate.ToString(), _
@@ -139,7 +139,7 @@ Public Class UnitOpTime
                         operatingHours += 1
                     End If
                 Next
-                MessageRaising.RaiseMessage(SeverityLevel.Benign, 1, "BEM-0325", _
+                MessageRaising.RaiseMessage(SeverityLevel.Benign, UserDisplayLevel.Yes, "BEM-0325", _
                         String.Format("Unit '{0}' operated during {1} clock hours ({2:0.00} operating hours).", _
                         usp.ID_, operatingHours, totalHours))
 
@@ -192,7 +192,7 @@ Public Class UnitOpTime
             Return False
         End If
 
-        Dim rawKey As String = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.UNIT_OPTIME, Nothing)
+        Dim rawKey As String = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_Time, Nothing)
         reportKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.Unit_Time, Nothing)
 
         rawDPA = rawHourlyData.ItemOrNothing(rawKey)

@@ -7,6 +7,7 @@ Imports Lantarel.Common.General.StringRoutines
 
 Imports Lantarel.Breeze.DataSubst
 Imports Lantarel.Breeze.DataSubst.CDSDefs
+Imports Lantarel.Breeze.XmlQACert
 
 Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
@@ -48,9 +49,9 @@ Friend Class DataSubst
         ' decide which param to use
         Dim emissionDesc As String = Nothing
         Select Case historyParam
-            Case HistoryLoadableHourlyParameter.NOxConcentration : emissionDesc = "NOx ppm"
-            Case HistoryLoadableHourlyParameter.NOxRate : emissionDesc = "NOx emission rate"
-            Case HistoryLoadableHourlyParameter.StackFlow_ : emissionDesc = "Stack flow"
+            Case HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC : emissionDesc = "NOx ppm"
+            Case HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC : emissionDesc = "NOx emission rate"
+            Case HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC : emissionDesc = "Stack flow"
             Case Else
                 MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-0417", _
                             "Illegal history parameter. Cannot substitute missing data.", _
@@ -160,19 +161,19 @@ Friend Class DataSubst
 
             ' VB And does not short-circuit. Every load and GetPMA call runs even after an earlier
             ' one has failed, and success only records that something failed.
-            success = success And LoadHistoryDataIntoMDSObject_NOxFlow(emissionDesc, mp, usp, history, HistoryLoadableHourlyParameter.NOxRate, mds, firstUnitTime)
+            success = success And LoadHistoryDataIntoMDSObject_NOxFlow(emissionDesc, mp, usp, history, HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC, mds, firstUnitTime)
             If Not mds.HasEnoughData(firstDateWeCareAboutInCurrentLoop) Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-1280", String.Format("MDS object doesn't have enough data to perform {0} data substitution.", emissionDesc), _
                                             "FirstDate=" & firstDateWeCareAboutInCurrentLoop, "Key=" & dpaValueAdj.Key)
             End If
 
-            success = success And LoadHistoryDataIntoMDSObject_NOxFlow(emissionDesc, mp, usp, history, HistoryLoadableHourlyParameter.NOxConcentration_MainStack, mds_nox_conc_mainstack, firstUnitTime)
+            success = success And LoadHistoryDataIntoMDSObject_NOxFlow(emissionDesc, mp, usp, history, HistoryLoadableHourlyParameter.NOxRate_MainStack_ValueAdjWithMC, mds_nox_conc_mainstack, firstUnitTime)
             If Not mds_nox_conc_mainstack.HasEnoughData(firstDateWeCareAboutInCurrentLoop) Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-1282", String.Format("MDS object doesn't have enough data to perform {0} data substitution.", emissionDesc), _
                                             "FirstDate=" & firstDateWeCareAboutInCurrentLoop, "Key=" & dpaValueAdj.Key)
             End If
 
-            success = success And LoadHistoryDataIntoMDSObject_NOxFlow(emissionDesc, mp, usp, history, HistoryLoadableHourlyParameter.NOxConcentration_PrimaryBypassStack, mds_nox_conc_pribypstack, firstUnitTime)
+            success = success And LoadHistoryDataIntoMDSObject_NOxFlow(emissionDesc, mp, usp, history, HistoryLoadableHourlyParameter.NOxRate_PrimaryBypass_ValueAdjWithMC, mds_nox_conc_pribypstack, firstUnitTime)
             If Not mds_nox_conc_pribypstack.HasEnoughData(firstDateWeCareAboutInCurrentLoop) Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-1284", String.Format("MDS object doesn't have enough data to perform {0} data substitution.", emissionDesc), _
                                             "FirstDate=" & firstDateWeCareAboutInCurrentLoop, "Key=" & dpaValueAdj.Key)
@@ -254,7 +255,7 @@ Friend Class DataSubst
         ' This uses the original firstDateWeCareAbout, not the start of the last pass. The add-on
         ' control check therefore covers the whole window, including hours substituted in earlier
         ' passes.
-        success = success And UseMPCMERIfAddOnControlsNotOperatingProperly(usp, firstUnitTime, firstDateWeCareAbout, dpaValueAdj, dpaMODC, dpaAddOnControlStatus, HistoryLoadableHourlyParameter.NOxRate, emissionDesc)
+        success = success And UseMPCMERIfAddOnControlsNotOperatingProperly(usp, firstUnitTime, firstDateWeCareAbout, dpaValueAdj, dpaMODC, dpaAddOnControlStatus, HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC, emissionDesc)
 
         Return success
 
@@ -309,7 +310,7 @@ Friend Class DataSubst
         ' stack flow, with a non-Nothing status falls to BEM-1294 and returns False.
         Select Case historyParam
 
-            Case HistoryLoadableHourlyParameter.NOxConcentration
+            Case HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC
 
                 dpaMPCMER = New DPANumeric(Of TermiteDecimal)("NOxMPC", firstDateInQuarter, "NOxMPC")
 
@@ -327,7 +328,7 @@ Friend Class DataSubst
                     End If
                 Next
 
-            Case HistoryLoadableHourlyParameter.NOxRate
+            Case HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC
 
                 dpaMPCMER = New DPANumeric(Of TermiteDecimal)("NOxMER", firstDateInQuarter, "NOxMER")
 
@@ -379,24 +380,24 @@ Friend Class DataSubst
         Dim historyParam_bc As HistoryLoadableHourlyParameter = Nothing
         Dim historyParam_aos As HistoryLoadableHourlyParameter = Nothing
         Select Case historyParam
-            Case HistoryLoadableHourlyParameter.NOxConcentration
+            Case HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC
                 historyParam_mpc = "NOx MPC"
-                historyParam_mer = HistoryLoadableHourlyParameter.NOxConcentration_CalculatedFromSpanAndMPF
+                historyParam_mer = HistoryLoadableHourlyParameter.NOxppm_MPC
 
-            Case HistoryLoadableHourlyParameter.NOxRate, _
-                HistoryLoadableHourlyParameter.NOxConcentration_MainStack
+            Case HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC, _
+                HistoryLoadableHourlyParameter.NOxRate_MainStack_ValueAdjWithMC
                 historyParam_mpc = "NOx MER"
-                historyParam_mer = HistoryLoadableHourlyParameter.NOxRate_CalculatedFromModelX
-                historyParam_bc = HistoryLoadableHourlyParameter.NOxConcentration_BiasCorrected
-                historyParam_aos = HistoryLoadableHourlyParameter.OpState_MostLikelyCode_MOST_LIKELY_UNIT_OP_STATE_CODE
+                historyParam_mer = HistoryLoadableHourlyParameter.NOxRate_MER
+                historyParam_bc = HistoryLoadableHourlyParameter.NOxRate_MCR
+                historyParam_aos = HistoryLoadableHourlyParameter.NOx_AddOnControlsOk
 
-            Case HistoryLoadableHourlyParameter.NOxConcentration_PrimaryBypassStack
+            Case HistoryLoadableHourlyParameter.NOxRate_PrimaryBypass_ValueAdjWithMC
                 historyParam_mpc = "NOx MER"
-                historyParam_mer = HistoryLoadableHourlyParameter.NOxRate_CalculatedFromModelX
+                historyParam_mer = HistoryLoadableHourlyParameter.NOxRate_MER
 
-            Case HistoryLoadableHourlyParameter.StackFlow_
+            Case HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC
                 historyParam_mpc = "MPF"
-                historyParam_mer = HistoryLoadableHourlyParameter.StackFlow_MeasuredMinusExcludedFlowRate
+                historyParam_mer = HistoryLoadableHourlyParameter.Flow_MPF
 
             Case Else
                 MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-0426", _
@@ -425,7 +426,7 @@ Friend Class DataSubst
         End If
 
         ' get mda for prim, sec, startup bins
-        Dim pmaUnitOp_key As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.UnitOpBin_PMAStateCode, Nothing)
+        Dim pmaUnitOp_key As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.Unit_LoadBin, Nothing)
         mda_param_data_pmaunitop = history.MDAHistoryHourlyData.ItemOrNothing(pmaUnitOp_key)
         If mda_param_data_pmaunitop Is Nothing Then
             MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-0334", _
@@ -488,7 +489,7 @@ Friend Class DataSubst
                                                                     ByVal mdpStart As Date, ByVal isDataMissing As Boolean) As Boolean
 
         ' decide which param to use
-        If historyParam <> HistoryLoadableHourlyParameter.CO2Moisture_Default_CO2_Value Then
+        If historyParam <> HistoryLoadableHourlyParameter.CO2_ValueWithMC Then
             MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-1195", _
                         "Illegal history parameter. Cannot substitute missing data.", _
                         "Param=" & historyParam.ToString)
@@ -525,7 +526,7 @@ Friend Class DataSubst
         Dim hoursInUnitTime As Integer = dpaUnitTime.Count
 
         ' decide which param to use
-        If historyParam <> HistoryLoadableHourlyParameter.SO2Conc Then
+        If historyParam <> HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC Then
             MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-1196", _
                         "Illegal history parameter. Cannot substitute missing data.", _
                         "Param=" & historyParam.ToString)
@@ -567,8 +568,8 @@ Friend Class DataSubst
         ' companion differ.
         Select Case historyParam
 
-            Case HistoryLoadableHourlyParameter.SO2Conc : emissionDesc = "SO2 ppm"
-            Case HistoryLoadableHourlyParameter.CO2Moisture_Default_CO2_Value : emissionDesc = "CO2 concentration"
+            Case HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC : emissionDesc = "SO2 ppm"
+            Case HistoryLoadableHourlyParameter.CO2_ValueWithMC : emissionDesc = "CO2 concentration"
             Case Else
                 MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-0524", _
                            "Illegal history parameter. Cannot substitute missing data.", _
@@ -651,13 +652,13 @@ Friend Class DataSubst
 
             ' The SO2 and CO2 MPC labels are only used in messages. The history key is built from
             ' historyParam_mer.
-            Case HistoryLoadableHourlyParameter.SO2Conc
+            Case HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC
                 historyParam_mpc = "SO2 MPC"
-                historyParam_mer = HistoryLoadableHourlyParameter.SO2Conc_CalculatedFromSpanAndMPF
+                historyParam_mer = HistoryLoadableHourlyParameter.SO2ppm_MPC
 
-            Case HistoryLoadableHourlyParameter.CO2Moisture_Default_CO2_Value
+            Case HistoryLoadableHourlyParameter.CO2_ValueWithMC
                 historyParam_mpc = "CO2 MPC"
-                historyParam_mer = HistoryLoadableHourlyParameter.CO2Moisture_Default_CO2_Value_MPF
+                historyParam_mer = HistoryLoadableHourlyParameter.CO2_MPC
 
             Case Else
                 MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-0530", _
@@ -725,9 +726,9 @@ Friend Class DataSubst
         Dim emissionDesc As String = Nothing
         Select Case historyParam
             ' O2 dry, O2 wet and H2O use the inverse pool. This path has no add-on control step.
-            Case HistoryLoadableHourlyParameter.O2ConcDry : emissionDesc = "O2 Dry Concentration"
-            Case HistoryLoadableHourlyParameter.O2ConcWet : emissionDesc = "O2 Wet Concentration"
-            Case HistoryLoadableHourlyParameter.H2OConc : emissionDesc = "H2O concentration"
+            Case HistoryLoadableHourlyParameter.O2Dry_ValueWithMC : emissionDesc = "O2 Dry Concentration"
+            Case HistoryLoadableHourlyParameter.O2Wet_ValueWithMC : emissionDesc = "O2 Wet Concentration"
+            Case HistoryLoadableHourlyParameter.Moisture_ValueWithMC : emissionDesc = "H2O concentration"
             Case Else
                 MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-0745", _
                             "Illegal history parameter. Cannot substitute missing data.", _
@@ -784,13 +785,13 @@ Friend Class DataSubst
         Select Case historyParam
 
             ' O2 dry and O2 wet share the same MPC history parameter.
-            Case HistoryLoadableHourlyParameter.O2ConcDry, HistoryLoadableHourlyParameter.O2ConcWet
+            Case HistoryLoadableHourlyParameter.O2Dry_ValueWithMC, HistoryLoadableHourlyParameter.O2Wet_ValueWithMC
                 mpc_desc = "O2 MPC"
-                mpc_param = HistoryLoadableHourlyParameter.O2Conc_MPC_NoFlueGas
+                mpc_param = HistoryLoadableHourlyParameter.O2_MPC
 
-            Case HistoryLoadableHourlyParameter.H2OConc
+            Case HistoryLoadableHourlyParameter.Moisture_ValueWithMC
                 mpc_desc = "H2O MPC"
-                mpc_param = HistoryLoadableHourlyParameter.H2OConc_MPC
+                mpc_param = HistoryLoadableHourlyParameter.Moisture_MaxPC
 
             Case Else
                 MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-0751", _
@@ -858,9 +859,9 @@ Friend Class DataSubst
         ' decide which param to use
         Dim emissionDesc As String = Nothing
         Select Case historyParam
-            Case HistoryLoadableHourlyParameter.NOxConcentration : emissionDesc = "NOx ppm"
-            Case HistoryLoadableHourlyParameter.NOxRate : emissionDesc = "NOx emission rate"
-            Case HistoryLoadableHourlyParameter.StackFlow_ : emissionDesc = "Stack flow"
+            Case HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC : emissionDesc = "NOx ppm"
+            Case HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC : emissionDesc = "NOx emission rate"
+            Case HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC : emissionDesc = "Stack flow"
             Case Else
                 MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-0826", _
                             "Illegal history parameter. Cannot substitute missing data.", _
@@ -912,7 +913,7 @@ Friend Class DataSubst
             Dim dpaMPCMER As IDPANumeric = Nothing
             Select Case historyParam
 
-                Case HistoryLoadableHourlyParameter.NOxConcentration
+                Case HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC
 
                     dpaMPCMER = New DPANumeric(Of TermiteDecimal)("NOxMPC", firstUnitTime, "NOxMPC")
 
@@ -927,7 +928,7 @@ Friend Class DataSubst
                         End If
                     Next
 
-                Case HistoryLoadableHourlyParameter.NOxRate
+                Case HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC
 
                     dpaMPCMER = New DPANumeric(Of TermiteDecimal)("NOxMER", firstUnitTime, "NOxMER")
 
@@ -971,13 +972,13 @@ Friend Class DataSubst
         Dim defpm_prcd As DefaultParameterCodeType
         Select Case historyParam
 
-            Case HistoryLoadableHourlyParameter.NOxConcentration
+            Case HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC
                 defpm_prcd = DefaultParameterCodeType.NOxConcentration
 
-            Case HistoryLoadableHourlyParameter.NOxRate
+            Case HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC
                 defpm_prcd = DefaultParameterCodeType.NOxRate
 
-            Case HistoryLoadableHourlyParameter.StackFlow_
+            Case HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC
                 defpm_prcd = DefaultParameterCodeType.StackFlow
 
             Case Else
@@ -1003,7 +1004,7 @@ Friend Class DataSubst
         End If
 
         ' get mda for unit op bins
-        Dim key_unit_op As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.UnitOpBin_PMAStateCode, Nothing)
+        Dim key_unit_op As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.Unit_LoadBin, Nothing)
         mda_param_data_unitop = history.MDAHistoryHourlyData.ItemOrNothing(key_unit_op)
         If mda_param_data_unitop Is Nothing Then
             MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-0834", _
@@ -1013,7 +1014,7 @@ Friend Class DataSubst
         End If
 
         ' get mda for unit fuel usage 
-        Dim key_unit_op_primary As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.UnitFuelUsage_MOB_MajorOperatingBin, Nothing)
+        Dim key_unit_op_primary As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.Unit_FuelCode, Nothing)
         mda_unit_fuel_usage = history.MDAHistoryHourlyData.ItemOrNothing(key_unit_op_primary)
         If mda_unit_fuel_usage Is Nothing Then
             MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-0835", _
@@ -1051,7 +1052,7 @@ Friend Class DataSubst
                 For Each fuel_type As String In lstFuels
 
                     ' get mda for mer/mpc/mpf. Note:  QA can change fuels.
-                    Dim key_mer_param As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.NOxRate_FuelSpecificMER, fuel_type)
+                    Dim key_mer_param As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.NOxRate_MERFuelSpecific, fuel_type)
                     ' A fuel with no MER MDA, or with no numeric MER at this hour, is reported and
                     ' sets success False. The remaining fuels are still compared.
                     mda_param_data_mer_fueltype = history.MDAHistoryHourlyData.Item(key_mer_param)
@@ -1111,7 +1112,7 @@ Friend Class DataSubst
             End If
             If fuelTypeValue <> "" Then
                 ' get mda for mer/mpc/mpf. Note:  QA can change fuels.
-                mda_param_data_mer_fueltype = history.MDAHistoryHourlyData.ItemOrNothing(HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.NOxRate_FuelSpecificMER, fuelTypeValue))
+                mda_param_data_mer_fueltype = history.MDAHistoryHourlyData.ItemOrNothing(HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.NOxRate_MERFuelSpecific, fuelTypeValue))
                 ' A missing MER MDA for a fuel fails only that hour. The loop goes on to the
                 ' remaining hours.
                 If mda_param_data_mer_fueltype Is Nothing Then
@@ -1164,7 +1165,7 @@ Friend Class DataSubst
 
         Dim emissionDesc As String = ""
         Select Case historyParam
-            Case HistoryLoadableHourlyParameter.ParticulateMatterConcentrationLoad : emissionDesc = "PM mgscm"
+            Case HistoryLoadableHourlyParameter.PMconc_ValueWithMC : emissionDesc = "PM mgscm"
             Case Else
                 ' An unknown parameter is reported, but the method goes on with an empty
                 ' description instead of returning.

@@ -5,6 +5,7 @@ Imports Lantarel.Breeze.General
 Imports Lantarel.Breeze.OfficialData
 Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Common.General
+Imports Lantarel.Breeze.XmlQACert
 
 
 Namespace Lantarel.Breeze.EmissionsMain.DataPrep
@@ -14,6 +15,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
   ''' kept in the history object, keyed by ORIS code, unit/stack/pipe ID, parameter and fuel code.
   ''' </summary>
   Friend Class DataSubstLoader
+    Private Const SECONDS_PER_HOUR As Integer = 3600
     Private Sub New()
     End Sub
 
@@ -207,15 +209,15 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             ' filled by the first block that asks for it. Later requests for the same key find it
             ' and skip loading: O2Max under both O2 blocks, NOxRateMonSys under the rate and
             ' Appendix E blocks, and AppEMPCMERMPF under the raw and rate blocks.
-            If (InitMDA(HistoryLoadableHourlyParameter.LoadBin, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+            If (InitMDA(HistoryLoadableHourlyParameter.Unit_LoadBin, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
               ' And does not short-circuit, so every later load still runs after one has failed;
               ' result only records that at least one failed.
               result = result And _
-                       Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.LoadBin, _
+                       Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.Unit_LoadBin, _
                                              history)
               result = result And _
                        LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                    HistoryLoadableHourlyParameter.LoadBin, _
+                                                    HistoryLoadableHourlyParameter.Unit_LoadBin, _
                                                     history, _
                                                     reportHourlyData, _
                                                     ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -224,13 +226,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
           End If
 
           If (doLoadFuelSpecific) Then
-            If (InitMDA(HistoryLoadableHourlyParameter.FuelCode, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+            If (InitMDA(HistoryLoadableHourlyParameter.Unit_FuelCode, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
               result = result And _
-                       Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.FuelCode, _
+                       Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.Unit_FuelCode, _
                                              history)
               result = result And _
                        LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                    HistoryLoadableHourlyParameter.FuelCode, _
+                                                    HistoryLoadableHourlyParameter.Unit_FuelCode, _
                                                     history, _
                                                     reportHourlyData, _
                                                     ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -240,13 +242,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
           If (doLoadSO2) Then
             If (loadCEMDataGroup1) Then
-              If (InitMDA(HistoryLoadableHourlyParameter.SO2ppm, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                 result = result And _
-                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.SO2ppm, _
+                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC, _
                                                history)
                 result = result And _
                          LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                      HistoryLoadableHourlyParameter.SO2ppm, _
+                                                      HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC, _
                                                       history, _
                                                       reportHourlyData, _
                                                       ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -257,9 +259,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
               ' The new array comes back through the ByRef argument, so the defaults loader writes
               ' into the array just created. Span values fill only the quarter part.
               Dim mdaSO2MPC As CDSMonitorDataArray = Nothing
-              If (InitMDA(HistoryLoadableHourlyParameter.SO2MPC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaSO2MPC)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.SO2ppm_MPC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaSO2MPC)) Then
                 result = result And _
-                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.SO2MPC, firstDateInReportingQuarter, mdaSO2MPC)
+                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.SO2ppm_MPC, firstDateInReportingQuarter, mdaSO2MPC)
               End If
             End If
           End If
@@ -271,10 +273,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
               ' Appendix E defaults array is created here, and no message is raised.
               If (rawHourlyData.ItemOrNothing(rawNOxRateKey) IsNot Nothing) Then
                 Dim mdaNOxRateRaw As CDSMonitorDataArray = Nothing
-                If (InitMDA(HistoryLoadableHourlyParameter.NOxRateRaw, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaNOxRateRaw)) Then
+                If (InitMDA(HistoryLoadableHourlyParameter.NOxRate_ValueRawWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaNOxRateRaw)) Then
                   result = result And _
                            LoadCurrentQuarterRawData(mp, usp, Nothing, firstDateInReportingQuarter, _
-                                                     HistoryLoadableHourlyParameter.NOxRateRaw, _
+                                                     HistoryLoadableHourlyParameter.NOxRate_ValueRawWithMC, _
                                                      history, _
                                                      rawHourlyData, _
                                                      reportHourlyData, _
@@ -285,9 +287,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' Appendix E defaults are created here only when raw NOx rate data exists. In that
                 ' case the rate block below finds the array and does not load it again.
                 Dim mdaAppEMPCMERMPF As CDSMonitorDataArray = Nothing
-                If (InitMDA(HistoryLoadableHourlyParameter.AppEMPCMERMPF, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaAppEMPCMERMPF)) Then
+                If (InitMDA(HistoryLoadableHourlyParameter.NOxRate_AppEMER, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaAppEMPCMERMPF)) Then
                   result = result And _
-                           LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.AppEMPCMERMPF, firstDateInReportingQuarter, mdaAppEMPCMERMPF)
+                           LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.NOxRate_AppEMER, firstDateInReportingQuarter, mdaAppEMPCMERMPF)
                 End If
               End If
             End If
@@ -295,13 +297,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
           If (doLoadNOxConc) Then
             If (loadCEMDataGroup1) Then
-              If (InitMDA(HistoryLoadableHourlyParameter.NOxppm, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                 result = result And _
-                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.NOxppm, _
+                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC, _
                                                history)
                 result = result And _
                          LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                      HistoryLoadableHourlyParameter.NOxppm, _
+                                                      HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC, _
                                                       history, _
                                                       reportHourlyData, _
                                                       ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -310,22 +312,22 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
               End If
 
               Dim mdaNOxMPC As CDSMonitorDataArray = Nothing
-              If (InitMDA(HistoryLoadableHourlyParameter.NOxMPC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaNOxMPC)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.NOxppm_MPC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaNOxMPC)) Then
                 result = result And _
-                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.NOxMPC, firstDateInReportingQuarter, mdaNOxMPC)
+                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.NOxppm_MPC, firstDateInReportingQuarter, mdaNOxMPC)
               End If
             End If
           End If
 
           If (doLoadNOxRate) Then
             If (loadCEMDataGroup2) Then
-              If (InitMDA(HistoryLoadableHourlyParameter.NOxRateMonSys, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                 result = result And _
-                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.NOxRateMonSys, _
+                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC, _
                                                history)
                 result = result And _
                          LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                      HistoryLoadableHourlyParameter.NOxRateMonSys, _
+                                                      HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC, _
                                                       history, _
                                                       reportHourlyData, _
                                                       ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -334,13 +336,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
               End If
 
               If (doLoadNOxRateStackType) Then
-                If (InitMDA(HistoryLoadableHourlyParameter.NOxRateStackDesignation, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+                If (InitMDA(HistoryLoadableHourlyParameter.NOxRate_MID, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                   result = result And _
-                           Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.NOxRateStackDesignation, _
+                           Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.NOxRate_MID, _
                                                  history)
                   result = result And _
                            LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                        HistoryLoadableHourlyParameter.NOxRateStackDesignation, _
+                                                        HistoryLoadableHourlyParameter.NOxRate_MID, _
                                                         history, _
                                                         reportHourlyData, _
                                                         ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -350,14 +352,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' This must follow the stack designation block. The stack type for history hours
                 ' is derived from the designation array filled just above, and the quarter part is
                 ' then taken from the reported stack type.
-                If (InitMDA(HistoryLoadableHourlyParameter.NOxRateStackType, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+                If (InitMDA(HistoryLoadableHourlyParameter.NOxRate_StackType, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                   result = result And _
                            DetermineNOxRateStackTypeForHistoryData(mp, usp, firstDateInReportingQuarter, _
-                                                                   HistoryLoadableHourlyParameter.NOxRateStackType, _
+                                                                   HistoryLoadableHourlyParameter.NOxRate_StackType, _
                                                                    history)
                   result = result And _
                            LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                        HistoryLoadableHourlyParameter.NOxRateStackType, _
+                                                        HistoryLoadableHourlyParameter.NOxRate_StackType, _
                                                         history, _
                                                         reportHourlyData, _
                                                         ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -367,8 +369,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' And rather than AndAlso means both arrays get created even when the first one
                 ' already exists. The split into main and bypass rates runs only when both were
                 ' newly created.
-                If (InitMDA(HistoryLoadableHourlyParameter.NOxRateStackMain, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history) And _
-                    InitMDA(HistoryLoadableHourlyParameter.NOxRateStackPrimaryBypass, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+                If (InitMDA(HistoryLoadableHourlyParameter.NOxRate_MainStack_ValueAdjWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history) And _
+                    InitMDA(HistoryLoadableHourlyParameter.NOxRate_PrimaryBypass_ValueAdjWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                   ' This reads the NOx rate array filled at the top of this block and the stack
                   ' type array filled above, so both of those loads have to come first.
                   result = result And _
@@ -377,15 +379,15 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
               End If
 
               Dim mdaNOxRateMER As CDSMonitorDataArray = Nothing
-              If (InitMDA(HistoryLoadableHourlyParameter.NOxRateMER, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaNOxRateMER)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.NOxRate_MER, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaNOxRateMER)) Then
                 result = result And _
-                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.NOxRateMER, firstDateInReportingQuarter, mdaNOxRateMER)
+                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.NOxRate_MER, firstDateInReportingQuarter, mdaNOxRateMER)
               End If
 
               Dim mdaAppEMPCMERMPF As CDSMonitorDataArray = Nothing
-              If (InitMDA(HistoryLoadableHourlyParameter.AppEMPCMERMPF, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaAppEMPCMERMPF)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.NOxRate_AppEMER, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaAppEMPCMERMPF)) Then
                 result = result And _
-                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.AppEMPCMERMPF, firstDateInReportingQuarter, mdaAppEMPCMERMPF)
+                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.NOxRate_AppEMER, firstDateInReportingQuarter, mdaAppEMPCMERMPF)
               End If
 
               ' Fuels come from NOx rate MD defaults anywhere in the 3-year window plus the
@@ -400,10 +402,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' different fuels never share a slot.
                 For Each fuelCode As String In fuels
                   Dim mdaFuelSpecific As CDSMonitorDataArray = Nothing
-                  If (InitMDA(HistoryLoadableHourlyParameter.FuelSpecificNOxCemsRate_Check, mp, usp, fuelCode, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaFuelSpecific)) Then
+                  If (InitMDA(HistoryLoadableHourlyParameter.NOxRate_MERFuelSpecific, mp, usp, fuelCode, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaFuelSpecific)) Then
                     result = result And _
                              Load3YearsAndCurrentQuarterMPCMERMPF(usp, firstDateInReportingQuarter, _
-                                                                  HistoryLoadableHourlyParameter.FuelSpecificNOxCemsRate_Check, _
+                                                                  HistoryLoadableHourlyParameter.NOxRate_MERFuelSpecific, _
                                                                   fuelCode, _
                                                                   mdaFuelSpecific)
                   End If
@@ -417,9 +419,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
               ' If the CEM NOx rate block already created NOxRateMonSys, this finds it and loads
               ' nothing. Otherwise only the history part is loaded here, and the quarter slots
               ' keep the Down tags from InitMDA.
-              If (InitMDA(HistoryLoadableHourlyParameter.NOxRateMonSys, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                 result = result And _
-                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.NOxRateMonSys, _
+                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC, _
                                                history)
               End If
             End If
@@ -427,13 +429,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
           If (doLoadFlow) Then
             If (loadCEMDataGroup2) Then
-              If (InitMDA(HistoryLoadableHourlyParameter.Flow, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                 result = result And _
-                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.Flow, _
+                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC, _
                                                history)
                 result = result And _
                          LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                      HistoryLoadableHourlyParameter.Flow, _
+                                                      HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC, _
                                                       history, _
                                                       reportHourlyData, _
                                                       ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -442,22 +444,22 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
               End If
 
               Dim mdaFlowMPF As CDSMonitorDataArray = Nothing
-              If (InitMDA(HistoryLoadableHourlyParameter.FlowMPF, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaFlowMPF)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.Flow_MPF, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaFlowMPF)) Then
                 result = result And _
-                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.FlowMPF, firstDateInReportingQuarter, mdaFlowMPF)
+                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.Flow_MPF, firstDateInReportingQuarter, mdaFlowMPF)
               End If
             End If
           End If
 
           If (doLoadCO2) Then
             If (loadCEMDataGroup2) Then
-              If (InitMDA(HistoryLoadableHourlyParameter.CO2Conc, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.CO2_ValueWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                 result = result And _
-                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.CO2Conc, _
+                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.CO2_ValueWithMC, _
                                                history)
                 result = result And _
                          LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                      HistoryLoadableHourlyParameter.CO2Conc, _
+                                                      HistoryLoadableHourlyParameter.CO2_ValueWithMC, _
                                                       history, _
                                                       reportHourlyData, _
                                                       ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -466,22 +468,22 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
               End If
 
               Dim mdaCO2MPC As CDSMonitorDataArray = Nothing
-              If (InitMDA(HistoryLoadableHourlyParameter.CO2MPC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaCO2MPC)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.CO2_MPC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaCO2MPC)) Then
                 result = result And _
-                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.CO2MPC, firstDateInReportingQuarter, mdaCO2MPC)
+                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.CO2_MPC, firstDateInReportingQuarter, mdaCO2MPC)
               End If
             End If
           End If
 
           If (doLoadPM) Then
             If (loadCEMDataGroup1) Then
-              If (InitMDA(HistoryLoadableHourlyParameter.PMmgscm, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.PMconc_ValueWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                 result = result And _
-                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.PMmgscm, _
+                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.PMconc_ValueWithMC, _
                                                history)
                 result = result And _
                          LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                      HistoryLoadableHourlyParameter.PMmgscm, _
+                                                      HistoryLoadableHourlyParameter.PMconc_ValueWithMC, _
                                                       history, _
                                                       reportHourlyData, _
                                                       ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -493,13 +495,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
           If (doLoadO2Dry) Then
             If (loadCEMDataGroup1) Then
-              If (InitMDA(HistoryLoadableHourlyParameter.O2Dry, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.O2Dry_ValueWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                 result = result And _
-                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.O2Dry, _
+                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.O2Dry_ValueWithMC, _
                                                history)
                 result = result And _
                          LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                      HistoryLoadableHourlyParameter.O2Dry, _
+                                                      HistoryLoadableHourlyParameter.O2Dry_ValueWithMC, _
                                                       history, _
                                                       reportHourlyData, _
                                                       ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -509,22 +511,22 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
               ' O2Max is shared by the dry and wet O2 blocks; whichever runs first loads it.
               Dim mdaO2Max As CDSMonitorDataArray = Nothing
-              If (InitMDA(HistoryLoadableHourlyParameter.O2Max, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaO2Max)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.O2_MPC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaO2Max)) Then
                 result = result And _
-                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.O2Max, firstDateInReportingQuarter, mdaO2Max)
+                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.O2_MPC, firstDateInReportingQuarter, mdaO2Max)
               End If
             End If
           End If
 
           If (doLoadO2Wet) Then
             If (loadCEMDataGroup1) Then
-              If (InitMDA(HistoryLoadableHourlyParameter.O2Wet, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.O2Wet_ValueWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                 result = result And _
-                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.O2Wet, _
+                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.O2Wet_ValueWithMC, _
                                                history)
                 result = result And _
                          LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                      HistoryLoadableHourlyParameter.O2Wet, _
+                                                      HistoryLoadableHourlyParameter.O2Wet_ValueWithMC, _
                                                       history, _
                                                       reportHourlyData, _
                                                       ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -533,22 +535,22 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
               End If
 
               Dim mdaO2Max As CDSMonitorDataArray = Nothing
-              If (InitMDA(HistoryLoadableHourlyParameter.O2Max, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaO2Max)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.O2_MPC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaO2Max)) Then
                 result = result And _
-                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.O2Max, firstDateInReportingQuarter, mdaO2Max)
+                         LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.O2_MPC, firstDateInReportingQuarter, mdaO2Max)
               End If
             End If
           End If
 
           If (doLoadMoisture) Then
             If (loadCEMDataGroup1) Then
-              If (InitMDA(HistoryLoadableHourlyParameter.Moisture, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+              If (InitMDA(HistoryLoadableHourlyParameter.Moisture_ValueWithMC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                 result = result And _
-                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.Moisture, _
+                         Load3YearsHistoryData(mp, usp, Nothing, HistoryLoadableHourlyParameter.Moisture_ValueWithMC, _
                                                history)
                 result = result And _
                          LoadCurrentQuarterReportData(mp, usp, firstDateInReportingQuarter, _
-                                                      HistoryLoadableHourlyParameter.Moisture, _
+                                                      HistoryLoadableHourlyParameter.Moisture_ValueWithMC, _
                                                       history, _
                                                       reportHourlyData, _
                                                       ReportedHourlyDataParameterEnum.Unit_Time, _
@@ -560,17 +562,17 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
               ' quarter, because the defaults loader reads the quarter's monitoring defaults.
               If (usp.IsMonitoringDefaultDefined_(DefaultParameterCodeType.MNH2O, "NFS", DefaultPurposeCodeType.MD, Nothing, firstDateInReportingQuarter, lastDateInReportingQuarter)) Then
                 Dim mdaMoistureMin As CDSMonitorDataArray = Nothing
-                If (InitMDA(HistoryLoadableHourlyParameter.MoistureMin, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaMoistureMin)) Then
+                If (InitMDA(HistoryLoadableHourlyParameter.Moisture_MinPC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaMoistureMin)) Then
                   result = result And _
-                           LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.MoistureMin, firstDateInReportingQuarter, mdaMoistureMin)
+                           LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.Moisture_MinPC, firstDateInReportingQuarter, mdaMoistureMin)
                 End If
               End If
 
               If (usp.IsMonitoringDefaultDefined_(DefaultParameterCodeType.MXH2O, "NFS", DefaultPurposeCodeType.MD, Nothing, firstDateInReportingQuarter, lastDateInReportingQuarter)) Then
                 Dim mdaMoistureMax As CDSMonitorDataArray = Nothing
-                If (InitMDA(HistoryLoadableHourlyParameter.MoistureMax, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaMoistureMax)) Then
+                If (InitMDA(HistoryLoadableHourlyParameter.Moisture_MaxPC, mp, usp, Nothing, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaMoistureMax)) Then
                   result = result And _
-                           LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.MoistureMax, firstDateInReportingQuarter, mdaMoistureMax)
+                           LoadCurrentQuarterMPCMERMPFMCR(usp, HistoryLoadableHourlyParameter.Moisture_MaxPC, firstDateInReportingQuarter, mdaMoistureMax)
                 End If
               End If
 
@@ -602,14 +604,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                       Select Case ms.SystemTypeCode
                         Case SystemTypeCodeType.GAS
-                          If (InitMDA(HistoryLoadableHourlyParameter.GasFlowRate, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+                          If (InitMDA(HistoryLoadableHourlyParameter.Gas_FlowRate, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                             result = result And _
-                                     Load3YearsHistoryData(mp, usp, ms.FuelCode_, HistoryLoadableHourlyParameter.GasFlowRate, history)
+                                     Load3YearsHistoryData(mp, usp, ms.FuelCode_, HistoryLoadableHourlyParameter.Gas_FlowRate, history)
                             ' Fuel flow data has no MODC. The flow rate code DPA goes in the fuel
                             ' SOD slot, where a value of 1 marks the hour Invalid.
                             result = result And _
                                      LoadCurrentQuarterReportData(mp, usp, ms.FuelCode_, firstDateInReportingQuarter, _
-                                                                  HistoryLoadableHourlyParameter.GasFlowRate, _
+                                                                  HistoryLoadableHourlyParameter.Gas_FlowRate, _
                                                                   history, _
                                                                   reportHourlyData, _
                                                                   ReportedHourlyDataParameterEnum.Gas_Time, _
@@ -620,18 +622,18 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                           ' Maximum fuel flow arrays are filled only for the quarter part.
                           Dim mdaGasMaxFlowRate As CDSMonitorDataArray = Nothing
-                          If (InitMDA(HistoryLoadableHourlyParameter.GasMaxFlowRate, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaGasMaxFlowRate)) Then
+                          If (InitMDA(HistoryLoadableHourlyParameter.Gas_FlowRateMax, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaGasMaxFlowRate)) Then
                             result = result And _
                                      LoadCurrentQuarterMaxFuelFlowData(usp, ms.FuelCode_, firstDateInReportingQuarter, mdaGasMaxFlowRate)
                           End If
 
                         Case SystemTypeCodeType.OILM
-                          If (InitMDA(HistoryLoadableHourlyParameter.OilMassFlowRate, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+                          If (InitMDA(HistoryLoadableHourlyParameter.Oil_MassFlowRate, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                             result = result And _
-                                     Load3YearsHistoryData(mp, usp, ms.FuelCode_, HistoryLoadableHourlyParameter.OilMassFlowRate, history)
+                                     Load3YearsHistoryData(mp, usp, ms.FuelCode_, HistoryLoadableHourlyParameter.Oil_MassFlowRate, history)
                             result = result And _
                                      LoadCurrentQuarterReportData(mp, usp, ms.FuelCode_, firstDateInReportingQuarter, _
-                                                                  HistoryLoadableHourlyParameter.OilMassFlowRate, _
+                                                                  HistoryLoadableHourlyParameter.Oil_MassFlowRate, _
                                                                   history, _
                                                                   reportHourlyData, _
                                                                   ReportedHourlyDataParameterEnum.Oil_Time, _
@@ -641,18 +643,18 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                           End If
 
                           Dim mdaOilMassMaxFlowRate As CDSMonitorDataArray = Nothing
-                          If (InitMDA(HistoryLoadableHourlyParameter.OilMassMaxFlowRate, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaOilMassMaxFlowRate)) Then
+                          If (InitMDA(HistoryLoadableHourlyParameter.Oil_MassFlowRateMax, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaOilMassMaxFlowRate)) Then
                             result = result And _
                                      LoadCurrentQuarterMaxFuelFlowData(usp, ms.FuelCode_, firstDateInReportingQuarter, mdaOilMassMaxFlowRate)
                           End If
 
                         Case SystemTypeCodeType.OILV
-                          If (InitMDA(HistoryLoadableHourlyParameter.OilVolFlowRate, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
+                          If (InitMDA(HistoryLoadableHourlyParameter.Oil_VolFlowRate, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history)) Then
                             result = result And _
-                                     Load3YearsHistoryData(mp, usp, ms.FuelCode_, HistoryLoadableHourlyParameter.OilVolFlowRate, history)
+                                     Load3YearsHistoryData(mp, usp, ms.FuelCode_, HistoryLoadableHourlyParameter.Oil_VolFlowRate, history)
                             result = result And _
                                      LoadCurrentQuarterReportData(mp, usp, ms.FuelCode_, firstDateInReportingQuarter, _
-                                                                  HistoryLoadableHourlyParameter.OilVolFlowRate, _
+                                                                  HistoryLoadableHourlyParameter.Oil_VolFlowRate, _
                                                                   history, _
                                                                   reportHourlyData, _
                                                                   ReportedHourlyDataParameterEnum.Oil_Time, _
@@ -662,13 +664,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                           End If
 
                           Dim mdaOilVolMaxFlowRate As CDSMonitorDataArray = Nothing
-                          If (InitMDA(HistoryLoadableHourlyParameter.OilVolMaxFlowRate, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaOilVolMaxFlowRate)) Then
+                          If (InitMDA(HistoryLoadableHourlyParameter.Oil_VolFlowRateMax, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaOilVolMaxFlowRate)) Then
                             result = result And _
                                      LoadCurrentQuarterMaxFuelFlowData(usp, ms.FuelCode_, firstDateInReportingQuarter, mdaOilVolMaxFlowRate)
                           End If
 
                           Dim mdaOilVolUOM As CDSMonitorDataArray = Nothing
-                          If (InitMDA(HistoryLoadableHourlyParameter.OilVolUOM, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaOilVolUOM)) Then
+                          If (InitMDA(HistoryLoadableHourlyParameter.Oil_VolFlowRateUOM, mp, usp, ms.FuelCode_, firstdateIn3YearPeriod, numberOfHoursToLoad, history, mdaOilVolUOM)) Then
                             MessageRaising.RaiseMessage(SeverityLevel.Information, "BEM-0615", _
                                 "Software will not check whether the oil volumetric flow units of measure (UOM) have changed in the last 3 years.")
                           End If
@@ -819,9 +821,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
       Dim isOperating As Boolean = reportDataOpTime.IsAnyValueNonZero
 
       'fuel code, stack designation and stack type are stored as text, all others as numbers
-      Dim isPercentOpacity As Boolean = (historyParam <> HistoryLoadableHourlyParameter.FuelCode AndAlso _
-                                         historyParam <> HistoryLoadableHourlyParameter.NOxRateStackType AndAlso _
-                                         historyParam <> HistoryLoadableHourlyParameter.NOxRateStackDesignation)
+      Dim isPercentOpacity As Boolean = (historyParam <> HistoryLoadableHourlyParameter.Unit_FuelCode AndAlso _
+                                         historyParam <> HistoryLoadableHourlyParameter.NOxRate_StackType AndAlso _
+                                         historyParam <> HistoryLoadableHourlyParameter.NOxRate_MID)
       Dim mdaKey As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, historyParam, fuelCode)
 
       Dim mda As CDSMonitorDataArray = history.MDAHistoryHourlyData.ItemOrNothing(mdaKey)
@@ -1091,7 +1093,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
       Dim mdaKey As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, _
                                                                usp.ID_, _
-                                                               HistoryLoadableHourlyParameter.NOxRateStackDesignation, _
+                                                               HistoryLoadableHourlyParameter.NOxRate_MID, _
                                                                fuelCode)
       Dim mdaNOxRateMID As CDSMonitorDataArray = history.MDAHistoryHourlyData.ItemOrNothing(mdaKey)
 
@@ -1106,7 +1108,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
       'find MDA to store the result
       Dim mdaKey2 As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, _
                                                                 usp.ID_, _
-                                                                HistoryLoadableHourlyParameter.NOxRateStackType, _
+                                                                HistoryLoadableHourlyParameter.NOxRate_StackType, _
                                                                 fuelCode)
       Dim mdaNOxRateStackType As CDSMonitorDataArray = history.MDAHistoryHourlyData.ItemOrNothing(mdaKey2)
 
@@ -1213,7 +1215,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
       'find MDA with the stack type
       Dim mdaKey As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, _
                                                                usp.ID_, _
-                                                               HistoryLoadableHourlyParameter.NOxRateStackType, _
+                                                               HistoryLoadableHourlyParameter.NOxRate_StackType, _
                                                                fuelCode)
       Dim mdaNOxRateStackType As CDSMonitorDataArray = history.MDAHistoryHourlyData.ItemOrNothing(mdaKey)
 
@@ -1228,7 +1230,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
       'find MDA to supply NOx rate
       Dim mdaKey1 As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, _
                                                                 usp.ID_, _
-                                                                HistoryLoadableHourlyParameter.NOxRateMonSys, _
+                                                                HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC, _
                                                                 fuelCode)
       Dim mdaNOxRate As CDSMonitorDataArray = history.MDAHistoryHourlyData.ItemOrNothing(mdaKey1)
 
@@ -1243,7 +1245,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
       'find MDA to store main stack NOx rate
       Dim mdaKey2 As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, _
                                                                 usp.ID_, _
-                                                                HistoryLoadableHourlyParameter.NOxRateStackMain, _
+                                                                HistoryLoadableHourlyParameter.NOxRate_MainStack_ValueAdjWithMC, _
                                                                 fuelCode)
       Dim mdaNOxRateMainStack As CDSMonitorDataArray = history.MDAHistoryHourlyData.ItemOrNothing(mdaKey2)
 
@@ -1258,7 +1260,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
       'find MDA to store primary bypass stack NOx rate
       Dim mdaKey3 As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, _
                                                                 usp.ID_, _
-                                                                HistoryLoadableHourlyParameter.NOxRateStackPrimaryBypass, _
+                                                                HistoryLoadableHourlyParameter.NOxRate_PrimaryBypass_ValueAdjWithMC, _
                                                                 fuelCode)
       Dim mdaNOxRatePrimaryBypass As CDSMonitorDataArray = history.MDAHistoryHourlyData.ItemOrNothing(mdaKey3)
 
@@ -1410,31 +1412,31 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
       Select Case historyParam
 
       'monitoring defaults
-      Case HistoryLoadableHourlyParameter.NOxRateMER, _
-           HistoryLoadableHourlyParameter.AppEMPCMERMPF, _
-           HistoryLoadableHourlyParameter.MoistureMax, _
-           HistoryLoadableHourlyParameter.MoistureMin, _
-           HistoryLoadableHourlyParameter.O2Max
+      Case HistoryLoadableHourlyParameter.NOxRate_MER, _
+           HistoryLoadableHourlyParameter.NOxRate_AppEMER, _
+           HistoryLoadableHourlyParameter.Moisture_MaxPC, _
+           HistoryLoadableHourlyParameter.Moisture_MinPC, _
+           HistoryLoadableHourlyParameter.O2_MPC
 
         Dim opCond As Nullable(Of OperatingConditionCodeType) = Nothing
 
         Dim mmcd As DPA(Of MonitoringDefaultData)
 
         Select Case historyParam
-          Case HistoryLoadableHourlyParameter.NOxRateMER
+          Case HistoryLoadableHourlyParameter.NOxRate_MER
             paramCode = DefaultParameterCodeType.NORX
-          Case HistoryLoadableHourlyParameter.AppEMPCMERMPF
+          Case HistoryLoadableHourlyParameter.NOxRate_AppEMER
             paramCode = DefaultParameterCodeType.NORX
             ' AppE MPC,MER,MPF - note that the appe mer/mpc applicability is rejected during the check
             ' so we don't need to differentiate here.
             opCond = OperatingConditionCodeType.NotNull
-          Case HistoryLoadableHourlyParameter.MoistureMax
+          Case HistoryLoadableHourlyParameter.Moisture_MaxPC
             paramCode = DefaultParameterCodeType.MXH2O
-          Case HistoryLoadableHourlyParameter.MoistureMin
+          Case HistoryLoadableHourlyParameter.Moisture_MinPC
             paramCode = DefaultParameterCodeType.MNH2O
-          Case HistoryLoadableHourlyParameter.O2Max
+          Case HistoryLoadableHourlyParameter.O2_MPC
             paramCode = DefaultParameterCodeType.O2X
-          Case HistoryLoadableHourlyParameter.Moisture
+          Case HistoryLoadableHourlyParameter.Moisture_ValueWithMC
         End Select
 
         'not FUEL dependent
@@ -1468,13 +1470,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
         Dim spanCode As SpanComponentTypeCodeType
         Select Case historyParam
-          Case HistoryLoadableHourlyParameter.NOxMPC
+          Case HistoryLoadableHourlyParameter.NOxppm_MPC
             spanCode = SpanComponentTypeCodeType.NOX
-          Case HistoryLoadableHourlyParameter.FlowMPF
+          Case HistoryLoadableHourlyParameter.Flow_MPF
             spanCode = SpanComponentTypeCodeType.FLOW
-          Case HistoryLoadableHourlyParameter.SO2MPC
+          Case HistoryLoadableHourlyParameter.SO2ppm_MPC
             spanCode = SpanComponentTypeCodeType.SO2
-          Case HistoryLoadableHourlyParameter.CO2MPC
+          Case HistoryLoadableHourlyParameter.CO2_MPC
             spanCode = SpanComponentTypeCodeType.CO2
           ' Parameters without a span component are rejected before any write.
           Case Else
@@ -1500,12 +1502,12 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
           If msc IsNot Nothing Then
             Select Case historyParam
-              Case HistoryLoadableHourlyParameter.SO2MPC, _
-                   HistoryLoadableHourlyParameter.NOxMPC, _
-                   HistoryLoadableHourlyParameter.CO2MPC, _
-                   HistoryLoadableHourlyParameter.O2Max
+              Case HistoryLoadableHourlyParameter.SO2ppm_MPC, _
+                   HistoryLoadableHourlyParameter.NOxppm_MPC, _
+                   HistoryLoadableHourlyParameter.CO2_MPC, _
+                   HistoryLoadableHourlyParameter.O2_MPC
                 value = msc.MPCValue_
-              Case HistoryLoadableHourlyParameter.FlowMPF
+              Case HistoryLoadableHourlyParameter.Flow_MPF
                 value = msc.MPFValue_
               Case Else
             End Select
@@ -1551,7 +1553,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
       ' Only the fuel-specific NOx rate check parameter is accepted; anything else fails before
       ' any write.
-      If Not historyParam = HistoryLoadableHourlyParameter.FuelSpecificNOxCemsRate_Check Then
+      If Not historyParam = HistoryLoadableHourlyParameter.NOxRate_MERFuelSpecific Then
         MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0840", _
           "Invalid procedural call.  MER/MPC is only historically loaded for fuel specific NOX rate.", _
           New String() {"historyParam=" & historyParam.ToString})
@@ -1687,14 +1689,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
       history.DPAHistoryHourlyData.Add(mdaKey, dpaHistoryHourly)
 
       'change MC from good to 23 for hours when F-23 was used
-      If historyParam = HistoryLoadableHourlyParameter.SO2ppm Then
+      If historyParam = HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC Then
         ' The SO2 DPA was added to DPAHistoryHourlyData just above under the same key, and this
         ' call fetches it from there. Its MCs are changed before the conversion below, so the tags
         ' written to the array reflect the F-23 hours.
         result = result And _
                    ReplaceSO2ConcMCforF23Hours_History(mp, usp, _
                                          newFirstHour, _
-                                         newLastHour, history, HistoryLoadableHourlyParameter.SO2ppm)
+                                         newLastHour, history, HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC)
       End If
 
       ' Values are stored from index 0, so the loaded DPA must start at the array's StartTime and
@@ -1778,9 +1780,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
         Dim so2ConcStackDPA As IDPANumeric
         Dim so2F23RateIDDPA As IDPA
         Dim so2ConcStackKey As String = _
-          HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.SO2ppm, Nothing)
+          HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC, Nothing)
         Dim so2F23Key As String = _
-          HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.F23, Nothing)
+          HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.SO2lbhr_FormulaID, Nothing)
 
         ' This is the SO2 DPA that Load3YearsHistoryData added just before the call. MCs changed
         ' here carry into its conversion to the history array.
@@ -1804,7 +1806,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                                          lastHourIn3YearPeriod, _
                                                          so2F23Key, _
                                                          True, _
-                                                         HistoryLoadableHourlyParameter.F23, _
+                                                         HistoryLoadableHourlyParameter.SO2lbhr_FormulaID, _
                                                          Nothing)
 
           history.DPAHistoryHourlyData.Add(so2F23Key, so2F23RateIDDPA)

@@ -92,13 +92,13 @@ Public Class LKAnalyzers
                   String.Format("LK analyzer usage: CID '{0}' doesn't match '{1}'.", primaryComponent.CID_(), lkPeriod.OriginalCID))
 
         ElseIf (primaryComponent.ComponentTypeCode = ComponentTypeCodeType.CO2) Then
-            returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.GrossMissCO2Calc, Nothing)
+            returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.CO2_CID, Nothing)
 
         ElseIf (primaryComponent.ComponentTypeCode = ComponentTypeCodeType.SO2) Then
-            returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.GrossMissSO2Calc, Nothing)
+            returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.SO2ppm_CID, Nothing)
 
         ElseIf (primaryComponent.ComponentTypeCode = ComponentTypeCodeType.FF) Then
-            returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.GrossMissFFactorCalc, Nothing)
+            returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.Flow_CID, Nothing)
 
         ElseIf (primaryComponent.ComponentTypeCode = ComponentTypeCodeType.O2) Then
             If (primaryComponent.BasisCode = BasisCodeType.NotSet) Then
@@ -109,16 +109,16 @@ Public Class LKAnalyzers
                 returnKey = Nothing
 
             ElseIf (primaryComponent.BasisCode = BasisCodeType.Wet) Then
-                returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.GrossMissO2WetCalc, Nothing)
+                returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.O2Wet_CID, Nothing)
 
             ElseIf (primaryComponent.BasisCode = BasisCodeType.Dry) Then
-                returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.GrossMissO2DryCalc, Nothing)
+                returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.O2Dry_CID, Nothing)
 
             ElseIf (primaryComponent.BasisCode = BasisCodeType.WetDry) Then
                 ' WetDry needs both the wet and the dry DPA; the wet key is returned and the dry
                 ' key goes out through secondKey.
-                returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.GrossMissO2WetCalc, Nothing)
-                secondKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.GrossMissO2DryCalc, Nothing)
+                returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.O2Wet_CID, Nothing)
+                secondKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.O2Dry_CID, Nothing)
             End If
 
         Else

@@ -663,7 +663,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     ' Called whether or not any hour is at MODC 99, and foundMissingModcIn99
                     ' passes that along. qFirstMDPStartDate is the earliest MDP start, not the
                     ' clamped first missing hour.
-                    success = success And DataSubst.PreparePMAAndSubstituteData_SO2_Rev75(mp, usp, reportKD.dpaUnitTime, reportKD.dpaPMA, reportKD.dpaValue, reportKD.dpaMODC, history, HistoryLoadableHourlyParameter.O2Dry_Value, qFirstMDPStartDate, foundMissingModcIn99)
+                    success = success And DataSubst.PreparePMAAndSubstituteData_SO2_Rev75(mp, usp, reportKD.dpaUnitTime, reportKD.dpaPMA, reportKD.dpaValue, reportKD.dpaMODC, history, HistoryLoadableHourlyParameter.Moisture_ValueWithMC, qFirstMDPStartDate, foundMissingModcIn99)
                 Else
                     ' Any other substitute data code fails the step, and the PMA and values are
                     ' left as they are.

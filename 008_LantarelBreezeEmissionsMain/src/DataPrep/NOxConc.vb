@@ -4,6 +4,7 @@ Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Breeze.DataImport
 Imports cems = Lantarel.Breeze.General
 Imports Lantarel.Breeze.OfficialData
+Imports Lantarel.Breeze.XmlQACert
 
 Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
@@ -280,16 +281,16 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
               Else
                 Select Case monSys.SystemDesignationCode
 
-                  Case SystemDesignationCodeType.DPH, SystemDesignationCodeType.DPO
+                  Case SystemDesignationCodeType.P, SystemDesignationCodeType.PB
                     assignMODC = MODCFunctions.MODCEnum.DilutionHigh
 
-                  Case SystemDesignationCodeType.DPL, SystemDesignationCodeType.SOT
+                  Case SystemDesignationCodeType.RB, SystemDesignationCodeType.B
                     assignMODC = MODCFunctions.MODCEnum.DilutionLow
 
-                  Case SystemDesignationCodeType.IFG
+                  Case SystemDesignationCodeType.RM
                     assignMODC = MODCFunctions.MODCEnum.IFGQA
 
-                  Case SystemDesignationCodeType.NB
+                  Case SystemDesignationCodeType.DB
                     assignMODC = MODCFunctions.MODCEnum.NonRedundantBackup
 
                   Case Else
@@ -663,7 +664,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
           End If
 
           ' Receives the PMA, adjusted value and MODC DPAs to fill in for the missing hours.
-          success = success And DataSubst.PreparePMAAndSubstituteData_NOxFlow_Standard75(mp, usp, reportKD.dpaUnitTime, reportKD.dpaNOxppmPMA, reportKD.dpaNOxppmValueAdj, reportKD.dpaNOxppmMODC, dpaDCB, history, HistoryLoadableHourlyParameter.NOxppm, mdp_BeginDT, firstMissingHour)
+          success = success And DataSubst.PreparePMAAndSubstituteData_NOxFlow_Standard75(mp, usp, reportKD.dpaUnitTime, reportKD.dpaNOxppmPMA, reportKD.dpaNOxppmValueAdj, reportKD.dpaNOxppmMODC, dpaDCB, history, HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC, mdp_BeginDT, firstMissingHour)
         Else
           MessageRaising.RaiseMessage(SeverityLevel.SoftwareException, "BEM-0324", "Can't substitute missing NOx concentration data because the specified missing data procedure is not implemented or recognized.", New String() {"SubstituteDataCode=" & extrapMethod_SubstDataCode.ToString, "Key=" & reportKD.dpaNOxppmValueAdj.Key})
           success = False
@@ -797,13 +798,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
         Dim raw_isUnmonitoredBypassDefined As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOx_UMB, firstDateInQuarter, lastDateInQuarter)
 
         ' Create keys
-        Me.keyNOxUnmonitoredBypassInUse = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxStack_UMB_InUse, Nothing)
+        Me.keyNOxUnmonitoredBypassInUse = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_NOxBypass, Nothing)
         Me.keyVMC = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxppm_VMC, Nothing)
         Me.keyVMC_OtherStack = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxppm_VMC_OtherStack, Nothing)
         Me.keyCID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxppm_CID, Nothing)
         Me.keyMID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxppm_MID, Nothing)
         Me.keyBias = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxppm_BiasFactor, Nothing)
-        Me.keyNOxAddonControlStatus = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxLoad_SO2LoadAddOnUsed, Nothing)
+        Me.keyNOxAddonControlStatus = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_NOxControlStatus, Nothing)
         Me.keyNOxRateMID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxRate_MID, Nothing)
 
         If usePBData Then

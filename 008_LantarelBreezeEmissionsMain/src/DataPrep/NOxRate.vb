@@ -42,8 +42,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                 keyMID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxRate_MID)
                 keyBias = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxRate_Bias)
-                keyNOxUnmonitoredBypassInUse = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxUnmonitoredBypassInUse)
-                keyNOxAddonControlStatus = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxAddonControlStatus)
+                keyNOxUnmonitoredBypassInUse = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_NOxBypass)
+                keyNOxAddonControlStatus = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_NOxControlStatus)
 
                 ' Only MID and bias have bypass (PB) keys. The unmonitored bypass flag and add-on
                 ' control status are shared by both stacks.
@@ -208,10 +208,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                 ' The MER is loaded in every step. The diluent caps and F-factors are needed only
                 ' for the step-1 rate calculation.
-                dpaNOxMER = usp.GetMonitoringDefaultDPAForQuarter_(firstDateInQuarter, DefaultParameterCodeType.MER, "NFS", DefaultPurposeCodeType.DATASUB)
+                dpaNOxMER = usp.GetMonitoringDefaultDPAForQuarter_(firstDateInQuarter, DefaultParameterCodeType.MER, "NFS", DefaultPurposeCodeType.DATASUB, Nothing)
                 If stepNumber = KDStep.Step1_PreMDS Then
-                    dpaO2DiluentCap = usp.GetMonitoringDefaultDPAForQuarter_(firstDateInQuarter, DefaultParameterCodeType.O2CAP, "NFS", DefaultPurposeCodeType.BACKUP)
-                    dpaCO2DiluentCap = usp.GetMonitoringDefaultDPAForQuarter_(firstDateInQuarter, DefaultParameterCodeType.CO2CAP, "NFS", DefaultPurposeCodeType.BACKUP)
+                    dpaO2DiluentCap = usp.GetMonitoringDefaultDPAForQuarter_(firstDateInQuarter, DefaultParameterCodeType.O2CAP, "NFS", DefaultPurposeCodeType.BACKUP, Nothing)
+                    dpaCO2DiluentCap = usp.GetMonitoringDefaultDPAForQuarter_(firstDateInQuarter, DefaultParameterCodeType.CO2CAP, "NFS", DefaultPurposeCodeType.BACKUP, Nothing)
                 End If
 
                 dpaUnitTime = reportHourlyData.ItemOrNothing(keyUnitTime)
@@ -951,7 +951,7 @@ CheckHourFailed:
                             )
                     Else
                         'Look up the fuel-specific MER value
-                        Dim mdData As MonitoringDefaultData = usp.GetMonitoringDefault_(ts, DefaultParameterCodeType.MER, unitFuelCode)
+                        Dim mdData As MonitoringDefaultData = usp.GetMonitoringDefault_(ts, DefaultParameterCodeType.MER, unitFuelCode, Nothing, Nothing)
                         Dim fsMER As TermiteDecimal = TermiteDecimal.Null
                         If mdData IsNot Nothing Then
                             fsMER = mdData.DefaultValue
@@ -1013,18 +1013,18 @@ CheckHourFailed:
                 formula = Nothing
                 isDiluentO2Dry = False
                 isDiluentCO2 = False
-                ' The first formula found wins, in this order: F51A, F51B, F1, F2, F6_CO2, F7_CO2,
-                ' F4_CO2, F5_CO2, F7F, F7A, F8. If an unsupported code higher in the list is
+                ' The first formula found wins, in this order: 19-1, F-5, 19-2, 19-3, 19-4, 19-5,
+                ' 19-6, 19-7, F-6, F-7A, F-8. If an unsupported code higher in the list is
                 ' defined for the hour, the hour is rejected even if a supported one also exists.
-                formula = usp.FindFormula_(EquationCodeType.F51A, ts)
-                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.F51B, ts)
-                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.F1, ts)
-                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.F2, ts)
-                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.F6_CO2, ts)
-                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.F7_CO2, ts)
-                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.F4_CO2, ts)
-                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.F5_CO2, ts)
-                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.F7F, ts)
+                formula = usp.FindFormula_(EquationCodeType.Item191, ts)
+                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.F5, ts)
+                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.Item192, ts)
+                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.Item193, ts)
+                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.Item194, ts)
+                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.Item195, ts)
+                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.Item196, ts)
+                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.Item197, ts)
+                If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.F6, ts)
                 If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.F7A, ts)
                 If formula Is Nothing Then formula = usp.FindFormula_(EquationCodeType.F8, ts)
 
@@ -1034,9 +1034,9 @@ CheckHourFailed:
                         , "Key=" & .dpaNOxRateValue.Key)
                     retVal = False
 
-                ElseIf formula.FormulaCode <> EquationCodeType.F51A AndAlso formula.FormulaCode <> EquationCodeType.F51B AndAlso _
-                       formula.FormulaCode <> EquationCodeType.F4_CO2 AndAlso formula.FormulaCode <> EquationCodeType.F5_CO2 AndAlso _
-                       formula.FormulaCode <> EquationCodeType.F7F Then
+                ElseIf formula.FormulaCode <> EquationCodeType.Item191 AndAlso formula.FormulaCode <> EquationCodeType.F5 AndAlso _
+                       formula.FormulaCode <> EquationCodeType.Item196 AndAlso formula.FormulaCode <> EquationCodeType.Item197 AndAlso _
+                       formula.FormulaCode <> EquationCodeType.F6 Then
                     MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0407" _
                         , String.Format("Can't calculate NOx emission rate for {0}. The software is only prepared to handle formulas 19-1/F-5, 19-6, and 19-7/F-6. The monitoring plan defines a different formula for NOx emission rate. NOx emission rate will be substituted for this hour.", ts) _
                         , "Key=" & .dpaNOxRateValue.Key)
@@ -1044,14 +1044,14 @@ CheckHourFailed:
 
                 Else
 
-                    ' Only F51A and F51B mean O2 dry. Only F4_CO2, F5_CO2 and F7F mean CO2.
+                    ' Only 19-1 and F-5 mean O2 dry. Only 19-6, 19-7 and F-6 mean CO2.
                     ' Callers use these two flags to pick which diluent arrays to read and to
                     ' swap.
                     Select Case formula.FormulaCode
-                        Case EquationCodeType.F51A, EquationCodeType.F51B
+                        Case EquationCodeType.Item191, EquationCodeType.F5
                             isDiluentO2Dry = True
 
-                        Case EquationCodeType.F4_CO2, EquationCodeType.F5_CO2, EquationCodeType.F7F
+                        Case EquationCodeType.Item196, EquationCodeType.Item197, EquationCodeType.F6
                             isDiluentCO2 = True
 
                     End Select
@@ -1226,10 +1226,10 @@ CheckHourFailed:
                     ' CO2: 1.194E-07 x ppm x Fc x 100 / CO2. For 100 ppm, Fc 1800 and CO2 10, that
                     ' is 0.215.
                     Select Case formula.FormulaCode
-                        Case EquationCodeType.F51A, EquationCodeType.F51B
+                        Case EquationCodeType.Item191, EquationCodeType.F5
                             noxRate = 0.0000001194D * noxConcValue.Value * unitFFactor.Value * (20.9D / (20.9D - diluentValue.Value))
                             noxRateOK = True
-                        Case EquationCodeType.F4_CO2, EquationCodeType.F5_CO2, EquationCodeType.F7F
+                        Case EquationCodeType.Item196, EquationCodeType.Item197, EquationCodeType.F6
                             noxRate = 0.0000001194D * noxConcValue.Value * unitFFactor.Value * (100 / diluentValue.Value)
                             noxRateOK = True
                     End Select
@@ -1463,7 +1463,7 @@ CheckHourFailed:
             ' quarter matches.
             For Each md As MonitoringMethodData In usp.MonitoringMethodData()
                 If md.ParameterCode <> MethodParameterCodeType.NOXR Then Continue For
-                If md.MonitoringMethodCode <> MethodCodeType.EMAF Then Continue For
+                If md.MonitoringMethodCode <> MethodCodeType.CEM Then Continue For
                 If md.BeginDateHour_ > qtrLastHourTS Then Continue For
                 If md.EndDateHour_ < missingHourTS Then Continue For
 
@@ -1514,7 +1514,7 @@ CheckHourFailed:
                                                                                              , reportKD.dpaNOxRateMODC _
                                                                                              , rawKD.dpaNOxAddonControlStatus _
                                                                                              , history _
-                                                                                             , HistoryLoadableHourlyParameter.MER _
+                                                                                             , HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC _
                                                                                              , mdpNOxRateMax _
                                                                                              , False _
                                                                                              , hasMissingHour)
@@ -1539,7 +1539,7 @@ CheckHourFailed:
                                                                                                , reportKD.dpaNOxRateMODC _
                                                                                                , rawKD.dpaNOxAddonControlStatus _
                                                                                                , history _
-                                                                                               , HistoryLoadableHourlyParameter.MER _
+                                                                                               , HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC _
                                                                                                , mdpNOxRateMax _
                                                                                                , hasMissingHour)
                         End If

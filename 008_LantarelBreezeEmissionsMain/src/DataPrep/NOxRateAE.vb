@@ -232,9 +232,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                 'Get raw fuel AE parameter status key and DPA.
                 If Me.IsGasFuel Then
-                    keyRawFuelAEParamStatus = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, unit.ID_, BreezeHourlyParameterEnum.GasAESumStatus, FuelType)
+                    keyRawFuelAEParamStatus = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, unit.ID_, BreezeHourlyParameterEnum.Gas_AEParamStatus, FuelType)
                 ElseIf Me.IsOilFuel Then
-                    keyRawFuelAEParamStatus = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, unit.ID_, BreezeHourlyParameterEnum.OilAESumStatus, FuelType)
+                    keyRawFuelAEParamStatus = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, unit.ID_, BreezeHourlyParameterEnum.Oil_AEParamStatus, FuelType)
                 End If
                 dpaRawFuelAEParamStatus = rawHourlyData.ItemOrNothing(keyRawFuelAEParamStatus)
                 If dpaRawFuelAEParamStatus Is Nothing Then

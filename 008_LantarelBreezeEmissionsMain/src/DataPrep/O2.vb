@@ -353,11 +353,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 								' and OT give redundant backup, and AMS gives non-redundant
 								' backup. Any other designation leaves 99.
 								Select Case monSysDataI.SystemDesignationCode
-									Case SystemDesignationCodeType.AFM, SystemDesignationCodeType.F
+									Case SystemDesignationCodeType.P, SystemDesignationCodeType.PB
 										MODCValue = MODCEnum.QA
-									Case SystemDesignationCodeType.C, SystemDesignationCodeType.G, SystemDesignationCodeType.OT
+									Case SystemDesignationCodeType.RB, SystemDesignationCodeType.B, SystemDesignationCodeType.RM
 										MODCValue = MODCEnum.RedundantBackup
-									Case SystemDesignationCodeType.AMS
+									Case SystemDesignationCodeType.DB
 										MODCValue = MODCEnum.NonRedundantBackup
 									Case Else
 										' Error, could not determine type for this system
@@ -570,19 +570,19 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 			Dim o2MODC As IDPANumeric = Nothing
 			Dim o2Value As IDPANumeric = Nothing
 			Dim o2PMA As IDPANumeric = Nothing
-			Dim o2History As HistoryLoadableHourlyParameter = HistoryLoadableHourlyParameter.CEM_O2Dry
+			Dim o2History As HistoryLoadableHourlyParameter = HistoryLoadableHourlyParameter.O2Dry_ValueWithMC
 
 			' Any basis other than Wet is handled as dry.
 			If moistureBasis <> MoistureBasisType.Wet Then
 				o2MODC = reportKD.dpaDryMODC
 				o2Value = reportKD.dpaDryValue
 				o2PMA = reportKD.dpaDryPMA
-				o2History = HistoryLoadableHourlyParameter.CEM_O2Dry
+				o2History = HistoryLoadableHourlyParameter.O2Dry_ValueWithMC
 			Else
 				o2MODC = reportKD.dpaWetMODC
 				o2Value = reportKD.dpaWetValue
 				o2PMA = reportKD.dpaWetPMA
-				o2History = HistoryLoadableHourlyParameter.CEM_O2Wet
+				o2History = HistoryLoadableHourlyParameter.O2Wet_ValueWithMC
 			End If
 
 			'--------------------

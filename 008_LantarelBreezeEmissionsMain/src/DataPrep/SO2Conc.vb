@@ -9,6 +9,7 @@ Imports Lantarel.Breeze.General
 Imports Lantarel.Breeze.General.MODCFunctions
 Imports Lantarel.Breeze.DataImport
 Imports Lantarel.Breeze.XmlEmissions
+Imports Lantarel.Breeze.XmlQACert
 
 Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 ''' <summary>
@@ -59,19 +60,19 @@ Public Class SO2Conc
             Dim f23NeededForCalcs As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.SO2PmassRateMEC, firstDateInQuarter, lastDateInQuarter)
             Dim f23NeededForCalcs_annual As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.SO2PmassRateMEC_Annual, firstDateInQuarter, lastDateInQuarter)
 
-            keySO2Bypass = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2BypassStack_Hourly, Nothing)
-            keyVMC = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2_VMC, Nothing)
-            keyCID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2_CID, Nothing)
-            keyMID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2_MID, Nothing)
-            keyBias = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2_BiasAdjFactor, Nothing)
-            keyVLSFuel = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.VeryLowSulfurFuel_Day, Nothing)
-            keySO2AddonControlStatus = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2_Addon_Control_Status, Nothing)
+            keySO2Bypass = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_SO2Bypass, Nothing)
+            keyVMC = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2ppm_VMC, Nothing)
+            keyCID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2ppm_CID, Nothing)
+            keyMID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2ppm_MID, Nothing)
+            keyBias = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2ppm_Bias, Nothing)
+            keyVLSFuel = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2ppm_VLSFuelTime, Nothing)
+            keySO2AddonControlStatus = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_SO2ControlStatus, Nothing)
             If f23NeededForCalcs Then
                 For Each mdata As MonitoringDefaultData In usp.MonitoringDefaultData
                     ' Only SO2 MEC defaults whose dates overlap the quarter get a fuel key, one
                     ' per fuel code.
                     If mdata.ParameterCode = DefaultParameterCodeType.SO2 AndAlso mdata.DefaultPurposeCode = DefaultPurposeCodeType.MEC AndAlso mdata.EndDateHour_ >= firstDateInQuarter AndAlso mdata.BeginDateHour_ <= lastDateInQuarter Then
-                        Dim key As String = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2_PmassRateF23, mdata.FuelCode.ToString)
+                        Dim key As String = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2RateF23_Time, mdata.FuelCode.ToString)
                         ' Dictionary.Add throws if two SO2 MEC defaults for the same fuel code
                         ' overlap the quarter.
                         keysSO2RateF23Time.Add(mdata.FuelCode.ToString, key)
@@ -79,10 +80,10 @@ Public Class SO2Conc
                 Next
                 ' Both the F-23 category and the annual category need the CEM usage-time key. Only
                 ' the F-23 category also needs the per-fuel keys.
-                keySO2RateCEMTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2_PmassRateCEM, Nothing)
+                keySO2RateCEMTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2RateCEM_Time, Nothing)
             End If
             If f23NeededForCalcs_annual Then
-                keySO2RateCEMTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2_PmassRateCEM, Nothing)
+                keySO2RateCEMTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2RateCEM_Time, Nothing)
             End If
 
             dpaSO2Bypass = rawHourlyData.ItemOrNothing(keySO2Bypass)
@@ -546,17 +547,17 @@ Public Class SO2Conc
                         haveMODC = True
                     Else
                         Select Case curSystem.SystemDesignationCode
-                            Case SystemDesignationCodeType.LME, SystemDesignationCodeType.LMEImplicitReporting
+                            Case SystemDesignationCodeType.P, SystemDesignationCodeType.PB
                                 ' Note: Paragraph 5.2.2 says for this MODC, if at least one of the CO2 or flow
                                 '   RATA is passing, MODC = 1.  However, this REALLY means, if the CO2 or flow value
                                 '   used for calculations during the hour is valid.  So we'll save this detail for 
                                 '   emissions calculation routines.
                                 curModc = MODCEnum.LME_Data_SO2
-                            Case SystemDesignationCodeType.CEM, SystemDesignationCodeType.CEMNitricAcid
+                            Case SystemDesignationCodeType.RB, SystemDesignationCodeType.B
                                 curModc = MODCEnum.CEM_Valid
-                            Case SystemDesignationCodeType.DAS
+                            Case SystemDesignationCodeType.DB
                                 curModc = MODCEnum.ApprovedDAS_Alone
-                            Case SystemDesignationCodeType.SI
+                            Case SystemDesignationCodeType.RM
                                 curModc = MODCEnum.ReportedByServicer
                             Case Else
                                 ' MODC = Unknown
@@ -614,7 +615,7 @@ Public Class SO2Conc
                                 If Not valAdj.IsNull AndAlso CDbl(valAdj.Value) < 2 Then
                                     countVLSValInvalid += 1
                                     ' replace the bias adjusted value with 2.0
-                                    reportKD.dpaValueAdj.SetValue(i, 2.0)
+                                    reportKD.dpaValueAdj.SetValue(i, 2.0D)
                                     'override the MODC
                                     curModc = MODCEnum.VerLowSulfur
                                 End If
@@ -834,7 +835,7 @@ Public Class SO2Conc
 
         ' Only operating hours are checked. If no hour has MODC 99, substMODCsExist stays False
         ' and firstSubstMODCTimestamp keeps the default Date value. In that case the method search
-        ' below matches any HG/HGS method that begins by the end of the quarter.
+        ' below matches any SO2 CEM or CEMF23 method that begins by the end of the quarter.
         For i As Integer = 0 To reportKD.dpaMODC.Count - 1
             If reportKD(i) Then
                 Dim curVal As TermiteDecimal = reportKD.dpaMODC.GetValue_Decimal(i)
@@ -864,11 +865,11 @@ Public Class SO2Conc
 
         Dim substRoutine As SubstituteDataCodeType = SubstituteDataCodeType.NotSet
         Dim dateMDPStart As MonitoringMethodData = Nothing
-        ' The first HG/HGS method overlapping the substitution window is used. Later matches are
+        ' The first SO2 CEM or CEMF23 method overlapping the substitution window is used. Later matches are
         ' only reported when substitution is actually needed, and then the step fails.
         For Each mmd As MonitoringMethodData In usp.MonitoringMethodData
-            If mmd.ParameterCode = MethodParameterCodeType.SO2PmassRate_T Then
-                If mmd.MonitoringMethodCode = MethodCodeType.HG OrElse mmd.MonitoringMethodCode = MethodCodeType.HGS Then
+            If mmd.ParameterCode = MethodParameterCodeType.SO2 Then
+                If mmd.MonitoringMethodCode = MethodCodeType.CEM OrElse mmd.MonitoringMethodCode = MethodCodeType.CEMF23 Then
                     If mmd.BeginDateHour_ <= lastDateInQuarter AndAlso mmd.EndDateHour_ >= firstSubstMODCTimestamp Then
                         If dateMDPStart Is Nothing Then
                             dateMDPStart = mmd
@@ -901,8 +902,8 @@ Public Class SO2Conc
                     substRoutine = SubstituteDataCodeType.Standard_75
                 Else
                     For Each mmd As MonitoringMethodData In usp.MonitoringMethodData
-                        If mmd.ParameterCode = MethodParameterCodeType.SO2PmassRate_T Then
-                            If mmd.MonitoringMethodCode = MethodCodeType.HG OrElse mmd.MonitoringMethodCode = MethodCodeType.HGS Then
+                        If mmd.ParameterCode = MethodParameterCodeType.SO2 Then
+                            If mmd.MonitoringMethodCode = MethodCodeType.CEM OrElse mmd.MonitoringMethodCode = MethodCodeType.CEMF23 Then
                                 ' Only methods that ended by the quarter start are considered. The
                                 ' first match is kept unless a later match begins after it and has
                                 ' a substitute data code set.
@@ -939,7 +940,7 @@ Public Class SO2Conc
         If substRoutine = SubstituteDataCodeType.Standard_75 Then
             ' earliestDate is passed here, not firstSubstMODCTimestamp. The shifted timestamp is
             ' only used above to choose the monitoring method.
-            isOK = isOK And DataSubst.PreparePMAAndSubstituteData_SO2_Standard75(mp, usp, reportKD.dpaUnitTime, reportKD.dpaPMA, reportKD.dpaValueAdj, reportKD.dpaMODC, rawKD.dpaSO2AddonControlStatus, rawKD.dpaSO2RateCEMTime, rawKD.dpasSO2RateF23Time, history, HistoryLoadableHourlyParameter.SO2ppm_ValueAdj, earliestDate, substMODCsExist)
+            isOK = isOK And DataSubst.PreparePMAAndSubstituteData_SO2_Standard75(mp, usp, reportKD.dpaUnitTime, reportKD.dpaPMA, reportKD.dpaValueAdj, reportKD.dpaMODC, rawKD.dpaSO2AddonControlStatus, rawKD.dpaSO2RateCEMTime, rawKD.dpasSO2RateF23Time, history, HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC, earliestDate, substMODCsExist)
         Else
             ' Standard 75 is the only routine handled; any other code fails the unit.
             MessageRaising.RaiseMessage(SeverityLevel.Critical, "BEM-0574", "Can't substitute missing SO2 concentration data because the specified missing data procedure is not implemented or recognized.", "SubstituteDataCode=" & substRoutine.ToString, "Key=" & reportKD.dpaValueAdj.Key)

@@ -192,11 +192,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                             If isNonF23formula Then
                                 ' F1_HI is tested first, so F-1 is used when both formulas are
                                 ' defined for the hour.
-                                If usp.IsFormulaDefined_(EquationCodeType.F1_HI, FormulaParameterCodeType.SO2, date_hour) Then
+                                If usp.IsFormulaDefined_(EquationCodeType.F1, FormulaParameterCodeType.SO2, date_hour) Then
                                     ' Each hour's result is And-ed into success. One failed hour
                                     ' makes the location fail, but later hours are still prepared.
                                     success = success And PrepareSO2MassRateUsingF1_OneHour(usp, reportKD, hourIndex)
-                                ElseIf usp.IsFormulaDefined_(EquationCodeType.F2_HI, FormulaParameterCodeType.SO2, date_hour) Then
+                                ElseIf usp.IsFormulaDefined_(EquationCodeType.F2, FormulaParameterCodeType.SO2, date_hour) Then
                                     success = success And PrepareSO2MassRateUsingF2_OneHour(usp, reportKD, hourIndex)
                                 Else
                                     MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0807", _
@@ -301,7 +301,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             '
             '   SO2 F-1 Formula ID
             '
-            Dim formula As MonitoringFormulaData = usp.FindFormula_(EquationCodeType.F1_HI, FormulaParameterCodeType.SO2, date_hour)
+            Dim formula As MonitoringFormulaData = usp.FindFormula_(EquationCodeType.F1, FormulaParameterCodeType.SO2, date_hour)
             If formula IsNot Nothing Then
                 reportKD.dpaSO2MassFormulaID.SetValue(hourIndex, formula.FormulaID)
             Else
@@ -363,7 +363,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             '
             '   SO2 F-2 Formula ID
             '
-            Dim formula As MonitoringFormulaData = usp.FindFormula_(EquationCodeType.F2_HI, FormulaParameterCodeType.SO2, date_hour)
+            Dim formula As MonitoringFormulaData = usp.FindFormula_(EquationCodeType.F2, FormulaParameterCodeType.SO2, date_hour)
             If formula IsNot Nothing Then
                 reportKD.dpaSO2MassFormulaID.SetValue(hourIndex, formula.FormulaID)
             Else
@@ -575,7 +575,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                           defaultData.EndDateHour_ >= firstDateInQuarter AndAlso _
                           defaultData.BeginDateHour_ <= quarterLastDate Then
                             Dim key_SO2RateF23 As String = HourlyParameterFunctions.AssembleItemName( _
-                              mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2Mass_HIT_HIT_F_23_Time, (defaultData.FuelCode.ToString))
+                              mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2RateF23_Time, (defaultData.FuelCode.ToString))
                             ' Dictionary.Add throws ArgumentException on a duplicate key. At most
                             ' one HIF/F23 default record per fuel code may overlap the quarter.
                             keysSO2RateF23Time.Add(defaultData.FuelCode.ToString, key_SO2RateF23)
@@ -585,7 +585,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     ' Figure out key for the CEM unit usage time for the non-F23 monitoring system.
                     ' 
                     keySO2RateCEMTime = _
-                      HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2Mass_CEM_Time, Nothing)
+                      HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2RateCEM_Time, Nothing)
                 End If
                 '
                 '   Get all the usage DPAs for fuels.
@@ -757,7 +757,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' Moisture is needed only for F-2, so the moisture checks below run only when the
                 ' F2_HI formula appears in the quarter.
                 Dim isSO2CEM_HI As Boolean = _
-                  usp.IsFormulaDefined_(EquationCodeType.F2_HI, FormulaParameterCodeType.SO2, firstDateInQuarter, quarterLastDate)
+                  usp.IsFormulaDefined_(EquationCodeType.F2, FormulaParameterCodeType.SO2, firstDateInQuarter, quarterLastDate)
                 Dim isMoistureDefault As Boolean = _
                   usp.IsMonMethodDefined_(MonMethodCategory.MoistureFromDefaults, firstDateInQuarter, quarterLastDate)
                 Dim isMoistureCEM As Boolean = _

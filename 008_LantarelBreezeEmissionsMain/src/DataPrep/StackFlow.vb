@@ -3,6 +3,7 @@ Imports Lantarel.Breeze.General
 Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Breeze.DataImport
 Imports Lantarel.Breeze.OfficialData
+Imports Lantarel.Breeze.XmlQACert
 
 Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 Public Class StackFlow
@@ -470,7 +471,7 @@ Public Class StackFlow
         If mdsAlgorithm = SubstituteDataCodeType.Standard75PercentPlusSpanCheck Then
             resultSoFar = resultSoFar And DataSubst.PreparePMAAndSubstituteData_NOxFlow_Standard75(mp, usp, _
               reportKD.dpaUnitTime, reportKD.dpaPMA, reportKD.dpaValueAdj, reportKD.dpaMODC, Nothing, history, _
-              HistoryLoadableHourlyParameter.SO2Flow, mdpStartDate, hasMissingData)
+              HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC, mdpStartDate, hasMissingData)
         Else
             MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0604", "Can't substitute missing stack flow data because the specified missing data procedure is not implemented or recognized.", "SubstituteDataCode=" & mdsAlgorithm.ToString)
             Return False
@@ -494,11 +495,11 @@ Public Class StackFlow
             ' Populate Raw key and DPA member variables
             Dim resultSoFar As Boolean = True
 
-            keyBypass = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.UnmonitoredBypassStkFlowLb, Nothing)
-            keyVMC = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.FlowRateCodeScfhTimes1000, Nothing)
-            keyCID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.FlowRateCodeComponentId, Nothing)
-            keyMID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.FlowRateCodeMonitoringSystemId, Nothing)
-            keyBias = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.FlowRateCodeBiasAdjustmentFactor, Nothing)
+            keyBypass = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.Unit_FlowBypass, Nothing)
+            keyVMC = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.Flow_VMC, Nothing)
+            keyCID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.Flow_CID, Nothing)
+            keyMID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.Flow_MID, Nothing)
+            keyBias = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.Flow_Bias, Nothing)
 
             dpaBypass = rawHourlyData.ItemOrNothing(keyBypass)
             dpaVMC = rawHourlyData.ItemOrNothing(keyVMC)

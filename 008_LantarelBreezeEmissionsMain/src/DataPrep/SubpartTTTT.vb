@@ -62,14 +62,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             For Each usp In mp.UnitsStacksPipes_
                 Dim configuredForTTTT As Boolean = True
 
-                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.TTTT_Constant, Nothing)
+                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_TTTTLimit, Nothing)
                 If Not breezeHourlyConfigRecords.TryGetValue(configKey, hourlyConfigRecord) Then
                     configuredForTTTT = False
                 End If
                 If configuredForTTTT Then
                     ' Only Conf_TTTT is accepted. Any other constant stops the whole check, with
                     ' isSubpartTTTTConfigured False.
-                    If hourlyConfigRecord.DataSourceConstant <> HourlyDataSourceConstantEnum.Conf_TTTT Then
+                    If hourlyConfigRecord.DataSourceConstant <> DataSourceConstantEnum.CTOUT Then
                         ' Normally, the _TTTT boolean hourly parameter will be 1.0  -- and nothing else is acceptable
                         ' If the hourlyConfigRecord.DataSourceConstant is anything BUT Conf_TTTT, then something VERY STRANGE has happened
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-1118", String.Format("Subpart TTTT limit '{0}' is not recognized.", hourlyConfigRecord.DataSourceConstant.ToString))
@@ -78,7 +78,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     End If
 
                     ' Load _TTTT_Date record
-                    configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.TTTT_Date, Nothing)
+                    configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_TTTTStart, Nothing)
                     If Not breezeHourlyConfigRecords.TryGetValue(configKey, hourlyConfigRecord) Then
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-1119", "Subpart TTTT start date not specified.", "Key=" & configKey)
                         isSubpartTTTTConfigured = False
@@ -119,7 +119,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
             Dim configKey As String
             For Each usp In mp.UnitsStacksPipes_
-                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.TTTT_Constant, Nothing)
+                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_TTTTLimit, Nothing)
                 If breezeHourlyConfigRecords.TryGetValue(configKey, hourlyConfigRecord) Then
                     ' VB And does not short-circuit, so every configured unit is still processed
                     ' after an earlier unit fails. The result is False if any unit failed.
@@ -219,7 +219,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
             Dim configKey As String
             For Each usp In mp.UnitsStacksPipes_
-                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.TTTT_Constant, Nothing)
+                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_TTTTLimit, Nothing)
                 If breezeHourlyConfigRecords.TryGetValue(configKey, hourlyConfigRecord) Then
                     ' And does not short-circuit, so every unit is processed after an earlier
                     ' failure.
@@ -262,7 +262,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             ' Make sure all the monthly datasets are initialized
             ' This step is to make sure that (1) we see at least 12 months for the 12-op-month technique later on
             '                                (2) when we go to set the monthly emissions XML file for the 12-op-month technique later on, everything is correct
-            configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.TTTT_Date, Nothing)
+            configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_TTTTStart, Nothing)
             ' A unit with no TTTT_Date record gets no monthly records.
             If Not breezeHourlyConfigRecords.TryGetValue(configKey, hourlyConfigRecord) Then
                 Return okay
@@ -370,7 +370,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
             Dim configKey As String
             For Each usp In mp.UnitsStacksPipes_
-                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.TTTT_Constant, Nothing)
+                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_TTTTLimit, Nothing)
                 If breezeHourlyConfigRecords.TryGetValue(configKey, hourlyConfigRecord) Then
                     ' And does not short-circuit, so every unit's history is loaded after an
                     ' earlier failure.
@@ -408,7 +408,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
             Dim hourlyConfigRecord As BreezeHourlyConfigRecord = Nothing
 
-            configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.TTTT_Date, Nothing)
+            configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_TTTTStart, Nothing)
             If Not breezeHourlyConfigRecords.TryGetValue(configKey, hourlyConfigRecord) Then
                 Return okay
             End If
@@ -537,7 +537,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
             Dim configKey As String
             For Each usp In mp.UnitsStacksPipes_
-                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.TTTT_Constant, Nothing)
+                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_TTTTLimit, Nothing)
                 If breezeHourlyConfigRecords.TryGetValue(configKey, hourlyConfigRecord) Then
                     ' And does not short-circuit, so each unit gets its own summary attempt after
                     ' an earlier failure.
@@ -594,15 +594,15 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' The indicator is 0 if any period ended this quarter. Otherwise it is 1, with a
                 ' comment telling apart a source that operated from one that did not.
                 If anyCompliancePeriodEndedThisQuarter Then
-                    summaryData.NoCompliancePeriodEndedIndicator = IndicatorType.Item0
+                    summaryData.NoCompliancePeriodEndedIndicator = XmlEmissions.IndicatorType.Item0
                     summaryData.NoCompliancePeriodEndedComment = ""
                 ElseIf anyOpMonthThisQuarter Then
                     ' The source operated, but hasn't yet reached 12 op-months since it became subject to Subpart TTTT
-                    summaryData.NoCompliancePeriodEndedIndicator = IndicatorType.Item1
+                    summaryData.NoCompliancePeriodEndedIndicator = XmlEmissions.IndicatorType.Item1
                     summaryData.NoCompliancePeriodEndedComment = String.Format(cNoCompliancePeriodComment_Initial, ttttComplianceStartDate.Value)
                 Else
                     ' The source did not operate this quarter
-                    summaryData.NoCompliancePeriodEndedIndicator = IndicatorType.Item1
+                    summaryData.NoCompliancePeriodEndedIndicator = XmlEmissions.IndicatorType.Item1
                     summaryData.NoCompliancePeriodEndedComment = cNoCompliancePeriodComment_NoOpTime
                 End If
 
@@ -631,13 +631,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             '       TTTT_Date == compliance start date
 
             ' Load TTTT_Constant record
-            configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.TTTT_Constant, Nothing)
+            configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_TTTTLimit, Nothing)
             If Not breezeHourlyConfigRecords.TryGetValue(configKey, hourlyConfigRecord) Then
                 okay = False
             Else
                 ' Only Conf_TTTT maps to T12OM and load code N. Load code N is what later enables
                 ' the Q4 annual output calculation.
-                If hourlyConfigRecord.DataSourceConstant = HourlyDataSourceConstantEnum.Conf_TTTT Then
+                If hourlyConfigRecord.DataSourceConstant = DataSourceConstantEnum.CTOUT Then
                     ' 12-op-month limit
                     summaryData.CO2EmissionStandardCode = NSPS4TEmissionStandardCodeType.T12OM
                     summaryData.ElectricalLoadCode = NSPS4TElectricalLoadCodeType.N
@@ -649,7 +649,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 End If
 
                 ' Load TTTT_Date record
-                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.TTTT_Date, Nothing)
+                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_TTTTStart, Nothing)
                 If Not breezeHourlyConfigRecords.TryGetValue(configKey, hourlyConfigRecord) Then
                     okay = False
                 Else
@@ -853,7 +853,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
             Dim limit As Decimal
             If Not Determine12OpMonthLimit(summaryData.CO2EmissionStandardCode, limit) Then
-                cp.ViolationOfCO2StandardIndicator = IndicatorType.Item1
+                cp.ViolationOfCO2StandardIndicator = XmlEmissions.IndicatorType.Item1
                 cp.ViolationOfCO2StandardComment = cViolationOfCO2StandardComment_Error
                 MessageRaising.RaiseMessage(SeverityLevel.Exception, "BEM-1138", String.Format("Unrecognized Subpart TTTT emission limit. Cannot determine Subpart TTTT 12-op-month compliance for {0:MMMM yyyy}.", firstDateInLastMonthOfCompliancePeriod))
                 okay = False
@@ -861,11 +861,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 MessageRaising.RaiseMessage(SeverityLevel.Critical, UserDisplayLevel.Medium, "BEM-1139", String.Format("Unit {0} is not in compliance with Subpart TTTT limit for 12-operating-month period ending {1:MMMM yyyy}.", summaryData.USPID, firstDateInLastMonthOfCompliancePeriod))
                 MessageRaising.RaiseMessage(SeverityLevel.Critical, UserDisplayLevel.Medium, "BEM-1140", String.Format("Subpart TTTT limit = {0};  12-month CO2 average rate = {1}  ({2:MMMM yyyy})", limit, avgCO2KgPerMWh, firstDateInLastMonthOfCompliancePeriod))
 
-                cp.ViolationOfCO2StandardIndicator = IndicatorType.Item1
+                cp.ViolationOfCO2StandardIndicator = XmlEmissions.IndicatorType.Item1
                 cp.ViolationOfCO2StandardComment = String.Format(cViolationOfCO2StandardComment_OverLimit, avgCO2KgPerMWh, limit)
             Else
                 MessageRaising.RaiseMessage(SeverityLevel.Info, "BEM-1141", String.Format("Subpart TTTT limit = {0};  12-month CO2 average rate = {1}  ({2:MMMM yyyy})", limit, avgCO2KgPerMWh, firstDateInLastMonthOfCompliancePeriod))
-                cp.ViolationOfCO2StandardIndicator = IndicatorType.Item0
+                cp.ViolationOfCO2StandardIndicator = XmlEmissions.IndicatorType.Item0
                 cp.ViolationOfCO2StandardComment = cViolationOfCO2StandardComment_NoneFound
             End If
 
@@ -875,7 +875,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             If pctValidOpHours < cMinPctValidHours Then
                 MessageRaising.RaiseMessage(SeverityLevel.Critical, UserDisplayLevel.Medium, "BEM-1142", String.Format("Unit {0} is not in compliance with Subpart TTTT requirement for % valid hours for 12-operating-month period ending {1:MMMM yyyy}.", summaryData.USPID, firstDateInLastMonthOfCompliancePeriod))
                 MessageRaising.RaiseMessage(SeverityLevel.Critical, UserDisplayLevel.Medium, "BEM-1143", String.Format("Subpart TTTT requirement = {0}%;  12-month valid hours = {1}%", cMinPctValidHours, pctValidOpHours))
-                cp.ViolationOfCO2StandardIndicator = IndicatorType.Item1
+                cp.ViolationOfCO2StandardIndicator = XmlEmissions.IndicatorType.Item1
                 cp.ViolationOfCO2StandardComment = (cp.ViolationOfCO2StandardComment & " " & String.Format(cViolationOfCO2StandardComment_TooManyInvalidHours, cMinPctValidHours)).Trim
             End If
             summaryData.NSPS4TCompliancePeriodData.Add(cp)
@@ -920,7 +920,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
             Dim configKey As String
             For Each usp In mp.UnitsStacksPipes_
-                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.TTTT_Constant, Nothing)
+                configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_TTTTLimit, Nothing)
                 If breezeHourlyConfigRecords.TryGetValue(configKey, hourlyConfigRecord) Then
                     ' And does not short-circuit, so every unit gets Q4 data after an earlier
                     ' failure.
@@ -954,7 +954,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             '       TTTT_Constant == "Is unit/stack subject to Subpart TTTT?"
             '       "Is unit/stack subject to Subpart TTTT during this quarter" == (TTTT_Constant=1) and (TTTT_Date <= lastDateInQuarter)
 
-            configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.TTTT_Date, Nothing)
+            configKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_TTTTStart, Nothing)
             If Not breezeHourlyConfigRecords.TryGetValue(configKey, hourlyConfigRecord) Then
                 Return okay
             Else

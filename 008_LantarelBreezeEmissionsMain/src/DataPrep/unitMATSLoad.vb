@@ -43,8 +43,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
          ' method that begins before the quarter and load data that begins partway into it give a
          ' span starting at the load data begin.
          For Each md As MonitoringMethodData In usp.MonitoringMethodData()
-            If (md.ParameterCode = MethodParameterCodeType.GLOAD OrElse md.ParameterCode = MethodParameterCodeType.HEAT_INPUT OrElse _
-                md.ParameterCode = MethodParameterCodeType.LOAD OrElse md.ParameterCode = MethodParameterCodeType.SO2MASS) Then
+            If (md.ParameterCode = MethodParameterCodeType.HGRE OrElse md.ParameterCode = MethodParameterCodeType.HCLRE OrElse _
+                md.ParameterCode = MethodParameterCodeType.HFRE OrElse md.ParameterCode = MethodParameterCodeType.SO2RE) Then
                If md.BeginDateHour_ <= lastDateInQuarter AndAlso md.EndDateHour_ >= firstDateInQuarter Then
                   For Each ld As MonitoringLoadData In usp.MonitoringLoadData
                      ' Load data whose maximum load is in MMBTU adds no span.
@@ -121,7 +121,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                         ' Load is the heat rate times 0.293, rounded to a whole number with halves
                         ' away from zero. For example, a rate of 1705 gives 499.565, which is
                         ' reported as 500.
-                        reportDPA.SetValue(hrIDX, Math.Round(Convert.ToDouble(dpaHIRate.ValueOrZero) * 0.293, 0, MidpointRounding.AwayFromZero))
+                        reportDPA.SetValue(hrIDX, CDec(Math.Round(Convert.ToDouble(dpaHIRate.ValueOrZero) * 0.293, 0, MidpointRounding.AwayFromZero)))
                      Else
                         MessageRaising.RaiseMessage(SeverityLevel.Info, BEMMsgStart, "Unable to determine MATS load from heat rate.", "TStamp=" & opHrsDPA.TimestampForIndex(hrIDX).ToString)
                      End If
@@ -192,7 +192,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
       opTimeDPA = TryCast(reportHourlyData.ItemOrNothing(opHrsKey), IDPANumeric)
       heatRateDPA = TryCast(reportHourlyData.ItemOrNothing(hrRateKey), IDPANumeric)
 
-      rawValueKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.FromUnits_MATSLoad, Nothing)
+      rawValueKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_MATSLoad, Nothing)
       reportValueKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.Unit_MATSLoad, Nothing)
 
       If rawHourlyData.ContainsKey(rawValueKey) Then

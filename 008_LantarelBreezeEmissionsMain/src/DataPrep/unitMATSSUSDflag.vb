@@ -114,7 +114,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
         opTimeDPA = TryCast(reportHourlyData.ItemOrNothing(opHrsKey), IDPANumeric)
         loadDPA = TryCast(reportHourlyData.ItemOrNothing(loadKey), IDPANumeric)
 
-        rawCodeKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.FromUnits_MATSSUSDFlag, Nothing)
+        rawCodeKey = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_MATSSUSDFlag, Nothing)
         reportCodeKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.Unit_MATSSUSDFlag, Nothing)
 
         If rawHourlyData.ContainsKey(rawCodeKey) Then

@@ -261,7 +261,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordCheck
       Try
         ' Only the low-scale span is compared. An hour with no matching span leaves mhvMpcMax
         ' empty and is skipped without a warning.
-        Dim monSpan As XmlMonPlan.MonitoringSpanData = mp.FindUnitStackPipe_(hod.UnitStackPipeID_).FindSpan_(mhvSpanCal, XmlMonPlan.SpanScaleCodeType.LOW, hod.DateHour_)
+        Dim monSpan As XmlMonPlan.MonitoringSpanData = mp.FindUnitStackPipe_(hod.UnitStackPipeID_).FindSpan_(mhvSpanCal, XmlQACert.SpanScaleCodeType.LOW, hod.DateHour_)
         If (monSpan IsNot Nothing) Then mhvMpcMax = monSpan.MPCValue_
       Catch
         RaiseMessage(SeverityLevel.Warning, "BEM-0920", String.Format("Can't find {2} in monitor plan for unit '{0}' for {1:yyyy/MM/dd HH}.", hod.USPID, hod.DateHour_, param))

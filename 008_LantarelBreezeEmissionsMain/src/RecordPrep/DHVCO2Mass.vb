@@ -16,7 +16,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
         Public Shared Function CreateRecords(ByVal mp As MonitoringPlan _
                                          , ByVal firstDateInQuarter As Date _
                                          , ByVal reportHourlyData As DPADictionary _
-                                         , ByVal hodRecords As IList(Of HourlyOperatingData)) As Boolean
+                                         , ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData)) As Boolean
             Dim result As Boolean = True
 
             Dim lastDateInQuarter As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
@@ -32,7 +32,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                                                  , ByVal usp As IUnitStackPipe _
                                                  , ByVal firstDateInQuarter As Date _
                                                  , ByVal reportHourlyData As DPADictionary _
-                                                 , ByVal hodRecords As IList(Of HourlyOperatingData)) As Boolean
+                                                 , ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData)) As Boolean
             Dim result As Boolean = True
             Dim lastDateInQuarter As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
 
@@ -47,7 +47,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
 
             For index As Integer = 0 To rkd.dpaUnitTime.Count - 1
                 Dim timestamp As Date = rkd.dpaUnitTime.TimestampForIndex(index)
-                Dim hod As HourlyOperatingData
+                Dim hod As XmlEmissions.HourlyOperatingData
 
                 If rkd(index) Then
                     hod = FindHODRecord(usp.ID_, timestamp, index, hodRecords)

@@ -43,7 +43,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             Dim applicableUnitKeysAndDPAs As New AppendixDUnit.UnitKeysAndDPAs()
             ' Both setups always run; a failure in either makes the result False without stopping
             ' the work.
-            success = success And applicableUnitKeysAndDPAs.Setup(mp, usp, reportHourlyData, True)
+            success = success And applicableUnitKeysAndDPAs.Setup(mp, usp, reportHourlyData, True, Nothing)
             Dim rptKeyDatas As New UnitHIRateFromCEM.ReportKeysAndDPAs()
             success = success And rptKeyDatas.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDShortStep.Step2_RecordPrep)
             ' If the unit never operated in the quarter, no records are created and only the setup
@@ -57,7 +57,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                     Dim hasAppD As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.FFacHIHODeriv_AppendixD, rptKeyDatas.dpaUnitTime.TimestampForIndex(i))
                     ' The hour index is passed as a position hint, since hour i is expected at
                     ' index i for the first unit.
-                    Dim hod As HourlyOperatingData = General.FindHODRecord(usp.ID_, currentHour, i, hodRecords)
+                    Dim hod As XmlEmissions.HourlyOperatingData = General.FindHODRecord(usp.ID_, currentHour, i, hodRecords)
                     If hod Is Nothing Then
                         ' Error already raised in FindHODRecord
                         success = False

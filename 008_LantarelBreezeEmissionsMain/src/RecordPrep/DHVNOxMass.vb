@@ -88,7 +88,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
 
             ' No MODC is set on this value, unlike the moisture and NOx concentration values.
             Dim dhv As DerivedHourlyValueData = New DerivedHourlyValueData
-            dhv.ParameterCode = DerivedHourlyParameterCodeType.NOXM
+            dhv.ParameterCode = DerivedHourlyParameterCodeType.NOX
             ' A missing formula ID is not replaced with an empty string here, unlike the moisture
             ' derived value.
             dhv.FormulaID_ = CStr(kad.dpaNOxMassRateFormulaID.GetValue(indx))

@@ -14,11 +14,11 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
         Friend Shared Function FindHODRecord(ByVal uspID As String, _
                                              ByVal currentHour As Date, _
                                              ByVal currentHourIndex As Integer, _
-                                             ByVal hodRecords As IList(Of HourlyOperatingData) _
-                                             ) As HourlyOperatingData
+                                             ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData) _
+                                             ) As XmlEmissions.HourlyOperatingData
             ' Lookup goes from the cheapest check to the full scan, and each stage needs the unit
             ' ID and the hour to both match.
-            Dim candidateHOD As HourlyOperatingData
+            Dim candidateHOD As XmlEmissions.HourlyOperatingData
 
             If currentHourIndex <= hodRecords.Count - 1 Then
                 ' Check the record that may be at currentHourIndex

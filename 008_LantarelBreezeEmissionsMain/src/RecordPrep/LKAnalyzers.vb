@@ -4,6 +4,7 @@ Imports Lantarel.Breeze.OfficialData
 Imports Lantarel.Breeze.EmissionsMain.UtilityFuncs
 Imports Lantarel.Breeze.XmlEmissions
 Imports Lantarel.Breeze.XmlMonPlan
+Imports Lantarel.Breeze.XmlQACert
 
 Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
 

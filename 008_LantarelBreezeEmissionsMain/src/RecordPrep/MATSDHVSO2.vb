@@ -18,7 +18,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
         Public Shared Function CreateRecords(ByVal mp As MonitoringPlan _
                                          , ByVal firstDateInQuarter As Date _
                                          , ByVal reportHourlyData As DPADictionary _
-                                         , ByVal hodRecords As IList(Of HourlyOperatingData)) As Boolean
+                                         , ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData)) As Boolean
             Dim result As Boolean = True
 
             For Each usp As IUnitStackPipe In mp.UnitsStacksPipes_
@@ -32,7 +32,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                                              , ByVal usp As IUnitStackPipe _
                                              , ByVal firstDateInQuarter As Date _
                                              , ByVal reportHourlyData As DPADictionary _
-                                             , ByVal hodRecords As IList(Of HourlyOperatingData)) As Boolean
+                                             , ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData)) As Boolean
             Dim result As Boolean = True
             Dim lastDateInQuarter As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
 
@@ -70,7 +70,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
 
             Dim index As Integer = 0
             Dim timestamp As Date = rkd.dpaValue.TimestampForIndex(index)
-            Dim hod As HourlyOperatingData = Nothing
+            Dim hod As XmlEmissions.HourlyOperatingData = Nothing
 
             Dim MATSDHVParamCode As MATSDerivedHourlyParameterCodeType = Nothing
 

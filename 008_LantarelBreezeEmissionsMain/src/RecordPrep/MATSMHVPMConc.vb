@@ -18,7 +18,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
         Public Shared Function CreateRecords(ByVal mp As MonitoringPlan _
                                          , ByVal firstDateInQuarter As Date _
                                          , ByVal reportHourlyData As DPADictionary _
-                                         , ByVal hodRecords As IList(Of HourlyOperatingData)) As Boolean
+                                         , ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData)) As Boolean
             Dim result As Boolean = True
 
             For Each usp As IUnitStackPipe In mp.UnitsStacksPipes_
@@ -34,7 +34,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                                              , ByVal usp As IUnitStackPipe _
                                              , ByVal firstDateInQuarter As Date _
                                              , ByVal reportHourlyData As DPADictionary _
-                                             , ByVal hodRecords As IList(Of HourlyOperatingData)) As Boolean
+                                             , ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData)) As Boolean
             Dim result As Boolean = True
             Dim lastDateInQuarter As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
 
@@ -68,16 +68,16 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             ' check.
             If mmdlist.Count = 0 Then Return result
 
-            Dim rkd As New DataPrep.DataPrep_PMConc.ReportKeysAndDPAs
-            result = rkd.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step4_RecordPrep)
+            Dim rkd As New DataPrep.DataPrep_PMMATS.ReportKeysAndDPAs
+            result = rkd.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDShortStep.Step2_RecordPrep)
 
             If Not result OrElse Not rkd.dpaUnitTime.IsAnyValueNonZero Then
                 Return result
             End If
 
             Dim index As Integer = 0
-            Dim timestamp As Date = rkd.dpaPMconcValue.TimestampForIndex(index)
-            Dim hod As HourlyOperatingData = Nothing
+            Dim timestamp As Date = rkd.dpaPMmgscm.TimestampForIndex(index)
+            Dim hod As XmlEmissions.HourlyOperatingData = Nothing
 
             ' The SortedList yields methods in begin-hour order and index only moves forward, so
             ' each hour is visited once. Where methods overlap, the earlier method claims the
@@ -87,11 +87,11 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                 ' Jumps forward only. If the previous method already moved past this begin hour,
                 ' the walk carries on from where it stopped.
                 If timestamp < mmd.BeginDateHour_ Then
-                    index = rkd.dpaPMconcValue.IndexForTimestamp(mmd.BeginDateHour_)
+                    index = rkd.dpaPMmgscm.IndexForTimestamp(mmd.BeginDateHour_)
                     timestamp = mmd.BeginDateHour_
                 End If
 
-                While index < rkd.dpaPMconcValue.Count AndAlso timestamp <= mmd.EndDateHour_
+                While index < rkd.dpaPMmgscm.Count AndAlso timestamp <= mmd.EndDateHour_
 
                     Select Case mmd.ParameterCode
                         Case MethodParameterCodeType.EP, MethodParameterCodeType.PM
@@ -108,11 +108,11 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                     index += 1
                     ' Past the last hour this timestamp is never used, because the While test
                     ' checks index first.
-                    timestamp = rkd.dpaPMconcValue.TimestampForIndex(index)
+                    timestamp = rkd.dpaPMmgscm.TimestampForIndex(index)
                 End While
 
                 ' Once the arrays are used up, later methods have no hours left.
-                If index >= rkd.dpaPMconcValue.Count Then
+                If index >= rkd.dpaPMmgscm.Count Then
                     Exit For
                 End If
             Next

@@ -167,7 +167,7 @@ Public Class MHVO2Conc
                ' The moisture basis is set only when O2 feeds the moisture calculation. Otherwise
                ' it is left unset.
                If (o2ConcUsage.IsUsedForMoisture = True) Then
-                  mhv.MoistureBasis = Breeze.XmlEmissions.MoistureBasisType.DRY99 'This is supposed to be from Moisture basis independent DPA
+                  mhv.MoistureBasis = Breeze.XmlEmissions.MoistureBasisType.D 'This is supposed to be from Moisture basis independent DPA
                End If
                hodRecord.MonitorHourlyValueData.Add(mhv)
             End If
@@ -197,7 +197,7 @@ Public Class MHVO2Conc
                   mhv.PercentAvailable_ = keysAndDPAs.dpaWetPMA.GetValue_Decimal(i)
                End If
                If (o2ConcUsage.IsUsedForMoisture = True) Then
-                  mhv.MoistureBasis = Breeze.XmlEmissions.MoistureBasisType.WET99
+                  mhv.MoistureBasis = Breeze.XmlEmissions.MoistureBasisType.W
                End If
                hodRecord.MonitorHourlyValueData.Add(mhv)
             End If

@@ -18,7 +18,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
         Private Sub New()
         End Sub
 
-        Public Shared Function CreateRecords(ByVal mp As MonitoringPlan, ByVal firstDateInQuarter As Date, ByVal reportHourlyData As DPADictionary, ByVal hodRecords As IList(Of HourlyOperatingData)) As Boolean
+        Public Shared Function CreateRecords(ByVal mp As MonitoringPlan, ByVal firstDateInQuarter As Date, ByVal reportHourlyData As DPADictionary, ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData)) As Boolean
 
             Dim success As Boolean = True
 
@@ -35,7 +35,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
         '''  Create one record per hour.
         ''' </summary>
         Private Shared Function CreateRecords_OneUSP(ByVal mp As MonitoringPlan, ByVal usp As IUnitStackPipe, ByVal firstDateInQuarter As Date, _
-                                                     ByVal reportHourlyData As DPADictionary, ByVal hodRecords As IList(Of HourlyOperatingData)) As Boolean
+                                                     ByVal reportHourlyData As DPADictionary, ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData)) As Boolean
             Dim success As Boolean = True
 
             'load the dpas for this unit/stack/pipe. 
@@ -52,7 +52,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                 If Not reportKeysAndDPAs(n) Then Continue For
 
                 'find existing HOD record for this unit/st/pipe & date
-                Dim thisHOD As HourlyOperatingData = FindHODRecord(usp.ID_, thisTimestamp, n, hodRecords)
+                Dim thisHOD As XmlEmissions.HourlyOperatingData = FindHODRecord(usp.ID_, thisTimestamp, n, hodRecords)
                 If thisHOD Is Nothing Then
                     success = False
                     Continue For
@@ -71,7 +71,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
 
                     Dim mhv As MonitorHourlyValueData = New MonitorHourlyValueData
                     mhv.ParameterCode = MonitorHourlyParameterCodeType.FLOW
-                    mhv.MODCCode = MODC
+                    mhv.MODCCode = CType(MODC, MODCCodeType)
                     'Only enter  Unadj value for allowed codes
                     If MODCFunctions.IsMODCAvailable(MODC) Then
                         mhv.UnadjustedHourlyValue_ = reportKeysAndDPAs.dpaValue.GetValue_Decimal(n)
@@ -101,7 +101,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
         Private Sub New()
         End Sub
 
-        Public Shared Function CreateRecords(ByVal mp As MonitoringPlan, ByVal firstDateInQuarter As Date, ByVal reportHourlyData As DPADictionary, ByVal hodRecords As IList(Of HourlyOperatingData)) As Boolean
+        Public Shared Function CreateRecords(ByVal mp As MonitoringPlan, ByVal firstDateInQuarter As Date, ByVal reportHourlyData As DPADictionary, ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData)) As Boolean
 
             Dim success As Boolean = True
 
@@ -122,7 +122,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
         ''' Create one record per hour.
         ''' </summary>
         Private Shared Function CreateRecords_OneUSP(ByVal mp As MonitoringPlan, ByVal usp As IUnitStackPipe, ByVal firstDateInQuarter As Date, _
-                                             ByVal reportHourlyData As DPADictionary, ByVal hodRecords As IList(Of HourlyOperatingData)) As Boolean
+                                             ByVal reportHourlyData As DPADictionary, ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData)) As Boolean
             Dim success As Boolean = True
 
             'load the dpas for this unit/stack/pipe. 
@@ -139,7 +139,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                 If Not reportKeysAndDPAs(n) Then Continue For
 
                 'find existing HOD record for this unit/st/pipe & date
-                Dim thisHOD As HourlyOperatingData = FindHODRecord(usp.ID_, thisTimestamp, n, hodRecords)
+                Dim thisHOD As XmlEmissions.HourlyOperatingData = FindHODRecord(usp.ID_, thisTimestamp, n, hodRecords)
                 If thisHOD Is Nothing Then
                     success = False
                     Continue For
@@ -148,21 +148,21 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                 Dim isDHVReqd As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.SO2Mass, thisTimestamp)
                 Dim isF23Used As Boolean = False
 
-                'Create the SO2R record if the SO2 mass method applies in the hour.
+                'Create the SO2 record if the SO2 mass method applies in the hour.
                 If isDHVReqd Then
                     isF23Used = True
                 End If
 
-                'create the DHV record for SO2R
+                'create the DHV record for SO2
                 If isF23Used Then
                     Dim dhv As New DerivedHourlyValueData
-                    dhv.ParameterCode = DerivedHourlyParameterCodeType.SO2R
+                    dhv.ParameterCode = DerivedHourlyParameterCodeType.SO2
                     dhv.FormulaID_ = CStr(reportKeysAndDPAs.dpaSO2MassFormulaID.GetValue(n))
                     dhv.AdjustedHourlyValue_ = reportKeysAndDPAs.dpaSO2MassRateAdj.GetValue_Decimal(n)
                     thisHOD.DerivedHourlyValueData.Add(dhv)
                 End If
 
-                'create the DHV record for SO2RMXP when F23 was used in the hour.
+                'create the DHV record for SO2R (the F-23 emission rate) when F23 was used in the hour.
                 If isF23Used AndAlso reportKeysAndDPAs.dpaSO2F23Used IsNot Nothing AndAlso CBool(reportKeysAndDPAs.dpaSO2F23Used.GetValue_Decimal(n).ValueOrZero) Then
                     Dim tdr As TermiteDecimal = Nothing : Dim tdrMODC As TermiteDecimal = Nothing
                     If reportKeysAndDPAs.dpaSO2F23EmissionRate IsNot Nothing Then

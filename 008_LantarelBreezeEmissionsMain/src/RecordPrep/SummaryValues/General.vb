@@ -47,7 +47,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep.SummaryValues
       results = New SummarizedResults()
 
       ' Loop thru the HODs grabbing the DHVs for the specified parameter code
-      For Each hod As HourlyOperatingData In emissionsData.HourlyOperatingData
+      For Each hod As XmlEmissions.HourlyOperatingData In emissionsData.HourlyOperatingData
         Dim opTime As Decimal = hod.OperatingTime.GetValueOrDefault()
 
         ' Null operating time counts as 0. Such hours, and hours of other locations, are skipped
@@ -91,7 +91,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep.SummaryValues
       results = New SummarizedResults()
 
       ' Loop thru the HODs 
-      For Each hod As HourlyOperatingData In emissionsData.HourlyOperatingData
+      For Each hod As XmlEmissions.HourlyOperatingData In emissionsData.HourlyOperatingData
         Dim opTime As Decimal = hod.OperatingTime.GetValueOrDefault()
 
         If opTime > 0D AndAlso hod.UnitStackPipeID_ = usp.ID_ Then

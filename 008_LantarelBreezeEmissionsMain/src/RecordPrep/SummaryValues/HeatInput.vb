@@ -66,7 +66,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep.SummaryValues
       Dim summarizedResults As General.SummarizedResults = Nothing
 
       ' Calculate total quarter heat input
-      rc = rc And General.SummarizeDHVRecords(usp, emissionsData, DerivedHourlyParameterCodeType.HIT, summarizedResults)
+      rc = rc And General.SummarizeDHVRecords(usp, emissionsData, DerivedHourlyParameterCodeType.HI, summarizedResults)
       ' Time-weighted means each hourly value times that hour's operating time, rounded to whole
       ' units. Example: 150.4 for 0.5 h plus 200 for a full hour gives 75.2 + 200 = 275.2, stored
       ' as 275.
@@ -103,7 +103,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep.SummaryValues
         ' still carry a fraction here.
         svd.YearToDateTotal = (Decimal.Round(yearToDateInput, 0)).ToString()
       End If
-      If mp.ReportsOzoneSeasonSummaryValues_() Then
+      If mp.ReportsOzoneSeasonSummaryValues_ Then
         svd.OzoneSeasonToDateTotal = (Decimal.Round(ozoneSeasonToDateInput, 0)).ToString()
       End If
       emissionsData.SummaryValueData.Add(svd)

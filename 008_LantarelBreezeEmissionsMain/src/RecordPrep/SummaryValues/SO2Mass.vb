@@ -66,14 +66,14 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep.SummaryValues
 
       Dim summarizedResults As General.SummarizedResults = Nothing
 
-      rc = rc And General.SummarizeDHVRecords(usp, emissionsData, DerivedHourlyParameterCodeType.SO2M, summarizedResults)
+      rc = rc And General.SummarizeDHVRecords(usp, emissionsData, DerivedHourlyParameterCodeType.SO2, summarizedResults)
       ' Each part is divided and rounded on its own before adding. Example: a time-weighted sum of
       ' 4150 gives 4150 / 2000 = 2.075, which rounds away from zero to 2.1.
       reportingQuarterMass += Decimal.Round(summarizedResults.ValueTimeWeightedSum / 2000D, 1, MidpointRounding.AwayFromZero)
 
-      rc = rc And General.SummarizeDHVRecords(usp, emissionsData, DerivedHourlyParameterCodeType.SO2R, summarizedResults)
-      ' SO2R uses the plain sum of hourly values, not weighted by operating time. The call above
-      ' replaced summarizedResults, so it now holds SO2R figures only.
+      rc = rc And General.SummarizeDHVRecords(usp, emissionsData, DerivedHourlyParameterCodeType.SO2M, summarizedResults)
+      ' SO2M (hourly mass) uses the plain sum of hourly values, not weighted by operating time. The call above
+      ' replaced summarizedResults, so it now holds SO2M figures only.
       reportingQuarterMass += Decimal.Round(summarizedResults.ValueSum / 2000D, 1, MidpointRounding.AwayFromZero)
 
       Dim yearToDateMass As Decimal = reportingQuarterMass

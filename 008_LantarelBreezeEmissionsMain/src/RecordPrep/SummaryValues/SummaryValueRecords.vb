@@ -190,7 +190,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep.SummaryValues
             'add the hourly rates of the prior quarters this calendar year
             If CalendarRoutines.GetQuarterNumber(firstDateInQuarter) > 1 Then
                 Try
-                    Dim key As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.NOXR, Nothing)
+                    Dim key As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC, Nothing)
                     Dim dpaHistory As IDPANumeric = Nothing
                     If history.DPAHistoryHourlyData.ContainsKey(key) Then
                         dpaHistory = CType(history.DPAHistoryHourlyData(key), IDPANumeric)

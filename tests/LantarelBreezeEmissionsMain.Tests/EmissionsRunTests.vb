@@ -1,0 +1,183 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Xml.Linq
+Imports Lantarel.Breeze.EmissionsMain
+
+''' <summary>
+''' The emissions run of one unit and quarter, step by step as the emissions generator calls it,
+''' on the plant the fixture writes; the checks read the emissions file it writes.
+''' </summary>
+<Collection("Host")>
+Public Class EmissionsRunTests
+    Implements IDisposable
+
+    Private ReadOnly mPlant As New PlantFixture()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mPlant.Dispose()
+    End Sub
+
+    ''' <summary>Runs Step01 to Step39 in the generator's order; returns each step's result.</summary>
+    Private Function RunQuarter(ByVal em As Main) As Dictionary(Of String, Boolean)
+        Dim results As New Dictionary(Of String, Boolean)
+        results("01") = em.Step01_LoadCedarDI()
+        results("02") = em.Step02_LoadMonPlan()
+        results("03") = em.Step03_VerifyInputOptions()
+        results("04") = em.Step04_CopyInputOptions()
+        results("05") = em.Step05_LoadBreezeHourlyConfig()
+        results("06") = em.Step06_ImportRawHourlyData()
+        results("07") = em.Step07_InsertLKComponentIDsForHourlyData()
+        results("08") = em.Step08_CreateCalRecords()
+        results("09") = em.Step09_InsertLKComponentIDsForCalRecords()
+        results("10") = em.Step10_CheckForConflictsInCalData(True, True)
+        results("11") = em.Step11_DetermineHourlyCalStatus()
+        results("12") = em.Step12_CheckForConflictsInRawHourlyData(True, True)
+        results("13") = em.Step13_PrepareHourlyUnitData()
+        results("14") = em.Step14_PrepareHourlyData_AppendixD()
+        results("15") = em.Step15_Load3YearsHistoryData_AppendixD()
+        results("16") = em.Step16_PrepareHourlyData_AppendixD()
+        results("17") = em.Step17_PrepareHourlyData_CEM()
+        results("18") = em.Step18_Load3YearsHistoryData_CEM()
+        results("19") = em.Step19_PrepareHourlyData_CEM()
+        results("20") = em.Step20_Load3YearsHistoryData_CEM()
+        results("21") = em.Step21_PrepareHourlyData_CEM()
+        results("22") = em.Step22_CreateHourlyRecords()
+        results("23") = em.Step23_LoadPriorSummaryData()
+        results("24") = em.Step24_CreateSummaryRecords()
+        results("33") = em.Step33_PrepareSubpartTTTT()
+        results("35") = em.Step35_CheckCumulativeAnnualLKHours()
+        results("36") = em.Step36_CheckHourlyValuesAgainstMPMax()
+        results("37") = em.Step37_CheckHourlyMODCs()
+        results("38") = em.Step38_CheckEnumeratedValues()
+        results("39") = em.Step39_WriteRecordsToXMLFile(em.InputOptions.EmissionsFile, "test run")
+        Return results
+    End Function
+
+    ''' <summary>Runs the quarter and reads the emissions file it wrote.</summary>
+    Private Function RunQuarter() As XDocument
+        Using em As New Main()
+            em.InputOptions = mPlant.Options()
+            Dim results As Dictionary(Of String, Boolean) = RunQuarter(em)
+            ' No calibrations or interference checks are in the host data (Step08); Step12's
+            ' MID/CID check (part 014) refuses the plant's MID and CID records.
+            Assert.Equal(New String() {}, results.Where(Function(r) Not r.Value AndAlso r.Key <> "08" AndAlso r.Key <> "12").Select(Function(r) r.Key).ToArray())
+            Return XDocument.Load(em.InputOptions.EmissionsFile)
+        End Using
+    End Function
+
+    Private Shared Function Hour(ByVal doc As XDocument, ByVal tstamp As Date) As XElement
+        Return doc.Root.Elements("HourlyOperatingData").Single(Function(h) h.Element("Date").Value = tstamp.ToString("yyyy-MM-dd") AndAlso h.Element("Hour").Value = CStr(tstamp.Hour))
+    End Function
+
+    Private Shared Function Value(ByVal hod As XElement, ByVal record As String, ByVal parameter As String, ByVal field As String) As String
+        Return hod.Elements(record).Single(Function(r) r.Element("ParameterCode").Value = parameter).Element(field).Value
+    End Function
+
+    Private Shared Function Summary(ByVal doc As XDocument, ByVal parameter As String) As Decimal
+        Return Decimal.Parse(doc.Root.Elements("SummaryValueData").Single(Function(s) s.Element("ParameterCode").Value = parameter).Element("CurrentReportingPeriodTotal").Value, CultureInfo.InvariantCulture)
+    End Function
+
+    Private Shared Function Dec(ByVal text As String) As Decimal
+        Return Decimal.Parse(text, CultureInfo.InvariantCulture)
+    End Function
+
+    <Fact>
+    Public Sub AQuarterOfHostDataBecomesTheEmissionsFile()
+        Dim doc As XDocument = RunQuarter()
+
+        Assert.Equal("1234", doc.Root.Element("ORISCode").Value)
+        Assert.Equal("1", doc.Root.Element("Quarter").Value)
+        Dim operating = doc.Root.Elements("HourlyOperatingData").Where(Function(h) h.Element("OperatingTime").Value <> "0").ToList()
+        Assert.Equal(PlantFixture.OpHours, operating.Count)
+
+        ' A measured hour: monitor values as read (SO2 190 ppm, 1.0E7 scfh, 10 % CO2, 150 ppm NOx)
+        ' and the derived values of the plan's formulas.
+        Dim first As XElement = Hour(doc, PlantFixture.Quarter)
+        Assert.Equal("100", first.Element("HourLoad").Value)
+        Assert.Equal("190", Value(first, "MonitorHourlyValueData", "SO2C", "UnadjustedHourlyValue"))
+        Assert.Equal("01", Value(first, "MonitorHourlyValueData", "SO2C", "MODCCode"))
+        Assert.Equal("10000000", Value(first, "MonitorHourlyValueData", "FLOW", "AdjustedHourlyValue"))
+        Assert.Equal("A03", Value(first, "MonitorHourlyValueData", "CO2C", "ComponentID"))
+        Assert.Equal("150", Value(first, "MonitorHourlyValueData", "NOXC", "UnadjustedHourlyValue"))
+        Assert.Equal(315.4D, Dec(Value(first, "DerivedHourlyValueData", "SO2", "AdjustedHourlyValue")))   ' F-1: 1.66E-7 * 190 * 1.0E7
+        Assert.Equal("F01", Value(first, "DerivedHourlyValueData", "SO2", "FormulaIdentifier"))
+        Assert.Equal(555.6D, Dec(Value(first, "DerivedHourlyValueData", "HI", "AdjustedHourlyValue")))     ' F-15: 1.0E7 * 10 / 100 / 1800
+        Assert.Equal(57D, Dec(Value(first, "DerivedHourlyValueData", "CO2", "AdjustedHourlyValue")))       ' F-11: 5.7E-7 * 10 * 1.0E7
+        Assert.Equal(0.322D, Dec(Value(first, "DerivedHourlyValueData", "NOXR", "AdjustedHourlyValue")))   ' 19-6: 1.194E-7 * 150 * 1800 * 100 / 10
+        Assert.Equal(178.9D, Dec(Value(first, "DerivedHourlyValueData", "NOX", "AdjustedHourlyValue")))   ' NOx rate * heat input
+
+        ' The hour the SO2 monitor was down: with less than 720 quality-assured hours the initial
+        ' procedure (MODC 07) reports the average of the hours before (223) and after (225), and
+        ' the SO2 mass rate follows from it.
+        Dim missing As XElement = Hour(doc, PlantFixture.MissingSO2Hour)
+        Assert.Equal("07", Value(missing, "MonitorHourlyValueData", "SO2C", "MODCCode"))
+        Assert.Equal("", Value(missing, "MonitorHourlyValueData", "SO2C", "UnadjustedHourlyValue"))
+        Assert.Equal(224D, Dec(Value(missing, "MonitorHourlyValueData", "SO2C", "AdjustedHourlyValue")))
+        Assert.Equal(97.1D, Dec(Value(missing, "MonitorHourlyValueData", "SO2C", "PercentAvailable")))     ' 34 of 35 hours since the MDP start
+        Assert.Equal(371.8D, Dec(Value(missing, "DerivedHourlyValueData", "SO2", "AdjustedHourlyValue")))
+        Assert.Equal("01", Value(missing, "MonitorHourlyValueData", "FLOW", "MODCCode"))
+
+        Assert.Equal(72D, Summary(doc, "OPTIME"))
+        Assert.Equal(4104D, Summary(doc, "CO2M"))
+        Assert.Equal(0.322D, Summary(doc, "NOXR"))
+    End Sub
+
+    <Fact>
+    Public Sub MissingFlowTakesTheLoadRangeAverageIntoTheDerivedValues()
+        ' Flow rises by 1.0E5 scfh an hour; hours 40 and 41 are down. Load alternates between two
+        ' load ranges (100 MW even hours, 150 MW odd hours).
+        mPlant.WriteValues(PlantFixture.PidFlow, PlantFixture.OpHours, Function(h) If(h = 40 OrElse h = 41, CType(Nothing, Decimal?), 10000000D + h * 100000D),
+                           Function(h) If(h = 40 OrElse h = 41, MCFunctions.MCEnum.MC_PrimaryMalf, 0))
+        Dim doc As XDocument = RunQuarter()
+
+        ' The initial procedure for a load-based parameter: the average of the earlier hours of the
+        ' same load range (even hours 0..38, odd hours 1..39).
+        Dim down1 As XElement = Hour(doc, PlantFixture.Quarter.AddHours(40))
+        Dim down2 As XElement = Hour(doc, PlantFixture.Quarter.AddHours(41))
+        Assert.Equal("07", Value(down1, "MonitorHourlyValueData", "FLOW", "MODCCode"))
+        Assert.Equal(11900000D, Dec(Value(down1, "MonitorHourlyValueData", "FLOW", "AdjustedHourlyValue")))
+        Assert.Equal(12000000D, Dec(Value(down2, "MonitorHourlyValueData", "FLOW", "AdjustedHourlyValue")))
+        Assert.Equal(95.1D, Dec(Value(down2, "MonitorHourlyValueData", "FLOW", "PercentAvailable")))       ' 40 of 42 hours
+        ' Heat input and SO2 mass rate of the hour use the substituted flow.
+        Assert.Equal(661.1D, Dec(Value(down1, "DerivedHourlyValueData", "HI", "AdjustedHourlyValue")))
+        Assert.Equal(454.3D, Dec(Value(down1, "DerivedHourlyValueData", "SO2", "AdjustedHourlyValue")))  ' 1.66E-7 * 230 * 1.19E7
+        Assert.Equal("01", Value(Hour(doc, PlantFixture.Quarter.AddHours(42)), "MonitorHourlyValueData", "FLOW", "MODCCode"))
+    End Sub
+
+    <Fact>
+    Public Sub SummariesAddTheHourlyValuesWeightedByOperatingTime()
+        ' Hour 5 is a half hour of operation.
+        mPlant.WriteValues(PlantFixture.PidOpTime, PlantFixture.QuarterHours, Function(h) If(h = 5, 0.5D, If(h < PlantFixture.OpHours, 1D, 0D)), Function(h) 0)
+        Dim doc As XDocument = RunQuarter()
+
+        Dim hours = doc.Root.Elements("HourlyOperatingData").Where(Function(h) Dec(h.Element("OperatingTime").Value) > 0).ToList()
+        Dim weighted As Func(Of String, Decimal) = Function(p) hours.Sum(Function(h) Dec(h.Element("OperatingTime").Value) * Dec(Value(h, "DerivedHourlyValueData", p, "AdjustedHourlyValue")))
+        Assert.Equal(72D, Summary(doc, "OPTIME"))       ' operating hours
+        Assert.Equal(71.5D, Summary(doc, "OPMASS"))     ' operating time
+        Assert.Equal(Math.Round(weighted("HI"), 0, MidpointRounding.AwayFromZero), Summary(doc, "HIT"))
+        Assert.Equal(Math.Round(weighted("CO2"), 1, MidpointRounding.AwayFromZero), Summary(doc, "CO2M"))
+        Assert.Equal(Math.Round(weighted("SO2") / 2000D, 1, MidpointRounding.AwayFromZero), Summary(doc, "SO2M"))
+        Assert.Equal(Math.Round(weighted("NOX") / 2000D, 1, MidpointRounding.AwayFromZero), Summary(doc, "NOXM"))
+        ' The NOx rate is the plain average of the hourly rates.
+        Assert.Equal(0.322D, Summary(doc, "NOXR"))
+        Assert.Equal("YearToDateTotal", doc.Root.Elements("SummaryValueData").First().Elements().Last().Name.LocalName)
+        Assert.Equal(Summary(doc, "HIT"), Dec(doc.Root.Elements("SummaryValueData").Single(Function(s) s.Element("ParameterCode").Value = "HIT").Element("YearToDateTotal").Value))
+    End Sub
+
+    <Fact>
+    Public Sub StepsStopWhenTheirInputIsMissingOrTheFileExists()
+        Using em As New Main()
+            em.InputOptions = mPlant.Options()
+            ' The configuration needs the plan of Step02.
+            Assert.False(em.Step05_LoadBreezeHourlyConfig())
+            Assert.True(mPlant.HasMessage("BEM-0039"))
+
+            ' An existing emissions file is not overwritten.
+            Directory.CreateDirectory(Path.GetDirectoryName(em.InputOptions.EmissionsFile))
+            File.WriteAllText(em.InputOptions.EmissionsFile, "earlier run")
+            Assert.False(em.Step39_WriteRecordsToXMLFile(em.InputOptions.EmissionsFile, Nothing))
+            Assert.True(mPlant.HasMessage("BEM-0072"))
+            Assert.Equal("earlier run", File.ReadAllText(em.InputOptions.EmissionsFile))
+        End Using
+    End Sub
+End Class
