@@ -8,12 +8,20 @@ packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //'
 runner="$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
 mkdir -p TestResults
 rm -f TestResults/*.xml
-# The test projects of the solution; each runs under its own X display, for at most 15 minutes.
+# One X display (Xvfb) for all test projects, on the first free display number.
+n=90
+while [ -e /tmp/.X$n-lock ] || [ -e /tmp/.X11-unix/X$n ]; do n=$((n + 1)); done
+Xvfb :$n -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
+xvfb_pid=$!
+trap 'kill $xvfb_pid 2>/dev/null' EXIT
+export DISPLAY=:$n
+for i in $(seq 50); do [ -e /tmp/.X11-unix/X$n ] && break; sleep 0.1; done
+# The test projects of the solution, each for at most 15 minutes.
 projects=$(grep -o 'tests\\[^"]*\.vbproj' Lantarel.sln | tr '\\' '/')
 export TEST_NAMES=$(for proj in $projects; do basename "$proj" .vbproj; done)
 for proj in $projects; do
     name=$(basename "$proj" .vbproj)
-    timeout 900 xvfb-run -a mono "$runner" "$(dirname "$proj")/bin/Debug/net48/$name.dll" -noshadow -xml "TestResults/$name.xml"
+    timeout 900 mono "$runner" "$(dirname "$proj")/bin/Debug/net48/$name.dll" -noshadow -xml "TestResults/$name.xml"
 done
 python3 - <<'PY'
 import os, sys, xml.etree.ElementTree as ET

@@ -27,8 +27,8 @@ Public Module MATSDailySummaries
             Dim opCode As MATSStartupShutdownFlagType
             ' IsDefined with a string matches member names exactly, so unknown, numeric or
             ' differently cased text becomes the enum's zero value instead of making Parse
-            ' throw.
-            If Not [Enum].IsDefined(GetType(MATSStartupShutdownFlagType), opcodevalue) Then
+            ' throw. Nothing (an hour the file does not report) would make IsDefined throw.
+            If opcodevalue Is Nothing OrElse Not [Enum].IsDefined(GetType(MATSStartupShutdownFlagType), opcodevalue) Then
                 opCode = 0
             Else
                 opCode = [Enum].Parse(GetType(MATSStartupShutdownFlagType), opcodevalue)
@@ -41,8 +41,9 @@ Public Module MATSDailySummaries
                 D.Add(currentSummary.TStamp, currentSummary)
             End If
 
-            ' Hours with a down monitor code still open the day but add to no count.
-            If Not MCFunctions.IsMonitorCodeDown(value.MC) Then 'Only count Op hours for days with data; not for down days.
+            ' Hours with a down monitor code, or not reported in the file (official files hold
+            ' operating hours only), still open the day but add to no count.
+            If opcodevalue IsNot Nothing AndAlso Not MCFunctions.IsMonitorCodeDown(value.MC) Then 'Only count Op hours for days with data; not for down days.
                 'AddToOpHours
                 currentSummary.Count_of_OpHours += 1
 

@@ -146,18 +146,18 @@ Public Class Main
       For Each p As MethodParameterCodeType In usps.Keys
         Dim startdate As Date = usps.Item(p)
 
-        Dim historyLoadFlag As HistoryLoadableHourlyParameter = HistoryLoadableHourlyParameter.Is_OpSuSd_OR_OpDefaultFlag
+        Dim historyLoadFlag As HistoryLoadableHourlyParameter = HistoryLoadableHourlyParameter.Unit_MATSOpCode
         Dim historyLoadData As HistoryLoadableHourlyParameter = 0
 
         Select Case p
           Case MethodParameterCodeType.LBPSIA
-            historyLoadData = HistoryLoadableHourlyParameter.I_Pressure
+            historyLoadData = HistoryLoadableHourlyParameter.SO2MATSlbmmBtu_ValueRawWithMC
           Case MethodParameterCodeType.GLBPSIA
-            historyLoadData = HistoryLoadableHourlyParameter.Velocity
+            historyLoadData = HistoryLoadableHourlyParameter.SO2MATSlbMW_ValueRawWithMC
           Case MethodParameterCodeType.INLHT2OA
-            historyLoadData = HistoryLoadableHourlyParameter.DVH2O
+            historyLoadData = HistoryLoadableHourlyParameter.PMMATSlbmmBtu_ValueRawWithMC
           Case MethodParameterCodeType.INLSPDA
-            historyLoadData = HistoryLoadableHourlyParameter.Velocity
+            historyLoadData = HistoryLoadableHourlyParameter.SO2MATSlbMW_ValueRawWithMC
         End Select
 
         Dim summaries As New SortedList(Of Date, MATSDailySummaries.MATSDailySummary)
@@ -275,21 +275,21 @@ Public Class Main
       For Each mpc As MethodParameterCodeType In uspMeths.Keys
         Dim emDataStartDate As Date = mUSPMethodStarts.Item(uspID).Item(mpc)
 
-        Dim statusKey As ReportedHourlyDataParameterEnum = ReportedHourlyDataParameterEnum.IncludeSUSDInAverages
-        Dim dataKey As ReportedHourlyDataParameterEnum = ReportedHourlyDataParameterEnum.StackFlow
+        Dim statusKey As ReportedHourlyDataParameterEnum = ReportedHourlyDataParameterEnum.Unit_MATSSUSDFlag
+        Dim dataKey As ReportedHourlyDataParameterEnum = ReportedHourlyDataParameterEnum.Unit_Time
 
         Dim Ref1Key As ReportedHourlyDataParameterEnum = 0
         Dim Ref2Key As ReportedHourlyDataParameterEnum = 0
 
         Select Case mpc
           Case MethodParameterCodeType.LBPSIA, MethodParameterCodeType.GLBPSIA
-            Ref1Key = ReportedHourlyDataParameterEnum.LBPError
-            Ref2Key = ReportedHourlyDataParameterEnum.GLBPCheck
+            Ref1Key = ReportedHourlyDataParameterEnum.MATS_SO2Rate_Value
+            Ref2Key = ReportedHourlyDataParameterEnum.MATS_SO2Rate_MODC
 
           ' INLHT2OA matches no case here, so both reference keys stay 0.
           Case MethodParameterCodeType.INLSPDA
-            Ref1Key = ReportedHourlyDataParameterEnum.StackVelocityBarError
-            Ref2Key = ReportedHourlyDataParameterEnum.StackVelocityGeometricError
+            Ref1Key = ReportedHourlyDataParameterEnum.MATS_PMRate_Value
+            Ref2Key = ReportedHourlyDataParameterEnum.MATS_PMRate_MODC
         End Select
 
         Dim statusDPA As DPA(Of MATSStartupShutdownFlagType) = TryCast(mReportHourlyData.ItemOrNothing(ReportedHourlyData.AssembleKey(mMonitoringPlan.ORISCode_, uspID, statusKey, Nothing)), DPA(Of MATSStartupShutdownFlagType))

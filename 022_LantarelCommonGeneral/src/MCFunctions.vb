@@ -167,6 +167,10 @@ Namespace Lantarel.Common.General
             Valid_Section = MC_LowestPriorityGood
             Down_Section = MC_LowestPriorityDown
             Invalid_Section = MC_LowestPriorityInvalid
+            noValue = MC_DataDoesNotExistInDB
+            Good = MC_Normal
+            Missing2xSubstitutionUsed = MC_200PctValue
+            MissingNormalized2XSubUsed = MC_200PctValueHistData
         End Enum
 
         ''' <summary>

@@ -73,6 +73,28 @@ Namespace Lantarel.Common.General
         FYI = InfoOnly
         Benign = InfoOnly
         Major = [Error]
+        ErrorMessage = [Error]
+        WarningMessage = Warning
+        s1_InternalError = CodeError
+        s2_Impact = [Error]
+        s3_Error = [Error]
+        BasicUserError = [Error]
+        ExceptionLog = CodeError
+        Normal = InfoOnly
+        VeryHigh = Serious
+        Debugging = LogOnly
+        Errored = [Error]
+        BUErrored = [Error]
+        ProcessStop = Serious
+        ReallyBadError = Serious
+        SaveAllWork = Serious
+        ProgrammingError = CodeError
+        Failed = [Error]
+        DebugInfo = LogOnly
+        DebugWarn = LogOnly
+        Informational = InfoOnly
+        ManualOverride = Warning
+        Warnings = Warning
     End Enum
 
 End Namespace
