@@ -245,35 +245,35 @@ Module MIDandCIDCheck
     End Function
 
     ''' <summary>
-    ''' Maps each MID parameter to the system types the plan may use for it. Both bypass parameters
-    ''' need a BYPASS system: the PEFS designation is required for TWF21004 and excluded for
-    ''' TWF21001. SO2Rate also accepts CEMS_HCL systems.
+    ''' Maps each MID parameter to the system types the plan may use for it. Both NOx rate MIDs
+    ''' need a NOX system: the PB designation is required for NOxRate_PB_MID and excluded for
+    ''' NOxRate_MID. Moisture_MID also accepts H2OT systems.
     ''' </summary>
     Private Function IsMonSysOKForParameter(ByVal ms As MonitoringSystemData, ByVal breezeRecordMID As BreezeHourlyConfigRecord) As Boolean
         Dim retval As Boolean
         Select Case breezeRecordMID.Parameter
-            Case BreezeHourlyParameterEnum.FlowRate
+            Case BreezeHourlyParameterEnum.CO2_MID
+                retval = (ms.SystemTypeCode = SystemTypeCodeType.CO2)
+            Case BreezeHourlyParameterEnum.Flow_MID
                 retval = (ms.SystemTypeCode = SystemTypeCodeType.FLOW)
-            Case BreezeHourlyParameterEnum.Hgrate
-                retval = (ms.SystemTypeCode = SystemTypeCodeType.HG)
-            Case BreezeHourlyParameterEnum.Opacity
-                retval = (ms.SystemTypeCode = SystemTypeCodeType.OPACITY)
-            Case BreezeHourlyParameterEnum.SO2Rate
-                retval = ((ms.SystemTypeCode = SystemTypeCodeType.SO2LOW) OrElse _
-                          (ms.SystemTypeCode = SystemTypeCodeType.SO2HIGH) OrElse _
-                          (ms.SystemTypeCode = SystemTypeCodeType.CEMS_HCL))
-            Case BreezeHourlyParameterEnum.HFrate
-                retval = (ms.SystemTypeCode = SystemTypeCodeType.CEMS_HF)
-            Case BreezeHourlyParameterEnum.BypassFlowTWF21001
-                retval = ((ms.SystemTypeCode = SystemTypeCodeType.BYPASS) AndAlso (ms.SystemDesignationCode <> SystemDesignationCodeType.PEFS))
-            Case BreezeHourlyParameterEnum.BypassFlowTWF21004
-                retval = ((ms.SystemTypeCode = SystemTypeCodeType.BYPASS) AndAlso (ms.SystemDesignationCode = SystemDesignationCodeType.PEFS))
-            Case BreezeHourlyParameterEnum.SO2massStack, BreezeHourlyParameterEnum.CO2massStack
-                retval = ((ms.SystemTypeCode = SystemTypeCodeType.FLOW) OrElse (ms.SystemTypeCode = SystemTypeCodeType.ADDITIONAL_CO2))
-            Case BreezeHourlyParameterEnum.totalHeatInputPEFC
-                retval = ((ms.SystemTypeCode = SystemTypeCodeType.THERMTBD) OrElse (ms.SystemTypeCode = SystemTypeCodeType.WATERTBD))
-            Case BreezeHourlyParameterEnum.fuelFeedRate
-                retval = (ms.SystemTypeCode = SystemTypeCodeType.FUEL_FLOW)
+            Case BreezeHourlyParameterEnum.Gas_MID
+                retval = (ms.SystemTypeCode = SystemTypeCodeType.GAS)
+            Case BreezeHourlyParameterEnum.Moisture_MID
+                retval = ((ms.SystemTypeCode = SystemTypeCodeType.H2O) OrElse _
+                          (ms.SystemTypeCode = SystemTypeCodeType.H2OM) OrElse _
+                          (ms.SystemTypeCode = SystemTypeCodeType.H2OT))
+            Case BreezeHourlyParameterEnum.NOxppm_MID
+                retval = (ms.SystemTypeCode = SystemTypeCodeType.NOX)
+            Case BreezeHourlyParameterEnum.NOxRate_MID
+                retval = ((ms.SystemTypeCode = SystemTypeCodeType.NOX) AndAlso (ms.SystemDesignationCode <> SystemDesignationCodeType.PB))
+            Case BreezeHourlyParameterEnum.NOxRate_PB_MID
+                retval = ((ms.SystemTypeCode = SystemTypeCodeType.NOX) AndAlso (ms.SystemDesignationCode = SystemDesignationCodeType.PB))
+            Case BreezeHourlyParameterEnum.O2Dry_MID, BreezeHourlyParameterEnum.O2Wet_MID
+                retval = ((ms.SystemTypeCode = SystemTypeCodeType.CO2) OrElse (ms.SystemTypeCode = SystemTypeCodeType.O2))
+            Case BreezeHourlyParameterEnum.Oil_MID
+                retval = ((ms.SystemTypeCode = SystemTypeCodeType.OILM) OrElse (ms.SystemTypeCode = SystemTypeCodeType.OILV))
+            Case BreezeHourlyParameterEnum.SO2ppm_MID
+                retval = (ms.SystemTypeCode = SystemTypeCodeType.SO2)
             Case Else
                 ' An unmapped parameter raises an error and returns False, which the caller then
                 ' also logs as BCC-0129.
@@ -335,10 +335,10 @@ Module MIDandCIDCheck
                 Dim cid As String = dpa.GetValue(intIndex)
                 Dim component As ComponentData = unit.FindComponent_(cid)
                 If String.IsNullOrEmpty(cid) Then
-                    ' There is a special exception for combustion heat input and CID is "Blank"
-                    Dim b23003 As Boolean = (breezeRecordCID.Parameter <> BreezeHourlyParameterEnum.CombustionHeatInput)
+                    ' There is a special exception for flow and CID is "Blank"
+                    Dim b23003 As Boolean = (breezeRecordCID.Parameter <> BreezeHourlyParameterEnum.Flow_CID)
 
-                    ' A blank CID on CombustionHeatInput is logged as OnlineWarning rather than
+                    ' A blank CID on Flow_CID is logged as OnlineWarning rather than
                     ' Serious. It still counts as a conflict, so the record stays out of the pair
                     ' checks.
                     Dim severity As ConflictSeverity = ConflictSeverity.Serious
@@ -359,8 +359,8 @@ Module MIDandCIDCheck
                     foundConflict = True
                 ElseIf IsComponentMoistureBasisOKForParameter(component, breezeRecordCID) = False Then
                     ' BasisCode NA is treated as no basis defined and gets its own message.
-                    ' LoadLevel requires NA, so this branch never sees a LoadLevel component with
-                    ' NA.
+                    ' Moisture_CID requires NA, so this branch never sees a Moisture_CID component
+                    ' with NA.
                     If component.BasisCode <> BasisCodeType.NA Then
                         conflicts.Add("BCC-0137", _
                             String.Format(cComponentMoistureBasisNotAppropriate, cid, component.BasisCode.ToString, breezeRecordCID.UserFriendlyItemName), _
@@ -389,19 +389,19 @@ Module MIDandCIDCheck
     Private Function IsComponentOKForParameter(ByVal c As ComponentData, ByVal breezeRecordCID As BreezeHourlyConfigRecord) As Boolean
         Dim retval As Boolean
         Select Case breezeRecordCID.Parameter
-            Case BreezeHourlyParameterEnum.DilutionFlow
-                retval = (c.ComponentTypeCode = ComponentTypeCodeType.DILUENTGASFLOW)
-            Case BreezeHourlyParameterEnum.CombustionHeatInput
-                retval = (c.ComponentTypeCode = ComponentTypeCodeType.FUELCO2FQ)
-            Case BreezeHourlyParameterEnum.LoadLevel
-                retval = (c.ComponentTypeCode = ComponentTypeCodeType.LOAD) OrElse (c.ComponentTypeCode = ComponentTypeCodeType.LOADLEVEL)
-            Case BreezeHourlyParameterEnum.SampleFlow, BreezeHourlyParameterEnum.FilterDP
-                retval = (c.ComponentTypeCode = ComponentTypeCodeType.PM)
-            Case BreezeHourlyParameterEnum.CO2ConcM2, BreezeHourlyParameterEnum.CO2ConcM3, _
-                 BreezeHourlyParameterEnum.O2ConcM2, BreezeHourlyParameterEnum.O2ConcM3
-                retval = (c.ComponentTypeCode = ComponentTypeCodeType.FLOWTEMPERATURE)
-            Case BreezeHourlyParameterEnum.StackGasTemperature
-                retval = (c.ComponentTypeCode = ComponentTypeCodeType.THERMTBD)
+            Case BreezeHourlyParameterEnum.CO2_CID, BreezeHourlyParameterEnum.CO2_PB_CID
+                retval = (c.ComponentTypeCode = ComponentTypeCodeType.CO2)
+            Case BreezeHourlyParameterEnum.Flow_CID
+                retval = (c.ComponentTypeCode = ComponentTypeCodeType.FLOW)
+            Case BreezeHourlyParameterEnum.Moisture_CID
+                retval = (c.ComponentTypeCode = ComponentTypeCodeType.H2O) OrElse (c.ComponentTypeCode = ComponentTypeCodeType.LOADLEVEL)
+            Case BreezeHourlyParameterEnum.NOxppm_CID, BreezeHourlyParameterEnum.NOxppm_Sys2_CID
+                retval = (c.ComponentTypeCode = ComponentTypeCodeType.NOX)
+            Case BreezeHourlyParameterEnum.O2Dry_CID, BreezeHourlyParameterEnum.O2Dry_PB_CID, _
+                 BreezeHourlyParameterEnum.O2Wet_CID, BreezeHourlyParameterEnum.O2Wet_PB_CID
+                retval = (c.ComponentTypeCode = ComponentTypeCodeType.O2)
+            Case BreezeHourlyParameterEnum.SO2ppm_CID
+                retval = (c.ComponentTypeCode = ComponentTypeCodeType.SO2)
             Case Else
                 MessageRaising.RaiseMessage(SeverityLevel.Error, "BCC-0139", "Unexpected BreezeHourly CID record.", _
                     "Key=" + breezeRecordCID.ItemName, "CID=" + c.CID_, "ComponentType=" & c.ComponentTypeCode)
@@ -412,25 +412,24 @@ Module MIDandCIDCheck
     End Function
 
     ''' <summary>
-    ''' Runs only after the component type has passed. CO2 concentrations need a dry basis and O2
-    ''' concentrations a wet one, each also allowing DefaultNoMissing. CombustionHeatInput needs wet
-    ''' and LoadLevel needs NA. SampleFlow, FilterDP, StackGasTemperature and the dilution flows
-    ''' take wet or dry.
+    ''' Runs only after the component type has passed. O2Dry CIDs need a dry basis and O2Wet CIDs a
+    ''' wet one, each also allowing DefaultNoMissing. Flow_CID needs wet and Moisture_CID needs NA.
+    ''' The NOx, SO2 and CO2 CIDs take wet or dry.
     ''' </summary>
     Private Function IsComponentMoistureBasisOKForParameter(ByVal c As ComponentData, ByVal breezeRecordCID As BreezeHourlyConfigRecord) As Boolean
         Dim retval As Boolean
         Select Case breezeRecordCID.Parameter
-            Case BreezeHourlyParameterEnum.SampleFlow, BreezeHourlyParameterEnum.FilterDP, _
-                 BreezeHourlyParameterEnum.StackGasTemperature, BreezeHourlyParameterEnum.DilutionFlow, _
-                 BreezeHourlyParameterEnum.DilutionFlowTWF21004
+            Case BreezeHourlyParameterEnum.NOxppm_CID, BreezeHourlyParameterEnum.NOxppm_Sys2_CID, _
+                 BreezeHourlyParameterEnum.SO2ppm_CID, BreezeHourlyParameterEnum.CO2_CID, _
+                 BreezeHourlyParameterEnum.CO2_PB_CID
                 retval = ((c.BasisCode = BasisCodeType.WetBasis) OrElse (c.BasisCode = BasisCodeType.DryBasis))
-            Case BreezeHourlyParameterEnum.CombustionHeatInput
+            Case BreezeHourlyParameterEnum.Flow_CID
                 retval = (c.BasisCode = BasisCodeType.WetBasis)
-            Case BreezeHourlyParameterEnum.CO2ConcM2, BreezeHourlyParameterEnum.CO2ConcM3
+            Case BreezeHourlyParameterEnum.O2Dry_CID, BreezeHourlyParameterEnum.O2Dry_PB_CID
                 retval = ((c.BasisCode = BasisCodeType.DryBasis) OrElse (c.BasisCode = BasisCodeType.DefaultNoMissing))
-            Case BreezeHourlyParameterEnum.O2ConcM2, BreezeHourlyParameterEnum.O2ConcM3
+            Case BreezeHourlyParameterEnum.O2Wet_CID, BreezeHourlyParameterEnum.O2Wet_PB_CID
                 retval = ((c.BasisCode = BasisCodeType.WetBasis) OrElse (c.BasisCode = BasisCodeType.DefaultNoMissing))
-            Case BreezeHourlyParameterEnum.LoadLevel
+            Case BreezeHourlyParameterEnum.Moisture_CID
                 retval = (c.BasisCode = BasisCodeType.NA)
             Case Else
                 MessageRaising.RaiseMessage(SeverityLevel.Error, "BCC-0140", "Unexpected BreezeHourly CID record.", _
@@ -463,176 +462,176 @@ Module MIDandCIDCheck
             Dim breezeMidRecord As BreezeHourlyConfigRecord = Nothing
 
             Select Case breezeCidRecord.Parameter
-                Case BreezeHourlyParameterEnum.DilutionFlow
+                Case BreezeHourlyParameterEnum.CO2_CID
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.FlowRate, Nothing)
+                        BreezeHourlyParameterEnum.CO2_MID, Nothing)
+                    If breezeMidRecord IsNot Nothing AndAlso _
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.CO2, _
+                            MonSysFilter.Default, ComponentTypeCodeType.CO2, Nothing) Then
+
+                        midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
+                    End If
+
+                    breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
+                        BreezeHourlyParameterEnum.NOxRate_MID, Nothing)
+                    If breezeMidRecord IsNot Nothing AndAlso _
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.NOX, _
+                            MonSysFilter.DisallowPB, ComponentTypeCodeType.CO2, Nothing) Then
+
+                        midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
+                    End If
+                Case BreezeHourlyParameterEnum.CO2_PB_CID
+                    breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
+                        BreezeHourlyParameterEnum.NOxRate_PB_MID, Nothing)
+                    If breezeMidRecord IsNot Nothing AndAlso _
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.NOX, _
+                            MonSysFilter.AllowOnlyPB, ComponentTypeCodeType.CO2, Nothing) Then
+
+                        midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
+                    End If
+                Case BreezeHourlyParameterEnum.Flow_CID
+                    breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
+                        BreezeHourlyParameterEnum.Flow_MID, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
                         unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.FLOW, _
-                            MonSysFilter.Default, ComponentTypeCodeType.DILUENTGASFLOW, Nothing) Then
+                            MonSysFilter.Default, ComponentTypeCodeType.FLOW, Nothing) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
-
+                Case BreezeHourlyParameterEnum.Moisture_CID
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.BypassFlowTWF21001, Nothing)
-                    If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.BYPASS, _
-                            MonSysFilter.System21001, ComponentTypeCodeType.DILUENTGASFLOW, Nothing) Then
-
-                        midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
-                    End If
-                Case BreezeHourlyParameterEnum.DilutionFlowTWF21004
-                    breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.BypassFlowTWF21004, Nothing)
-                    If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.BYPASS, _
-                            MonSysFilter.System21004, ComponentTypeCodeType.DILUENTGASFLOW, Nothing) Then
-
-                        midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
-                    End If
-                Case BreezeHourlyParameterEnum.CombustionHeatInput
-                    breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.Hgrate, Nothing)
-                    If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.HG, _
-                            MonSysFilter.Default, ComponentTypeCodeType.FUELCO2FQ, Nothing) Then
-
-                        midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
-                    End If
-                Case BreezeHourlyParameterEnum.LoadLevel
-                    breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.SO2Rate, Nothing)
-                    ' SO2HIGH with LOAD is tried first, and CEMS_HCL with LOADLEVEL only when that
+                        BreezeHourlyParameterEnum.Moisture_MID, Nothing)
+                    ' H2OM with H2O is tried first, and H2OT with LOADLEVEL only when that
                     ' fails, so at most one pair is added.
                     If breezeMidRecord IsNot Nothing Then
-                        If unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.SO2HIGH, _
-                            MonSysFilter.Default, ComponentTypeCodeType.LOAD, Nothing) Then
+                        If unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.H2OM, _
+                            MonSysFilter.Default, ComponentTypeCodeType.H2O, Nothing) Then
 
                             midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
-                        ElseIf unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.CEMS_HCL, _
+                        ElseIf unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.H2OT, _
                             MonSysFilter.Default, ComponentTypeCodeType.LOADLEVEL, Nothing) Then
 
                             midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                         End If
                     End If
-                Case BreezeHourlyParameterEnum.SampleFlow
+                Case BreezeHourlyParameterEnum.NOxppm_CID
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.BypassFlowTWF21001, Nothing)
+                        BreezeHourlyParameterEnum.NOxRate_MID, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.BYPASS, _
-                            MonSysFilter.System21001, ComponentTypeCodeType.PM, Nothing) Then
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.NOX, _
+                            MonSysFilter.DisallowPB, ComponentTypeCodeType.NOX, Nothing) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.HFrate, Nothing)
+                        BreezeHourlyParameterEnum.NOxppm_MID, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.CEMS_HF, _
-                            MonSysFilter.Default, ComponentTypeCodeType.PM, Nothing) Then
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.NOX, _
+                            MonSysFilter.Default, ComponentTypeCodeType.NOX, Nothing) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
-                Case BreezeHourlyParameterEnum.FilterDP
+                Case BreezeHourlyParameterEnum.NOxppm_Sys2_CID
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.BypassFlowTWF21004, Nothing)
+                        BreezeHourlyParameterEnum.NOxRate_PB_MID, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.BYPASS, _
-                            MonSysFilter.System21004, ComponentTypeCodeType.PM, Nothing) Then
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.NOX, _
+                            MonSysFilter.AllowOnlyPB, ComponentTypeCodeType.NOX, Nothing) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
-                ' The CO2 cases ask for a dry-basis component and the O2 cases for a wet-basis
-                ' one.
-                Case BreezeHourlyParameterEnum.CO2ConcM2
+                ' The O2Dry cases ask for a dry-basis component and the O2Wet cases for a
+                ' wet-basis one.
+                Case BreezeHourlyParameterEnum.O2Dry_CID
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.BypassFlowTWF21001, Nothing)
+                        BreezeHourlyParameterEnum.NOxRate_MID, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.BYPASS, _
-                            MonSysFilter.System21001, ComponentTypeCodeType.FLOWTEMPERATURE, BasisCodeType.DryBasis) Then
-
-                        midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
-                    End If
-                    breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.FlowRate, Nothing)
-                    If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.FLOW, _
-                            MonSysFilter.Default, ComponentTypeCodeType.FLOWTEMPERATURE, BasisCodeType.DryBasis) Then
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.NOX, _
+                            MonSysFilter.DisallowPB, ComponentTypeCodeType.O2, BasisCodeType.DryBasis) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.SO2Rate, Nothing)
+                        BreezeHourlyParameterEnum.CO2_MID, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.SO2LOW, _
-                            MonSysFilter.Default, ComponentTypeCodeType.FLOWTEMPERATURE, BasisCodeType.DryBasis) Then
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.CO2, _
+                            MonSysFilter.Default, ComponentTypeCodeType.O2, BasisCodeType.DryBasis) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.SO2massStack, Nothing)
+                        BreezeHourlyParameterEnum.Moisture_MID, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.ADDITIONAL_CO2, _
-                            MonSysFilter.Default, ComponentTypeCodeType.FLOWTEMPERATURE, BasisCodeType.DryBasis) Then
-
-                        midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
-                    End If
-                Case BreezeHourlyParameterEnum.CO2ConcM3
-                    breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.BypassFlowTWF21004, Nothing)
-                    If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.BYPASS, _
-                            MonSysFilter.System21004, ComponentTypeCodeType.FLOWTEMPERATURE, BasisCodeType.DryBasis) Then
-
-                        midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
-                    End If
-                Case BreezeHourlyParameterEnum.O2ConcM2
-                    breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.BypassFlowTWF21001, Nothing)
-                    If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.BYPASS, _
-                            MonSysFilter.System21001, ComponentTypeCodeType.FLOWTEMPERATURE, BasisCodeType.WetBasis) Then
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.H2O, _
+                            MonSysFilter.Default, ComponentTypeCodeType.O2, BasisCodeType.DryBasis) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.FlowRate, Nothing)
+                        BreezeHourlyParameterEnum.O2Dry_MID, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.FLOW, _
-                            MonSysFilter.Default, ComponentTypeCodeType.FLOWTEMPERATURE, BasisCodeType.WetBasis) Then
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.O2, _
+                            MonSysFilter.Default, ComponentTypeCodeType.O2, BasisCodeType.DryBasis) Then
+
+                        midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
+                    End If
+                Case BreezeHourlyParameterEnum.O2Dry_PB_CID
+                    breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
+                        BreezeHourlyParameterEnum.NOxRate_PB_MID, Nothing)
+                    If breezeMidRecord IsNot Nothing AndAlso _
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.NOX, _
+                            MonSysFilter.AllowOnlyPB, ComponentTypeCodeType.O2, BasisCodeType.DryBasis) Then
+
+                        midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
+                    End If
+                Case BreezeHourlyParameterEnum.O2Wet_CID
+                    breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
+                        BreezeHourlyParameterEnum.NOxRate_MID, Nothing)
+                    If breezeMidRecord IsNot Nothing AndAlso _
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.NOX, _
+                            MonSysFilter.DisallowPB, ComponentTypeCodeType.O2, BasisCodeType.WetBasis) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.SO2Rate, Nothing)
+                        BreezeHourlyParameterEnum.CO2_MID, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.SO2LOW, _
-                            MonSysFilter.Default, ComponentTypeCodeType.FLOWTEMPERATURE, BasisCodeType.WetBasis) Then
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.CO2, _
+                            MonSysFilter.Default, ComponentTypeCodeType.O2, BasisCodeType.WetBasis) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.SO2massStack, Nothing)
+                        BreezeHourlyParameterEnum.Moisture_MID, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.ADDITIONAL_CO2, _
-                            MonSysFilter.Default, ComponentTypeCodeType.FLOWTEMPERATURE, BasisCodeType.WetBasis) Then
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.H2O, _
+                            MonSysFilter.Default, ComponentTypeCodeType.O2, BasisCodeType.WetBasis) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
-                Case BreezeHourlyParameterEnum.O2ConcM3
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.BypassFlowTWF21004, Nothing)
+                        BreezeHourlyParameterEnum.O2Wet_MID, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.BYPASS, _
-                            MonSysFilter.System21004, ComponentTypeCodeType.FLOWTEMPERATURE, BasisCodeType.WetBasis) Then
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.O2, _
+                            MonSysFilter.Default, ComponentTypeCodeType.O2, BasisCodeType.WetBasis) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If
-                Case BreezeHourlyParameterEnum.StackGasTemperature
+                Case BreezeHourlyParameterEnum.O2Wet_PB_CID
                     breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
-                        BreezeHourlyParameterEnum.fuelFeedRate, Nothing)
+                        BreezeHourlyParameterEnum.NOxRate_PB_MID, Nothing)
                     If breezeMidRecord IsNot Nothing AndAlso _
-                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.FUEL_FLOW, _
-                            MonSysFilter.Default, ComponentTypeCodeType.THERMTBD, Nothing) Then
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.NOX, _
+                            MonSysFilter.AllowOnlyPB, ComponentTypeCodeType.O2, BasisCodeType.WetBasis) Then
+
+                        midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
+                    End If
+                Case BreezeHourlyParameterEnum.SO2ppm_CID
+                    breezeMidRecord = breezeMIDRecords.ItemOrNothing(breezeCidRecord.ORIS, breezeCidRecord.UnitStackPipeID, _
+                        BreezeHourlyParameterEnum.SO2ppm_MID, Nothing)
+                    If breezeMidRecord IsNot Nothing AndAlso _
+                        unit.DoesMonSystemTypeUseComponentType_(firstDateInQtr, SystemTypeCodeType.SO2, _
+                            MonSysFilter.Default, ComponentTypeCodeType.SO2, Nothing) Then
 
                         midCidRecordPairs.Add(New MIDCIDBreezeRecordPair(breezeMidRecord, breezeCidRecord))
                     End If

@@ -47,7 +47,7 @@ Module UnitRangeCheck
             Dim dpaOpTime As Common.General.IDPANumeric = Nothing
 
             'See if the record is a unit start time record, if so, ...
-            If unitStartTimeBreezeRec.ORIS = mp.ORISCode_ AndAlso unitStartTimeBreezeRec.Parameter = DataImport.BreezeHourlyParameterEnum.cUnitStartTime Then
+            If unitStartTimeBreezeRec.ORIS = mp.ORISCode_ AndAlso unitStartTimeBreezeRec.Parameter = DataImport.BreezeHourlyParameterEnum.Unit_Time Then
                 dpaOpTime = TryCast(rawHourlyData.ItemOrNothing(unitStartTimeBreezeRec.ItemName), Common.General.IDPANumeric)
 
                 If dpaOpTime Is Nothing Then  '... can't get the time dpa ...
@@ -101,7 +101,7 @@ Module UnitRangeCheck
     ''' </summary>
     Private Function CheckRange_Load(ByVal mp As MonitoringPlan, ByVal breezeRecords As DataImport.BreezeHourlyConfigDictionary, ByVal unitTimeBreezeRec As DataImport.BreezeHourlyConfigRecord, ByVal usp As IUnitStackPipe, ByVal rawHourlyData As Common.General.DPADictionary, ByVal dpaOpTime As Common.General.IDPANumeric, ByVal conflicts As ConflictCollection) As Boolean
         Dim recOK As Boolean = True
-        Dim key As String = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.cLoad, Nothing)
+        Dim key As String = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.Unit_Load, Nothing)
         Dim loadBreezeRec As DataImport.BreezeHourlyConfigRecord = breezeRecords.ItemOrNothing(key)
 
         'first check that we have all the required info
@@ -176,10 +176,10 @@ Module UnitRangeCheck
                 unitLoadBased = If(unitLoadBased, True, unitIsLoadBased)
                 If unitIsLoadBased Then
                     Dim keyU As String = DataImport.HourlyParameterFunctions.AssembleItemName( _
-                     mp.ORISCode_, unit, DataImport.BreezeHourlyParameterEnum.cLoad, Nothing)
+                     mp.ORISCode_, unit, DataImport.BreezeHourlyParameterEnum.Unit_Load, Nothing)
                     Dim loadRecU As DataImport.BreezeHourlyConfigRecord = breezeRecords.ItemOrNothing(keyU)
                     Dim keyT As String = DataImport.HourlyParameterFunctions.AssembleItemName( _
-                     mp.ORISCode_, unit, DataImport.BreezeHourlyParameterEnum.cUnitStartTime, Nothing)
+                     mp.ORISCode_, unit, DataImport.BreezeHourlyParameterEnum.Unit_Time, Nothing)
                     Dim timeRecU As DataImport.BreezeHourlyConfigRecord = breezeRecords.ItemOrNothing(keyT)
                     If loadRecU Is Nothing OrElse timeRecU Is Nothing Then
                         'can't get load*hour record ...

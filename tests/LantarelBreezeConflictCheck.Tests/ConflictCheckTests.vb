@@ -69,6 +69,29 @@ Public Class ConflictCheckTests
     End Sub
 
     <Fact>
+    Public Sub MIDAndCIDOfThePlansSO2SystemPassTheirCheck()
+        ' SO2PPM.MID and SO2PPM.CID name system 100 and its analyzer A01 every hour.
+        Dim records As New BreezeHourlyConfigDictionary
+        Dim raw As New DPADictionary
+        For Each item In {(BreezeHourlyParameterEnum.SO2ppm_MID, "100"), (BreezeHourlyParameterEnum.SO2ppm_CID, "A01")}
+            Dim rec As New BreezeHourlyConfigRecord(Key(item.Item1), item.Item2)
+            records.Add(rec.ItemName, rec)
+            Dim values As New DPA(Of String)("test", mQuarter, rec.ItemName)
+            values.SetAllValues(item.Item2)
+            raw.Add(values.Key, values)
+        Next
+        Dim opTime As New DPANumeric(Of TermiteDecimal)("test", mQuarter, Key(BreezeHourlyParameterEnum.Unit_Time))
+        opTime.SetAllValues(New TermiteDecimal(1D))
+        raw.Add(opTime.Key, opTime)
+        Dim conflicts As ConflictCollection = Nothing
+
+        Assert.True(ConflictChecksMain.FindHourlyConflicts(Nothing, mPlant.Plan, records, raw, mPlant.Root, Nothing, Nothing, conflicts))
+
+        Assert.Empty(conflicts.Select(Function(c) c.SourceLocation & " " & c.Desc))
+        Assert.DoesNotContain(mPlant.Messages, Function(m) m.SourceLocation = "BCC-0131" OrElse m.SourceLocation = "BCC-0139")
+    End Sub
+
+    <Fact>
     Public Sub OutOfControlHoursWithValidSO2DataAreSerious()
         Dim records As New BreezeHourlyConfigDictionary
         Dim calStatusRec As New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.So2Rate_LBPerHour_QualifierCalStatus_VMC22007), "FROMCALDATA")

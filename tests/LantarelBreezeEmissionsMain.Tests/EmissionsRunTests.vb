@@ -58,9 +58,8 @@ Public Class EmissionsRunTests
         Using em As New Main()
             em.InputOptions = mPlant.Options()
             Dim results As Dictionary(Of String, Boolean) = RunQuarter(em)
-            ' No calibrations or interference checks are in the host data (Step08); Step12's
-            ' MID/CID check (part 014) refuses the plant's MID and CID records.
-            Assert.Equal(New String() {}, results.Where(Function(r) Not r.Value AndAlso r.Key <> "08" AndAlso r.Key <> "12").Select(Function(r) r.Key).ToArray())
+            ' No calibrations or interference checks are in the host data (Step08).
+            Assert.Equal(New String() {}, results.Where(Function(r) Not r.Value AndAlso r.Key <> "08").Select(Function(r) r.Key).ToArray())
             Return XDocument.Load(em.InputOptions.EmissionsFile)
         End Using
     End Function

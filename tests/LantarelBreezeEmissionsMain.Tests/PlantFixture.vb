@@ -44,7 +44,7 @@ Public Class PlantFixture
         "<ComponentData><ComponentID>A01</ComponentID><ComponentTypeCode>SO2</ComponentTypeCode><SampleAcquisitionMethodCode>DAHS</SampleAcquisitionMethodCode><BasisCode>W</BasisCode></ComponentData>" &
         "<ComponentData><ComponentID>A02</ComponentID><ComponentTypeCode>NOX</ComponentTypeCode><SampleAcquisitionMethodCode>DAHS</SampleAcquisitionMethodCode><BasisCode>W</BasisCode></ComponentData>" &
         "<ComponentData><ComponentID>A03</ComponentID><ComponentTypeCode>CO2</ComponentTypeCode><SampleAcquisitionMethodCode>DAHS</SampleAcquisitionMethodCode><BasisCode>W</BasisCode></ComponentData>" &
-        "<ComponentData><ComponentID>A04</ComponentID><ComponentTypeCode>FLOW</ComponentTypeCode><SampleAcquisitionMethodCode>DAHS</SampleAcquisitionMethodCode></ComponentData>" &
+        "<ComponentData><ComponentID>A04</ComponentID><ComponentTypeCode>FLOW</ComponentTypeCode><SampleAcquisitionMethodCode>DAHS</SampleAcquisitionMethodCode><BasisCode>W</BasisCode></ComponentData>" &
         MonSystem("100", "SO2", "A01") & MonSystem("200", "NOX", "A02", "A03") & MonSystem("300", "CO2", "A03") & MonSystem("400", "FLOW", "A04") &
         "</UnitData></MonitoringLocationData></MonitoringPlan>"
 
