@@ -1,6 +1,7 @@
 Imports Lantarel.Common.General
 Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Breeze.XmlQACert
+Imports MessageType = Lantarel.Common.General.SeverityLevel
 Imports Lantarel.Breeze.DataImport
 
 Namespace Lantarel.Breeze.QACertMain
@@ -1474,14 +1475,14 @@ Namespace Lantarel.Breeze.QACertMain
         End Function
 
         ''' <summary>
-        ''' Counts the entries of the unit's op_time series that are above zero. Returns Nothing
+        ''' Counts the entries of the unit's Unit_Time series that are above zero. Returns Nothing
         ''' when no item of the expected type exists under the assembled name.
         ''' </summary>
         Private Function FindOperatingHours(ByVal mp As MonitoringPlan, ByVal strUSPID As String, ByVal dpaRawData As DPADictionary) As Integer?
 
             ' get data item name
-            Dim hourlyParam As BreezeHourlyParameterEnum = BreezeHourlyParameterEnum.op_time
-            ' Only data stored under this name, built from the ORIS code, USPID and op_time, is
+            Dim hourlyParam As BreezeHourlyParameterEnum = BreezeHourlyParameterEnum.Unit_Time
+            ' Only data stored under this name, built from the ORIS code, USPID and Unit_Time, is
             ' found.
             Dim itemName As String = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, strUSPID, hourlyParam, Nothing)
 

@@ -1,5 +1,6 @@
 Imports Lantarel.Common.General
 Imports Lantarel.Breeze.XmlQACert
+Imports IndicatorType = Lantarel.Breeze.XmlQACert.IndicatorType
 Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Breeze.DataImport
 Imports Lantarel.Breeze.General
@@ -613,7 +614,7 @@ Namespace Lantarel.Breeze.QACertMain
                     End If
                 ElseIf strGasCode = GasTypeCodeUtilities.CylinderGasComponentsEnum.SRM.ToString() OrElse
                        strGasCode = GasTypeCodeUtilities.CylinderGasComponentsEnum.NTRM.ToString() OrElse
-                       strGasCode = GasTypeCodeUtilities.CylinderGasComponentsEnum.CRM.ToString() OrElse
+                       strGasCode = "CRM" OrElse
                        strGasCode = GasTypeCodeUtilities.CylinderGasComponentsEnum.RGM.ToString() OrElse
                        strGasCode = GasTypeCodeUtilities.CylinderGasComponentsEnum.PRM.ToString() Then
                     ' These codes need a cylinder ID and an expiration date but no vendor ID. The
@@ -711,25 +712,25 @@ Namespace Lantarel.Breeze.QACertMain
             Dim cidParam As BreezeHourlyParameterEnum
 
             ' Callers pass only CO2, NOX, O2 and SO2 components, so CheckLinearities never reaches
-            ' the None case.
+            ' the Unknown case.
             Select Case cd.ComponentTypeCode
                 Case ComponentTypeCodeType.NOX
-                    cidParam = BreezeHourlyParameterEnum.NOxCID
+                    cidParam = BreezeHourlyParameterEnum.NOxppm_CID
                 Case ComponentTypeCodeType.O2
                     If cd.BasisCode = BasisCodeType.W Then
-                        cidParam = BreezeHourlyParameterEnum.O2WetCID
+                        cidParam = BreezeHourlyParameterEnum.O2Wet_CID
                     Else
-                        cidParam = BreezeHourlyParameterEnum.O2DryCID
+                        cidParam = BreezeHourlyParameterEnum.O2Dry_CID
                     End If
                 Case ComponentTypeCodeType.SO2
-                    cidParam = BreezeHourlyParameterEnum.SO2CID
+                    cidParam = BreezeHourlyParameterEnum.SO2ppm_CID
                 Case ComponentTypeCodeType.CO2
-                    cidParam = BreezeHourlyParameterEnum.CO2CID
+                    cidParam = BreezeHourlyParameterEnum.CO2_CID
                 Case Else
-                    cidParam = BreezeHourlyParameterEnum.None
+                    cidParam = BreezeHourlyParameterEnum.Unknown
             End Select
 
-            Dim opTimeParam As BreezeHourlyParameterEnum = BreezeHourlyParameterEnum.OpTime
+            Dim opTimeParam As BreezeHourlyParameterEnum = BreezeHourlyParameterEnum.Unit_Time
             Dim strCIDItem As String = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), tsd.USPID, cidParam, Nothing)
             Dim typCID As Type = HourlyParameterFunctions.ExpectedDataTypeForBreezeHourlyParam(cidParam)
             Dim strOpTimeItem As String = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), tsd.USPID, opTimeParam, Nothing)
@@ -824,7 +825,7 @@ Namespace Lantarel.Breeze.QACertMain
             decSpan = Nothing
 
             Dim dtmTest As DateTime
-            Dim mpScale As XmlMonPlan.SpanScaleCodeType
+            Dim mpScale As XmlQACert.SpanScaleCodeType
             Dim spanCompType As SpanComponentTypeCodeType
 
             If tsd.BeginDateTime_.HasValue Then
@@ -834,11 +835,11 @@ Namespace Lantarel.Breeze.QACertMain
                 ' of any scale.
                 Select Case tsd.SpanScaleCode
                     Case XmlQACert.SpanScaleCodeType.H
-                        mpScale = XmlMonPlan.SpanScaleCodeType.H
+                        mpScale = XmlQACert.SpanScaleCodeType.H
                     Case XmlQACert.SpanScaleCodeType.L
-                        mpScale = XmlMonPlan.SpanScaleCodeType.L
+                        mpScale = XmlQACert.SpanScaleCodeType.L
                     Case Else
-                        mpScale = XmlMonPlan.SpanScaleCodeType.Item
+                        mpScale = XmlQACert.SpanScaleCodeType.Item
                 End Select
 
                 Select Case cd.ComponentTypeCode
@@ -864,18 +865,18 @@ Namespace Lantarel.Breeze.QACertMain
                                 ' FindSpanData uses inclusive bounds. Only UnitData spans are
                                 ' searched here, not StackPipeData.
                                 If msd.BeginDateHour_() < dtmTest AndAlso msd.EndDateHour_() > dtmTest AndAlso msd.ComponentTypeCode = spanCompType Then
-                                    If msd.SpanScaleCode = mpScale OrElse mpScale = XmlMonPlan.SpanScaleCodeType.Item Then
+                                    If msd.SpanScaleCode = mpScale OrElse mpScale = XmlQACert.SpanScaleCodeType.Item Then
                                         decSpan = msd.SpanValue_()
                                         ' codeSpan takes the scale of the row actually found. A
                                         ' test reported with a blank scale but matched to an L or
                                         ' H row therefore fails the span-code comparison in
                                         ' CheckLinearityOneTest.
                                         Select Case msd.SpanScaleCode
-                                            Case XmlMonPlan.SpanScaleCodeType.L
+                                            Case XmlQACert.SpanScaleCodeType.L
                                                 codeSpan = XmlQACert.SpanScaleCodeType.L
-                                            Case XmlMonPlan.SpanScaleCodeType.H
+                                            Case XmlQACert.SpanScaleCodeType.H
                                                 codeSpan = XmlQACert.SpanScaleCodeType.H
-                                            Case XmlMonPlan.SpanScaleCodeType.Item
+                                            Case XmlQACert.SpanScaleCodeType.Item
                                                 codeSpan = XmlQACert.SpanScaleCodeType.Item
                                             Case Else
                                                 codeSpan = XmlQACert.SpanScaleCodeType.Item
@@ -892,14 +893,14 @@ Namespace Lantarel.Breeze.QACertMain
                         For Each ud As UnitData In mld.UnitData
                             For Each msd As MonitoringSpanData In ud.MonitoringSpanData
                                 If msd.BeginDateHour_() < dtmTest AndAlso msd.EndDateHour_() > dtmTest Then
-                                    If msd.SpanScaleCode = mpScale OrElse mpScale = XmlMonPlan.SpanScaleCodeType.Item Then
+                                    If msd.SpanScaleCode = mpScale OrElse mpScale = XmlQACert.SpanScaleCodeType.Item Then
                                         decSpan = msd.SpanValue_()
                                         Select Case msd.SpanScaleCode
-                                            Case XmlMonPlan.SpanScaleCodeType.L
+                                            Case XmlQACert.SpanScaleCodeType.L
                                                 codeSpan = XmlQACert.SpanScaleCodeType.L
-                                            Case XmlMonPlan.SpanScaleCodeType.H
+                                            Case XmlQACert.SpanScaleCodeType.H
                                                 codeSpan = XmlQACert.SpanScaleCodeType.H
-                                            Case XmlMonPlan.SpanScaleCodeType.Item
+                                            Case XmlQACert.SpanScaleCodeType.Item
                                                 codeSpan = XmlQACert.SpanScaleCodeType.Item
                                             Case Else
                                                 codeSpan = XmlQACert.SpanScaleCodeType.Item
@@ -938,17 +939,17 @@ Namespace Lantarel.Breeze.QACertMain
 
             For Each usp As IUnitStackPipe In mp.UnitsStacksPipes_()
                 Dim dpaNOxCID As DPA(Of String) = Nothing
-                Dim dpaNOxSpan As DPA(Of XmlMonPlan.SpanScaleCodeType) = Nothing
+                Dim dpaNOxSpan As DPA(Of XmlQACert.SpanScaleCodeType) = Nothing
                 Dim dpaO2DryCID As DPA(Of String) = Nothing
-                Dim dpaO2DrySpan As DPA(Of XmlMonPlan.SpanScaleCodeType) = Nothing
+                Dim dpaO2DrySpan As DPA(Of XmlQACert.SpanScaleCodeType) = Nothing
                 Dim dpaO2WetCID As DPA(Of String) = Nothing
-                Dim dpaO2WetSpan As DPA(Of XmlMonPlan.SpanScaleCodeType) = Nothing
+                Dim dpaO2WetSpan As DPA(Of XmlQACert.SpanScaleCodeType) = Nothing
                 Dim dpaSO2CID As DPA(Of String) = Nothing
-                Dim dpaSO2Span As DPA(Of XmlMonPlan.SpanScaleCodeType) = Nothing
+                Dim dpaSO2Span As DPA(Of XmlQACert.SpanScaleCodeType) = Nothing
                 Dim dpaCO2CID As DPA(Of String) = Nothing
-                Dim dpaCO2Span As DPA(Of XmlMonPlan.SpanScaleCodeType) = Nothing
+                Dim dpaCO2Span As DPA(Of XmlQACert.SpanScaleCodeType) = Nothing
                 Dim dpaCID As DPA(Of String) = Nothing
-                Dim dpaSpan As DPA(Of XmlMonPlan.SpanScaleCodeType) = Nothing
+                Dim dpaSpan As DPA(Of XmlQACert.SpanScaleCodeType) = Nothing
 
                 For Each cd As ComponentData In usp.ComponentData()
                     If IsEmissionComponent(cd) Then
@@ -1023,9 +1024,9 @@ Namespace Lantarel.Breeze.QACertMain
                                 ' Hours whose scale is Item count toward neither total.
                                 If cd.ComponentID = dpaCID.GetValue(idx) Then
                                     Select Case dpaSpan.GetValue(idx)
-                                        Case XmlMonPlan.SpanScaleCodeType.H
+                                        Case XmlQACert.SpanScaleCodeType.H
                                             intHighHours += 1
-                                        Case XmlMonPlan.SpanScaleCodeType.L
+                                        Case XmlQACert.SpanScaleCodeType.L
                                             intLowHours += 1
                                     End Select
                                 End If
@@ -1039,7 +1040,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 ' stays.
                                 Dim blnExempt As Boolean = cd.ComponentTypeCode = ComponentTypeCodeType.NOX OrElse cd.ComponentTypeCode = ComponentTypeCodeType.SO2
                                 If blnExempt Then
-                                    For Each msd As MonitoringSpanData In usp.GetMonitoringSpanDPAForQuarter_(dpaSpan.BeginDate, cd.ComponentTypeCode, XmlMonPlan.SpanScaleCodeType.L)
+                                    For Each msd As MonitoringSpanData In usp.GetMonitoringSpanDPAForQuarter_(dpaSpan.BeginDate, cd.ComponentTypeCode, XmlQACert.SpanScaleCodeType.L).Values
                                         If msd IsNot Nothing AndAlso msd.SpanValue_().HasValue AndAlso msd.SpanValue_().GetValueOrDefault() > 30D Then
                                             blnExempt = False
                                             Exit For
@@ -1056,7 +1057,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 ' high-scale span rows.
                                 Dim blnExempt As Boolean = cd.ComponentTypeCode = ComponentTypeCodeType.NOX OrElse cd.ComponentTypeCode = ComponentTypeCodeType.SO2
                                 If blnExempt Then
-                                    For Each msd As MonitoringSpanData In usp.GetMonitoringSpanDPAForQuarter_(dpaSpan.BeginDate, cd.ComponentTypeCode, XmlMonPlan.SpanScaleCodeType.H)
+                                    For Each msd As MonitoringSpanData In usp.GetMonitoringSpanDPAForQuarter_(dpaSpan.BeginDate, cd.ComponentTypeCode, XmlQACert.SpanScaleCodeType.H).Values
                                         If msd IsNot Nothing AndAlso msd.SpanValue_().HasValue AndAlso msd.SpanValue_().GetValueOrDefault() > 30D Then
                                             blnExempt = False
                                             Exit For
@@ -1085,17 +1086,17 @@ Namespace Lantarel.Breeze.QACertMain
 
             Select Case cdComponent.ComponentTypeCode
                 Case ComponentTypeCodeType.NOX
-                    cidParam = BreezeHourlyParameterEnum.NOxCID
+                    cidParam = BreezeHourlyParameterEnum.NOxppm_CID
                 Case ComponentTypeCodeType.O2
                     If cdComponent.BasisCode = BasisCodeType.W Then
-                        cidParam = BreezeHourlyParameterEnum.O2WetCID
+                        cidParam = BreezeHourlyParameterEnum.O2Wet_CID
                     Else
-                        cidParam = BreezeHourlyParameterEnum.O2DryCID
+                        cidParam = BreezeHourlyParameterEnum.O2Dry_CID
                     End If
                 Case ComponentTypeCodeType.SO2
-                    cidParam = BreezeHourlyParameterEnum.SO2CID
+                    cidParam = BreezeHourlyParameterEnum.SO2ppm_CID
                 Case ComponentTypeCodeType.CO2
-                    cidParam = BreezeHourlyParameterEnum.CO2CID
+                    cidParam = BreezeHourlyParameterEnum.CO2_CID
                 Case Else
                     MessageRaising.RaiseMessage(SeverityLevel.Major, "BQAM-0034", String.Format("Invalid component type specified for span data retrieval of '{0}'.", cdComponent.ComponentTypeCode.ToString()))
                     Return Nothing
@@ -1145,8 +1146,8 @@ Namespace Lantarel.Breeze.QACertMain
         ''' type or the item is wrong.
         ''' </summary>
         Private Function FindSpanUsage(mp As MonitoringPlan, strUSPID As String, dpaRawData As DPADictionary, intCompType As SpanComponentTypeCodeType,
-                Optional blnWetBasis As Boolean = False) As DPA(Of XmlMonPlan.SpanScaleCodeType)
-            Dim dpaResult As DPA(Of XmlMonPlan.SpanScaleCodeType)
+                Optional blnWetBasis As Boolean = False) As DPA(Of XmlQACert.SpanScaleCodeType)
+            Dim dpaResult As DPA(Of XmlQACert.SpanScaleCodeType)
             Dim concParam As BreezeHourlyParameterEnum
             Dim strItem As String
             Dim dpaConc As DPANumeric(Of TermiteDecimalMC)
@@ -1155,17 +1156,17 @@ Namespace Lantarel.Breeze.QACertMain
 
             Select Case intCompType
                 Case SpanComponentTypeCodeType.NOX
-                    concParam = BreezeHourlyParameterEnum.NOxConcentration
+                    concParam = BreezeHourlyParameterEnum.NOxppm_VMC
                 Case SpanComponentTypeCodeType.O2
                     If Not blnWetBasis Then
-                        concParam = BreezeHourlyParameterEnum.O2DryConcentration
+                        concParam = BreezeHourlyParameterEnum.O2Dry_VMC
                     Else
-                        concParam = BreezeHourlyParameterEnum.O2WetConcentration
+                        concParam = BreezeHourlyParameterEnum.O2Wet_VMC
                     End If
                 Case SpanComponentTypeCodeType.SO2
-                    concParam = BreezeHourlyParameterEnum.SO2Concentration
+                    concParam = BreezeHourlyParameterEnum.SO2ppm_VMC
                 Case SpanComponentTypeCodeType.CO2
-                    concParam = BreezeHourlyParameterEnum.CO2Concentration
+                    concParam = BreezeHourlyParameterEnum.CO2_VMC
                 Case Else
                     MessageRaising.RaiseMessage(SeverityLevel.Major, "BQAM-0037", String.Format("Invalid span component type specified for span data retrieveal of '{0}'.", intCompType.ToString()))
                     Return Nothing
@@ -1183,11 +1184,11 @@ Namespace Lantarel.Breeze.QACertMain
                 Return Nothing
             End If
 
-            dpaResult = New DPA(Of XmlMonPlan.SpanScaleCodeType)("Span Usage", dpaConc.BeginDate, dpaConc.Count, dpaConc.Interval, intCompType.ToString())
-            dpaResult.SetAllValues(XmlMonPlan.SpanScaleCodeType.Item, True)
+            dpaResult = New DPA(Of XmlQACert.SpanScaleCodeType)("Span Usage", dpaConc.BeginDate, dpaConc.Count, dpaConc.Interval, intCompType.ToString())
+            dpaResult.SetAllValues(XmlQACert.SpanScaleCodeType.Item, True)
 
-            msdLow = FindSpanData(mp, strUSPID, intCompType, XmlMonPlan.SpanScaleCodeType.L, dpaResult.BeginDate)
-            msdHigh = FindSpanData(mp, strUSPID, intCompType, XmlMonPlan.SpanScaleCodeType.H, dpaResult.BeginDate)
+            msdLow = FindSpanData(mp, strUSPID, intCompType, XmlQACert.SpanScaleCodeType.L, dpaResult.BeginDate)
+            msdHigh = FindSpanData(mp, strUSPID, intCompType, XmlQACert.SpanScaleCodeType.H, dpaResult.BeginDate)
 
             For idx As Integer = 0 To dpaResult.Count - 1
                 Dim dtmHour As DateTime = dpaResult.TimestampForIndex(idx)
@@ -1197,10 +1198,10 @@ Namespace Lantarel.Breeze.QACertMain
                 ' cached row's [begin, end) window or no row was found, which avoids scanning the
                 ' plan for every hour.
                 If msdLow Is Nothing OrElse dtmHour < msdLow.BeginDateHour_() OrElse dtmHour >= msdLow.EndDateHour_() Then
-                    msdLow = FindSpanData(mp, strUSPID, intCompType, XmlMonPlan.SpanScaleCodeType.L, dtmHour)
+                    msdLow = FindSpanData(mp, strUSPID, intCompType, XmlQACert.SpanScaleCodeType.L, dtmHour)
                 End If
                 If msdHigh Is Nothing OrElse dtmHour < msdHigh.BeginDateHour_() OrElse dtmHour >= msdHigh.EndDateHour_() Then
-                    msdHigh = FindSpanData(mp, strUSPID, intCompType, XmlMonPlan.SpanScaleCodeType.H, dtmHour)
+                    msdHigh = FindSpanData(mp, strUSPID, intCompType, XmlQACert.SpanScaleCodeType.H, dtmHour)
                 End If
 
                 ' Hours with a down monitor code or no value, and hours that fit neither rule
@@ -1212,7 +1213,7 @@ Namespace Lantarel.Breeze.QACertMain
                         ' transition 90 and span 100, a reading of 95 is L and 120 is not.
                         If (msdLow.ScaleTransitionPoint_().HasValue AndAlso tdValue.ValueOrZero < msdLow.ScaleTransitionPoint_().GetValueOrDefault()) OrElse
                            (msdLow.SpanValue_().HasValue AndAlso tdValue.ValueOrZero <= msdLow.SpanValue_().GetValueOrDefault()) Then
-                            dpaResult.SetValue(idx, XmlMonPlan.SpanScaleCodeType.L)
+                            dpaResult.SetValue(idx, XmlQACert.SpanScaleCodeType.L)
                             Continue For
                         End If
                     End If
@@ -1220,7 +1221,7 @@ Namespace Lantarel.Breeze.QACertMain
                     ' default high range; if not, it stays Item.
                     If msdHigh IsNot Nothing Then
                         If Not msdHigh.DefaultHighRange_().HasValue Then
-                            dpaResult.SetValue(idx, XmlMonPlan.SpanScaleCodeType.H)
+                            dpaResult.SetValue(idx, XmlQACert.SpanScaleCodeType.H)
                         End If
                     End If
                 End If
@@ -1235,7 +1236,7 @@ Namespace Lantarel.Breeze.QACertMain
         ''' Nothing when no row matches.
         ''' </summary>
         Public Function FindSpanData(mp As MonitoringPlan, strUSPID As String, intCompType As SpanComponentTypeCodeType,
-                intSpanScale As XmlMonPlan.SpanScaleCodeType, dtmDate As DateTime) As MonitoringSpanData
+                intSpanScale As XmlQACert.SpanScaleCodeType, dtmDate As DateTime) As MonitoringSpanData
 
             For Each mld As MonitoringLocationData In mp.MonitoringLocationData
                 If mld.USPID = strUSPID Then

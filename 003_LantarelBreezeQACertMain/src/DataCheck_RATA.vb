@@ -1734,7 +1734,7 @@ Public Module DataCheck_RATA
                      If Not dsSysGasCodes.ContainsKey(XmlMonPlan.SystemTypeCodeType.NOxC) Then
                         dsSysGasCodes.Add(XmlMonPlan.SystemTypeCodeType.NOxC, New Dictionary(Of XmlQACert.GasLevelCodeType, Integer))
                      End If
-                  Case RefMethodCodeType.M7EF
+                  Case RefMethodCodeType.Item7E3A
                      If Not dsSysGasCodes.ContainsKey(XmlMonPlan.SystemTypeCodeType.NOxC) Then dsSysGasCodes.Add(XmlMonPlan.SystemTypeCodeType.NOxC, New Dictionary(Of XmlQACert.GasLevelCodeType, Integer))
                      If Not dsSysGasCodes.ContainsKey(XmlMonPlan.SystemTypeCodeType.O2) Then dsSysGasCodes.Add(XmlMonPlan.SystemTypeCodeType.O2, New Dictionary(Of XmlQACert.GasLevelCodeType, Integer))
                      If Not dsSysGasCodes.ContainsKey(XmlMonPlan.SystemTypeCodeType.CO2) Then dsSysGasCodes.Add(XmlMonPlan.SystemTypeCodeType.CO2, New Dictionary(Of XmlQACert.GasLevelCodeType, Integer))
@@ -1893,7 +1893,7 @@ Public Module DataCheck_RATA
          ' CEMNMHC and NMHCCEMNMN take no cylinder information. The EFC family takes a cylinder ID
          ' and expiration date but no vendor ID. All other codes need all three, with the vendor
          ' ID up to 8 characters and the cylinder ID up to 25.
-         If sGasCode = CylinderGasComponentsEnum.CEMNMHC.ToString OrElse sGasCode = CylinderGasComponentsEnum.NMHCCEMNMN.ToString Then
+         If sGasCode = "CEMNMHC" OrElse sGasCode = "NMHCCEMNMN" Then
             'Require no cylinder information
             If Not String.IsNullOrEmpty(pg.CylinderIdentifier) OrElse Not String.IsNullOrEmpty(pg.VendorIdentifier) _
                OrElse Not (String.IsNullOrEmpty(pg.ExpirationDate)) Then
@@ -1902,9 +1902,9 @@ Public Module DataCheck_RATA
                If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Warning, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                Passed = False
             End If
-         ElseIf sGasCode = CylinderGasComponentsEnum.EFC.ToString OrElse sGasCode = CylinderGasComponentsEnum.EFCM.ToString _
-            OrElse sGasCode = CylinderGasComponentsEnum.EFCMF.ToString OrElse sGasCode = CylinderGasComponentsEnum.EFCMH.ToString _
-            OrElse sGasCode = CylinderGasComponentsEnum.EFCMFH.ToString Then
+         ElseIf sGasCode = "EFC" OrElse sGasCode = "EFCM" _
+            OrElse sGasCode = "EFCMF" OrElse sGasCode = "EFCMH" _
+            OrElse sGasCode = "EFCMFH" Then
             'Require a cylinder ID and expiration date, but not a vendor ID
             If Not String.IsNullOrEmpty(pg.VendorIdentifier) Then
                sErr = String.Format("'{0}' gas types cannot have cylinder vendor ID, test '{1}'.", pg.GasTypeCode, tsd.TestNumber)
@@ -1964,7 +1964,7 @@ Public Module DataCheck_RATA
          If refMethods IsNot Nothing Then
             For Each m As RefMethodCodeType In refMethods
                Select Case m
-                  Case RefMethodCodeType.M3, RefMethodCodeType.M3A, RefMethodCodeType.M3B, RefMethodCodeType.M3C, RefMethodCodeType.M6C3A, RefMethodCodeType.OTHER3A, RefMethodCodeType.OTHER3B, RefMethodCodeType.OTHER3C, RefMethodCodeType.M20M3A
+                  Case RefMethodCodeType.M3, RefMethodCodeType.M3A, RefMethodCodeType.M3B, RefMethodCodeType.M6C3A, RefMethodCodeType.M20M3A
                      bMethodError = True
                      If GasCodeContainsO2(pg.GasTypeCode) OrElse GasCodeContainsCO2(pg.GasTypeCode) Then bCheckedCodesForMethod = True
                   Case RefMethodCodeType.M6C
@@ -1973,7 +1973,7 @@ Public Module DataCheck_RATA
                   Case RefMethodCodeType.M7E
                      bMethodError = True
                      If GasCodeContainsNX(pg.GasTypeCode) Then bCheckedCodesForMethod = True
-                  Case RefMethodCodeType.M7EF
+                  Case RefMethodCodeType.Item7E3A
                      bMethodError = True
                      If GasCodeContainsNX(pg.GasTypeCode) OrElse GasCodeContainsO2(pg.GasTypeCode) OrElse GasCodeContainsCO2(pg.GasTypeCode) Then bCheckedCodesForMethod = True
                End Select

@@ -209,7 +209,7 @@ Namespace Lantarel.Breeze.QACertMain
                 If (strUSPID = "") OrElse (ml.USPID = strUSPID) Then
                     'Search Units
                     For Each ud In ml.UnitData
-                        For Each ms In ud.MonitoringSystemData
+                        For Each ms As MonitoringSystemData In ud.MonitoringSystemData
                             If ms.MonitoringSystemID = strMID Then
                                 Return ms
                             End If
@@ -218,7 +218,7 @@ Namespace Lantarel.Breeze.QACertMain
 
                     'Search StackPipes
                     For Each spd In ml.StackPipeData
-                        For Each ms In spd.MonitoringSystemData
+                        For Each ms As MonitoringSystemData In spd.MonitoringSystemData
                             If ms.MonitoringSystemID = strMID Then
                                 Return ms
                             End If
@@ -320,7 +320,7 @@ Namespace Lantarel.Breeze.QACertMain
                         If tsdCheck.Items.Count > 0 Then flc = TryCast(tsdCheck.Items(0), FlowToLoadCheckData)
                         If flc IsNot Nothing Then
                             'Test the measured level
-                            If flc.OperatingLevelCode = FlowToLoadCheckOperatingLevelCodeType.C04_OVER_SCR Then
+                            If flc.OperatingLevelCode = FlowToLoadCheckOperatingLevelCodeType.Blank Then
                                 bStackNeedsSFTL = True
                                 ' Secondary coverage is counted only from checks whose result is
                                 ' CHECK_NA or RECALC_FS, and only when the plan sets the second
@@ -1153,8 +1153,8 @@ Namespace Lantarel.Breeze.QACertMain
 
             'Get DPAs
             '****************************************************************************************************
-            eVMCParam = BreezeHourlyParameterEnum.Hr_FlowStackFlowReference
-            eMIDParam = BreezeHourlyParameterEnum.Hr_FlowStackFlowSystemID
+            eVMCParam = BreezeHourlyParameterEnum.Flow_VMC
+            eMIDParam = BreezeHourlyParameterEnum.Flow_MID
             strVMCItem = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), strUSPID, eVMCParam, Nothing)
             strMIDItem = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), strUSPID, eMIDParam, Nothing)
 
@@ -1213,7 +1213,7 @@ Namespace Lantarel.Breeze.QACertMain
 
             'Get DPAs
             '****************************************************************************************************
-            eParam = BreezeHourlyParameterEnum.Hr_OpTime
+            eParam = BreezeHourlyParameterEnum.Unit_Time
             strItemName = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), strUSPID, eParam, Nothing)
 
             If HourlyParameterFunctions.ExpectedDataTypeForBreezeHourlyParam(eParam) IsNot GetType(TermiteDecimal) Then

@@ -3,6 +3,7 @@ Imports Lantarel.Breeze.General
 Imports Lantarel.Breeze.OfficialData
 Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Breeze.XmlQACert
+Imports IndicatorType = Lantarel.Breeze.XmlQACert.IndicatorType
 Imports Lantarel.Common.General
 Imports Lantarel.Common.General.MessageRaising
 
@@ -1786,7 +1787,7 @@ Namespace Lantarel.Breeze.QACertMain
                             If msData.IsGasFlowSystem_ AndAlso msData.IsSystemActive(datQtrStart, datQtrEnd) Then
                                 'Add the fuel flow
 
-                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.FuelFlowRate_lb_hr_, msData.FuelCode_)
+                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Gas_FlowRate, msData.FuelCode_)
                                 dpaCurDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                 If dpaCurDPA IsNot Nothing Then
                                     ' A key that is already registered is skipped. When two
@@ -1798,7 +1799,7 @@ Namespace Lantarel.Breeze.QACertMain
                                     End If
                                 End If
 
-                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.FuelFlowRateSourceCode, msData.FuelCode_)
+                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Gas_FlowRateCode, msData.FuelCode_)
                                 dpaCurDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                 If dpaCurDPA IsNot Nothing Then
                                     If Not FuelMODCDPAs.ContainsKey(strCurKey) Then
@@ -1808,7 +1809,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 End If
 
                                 'Add the Heat Rate
-                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.GrossHeatInputRate_MMBtu_hr_, msData.FuelCode_)
+                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Gas_HIRate, msData.FuelCode_)
                                 dpaCurDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                 If dpaCurDPA IsNot Nothing Then
                                     If Not HeatRateDPAs.ContainsKey(strCurKey) Then
@@ -1818,7 +1819,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 End If
 
                                 'Add the fuel usage time
-                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.HeatInputDeterminationSourceCode, msData.FuelCode_)
+                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Gas_Time, msData.FuelCode_)
                                 dpaCurDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                 If dpaCurDPA IsNot Nothing Then
                                     If Not FuelUsageTimeDPAs.ContainsKey(strCurKey) Then
@@ -1830,7 +1831,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 'Add the fuel flow and then also the total heat input
                                 If msData.SystemTypeCode = SystemTypeCodeType.FuelFlowMeterBoilerOpState Then
                                     'For oil systems, always sum the cofire and oil system for the output
-                                    strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateOilFlowRatewithcofiring_1000lbs_hr_, msData.FuelCode_)
+                                    strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_MassFlowRate, msData.FuelCode_)
                                     dpaCurDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                     If dpaCurDPA IsNot Nothing Then
                                         If Not FuelRateDPAs.ContainsKey(strCurKey) Then
@@ -1839,7 +1840,7 @@ Namespace Lantarel.Breeze.QACertMain
                                         End If
                                     End If
                                     'BQA-25987 -Aggregated MODC used for cofire and oil system summary needs to be collected as well
-                                    strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateHeatInputRatewithcofiringMostConservativeMODCcode, msData.FuelCode_)
+                                    strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_MassFlowRateCode, msData.FuelCode_)
                                     dpaCurDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                     If dpaCurDPA IsNot Nothing Then
                                         If Not FuelMODCDPAs.ContainsKey(strCurKey) Then
@@ -1850,10 +1851,10 @@ Namespace Lantarel.Breeze.QACertMain
                                 Else
                                     'Otherwise, add in the true oil fuel flow rate if the plan is an Acid Rain plan
                                     If thisMP.ReportsAcidRainProgram_ Then
-                                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateOilFlowRatewithcofiring_1000lbs_hr_, msData.FuelCode_)
+                                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_MassFlowRate, msData.FuelCode_)
                                     Else
                                         'Use the cofired oil instead of the total oil
-                                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateOilFuelFlowforOilSystemCofiringReport_1000lbs_hr_, msData.FuelCode_)
+                                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_MassFlowRate, msData.FuelCode_)
                                     End If
 
                                     dpaCurDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
@@ -1865,7 +1866,7 @@ Namespace Lantarel.Breeze.QACertMain
                                     End If
 
                                     'In this case, the Fuel Source code is different
-                                    strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateSourceForFuelFlowforOilSystemsCofiringReportCode, msData.FuelCode_)
+                                    strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_MassFlowRateCode, msData.FuelCode_)
                                     dpaCurDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                     If dpaCurDPA IsNot Nothing Then
                                         If Not FuelMODCDPAs.ContainsKey(strCurKey) Then
@@ -1876,7 +1877,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 End If
 
                                 'Add the Heat Rate
-                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateOilGrossHeatInputRate_MMBtu_hr_, msData.FuelCode_)
+                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_HIRate, msData.FuelCode_)
                                 dpaCurDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                 If dpaCurDPA IsNot Nothing Then
                                     If Not HeatRateDPAs.ContainsKey(strCurKey) Then
@@ -1886,7 +1887,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 End If
 
                                 'Add the fuel usage time
-                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateOilHeatInputDeterminationMostConservativeMODCcode, msData.FuelCode_)
+                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_Time, msData.FuelCode_)
                                 dpaCurDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                 If dpaCurDPA IsNot Nothing Then
                                     If Not FuelUsageTimeDPAs.ContainsKey(strCurKey) Then
@@ -1900,7 +1901,7 @@ Namespace Lantarel.Breeze.QACertMain
 
                     'Get the load
                     '------------------------------------------------------------------------------------
-                    strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.LoadLevelCode, Nothing)
+                    strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.Unit_Load, Nothing)
                     dpaCurDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                     ' If no load series is found, LoadDPA stays Nothing.
                     If dpaCurDPA IsNot Nothing Then LoadDPA = dpaCurDPA
@@ -2122,7 +2123,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 diUnit.Add(msData, uspTarget)
 
                                 If blnIsFuel Then
-                                    strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.HourlyFuelFlowRate, msData.FuelCode_)
+                                    strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Gas_FlowRate, msData.FuelCode_)
                                     dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0279 Fuel Flow Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                     dpaCurDPA.SetAllValues(Nothing, False)
                                     ' Dictionary.Add raises ArgumentException if a second system
@@ -2133,32 +2134,32 @@ Namespace Lantarel.Breeze.QACertMain
                                     ' inside the baseline window.
                                     If blnLoadQACertHistory Then
                                         'Get the actual fuel flow rate codes when available
-                                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.FuelFlowRate_lb_hr_, msData.FuelCode_)
+                                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Gas_FlowRate, msData.FuelCode_)
                                         dpaReportDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                         If dpaReportDPA IsNot Nothing Then TransferDataToFFTL(dpaReportDPA, dpaCurDPA)
                                     End If
 
-                                    strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.FuelFlowRateSourceCode, msData.FuelCode_)
+                                    strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Gas_FlowRateCode, msData.FuelCode_)
                                     dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0280 Fuel Source Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                     dpaCurDPA.SetAllValues(Nothing, False)
                                     FuelMODCDPAs.Add(strCurKey, dpaCurDPA)
                                     diFuelMODCMS.Add(msData, strCurKey)
                                     If blnLoadQACertHistory Then
                                         'Get the actual fuel flow rate codes when available
-                                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.FuelFlowRateSourceCode, msData.FuelCode_)
+                                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Gas_FlowRateCode, msData.FuelCode_)
                                         dpaReportDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                         If dpaReportDPA IsNot Nothing Then TransferDataToFFTL(dpaReportDPA, dpaCurDPA)
                                     End If
 
                                     'Add the Heat Rate
-                                    strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.GrossHeatInputRate_GHR, msData.FuelCode_)
+                                    strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Gas_HIRate, msData.FuelCode_)
                                     dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0281 Heat Rate Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                     dpaCurDPA.SetAllValues(Nothing, False)
                                     HeatRateDPAs.Add(strCurKey, dpaCurDPA)
                                     diHeatRateMS.Add(msData, strCurKey)
                                     If blnLoadQACertHistory Then
                                         'Get the actual fuel flow rate codes when available
-                                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.GrossHeatInputRate_MMBtu_hr_, msData.FuelCode_)
+                                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Gas_HIRate, msData.FuelCode_)
                                         dpaReportDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                         If dpaReportDPA IsNot Nothing Then TransferDataToFFTL(dpaReportDPA, dpaCurDPA)
                                     End If
@@ -2168,7 +2169,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 'records involving this stack.
                                 '------------------------------------------------------------------------------------
                                 'Get the total operating time set up
-                                strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.CombustedFuelQuantity, msData.FuelCode_)
+                                strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Gas_Time, msData.FuelCode_)
                                 dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0282 Fuel Time Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                 ' Usage time starts at 0, not empty, so hours without any record
                                 ' read as no usage and not as co-fire.
@@ -2177,7 +2178,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 diFuelTimeMS.Add(msData, strCurKey)
                                 If blnLoadQACertHistory Then
                                     'Get the actual fuel hours when available
-                                    strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.HeatInputDeterminationSourceCode, msData.FuelCode_)
+                                    strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Gas_Time, msData.FuelCode_)
                                     dpaReportDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                     If dpaReportDPA IsNot Nothing Then TransferDataToFFTL(dpaReportDPA, dpaCurDPA)
                                 End If
@@ -2188,37 +2189,37 @@ Namespace Lantarel.Breeze.QACertMain
                                 If blnIsFuel Then
                                     If msData.SystemTypeCode = SystemTypeCodeType.FuelFlowMeterBoilerOpState Then
                                         'For oil systems, always sum the cofire and oil system for the output
-                                        strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.AggregateOilFlowRatewithcofiring, Nothing)
+                                        strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_MassFlowRate, Nothing)
                                         dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0283 Fuel Flow Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                         dpaCurDPA.SetAllValues(Nothing, False)
                                         FuelRateDPAs.Add(strCurKey, dpaCurDPA)
                                         diFuelRateMS.Add(msData, strCurKey)
                                         If blnLoadQACertHistory Then
                                             'Get the actual fuel flow rate codes when available
-                                            strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateOilFlowRatewithcofiring_1000lbs_hr_, msData.FuelCode_)
+                                            strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_MassFlowRate, msData.FuelCode_)
                                             dpaReportDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                             If dpaReportDPA IsNot Nothing Then TransferDataToFFTL(dpaReportDPA, dpaCurDPA)
                                         End If
 
                                         'In this case, the Fuel Source code is different
-                                        strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.AggregateSourceForFuelFlowforOilSystemsCofiringReportCode, msData.FuelCode_)
+                                        strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_MassFlowRateCode, msData.FuelCode_)
                                         dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0284 Fuel Source Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                         dpaCurDPA.SetAllValues(Nothing, False)
                                         FuelMODCDPAs.Add(strCurKey, dpaCurDPA)
                                         diFuelMODCMS.Add(msData, strCurKey)
                                         If blnLoadQACertHistory Then
                                             'Get the actual fuel flow rate codes when available
-                                            strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateHeatInputRatewithcofiringMostConservativeMODCcode, msData.FuelCode_)
+                                            strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_MassFlowRateCode, msData.FuelCode_)
                                             dpaReportDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                             If dpaReportDPA IsNot Nothing Then TransferDataToFFTL(dpaReportDPA, dpaCurDPA)
                                         End If
                                     Else
                                         'Otherwise, add in the true oil fuel flow rate if the plan is an Acid Rain plan
                                         If thisMP.ReportsAcidRainProgram_ Then
-                                            strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.AggregateOilFlowRatewithcofiring, msData.FuelCode_)
+                                            strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_MassFlowRate, msData.FuelCode_)
                                         Else
                                             'Use the cofired oil instead of the total oil
-                                            strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.AggregateOilFuelFlowforOilSystemCofiringReport, msData.FuelCode_)
+                                            strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_MassFlowRate, msData.FuelCode_)
                                         End If
 
                                         dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0285 Fuel Flow Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
@@ -2228,51 +2229,51 @@ Namespace Lantarel.Breeze.QACertMain
                                         If blnLoadQACertHistory Then
                                             'Get the actual fuel flow rate codes when available
                                             If thisMP.ReportsAcidRainProgram_ Then
-                                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateOilFlowRatewithcofiring_1000lbs_hr_, msData.FuelCode_)
+                                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_MassFlowRate, msData.FuelCode_)
                                             Else
-                                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateOilFuelFlowforOilSystemCofiringReport_1000lbs_hr_, msData.FuelCode_)
+                                                strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_MassFlowRate, msData.FuelCode_)
                                             End If
                                             dpaReportDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                             If dpaReportDPA IsNot Nothing Then TransferDataToFFTL(dpaReportDPA, dpaCurDPA)
                                         End If
 
                                         'In this case, the Fuel Source code is different
-                                        strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.AggregateFuelSourceCodeforOilSystem, msData.FuelCode_)
+                                        strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_MassFlowRateCode, msData.FuelCode_)
                                         dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0286 Fuel Souce Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                         dpaCurDPA.SetAllValues(Nothing, False)
                                         FuelMODCDPAs.Add(strCurKey, dpaCurDPA)
                                         diFuelMODCMS.Add(msData, strCurKey)
                                         If blnLoadQACertHistory Then
                                             'Get the actual fuel flow rate codes when available
-                                            strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateSourceForFuelFlowforOilSystemsCofiringReportCode, msData.FuelCode_)
+                                            strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_MassFlowRateCode, msData.FuelCode_)
                                             dpaReportDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                             If dpaReportDPA IsNot Nothing Then TransferDataToFFTL(dpaReportDPA, dpaCurDPA)
                                         End If
                                     End If
 
                                     'Add the Heat Rate
-                                    strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.HourlyGrossHeatInputRate, msData.FuelCode_)
+                                    strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_HIRate, msData.FuelCode_)
                                     dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0287 Heat Rate Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                     dpaCurDPA.SetAllValues(Nothing, False)
                                     HeatRateDPAs.Add(strCurKey, dpaCurDPA)
                                     diHeatRateMS.Add(msData, strCurKey)
                                     If blnLoadQACertHistory Then
                                         'Get the actual fuel flow rate codes when available
-                                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateOilGrossHeatInputRate_MMBtu_hr_, msData.FuelCode_)
+                                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_HIRate, msData.FuelCode_)
                                         dpaReportDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                         If dpaReportDPA IsNot Nothing Then TransferDataToFFTL(dpaReportDPA, dpaCurDPA)
                                     End If
                                 End If
 
                                 'Add the fuel usage time
-                                strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.AggregateFuelHeatInputDeterminationMostConservativeMODCcode, msData.FuelCode_)
+                                strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_Time, msData.FuelCode_)
                                 dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0288 Fuel Time Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                 dpaCurDPA.SetAllValues(0, False)
                                 FuelUsageTimeDPAs.Add(strCurKey, dpaCurDPA)
                                 diFuelTimeMS.Add(msData, strCurKey)
                                 If blnLoadQACertHistory Then
                                     'Get the actual fuel hours when available
-                                    strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.AggregateOilHeatInputDeterminationMostConservativeMODCcode, msData.FuelCode_)
+                                    strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_Time, msData.FuelCode_)
                                     dpaReportDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                                     If dpaReportDPA IsNot Nothing Then TransferDataToFFTL(dpaReportDPA, dpaCurDPA)
                                 End If
@@ -2283,7 +2284,7 @@ Namespace Lantarel.Breeze.QACertMain
                     'Get the load
                     '------------------------------------------------------------------------------------
                     'Set up the empty DPA
-                    Dim loadKey As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.Load, Nothing)
+                    Dim loadKey As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.Unit_Load, Nothing)
                     Dim dpaLoad As IDPANumeric = New DPANumeric(Of TermiteDecimal)("BQAM-0289 Load Data", baselinestartDate, intHourCount, TimeInterval.OneHour, loadKey)
                     Dim monLoadExample As MonitoringLoadData = Nothing
                     Dim datCurrentTime As Date
@@ -2291,7 +2292,7 @@ Namespace Lantarel.Breeze.QACertMain
                     'Load data from the report if available
                     dpaLoad.SetAllValues(Nothing, False)
                     If blnLoadQACertHistory Then
-                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.LoadLevelCode, Nothing)
+                        strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.Unit_Load, Nothing)
                         dpaReportDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
                         If dpaReportDPA IsNot Nothing Then TransferDataToFFTL(dpaReportDPA, dpaLoad)
                     End If
@@ -2335,7 +2336,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 Dim datFRDateStart As Date = baselinestartDate
                                 Dim datFRDateEnd As Date = dpaLoad.BeginDate.AddHours(-1)
                                 Try
-                                    dpaLoad = TryCast(historicData.Loader.LoadHourlyData(mp.ORISCode_, usp.ID_, datFRDateStart, datFRDateEnd, loadKey, False, HistoryLoadableHourlyParameter.Load, Nothing), IDPANumeric)
+                                    dpaLoad = TryCast(historicData.Loader.LoadHourlyData(mp.ORISCode_, usp.ID_, datFRDateStart, datFRDateEnd, loadKey, False, HistoryLoadableHourlyParameter.Unit_Load, Nothing), IDPANumeric)
                                 Catch ex As Exception
                                     dpaLoad = Nothing
                                 End Try
@@ -2357,7 +2358,7 @@ Namespace Lantarel.Breeze.QACertMain
                         If datFRDateEnd > baselineendDate Then datFRDateEnd = baselineendDate
                         datFRDateEnd = CalendarRoutines.GetLastDateTimeInQuarter(datFRDateEnd)
                         Try
-                            dpaLoad = TryCast(historicData.Loader.LoadHourlyData(mp.ORISCode_, usp.ID_, datFRDateStart, datFRDateEnd, loadKey, False, HistoryLoadableHourlyParameter.Load, Nothing), IDPANumeric)
+                            dpaLoad = TryCast(historicData.Loader.LoadHourlyData(mp.ORISCode_, usp.ID_, datFRDateStart, datFRDateEnd, loadKey, False, HistoryLoadableHourlyParameter.Unit_Load, Nothing), IDPANumeric)
                         Catch ex As Exception
                             dpaLoad = Nothing
                         End Try
@@ -2511,33 +2512,33 @@ Namespace Lantarel.Breeze.QACertMain
                     Select Case loadType
                         Case LoadableType.FuelRate
                             If msSystem.IsGasFlowSystem_() Then
-                                dataParam = HistoryLoadableHourlyParameter.HourlyFuelFlowRate
+                                dataParam = HistoryLoadableHourlyParameter.Gas_FlowRate
                             ElseIf msSystem.SystemTypeCode = SystemTypeCodeType.FuelFlowMeterBoilerOpState Then
-                                dataParam = HistoryLoadableHourlyParameter.AggregateOilFlowRatewithcofiring
+                                dataParam = HistoryLoadableHourlyParameter.Oil_MassFlowRate
                             ElseIf mp.ReportsAcidRainProgram_ Then
-                                dataParam = HistoryLoadableHourlyParameter.AggregateOilFlowRatewithcofiring
+                                dataParam = HistoryLoadableHourlyParameter.Oil_MassFlowRate
                             Else
-                                dataParam = HistoryLoadableHourlyParameter.AggregateOilFuelFlowforOilSystemCofiringReport
+                                dataParam = HistoryLoadableHourlyParameter.Oil_MassFlowRate
                             End If
                         Case LoadableType.RateCode
                             If msSystem.IsGasFlowSystem_() Then
-                                dataParam = HistoryLoadableHourlyParameter.FuelFlowRateSourceCode
+                                dataParam = HistoryLoadableHourlyParameter.Gas_FlowRateCode
                             ElseIf msSystem.SystemTypeCode = SystemTypeCodeType.FuelFlowMeterBoilerOpState Then
-                                dataParam = HistoryLoadableHourlyParameter.AggregateSourceForFuelFlowforOilSystemsCofiringReportCode
+                                dataParam = HistoryLoadableHourlyParameter.Oil_MassFlowRateCode
                             Else
-                                dataParam = HistoryLoadableHourlyParameter.AggregateFuelSourceCodeforOilSystem
+                                dataParam = HistoryLoadableHourlyParameter.Oil_MassFlowRateCode
                             End If
                         Case LoadableType.HeatRate
                             If msSystem.IsGasFlowSystem_() Then
-                                dataParam = HistoryLoadableHourlyParameter.GrossHeatInputRate_GHR
+                                dataParam = HistoryLoadableHourlyParameter.Gas_HIRate
                             Else
-                                dataParam = HistoryLoadableHourlyParameter.HourlyGrossHeatInputRate
+                                dataParam = HistoryLoadableHourlyParameter.Oil_HIRate
                             End If
                         Case LoadableType.FuelTime
                             If msSystem.IsGasFlowSystem_() Then
-                                dataParam = HistoryLoadableHourlyParameter.CombustedFuelQuantity
+                                dataParam = HistoryLoadableHourlyParameter.Gas_Time
                             Else
-                                dataParam = HistoryLoadableHourlyParameter.AggregateFuelHeatInputDeterminationMostConservativeMODCcode
+                                dataParam = HistoryLoadableHourlyParameter.Oil_Time
                             End If
                     End Select
                     ' The history key is the same string that indexes dataDPAs, so one key serves

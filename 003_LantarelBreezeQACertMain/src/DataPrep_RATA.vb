@@ -1433,7 +1433,7 @@ Public Module DataPrep_RATA
 
         ' Points without a value are left out of both the total and the count rather than averaged
         ' as zero. For example, 10, missing and 20 average to 15.
-        For Each tDec As TermiteDecimalMC In vCF
+        For Each tDec As TermiteDecimalMC In vCF.Values
             'Good value
             If tDec.HasValue Then
                 total += tDec.Value

@@ -2,6 +2,7 @@ Imports Lantarel.Breeze.EmissionsMain
 Imports Lantarel.Breeze.General
 Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Breeze.XmlQACert
+Imports IndicatorType = Lantarel.Breeze.XmlQACert.IndicatorType
 Imports Lantarel.Common.General
 
 Namespace Lantarel.Breeze.QACertMain
@@ -286,16 +287,16 @@ Namespace Lantarel.Breeze.QACertMain
                         sftlCheck.NumberOfHoursExcMainBypass_ = Nothing
                     End If
             End Select
-            ' Levels other than L, N, U and O leave the check's operating level at its default.
+            ' Levels other than L, N, H and M leave the check's operating level at its default.
             Select Case frtlRefData.OperatingLevelCode
                 Case OperatingLevelCodeType.L
                     sftlCheck.OperatingLevelCode = FlowToLoadCheckOperatingLevelCodeType.L
                 Case OperatingLevelCodeType.N
                     sftlCheck.OperatingLevelCode = FlowToLoadCheckOperatingLevelCodeType.N
-                Case OperatingLevelCodeType.U
-                    sftlCheck.OperatingLevelCode = FlowToLoadCheckOperatingLevelCodeType.U
-                Case OperatingLevelCodeType.O
-                    sftlCheck.OperatingLevelCode = FlowToLoadCheckOperatingLevelCodeType.O
+                Case OperatingLevelCodeType.H
+                    sftlCheck.OperatingLevelCode = FlowToLoadCheckOperatingLevelCodeType.H
+                Case OperatingLevelCodeType.M
+                    sftlCheck.OperatingLevelCode = FlowToLoadCheckOperatingLevelCodeType.M
             End Select
             tsdReportData.AddStackFlowToLoadCheck_(sftlCheck)
 
@@ -587,24 +588,24 @@ Namespace Lantarel.Breeze.QACertMain
 
                 Dim mldLoads As MonitoringLoadData = FindMonitoringLoadData(mpMonPlan, strUSPID, dpaKeysAndLoadData.BeginDate)
                 Dim strFlowKey As String = ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                          ReportedHourlyDataParameterEnum.StackFlowRateScfh, Nothing)
+                                                                          ReportedHourlyDataParameterEnum.Flow_ValueAdj, Nothing)
                 Dim strlFlowKeys As New List(Of String)
                 strlFlowKeys.Add(strFlowKey)
                 Dim strlLoadKeys As New List(Of String)
                 If mldLoads IsNot Nothing Then
                     If mldLoads.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.NA Then
                         strlLoadKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                        ReportedHourlyDataParameterEnum.LoadMeasureValue, Nothing))
+                                                                        ReportedHourlyDataParameterEnum.Unit_Load, Nothing))
                     Else
                         ' Error
                         MessageRaising.RaiseMessage(SeverityLevel.DebugInfo, "BQAM-0127", "Unable to determine load units of measurement for Stack Flow-to-Load evaluation.")
                         strlLoadKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                        ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                        ReportedHourlyDataParameterEnum.Unknown, Nothing))
                     End If
                 Else
                     MessageRaising.RaiseMessage(SeverityLevel.DebugInfo, "BQAM-0128", "Unable to determine load units of measurement for Stack Flow-to-Load evaluation.")
                     strlLoadKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                    ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                    ReportedHourlyDataParameterEnum.Unknown, Nothing))
                 End If
                 Dim strUnadj As New List(Of String)
                 Dim strMODC As New List(Of String)
@@ -613,15 +614,15 @@ Namespace Lantarel.Breeze.QACertMain
                 Dim strOpTime As New List(Of String)
 
                 strUnadj.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                            ReportedHourlyDataParameterEnum.UnadjStackFlowRateScfh, Nothing))
+                                                            ReportedHourlyDataParameterEnum.Flow_Value, Nothing))
                 strMODC.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                           ReportedHourlyDataParameterEnum.FlowRateMODC, Nothing))
+                                                           ReportedHourlyDataParameterEnum.Flow_MODC, Nothing))
                 strAdj.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                          ReportedHourlyDataParameterEnum.AdjustedStackFlowRateScfh, Nothing))
+                                                          ReportedHourlyDataParameterEnum.Flow_ValueAdj, Nothing))
                 strBias.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                           ReportedHourlyDataParameterEnum.FlowBiasAdjustment, Nothing))
+                                                           ReportedHourlyDataParameterEnum.Flow_Bias, Nothing))
                 strOpTime.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                             ReportedHourlyDataParameterEnum.OperatingTime, Nothing))
+                                                             ReportedHourlyDataParameterEnum.Unit_Time, Nothing))
 
                 Dim khlNew As New ReportKeysAndLoadData(strUnadj, strMODC, strlLoadKeys, mldLoads, strAdj, strBias, strOpTime, strFlowKey, strlFlowKeys)
                 dpaKeysAndLoadData.SetValue(0, khlNew)
@@ -642,7 +643,7 @@ Namespace Lantarel.Breeze.QACertMain
 
                 Dim mldLoads As MonitoringLoadData = FindMonitoringLoadData(mpMonPlan, strUSPID, dpaKeysAndLoadData.BeginDate)
                 Dim strFlowKey As String = ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                          ReportedHourlyDataParameterEnum.StackFlowRateScfh, Nothing)
+                                                                          ReportedHourlyDataParameterEnum.Flow_ValueAdj, Nothing)
                 Dim strlLoadKeys As New List(Of String)
                 ' Load units are those configured to this stack at the first hour. Their loads are
                 ' summed per hour.
@@ -651,20 +652,19 @@ Namespace Lantarel.Breeze.QACertMain
                     If mldLoads.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.NA AndAlso strlUnitIDs.Count > 0 Then
                         For Each strUnitID As String In strlUnitIDs
                             strlLoadKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUnitID, _
-                                                                            ReportedHourlyDataParameterEnum.LoadMeasureValue, Nothing))
+                                                                            ReportedHourlyDataParameterEnum.Unit_Load, Nothing))
                         Next
                     Else
                         MessageRaising.RaiseMessage(SeverityLevel.DebugInfo, "BQAM-0129", "Unable to determine load units of measurement for Stack Flow-to-Load evaluation.")
-                        ' With unknown units, a load key built with parameter NA is used. If the
-                        ' report dictionary has no item for it, SetDPAReferences returns False and
-                        ' the evaluation returns Nothing.
+                        ' With unknown units, the load key is built with parameter Unknown, whose
+                        ' name has no underscore: ReportedHourlyData.AssembleKey throws for it.
                         strlLoadKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                        ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                        ReportedHourlyDataParameterEnum.Unknown, Nothing))
                     End If
                 Else
                     MessageRaising.RaiseMessage(SeverityLevel.DebugInfo, "BQAM-0130", "Unable to determine load units of measurement for Stack Flow-to-Load evaluation.")
                     strlLoadKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                    ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                    ReportedHourlyDataParameterEnum.Unknown, Nothing))
                 End If
                 Dim strUnadj As New List(Of String)
                 Dim strMODC As New List(Of String)
@@ -678,33 +678,33 @@ Namespace Lantarel.Breeze.QACertMain
                 If strlFlowStackIDs.Count > 0 Then
                     For Each strFlowId As String In strlFlowStackIDs
                         strUnadj.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strFlowId, _
-                                                                    ReportedHourlyDataParameterEnum.UnadjStackFlowRateScfh, Nothing))
+                                                                    ReportedHourlyDataParameterEnum.Flow_Value, Nothing))
                         strMODC.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strFlowId, _
-                                                                   ReportedHourlyDataParameterEnum.FlowRateMODC, Nothing))
+                                                                   ReportedHourlyDataParameterEnum.Flow_MODC, Nothing))
                         strAdj.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strFlowId, _
-                                                                  ReportedHourlyDataParameterEnum.AdjustedStackFlowRateScfh, Nothing))
+                                                                  ReportedHourlyDataParameterEnum.Flow_ValueAdj, Nothing))
                         strBias.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strFlowId, _
-                                                                   ReportedHourlyDataParameterEnum.FlowBiasAdjustment, Nothing))
+                                                                   ReportedHourlyDataParameterEnum.Flow_Bias, Nothing))
                         strOpTime.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strFlowId, _
-                                                                     ReportedHourlyDataParameterEnum.OperatingTime, Nothing))
+                                                                     ReportedHourlyDataParameterEnum.Unit_Time, Nothing))
                         strlFlowKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strFlowId, _
-                                                                        ReportedHourlyDataParameterEnum.StackFlowRateScfh, Nothing))
+                                                                        ReportedHourlyDataParameterEnum.Flow_ValueAdj, Nothing))
                     Next
                 Else
                     MessageRaising.RaiseMessage(SeverityLevel.DebugInfo, "BQAM-0131", "Unable to determine parameters for Stack Flow-to-Load evaluation.")
                     ' Key retrieval error
                     strUnadj.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                ReportedHourlyDataParameterEnum.Unknown, Nothing))
                     strMODC.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                               ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                               ReportedHourlyDataParameterEnum.Unknown, Nothing))
                     strAdj.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                              ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                              ReportedHourlyDataParameterEnum.Unknown, Nothing))
                     strBias.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                               ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                               ReportedHourlyDataParameterEnum.Unknown, Nothing))
                     strOpTime.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                 ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                 ReportedHourlyDataParameterEnum.Unknown, Nothing))
                     strlFlowKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                    ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                    ReportedHourlyDataParameterEnum.Unknown, Nothing))
                 End If
                 Dim khlNew As New ReportKeysAndLoadData(strUnadj, strMODC, strlLoadKeys, mldLoads, strAdj, strBias, strOpTime, strFlowKey, strlFlowKeys)
                 dpaKeysAndLoadData.SetValue(0, khlNew)
@@ -738,49 +738,49 @@ Namespace Lantarel.Breeze.QACertMain
                                 If mldLoads.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.NA AndAlso strlUnitIDs.Count > 0 Then
                                     For Each strUnitID As String In strlUnitIDs
                                         strlLoadKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUnitID, _
-                                                                                        ReportedHourlyDataParameterEnum.LoadMeasureValue, Nothing))
+                                                                                        ReportedHourlyDataParameterEnum.Unit_Load, Nothing))
                                     Next
                                 Else
                                     MessageRaising.RaiseMessage(SeverityLevel.DebugInfo, "BQAM-0132", "Unable to determine load units of measurement for Stack Flow-to-Load evaluation.")
                                     strlLoadKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                                    ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                                    ReportedHourlyDataParameterEnum.Unknown, Nothing))
                                 End If
                             Else
                                 MessageRaising.RaiseMessage(SeverityLevel.DebugInfo, "BQAM-0133", "Unable to determine load units of measurement for Stack Flow-to-Load evaluation.")
                                 strlLoadKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                                ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                                ReportedHourlyDataParameterEnum.Unknown, Nothing))
                             End If
                             strlFlowStackIDs = FindFlowStackIDs(mpMonPlan, uscConfigs, strlUnitIDs, dtmTime)
                             If strlFlowStackIDs.Count > 0 Then
                                 For Each strFlowID As String In strlFlowStackIDs
                                     strUnadj.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strFlowID, _
-                                                                                ReportedHourlyDataParameterEnum.UnadjStackFlowRateScfh, Nothing))
+                                                                                ReportedHourlyDataParameterEnum.Flow_Value, Nothing))
                                     strMODC.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strFlowID, _
-                                                                               ReportedHourlyDataParameterEnum.FlowRateMODC, Nothing))
+                                                                               ReportedHourlyDataParameterEnum.Flow_MODC, Nothing))
                                     strAdj.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strFlowID, _
-                                                                              ReportedHourlyDataParameterEnum.AdjustedStackFlowRateScfh, Nothing))
+                                                                              ReportedHourlyDataParameterEnum.Flow_ValueAdj, Nothing))
                                     strBias.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strFlowID, _
-                                                                               ReportedHourlyDataParameterEnum.FlowBiasAdjustment, Nothing))
+                                                                               ReportedHourlyDataParameterEnum.Flow_Bias, Nothing))
                                     strOpTime.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strFlowID, _
-                                                                                 ReportedHourlyDataParameterEnum.OperatingTime, Nothing))
+                                                                                 ReportedHourlyDataParameterEnum.Unit_Time, Nothing))
                                     strlFlowKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strFlowID, _
-                                                                                    ReportedHourlyDataParameterEnum.StackFlowRateScfh, Nothing))
+                                                                                    ReportedHourlyDataParameterEnum.Flow_ValueAdj, Nothing))
                                 Next
                             Else
                                 MessageRaising.RaiseMessage(SeverityLevel.DebugInfo, "BQAM-0134", "Unable to determine parameters for Stack Flow-to-Load evaluation.")
                                 ' Key retrieval error
                                 strUnadj.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                            ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                            ReportedHourlyDataParameterEnum.Unknown, Nothing))
                                 strMODC.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                           ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                           ReportedHourlyDataParameterEnum.Unknown, Nothing))
                                 strAdj.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                          ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                          ReportedHourlyDataParameterEnum.Unknown, Nothing))
                                 strBias.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                           ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                           ReportedHourlyDataParameterEnum.Unknown, Nothing))
                                 strOpTime.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                             ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                             ReportedHourlyDataParameterEnum.Unknown, Nothing))
                                 strlFlowKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
-                                                                                ReportedHourlyDataParameterEnum.NA, Nothing))
+                                                                                ReportedHourlyDataParameterEnum.Unknown, Nothing))
                             End If
                             blnNewUnitIDs = True
                         End If

@@ -508,9 +508,9 @@ Namespace Lantarel.Breeze.QACertMain
             ' if the load data doesn't retrieve, then we will cancel this comparison
             Try
                 dOP = TryCast(histLoader.LoadHourlyData(mpMonPlan.ORISCode_, uspID, dteStart, dteEnd, _
-                                                       "BQAM-0397", False, HistoryLoadableHourlyParameter.OperatingTime, Nothing), DPANumeric(Of TermiteDecimal))
+                                                       "BQAM-0397", False, HistoryLoadableHourlyParameter.Unit_Time, Nothing), DPANumeric(Of TermiteDecimal))
                 dOPCF = TryCast(histLoader.LoadHourlyData(mpMonPlan.ORISCode_, uspID, dteStart, dteEnd, _
-                                                       "BQAM-0398", False, HistoryLoadableHourlyParameter.OperatingTimeCF, Nothing), DPANumeric(Of TermiteDecimal))
+                                                       "BQAM-0398", False, HistoryLoadableHourlyParameter.Unit_HIRate, Nothing), DPANumeric(Of TermiteDecimal))
             Catch ex As Exception
                 ' do nothing, if the data doesn't exist we will not check it
                 dOP = Nothing
@@ -542,9 +542,9 @@ Namespace Lantarel.Breeze.QACertMain
                         For Each strFuel As String In fuels
                             Try
                                 dbtu = TryCast(histLoader.LoadHourlyData(mpMonPlan.ORISCode_, uspID, dteStart, dteEnd, _
-                                                                       String.Format("BQAM-0371-{0}", strFuel), True, HistoryLoadableHourlyParameter.Btu, strFuel), DPANumeric(Of TermiteDecimalMC))
+                                                                       String.Format("BQAM-0371-{0}", strFuel), True, HistoryLoadableHourlyParameter.Gas_HIRate, strFuel), DPANumeric(Of TermiteDecimalMC))
                                 dpct = TryCast(histLoader.LoadHourlyData(mpMonPlan.ORISCode_, uspID, dteStart, dteEnd, _
-                                                                       String.Format("BQAM-0372-{0}", strFuel), True, HistoryLoadableHourlyParameter.PercentFuel, strFuel), DPANumeric(Of TermiteDecimalMC))
+                                                                       String.Format("BQAM-0372-{0}", strFuel), True, HistoryLoadableHourlyParameter.Gas_Time, strFuel), DPANumeric(Of TermiteDecimalMC))
                             Catch ex As Exception
                                 dbtu = Nothing
                                 dpct = Nothing
@@ -1089,9 +1089,9 @@ Namespace Lantarel.Breeze.QACertMain
 
                     'Get the operating time and the percent of rated capacity for the quarter
                     opHours = TryCast(histLoader.LoadHourlyData(oris, uspID, tempStartTime, CalendarRoutines.GetLastDateTimeInQuarter(tempStartTime), "BQAM-0406", _
-                                                                   False, HistoryLoadableHourlyParameter.OperatingTime, Nothing), DPANumeric(Of TermiteDecimal))
+                                                                   False, HistoryLoadableHourlyParameter.Unit_Time, Nothing), DPANumeric(Of TermiteDecimal))
                     pct = TryCast(histLoader.LoadHourlyData(oris, uspID, tempStartTime, CalendarRoutines.GetLastDateTimeInQuarter(tempStartTime), "BQAM-0407", _
-                                                                   False, HistoryLoadableHourlyParameter.PercentRatedCapacity, Nothing),  _
+                                                                   False, HistoryLoadableHourlyParameter.Unit_Load, Nothing),  _
                                    DPANumeric(Of TermiteDecimal))
 
 
@@ -1220,17 +1220,15 @@ Namespace Lantarel.Breeze.QACertMain
             If histLoader Is Nothing Then Return Nothing
 
             ' Only these hourly parameters are accepted. Any other returns Nothing with a message.
-            If histParam <> HistoryLoadableHourlyParameter.NoxMassEmissionRate AndAlso _
-                histParam <> HistoryLoadableHourlyParameter.O2Hourly AndAlso _
-                histParam <> HistoryLoadableHourlyParameter.So2MassEmissionsRate AndAlso _
-                histParam <> HistoryLoadableHourlyParameter.NoxConcentration AndAlso _
-                histParam <> HistoryLoadableHourlyParameter.So2HourlyConcentration AndAlso _
-                histParam <> HistoryLoadableHourlyParameter.FlowHourlyRate AndAlso _
-                histParam <> HistoryLoadableHourlyParameter.OpacityPercent AndAlso _
-                histParam <> HistoryLoadableHourlyParameter.SoTwo2HrCalcROD AndAlso _
-                histParam <> HistoryLoadableHourlyParameter.PmEmissionsSystemAdjusted AndAlso _
-                histParam <> HistoryLoadableHourlyParameter.StackHeatInputLhv AndAlso _
-                histParam <> HistoryLoadableHourlyParameter.StackHeatInputHhv Then
+            ' The history holds no opacity, SO2 mass rate, SO2 2-hour or stack heat input
+            ' parameters, so those of the older list have no counterpart here.
+            If histParam <> HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC AndAlso _
+                histParam <> HistoryLoadableHourlyParameter.O2Dry_ValueWithMC AndAlso _
+                histParam <> HistoryLoadableHourlyParameter.O2Wet_ValueWithMC AndAlso _
+                histParam <> HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC AndAlso _
+                histParam <> HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC AndAlso _
+                histParam <> HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC AndAlso _
+                histParam <> HistoryLoadableHourlyParameter.PMconc_ValueWithMC Then
                 MessageRaising.RaiseMessage(SeverityLevel.Severe, "BQAM-0409", String.Format("{0} is not a history param for range evaluations.", histParam.ToString))
                 Return Nothing
             End If
@@ -1242,8 +1240,9 @@ Namespace Lantarel.Breeze.QACertMain
             'Set intervalCountSize
             Dim intervalCountSize As Integer = 0
 
-            ' Only opacity with a range of 10 or less uses 10 intervals. All other cases use 20.
-            If fullRange <= 10 AndAlso histParam = HistoryLoadableHourlyParameter.OpacityPercent Then intervalCountSize = 10 Else intervalCountSize = 20
+            ' Only opacity with a range of 10 or less would use 10 intervals; the history holds
+            ' no opacity, so all cases use 20.
+            intervalCountSize = 20
 
             Dim rangeCountSummary As New RangeLevelCountSummary(intervalCountSize)
 

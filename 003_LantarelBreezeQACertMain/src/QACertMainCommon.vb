@@ -62,7 +62,7 @@ Namespace Lantarel.Breeze.QACertMain
             Dim result As String
 
             Select Case probeCode
-                Case ProbeTypeCodeType.STD, ProbeTypeCodeType.MFC, ProbeTypeCodeType.LMFC
+                Case ProbeTypeCodeType.PRANDT1, ProbeTypeCodeType.PRISM, ProbeTypeCodeType.SPHERE
                     result = probeCode.ToString()
 
                 Case ProbeTypeCodeType.SA 'this is forced for 2.0-check-2.2

@@ -468,17 +468,17 @@ Partial Public Class EditorFFTLBase
         ' Every series is keyed by plan ORIS, unit ID, fuel code and parameter. A missing key
         ' gives Nothing from ItemOrNothing.
         Dim dataFlow As DPANumeric(Of TermiteDecimal) = TryCast(mFFTLBaseToCheck.Data.ItemOrNothing(DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_,
-                    mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowBaselineParamEnum.FuelFlow)), DPANumeric(Of TermiteDecimal))
+                    mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowBaselineParamEnum.FlowValue)), DPANumeric(Of TermiteDecimal))
         Dim dataHeat As DPANumeric(Of TermiteDecimal) = TryCast(mFFTLBaseToCheck.Data.ItemOrNothing(DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_,
-                    mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowBaselineParamEnum.HeatRate)), DPANumeric(Of TermiteDecimal))
+                    mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowBaselineParamEnum.HeatRateValue)), DPANumeric(Of TermiteDecimal))
         Dim dataFtL As DPANumeric(Of TermiteDecimal) = TryCast(mFFTLBaseToCheck.Data.ItemOrNothing(DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_,
-                    mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowToLoadParamEnum.Load)), DPANumeric(Of TermiteDecimal))
+                    mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowBaselineParamEnum.FlowMODC)), DPANumeric(Of TermiteDecimal))
         Dim dataLoad As DPANumeric(Of TermiteDecimal) = TryCast(mFFTLBaseToCheck.Data.ItemOrNothing(DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_,
-                    mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowBaselineParamEnum.Load)), DPANumeric(Of TermiteDecimal))
+                    mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowBaselineParamEnum.LoadValue)), DPANumeric(Of TermiteDecimal))
         Dim dataCofire As DPA(Of Boolean) = TryCast(mFFTLBaseToCheck.Data.ItemOrNothing(DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_,
-                    mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowBaselineParamEnum.CoFire)), DPA(Of Boolean))
+                    mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowBaselineParamEnum.IsCoFire)), DPA(Of Boolean))
         Dim dataRampingHour As DPA(Of Boolean) = TryCast(mFFTLBaseToCheck.Data.ItemOrNothing(DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_,
-                    mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowBaselineParamEnum.IsRampingHour)), DPA(Of Boolean))
+                    mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowBaselineParamEnum.IsRamping)), DPA(Of Boolean))
         Dim dataLowLoad As DPA(Of Boolean) = TryCast(mFFTLBaseToCheck.Data.ItemOrNothing(DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_,
                     mFFTLBaseToCheck.UnitPipe.ID_, mFFTLBaseToCheck.FuelSystem.FuelCode, DataPrep_FFTL.FuelFlowBaselineParamEnum.IsLowLoad)), DPA(Of Boolean))
 
@@ -840,7 +840,7 @@ Partial Public Class EditorFFTLBase
                         ' baseline was built with.
                         baseSummary = DataPrep_FFTL.GetFFTLBaseline(bgwParams.MonitoringPlan, bgwParams.UnitPipe, bgwParams.MonitorID,
                                                                 accuracyTest, peiTest, bgwResults.ReportData, bgwResults.HistoryData,
-                                                                baseData, True, True, True, DataPrep_FFTL.BaselineRatioType.FuelFlow,
+                                                                baseData, True, True, True, DataPrep_FFTL.BaselineRatioType.FuelFlowToLoad,
                                                                 Date.MinValue, False)
                     Catch ex As Exception
                         MessageRaising.RaiseMessage(SeverityLevel.Critical, "BUIQA-0161",
@@ -979,10 +979,10 @@ Partial Public Class EditorFFTLBase
 
         If hf IsNot Nothing Then
             ' Tests are limited to those up to the last hour of the quarter in the input options.
-            histSum = hf.QACertFiles.GetTestSummarySortedList(mp.ORISCode_, usp.ID_, XmlQACert.TestTypeCodeType.F2L,
+            histSum = hf.QACertFiles.GetTestSummarySortedList(mp.ORISCode_, usp.ID_, XmlQACert.TestTypeCodeType.FFACC,
                                                         inputs.LastDateTimeInQuarter,
                                                         OfficialData.HistoryQACertFileCollection.QATestReturnOptions.AllTests).Values
-            histCGAS = hf.QACertFiles.GetTestSummarySortedList(mp.ORISCode_, usp.ID_, XmlQACert.TestTypeCodeType.CGAS,
+            histCGAS = hf.QACertFiles.GetTestSummarySortedList(mp.ORISCode_, usp.ID_, XmlQACert.TestTypeCodeType.FFACCTT,
                                                                inputs.LastDateTimeInQuarter,
                                                                OfficialData.HistoryQACertFileCollection.QATestReturnOptions.AllTests).Values
         End If
@@ -1062,7 +1062,7 @@ Partial Public Class EditorFFTLBase
                             Dim newEndTime As Date = sumData.EndDateTime_.GetValueOrDefault
                             Dim oldEndTime As Date = retVal.EndDateTime_.GetValueOrDefault
                             Dim fuelData As XmlQACert.FuelFlowmeterAccuracyData = Nothing
-                            If retVal.TestTypeCode = XmlQACert.TestTypeCodeType.F2L AndAlso
+                            If retVal.TestTypeCode = XmlQACert.TestTypeCodeType.FFACC AndAlso
                                retVal.Items.Count > 0 Then
                                 fuelData = TryCast(retVal.Items(0), XmlQACert.FuelFlowmeterAccuracyData)
                             End If
@@ -1114,7 +1114,7 @@ Partial Public Class EditorFFTLBase
         End If
 
         If hf IsNot Nothing Then
-            histTest = hf.QACertFiles.GetTestSummarySortedList(mp.ORISCode_, usp.ID_, XmlQACert.TestTypeCodeType.FF,
+            histTest = hf.QACertFiles.GetTestSummarySortedList(mp.ORISCode_, usp.ID_, XmlQACert.TestTypeCodeType.PEI,
                                                         inputs.LastDateTimeInQuarter,
                                                         OfficialData.HistoryQACertFileCollection.QATestReturnOptions.AllTests).Values
             ' An empty or missing FF list is only logged, and the search below then returns
@@ -1727,9 +1727,9 @@ Partial Public Class EditorFFTLBase
             Exit Sub
         End If
 
-        Dim baselineType As DataPrep_FFTL.BaselineRatioType = DataPrep_FFTL.BaselineRatioType.FuelFlow
+        Dim baselineType As DataPrep_FFTL.BaselineRatioType = DataPrep_FFTL.BaselineRatioType.FuelFlowToLoad
         If Not fftlData.UseFuelFlow Then
-            baselineType = DataPrep_FFTL.BaselineRatioType.HeatRatio
+            baselineType = DataPrep_FFTL.BaselineRatioType.GrossHeatRateRatio
         End If
 
 
@@ -1796,14 +1796,14 @@ Partial Public Class EditorFFTLBase
                         Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MBTUperhr
                             Select Case fftlData.FuelSystem.SystemTypeCode
                                 Case Is = XmlMonPlan.SystemTypeCodeType.GAS
-                                    baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.scfhperMMBtuperhr
+                                    baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item7
                                 Case Is = XmlMonPlan.SystemTypeCodeType.OIL
-                                    baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.kpphperMMBtuperhr
+                                    baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item9
                                 Case Is = XmlMonPlan.SystemTypeCodeType.MTC
                                     If mmpMonPlan.ReportsAcidRainProgram_ Then
-                                        baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.kpphperMMBtuperhr
+                                        baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item9
                                     Else
-                                        baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.ibperhrperMMBtuperhr
+                                        baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item8
                                     End If
                                 Case Else
                                     MessageRaising.RaiseMessage(SeverityLevel.Error, "BUIQA-0034",
@@ -1816,15 +1816,15 @@ Partial Public Class EditorFFTLBase
                         Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.klbperhr
                             Select Case fftlData.FuelSystem.SystemTypeCode
                                 Case Is = XmlMonPlan.SystemTypeCodeType.GAS
-                                    baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.scfsperklbperhr
+                                    baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item4
                                 Case Is = XmlMonPlan.SystemTypeCodeType.OIL
-                                    baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.gpmperklbperhr
+                                    baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item6
                                 Case Is = XmlMonPlan.SystemTypeCodeType.MTC
                                     If mmpMonPlan.ReportsAcidRainProgram_ Then
-                                        baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.gpmperklbperhr
+                                        baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item6
                                     Else
                                         baselineData.FuelFlowToLoadUOMCode =
-                                            XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.ibperhrperkpphperhr
+                                            XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item5
                                     End If
                                 Case Else
                                     MessageRaising.RaiseMessage(SeverityLevel.Error, "BUIQA-0035",
@@ -1836,14 +1836,14 @@ Partial Public Class EditorFFTLBase
                         Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MWe
                             Select Case fftlData.FuelSystem.SystemTypeCode
                                 Case Is = XmlMonPlan.SystemTypeCodeType.GAS
-                                    baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.scfhperMWe
+                                    baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item1
                                 Case Is = XmlMonPlan.SystemTypeCodeType.OIL
-                                    baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.kpphperMWe
+                                    baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item3
                                 Case Is = XmlMonPlan.SystemTypeCodeType.MTC
                                     If mmpMonPlan.ReportsAcidRainProgram_ Then
-                                        baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.kpphperMWe
+                                        baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item3
                                     Else
-                                        baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.ibperhrperMWe
+                                        baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item2
                                     End If
                                 Case Else
                                     MessageRaising.RaiseMessage(SeverityLevel.Error, "BUIQA-0036",
@@ -1878,7 +1878,7 @@ Partial Public Class EditorFFTLBase
                         Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MBTUperhr
                             baselineData.GHRUnitsOfMeasureCode = XmlQACert.GHRUnitsOfMeasureCodeType.MMBtuperMMBtu
                         Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.klbperhr
-                            baselineData.GHRUnitsOfMeasureCode = XmlQACert.GHRUnitsOfMeasureCodeType.BtuklbperhrorBtuscfh
+                            baselineData.GHRUnitsOfMeasureCode = XmlQACert.GHRUnitsOfMeasureCodeType.BTULB
                         Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MWe
                             baselineData.GHRUnitsOfMeasureCode = XmlQACert.GHRUnitsOfMeasureCodeType.kWh
                         Case Else

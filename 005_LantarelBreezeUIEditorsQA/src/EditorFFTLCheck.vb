@@ -586,31 +586,31 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                 Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType._UNDEFINED
                     xgcValueCol.Title = "Value"
                     xgcLoadCol.Title = "Load"
-                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_hscf_Load_MW
+                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item1
                     xgcValueCol.Title = "Fuel hscf"
                     xgcLoadCol.Title = "Load MW"
-                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_hscf_Load_klb
+                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item4
                     xgcValueCol.Title = "Fuel hscf"
                     xgcLoadCol.Title = "Load klb"
-                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_lb_Load_MW
+                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item2
                     xgcValueCol.Title = "Fuel lb"
                     xgcLoadCol.Title = "Load MW"
-                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_lb_Load_klb
+                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item5
                     xgcValueCol.Title = "Fuel lb"
                     xgcLoadCol.Title = "Load klb"
-                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_gal_Load_MW
+                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item3
                     xgcValueCol.Title = "Fuel gal"
                     xgcLoadCol.Title = "Load MW"
-                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_gal_Load_klb
+                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item6
                     xgcValueCol.Title = "Fuel gal"
                     xgcLoadCol.Title = "Load klb"
-                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_hscf_Load_mmBtu
+                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item7
                     xgcValueCol.Title = "Fuel hscf"
                     xgcLoadCol.Title = "Load mmBtu"
-                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_lb_Load_mmBtu
+                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item8
                     xgcValueCol.Title = "Fuel lb"
                     xgcLoadCol.Title = "Load mmBtu"
-                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_gal_Load_mmBtu
+                Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item9
                     xgcValueCol.Title = "Fuel gal"
                     xgcLoadCol.Title = "Load mmBtu"
             End Select
@@ -646,25 +646,25 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
             ' is tested for Nothing, so the other six must exist, with at least as many entries,
             ' whenever Load does.
             Dim xColumn As Common.General.DPANumeric(Of Common.General.TermiteDecimal) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
-             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.Value)), _
+             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.FlowValue)), _
              Common.General.DPANumeric(Of Common.General.TermiteDecimal))
             Dim yColumn As Common.General.DPANumeric(Of Common.General.TermiteDecimal) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
-             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.GHR)), _
+             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.FlowMODC)), _
              Common.General.DPANumeric(Of Common.General.TermiteDecimal))
             Dim globalHourColumn As Common.General.DPANumeric(Of Common.General.TermiteDecimal) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
-             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.Load)), _
+             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.LoadValue)), _
              Common.General.DPANumeric(Of Common.General.TermiteDecimal))
             Dim errorColumn As Common.General.DPANumeric(Of Common.General.TermiteDecimal) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
-             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.Correlation)), _
+             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.FFTLError)), _
              Common.General.DPANumeric(Of Common.General.TermiteDecimal))
             Dim cofireColumn As Common.General.DPA(Of Boolean) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
-             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.Cofiring)), _
+             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.IsCoFire)), _
              Common.General.DPA(Of Boolean))
             Dim rampingColumn As Common.General.DPA(Of Boolean) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
-             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.Ramping)), _
+             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.IsRamping)), _
              Common.General.DPA(Of Boolean))
             Dim lowloadColumn As Common.General.DPA(Of Boolean) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
-             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.Lowload)), _
+             QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.IsLowLoad)), _
              Common.General.DPA(Of Boolean))
 
             xgcFFTLHourlyData.DataRows.Clear()
@@ -1071,7 +1071,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
 
                 If ffftlEval IsNot Nothing Then
                     ' Set the test reason code to new "missed requirement"
-                    ffftlEval.TestReasonCode = XmlQACert.TestReasonCodeType._MISSED_REQUIREMENTS
+                    ffftlEval.TestReasonCode = XmlQACert.TestReasonCodeType.QA
 
                     ' Calculate when next test is due and report back on results
 
@@ -1106,7 +1106,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                             - Common.General.CalendarRoutines.GetQuarterNumber(firstDateInLastCheckTest.Value)
                         ' A failed check gets no schedule comment, because forcing 0 skips both
                         ' message branches below.
-                        If ffftlEval.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.Fuel_Flow_to_Load_Test_Completed_Unsuccessfully Then
+                        If ffftlEval.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.FAILED Then
                             quarterDiffDyn = 0
                         End If
 
@@ -1800,11 +1800,11 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                     ' BaselineSummary directly, so every check that reaches it is expected to
                     ' carry a baseline.
                     If Not fftlData.BaselineSummary.EndDateHour_.HasValue Then
-                        fftlData.CheckSummary.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.Insufficient_Data_to_Evaluate_the_Equipment
+                        fftlData.CheckSummary.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.INC
                     ElseIf ffftlSummary.Value.HoursUsed + ffftlSummary.Value.CoFireExclusionCount + ffftlSummary.Value.RampingExclusionCount + ffftlSummary.Value.LowLoadExclusionCount >= 168 Then
-                        fftlData.CheckSummary.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.Fuel_Flow_to_Load_Test_Completed_Successfully
+                        fftlData.CheckSummary.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.EXC168H
                     Else
-                        fftlData.CheckSummary.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.Missing_data_during_days_12_through_16_of_FFTL_test
+                        fftlData.CheckSummary.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.FEW168H
                     End If
                 Else
                     ' Evaluate error limits
@@ -1837,9 +1837,9 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                             ' An average difference at or below the limit passes. A missing
                             ' average difference counts as 0.
                             If .AverageDifference.GetValueOrDefault <= errorTarget.GetValueOrDefault Then
-                                fftlData.CheckSummary.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.FFTl_Evaluation_Complete_1
+                                fftlData.CheckSummary.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.PASSED
                             Else
-                                fftlData.CheckSummary.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.Fuel_Flow_to_Load_Test_Completed_Unsuccessfully
+                                fftlData.CheckSummary.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.FAILED
                             End If
                         End With
                     End If
@@ -1851,23 +1851,23 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                 ' except for insufficient data, which keeps Items empty.
                 If fftlData.CheckSummary.Items.Count > 0 Then
                     ffftlTest = TryCast(fftlData.CheckSummary.Items(0), XmlQACert.FuelFlowToLoadTestData)
-                ElseIf fftlData.CheckSummary.TestResultCode <> XmlQACert.TestSummaryTestResultCodeType.Insufficient_Data_to_Evaluate_the_Equipment Then
+                ElseIf fftlData.CheckSummary.TestResultCode <> XmlQACert.TestSummaryTestResultCodeType.INC Then
                     ' if the data is not missing then create a data entry.
                     ffftlTest = New XmlQACert.FuelFlowToLoadTestData
                     fftlData.CheckSummary.Items.Add(ffftlTest)
                 End If
 
                 Select Case fftlData.CheckSummary.TestResultCode
-                    Case XmlQACert.TestSummaryTestResultCodeType.FFTL_Evaluation_Complete_2
+                    Case XmlQACert.TestSummaryTestResultCodeType.IGNORED
                         ' Do nothing because there something has already been reported
                         Exit Sub
                     ' An insufficient-data result carries no test-data item, so any earlier item
                     ' is removed.
-                    Case XmlQACert.TestSummaryTestResultCodeType.Insufficient_Data_to_Evaluate_the_Equipment
+                    Case XmlQACert.TestSummaryTestResultCodeType.INC
                         ' All the rest of the data should be erased in the grid
                         fftlData.CheckSummary.Items.Clear()
-                    Case XmlQACert.TestSummaryTestResultCodeType.Missing_data_during_days_12_through_16_of_FFTL_test, _
-                         XmlQACert.TestSummaryTestResultCodeType.Fuel_Flow_to_Load_Test_Completed_Successfully
+                    Case XmlQACert.TestSummaryTestResultCodeType.FEW168H, _
+                         XmlQACert.TestSummaryTestResultCodeType.EXC168H
                         If ffftlTest Is Nothing Then
                             ' Do nothing because there something has already been reported or there is missing data.
                             Exit Sub
@@ -1878,7 +1878,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                         ' Exclusion counts are kept only when the test completed successfully.
                         ffftlTest.NumberOfHoursUsed_ = Nothing
                         ' Report exclusion counts only for a successfully completed test
-                        If fftlData.CheckSummary.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.Fuel_Flow_to_Load_Test_Completed_Successfully Then
+                        If fftlData.CheckSummary.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.EXC168H Then
                             ' utilize the intermediate calculation values
                             If ffftlSummary.Value.CoFireExclusionCount > 0 Then
                                 ' A count of zero is stored as Nothing rather than 0;
@@ -1903,8 +1903,8 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                             ffftlTest.NumberOfHoursExcludedRamping_ = Nothing
                             ffftlTest.NumberOfHoursExcludedLowRange_ = Nothing
                         End If
-                    Case XmlQACert.TestSummaryTestResultCodeType.FFTl_Evaluation_Complete_1, _
-                         XmlQACert.TestSummaryTestResultCodeType.Fuel_Flow_to_Load_Test_Completed_Unsuccessfully
+                    Case XmlQACert.TestSummaryTestResultCodeType.PASSED, _
+                         XmlQACert.TestSummaryTestResultCodeType.FAILED
                         If ffftlTest Is Nothing Then
                             ' Can't do maths here.
                             Exit Sub
@@ -1916,9 +1916,9 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                         End If
                         ' The basis code records whether the baseline carried a GHR value.
                         If ffftlBase IsNot Nothing AndAlso ffftlBase.BaselineGHR_.HasValue Then
-                            ffftlTest.TestBasisCode = XmlQACert.TestBasisCodeType.Used_baseline_GHR_and_load_values
+                            ffftlTest.TestBasisCode = XmlQACert.TestBasisCodeType.H
                         Else
-                            ffftlTest.TestBasisCode = XmlQACert.TestBasisCodeType.Used_baseline_adjusted_average_values
+                            ffftlTest.TestBasisCode = XmlQACert.TestBasisCodeType.Q
                         End If
                         ffftlTest.AverageDifference_ = ffftlSummary.Value.AverageDifference
                         ffftlTest.NumberOfHoursUsed_ = ffftlSummary.Value.HoursUsed
@@ -2054,25 +2054,25 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                     Exit Sub
                 End If
                 Select Case cCurEnum
-                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.Value
+                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.FlowValue
                         DPN_dataFlowRate = TryCast(idpaData, Common.General.DPANumeric(Of Common.General.TermiteDecimal))
                         If DPN_dataFlowRate Is Nothing Then Exit Sub
-                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.GHR
+                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.FlowMODC
                         DPN_dataGHR = TryCast(idpaData, Common.General.DPANumeric(Of Common.General.TermiteDecimal))
                         If DPN_dataGHR Is Nothing Then Exit Sub
-                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.Load
+                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.LoadValue
                         DPN_dataLoad = TryCast(idpaData, Common.General.DPANumeric(Of Common.General.TermiteDecimal))
                         If DPN_dataLoad Is Nothing Then Exit Sub
-                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.Correlation
+                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.FFTLError
                         DPN_dataCorrelation = TryCast(idpaData, Common.General.DPANumeric(Of Common.General.TermiteDecimal))
                         If DPN_dataCorrelation Is Nothing Then Exit Sub
-                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.Cofiring
+                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.IsCoFire
                         DPA_dataCofire = TryCast(idpaData, Common.General.DPA(Of Boolean))
                         If DPA_dataCofire Is Nothing Then Exit Sub
-                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.Ramping
+                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.IsRamping
                         DPA_dataRamp = TryCast(idpaData, Common.General.DPA(Of Boolean))
                         If DPA_dataRamp Is Nothing Then Exit Sub
-                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.Lowload
+                    Case QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.IsLowLoad
                         DPA_dataLowLoad = TryCast(idpaData, Common.General.DPA(Of Boolean))
                         If DPA_dataLowLoad Is Nothing Then Exit Sub
                 End Select
@@ -2112,23 +2112,23 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                     Select Case bgwArgs.Baseline.FuelFlowToLoadUOMCode
                         Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType._UNDEFINED
                             st.WriteLine("Time,FuelValue,Load,Error,CoFiring,Ramping,LowLoad")
-                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_hscf_Load_MW
+                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item1
                             st.WriteLine("Time,Fuel hscf,Load MW,Error,CoFiring,Ramping,LowLoad")
-                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_hscf_Load_klb
+                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item4
                             st.WriteLine("Time,Fuel hscf,Load klb,Error,CoFiring,Ramping,LowLoad")
-                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_lb_Load_MW
+                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item2
                             st.WriteLine("Time,Fuel lb,Load MW,Error,CoFiring,Ramping,LowLoad")
-                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_lb_Load_klb
+                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item5
                             st.WriteLine("Time,Fuel lb,Load klb,Error,CoFiring,Ramping,LowLoad")
-                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_gal_Load_MW
+                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item3
                             st.WriteLine("Time,Fuel gal,Load MW,Error,CoFiring,Ramping,LowLoad")
-                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_gal_Load_klb
+                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item6
                             st.WriteLine("Time,Fuel gal,Load klb,Error,CoFiring,Ramping,LowLoad")
-                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_hscf_Load_mmBtu
+                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item7
                             st.WriteLine("Time,Fuel hscf,Load mmBtu,Error,CoFiring,Ramping,LowLoad")
-                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_lb_Load_mmBtu
+                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item8
                             st.WriteLine("Time,Fuel lb,Load mmBtu,Error,CoFiring,Ramping,LowLoad")
-                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Fuel_gal_Load_mmBtu
+                        Case XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item9
                             st.WriteLine("Time,Fuel gal,Load mmBtu,Error,CoFiring,Ramping,LowLoad")
                     End Select
                 ElseIf bgwArgs.Baseline.GHRUnitsOfMeasureCode <> XmlQACert.GHRUnitsOfMeasureCodeType._UNDEFINED Then

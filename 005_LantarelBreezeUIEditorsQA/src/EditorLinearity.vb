@@ -849,7 +849,7 @@ Public Class EditorLinearity
         'Only load when we have inputs and a worker
         If Me.memmInputs IsNot Nothing AndAlso bwBackgroundWorker IsNot Nothing Then
 
-            Dim mdcrData As New Main()
+            Dim mdcrData As New EmissionsMain.Main()
             mdcrData.InputOptions = Me.memmInputs
 
             Me.tspbTestSummary.ToolTipText = "Loading CeDAR Data Interface"
@@ -1128,7 +1128,7 @@ Public Class EditorLinearity
 
             'Determine the gas type to use for the next DataNode
             'Get the best first guess for what the next gas might be
-            Dim mstrGasType As String = GasTypeCodeUtilities.CylinderGasComponentsEnum.Unknown.ToString
+            Dim mstrGasType As String = String.Empty
             ' The gas level is left at the enum's default value and is never set from the test, so
             ' every new cylinder starts at that level.
             Dim myGasLevel As Breeze.XmlQACert.GasLevelCodeType = Nothing
@@ -1136,8 +1136,8 @@ Public Class EditorLinearity
                 mtsdTestSummary.ProtocolGasData = New List(Of ProtocolGasData)
             End If
             ' The first cylinder gets a gas type guessed from the component type, as enum names
-            ' joined by a comma (for example SO2 and N2 for an SO2 component). Anything unmatched
-            ' or not found becomes Unknown.
+            ' joined by a comma (for example SO2 and BALN for an SO2 component). Anything unmatched
+            ' or not found is left empty.
             If mtsdTestSummary.ProtocolGasData.Count = 0 Then
                 Dim muspUnitStack As XmlMonPlan.IUnitStackPipe = Me.mmpMonPlan.FindUnitStackPipe_(mtsdTestSummary.USPID)
                 Dim mnodComponent As XmlMonPlan.ComponentData = Nothing
@@ -1147,24 +1147,24 @@ Public Class EditorLinearity
                         Select Case mnodComponent.ComponentTypeCode
                             Case XmlMonPlan.ComponentTypeCodeType.DILUENT
                                 mstrGasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.O2.ToString & "," &
-                                        GasTypeCodeUtilities.CylinderGasComponentsEnum.N2.ToString
+                                        GasTypeCodeUtilities.CylinderGasComponentsEnum.BALN.ToString
                             Case XmlMonPlan.ComponentTypeCodeType.HG
-                                mstrGasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.HG.ToString & "," &
-                                        GasTypeCodeUtilities.CylinderGasComponentsEnum.N2.ToString
+                                mstrGasType = "HG" & "," &
+                                        GasTypeCodeUtilities.CylinderGasComponentsEnum.BALN.ToString
                             Case XmlMonPlan.ComponentTypeCodeType.SO2
                                 mstrGasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.SO2.ToString & "," &
-                                        GasTypeCodeUtilities.CylinderGasComponentsEnum.N2.ToString
+                                        GasTypeCodeUtilities.CylinderGasComponentsEnum.BALN.ToString
                             Case XmlMonPlan.ComponentTypeCodeType.NOX
                                 mstrGasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.NO.ToString & "," &
-                                        GasTypeCodeUtilities.CylinderGasComponentsEnum.N2.ToString
+                                        GasTypeCodeUtilities.CylinderGasComponentsEnum.BALN.ToString
                             Case Else
-                                mstrGasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.Unknown.ToString
+                                mstrGasType = String.Empty
                         End Select
                     Else
-                        mstrGasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.Unknown.ToString
+                        mstrGasType = String.Empty
                     End If
                 Else
-                    mstrGasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.Unknown.ToString
+                    mstrGasType = String.Empty
                 End If
             Else
                 ' With cylinders already present, the gas type copies from the first cylinder

@@ -162,7 +162,7 @@ Partial Public Class EditorRATA
                                     rtdTemp.RATAReferenceValue = ""
                                     rtdTemp.RunNumber = rrdImported.RunNumber
 
-                                    rtdTemp.RunStatusCode = RunStatusCodeType.NormalTest
+                                    rtdTemp.RunStatusCode = RunStatusCodeType.RUNUSED
 
                                     lsNewRunData.Add(rtdTemp)
                                 End If
@@ -199,8 +199,8 @@ Partial Public Class EditorRATA
 
     ''' <summary>
     ''' Returns Nothing when monsys is Nothing. Otherwise it returns an unsaved test with one load
-    ''' level, one summary, no runs, a routine test reason, result code _1 and grace period
-    ''' indicator _1.
+    ''' level, one summary, no runs, a QA test reason, a blank result code and grace period
+    ''' indicator 1.
     ''' </summary>
     Private Function CreateRATA(ByVal monsys As QAUIUtilities.MonSysUSP_Selection) As QAUI_RATA_RowTagData
         'Hardwire the creation of a RATA Test Exam with one "Operating Level".
@@ -224,14 +224,14 @@ Partial Public Class EditorRATA
             ' "101-RATA<year>Q4". Tests created for the same system in the same quarter get the
             ' same number.
             tsdRATATest.TestNumber = String.Format("{0}-RATA{1}Q{2}", monsys.MonitorSystem.MonitoringSystemID, dateEndQuarter.Year(), CalendarRoutines.GetQuarterNumber(dateEndQuarter))
-            tsdRATATest.TestReasonCode = TestReasonCodeType.ROUT
+            tsdRATATest.TestReasonCode = TestReasonCodeType.QA
 
 
             tsdRATATest.TestDescription = ""
-            tsdRATATest.TestResultCode = TestSummaryTestResultCodeType._1
+            tsdRATATest.TestResultCode = TestSummaryTestResultCodeType.Blank
             tsdRATATest.BeginDateTime_ = Nothing
             tsdRATATest.EndDateTime_ = Nothing
-            tsdRATATest.GracePeriodIndicator = IndicatorType._1
+            tsdRATATest.GracePeriodIndicator = XmlQACert.IndicatorType._1
             tsdRATATest.Year = ""
             tsdRATATest.Quarter = ""
             tsdRATATest.TestComment = ""
@@ -269,48 +269,48 @@ Partial Public Class EditorRATA
                 Next
             End If
 
-            ' The normal level code of the monitor load picks the operating level: High gives _0,
-            ' Low _1, Normal _2 and NotApplicable _3. A code not listed leaves the summary's
-            ' default. With neither a current qualification nor a monitor load, _3 is used.
+            ' The normal level code of the monitor load picks the operating level: High gives H,
+            ' Low L, Normal M and NotApplicable N. A code not listed leaves the summary's
+            ' default. With neither a current qualification nor a monitor load, N is used.
             If bAssumeNormalLevel OrElse Not mldLevel Is Nothing Then
                 Select Case mldLevel.NormalLevelCode
                     Case LevelCodeType.High
-                        ratrsdOperating.OperatingLevelCode = OperatingLevelCodeType._0
+                        ratrsdOperating.OperatingLevelCode = OperatingLevelCodeType.H
                     Case LevelCodeType.Normal
-                        ratrsdOperating.OperatingLevelCode = OperatingLevelCodeType._2
+                        ratrsdOperating.OperatingLevelCode = OperatingLevelCodeType.M
                     Case LevelCodeType.Low
-                        ratrsdOperating.OperatingLevelCode = OperatingLevelCodeType._1
+                        ratrsdOperating.OperatingLevelCode = OperatingLevelCodeType.L
                     Case LevelCodeType.NotApplicable
-                        ratrsdOperating.OperatingLevelCode = OperatingLevelCodeType._3
+                        ratrsdOperating.OperatingLevelCode = OperatingLevelCodeType.N
                 End Select
 
             Else
-                ratrsdOperating.OperatingLevelCode = OperatingLevelCodeType._3
+                ratrsdOperating.OperatingLevelCode = OperatingLevelCodeType.N
             End If
 
             ratrsdOperating.AverageGrossUnitLoad_ = Nothing
             'Assign to the reference method the oldest one available.
             If Not monsys.MonitorSystem Is Nothing Then
                 ' A default reference method is chosen from the system type. Unlisted types, and a
-                ' missing system, get _0.
+                ' missing system, get Blank.
                 Select Case monsys.MonitorSystem.SystemTypeCode
                     Case SystemTypeCodeType.ASCII
-                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType._53
+                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType.Blank
                     Case SystemTypeCodeType.FLOW, SystemTypeCodeType.HG
-                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType._20
+                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType.Item2
                     Case SystemTypeCodeType.O2
-                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType._1
+                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType.Item3A
                     Case SystemTypeCodeType._36
-                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType._51
+                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType.Blank
                     Case SystemTypeCodeType.GAD
-                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType._31
+                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType.Item3A
                     Case SystemTypeCodeType.SO2, SystemTypeCodeType.NOX
-                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType._22
+                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType.Item6C
                     Case Else
-                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType._0
+                        ratrsdOperating.ReferenceMethodCode = RefMethodCodeType.Blank
                 End Select
             Else
-                ratrsdOperating.ReferenceMethodCode = RefMethodCodeType._0
+                ratrsdOperating.ReferenceMethodCode = RefMethodCodeType.Blank
             End If
 
             ratrsdOperating.MeanCEMValue_ = Nothing
@@ -319,7 +319,7 @@ Partial Public Class EditorRATA
             ratrsdOperating.StandardDeviationDifference_ = Nothing
             ratrsdOperating.ConfidenceCoefficient_ = Nothing
             ratrsdOperating.TValue_ = Nothing
-            ratrsdOperating.APSIndicator = IndicatorType._1
+            ratrsdOperating.APSIndicator = XmlQACert.IndicatorType._1
 
             'Final calculations.
             ratrsdOperating.RelativeAccuracy_ = Nothing
@@ -353,7 +353,7 @@ Partial Public Class EditorRATA
                     ' The configured PID is rebuilt keeping its program, derived code, number part
                     ' and hour average parts, with the third argument set to 2. The rebuilt PID,
                     ' not the configured one, is what the test stores.
-                    iMinuteLoadPID = PIDFunctions.AssemblePID(PIDFunctions.GetPIDPart(iMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.StrProgram), PIDFunctions.GetPIDPart(iMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.DerivedCode), 2, PIDFunctions.GetPIDPart(iMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.NumberPart), PIDFunctions.GetPIDPart(iMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.HourAverage))
+                    iMinuteLoadPID = PIDFunctions.AssemblePID(PIDFunctions.GetPIDPart(iMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.PIDPart_Unit), PIDFunctions.GetPIDPart(iMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.PIDPart_ParamGroup), 2, PIDFunctions.GetPIDPart(iMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.PIDPart_Regs), PIDFunctions.GetPIDPart(iMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.PIDPart_GroupItem))
 
                     ' A rebuilt PID missing from DI is logged and cleared, so the test never
                     ' carries a minute load PID that cannot be read.
@@ -469,7 +469,7 @@ Partial Public Class EditorRATA
                 ' Load percentages can only be calculated while the viewed qualification claims
                 ' Normal. Any other element leaves the button's enabled state unchanged.
                 If Not Rata1.ViewedTestSummaryElement Is Nothing AndAlso TypeOf Rata1.ViewedTestSummaryElement Is TestQualificationData Then
-                    Me.tsbCalcLoadPercentages.Enabled = (DirectCast(Rata1.ViewedTestSummaryElement, TestQualificationData).TestClaimCode = TestClaimCodeType.Normal)
+                    Me.tsbCalcLoadPercentages.Enabled = (DirectCast(Rata1.ViewedTestSummaryElement, TestQualificationData).TestClaimCode = TestClaimCodeType.SLC)
                 End If
 
                 'What needs to be done is that the changed values from the grid screen need to be put back into the editor screen

@@ -173,13 +173,13 @@ Partial Public Class EditorRATA
                                     ' traverse mode. Add2 needs a selected flow run element and
                                     ' Delete2 needs a selected traverse element. For any other
                                     ' method code both stay False from their initial values.
-                                    Case RefMethodCodeType.M2A,
-                                         RefMethodCodeType.M2AAS,
-                                         RefMethodCodeType.M2BAS,
-                                         RefMethodCodeType.M12AS,
-                                         RefMethodCodeType.M15AS,
-                                         RefMethodCodeType.M12B,
-                                         RefMethodCodeType.M2COEM
+                                    Case RefMethodCodeType.Item2,
+                                         RefMethodCodeType.Item2F,
+                                         RefMethodCodeType.Item2G,
+                                         RefMethodCodeType.Item2FH,
+                                         RefMethodCodeType.Item2GH,
+                                         RefMethodCodeType.Item2FJ,
+                                         RefMethodCodeType.Item2GJ
 
                                     enumAddNodeLevel = ElementAddLevelEnum.RunDataWithTraverse
                                     blnAddNode2 = (Not Rata1.SelectedFlowRATARunDataElement Is Nothing)
@@ -209,7 +209,7 @@ Partial Public Class EditorRATA
                     blnAddTestQual = False
                     blnDeleteTestQual = True
                     ' Load percentages can be calculated only for a PNDGASCR claim.
-                    blnCalcLoadPercentages = (tqdTestQualificationData IsNot Nothing AndAlso tqdTestQualificationData.TestClaimCode = TestClaimCodeType.PNDGASCR)
+                    blnCalcLoadPercentages = (tqdTestQualificationData IsNot Nothing AndAlso tqdTestQualificationData.TestClaimCode = TestClaimCodeType.SLC)
 
                 Case RATA.RATANavigationLevelEnum.PGVPData
                     Dim tsdData As TestSummaryData = e.TestSummaryData

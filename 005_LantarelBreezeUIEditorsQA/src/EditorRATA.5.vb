@@ -90,7 +90,7 @@ Partial Public Class EditorRATA
                         lobjNewRunData.EndMinute = ""
                         lobjNewRunData.RATAReferenceValue_ = Nothing
                         lobjNewRunData.GrossUnitLoad_ = Nothing
-                        lobjNewRunData.RunStatusCode = RunStatusCodeType.Incomplete
+                        lobjNewRunData.RunStatusCode = RunStatusCodeType.NOTUSED
 
                         'Add a flow rata run data to the element if needed
                         Select Case lobjSummaryData.ReferenceMethodCode
@@ -98,9 +98,9 @@ Partial Public Class EditorRATA
                             ' value empty. Other methods leave FlowRATARunData unset.
                             Case RefMethodCodeType.M2H, RefMethodCodeType.M2F, _
                                 RefMethodCodeType.M2FH, RefMethodCodeType.M2G, _
-                                RefMethodCodeType.M2GH, RefMethodCodeType.M15, _
-                                RefMethodCodeType.M15E, RefMethodCodeType.Other, _
-                                RefMethodCodeType.M2E
+                                RefMethodCodeType.M2GH, RefMethodCodeType.Item2FJ, _
+                                RefMethodCodeType.Item2GJ, RefMethodCodeType.Item2J, _
+                                RefMethodCodeType.Item2
 
                                 Dim lobjFlowRunData As New FlowRATARunData
                                 lobjFlowRunData.NumberOfTraversePoints_ = Nothing
@@ -151,9 +151,8 @@ Partial Public Class EditorRATA
                     lobjCylinderData.CylinderIdentifier = ""
                     lobjCylinderData.VendorIdentifier = ""
                     lobjCylinderData.ExpirationDate_ = Nothing
-                    ' The gas type is stored as the text name of the None member, not as the enum
-                    ' value.
-                    lobjCylinderData.GasTypeCode = GasTypeCodeUtilities.CylinderGasComponentsEnum.None.ToString
+                    ' The gas type starts empty.
+                    lobjCylinderData.GasTypeCode = String.Empty
 
                     'Add the new cylinder data
                     lobjProtocolGasDatas.Add(lobjCylinderData)
@@ -262,7 +261,7 @@ Partial Public Class EditorRATA
                         ' or no system found, give None.
                         Select Case lobjCurrentMonitorSystem.SystemTypeCode
                             Case SystemTypeCodeType.NOX
-                                lobjSummaryData.ReferenceMethodCode = RefMethodCodeType.M7E3A
+                                lobjSummaryData.ReferenceMethodCode = RefMethodCodeType.Item7E3A
                             Case SystemTypeCodeType.CO2, SystemTypeCodeType.O2
                                 lobjSummaryData.ReferenceMethodCode = RefMethodCodeType.M3A
                             Case SystemTypeCodeType.FLOW
@@ -288,7 +287,7 @@ Partial Public Class EditorRATA
                     lobjSummaryData.StandardDeviationDifference_ = Nothing
                     lobjSummaryData.ConfidenceCoefficient_ = Nothing
                     lobjSummaryData.TValue_ = Nothing
-                    lobjSummaryData.APSIndicator = IndicatorType.No
+                    lobjSummaryData.APSIndicator = XmlQACert.IndicatorType.No
                     lobjSummaryData.RelativeAccuracy_ = Nothing
                     lobjSummaryData.BiasAdjustmentFactor_ = Nothing
                     lobjSummaryData.CO2OrO2ReferenceMethodCode = CO2OrO2ReferenceMethodType.None
@@ -368,7 +367,7 @@ Partial Public Class EditorRATA
                 If lobjRATATestSummary.TestQualificationData Is Nothing = False Then
 
                     For Each lobjTestQualificationData As TestQualificationData In lobjRATATestSummary.TestQualificationData
-                        lblnContainsRepublishedData = lblnContainsRepublishedData OrElse lobjTestQualificationData.TestClaimCode = TestClaimCodeType.Republished
+                        lblnContainsRepublishedData = lblnContainsRepublishedData OrElse lobjTestQualificationData.TestClaimCode = TestClaimCodeType.NLE
                     Next
 
                 End If

@@ -101,7 +101,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                     Dim oLastData As RATATraverseData = Nothing
 
                     Dim sProbeID As String = ""
-                    Dim eProbeTypeCode As ProbeTypeCodeType = ProbeTypeCodeType.STDPitotTube
+                    Dim eProbeTypeCode As ProbeTypeCodeType = ProbeTypeCodeType.PRANDT1
                     Dim ePressureMeasureCode As PressureMeasureCodeType = PressureMeasureCodeType.InclinedMan
                     Dim dVelCoeff As Nullable(Of Decimal) = New Nullable(Of Decimal)
                     Dim dLastProbeDate As Nullable(Of Date) = New Nullable(Of Date)
@@ -135,7 +135,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                         .AvgVelDiffPressure_ = New Nullable(Of Decimal)
                         .AvgSquareVelDiffPressure_ = New Nullable(Of Decimal)
                         .TStackTemperature_ = New Nullable(Of Decimal)
-                        .PointUsedIndicator = IndicatorType.N
+                        .PointUsedIndicator = XmlQACert.IndicatorType.N
                         .NumberWallEffectsPoints_ = dNumWallPoints
                         .YawAngle_ = New Nullable(Of Decimal)
                         .PitchAngle_ = New Nullable(Of Decimal)
@@ -247,7 +247,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 With oTestQualToAdd
                     ' A new qualification is always an annual claim with no dates or load
                     ' percentages.
-                    .TestClaimCode = TestClaimCodeType.Annual
+                    .TestClaimCode = TestClaimCodeType.SLC
                     .BeginDate_ = New Nullable(Of Date)
                     .EndDate_ = New Nullable(Of Date)
                     .HighLoadPercentage_ = New Nullable(Of Decimal)
@@ -273,8 +273,8 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                 Dim oRATAData As RATAData = TryCast(dataElement, RATAData)
                                 If oRATAData Is Nothing Then Continue For
                                 Select Case oRATAData.RATAFrequencyCode
-                                    Case RATAFrequencyCodeType.annually, RATAFrequencyCodeType.every3calendarquarters, RATAFrequencyCodeType.every4calendarquarters
-                                        oRATAData.RATAFrequencyCode = RATAFrequencyCodeType.semiannually
+                                    Case RATAFrequencyCodeType.Item4QTRS, RATAFrequencyCodeType.ALTSL
+                                        oRATAData.RATAFrequencyCode = RATAFrequencyCodeType.Item2QTRS
                                     Case Else
                                         'do nothing
                                 End Select
@@ -349,7 +349,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                     ' True if any remaining qualification is an annual claim. It
                                     ' is only computed for flow systems and stays False for other
                                     ' types.
-                                    bHasAnnualQualification = (bHasAnnualQualification OrElse oTestQual.TestClaimCode = TestClaimCodeType.Annual)
+                                    bHasAnnualQualification = (bHasAnnualQualification OrElse oTestQual.TestClaimCode = TestClaimCodeType.SLC)
                                 Next
                             End If
                         Case Else

@@ -269,7 +269,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
 
             bgw.ReportProgress(0)
             If selectedHasCeDAR = True Then
-                Dim ced As New Main
+                Dim ced As New EmissionsMain.Main
                 ced.InputOptions = args.EmissionInputs
                 Dim go As Boolean = ced.Step01_LoadCedarDI 'Loads crosswalk file
 
@@ -429,8 +429,8 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 ' lastHistoryDateTime is one hour before the current quarter starts, so no hour is
                 ' counted by both loops.
                 Dim firstDateInQuarter As Date = CalendarRoutines.GetFirstDateInQuarter(beginDateTime)
-                cedUnitData = TryCast(lDFolder.LoadHourlyData(args.MonitoringPlan.ORISCode_, args.UnitStackPipe.ID_, firstDateInQuarter, lastHistoryDateTime, "BUIQA-0112", False, HistoryLoadableHourlyParameter.GrossLoad, Nothing), DPANumeric(Of TermiteDecimal))
-                cedSteamData = TryCast(lDFolder.LoadHourlyData(args.MonitoringPlan.ORISCode_, args.UnitStackPipe.ID_, firstDateInQuarter, lastHistoryDateTime, "BUIQA-0113", False, HistoryLoadableHourlyParameter.SteamProduction, Nothing), DPANumeric(Of TermiteDecimal))
+                cedUnitData = TryCast(lDFolder.LoadHourlyData(args.MonitoringPlan.ORISCode_, args.UnitStackPipe.ID_, firstDateInQuarter, lastHistoryDateTime, "BUIQA-0112", False, HistoryLoadableHourlyParameter.Unit_Time, Nothing), DPANumeric(Of TermiteDecimal))
+                cedSteamData = TryCast(lDFolder.LoadHourlyData(args.MonitoringPlan.ORISCode_, args.UnitStackPipe.ID_, firstDateInQuarter, lastHistoryDateTime, "BUIQA-0113", False, HistoryLoadableHourlyParameter.Unit_Load, Nothing), DPANumeric(Of TermiteDecimal))
                 ' Both the gross load and the steam history series are required.
                 If cedUnitData Is Nothing OrElse cedSteamData Is Nothing Then
                     RaiseMessage(SeverityLevel.Debug, "BUIQA-0114", "Unable to determine historic hourly data to calculate load usage percentages.")

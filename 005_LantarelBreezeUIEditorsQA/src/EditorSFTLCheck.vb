@@ -988,7 +988,7 @@ Public Class EditorSFTLCheck
 
                     If (Not (tsdHighEval Is Nothing)) Then
                         ' designate the test as a routine audit
-                        tsdHighEval.TestReasonCode = TestReasonCodeType.AUD
+                        tsdHighEval.TestReasonCode = TestReasonCodeType.QA
                     Else
                         MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Advanced, "BUIQA-0016", _
                                         String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, olHigh.GetValueOrDefault.ToString))
@@ -1041,7 +1041,7 @@ Public Class EditorSFTLCheck
 
                             If (Not (tsdLowEval Is Nothing)) Then
                                 ' designate the test as a routine audit
-                                tsdLowEval.TestReasonCode = TestReasonCodeType.AUD
+                                tsdLowEval.TestReasonCode = TestReasonCodeType.QA
                             Else
                                 MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Advanced, "BUIQA-0019", _
                                                 String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, olHigh.GetValueOrDefault.ToString))
@@ -1176,15 +1176,15 @@ Public Class EditorSFTLCheck
         If mSFTLAnalysisToCheck IsNot Nothing AndAlso mSFTLAnalysisToCheck.Data IsNot Nothing Then
             ' Series keys are built from the plan's ORIS code and the input UnitID. A series that
             ' is absent or of another type yields Nothing here.
-            Dim dpaAtLoad As DPA(Of Boolean) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.IsHourAtLoad)), DPA(Of Boolean))
-            Dim dpaLoad As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.Load)), DPANumeric(Of TermiteDecimal))
-            Dim dpaFlowMODC As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.FlowMODC)), DPANumeric(Of TermiteDecimal))
-            Dim dpaAdjustedFlow As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.AdjustedFlow)), DPANumeric(Of TermiteDecimal))
+            Dim dpaAtLoad As DPA(Of Boolean) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.IsAtReferenceLoad)), DPA(Of Boolean))
+            Dim dpaLoad As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.LoadValue)), DPANumeric(Of TermiteDecimal))
+            Dim dpaFlowMODC As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.MODC)), DPANumeric(Of TermiteDecimal))
+            Dim dpaAdjustedFlow As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.AdjustedValue)), DPANumeric(Of TermiteDecimal))
             Dim dpaAdjustedError As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.AdjustedError)), DPANumeric(Of TermiteDecimal))
-            Dim dpaUnadjustedFlow As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.UnadjustedFlow)), DPANumeric(Of TermiteDecimal))
+            Dim dpaUnadjustedFlow As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.UnadjustedValue)), DPANumeric(Of TermiteDecimal))
             Dim dpaUnadjustedError As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.UnadjustedError)), DPANumeric(Of TermiteDecimal))
-            Dim dpaRamping As DPA(Of Boolean) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.Ramping)), DPA(Of Boolean))
-            Dim dpaPreRata As DPA(Of Boolean) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.PreRata)), DPA(Of Boolean))
+            Dim dpaRamping As DPA(Of Boolean) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.IsRamping)), DPA(Of Boolean))
+            Dim dpaPreRata As DPA(Of Boolean) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.IsPreRata)), DPA(Of Boolean))
             xgcSFTLHourlyData.DataRows.Clear()
             If dpaLoad IsNot Nothing Then
                 ' Rows follow the indexes of the Load series. The other series are read at the
@@ -1864,22 +1864,22 @@ Public Class EditorSFTLCheck
                     End If
 
                     Select Case env
-                        Case StackFlowToLoadParamEnum.UnadjustedFlow
+                        Case StackFlowToLoadParamEnum.UnadjustedValue
                             dpaUnadjustedFlow = TryCast(dpaTmp, DPANumeric(Of TermiteDecimal))
                             If dpaUnadjustedFlow Is Nothing Then
                                 Exit Sub
                             End If
-                        Case StackFlowToLoadParamEnum.AdjustedFlow
+                        Case StackFlowToLoadParamEnum.AdjustedValue
                             dpaAdjustedFlow = TryCast(dpaTmp, DPANumeric(Of TermiteDecimal))
                             If dpaAdjustedFlow Is Nothing Then
                                 Exit Sub
                             End If
-                        Case StackFlowToLoadParamEnum.FlowMODC
+                        Case StackFlowToLoadParamEnum.MODC
                             dpaFlowMODC = TryCast(dpaTmp, DPANumeric(Of TermiteDecimal))
                             If dpaFlowMODC Is Nothing Then
                                 Exit Sub
                             End If
-                        Case StackFlowToLoadParamEnum.Load
+                        Case StackFlowToLoadParamEnum.LoadValue
                             dpaLoad = TryCast(dpaTmp, DPANumeric(Of TermiteDecimal))
                             If dpaLoad Is Nothing Then
                                 Exit Sub
@@ -1894,17 +1894,17 @@ Public Class EditorSFTLCheck
                             If dpaAdjustedError Is Nothing Then
                                 Exit Sub
                             End If
-                        Case StackFlowToLoadParamEnum.IsHourAtLoad
+                        Case StackFlowToLoadParamEnum.IsAtReferenceLoad
                             dpaAtLoad = TryCast(dpaTmp, DPA(Of Boolean))
                             If dpaAtLoad Is Nothing Then
                                 Exit Sub
                             End If
-                        Case StackFlowToLoadParamEnum.Ramping
+                        Case StackFlowToLoadParamEnum.IsRamping
                             dpaRamping = TryCast(dpaTmp, DPA(Of Boolean))
                             If dpaRamping Is Nothing Then
                                 Exit Sub
                             End If
-                        Case StackFlowToLoadParamEnum.PreRata
+                        Case StackFlowToLoadParamEnum.IsPreRata
                             dpaPreRata = TryCast(dpaTmp, DPA(Of Boolean))
                             If dpaPreRata Is Nothing Then
                                 Exit Sub

@@ -5,6 +5,7 @@ Imports Lantarel.Breeze.OfficialData
 Imports Lantarel.Breeze.General
 Imports Lantarel.Breeze.XmlQACert
 Imports Lantarel.Breeze.EmissionsMain
+Imports Xceed.Grid
 
 Namespace Lantarel.Breeze.UI.Editors.QA
 
@@ -634,7 +635,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                         monloadData = creatingSFTLArgs.UnitStack.FindMonitorLoad_(tsRataToUse.EndDateTime_.GetValueOrDefault)
                         If monloadData Is Nothing Then
                             'no monitory load data! - can we use a high, low or full arbirtay?
-                            MessageRaising.RaiseMessage(SeverityLevel.Error, UserDisplayLevel.Simple, "BUIQA-0146", String.Format("Unable to monitor load data for system '{0}', only RATA summary data designated at '{1}' will be used for references.", creatingSFTLArgs.MonitorID, XmlQACert.OperatingLevelCodeType.ArbitraryFlowToFull.ToString))
+                            MessageRaising.RaiseMessage(SeverityLevel.Error, UserDisplayLevel.Simple, "BUIQA-0146", String.Format("Unable to monitor load data for system '{0}', only RATA summary data designated at '{1}' will be used for references.", creatingSFTLArgs.MonitorID, XmlQACert.OperatingLevelCodeType.N.ToString))
                         End If
 
                         Dim canUse As Boolean
@@ -646,7 +647,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                             ' ArbitraryFlowToFull summaries are always used, even with no monitor
                             ' load data. Other levels are used only when load data exists and its
                             ' normal or second level code matches the summary's level.
-                            canUse = rataSum.OperatingLevelCode = XmlQACert.OperatingLevelCodeType.ArbitraryFlowToFull
+                            canUse = rataSum.OperatingLevelCode = XmlQACert.OperatingLevelCodeType.N
                             If Not canUse AndAlso monloadData IsNot Nothing Then
                                 'there is a monitor load data
                                 'so we need to look at it
@@ -660,7 +661,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                     Case XmlQACert.OperatingLevelCodeType.LowRange
                                         canUse = (monloadData.NormalLevelCode = LevelCodeType.LowLevel OrElse monloadData.SecondLevelCode = LevelCodeType.LowLevel)
 
-                                    Case XmlQACert.OperatingLevelCodeType.ArbitraryFlowToFull
+                                    Case XmlQACert.OperatingLevelCodeType.N
                                         'we do nothing, as this could already be true
                                 End Select
                             End If
@@ -677,9 +678,9 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                 ' share year and quarter and only the level name tells them apart.
                                 ' A RATA with no end date gives year 1.
                                 newSFTLReference.TestNumber = String.Format("{0}-SFREF{1}{2}Q{3}", tsRataToUse.MonitoringSystemID, rataSum.OperatingLevelCode.ToString, tsRataToUse.EndDateTime_.GetValueOrDefault.Year, CalendarRoutines.GetQuarterNumber(tsRataToUse.EndDateTime_.GetValueOrDefault))
-                                newSFTLReference.TestReasonCode = XmlQACert.TestReasonCodeType.Other
+                                newSFTLReference.TestReasonCode = XmlQACert.TestReasonCodeType.Blank
                                 newSFTLReference.TestDescription = ""
-                                newSFTLReference.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.NoResultRequiredForDataReported
+                                newSFTLReference.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.Blank
                                 newSFTLReference.BeginDateTime_ = Nothing
 
                                 'set the stack flow to load test date to match the ratarun data

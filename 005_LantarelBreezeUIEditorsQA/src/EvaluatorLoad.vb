@@ -563,9 +563,9 @@ Public Class EvaluatorLoad
 
         For Each eval In mevaldLoads
 
-            Dim sampledLoadLevelCount As Integer = eval.LoadLevelCountData.LoadCount(LoadLevelCountSummary.LoadLevelEnum.Sampled)
-            Dim middleLoadLevelCount As Integer = eval.LoadLevelCountData.LoadCount(LoadLevelCountSummary.LoadLevelEnum.MiddleLoad)
-            Dim highLoadLevelCount As Integer = eval.LoadLevelCountData.LoadCount(LoadLevelCountSummary.LoadLevelEnum.HighLoad)
+            Dim sampledLoadLevelCount As Integer = eval.LoadLevelCountData.LoadCount(LoadLevelCountSummary.LoadLevelEnum.Low)
+            Dim middleLoadLevelCount As Integer = eval.LoadLevelCountData.LoadCount(LoadLevelCountSummary.LoadLevelEnum.Mid)
+            Dim highLoadLevelCount As Integer = eval.LoadLevelCountData.LoadCount(LoadLevelCountSummary.LoadLevelEnum.High)
 
             Dim pdLoadCode As XmlMonPlan.LevelCodeType = eval.ExistingMonitorLoadData.NormalLevelCode
             Dim sdLoadCode As XmlMonPlan.LevelCodeType = eval.ExistingMonitorLoadData.SecondLevelCode

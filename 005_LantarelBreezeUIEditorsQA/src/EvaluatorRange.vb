@@ -179,7 +179,7 @@ Partial Public Class EvaluatorRange
 
                     CType(xrwrowMain, Xceed.Grid.CellRow).Cells(MCONST_XCGFIELD_USPID).Value = evaldtagData.USP.ID_()
                     span_string = evaldtagData.ExistingMonitorSpanData.ComponentTypeCode.ToString()
-                    If Not evaldtagData.ExistingMonitorSpanData.SpanScaleCode = Lantarel.Breeze.XmlMonPlan.SpanScaleCodeType._NONE Then
+                    If Not evaldtagData.ExistingMonitorSpanData.SpanScaleCode = Lantarel.Breeze.XmlQACert.SpanScaleCodeType._NONE Then
                         span_string &= "/" & evaldtagData.ExistingMonitorSpanData.SpanScaleCode.ToString
                     End If
                     If evaldtagData.MoistureBasisIsWet.HasValue Then
@@ -453,29 +453,29 @@ Partial Public Class EvaluatorRange
                     Dim uom As String = Nothing
                     Select Case monspandata.ComponentTypeCode
                         Case XmlMonPlan.SpanComponentTypeCodeType.DILUENT
-                            actualstart = HistoryLoadableHourlyParameter.DILUENT
+                            actualstart = HistoryLoadableHourlyParameter.CO2_ValueWithMC
                             uom = "%"
                         Case XmlMonPlan.SpanComponentTypeCodeType.FLOW
-                            actualstart = HistoryLoadableHourlyParameter.FLOW
+                            actualstart = HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC
                             ' Flow spans use the flow full scale range and the MPF in place of the
                             ' MPC. The report labels that count "MPF".
                             fsrnge = monspandata.FlowFullScaleRange_().GetValueOrDefault()
                             uom = "scf/hr"
                             mpcval = monspandata.MPFValue_()
                         Case XmlMonPlan.SpanComponentTypeCodeType.SO2
-                            actualstart = HistoryLoadableHourlyParameter.SO2
+                            actualstart = HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC
                             uom = "ppm"
                         Case XmlMonPlan.SpanComponentTypeCodeType.CO2
-                            actualstart = HistoryLoadableHourlyParameter.CO2
+                            actualstart = HistoryLoadableHourlyParameter.CO2_ValueWithMC
                             uom = "ppm"
                         Case XmlMonPlan.SpanComponentTypeCodeType.O2
                             ' BOTH is counted as dry first; anything other than DRY or BOTH is
                             ' counted wet.
                             Select Case mapspan2usebasis.Item(monspandata)
                                 Case XmlMonPlan.BasisCodeType.BOTH, XmlMonPlan.BasisCodeType.DRY
-                                    actualstart = HistoryLoadableHourlyParameter.O2DIL 'default of DRY
+                                    actualstart = HistoryLoadableHourlyParameter.O2Dry_ValueWithMC 'default of DRY
                                 Case Else 'probably will be WET, but could be NONE if monitoring plan data is marked as nonsense
-                                    actualstart = HistoryLoadableHourlyParameter.O2DILWET
+                                    actualstart = HistoryLoadableHourlyParameter.O2Wet_ValueWithMC
                             End Select
                             uom = "%"
                     End Select
@@ -498,7 +498,7 @@ Partial Public Class EvaluatorRange
                         evaldData2.ExistingMonitorSpanData = evaldData.ExistingMonitorSpanData
                         evaldData2.MoistureBasisIsWet = True
                         evaldData2.RangeLevelCountData = MonitoringPlanEvaluations.GetRangeIntervalCounts(args.MonitoringPlan.ORISCode_(), evaldData2.USP.ID_, _
-                            HistoryLoadableHourlyParameter.O2DILWET, dataloader, _
+                            HistoryLoadableHourlyParameter.O2Wet_ValueWithMC, dataloader, _
                              mecval, mpcval, _
                             transval, fsrnge, _
                             dtend, earlierbegindate)
@@ -740,7 +740,7 @@ Partial Public Class EvaluatorRange
             outstring = outstring.PadRight(58).PadRight(60, "*")
             txtStream.WriteLine(outstring)
 
-            If rowTag.ExistingMonitorSpanData.SpanScaleCode <> SpanScaleCodeType._NONE Then
+            If rowTag.ExistingMonitorSpanData.SpanScaleCode <> XmlQACert.SpanScaleCodeType._NONE Then
                 outstring = "".PadLeft(2, "*") & String.Format(" Scale:  {0}", rowTag.ExistingMonitorSpanData.SpanScaleCode.ToString)
                 outstring = outstring.PadRight(58).PadRight(60, "*")
                 txtStream.WriteLine(outstring)
@@ -750,7 +750,7 @@ Partial Public Class EvaluatorRange
                 outstring = "".PadLeft(2, "*") & String.Format(" Scale transition:  {0}", rowTag.RangeLevelCountData.ScaleTransition.GetValueOrDefault())
                 outstring = outstring.PadRight(58).PadRight(60, "*")
                 txtStream.WriteLine(outstring)
-                IsHighScaleNullable = rowTag.ExistingMonitorSpanData.SpanScaleCode = Lantarel.Breeze.XmlMonPlan.SpanScaleCodeType.LOW
+                IsHighScaleNullable = rowTag.ExistingMonitorSpanData.SpanScaleCode = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.LOW
             End If
 
             outstring = "".PadLeft(2, "*").PadRight(58)
@@ -988,11 +988,11 @@ Partial Public Class EvaluatorRange
             cpshapeTitleDetails.TranslatePad(New SizeF(0, cptextTitle.LineHeight))
             cpshapeTitleDetails.Texts.Add(cptextTitle)
 
-            If Not rowTag.ExistingMonitorSpanData.SpanScaleCode = XmlMonPlan.SpanScaleCodeType._NONE Then
+            If Not rowTag.ExistingMonitorSpanData.SpanScaleCode = XmlQACert.SpanScaleCodeType._NONE Then
                 Select Case rowTag.ExistingMonitorSpanData.SpanScaleCode
-                    Case Lantarel.Breeze.XmlMonPlan.SpanScaleCodeType.HIGH
+                    Case Lantarel.Breeze.XmlQACert.SpanScaleCodeType.HIGH
                         strSubLine = "Instrument Scale: High"
-                    Case Lantarel.Breeze.XmlMonPlan.SpanScaleCodeType.LOW
+                    Case Lantarel.Breeze.XmlQACert.SpanScaleCodeType.LOW
                         strSubLine = "Instrument Scale: Low"
                 End Select
 

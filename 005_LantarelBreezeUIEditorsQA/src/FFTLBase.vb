@@ -184,23 +184,23 @@ Public Class FFTLBase
             Dim FFTLUOMCode As FuelFlowToLoadBaselineUnitsOfMeasureCodeType = _
                 CType([Enum].Parse(GetType(FuelFlowToLoadBaselineUnitsOfMeasureCodeType), strFFTLUOMCode), FuelFlowToLoadBaselineUnitsOfMeasureCodeType)
             Select Case FFTLUOMCode
-                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From1To2EE
+                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item1
                     cmbFuelUOM.Items.Add("1")
-                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From1To3EE
+                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item2
                     cmbFuelUOM.Items.Add("2")
-                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From1To4EE
+                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item3
                     cmbFuelUOM.Items.Add("3")
-                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From2To3EE
+                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item4
                     cmbFuelUOM.Items.Add("4")
-                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From2To4EE
+                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item5
                     cmbFuelUOM.Items.Add("5")
-                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From3To4EE
+                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item6
                     cmbFuelUOM.Items.Add("6")
-                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From5To6EE
+                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item7
                     cmbFuelUOM.Items.Add("7")
-                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From6To7EE
+                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item8
                     cmbFuelUOM.Items.Add("8")
-                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From7To8EE
+                Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item9
                     cmbFuelUOM.Items.Add("9")
             End Select
         Next
@@ -212,8 +212,8 @@ Public Class FFTLBase
                 CType([Enum].Parse(GetType(GHRUnitsOfMeasureCodeType), strHeatRateUOMCode), GHRUnitsOfMeasureCodeType)
             ' Only these two heat-rate codes are offered. Items are the enum names themselves and
             ' are matched back by name in cmbHeatRateUOM_Validated.
-            If HRUOMCode = Global.Lantarel.Breeze.XmlQACert.GHRUnitsOfMeasureCodeType.From1To2EE OrElse _
-               HRUOMCode = Global.Lantarel.Breeze.XmlQACert.GHRUnitsOfMeasureCodeType.From1To3EE Then
+            If HRUOMCode = Global.Lantarel.Breeze.XmlQACert.GHRUnitsOfMeasureCodeType.BTUKWH OrElse _
+               HRUOMCode = Global.Lantarel.Breeze.XmlQACert.GHRUnitsOfMeasureCodeType.BTULB Then
                 cmbHeatRateUOM.Items.Add(strHeatRateUOMCode)
             End If
         Next
@@ -265,23 +265,23 @@ Public Class FFTLBase
                 Select Case ffData.FuelFlowToLoadUOMCode
                     Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.None
                         cmbFuelUOM.Text = ""
-                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From1To2EE
+                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item1
                         cmbFuelUOM.Text = "1"
-                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From1To3EE
+                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item2
                         cmbFuelUOM.Text = "2"
-                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From1To4EE
+                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item3
                         cmbFuelUOM.Text = "3"
-                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From2To3EE
+                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item4
                         cmbFuelUOM.Text = "4"
-                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From2To4EE
+                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item5
                         cmbFuelUOM.Text = "5"
-                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From3To4EE
+                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item6
                         cmbFuelUOM.Text = "6"
-                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From5To6EE
+                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item7
                         cmbFuelUOM.Text = "7"
-                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From6To7EE
+                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item8
                         cmbFuelUOM.Text = "8"
-                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From7To8EE
+                    Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item9
                         cmbFuelUOM.Text = "9"
                 End Select
                 If ffData.GHRUnitsOfMeasureCode <> GHRUnitsOfMeasureCodeType.None Then
@@ -393,23 +393,23 @@ Public Class FFTLBase
                     Integer.TryParse(cmbFuelUOM.Text, iUOM)
                     Select Case iUOM
                         Case 1
-                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From1To2EE
+                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item1
                         Case 2
-                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From1To3EE
+                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item2
                         Case 3
-                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From1To4EE
+                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item3
                         Case 4
-                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From2To3EE
+                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item4
                         Case 5
-                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From2To4EE
+                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item5
                         Case 6
-                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From3To4EE
+                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item6
                         Case 7
-                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From5To6EE
+                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item7
                         Case 8
-                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From6To7EE
+                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item8
                         Case 9
-                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.From7To8EE
+                            UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item9
                     End Select
                 Else
                     UOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.None

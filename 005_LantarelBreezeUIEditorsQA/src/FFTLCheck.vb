@@ -148,7 +148,7 @@ Public Class FFTLCheck
             Select Case trtReasonCode
                 ' Only these three reasons are offered in the list. Any other reason code already
                 ' stored on a record is still displayed as text.
-                Case TestReasonCodeType.Miscellaneous, TestReasonCodeType.Quality_Assurance, TestReasonCodeType.Quality_Assurance_Out_of_Control
+                Case TestReasonCodeType.DIAG, TestReasonCodeType.Quality_Assurance, TestReasonCodeType.RECERT
                     'Do nothing, these are the reason codes that are valid
 
                 Case Else
@@ -164,8 +164,8 @@ Public Class FFTLCheck
                 Case TestSummaryTestResultCodeType.Passed, _
                     TestSummaryTestResultCodeType.Failed, _
                     TestSummaryTestResultCodeType.Aborted, _
-                    TestSummaryTestResultCodeType.Invalid, _
-                    TestSummaryTestResultCodeType.Unresolved_Penalty
+                    TestSummaryTestResultCodeType.INC, _
+                    TestSummaryTestResultCodeType.IGNORED
                     'These are the valid codes for this test, do nothing
                 Case Else
                     Continue For

@@ -253,7 +253,6 @@ Partial Public Class LinearityCheck
 #End Region
 
 #Region " Events "
-    Public Event DataEdited As IQATestDataView.DataEditedEventHandler Implements Lantarel.Breeze.UI.Editors.QA.IQATestDataView.DataEdited
 #End Region
 
 #End Region

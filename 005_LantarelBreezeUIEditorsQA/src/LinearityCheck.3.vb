@@ -1,4 +1,5 @@
 Imports Lantarel.Breeze.QACertMain
+Imports Lantarel.Breeze.DataImport
 Imports Lantarel.Breeze.General
 Imports Lantarel.Breeze.XmlQACert
 Imports Lantarel.Breeze.XmlMonPlan
@@ -138,7 +139,7 @@ Partial Public Class LinearityCheck
             End If
             ' Only IndicatorType.Yes checks the box; every other value leaves it unchecked. The
             ' APS boxes follow the same rule.
-            If mtsdTestData.GracePeriodIndicator = IndicatorType.Yes Then
+            If mtsdTestData.GracePeriodIndicator = XmlQACert.IndicatorType.Yes Then
                 chkGracePeriod.Checked = True
             Else
                 chkGracePeriod.Checked = False
@@ -154,7 +155,7 @@ Partial Public Class LinearityCheck
                 ' This is the stored PercentError from the summary. The recomputed value goes to
                 ' txtLowLE in DisplayErrorValues.
                 txtLowError.Text = sdSumData.PercentError
-                If sdSumData.APSIndicator = IndicatorType.Yes Then
+                If sdSumData.APSIndicator = XmlQACert.IndicatorType.Yes Then
                     chkLowAPS.Checked = True
                 Else
                     chkLowAPS.Checked = False
@@ -228,7 +229,7 @@ Partial Public Class LinearityCheck
 
             If (sdSumData IsNot Nothing) Then
                 txtMidError.Text = sdSumData.PercentError
-                If sdSumData.APSIndicator = IndicatorType.Yes Then
+                If sdSumData.APSIndicator = XmlQACert.IndicatorType.Yes Then
                     chkMidAPS.Checked = True
                 Else
                     chkMidAPS.Checked = False
@@ -298,7 +299,7 @@ Partial Public Class LinearityCheck
             sdSumData = mtsdTestData.GetLinearityGasSummary_(Lantarel.Breeze.XmlQACert.GasLevelCodeType.High)
             If (sdSumData IsNot Nothing) Then
                 txtHighError.Text = sdSumData.PercentError
-                If sdSumData.APSIndicator = IndicatorType.Yes Then
+                If sdSumData.APSIndicator = XmlQACert.IndicatorType.Yes Then
                     chkHighAPS.Checked = True
                 Else
                     chkHighAPS.Checked = False

@@ -155,7 +155,7 @@ Partial Public Class LinearityCheck
 
             Dim ldecValue As Decimal = Decimal.MinValue
             Dim lblnModified As Boolean = False
-            Dim lgascode As XmlQACert.GasLevelCodeType = XmlQACert.GasLevelCodeType.Zero
+            Dim lgascode As XmlQACert.GasLevelCodeType = XmlQACert.GasLevelCodeType.LOW
             Dim lintlevelindex As Integer = -1
             Dim lblnIsReference As Boolean = False
             Dim ltxt As TextBox = Nothing
@@ -167,18 +167,18 @@ Partial Public Class LinearityCheck
                 'shouldn't happen
                 Exit Sub
             End If
-            ' Low boxes map to GasLevelCodeType.Zero, and suffixes 1 to 3 become injection indexes
+            ' Low boxes map to GasLevelCodeType.LOW, and suffixes 1 to 3 become injection indexes
             ' 0 to 2. So txtMidMeasured3 writes the MeasuredValue_ of the third Mid injection.
             If sender Is Me.txtLowReference1 Then
-                lgascode = GasLevelCodeType.Zero
+                lgascode = GasLevelCodeType.LOW
                 lintlevelindex = 0
                 lblnIsReference = True
             ElseIf sender Is Me.txtLowReference2 Then
-                lgascode = GasLevelCodeType.Zero
+                lgascode = GasLevelCodeType.LOW
                 lintlevelindex = 1
                 lblnIsReference = True
             ElseIf sender Is Me.txtLowReference3 Then
-                lgascode = GasLevelCodeType.Zero
+                lgascode = GasLevelCodeType.LOW
                 lintlevelindex = 2
                 lblnIsReference = True
 
@@ -210,15 +210,15 @@ Partial Public Class LinearityCheck
 
                 'MEASURED
             ElseIf sender Is Me.txtLowMeasured1 Then
-                lgascode = GasLevelCodeType.Zero
+                lgascode = GasLevelCodeType.LOW
                 lintlevelindex = 0
                 lblnIsReference = False
             ElseIf sender Is Me.txtLowMeasured2 Then
-                lgascode = GasLevelCodeType.Zero
+                lgascode = GasLevelCodeType.LOW
                 lintlevelindex = 1
                 lblnIsReference = False
             ElseIf sender Is Me.txtLowMeasured3 Then
-                lgascode = GasLevelCodeType.Zero
+                lgascode = GasLevelCodeType.LOW
                 lintlevelindex = 2
                 lblnIsReference = False
 
@@ -380,7 +380,7 @@ Partial Public Class LinearityCheck
 
             Dim ldate As Date = Nothing
             Dim lblnModified As Boolean = False
-            Dim lgascode As XmlQACert.GasLevelCodeType = XmlQACert.GasLevelCodeType.Zero
+            Dim lgascode As XmlQACert.GasLevelCodeType = XmlQACert.GasLevelCodeType.LOW
             Dim lintlevelindex As Integer = -1
             Dim ltxt As TextBox = Nothing
 
@@ -392,13 +392,13 @@ Partial Public Class LinearityCheck
                 Exit Sub
             End If
             If sender Is Me.txtLowTime1 Then
-                lgascode = GasLevelCodeType.Zero
+                lgascode = GasLevelCodeType.LOW
                 lintlevelindex = 0
             ElseIf sender Is Me.txtLowTime2 Then
-                lgascode = GasLevelCodeType.Zero
+                lgascode = GasLevelCodeType.LOW
                 lintlevelindex = 1
             ElseIf sender Is Me.txtLowTime3 Then
-                lgascode = GasLevelCodeType.Zero
+                lgascode = GasLevelCodeType.LOW
                 lintlevelindex = 2
 
             ElseIf sender Is Me.txtMidTime1 Then

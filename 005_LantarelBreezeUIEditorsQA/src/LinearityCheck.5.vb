@@ -4,7 +4,7 @@ Imports Lantarel.Breeze.XmlMonPlan
 Imports Lantarel.Breeze.General
 Imports Lantarel.Common.General
 
-Imports Lantarel.Breeze.UI.Editors.QA.LinearityFunctions
+Imports Lantarel.Breeze.DataImport.LinearityFunctions
 
 Namespace Lantarel.Breeze.UI.Editors.QA
 Partial Public Class LinearityCheck
@@ -211,6 +211,8 @@ Partial Public Class LinearityCheck
 
     End Class
 
+    Public Delegate Sub LinearityElementNavigationChangedEventHandler(ByVal sender As Object, ByVal e As LinearityElementNavigationArgs)
+
     Private Class TimeTextBox
         Inherits TextBox
         Public Format As String
@@ -334,7 +336,7 @@ Partial Public Class LinearityCheck
                     ' NH3 to whole numbers, CO2 and O2 to one decimal. For example, 2.46 becomes
                     ' "2" or "2.5".
                     If fe.PassesAPS AndAlso Not fe.PassesLE Then
-                        liData.APSIndicator = IndicatorType.FlowLessThanMinimum 'A
+                        liData.APSIndicator = XmlQACert.IndicatorType.Item1 'A
                         Select Case mmcsComponent.ComponentTypeCode
                             Case ComponentTypeCodeType.SO2, ComponentTypeCodeType.NH3
                                 liData.PercentError = String.Format("{0:F0}", fe.ReportedError.Value)
@@ -344,9 +346,9 @@ Partial Public Class LinearityCheck
                                 liData.PercentError_ = fe.ReportedError
                         End Select
                     ElseIf liData.PercentError_.HasValue Then
-                        liData.APSIndicator = IndicatorType.NoRecord 'N
+                        liData.APSIndicator = XmlQACert.IndicatorType.Item0 'N
                     Else
-                        liData.APSIndicator = IndicatorType.Normal ' Nothing
+                        liData.APSIndicator = XmlQACert.IndicatorType.Blank ' Nothing
                     End If
 
                 End If

@@ -439,7 +439,7 @@ Partial Public Class RATA
                                 If mmsdSystem.SystemTypeCode = SystemTypeCodeType.HI Then
                                     If Not mtsdTestData.TestQualificationData Is Nothing Then
                                         For Each rdtCert As TestQualificationData In mtsdTestData.TestQualificationData
-                                            blnRunsAssociatedWithAHour = (blnRunsAssociatedWithAHour OrElse (rdtCert.TestClaimCode = TestClaimCodeType.FlowToLoad))
+                                            blnRunsAssociatedWithAHour = (blnRunsAssociatedWithAHour OrElse (rdtCert.TestClaimCode = TestClaimCodeType.NLE))
                                         Next
                                     End If
                                 End If

@@ -273,7 +273,7 @@ Partial Public Class RATA
                                 ' A single RAC claim among the qualifications is enough to set the
                                 ' flag.
                                 For Each qualSource As TestQualificationData In mtsdTestData.TestQualificationData
-                                    blnOSLoad = blnOSLoad OrElse (qualSource.TestClaimCode = TestClaimCodeType.RAC)
+                                    blnOSLoad = blnOSLoad OrElse (qualSource.TestClaimCode = TestClaimCodeType.ORE)
                                 Next
                             End If
 

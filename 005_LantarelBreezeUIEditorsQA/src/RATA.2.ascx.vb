@@ -320,7 +320,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                         blnPerfAuditWorkAround = False
                         If mmsdSystem IsNot Nothing AndAlso mmsdSystem.SystemTypeCode = XmlMonPlan.SystemTypeCodeType.PM AndAlso mtsdTestData.TestQualificationData IsNot Nothing Then
                             For Each curTestQual As Lantarel.Breeze.XmlQACert.TestQualificationData In mtsdTestData.TestQualificationData
-                                blnPerfAuditWorkAround = blnPerfAuditWorkAround OrElse curTestQual.TestClaimCode = TestClaimCodeType.PF
+                                blnPerfAuditWorkAround = blnPerfAuditWorkAround OrElse curTestQual.TestClaimCode = TestClaimCodeType.NLE
                             Next
                         End If
 

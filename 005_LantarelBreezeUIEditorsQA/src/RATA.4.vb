@@ -274,11 +274,11 @@ Partial Public Class RATA
                 ' The CO2/O2 reference and stack diameter/area are editable only for these
                 ' reference methods, and only when the control is not read-only. Any other code
                 ' locks them regardless of mblnReadOnly. This list is kept apart from the one in
-                ' DisplayRATARunData, which also takes _2H6, so a change to one does not reach the
+                ' DisplayRATARunData, which also takes M2H, so a change to one does not reach the
                 ' other.
-                Case RefMethodCodeType._2A6, RefMethodCodeType._3A6, RefMethodCodeType._3B6 _
-                        , RefMethodCodeType._4A6, RefMethodCodeType._2G6 _
-                        , RefMethodCodeType._Item13, RefMethodCodeType.ItemA6
+                Case RefMethodCodeType.Item2F, RefMethodCodeType.Item2G, RefMethodCodeType.Item2FH _
+                        , RefMethodCodeType.Item2GH, RefMethodCodeType.Item2FJ _
+                        , RefMethodCodeType.Item2GJ, RefMethodCodeType.Item2J
                     cmbLoadCO2O2Ref.Enabled = Not mblnReadOnly
                     txtLoadStackDiam.ReadOnly = mblnReadOnly
                     txtLoadStackArea.ReadOnly = mblnReadOnly
@@ -395,9 +395,9 @@ Partial Public Class RATA
                         ' without nested flow and traverse rows.
                         If summary.RATARunData Is rataData Then
                             Select Case summary.ReferenceMethodCode
-                                Case RefMethodCodeType._2A6, RefMethodCodeType._3A6, RefMethodCodeType._3B6 _
-                                        , RefMethodCodeType._4A6, RefMethodCodeType._2G6, RefMethodCodeType._2H6 _
-                                        , RefMethodCodeType.ItemA6, RefMethodCodeType._Item13
+                                Case RefMethodCodeType.Item2F, RefMethodCodeType.Item2G, RefMethodCodeType.Item2FH _
+                                        , RefMethodCodeType.Item2GH, RefMethodCodeType.Item2FJ, RefMethodCodeType.M2H _
+                                        , RefMethodCodeType.Item2J, RefMethodCodeType.Item2GJ
                                     blnHasCO2O2 = True
                             End Select
                         End If

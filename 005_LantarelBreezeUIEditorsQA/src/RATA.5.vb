@@ -390,7 +390,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 blnCellDNE = True
             Else
                 ' Only the True indicator ticks the box. Any other indicator value shows unticked.
-                If travdata.PointUsedIndicator = IndicatorType.True Then
+                If travdata.PointUsedIndicator = XmlQACert.IndicatorType.True Then
                     dr.Cells(colindex).Value = True
                 Else
                     dr.Cells(colindex).Value = False
@@ -612,8 +612,8 @@ Namespace Lantarel.Breeze.UI.Editors.QA
             ' five text boxes are cleared. Their ReadOnly flags are not changed in this branch, so
             ' they keep the state left by the previous call.
             If qualification Is Nothing Then
-                cmbClaim.Text = TestClaimCodeType.RATA.ToString
-                errErrorProvider.SetError(cmbClaim, InfoProviderText(TestClaimCodeType.RATA))
+                cmbClaim.Text = TestClaimCodeType.SLC.ToString
+                errErrorProvider.SetError(cmbClaim, InfoProviderText(TestClaimCodeType.SLC))
                 txtBeginHistoryDate.Text = ""
                 txtEndHistoryDate.Text = ""
                 txtHighPercent.Text = ""
@@ -631,7 +631,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 txtLowPercent.Text = qualification.LowLoadPercentage
                 ' Any claim other than RATA locks the history dates and load percentages even when
                 ' the control is editable. Only a RATA claim lets mblnReadOnly decide.
-                If (qualification.TestClaimCode <> TestClaimCodeType.RATA) Then
+                If (qualification.TestClaimCode <> TestClaimCodeType.SLC) Then
                     txtBeginHistoryDate.ReadOnly = True
                     txtEndHistoryDate.ReadOnly = True
                     txtHighPercent.ReadOnly = True

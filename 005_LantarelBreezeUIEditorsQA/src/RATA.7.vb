@@ -153,26 +153,26 @@ Partial Public Class RATA
                 If mctCertMethod.HasValue AndAlso mmsdSystem IsNot Nothing Then
                     Select Case mmsdSystem.SystemTypeCode
                         Case SystemTypeCodeType.GAS
-                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.GasPollutant
+                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.SO2
                         ' VB Case blocks do not fall through. HG, HCL and HF, and any type not
                         ' listed, leave dprTempDP Nothing, so no system or WAF check runs for
                         ' them.
                         Case SystemTypeCodeType.HG, SystemTypeCodeType.HCL, SystemTypeCodeType.HF
                         Case SystemTypeCodeType.O2, SystemTypeCodeType.CO2
 
-                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.Diluent
+                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.CO2_O2
                         Case SystemTypeCodeType.FLOW
-                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.FlowSystem
+                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.Flow
                         Case SystemTypeCodeType.NOXR
                             'The default refcode doesn't matter here as long as it is valid for the noxr system type
-                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.NOxRate
+                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.NOx
                         Case SystemTypeCodeType.SO2AndNOX
-                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.GasPollutant
+                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.SO2
                         Case SystemTypeCodeType.MS
                             'The default refcode doesn't matter here as long as it is valid for the ms system type
-                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.ModularSystemGasPolllutant
+                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.SO2
                         Case SystemTypeCodeType.OP
-                            dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.OppacitySystem
+                            dprTempDP = Nothing
                     End Select
                 End If
                 If dprTempDP.HasValue Then
@@ -260,14 +260,14 @@ Partial Public Class RATA
                     Select Case mctCertMethod
                         ' These methods keep the stack and WAF values. Whether they can be edited
                         ' follows mblnReadOnly.
-                        Case RefMethodCodeType.P5, RefMethodCodeType.P11, RefMethodCodeType.D2F, RefMethodCodeType.D5
+                        Case RefMethodCodeType.Item2FH, RefMethodCodeType.Item2GH, RefMethodCodeType.Item2FJ, RefMethodCodeType.Item2GJ
 
                             cmbLoadCO2O2Ref.Enabled = Not (mblnReadOnly)
                             txtLoadStackDiam.ReadOnly = mblnReadOnly
                             txtLoadStackArea.ReadOnly = mblnReadOnly
                         ' D2G and D2N keep the stack values but clear both WAF values in the box
                         ' and the model.
-                        Case RefMethodCodeType.D2G, RefMethodCodeType.D2N
+                        Case RefMethodCodeType.Item2F, RefMethodCodeType.Item2G
                             cmbLoadCO2O2Ref.Enabled = Not (mblnReadOnly)
                             txtLoadStackDiam.ReadOnly = mblnReadOnly
                             txtLoadStackArea.ReadOnly = mblnReadOnly
@@ -375,7 +375,7 @@ Partial Public Class RATA
 
                             txtLoadDefaultWAF.Text = strDefaultWAF
                             rsdData.DefaultWAF = strDefaultWAF
-                        Case RefMethodCodeType.D3
+                        Case RefMethodCodeType.Item2J
 
                             cmbLoadCO2O2Ref.Enabled = Not (mblnReadOnly)
                             txtLoadStackDiam.ReadOnly = mblnReadOnly

@@ -85,7 +85,7 @@ Partial Public Class RATA
                     ' claim clears them in both the text boxes and the data, and locks them
                     ' whatever mblnReadOnly is. Switching back to LoadException unlocks the fields
                     ' but does not bring the cleared values back.
-                    If tccNew <> TestClaimCodeType.LoadException Then
+                    If tccNew <> TestClaimCodeType.SLC Then
                         'Disable the fields that aren't used in this test qualification type
                         txtBeginHistoryDate.ReadOnly = True
                         txtBeginHistoryDate.Text = ""
@@ -361,7 +361,7 @@ Partial Public Class RATA
                         If mmsdSystem.SystemTypeCode = SystemTypeCodeType.Flow AndAlso Not mtsdTestData.TestQualificationData Is Nothing Then
                             'Check to see if this is a load exception test
                             For Each qual As TestQualificationData In mtsdTestData.TestQualificationData
-                                LoadException = LoadException OrElse (qual.TestClaimCode = TestClaimCodeType.LoadException)
+                                LoadException = LoadException OrElse (qual.TestClaimCode = TestClaimCodeType.SLC)
                             Next
                         End If
                         ' The order runs from summary, to reference method data, to test summary.

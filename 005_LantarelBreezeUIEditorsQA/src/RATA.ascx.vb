@@ -459,30 +459,30 @@ Partial Public Class RATA
         ' With no system loaded, the reference method list is left empty.
         If mmsdSystem Is Nothing Then Exit Sub
 
-        ' This O2 default is overwritten in every listed case. The Case Else path returns before
+        ' This CO2/O2 default is overwritten in every listed case. The Case Else path returns before
         ' it is read.
-        Dim sysTypeMain As QACertMain.DataPrep_RATA.SystemTypeCodeEnum = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.O2
+        Dim sysTypeMain As QACertMain.DataPrep_RATA.SystemTypeCodeEnum = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.CO2_O2
 
         Select Case mmsdSystem.SystemTypeCode
             Case SystemTypeCodeType.O2
-                sysTypeMain = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.O2
+                sysTypeMain = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.CO2_O2
 
             Case SystemTypeCodeType.CO2
-                sysTypeMain = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.CO2
+                sysTypeMain = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.CO2_O2
 
-            ' NA and SO2 share the Gas list of reference methods.
+            ' NA and SO2 share the gas (SO2) list of reference methods.
             Case SystemTypeCodeType.NA, SystemTypeCodeType.SO2
-                sysTypeMain = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.Gas
+                sysTypeMain = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.SO2
 
             Case SystemTypeCodeType.H2O
-                sysTypeMain = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.H2O
+                sysTypeMain = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.H2O_H2OM
 
             Case SystemTypeCodeType.FLOW
                 sysTypeMain = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.FLOW
 
-            ' HG and HCL share the HG list of reference methods.
+            ' HG and HCL use the gas (SO2) list of reference methods.
             Case SystemTypeCodeType.HG, SystemTypeCodeType.HCL
-                sysTypeMain = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.HG
+                sysTypeMain = QACertMain.DataPrep_RATA.SystemTypeCodeEnum.SO2
 
             ' An unmapped system type gets every nonzero reference method, and the early Return
             ' skips the per-system filter below.
@@ -502,7 +502,7 @@ Partial Public Class RATA
             If QACertMain.DataPrep_RATA.IsRefCodeForSystem(enumVal, sysTypeMain) Then
                 ' include item
                 If sysTypeMain <> QACertMain.DataPrep_RATA.SystemTypeCodeEnum.FLOW OrElse Not QACertMain.DataPrep_RATA.IsWAFRefCode(enumVal) OrElse _
-                               enumVal = RefMethodCodeType.Item150 Then
+                               enumVal = RefMethodCodeType.M2H Then
                     Me.cmbLoadRefMethod.Items.Add(QACertMain.QACertMainCommon.UserFriendlyEnumText(enumVal))
                 End If
             End If

@@ -73,9 +73,9 @@ Public Class RangeEvaluation
 
             IntervalCounts = rangecount.DetailedIntervalCounts
 
-            LowRangeToolTip = String.Format("{0} hours", rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.LowRange))
-            MidRangeToolTip = String.Format("{0} hours", rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.MidRange))
-            HighRangeToolTip = String.Format("{0} hours", rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.HighRange))
+            LowRangeToolTip = String.Format("{0} hours", rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Low))
+            MidRangeToolTip = String.Format("{0} hours", rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Mid))
+            HighRangeToolTip = String.Format("{0} hours", rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.High))
 
             OverRangeCount = String.Format("{0} Hour(s) over instrument range", rangecount.AboveUpperBoundaryCount)
             ' With no MPC the text is left empty, and the setter then collapses that row. isFlow
@@ -99,9 +99,9 @@ Public Class RangeEvaluation
             Marked2xCount = String.Format("{0} Hour(s) marked with 200% replacement", rangecount.Substituted2XCount)
             InvalidCount = String.Format("{0} Invalid hour(s)", rangecount.InvalidDataCount)
 
-            Dim validDataCount As Integer = rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.LowRange) + _
-                                            rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.MidRange) + _
-                                            rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.HighRange)
+            Dim validDataCount As Integer = rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Low) + _
+                                            rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Mid) + _
+                                            rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.High)
             ' These are the axis values under the 20% and 80% lines. For example, an UpperBound of
             ' 500 gives "100.0" and "400.0".
             TwentyPercentValue = String.Format("{0:F1}", 0.2 * Convert.ToDouble(rangecount.UpperBound))
@@ -111,9 +111,9 @@ Public Class RangeEvaluation
             ' 10.0%, while 1, 1 and 1 give 33.3% each. If no band has any hours, placeholders are
             ' shown so there is no division by zero.
             If validDataCount > 0 Then
-                LowRangePercentage = String.Format("{0:F1}%", Math.Round(CDbl(100 * rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.LowRange)) / validDataCount, 1))
-                MidRangePercentage = String.Format("{0:F1}%", Math.Round(CDbl(100 * rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.MidRange)) / validDataCount, 1))
-                HighRangePercentage = String.Format("{0:F1}%", Math.Round(CDbl(100 * rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.HighRange)) / validDataCount, 1))
+                LowRangePercentage = String.Format("{0:F1}%", Math.Round(CDbl(100 * rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Low)) / validDataCount, 1))
+                MidRangePercentage = String.Format("{0:F1}%", Math.Round(CDbl(100 * rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Mid)) / validDataCount, 1))
+                HighRangePercentage = String.Format("{0:F1}%", Math.Round(CDbl(100 * rangecount.RangeCount(QACertMain.MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.High)) / validDataCount, 1))
             Else
                 LowRangePercentage = "---"
                 MidRangePercentage = "---"

@@ -185,8 +185,8 @@ Public Class SFTLCheck
         ' order. Only CG and AA are offered as reasons.
         For Each strReason As String In System.Enum.GetNames(GetType(TestReasonCodeType))
             Dim trctReason As TestReasonCodeType = CType(System.Enum.Parse(GetType(TestReasonCodeType), strReason), TestReasonCodeType)
-            If (trctReason = TestReasonCodeType.CG OrElse _
-                trctReason = TestReasonCodeType.AA) Then
+            If (trctReason = TestReasonCodeType.DIAG OrElse _
+                trctReason = TestReasonCodeType.QA) Then
                 'just add annual and change of analyzer test reasons
                 Me.cmbTestReason.Items.Add(strReason)
             End If
@@ -200,7 +200,7 @@ Public Class SFTLCheck
             If (tstrcReason = TestSummaryTestResultCodeType.ABORTED OrElse _
                 tstrcReason = TestSummaryTestResultCodeType.FAILED OrElse _
                 tstrcReason = TestSummaryTestResultCodeType.PASSED OrElse _
-                tstrcReason = TestSummaryTestResultCodeType.PARTIAL) Then
+                tstrcReason = TestSummaryTestResultCodeType.INC) Then
                 'add aborted failed passed and partial
                 Me.cmbTestResult.Items.Add(strReason)
             End If

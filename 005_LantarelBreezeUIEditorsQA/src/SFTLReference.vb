@@ -287,9 +287,9 @@ Public Class SFTLReference
                         chkMSSeperate.Enabled = False
                         ' Checked and Unchecked below leave Enabled as it already is.
                         chkMSSeperate.CheckState = CheckState.Indeterminate
-                    Case IndicatorType.Yes
+                    Case XmlQACert.IndicatorType.Yes
                         chkMSSeperate.CheckState = CheckState.Checked
-                    Case IndicatorType.No
+                    Case XmlQACert.IndicatorType.No
                         chkMSSeperate.CheckState = CheckState.Unchecked
                 End Select
             Else
@@ -340,12 +340,12 @@ Public Class SFTLReference
             If ifltrReferenceData IsNot Nothing Then
                 ' 0 is the "no value" indicator, matching the Indeterminate state shown by
                 ' DisplayTestData.
-                Dim inSeperate As IndicatorType = 0
+                Dim inSeperate As XmlQACert.IndicatorType = 0
                 Select Case chkMSSeperate.CheckState
                     Case CheckState.Checked
-                        inSeperate = IndicatorType.Yes
+                        inSeperate = XmlQACert.IndicatorType.Yes
                     Case CheckState.Unchecked
-                        inSeperate = IndicatorType.No
+                        inSeperate = XmlQACert.IndicatorType.No
                     Case CheckState.Indeterminate
                         inSeperate = 0
                 End Select

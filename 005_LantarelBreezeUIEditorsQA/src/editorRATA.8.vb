@@ -224,7 +224,7 @@ Partial Public Class EditorRATA
 
         Dim dictEDRUnitToCEDARUnit As New Dictionary(Of String, Integer)
         If (loadUnitNumbers = True) Then
-            Dim listUnitPIDs As Integer() = bgwaSavePOCInfoArgs.DIWrapper.GetListOfTypeXPIDs(ParameterTypeEnum.TypeUnit)
+            Dim listUnitPIDs As Integer() = bgwaSavePOCInfoArgs.DIWrapper.GetListOfTypeXPIDs(ParameterTypeEnum.Unit)
             For ndx As Integer = 0 To listUnitPIDs.Length - 1
                 Dim intPID As Integer = listUnitPIDs(ndx)
                 Dim strORIS As String = bgwaSavePOCInfoArgs.DIWrapper.Utils_GetORISCodeForCedarUnit(intPID)
@@ -415,7 +415,7 @@ Partial Public Class EditorRATA
         Dim dtmLastDateOfRetrieval As DateTime = CalendarRoutines.GetLastDateTimeInQuarter(bgwaLoadArgs.DateInRetrieveQuarter)
 
         'Get a list of CEDARS units for our facility
-        Dim arrintUnitPIDs As Integer() = bgwaLoadArgs.DIWrapper.GetListOfTypeXPIDs(ParameterTypeEnum.TypeUnit)
+        Dim arrintUnitPIDs As Integer() = bgwaLoadArgs.DIWrapper.GetListOfTypeXPIDs(ParameterTypeEnum.Unit)
         ' Only units with this plant's ORIS code that are also in the monitoring plan are queried.
         Dim listCEDARUnitIDs2 As New List(Of Integer)
         For Each intPID As Integer In arrintUnitPIDs
@@ -481,7 +481,7 @@ Partial Public Class EditorRATA
                                 If (pidMinuteLoadPID IsNot Nothing) Then
                                     ' The PID is rebuilt from the source PID's ORIS code, unit,
                                     ' component and parameter code, with 2 as the third part.
-                                    pidMinuteLoadPID = PIDFunctions.AssemblePID(PIDFunctions.GetPIDPart(pidMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.OrisCode), PIDFunctions.GetPIDPart(pidMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.UnitID), 2, PIDFunctions.GetPIDPart(pidMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.ComponentID), PIDFunctions.GetPIDPart(pidMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.ParameterCode))
+                                    pidMinuteLoadPID = PIDFunctions.AssemblePID(PIDFunctions.GetPIDPart(pidMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.PIDPart_Unit), PIDFunctions.GetPIDPart(pidMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.PIDPart_ParamGroup), 2, PIDFunctions.GetPIDPart(pidMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.PIDPart_Regs), PIDFunctions.GetPIDPart(pidMinuteLoadPID.Value, PIDFunctions.PIDPartEnum.PIDPart_GroupItem))
                                     'See if this PID is really a part of our database
                                     If (bgwaLoadArgs.DIWrapper.Param_DoesExist(pidMinuteLoadPID.Value) = False) Then
                                         MessageRaising.RaiseMessage(SeverityLevel.ProcessStop, "BUIQA-0156", "One minute load PID {0} not fournd in DI, unable to evaluation run load data.", New String() {PIDFunctions.PIDToStr(pidMinuteLoadPID.Value)})

@@ -95,6 +95,12 @@ Namespace Lantarel.Common.General
         Informational = InfoOnly
         ManualOverride = Warning
         Warnings = Warning
+        _ERROR = [Error]
+        _FATAL = Serious
+        Error1 = [Error]
+        ErrorNonFatal = [Error]
+        CriticalProcessingError = Serious
+        UserError = [Error]
     End Enum
 
 End Namespace

@@ -110,6 +110,10 @@ Namespace Lantarel.Common.General
             QACert = Breeze
             PADEPEDRUtility = CommonFiles
             Cedar_7_5 = Cedar5
+            CEMSBreeze = Breeze
+            CommonCode = CommonFiles
+            CetilWrapper = Cedar
+            EmissionsReportingFramework = Breeze
         End Enum
 
 #End Region

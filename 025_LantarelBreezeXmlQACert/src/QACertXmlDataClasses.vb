@@ -1023,6 +1023,21 @@ Namespace Lantarel.Breeze.XmlQACert
         NullValue = Blank
         NoCodeApplies = Blank
         _UNDEFINED = Blank
+        MCF_MWh = Item1
+        scf_kw = Item4
+        lb_mmBtu = Item7
+        gal_MWh = Item3
+        lb_1000lb = Item5
+        Mmv_1000 = Item6
+        MMBtuPerHr_MWh = Item1
+        MMBtuPerHr_Klb = Item4
+        MMBtuPerHr_Btu = Item7
+        lbPerHr_MWh = Item2
+        lbPerHr_klb = Item5
+        lbPerHr_Btu = Item8
+        klbPerHr_MWh = Item3
+        klbPerHr_Klb = Item6
+        klbPerHr_Btu = Item9
     End Enum
 
     '''<summary>

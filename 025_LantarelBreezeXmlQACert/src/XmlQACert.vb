@@ -501,6 +501,17 @@ Namespace Lantarel.Breeze.XmlQACert
         LBAF = OTHER
         BiasTest = OTHER
         ProtocolGasVerification = OTHER
+        StackFlowToLoadAnalysis = F2LREF
+        FT = F2LREF
+        PREPDATA = F2LCHK
+        FuelFlow2LoadAnalysis = FF2LBAS
+        FuelFlowmeterBaseline = FF2LBAS
+        FuelFlowToLoadRatio = FF2LTST
+        FuelFlow2LoadCommissioningTest = FFACC
+        AA = FFACC
+        ACCTDA = FFACCTT
+        FuelFlowBiasParameters = PEI
+        PeiMatsTest = PEI
     End Enum
     
     '''<remarks/>
@@ -536,6 +547,9 @@ Namespace Lantarel.Breeze.XmlQACert
         NoCodeApplies = Blank
         Unknown = Blank
         Missing = Blank
+        MEE = Blank
+        NewBaseline = Blank
+        C6_RULE_MODIFICATION = Blank
     End Enum
     
     '''<remarks/>
@@ -567,6 +581,7 @@ Namespace Lantarel.Breeze.XmlQACert
         NullValue = Blank
         UNKNOWN = Blank
         _UNDEFINED = Blank
+        FirstOperatingQuarterOnly = Blank
     End Enum
     
     '''<remarks/>
@@ -589,6 +604,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Accepted = RUNUSED
         Rejected = NOTUSED
         None = Blank
+        CompProduction = RUNUSED
     End Enum
     
     '''<remarks/>
@@ -640,6 +656,22 @@ Namespace Lantarel.Breeze.XmlQACert
         Unknown = Blank
         _UNDEFINED = Blank
         __ = Blank
+        C02_CHECK_NA = FEW168H
+        C04_RECALC_FS = EXC168H
+        C07_CHECK_NA_3_RUN = PASSED
+        Pending = INPROG
+        WaitingForAdditionalQualifiedHours = EXC168H
+        NoTestResultAvailable = FEW168H
+        PassWithBaseline = PASSED
+        PerformedAll = PASSED
+        PerformedSomeNotAllPassed = PASSAPS
+        PerformedSomeNotAllCAN = FAILED
+        PerformedNotAllCAN = ABORTED
+        PassedbywaiverofRATACorBAAS = Blank
+        Discontinued = Blank
+        NOLONGERAPPLICABLE = Blank
+        Calibration = Blank
+        Diagnostic = Blank
     End Enum
     
     '''<remarks/>
@@ -755,6 +787,8 @@ Namespace Lantarel.Breeze.XmlQACert
         OzoneSeasonOnlyRATA = OS
         None = Blank
         _0 = Blank
+        Quarterly = Item4QTRS
+        Annual = Item2QTRS
     End Enum
     
     '''<remarks/>
@@ -1049,6 +1083,7 @@ Namespace Lantarel.Breeze.XmlQACert
         NormalLoadExempt = NLE
         OpRangeExempt = ORE
         SINGLELOAD = SLC
+        SINGLELOAD_QUAL = SLC
     End Enum
     
     '''<remarks/>

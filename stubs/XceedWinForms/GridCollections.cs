@@ -228,6 +228,10 @@ namespace Xceed.Grid.Collections
 
         public int IndexOf(Cell cell) => Synced.IndexOf(cell);
 
+        /// <summary>The index of the cell of the column with this field name, or -1.</summary>
+        public int IndexOf(string fieldName) =>
+            Synced.FindIndex(c => string.Equals(c.FieldName, fieldName, StringComparison.OrdinalIgnoreCase));
+
         public IEnumerator<Cell> GetEnumerator() => Synced.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
     }

@@ -1,0 +1,179 @@
+Imports System.IO
+Imports Lantarel.Breeze.OfficialData
+Imports Lantarel.Breeze.QACertMain
+Imports Lantarel.Breeze.XmlQACert
+Imports IndicatorType = Lantarel.Breeze.XmlQACert.IndicatorType
+Imports MonitoringPlan = Lantarel.Breeze.XmlMonPlan.MonitoringPlan
+
+Public Class QACertMainTests
+    Implements IDisposable
+
+    Private ReadOnly mPlant As New QAPlantFixture()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mPlant.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A NOx or SO2 linearity on the 500 ppm span, injected on 8 May: LOW 125 ppm read as 126, MID
+    ''' 275 read as the given value, HIGH 450 read as 451, three times each. The summary holds the
+    ''' means and errors of those readings, as the QA editor fills them.
+    ''' </summary>
+    Private Shared Function Linearity(ByVal number As String, ByVal cid As String, ByVal gas As String, ByVal midRead As Decimal,
+                                      ByVal midError As Decimal, ByVal result As TestSummaryTestResultCodeType) As TestSummaryData
+        Dim tsd As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.LINE, .ComponentID = cid, .SpanScaleCode = SpanScaleCodeType.H,
+                                             .TestNumber = number, .TestReasonCode = TestReasonCodeType.QA, .TestResultCode = result,
+                                             .GracePeriodIndicator = IndicatorType.Item0}
+        Dim levels() As GasLevelCodeType = {GasLevelCodeType.LOW, GasLevelCodeType.MID, GasLevelCodeType.HIGH}
+        Dim refs() As Decimal = {125D, 275D, 450D}, reads() As Decimal = {126D, midRead, 451D}, errs() As Decimal = {0.8D, midError, 0.2D}
+        Dim first As New Date(2024, 5, 8, 10, 0, 0)
+        For i As Integer = 0 To 2
+            Dim lsd As New LinearitySummaryData With {.GasLevelCode = levels(i), .MeanMeasuredValue_ = reads(i), .MeanReferenceValue_ = refs(i),
+                                                      .PercentError_ = errs(i), .APSIndicator = IndicatorType.Item0}
+            For j As Integer = 0 To 2
+                lsd.LinearityInjectionData.Add(New LinearityInjectionData With {.InjectionDateTime_ = first.AddMinutes(15 * (3 * j + i)),
+                                                                                 .MeasuredValue_ = reads(i), .ReferenceValue_ = refs(i)})
+            Next
+            tsd.AddLinearityGasSummary_(lsd)
+            tsd.ProtocolGasData.Add(New ProtocolGasData With {.GasLevelCode = levels(i), .GasTypeCode = gas, .VendorIdentifier = "V1",
+                                                              .CylinderIdentifier = "CC" & i, .ExpirationDate_ = New Date(2026, 12, 31)})
+        Next
+        tsd.BeginDateTime_ = first
+        tsd.EndDateTime_ = first.AddMinutes(15 * 8)
+        Return tsd
+    End Function
+
+    ''' <summary>
+    ''' A method 6C SO2 RATA of system 100 on 7 May: nine 21-minute runs at 150 MW against
+    ''' reference values of 300 to 302 ppm, each reading the given amount low. Its summary,
+    ''' frequency, bias factor and result are worked out as the RATA editor does.
+    ''' </summary>
+    Private Function RATA(ByVal number As String, ByVal cemBelowReference As Decimal) As TestSummaryData
+        Dim tsd As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.RATA, .MonitoringSystemID = "100",
+                                             .TestNumber = number, .TestReasonCode = TestReasonCodeType.QA, .GracePeriodIndicator = IndicatorType.Item0}
+        Dim rsd As New RATASummaryData With {.OperatingLevelCode = OperatingLevelCodeType.H, .ReferenceMethodCode = RefMethodCodeType.Item6C}
+        For run As Integer = 1 To 9
+            Dim start As Date = New Date(2024, 5, 7, 8, 0, 0).AddMinutes(30 * run)
+            Dim reference As Decimal = 300D + run Mod 3
+            rsd.RATARunData.Add(New RATARunData With {.RunNumber = run, .BeginDateTime_ = start, .EndDateTime_ = start.AddMinutes(21),
+                                                      .RATAReferenceValue_ = reference, .CemValue_ = reference - cemBelowReference - (run Mod 2),
+                                                      .GrossUnitLoad_ = 150D, .RunStatusCode = RunStatusCodeType.RUNUSED})
+        Next
+        Dim rd As New RATAData()
+        rd.RATASummaryData.Add(rsd)
+        tsd.Items.Add(rd)
+        For Each level As GasLevelCodeType In {GasLevelCodeType.LOW, GasLevelCodeType.MID, GasLevelCodeType.HIGH}
+            tsd.ProtocolGasData.Add(New ProtocolGasData With {.GasLevelCode = level, .GasTypeCode = "SO2,BALN", .VendorIdentifier = "V1",
+                                                              .CylinderIdentifier = "S" & level.ToString(), .ExpirationDate_ = New Date(2026, 12, 31)})
+        Next
+        tsd.AirEmissionTestingData.Add(New AirEmissionTestingData With {.QIFirstName = "Ann", .QILastName = "Lee", .AETBName = "Stack Testers",
+                                       .AETBPhoneNumber = "555-0100", .AETBEmail = "qi@testers.example", .ExamDate = New Date(2023, 3, 1),
+                                       .ProviderName = "QSTI Board", .ProviderEmail = "board@qsti.example"})
+
+        Dim usp = mPlant.Plan.FindUnitStackPipe_("1")
+        Dim msd = usp.FindMonSystem_("100")
+        DataPrep_RATA.RecalculateRATASummaryData(msd, rsd)
+        DataPrep_RATA.RecalculateRATAData(msd, usp.FindMonitorLoad_(New Date(2024, 5, 7, 12, 0, 0)), rd)
+        DataPrep_RATA.RecalulateTestSummaryForRATA(tsd)
+        Return tsd
+    End Function
+
+    Private Function NewQACert(ByVal tests As List(Of TestSummaryData)) As Main
+        Return New Main(1234, "1", QAPlantFixture.Quarter, Nothing, mPlant.Plan, mPlant.RawData, New DPADictionary, mPlant.History(), tests, Nothing, Nothing)
+    End Function
+
+    <Fact>
+    Public Sub ChecksTheQuartersLinearitiesAndRATAsAndWritesTheQAFile()
+        Dim tests As New List(Of TestSummaryData) From {
+            Linearity("LIN-PASS", "A02", "NO,BALN", 276D, 0.4D, TestSummaryTestResultCodeType.PASSED),
+            Linearity("LIN-FAIL", "A01", "SO2,BALN", 300D, 9.1D, TestSummaryTestResultCodeType.FAILED),
+            RATA("RATA-PASS", 3D), RATA("RATA-FAIL", 60D)}
+        Assert.Equal(TestSummaryTestResultCodeType.PASSED, tests(2).TestResultCode)
+        Assert.Equal(TestSummaryTestResultCodeType.FAILED, tests(3).TestResultCode)
+        Dim qac As Main = NewQACert(tests)
+
+        ' The steps in the order the QA/Cert generator runs them. A failed test is reported to
+        ' the user, but a consistent one does not stop the file.
+        Assert.True(qac.Step_CheckLinearities())
+        Assert.True(qac.Step_CheckSFTLChecks())
+        Assert.True(qac.Step_CheckFFTLChecks())
+        Assert.True(qac.Step_CheckFFTLBaselines())
+        Assert.True(qac.Step_CheckRATAs())
+        Assert.True(qac.Step_CheckSFTLReferences())
+        Assert.True(qac.Step_CheckTestTimes())
+        ' The schema check wants a RATA frequency, which the RATA check wants blank for a failed
+        ' RATA.
+        Assert.False(qac.Step_CheckEnumeratedValues())
+        Assert.Equal("RATAData; RATA-FAIL", Assert.Single(mPlant.Raised("BXQA-0092")).DetailText)
+
+        Dim failedLinearity As MessageEventArgs = Assert.Single(mPlant.Raised("BQAM-0332"))
+        Assert.Contains("Component 'A01'", failedLinearity.BasicText)
+        Assert.Contains("LIN-FAIL", Assert.Single(mPlant.Raised("BQAM-0400")).BasicText)
+        Assert.Contains("System '100'", Assert.Single(mPlant.Raised("BQAM-0528")).BasicText)
+        Assert.Contains("RATA-FAIL", Assert.Single(mPlant.Raised("BQAM-0527")).BasicText)
+        Assert.Empty(mPlant.Raised("BQAM-0331"))
+        Assert.Empty(mPlant.Raised("BQAM-0526"))
+
+        Dim file As String = Path.Combine(mPlant.Root, "1234_1_2024Q2_QA.xml")
+        Assert.True(qac.Step_WriteRecordsToXMLFile(file))
+        Dim text As String = IO.File.ReadAllText(file)
+        Assert.Contains("<TestTypeCode>LINE</TestTypeCode>", text)
+        Assert.Contains("<TestTypeCode>RATA</TestTypeCode>", text)
+        Assert.Contains("<TestResultCode>PASSED</TestResultCode>", text)
+        Assert.Contains("<TestResultCode>FAILED</TestResultCode>", text)
+        Dim reader As New QACertWrapper()
+        Assert.True(reader.ReadFromFile(file))
+        Assert.Equal("1234", reader.RawQACert.ORISCode)
+        Assert.Equal({"LIN-PASS", "LIN-FAIL", "RATA-PASS", "RATA-FAIL"}, reader.RawQACert.TestSummaryData.Select(Function(t) t.TestNumber).ToArray())
+        Dim written As RATAData = DirectCast(reader.RawQACert.TestSummaryData(2).Items(0), RATAData)
+        Assert.Equal(RATAFrequencyCodeType.Item4QTRS, written.RATAFrequencyCode)
+
+        ' The file is not written over.
+        Assert.False(qac.Step_WriteRecordsToXMLFile(file))
+    End Sub
+
+    <Fact>
+    Public Sub ALinearityWhoseInjectionsDoNotBearOutItsResultFailsTheStep()
+        ' MID reads 300 against 275, a 9.1% error, yet the test says it passed.
+        Dim qac As Main = NewQACert(New List(Of TestSummaryData) From {
+            Linearity("LIN-1", "A02", "NO,BALN", 300D, 9.1D, TestSummaryTestResultCodeType.PASSED)})
+
+        Assert.False(qac.Step_CheckLinearities())
+        Assert.Contains("test 'LIN-1' component 'A02' do not match", Assert.Single(mPlant.Raised("BQAM-0016")).BasicText)
+        Assert.Single(mPlant.Raised("BQAM-0331"))
+    End Sub
+
+    <Fact>
+    Public Sub QualificationPercentagesComeFromTheYearsHistory()
+        ' The 2023 history: 100 hours at 0.5 h x 87.6 mmBtu/hr (4380 mmBtu) against a capacity of
+        ' 10 mmBtu/hr over the year (87600): peaking 5%. Pipeline gas gave a quarter of each hour
+        ' at the same rate: gas firing 50%.
+        Dim mpNew As MonitoringPlan = MonitoringPlanEvaluations.GetQualificationEvaluations(mPlant.Plan, 2024, mPlant.HistoryPath)
+
+        Assert.NotNull(mpNew)
+        Dim unit = mpNew.FindUnitStackPipe_("1")
+        Dim rows = unit.MonitoringQualificationData().ToDictionary(Function(q) q.QualificationTypeCode,
+                                                                 Function(q) DirectCast(Assert.Single(q.Items), Lantarel.Breeze.XmlMonPlan.MonitoringQualPercentData))
+        Dim peaking = rows(Lantarel.Breeze.XmlMonPlan.QualTypeCodeType.PK)
+        Assert.Equal("2024", peaking.QualificationYear)
+        Assert.Equal({2021, 2022, 2023}, {peaking.Yr1QualificationDataYear_, peaking.Yr2QualificationDataYear_, peaking.Yr3QualificationDataYear_})
+        Assert.Equal({6D, 8D, 5D}, {peaking.Yr1PercentageValue_.Value, peaking.Yr2PercentageValue_.Value, peaking.Yr3PercentageValue_.Value})
+        Assert.Equal(Lantarel.Breeze.XmlMonPlan.QualDataTypeCodeType.A, peaking.Yr3QualificationDataTypeCode)
+        Assert.Equal(6.3D, Math.Round(peaking.AveragePercentValue_.Value, 1))
+        Assert.Equal(50D, rows(Lantarel.Breeze.XmlMonPlan.QualTypeCodeType.GF).Yr3PercentageValue_.Value)
+    End Sub
+
+    <Fact>
+    Public Sub LoadLevelCountsComeFromTheHistorysOperatingHours()
+        ' Loads of 50, 100 and 150 MW between boundaries of 20 and 200: 50 is low (up to 74),
+        ' 100 mid (up to 128) and 150 high, in 34, 33 and 33 of the 100 hours.
+        Dim loader As New HistoryDataLoader(mPlant.HistoryPath)
+        Assert.True(loader.Folder.ParseFiles())
+        Dim counts = MonitoringPlanEvaluations.GetLoadIntervalCounts(1234, "1", loader, 20D, 200D, New Date(2023, 12, 31, 23, 0, 0), Nothing)
+
+        Assert.NotNull(counts)
+        Assert.Equal({34, 33, 33}, {counts(MonitoringPlanEvaluations.LoadLevelCountSummary.LoadLevelEnum.Low),
+                                    counts(MonitoringPlanEvaluations.LoadLevelCountSummary.LoadLevelEnum.Mid),
+                                    counts(MonitoringPlanEvaluations.LoadLevelCountSummary.LoadLevelEnum.High)})
+    End Sub
+End Class

@@ -1,0 +1,230 @@
+Imports System.IO
+Imports System.Threading
+Imports Lantarel.Breeze.UI.Editors.QA
+Imports Lantarel.Breeze.DataImport
+Imports Lantarel.Breeze.XmlMonPlan
+Imports Lantarel.Breeze.XmlQACert
+Imports Lantarel.Breeze.XmlEmissions
+Imports Xceed.Grid
+Imports DIWrapper = Lantarel.Common.CedarAxBridge.DIWrapper
+
+''' <summary>
+''' The QA editors as the main form shows them, on a shown form (under Xvfb): their background
+''' workers report back through the form's message loop, which the tests pump, and a timer answers
+''' the dialogs they open. One collection, since the host folder is named by an environment variable.
+''' </summary>
+<Collection("Host")>
+Public Class QAEditorTests
+    Implements IDisposable
+
+    Private Const cSO2Lin As Integer = 130120001    ' CeDAR unit 1, group 301
+    Private ReadOnly mPlant As New PlantFixture()
+    Private ReadOnly mPlan As MonitoringPlan
+    Private ReadOnly mForm As New Form With {.Width = 1000, .Height = 700}
+    Private ReadOnly mOldContext As SynchronizationContext = SynchronizationContext.Current
+    Private ReadOnly mAnswers As New Queue(Of Action(Of Form))
+    Private mUnexpected As String
+    Private ReadOnly mTimer As New System.Windows.Forms.Timer With {.Interval = 100}
+
+    Public Sub New()
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim wrapper As New MonPlanWrapper()
+        wrapper.ReadFromFile(Path.Combine(mPlant.Root, "plan.xml"))
+        mPlan = wrapper.RawMP
+        AddHandler mTimer.Tick, AddressOf Answer
+        mTimer.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mTimer.Stop()
+        mForm.Dispose()
+        SynchronizationContext.SetSynchronizationContext(mOldContext)
+        mPlant.Dispose()
+    End Sub
+
+    Private Shared Function Row(ByVal ParamArray fields As String()) As String
+        Return String.Join(vbTab, fields)
+    End Function
+
+    Private Sub Show(ByVal editor As Control)
+        editor.Dock = DockStyle.Fill
+        mForm.Controls.Add(editor)
+        mForm.Show()
+    End Sub
+
+    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
+        Dim dialog = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
+        If dialog Is Nothing Then Return
+        If mAnswers.Count = 0 Then
+            mUnexpected &= dialog.Text & ": " & String.Join(" ", AllControls(dialog).OfType(Of Label)().Select(Function(l) l.Text)) & vbNewLine
+            dialog.Close()
+        Else
+            Dim act = mAnswers.Dequeue()
+            dialog.BeginInvoke(Sub() act(dialog))
+        End If
+    End Sub
+
+    Private Shared Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
+    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
+        Return CType(parent.Controls.Find(name, True).Single(), T)
+    End Function
+
+    Private Shared Function Item(ByVal parent As Control, ByVal name As String) As ToolStripItem
+        Return AllControls(parent).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).Single(Function(i) i.Name = name)
+    End Function
+
+    Private Sub AnswerButton(ByVal buttonText As String)
+        mAnswers.Enqueue(Sub(d) AllControls(d).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = buttonText).PerformClick())
+    End Sub
+
+    ''' <summary>Types the path into a file dialog's name box and presses its Save button.</summary>
+    Private Sub AnswerSaveDialog(ByVal file As String)
+        mAnswers.Enqueue(Sub(d)
+                             AllControls(d).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                             AllControls(d).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                         End Sub)
+    End Sub
+
+    ''' <summary>Runs the message loop until the condition holds (the editors' workers report back through it).</summary>
+    Private Shared Sub WaitFor(ByVal condition As Func(Of Boolean))
+        Dim deadline As Date = Date.Now.AddSeconds(60)
+        Do Until condition()
+            If Date.Now > deadline Then Throw New TimeoutException()
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Loop
+    End Sub
+
+    Private Function OpenDI() As DIWrapper
+        Return New DIWrapper("PLANT1", "", "config", "data", "", "", "Breeze")
+    End Function
+
+    ''' <summary>
+    ''' A linearity of SO2 analyzer A01 on 15 Feb 2020 in the host's data: three injections at each
+    ''' of the low (reference 50, measured 53), mid (250/252) and high (400/402) levels.
+    ''' </summary>
+    Private Sub WriteLinearity()
+        mPlant.WriteTable("params", Row("PID=" & cSO2Lin, "Name=SO2 Lin", "Lists=75Linearity"))
+        Dim injections As New List(Of String)
+        For Each level In {Tuple.Create("LOW", "50", "53"), Tuple.Create("MID", "250", "252"), Tuple.Create("HIGH", "400", "402")}
+            For run As Integer = 0 To 2
+                Dim idx As Integer = injections.Count
+                injections.Add(Row("Inj" & idx & "=1", "Inj" & idx & ".GasLevel=" & level.Item1,
+                    "Inj" & idx & ".InjectionTime=2020-02-15T10:" & (10 + idx * 5).ToString("00") & ":00",
+                    "Inj" & idx & ".ReferenceValue=" & level.Item2, "Inj" & idx & ".CEMSResponse=" & level.Item3))
+            Next run
+        Next level
+        mPlant.WriteTable("cgalin", Row("ID=1", "CGALinPID=" & cSO2Lin, "TStamp=2020-02-15T10:00:00", "ComponentID=A01",
+                                        "AnalyzerScale=HIGH", "Reasons=QA", String.Join(vbTab, injections)))
+    End Sub
+
+    <Fact>
+    Public Sub ALinearityOfTheQuarterIsEditedAndSavedToTheHost()
+        WriteLinearity()
+        Dim editor As New EditorLinearity
+        Show(editor)
+        Using di As DIWrapper = OpenDI()
+            editor.Setup(di, mPlan, mPlant.Options())
+            Dim grid = Find(Of GridControl)(editor, "xgcLinearities")
+            Item(editor, "tsbReload").PerformClick()
+            WaitFor(Function() Item(editor, "tsbReload").Enabled)
+            Dim test As Xceed.Grid.DataRow = Assert.Single(grid.DataRows.Cast(Of Xceed.Grid.DataRow)())
+            Assert.Equal("A01", test.Cells("CID").Value)
+            test.IsSelected = True
+
+            ' The first low-level response was 51, not 53: typed in and saved.
+            Dim display As LinearityCheck = Find(Of LinearityCheck)(editor, "LinearityCheckDisplay")
+            Dim measured As TextBox = Find(Of TextBox)(display, "txtLowMeasured1")
+            Assert.Equal(53D, Decimal.Parse(measured.Text))
+            measured.Text = "51"
+            Item(editor, "tsbSaveEdits").PerformClick()
+            WaitFor(Function() Item(editor, "tsbSaveEdits").Enabled)
+        End Using
+        Assert.Null(mUnexpected)
+
+        Using di As DIWrapper = OpenDI()
+            Dim saved As TestSummaryData = Assert.Single(LinearityData.GetLinearitiesForQuarter(mPlan, di, PlantFixture.Quarter))
+            Dim low As LinearitySummaryData = saved.GetLinearityGasSummary_(GasLevelCodeType.CAL_L)
+            Assert.Equal({51D, 53D, 53D}, low.LinearityInjectionData.Select(Function(i) i.MeasuredValue_.Value).OrderBy(Function(v) v).ToArray())
+            Assert.Equal({250D, 250D, 250D}, saved.GetLinearityGasSummary_(GasLevelCodeType.CAL_M).LinearityInjectionData.Select(Function(i) i.ReferenceValue_.Value).ToArray())
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The emissions file of the first quarter of 2020 for unit 1 (load bounds 20 to 200 MW, normal
+    ''' level high): 2 operating hours at 50 MW (low), 5 at 100 (mid), 3 at 190 (high) and 1 at 250,
+    ''' above the upper bound.
+    ''' </summary>
+    Private Function WriteLoadHistory() As String
+        Dim folder As String = Path.Combine(mPlant.Root, "unit", "official")
+        Directory.CreateDirectory(folder)
+        Dim data As New Emissions With {.ORISCode = "1234", .Year = "2020", .Quarter = Lantarel.Breeze.XmlEmissions.QuarterType.Quarter1, .Version_ = Emissions.EmissionsSchemaVersionType_.V18}
+        data.SummaryValueData.Add(New SummaryValueData With {.UnitStackPipeID_ = "1", .ParameterCode = SummaryValueParameterCodeType.OPTIME,
+                                  .CurrentReportingPeriodTotal_ = 11D, .YearToDateTotal_ = 11D})
+        Dim loads As Decimal() = {50D, 50D, 100D, 100D, 100D, 100D, 100D, 190D, 190D, 190D, 250D}
+        For h As Integer = 0 To loads.Length - 1
+            data.HourlyOperatingData.Add(New HourlyOperatingData With {.UnitStackPipeID_ = "1", .DateHour_ = New Date(2020, 3, 2).AddHours(h),
+                                         .OperatingTime_ = 1D, .HourLoad_ = loads(h)})
+        Next
+        Assert.True(New EmissionsWrapper(data).WriteToFile(Path.Combine(folder, "2020Q1.xml")))
+        Return folder
+    End Function
+
+    Private Function RunLoadEvaluation() As EvaluatorLoad
+        Dim evaluator As New EvaluatorLoad
+        Show(evaluator)
+        evaluator.Setup(mPlan, "1", New Date(2020, 4, 1), WriteLoadHistory(), Path.Combine(mPlant.Root, "unit", "edr"))
+        Item(evaluator, "tsbLoad").PerformClick()
+        WaitFor(Function() Item(evaluator, "tsbLoad").Enabled)
+        Assert.Equal("1", Assert.Single(Find(Of GridControl)(evaluator, "xcgLoadEvaluations").DataRows.Cast(Of Xceed.Grid.DataRow)()).Cells("USPID").Value)
+        Return evaluator
+    End Function
+
+    <Fact>
+    Public Sub TheLoadEvaluationOfThePastQuartersIsSavedAsAPdf()
+        Dim evaluator As EvaluatorLoad = RunLoadEvaluation()
+        Dim pdfFile As String = Path.Combine(mPlant.Root, "unit", "load.pdf")
+        AnswerSaveDialog(pdfFile)
+        AnswerButton("No")    ' View load evaluation file?
+        Item(evaluator, "tsbSaveEval").PerformClick()
+        WaitFor(Function() mAnswers.Count = 0 AndAlso Item(evaluator, "tsbSaveEval").Enabled)
+        Assert.Null(mUnexpected)
+
+        Dim psi As New ProcessStartInfo("pdftotext", "-layout """ & pdfFile & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim text As String
+        Using p As Process = Process.Start(psi)
+            text = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+        End Using
+        Assert.Contains("ORIS: 1234 - Location ID: 1", text)
+        Assert.Contains("20.0% Low", text)
+        Assert.Contains("50.0% Mid", text)
+        Assert.Contains("30.0% High", text)
+        Assert.Contains("1 hours above upper bound, maximum value 250", text)
+    End Sub
+
+    <Fact>
+    Public Sub AChangedNormalLoadLevelIsSavedIntoACandidatePlan()
+        Dim evaluator As EvaluatorLoad = RunLoadEvaluation()
+        ' Mid loads were the most frequent: the plan's normal level (high) is to change.
+        Dim saveMP As ToolStripItem = Item(evaluator, "tsbSaveMP")
+        Assert.True(saveMP.Visible)
+        AnswerButton("No")    ' View load evaluations' file?
+        saveMP.PerformClick()
+        WaitFor(Function() mAnswers.Count = 0 AndAlso saveMP.Enabled)
+        Assert.Null(mUnexpected)
+
+        Dim saved As New MonPlanWrapper()
+        Assert.True(saved.ReadFromFile(Assert.Single(Directory.GetFiles(Path.Combine(mPlant.Root, "unit", "edr"), "2020Q2_1234_1 MP Load Eval gen*.xml"))))
+        Dim loads = saved.RawMP.FindUnitStackPipe_("1").MonitoringLoadData
+        Assert.Equal(2, loads.Count)
+        Assert.Equal(LevelCodeType.H, loads(0).NormalLevelCode)
+        Assert.Equal("2020-03-31", loads(0).EndDate)
+        Assert.Equal(LevelCodeType.M, loads(1).NormalLevelCode)
+        Assert.Equal("2020-04-01", loads(1).LoadAnalysisDate)
+    End Sub
+
+End Class
