@@ -13,7 +13,7 @@ Module BiasFactorCheck
     Private Const cValueTooLarge As String = "{0} ({1:0.000}) is greater than {2:0.000}."
 
     '''' <summary>
-    '''' Runs the Bias check for Bias/CO2 and Bias/O2.
+    '''' Runs the bias adjustment factor check for the SO2, NOx and flow bias records.
     '''' </summary>
     Public Function Run(ByVal mp As MonitoringPlan, ByVal breezeRecords As BreezeHourlyConfigDictionary, ByVal rawHourlyData As DPADictionary, ByVal conflicts As ConflictCollection) As Boolean
         ' A missing DPA marks the whole run as failed, but the remaining records are still
@@ -28,7 +28,7 @@ Module BiasFactorCheck
             ' If diluent over-ridden, there is no bias variable in the data stream, so ignore over-ridden DPAs.
             If biasBreezeRec.ORIS = mp.ORISCode_ Then
                 Select Case biasBreezeRec.Parameter
-                    Case BreezeHourlyParameterEnum.O2Bias, BreezeHourlyParameterEnum.Co2bias, BreezeHourlyParameterEnum.AdjO2H, BreezeHourlyParameterEnum.AdjCo2h
+                    Case BreezeHourlyParameterEnum.SO2ppm_Bias, BreezeHourlyParameterEnum.NOxppm_Bias, BreezeHourlyParameterEnum.NOxRate_Bias, BreezeHourlyParameterEnum.NOxRate_PB_Bias, BreezeHourlyParameterEnum.Flow_Bias
 
                         ' Need corresponding op-time item.
                         Dim opTimeKey As String = HourlyParameterFunctions.AssembleItemName(biasBreezeRec.ORIS, biasBreezeRec.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)

@@ -57,19 +57,19 @@ Friend Module CalOOCCheck
 				Continue For
 			End If
 			Select Case breezeRecordQACalStatus.Parameter
-				Case BreezeHourlyParameterEnum.NoxConcRate_LBPerHour_QualifierCalStatus_VMC20008 _
-				  , BreezeHourlyParameterEnum.NoxConcRate_LBPerHour_ControlledValid_DilutionCalStatus_VMC20013 _
-				  , BreezeHourlyParameterEnum.So2Rate_LBPerHour_QualifierCalStatus_VMC22007 _
-				  , BreezeHourlyParameterEnum.So2Rate_LBPerHour_ControlledValid_DilutionCalStatus_VMC22012 _
-				  , BreezeHourlyParameterEnum.O2Conc_PercentDryVol_QualifierCalStatus_VMC26006 _
-				  , BreezeHourlyParameterEnum.O2Conc_PercentDryVol_ControlledValid_DilutionCalStatus_VMC26011 _
-				  , BreezeHourlyParameterEnum.O2ConcWet_PercentWetVol_QualifierCalStatus_VMC27006 _
-				  , BreezeHourlyParameterEnum.O2ConcWet_PercentWetVol_ControlledValid_DilutionCalStatus_VMC27011 _
-				  , BreezeHourlyParameterEnum.Co2Conc_PercentDryVol_QualifierCalStatus_VMC24007 _
-				  , BreezeHourlyParameterEnum.Co2Conc_PercentDryVol_ControlledValid_DilutionCalStatus_VMC24012 _
-				  , BreezeHourlyParameterEnum.FlowConc_SCF_QualifierCalStatus_VMC23006 _
-				  , BreezeHourlyParameterEnum.FlowConc_SCF_ControlledValid_InterferenceCalStat_VMC23011
-					Dim opTimeDpaName As String = HourlyParameterFunctions.AssembleItemName(breezeRecordQACalStatus.ORIS, breezeRecordQACalStatus.UnitStackPipeID, BreezeHourlyParameterEnum.UnitOperationHours_Hours_CalculatedQuality_UnitOpTime_VMC1001)
+				Case BreezeHourlyParameterEnum.NOxppm_QACalStatusHighRange _
+				  , BreezeHourlyParameterEnum.NOxppm_QACalStatusLowRange _
+				  , BreezeHourlyParameterEnum.SO2ppm_QACalStatusHighRange _
+				  , BreezeHourlyParameterEnum.SO2ppm_QACalStatusLowRange _
+				  , BreezeHourlyParameterEnum.O2Dry_QACalStatus _
+				  , BreezeHourlyParameterEnum.O2Dry_QACalStatusLowRange _
+				  , BreezeHourlyParameterEnum.O2Wet_QACalStatus _
+				  , BreezeHourlyParameterEnum.O2Wet_QACalStatusLowRange _
+				  , BreezeHourlyParameterEnum.CO2_QACalStatus _
+				  , BreezeHourlyParameterEnum.CO2_QACalStatusLowRange _
+				  , BreezeHourlyParameterEnum.Flow_QACalStatus _
+				  , BreezeHourlyParameterEnum.Flow_QAIntfCheckStatus
+					Dim opTimeDpaName As String = HourlyParameterFunctions.AssembleItemName(breezeRecordQACalStatus.ORIS, breezeRecordQACalStatus.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time)
 					If opTimeDPA Is Nothing OrElse opTimeDPA.Key <> opTimeDpaName Then
 						opTimeDPA = TryCast(rawHourlyData.ItemOrNothing(opTimeDpaName), IDPANumeric)
 						If opTimeDPA Is Nothing Then
@@ -99,28 +99,28 @@ Friend Module CalOOCCheck
 						' NOx, O2, O2 wet and CO2 map to a concentration VMC plus a mass VMC, both
 						' checked against the same cal status. SO2 and flow map to the
 						' concentration VMC alone.
-						Case BreezeHourlyParameterEnum.NoxConcRate_LBPerHour_QualifierCalStatus_VMC20008, _
-						BreezeHourlyParameterEnum.NoxConcRate_LBPerHour_ControlledValid_DilutionCalStatus_VMC20013
-							emissionParam = BreezeHourlyParameterEnum.NoxConcRate_LBPerHour_CalculatedQuality_VMC20001
+						Case BreezeHourlyParameterEnum.NOxppm_QACalStatusHighRange, _
+						BreezeHourlyParameterEnum.NOxppm_QACalStatusLowRange
+							emissionParam = BreezeHourlyParameterEnum.NOxppm_VMC
 							otherParam = BreezeHourlyParameterEnum.NoxMass_lb_QA_VMC20006
-						Case BreezeHourlyParameterEnum.So2Rate_LBPerHour_QualifierCalStatus_VMC22007, _
-						BreezeHourlyParameterEnum.So2Rate_LBPerHour_ControlledValid_DilutionCalStatus_VMC22012
-							emissionParam = BreezeHourlyParameterEnum.So2Rate_LBPerHour_CalculatedQuality_VMC22001
-						Case BreezeHourlyParameterEnum.O2Conc_PercentDryVol_QualifierCalStatus_VMC26006, _
-						BreezeHourlyParameterEnum.O2Conc_PercentDryVol_ControlledValid_DilutionCalStatus_VMC26011
-							emissionParam = BreezeHourlyParameterEnum.O2Conc_PercentDryVol_CalculatedQuality_VMC26001
+						Case BreezeHourlyParameterEnum.SO2ppm_QACalStatusHighRange, _
+						BreezeHourlyParameterEnum.SO2ppm_QACalStatusLowRange
+							emissionParam = BreezeHourlyParameterEnum.SO2ppm_VMC
+						Case BreezeHourlyParameterEnum.O2Dry_QACalStatus, _
+						BreezeHourlyParameterEnum.O2Dry_QACalStatusLowRange
+							emissionParam = BreezeHourlyParameterEnum.O2Dry_VMC
 							otherParam = BreezeHourlyParameterEnum.O2Mass_lb_QA_VMC26004
-						Case BreezeHourlyParameterEnum.O2ConcWet_PercentWetVol_QualifierCalStatus_VMC27006, _
-						BreezeHourlyParameterEnum.O2ConcWet_PercentWetVol_ControlledValid_DilutionCalStatus_VMC27011
-							emissionParam = BreezeHourlyParameterEnum.O2ConcWet_PercentWetVol_CalculatedQuality_VMC27001
+						Case BreezeHourlyParameterEnum.O2Wet_QACalStatus, _
+						BreezeHourlyParameterEnum.O2Wet_QACalStatusLowRange
+							emissionParam = BreezeHourlyParameterEnum.O2Wet_VMC
 							otherParam = BreezeHourlyParameterEnum.O2MassWet_lb_QA_VMC27004
-						Case BreezeHourlyParameterEnum.Co2Conc_PercentDryVol_QualifierCalStatus_VMC24007, _
-						BreezeHourlyParameterEnum.Co2Conc_PercentDryVol_ControlledValid_DilutionCalStatus_VMC24012
-							emissionParam = BreezeHourlyParameterEnum.Co2Conc_PercentDryVol_CalculatedQuality_VMC24001
+						Case BreezeHourlyParameterEnum.CO2_QACalStatus, _
+						BreezeHourlyParameterEnum.CO2_QACalStatusLowRange
+							emissionParam = BreezeHourlyParameterEnum.CO2_VMC
 							otherParam = BreezeHourlyParameterEnum.Co2Mass_ton_QA_VMC24005
-						Case BreezeHourlyParameterEnum.FlowConc_SCF_ControlledValid_InterferenceCalStat_VMC23011, _
-						  BreezeHourlyParameterEnum.FlowConc_SCF_QualifierCalStatus_VMC23006
-							emissionParam = BreezeHourlyParameterEnum.FlowConc_SCF_CalculatedQuality_VMC23001
+						Case BreezeHourlyParameterEnum.Flow_QAIntfCheckStatus, _
+						  BreezeHourlyParameterEnum.Flow_QACalStatus
+							emissionParam = BreezeHourlyParameterEnum.Flow_VMC
 						Case Else
 							MessageRaising.RaiseMessage(SeverityLevel.Warning, "BCC-0220", "Can't run cal status check. Unrecognized config record.", _
 							  "Key=" & breezeRecordQACalStatus.ItemName)
@@ -226,46 +226,46 @@ Friend Module CalOOCCheck
 		' scale. Flow uses None, which skips the dual-range span test below.
 		Dim spanScale As SpanScaleCodeType = SpanScaleCodeType.Low
 		Select Case breezeRecordCalStatus.Parameter
-			Case BreezeHourlyParameterEnum.NoxConcRate_LBPerHour_QualifierCalStatus_VMC20008
+			Case BreezeHourlyParameterEnum.NOxppm_QACalStatusHighRange
 				analyzerName = "NOx/H"
 				componentType = SpanComponentTypeCodeType.NOx
-			Case BreezeHourlyParameterEnum.NoxConcRate_LBPerHour_ControlledValid_DilutionCalStatus_VMC20013
+			Case BreezeHourlyParameterEnum.NOxppm_QACalStatusLowRange
 				analyzerName = "NOx/L"
 				componentType = SpanComponentTypeCodeType.NOx
 				spanScale = SpanScaleCodeType.High
-			Case BreezeHourlyParameterEnum.So2Rate_LBPerHour_QualifierCalStatus_VMC22007
+			Case BreezeHourlyParameterEnum.SO2ppm_QACalStatusHighRange
 				analyzerName = "SO2/H"
 				componentType = SpanComponentTypeCodeType.SO2
-			Case BreezeHourlyParameterEnum.So2Rate_LBPerHour_ControlledValid_DilutionCalStatus_VMC22012
+			Case BreezeHourlyParameterEnum.SO2ppm_QACalStatusLowRange
 				analyzerName = "SO2/L"
 				componentType = SpanComponentTypeCodeType.SO2
 				spanScale = SpanScaleCodeType.High
-			Case BreezeHourlyParameterEnum.O2Conc_PercentDryVol_QualifierCalStatus_VMC26006
+			Case BreezeHourlyParameterEnum.O2Dry_QACalStatus
 				analyzerName = "O2"
 				componentType = SpanComponentTypeCodeType.O2
-			Case BreezeHourlyParameterEnum.O2Conc_PercentDryVol_ControlledValid_DilutionCalStatus_VMC26011
+			Case BreezeHourlyParameterEnum.O2Dry_QACalStatusLowRange
 				analyzerName = "O2/L"
 				componentType = SpanComponentTypeCodeType.O2
 				spanScale = SpanScaleCodeType.High
-			Case BreezeHourlyParameterEnum.O2ConcWet_PercentWetVol_QualifierCalStatus_VMC27006
+			Case BreezeHourlyParameterEnum.O2Wet_QACalStatus
 				analyzerName = "O2wet"
 				componentType = SpanComponentTypeCodeType.O2
-			Case BreezeHourlyParameterEnum.O2ConcWet_PercentWetVol_ControlledValid_DilutionCalStatus_VMC27011
+			Case BreezeHourlyParameterEnum.O2Wet_QACalStatusLowRange
 				analyzerName = "O2wet/L"
 				componentType = SpanComponentTypeCodeType.O2
 				spanScale = SpanScaleCodeType.High
-			Case BreezeHourlyParameterEnum.Co2Conc_PercentDryVol_QualifierCalStatus_VMC24007
+			Case BreezeHourlyParameterEnum.CO2_QACalStatus
 				analyzerName = "CO2"
 				componentType = SpanComponentTypeCodeType.CO2
-			Case BreezeHourlyParameterEnum.Co2Conc_PercentDryVol_ControlledValid_DilutionCalStatus_VMC24012
+			Case BreezeHourlyParameterEnum.CO2_QACalStatusLowRange
 				analyzerName = "CO2/L"
 				componentType = SpanComponentTypeCodeType.CO2
 				spanScale = SpanScaleCodeType.High
-			Case BreezeHourlyParameterEnum.FlowConc_SCF_QualifierCalStatus_VMC23006
+			Case BreezeHourlyParameterEnum.Flow_QACalStatus
 				analyzerName = "Flow monitor"
 				componentType = SpanComponentTypeCodeType.Flow
 				spanScale = SpanScaleCodeType.None
-			Case BreezeHourlyParameterEnum.FlowConc_SCF_ControlledValid_InterferenceCalStat_VMC23011
+			Case BreezeHourlyParameterEnum.Flow_QAIntfCheckStatus
 				analyzerName = "Flow monitor"
 				failedCalMsg = cFailedIntfCheck
 				componentType = SpanComponentTypeCodeType.Flow

@@ -107,15 +107,15 @@ Module FuelRangeCheck
                 Dim breezeMIDRecord As BreezeHourlyConfigRecord
                 Dim dpaFuelMID As DPA(Of String) = Nothing
                 Dim breezeMIDRecordKey As String
-                If breezeFuelOpTimeRecord.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+                If breezeFuelOpTimeRecord.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
                     breezeMIDRecordKey = HourlyParameterFunctions.AssembleItemName(breezeFuelOpTimeRecord.ORIS, _
                                                                                    breezeFuelOpTimeRecord.UnitStackPipeID, _
-                                                                                   BreezeHourlyParameterEnum.MonitoringSystemID_Gas, _
+                                                                                   BreezeHourlyParameterEnum.Gas_MID, _
                                                                                    breezeFuelOpTimeRecord.FuelType)
                 Else
                     breezeMIDRecordKey = HourlyParameterFunctions.AssembleItemName(breezeFuelOpTimeRecord.ORIS, _
                                                                                    breezeFuelOpTimeRecord.UnitStackPipeID, _
-                                                                                   BreezeHourlyParameterEnum.MonitoringSystemID_Oil, _
+                                                                                   BreezeHourlyParameterEnum.Oil_MID, _
                                                                                    breezeFuelOpTimeRecord.FuelType)
                 End If
                 ' The MID record is looked up for every op-time record but is used only when
@@ -165,7 +165,7 @@ Module FuelRangeCheck
 
                         ' The GCV change-count and gas chromatograph checks apply only to
                         ' MID-reported gas.
-                        If breezeFuelOpTimeRecord.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+                        If breezeFuelOpTimeRecord.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
                             If fuelUsedInMID Then
                                 success = success And CheckConsistency_GasGCV(mp, breezeRecords, breezeFuelOpTimeRecord, rawHourlyData, dpaFuel, fuelUsedDuringQuarter, conflicts)
                                 success = success And CheckConsistency_GCVGasChromatograph(mp, breezeRecords, breezeFuelOpTimeRecord, rawHourlyData, dpaFuel, dpaFuelMID, fuelUsedDuringQuarter, conflicts)
@@ -173,7 +173,7 @@ Module FuelRangeCheck
                         End If
 
                         ' do any or all checks in GAS SO2 DEFAULT EMISSION RATE
-                        If breezeFuelOpTimeRecord.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+                        If breezeFuelOpTimeRecord.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
                             success = success And CheckRange_GasSO2DefaultEmissionRate(mp, breezeRecords, breezeFuelOpTimeRecord, rawHourlyData, dpaFuel, fuelUsedDuringQuarter, conflicts)
                         End If
 
@@ -183,16 +183,16 @@ Module FuelRangeCheck
                         success = success And CheckRange_SulfurContentSODCode(mp, breezeRecords, breezeFuelOpTimeRecord, rawHourlyData, dpaFuel, fuelUsedDuringQuarter, conflicts)
 
                         ' do any or all checks in fuel F-factors
-                        If breezeFuelOpTimeRecord.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
-                            success = success And RangeCheck.CheckFFactorValue(BreezeHourlyParameterEnum.GasFFactor_F, mp, breezeRecords, breezeFuelOpTimeRecord, rawHourlyData, dpaFuel, conflicts, "BCC-0010")
-                            success = success And RangeCheck.CheckFFactorValue(BreezeHourlyParameterEnum.GasFFactor_Fc, mp, breezeRecords, breezeFuelOpTimeRecord, rawHourlyData, dpaFuel, conflicts, "BCC-0011")
-                        ElseIf breezeFuelOpTimeRecord.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Oil Then
-                            success = success And RangeCheck.CheckFFactorValue(BreezeHourlyParameterEnum.OilFFactor_F, mp, breezeRecords, breezeFuelOpTimeRecord, rawHourlyData, dpaFuel, conflicts, "BCC-0012")
-                            success = success And RangeCheck.CheckFFactorValue(BreezeHourlyParameterEnum.OilFFactor_Fc, mp, breezeRecords, breezeFuelOpTimeRecord, rawHourlyData, dpaFuel, conflicts, "BCC-0013")
+                        If breezeFuelOpTimeRecord.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
+                            success = success And RangeCheck.CheckFFactorValue(BreezeHourlyParameterEnum.Gas_FdFactor, mp, breezeRecords, breezeFuelOpTimeRecord, rawHourlyData, dpaFuel, conflicts, "BCC-0010")
+                            success = success And RangeCheck.CheckFFactorValue(BreezeHourlyParameterEnum.Gas_FcFactor, mp, breezeRecords, breezeFuelOpTimeRecord, rawHourlyData, dpaFuel, conflicts, "BCC-0011")
+                        ElseIf breezeFuelOpTimeRecord.Parameter = BreezeHourlyParameterEnum.Oil_Time Then
+                            success = success And RangeCheck.CheckFFactorValue(BreezeHourlyParameterEnum.Oil_FdFactor, mp, breezeRecords, breezeFuelOpTimeRecord, rawHourlyData, dpaFuel, conflicts, "BCC-0012")
+                            success = success And RangeCheck.CheckFFactorValue(BreezeHourlyParameterEnum.Oil_FcFactor, mp, breezeRecords, breezeFuelOpTimeRecord, rawHourlyData, dpaFuel, conflicts, "BCC-0013")
                         End If
 
                         ' do any or all checks in OIL DENSITY
-                        If breezeFuelOpTimeRecord.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Oil Then
+                        If breezeFuelOpTimeRecord.Parameter = BreezeHourlyParameterEnum.Oil_Time Then
                             If fuelUsedInMID Then
                                 ' The oil density range needs the MID's fuel flow UOM. The density
                                 ' SOD code check below runs for all oil.
@@ -248,7 +248,7 @@ Module FuelRangeCheck
         Dim dpaFlowName As String
         ' For gas, the flow surrogate record takes precedence over main gas flow. If both are
         ' missing, the error reports the last key tried.
-        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             ' get surrogate for gas flow
             dpaFlowName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                     fuelTimeBreezeRec.UnitStackPipeID, _
@@ -258,7 +258,7 @@ Module FuelRangeCheck
             If breezeFlowRecord Is Nothing Then
                 dpaFlowName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                         fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                        BreezeHourlyParameterEnum.MainGasFlow, _
+                                                                        BreezeHourlyParameterEnum.Gas_FlowVMC, _
                                                                         fuelTimeBreezeRec.FuelType)
                 breezeFlowRecord = breezeRecords.ItemOrNothing(dpaFlowName)
             End If
@@ -273,7 +273,7 @@ Module FuelRangeCheck
             ' oil
             dpaFlowName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                     fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                    BreezeHourlyParameterEnum.OilFlow, _
+                                                                    BreezeHourlyParameterEnum.Oil_VolFlowVMC, _
                                                                     fuelTimeBreezeRec.FuelType)
             breezeFlowRecord = breezeRecords.ItemOrNothing(dpaFlowName)
             If breezeFlowRecord Is Nothing Then
@@ -281,7 +281,7 @@ Module FuelRangeCheck
                 Dim dpaFlowNameMM As String
                 dpaFlowNameMM = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                         fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                        BreezeHourlyParameterEnum.OilMassFlow, _
+                                                                        BreezeHourlyParameterEnum.Oil_MassFlowVMC, _
                                                                         fuelTimeBreezeRec.FuelType)
                 breezeFlowRecord = breezeRecords.ItemOrNothing(dpaFlowNameMM)
                 If breezeFlowRecord Is Nothing Then
@@ -516,15 +516,15 @@ Module FuelRangeCheck
         ' get info for fuel GCV
         Dim gcvBreezeRec As BreezeHourlyConfigRecord
         Dim gcvDpaName As String
-        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             gcvDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                     fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                    BreezeHourlyParameterEnum.GasGCV, _
+                                                                    BreezeHourlyParameterEnum.Gas_GCV, _
                                                                     fuelTimeBreezeRec.FuelType)
         Else
             gcvDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                     fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                    BreezeHourlyParameterEnum.OilGCV, _
+                                                                    BreezeHourlyParameterEnum.Oil_GCV, _
                                                                     fuelTimeBreezeRec.FuelType)
         End If
         gcvBreezeRec = breezeRecords.ItemOrNothing(gcvDpaName)
@@ -581,7 +581,7 @@ Module FuelRangeCheck
         dpaMaxExpected.SetAllValues(TermiteDecimal.Null, False)
         dpaMeasUnits.SetAllValues(Nothing, False)
 
-        If gcvBreezeRec.Parameter = BreezeHourlyParameterEnum.GasGCV Then
+        If gcvBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_GCV Then
 
             ' all gas check the same
             If gcvBreezeRec.FuelType = "PNG" Then
@@ -742,16 +742,16 @@ Module FuelRangeCheck
         Dim isGas As Boolean
         Dim sodCodeIsBad As String
         Dim gcvSODCodeRecordKey As String
-        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             isGas = True
             sodCodeIsBad = cGCVSODCodeIsBad_Gas
             gcvSODCodeRecordKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, fuelTimeBreezeRec.UnitStackPipeID, _
-                                                               BreezeHourlyParameterEnum.GasGCVSourceOfDataCode, fuelTimeBreezeRec.FuelType)
+                                                               BreezeHourlyParameterEnum.Gas_GCVSource, fuelTimeBreezeRec.FuelType)
         Else
             isGas = False
             sodCodeIsBad = cGCVSODCodeIsBad_Oil
             gcvSODCodeRecordKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, fuelTimeBreezeRec.UnitStackPipeID, _
-                                                               BreezeHourlyParameterEnum.OilGCVSourceOfDataCode, fuelTimeBreezeRec.FuelType)
+                                                               BreezeHourlyParameterEnum.Oil_GCVSource, fuelTimeBreezeRec.FuelType)
         End If
 
         Dim gcvSODCodeBreezeRec As BreezeHourlyConfigRecord
@@ -870,7 +870,7 @@ Module FuelRangeCheck
         Dim gcvsrcDpaName As String
         gcvsrcDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                   fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                  BreezeHourlyParameterEnum.GasGCVSourceOfDataCode, _
+                                                                  BreezeHourlyParameterEnum.Gas_GCVSource, _
                                                                   fuelTimeBreezeRec.FuelType)
         gcvsrcBreezeRec = breezeRecords.ItemOrNothing(gcvsrcDpaName)
         If gcvsrcBreezeRec Is Nothing Then
@@ -911,7 +911,7 @@ Module FuelRangeCheck
         Dim gcvKey As String
         gcvKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                            fuelTimeBreezeRec.UnitStackPipeID, _
-                                                           BreezeHourlyParameterEnum.GasGCV, _
+                                                           BreezeHourlyParameterEnum.Gas_GCV, _
                                                            fuelTimeBreezeRec.FuelType)
         gcvBreezeRec = breezeRecords.ItemOrNothing(gcvKey)
         If gcvBreezeRec Is Nothing Then
@@ -1059,7 +1059,7 @@ Module FuelRangeCheck
         Dim gcvsrcDpaName As String
         gcvsrcDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                   fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                  BreezeHourlyParameterEnum.GasGCVSourceOfDataCode, _
+                                                                  BreezeHourlyParameterEnum.Gas_GCVSource, _
                                                                   fuelTimeBreezeRec.FuelType)
         gcvsrcBreezeRec = breezeRecords.ItemOrNothing(gcvsrcDpaName)
         If gcvsrcBreezeRec Is Nothing Then
@@ -1084,7 +1084,7 @@ Module FuelRangeCheck
         Dim gcvMIDDpaName As String
         gcvMIDDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                   fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                  BreezeHourlyParameterEnum.MonitoringSystemID_Gas, _
+                                                                  BreezeHourlyParameterEnum.Gas_MID, _
                                                                   fuelTimeBreezeRec.FuelType)
         gcvMIDBreezeRec = breezeRecords.ItemOrNothing(gcvMIDDpaName)
         If gcvMIDBreezeRec Is Nothing Then
@@ -1246,7 +1246,7 @@ Module FuelRangeCheck
         Dim so2DERDpaName As String
         so2DERDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                 fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                BreezeHourlyParameterEnum.GasSO2DefaultEmissionRate, _
+                                                                BreezeHourlyParameterEnum.Gas_SO2DefaultRate, _
                                                                 fuelTimeBreezeRec.FuelType)
         so2DERBreezeRec = breezeRecords.ItemOrNothing(so2DERDpaName)
         ' A missing config record is treated like a reported item whose values are all null, so
@@ -1307,17 +1307,17 @@ Module FuelRangeCheck
         ' - so any value in range 0.0001 <= value <= 5
         Dim sulfurBreezeRec As BreezeHourlyConfigRecord
         Dim sulfurDpaName As String
-        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             ' gas version - 0.1 <= gra <= 500
             sulfurDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                         fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                        BreezeHourlyParameterEnum.GasSulfurContent, _
+                                                                        BreezeHourlyParameterEnum.Gas_Sulfur, _
                                                                         fuelTimeBreezeRec.FuelType)
         Else
             ' oil - 0.0001 <=  wt% <= 5
             sulfurDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                     fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                    BreezeHourlyParameterEnum.OilSulfurContent, _
+                                                                    BreezeHourlyParameterEnum.Oil_Sulfur, _
                                                                     fuelTimeBreezeRec.FuelType)
         End If
         sulfurBreezeRec = breezeRecords.ItemOrNothing(sulfurDpaName)
@@ -1348,7 +1348,7 @@ Module FuelRangeCheck
         Dim dpaSulfurUOM As New DPA(Of String)("[BCC-0068]", dpaFuelTime.BeginDate, dpaFuelTime.Count, dpaFuelTime.Interval, Nothing)
         ' set min, max ranges and uoms
         Dim isGas As Boolean = False
-        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             ' gas range values
             dpaMinExpectedSulfur.SetAllValues(0.1D, False)
             dpaMaxExpectedSulfur.SetAllValues(500D, False)
@@ -1384,16 +1384,16 @@ Module FuelRangeCheck
         Dim isGas As Boolean
         Dim sodCodeIsBad As String
         Dim sulfurSODCodeRecordKey As String
-        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             isGas = True
             sodCodeIsBad = cSulfurContentSODCodeIsBad_Gas
             sulfurSODCodeRecordKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, fuelTimeBreezeRec.UnitStackPipeID, _
-                                                               BreezeHourlyParameterEnum.GasSulfurContentSourceOfDataCode, fuelTimeBreezeRec.FuelType)
+                                                               BreezeHourlyParameterEnum.Gas_SulfurSource, fuelTimeBreezeRec.FuelType)
         Else
             isGas = False
             sodCodeIsBad = cSulfurContentSODCodeIsBad_Oil
             sulfurSODCodeRecordKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, fuelTimeBreezeRec.UnitStackPipeID, _
-                                                               BreezeHourlyParameterEnum.OilSulfurContentSourceOfDataCode, fuelTimeBreezeRec.FuelType)
+                                                               BreezeHourlyParameterEnum.Oil_SulfurSource, fuelTimeBreezeRec.FuelType)
         End If
 
         Dim sulfurSODCodeBreezeRec As BreezeHourlyConfigRecord
@@ -1508,7 +1508,7 @@ Module FuelRangeCheck
         Dim densityDpaName As String
         densityDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                     fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                    BreezeHourlyParameterEnum.OilDensity, _
+                                                                    BreezeHourlyParameterEnum.Oil_Density, _
                                                                     fuelTimeBreezeRec.FuelType)
         densityBreezeRec = breezeRecords.ItemOrNothing(densityDpaName)
         ' A missing config record returns True, as if nothing had been reported.
@@ -1640,7 +1640,7 @@ Module FuelRangeCheck
 
         Dim densitySODCodeRecordKey As String
         densitySODCodeRecordKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, fuelTimeBreezeRec.UnitStackPipeID, _
-                                                           BreezeHourlyParameterEnum.OilDensitySourceOfDataCode, fuelTimeBreezeRec.FuelType)
+                                                           BreezeHourlyParameterEnum.Oil_DensitySource, fuelTimeBreezeRec.FuelType)
 
         Dim densitySODCodeBreezeRec As BreezeHourlyConfigRecord
         densitySODCodeBreezeRec = breezeRecords.ItemOrNothing(densitySODCodeRecordKey)
@@ -1727,15 +1727,15 @@ Module FuelRangeCheck
         ' get info for fuel AE param status
         Dim paramStatusBreezeRec As BreezeHourlyConfigRecord
         Dim paramStatusDpaName As String
-        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             paramStatusDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                           fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                          BreezeHourlyParameterEnum.AppendixEParameterStatusCode_Gas, _
+                                                                          BreezeHourlyParameterEnum.Gas_AEParamStatus, _
                                                                           fuelTimeBreezeRec.FuelType)
         Else
             paramStatusDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                                 fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                                BreezeHourlyParameterEnum.AppendixEParameterStatusCode_Oil, _
+                                                                                BreezeHourlyParameterEnum.Oil_AEParamStatus, _
                                                                                 fuelTimeBreezeRec.FuelType)
         End If
         paramStatusBreezeRec = breezeRecords.ItemOrNothing(paramStatusDpaName)
@@ -1849,15 +1849,15 @@ Module FuelRangeCheck
         ' get info for param status
         Dim paramStatusBreezeRec As BreezeHourlyConfigRecord
         Dim paramStatusDpaName As String
-        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             paramStatusDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                           fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                          BreezeHourlyParameterEnum.AppendixEParameterStatusCode_Gas, _
+                                                                          BreezeHourlyParameterEnum.Gas_AEParamStatus, _
                                                                           fuelTimeBreezeRec.FuelType)
         Else
             paramStatusDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                                 fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                                BreezeHourlyParameterEnum.AppendixEParameterStatusCode_Oil, _
+                                                                                BreezeHourlyParameterEnum.Oil_AEParamStatus, _
                                                                                 fuelTimeBreezeRec.FuelType)
         End If
         paramStatusBreezeRec = breezeRecords.ItemOrNothing(paramStatusDpaName)
@@ -1882,15 +1882,15 @@ Module FuelRangeCheck
         ' get GCV (used with fuel flow to get the heat input rate)
         Dim heatInputBreezeRec As BreezeHourlyConfigRecord
         Dim heatInputKey As String
-        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             heatInputKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                       fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                      BreezeHourlyParameterEnum.GasGCV, _
+                                                                      BreezeHourlyParameterEnum.Gas_GCV, _
                                                                       fuelTimeBreezeRec.FuelType)
         Else
             heatInputKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                       fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                      BreezeHourlyParameterEnum.OilGCV, _
+                                                                      BreezeHourlyParameterEnum.Oil_GCV, _
                                                                       fuelTimeBreezeRec.FuelType)
         End If
         heatInputBreezeRec = breezeRecords.ItemOrNothing(heatInputKey)
@@ -1927,7 +1927,7 @@ Module FuelRangeCheck
         ' is tried before main gas flow. For oil, volumetric flow is tried before mass flow. Keep
         ' the two methods in step, or the range check and the Appendix E check will read different
         ' flow DPAs.
-        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelOpTime_Gas Then
+        If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             flowKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                 fuelTimeBreezeRec.UnitStackPipeID, _
                                                                 BreezeHourlyParameterEnum.GasFlowSurrogate, _
@@ -1936,7 +1936,7 @@ Module FuelRangeCheck
             If flowBreezeRec Is Nothing Then
                 flowKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                         fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                        BreezeHourlyParameterEnum.MainGasFlow, _
+                                                                        BreezeHourlyParameterEnum.Gas_FlowVMC, _
                                                                         fuelTimeBreezeRec.FuelType)
                 flowBreezeRec = breezeRecords.ItemOrNothing(flowKey)
             End If
@@ -1950,7 +1950,7 @@ Module FuelRangeCheck
             ' fuel oil flow
             flowKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                 fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                BreezeHourlyParameterEnum.OilFlow, _
+                                                                BreezeHourlyParameterEnum.Oil_VolFlowVMC, _
                                                                 fuelTimeBreezeRec.FuelType)
             Dim flowBreezeRec As BreezeHourlyConfigRecord = breezeRecords.ItemOrNothing(flowKey)
             If flowBreezeRec Is Nothing Then
@@ -1958,7 +1958,7 @@ Module FuelRangeCheck
                 requiresGCV = True
                 Dim massFlowKey As String = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                         fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                        BreezeHourlyParameterEnum.OilMassFlow, _
+                                                                        BreezeHourlyParameterEnum.Oil_MassFlowVMC, _
                                                                         fuelTimeBreezeRec.FuelType)
                 flowBreezeRec = breezeRecords.ItemOrNothing(massFlowKey)
                 If flowBreezeRec Is Nothing Then
@@ -1973,7 +1973,7 @@ Module FuelRangeCheck
                 ' get oil density
                 gcvDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                         fuelTimeBreezeRec.UnitStackPipeID, _
-                                                                        BreezeHourlyParameterEnum.OilDensity, _
+                                                                        BreezeHourlyParameterEnum.Oil_Density, _
                                                                         fuelTimeBreezeRec.FuelType)
                 gcvBreezeRec = breezeRecords.ItemOrNothing(gcvDpaName)
                 If gcvBreezeRec Is Nothing Then

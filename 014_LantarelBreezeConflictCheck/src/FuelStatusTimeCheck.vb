@@ -20,7 +20,7 @@ Friend Module FuelStatusTimeCheck
     ''' </summary>
     Private Const cMissingData As String = "{0} is invalid. Missing data will be substituted."
     ''' <summary>
-    ''' Used for FuelFlow_DCS_B_SCFH records, whether or not a monitoring system is defined.
+    ''' Used for Gas_UncertifiedFlowVMC records, whether or not a monitoring system is defined.
     ''' </summary>
     Private Const cUncertifiedFuelFlowValueRequired As String = _
         "{0} is online but invalid. A valid value is required for uncertified fuel flow. Estimate if necessary."
@@ -59,23 +59,23 @@ Friend Module FuelStatusTimeCheck
 
             ' only check UnitStackPipe-fuel-level parameters (should all be DPANumeric)
             If breezeRec.ORIS <> mp.ORISCode_() Then Continue For
-            ' Only the two DCS fuel-flow parameters and the two uncertified-GCV gas-flow
+            ' Only the two gas flow parameters and the two uncertified-GCV gas-flow
             ' parameters are checked here.
-            If Not breezeRec.Parameter = BreezeHourlyParameterEnum.FuelFlow_DCS_A_SCFH AndAlso _
-                Not breezeRec.Parameter = BreezeHourlyParameterEnum.FuelFlow_DCS_B_SCFH AndAlso _
+            If Not breezeRec.Parameter = BreezeHourlyParameterEnum.Gas_FlowVMC AndAlso _
+                Not breezeRec.Parameter = BreezeHourlyParameterEnum.Gas_UncertifiedFlowVMC AndAlso _
                 Not breezeRec.Parameter = BreezeHourlyParameterEnum.GasFF_UncertifiedGCVQualifiedGas_SCFH AndAlso _
                 Not breezeRec.Parameter = BreezeHourlyParameterEnum.GasFF_UncertifiedGCVQualifiedGas_SCFH_tentative Then Continue For
 
             ' assemble parts for the dictionary key of the DPA associated with this record
             Dim keyForFuelOpTime As String
-            ' DCS fuel flows pair with OpTime_DCS_hr. Both uncertified-GCV gas flows pair with
+            ' Gas flows pair with Gas_Time. Both uncertified-GCV gas flows pair with
             ' the uncertified-GCV op-time parameter. Fuel type is part of the key, so each
             ' fuel is compared with its own op time.
-            If breezeRec.Parameter = BreezeHourlyParameterEnum.FuelFlow_DCS_A_SCFH OrElse _
-                breezeRec.Parameter = BreezeHourlyParameterEnum.FuelFlow_DCS_B_SCFH Then
+            If breezeRec.Parameter = BreezeHourlyParameterEnum.Gas_FlowVMC OrElse _
+                breezeRec.Parameter = BreezeHourlyParameterEnum.Gas_UncertifiedFlowVMC Then
                 keyForFuelOpTime = HourlyParameterFunctions.AssembleItemName( _
                                         breezeRec.ORIS, breezeRec.UnitStackPipeID, _
-                                        BreezeHourlyParameterEnum.OpTime_DCS_hr, breezeRec.FuelType)
+                                        BreezeHourlyParameterEnum.Gas_Time, breezeRec.FuelType)
             Else
                 keyForFuelOpTime = HourlyParameterFunctions.AssembleItemName( _
                                         breezeRec.ORIS, breezeRec.UnitStackPipeID, _
@@ -172,8 +172,8 @@ Friend Module FuelStatusTimeCheck
 
         ' determine ms type
         Dim isCemMethod1_VolumeFlowFuel As Boolean = _
-            fuelFlowBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelFlow_DCS_A_SCFH OrElse _
-            fuelFlowBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelFlow_DCS_B_SCFH
+            fuelFlowBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_FlowVMC OrElse _
+            fuelFlowBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_UncertifiedFlowVMC
         ' Only the tentative uncertified-GCV parameter selects the parametric system type. The
         ' non-tentative one falls through to FFM_Thermal below.
         Dim isCemParametricMethod2_UncertifiedGCV_GasOilFlow As Boolean = False
@@ -182,7 +182,7 @@ Friend Module FuelStatusTimeCheck
         End If
 
         ' Check for uncertified fuel flow
-        Dim isUncertifiedGcvMethod = fuelFlowBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelFlow_DCS_B_SCFH
+        Dim isUncertifiedGcvMethod = fuelFlowBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_UncertifiedFlowVMC
 
         ' The loop bound comes from the op-time DPA, while values are read from the fuel-flow
         ' DPA by the same index. Both DPAs must therefore cover the same hours.
@@ -207,7 +207,7 @@ Friend Module FuelStatusTimeCheck
             ' message.
             If Not usp Is Nothing Then
                 If isCemMethod1_VolumeFlowFuel Then
-                    hasSystemDefined = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.FFM_Volume, fuelFlowBreezeRec.FuelType, cal, cal)
+                    hasSystemDefined = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.GAS, fuelFlowBreezeRec.FuelType, cal, cal)
                 ElseIf isCemParametricMethod2_UncertifiedGCV_GasOilFlow Then
                     hasSystemDefined = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.GFM_UncertifiedGCV_ParametricMonitoring, fuelFlowBreezeRec.FuelType, cal, cal)
                 Else
@@ -248,7 +248,7 @@ Friend Module FuelStatusTimeCheck
                 ' Updated 2017-03-27 to provide special messages when the method is uncertified fuel flow 
                 ' using SF6 tracer test approved in 2015.
                 If isUncertifiedGcvMethod Then
-                    ' Uncertified DCS B fuel flow always requires a valid value, so this test
+                    ' Uncertified gas flow always requires a valid value, so this test
                     ' comes before the system-defined test.
                     conflicts.Add( _
                             "BCC-0474", _

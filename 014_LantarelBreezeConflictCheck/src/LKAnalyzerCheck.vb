@@ -47,19 +47,8 @@ Public Class LKAnalyzerCheck
 
             ' only check UnitStackPipe-level parameters (should all be DPAString)
             If breezeRec.ORIS <> mp.ORISCode_() Then Continue For
-            ' Only the CID parameters listed here are checked. The empty Case lets them fall
-            ' through to the lookups below.
-            Select Case breezeRec.Parameter
-                Case _
-                    BreezeHourlyParameterEnum.CID_Default, _
-                    BreezeHourlyParameterEnum.CID_Primary, _
-                    BreezeHourlyParameterEnum.CID_Secondary, _
-                    BreezeHourlyParameterEnum.CID_Tertiary, _
-                    BreezeHourlyParameterEnum.CID_FlowStackTotal, _
-                    BreezeHourlyParameterEnum.CID_Reserve1
-
-                Case Else : Continue For
-            End Select
+            ' Only the CID parameters are checked.
+            If Not breezeRec.IsCID Then Continue For
 
             ' Note - FlowUnit parameters don't have corresponding analyzer time DPAs
             Dim keyForOpTime As String = HourlyParameterFunctions.AssembleItemName( _

@@ -36,12 +36,12 @@ Module MATSOpCodeCheck
             ' Only operating-code records for this plan's ORIS whose data can be loaded for the
             ' quarter are checked.
             If br.ORIS = mp.ORISCode_ _
-            AndAlso br.Parameter = BreezeHourlyParameterEnum.UnitOperatingCode _
+            AndAlso br.Parameter = BreezeHourlyParameterEnum.Unit_MATSSUSDFlag _
             AndAlso br.CanLoadDPAForQuarter = True Then
 
                 Dim ok2 As Boolean = True
                 uopTimeKey = HourlyParameterFunctions.AssembleItemName(br.ORIS, br.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)
-                uopCodeKey = HourlyParameterFunctions.AssembleItemName(br.ORIS, br.UnitStackPipeID, BreezeHourlyParameterEnum.UnitOperatingCode, Nothing)
+                uopCodeKey = HourlyParameterFunctions.AssembleItemName(br.ORIS, br.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_MATSSUSDFlag, Nothing)
                 ' TryCast also gives Nothing when the item is not IDPANumeric, so that case is
                 ' reported below as missing data too.
                 uopTimeData = TryCast(rawHourlyData.ItemOrNothing(uopTimeKey), IDPANumeric)

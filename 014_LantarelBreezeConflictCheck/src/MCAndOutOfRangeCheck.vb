@@ -60,16 +60,16 @@ Module MCAndOutOfRangeCheck
         For Each breezeRecordMain As BreezeHourlyConfigRecord In breezeRecords.Values()
             If breezeRecordMain.ORIS = mp.ORISCode_ Then
 
-                If breezeRecordMain.Parameter = BreezeHourlyParameterEnum.CO2_PCT_ _
-                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.FLOW_LBH_ _
+                If breezeRecordMain.Parameter = BreezeHourlyParameterEnum.CO2_VMC _
+                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.Flow_VMC _
                 OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.OPACITY_PCT_ _
-                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.NOX_LBH _
-                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.NOX_PB_LBH_ _
-                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.O2_PCT_ _
-                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.O2_PB_PCT_ _
-                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.TEMPERATURE_ _
-                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.TEMPERATURE_PB_ _
-                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.SO2_LBH _
+                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.NOxppm_VMC _
+                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.NOxppm_PB_VMC _
+                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.O2Dry_VMC _
+                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.O2Dry_PB_VMC _
+                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.O2Wet_VMC _
+                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.O2Wet_PB_VMC _
+                OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.SO2ppm_VMC _
                 OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.HEAD_FLOW_PRESSURE_ Then
 
 
@@ -121,17 +121,17 @@ Module MCAndOutOfRangeCheck
                             ' breezeRecordPB stays Nothing when the backup record is absent from
                             ' breezeRecords, and the unit status check then judges the main
                             ' monitor alone.
-                            If breezeRecordMain.Parameter = BreezeHourlyParameterEnum.NOX_LBH _
-                            OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.O2_PCT_ _
-                            OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.TEMPERATURE_ Then
+                            If breezeRecordMain.Parameter = BreezeHourlyParameterEnum.NOxppm_VMC _
+                            OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.O2Dry_VMC _
+                            OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.O2Wet_VMC Then
                                 Dim pitotBackupParameter As BreezeHourlyParameterEnum
                                 Select Case breezeRecordMain.Parameter
-                                    Case BreezeHourlyParameterEnum.NOX_LBH
-                                        pitotBackupParameter = BreezeHourlyParameterEnum.NOX_PB_LBH_
-                                    Case BreezeHourlyParameterEnum.O2_PCT_
-                                        pitotBackupParameter = BreezeHourlyParameterEnum.O2_PB_PCT_
-                                    Case BreezeHourlyParameterEnum.TEMPERATURE_
-                                        pitotBackupParameter = BreezeHourlyParameterEnum.TEMPERATURE_PB_
+                                    Case BreezeHourlyParameterEnum.NOxppm_VMC
+                                        pitotBackupParameter = BreezeHourlyParameterEnum.NOxppm_PB_VMC
+                                    Case BreezeHourlyParameterEnum.O2Dry_VMC
+                                        pitotBackupParameter = BreezeHourlyParameterEnum.O2Dry_PB_VMC
+                                    Case BreezeHourlyParameterEnum.O2Wet_VMC
+                                        pitotBackupParameter = BreezeHourlyParameterEnum.O2Wet_PB_VMC
                                 End Select
 
                                 breezeRecordPB = breezeRecords.ItemOrNothing(HourlyParameterFunctions.AssembleItemName(breezeRecordMain.ORIS, breezeRecordMain.UnitStackPipeID, pitotBackupParameter, Nothing))
@@ -143,9 +143,9 @@ Module MCAndOutOfRangeCheck
 
                         'Check hourly monitor code agains the unit online status
                         If isGoodToGo AndAlso _
-                            breezeRecordMain.Parameter <> BreezeHourlyParameterEnum.NOX_PB_LBH_ AndAlso _
-                            breezeRecordMain.Parameter <> BreezeHourlyParameterEnum.O2_PB_PCT_ AndAlso _
-                            breezeRecordMain.Parameter <> BreezeHourlyParameterEnum.TEMPERATURE_PB_ Then
+                            breezeRecordMain.Parameter <> BreezeHourlyParameterEnum.NOxppm_PB_VMC AndAlso _
+                            breezeRecordMain.Parameter <> BreezeHourlyParameterEnum.O2Dry_PB_VMC AndAlso _
+                            breezeRecordMain.Parameter <> BreezeHourlyParameterEnum.O2Wet_PB_VMC Then
                             ' And, not AndAlso, so the check still runs after earlier records have
                             ' failed, and its conflicts are added regardless of returnValue.
                             ' Backup parameters are excluded here because their codes are judged
@@ -218,16 +218,16 @@ Module MCAndOutOfRangeCheck
 
         Dim componentType As SpanComponentTypeCodeType
         Select Case breezeRecord.Parameter
-            Case BreezeHourlyParameterEnum.NOX_LBH, BreezeHourlyParameterEnum.NOX_PB_LBH_
+            Case BreezeHourlyParameterEnum.NOxppm_VMC, BreezeHourlyParameterEnum.NOxppm_PB_VMC
                 componentType = SpanComponentTypeCodeType.NOx
-            Case BreezeHourlyParameterEnum.SO2_LBH
+            Case BreezeHourlyParameterEnum.SO2ppm_VMC
                 componentType = SpanComponentTypeCodeType.SO2
-            Case BreezeHourlyParameterEnum.FLOW_LBH_
+            Case BreezeHourlyParameterEnum.Flow_VMC
                 componentType = SpanComponentTypeCodeType.Flow
-            Case BreezeHourlyParameterEnum.CO2_PCT_, BreezeHourlyParameterEnum.CO2_PB_PCT_
+            Case BreezeHourlyParameterEnum.CO2_VMC, BreezeHourlyParameterEnum.CO2_PB_VMC
                 componentType = SpanComponentTypeCodeType.CO2
             ' Temperature and its backup are checked against the O2 span entries.
-            Case BreezeHourlyParameterEnum.O2_PCT_, BreezeHourlyParameterEnum.O2_PB_PCT_, BreezeHourlyParameterEnum.TEMPERATURE_, BreezeHourlyParameterEnum.TEMPERATURE_PB_
+            Case BreezeHourlyParameterEnum.O2Dry_VMC, BreezeHourlyParameterEnum.O2Dry_PB_VMC, BreezeHourlyParameterEnum.O2Wet_VMC, BreezeHourlyParameterEnum.O2Wet_PB_VMC
                 componentType = SpanComponentTypeCodeType.O2
             Case BreezeHourlyParameterEnum.HEAD_FLOW_PRESSURE_
                 componentType = SpanComponentTypeCodeType.Pressure
@@ -330,7 +330,7 @@ Module MCAndOutOfRangeCheck
                     autoAuditRangeValue = CType(dataSpanH.MPCValue_, TermiteDecimal)
                     ' Flow takes its full-scale range and case-1 limit from the flow fields, and
                     ' fills autoAuditFlowRangeValue for the MPF check.
-                    If breezeRecord.ParameterGroup = BreezeHourlyParameterGroupEnum.FLOW_LBH_ Then
+                    If breezeRecord.ParameterGroup = BreezeHourlyParameterGroupEnum.Flow Then
                         fullScaleHighRange = CType(dataSpanH.FlowFullScaleRange_, TermiteDecimal)
                         maximumCase1Limit = CType(dataSpanH.MPFValue_, TermiteDecimal)
                         autoAuditFlowRangeValue = CType(dataSpanH.MPFValue_, TermiteDecimal)
@@ -357,7 +357,7 @@ Module MCAndOutOfRangeCheck
                     If Not defaultHighRangeValue.IsNullOrZero Then
                         If Not maximumCase1Limit.IsNullOrZero Then
                             outOfRangeLimit.Value = 2 * maximumCase1Limit.Value
-                            If breezeRecord.Parameter = BreezeHourlyParameterEnum.FLOW_LBH_ Then
+                            If breezeRecord.Parameter = BreezeHourlyParameterEnum.Flow_VMC Then
                                 outOfRangeMsg = cOver200PctMPF '1/29/2014 Redef 4226
                             Else
                                 outOfRangeMsg = cOver200PctMPC
@@ -393,7 +393,7 @@ Module MCAndOutOfRangeCheck
                                   dpaValues.TimestampForIndex(index), _
                                   oneDInfoArray)
                 ElseIf vmcValue.Value = 0 Then
-                    If breezeRecord.Parameter = BreezeHourlyParameterEnum.FLOW_LBH_ Then
+                    If breezeRecord.Parameter = BreezeHourlyParameterEnum.Flow_VMC Then
                         conflicts.Add("BCC-0447", _
                                       String.Format(cValueIsZero, breezeRecord.UserFriendlyItemName), _
                                       ConflictSeverity.Serious, _
@@ -407,7 +407,7 @@ Module MCAndOutOfRangeCheck
                                       oneItemArray)
                     End If
                 ElseIf vmcValue.Value < 0 Then
-                    If breezeRecord.Parameter = BreezeHourlyParameterEnum.FLOW_LBH_ Then
+                    If breezeRecord.Parameter = BreezeHourlyParameterEnum.Flow_VMC Then
                         conflicts.Add("BCC-0448", _
                                       String.Format(cValueIsNegative, breezeRecord.UserFriendlyItemName, vmcValue.ValueOrZero.ToString()), _
                                       ConflictSeverity.Serious, _
@@ -472,7 +472,7 @@ Module MCAndOutOfRangeCheck
                     lastMC29 = True
                 Else
                     Select Case breezeRecord.Parameter
-                        Case BreezeHourlyParameterEnum.CO2_PCT_
+                        Case BreezeHourlyParameterEnum.CO2_VMC
                             If vmcValue.ValueOrZero > 1 Then
                                 offlineConflicts.Add("BCC-0114", _
                                                      String.Format(cDownWithHighValue, breezeRecord.UserFriendlyItemName, vmcValue.Value.ToString(), CInt(hourlyMC)), _
@@ -481,7 +481,7 @@ Module MCAndOutOfRangeCheck
                                                      oneDInfoArray)
                             End If
 
-                        Case BreezeHourlyParameterEnum.FLOW_LBH_
+                        Case BreezeHourlyParameterEnum.Flow_VMC
                             ' Flow is flagged above 5% of the full-scale high range; with a range
                             ' of 1,000,000, that means a value over 50,000. The comparison is done
                             ' in Double.
@@ -496,7 +496,7 @@ Module MCAndOutOfRangeCheck
                         ' NOx uses the low-range full scale, falling back to the high range, and
                         ' needs more than 10% of it and more than 5. With a low range of 30, the
                         ' 10% share is 3, so the floor of 5 decides.
-                        Case BreezeHourlyParameterEnum.NOX_LBH, BreezeHourlyParameterEnum.NOX_PB_LBH_
+                        Case BreezeHourlyParameterEnum.NOxppm_VMC, BreezeHourlyParameterEnum.NOxppm_PB_VMC
                             Dim fullScale = fullScaleLowRangeValue
                             If fullScaleLowRangeValue.IsNullOrZero Then
                                 fullScale = fullScaleHighRange
@@ -510,7 +510,7 @@ Module MCAndOutOfRangeCheck
                                                      oneDInfoArray)
                             End If
 
-                        Case BreezeHourlyParameterEnum.O2_PCT_, BreezeHourlyParameterEnum.O2_PB_PCT_, BreezeHourlyParameterEnum.TEMPERATURE_, BreezeHourlyParameterEnum.TEMPERATURE_PB_
+                        Case BreezeHourlyParameterEnum.O2Dry_VMC, BreezeHourlyParameterEnum.O2Dry_PB_VMC, BreezeHourlyParameterEnum.O2Wet_VMC, BreezeHourlyParameterEnum.O2Wet_PB_VMC
                             ' Temperature shares the O2 rule. The IsNull guard is needed because
                             ' ValueOrZero would turn a null reading into 0, which is below 19.
                             If Not vmcValue.IsNull AndAlso vmcValue.ValueOrZero < 19 Then
@@ -523,7 +523,7 @@ Module MCAndOutOfRangeCheck
 
                         ' Same rule as NOx, with a floor of 10: a full scale of 500 needs a value
                         ' above 50.
-                        Case BreezeHourlyParameterEnum.SO2_LBH
+                        Case BreezeHourlyParameterEnum.SO2ppm_VMC
                             Dim fullScale = fullScaleLowRangeValue
                             If fullScaleLowRangeValue.IsNullOrZero Then
                                 fullScale = fullScaleHighRange

@@ -332,13 +332,13 @@ Friend Class RangeCheck
         Dim success As Boolean = True
 
         Dim isFlowFfactor As Boolean = _
-                    ffactorParam = BreezeHourlyParameterEnum.FuelFlowFfactor _
-                    OrElse ffactorParam = BreezeHourlyParameterEnum.CO2oF_FlowFfactor _
-                    OrElse ffactorParam = BreezeHourlyParameterEnum.CO2rF_FlowFfactor
+                    ffactorParam = BreezeHourlyParameterEnum.Unit_FcFactor _
+                    OrElse ffactorParam = BreezeHourlyParameterEnum.Gas_FcFactor _
+                    OrElse ffactorParam = BreezeHourlyParameterEnum.Oil_FcFactor
         Dim isStdFfactor As Boolean = _
-                    ffactorParam = BreezeHourlyParameterEnum.GasEmissStdFfactor _
-                    OrElse ffactorParam = BreezeHourlyParameterEnum.CO2oF_StdFfactor _
-                    OrElse ffactorParam = BreezeHourlyParameterEnum.CO2rF_StdFfactor
+                    ffactorParam = BreezeHourlyParameterEnum.Unit_FdFactor _
+                    OrElse ffactorParam = BreezeHourlyParameterEnum.Gas_FdFactor _
+                    OrElse ffactorParam = BreezeHourlyParameterEnum.Oil_FdFactor
 
 
         '--------------------------------------------------------------------------------
@@ -357,8 +357,8 @@ Friend Class RangeCheck
         End If
 
         'If dry-basis F-Factor passes through verbatim, don't check.
-        If (ffactorBreezeRec.Parameter = BreezeHourlyParameterEnum.FuelFlowFfactor _
-                    OrElse ffactorBreezeRec.Parameter = BreezeHourlyParameterEnum.GasEmissStdFfactor) _
+        If (ffactorBreezeRec.Parameter = BreezeHourlyParameterEnum.Unit_FcFactor _
+                    OrElse ffactorBreezeRec.Parameter = BreezeHourlyParameterEnum.Unit_FdFactor) _
                     AndAlso ffactorBreezeRec.DataSourceType = DataSourceTypeEnum.MiscConstant _
                     AndAlso ffactorBreezeRec.DataSourceConstant = DataSourceConstantEnum.VerbatimPassThruNoDefaultForDryBasisFactors Then
             ' Only these two dry-basis factors can be exempted this way; every other parameter
@@ -405,31 +405,31 @@ Friend Class RangeCheck
         ' Because the bounds are constant, the hour-0 collapse depends only on whether the
         ' factor itself is constant.
         Select Case ffactorParam
-            Case BreezeHourlyParameterEnum.CO2oF_FlowFfactor
+            Case BreezeHourlyParameterEnum.Gas_FcFactor
                 minExpectedValue.SetAllValues(CType(900D, Common.General.TermiteDecimal), False)
                 maxExpectedValue.SetAllValues(CType(1300D, Common.General.TermiteDecimal), False)
 
-            Case BreezeHourlyParameterEnum.CO2oF_StdFfactor
+            Case BreezeHourlyParameterEnum.Gas_FdFactor
                 minExpectedValue.SetAllValues(CType(7000D, Common.General.TermiteDecimal), False)
                 maxExpectedValue.SetAllValues(CType(9000D, Common.General.TermiteDecimal), False)
 
-            Case BreezeHourlyParameterEnum.CO2rF_FlowFfactor
+            Case BreezeHourlyParameterEnum.Oil_FcFactor
                 minExpectedValue.SetAllValues(CType(1320D, Common.General.TermiteDecimal), False)
                 maxExpectedValue.SetAllValues(CType(1520D, Common.General.TermiteDecimal), False)
 
-            Case BreezeHourlyParameterEnum.CO2rF_StdFfactor
+            Case BreezeHourlyParameterEnum.Oil_FdFactor
                 minExpectedValue.SetAllValues(CType(9000D, Common.General.TermiteDecimal), False)
                 maxExpectedValue.SetAllValues(CType(9500D, Common.General.TermiteDecimal), False)
 
-            Case BreezeHourlyParameterEnum.FuelFlowFfactor
+            Case BreezeHourlyParameterEnum.Unit_FcFactor
                 minExpectedValue.SetAllValues(CType(900D, Common.General.TermiteDecimal), False)
                 maxExpectedValue.SetAllValues(CType(1970D, Common.General.TermiteDecimal), False)
 
-            Case BreezeHourlyParameterEnum.GasEmissStdFfactor
+            Case BreezeHourlyParameterEnum.Unit_FdFactor
                 minExpectedValue.SetAllValues(CType(7000D, Common.General.TermiteDecimal), False)
                 maxExpectedValue.SetAllValues(CType(10100D, Common.General.TermiteDecimal), False)
 
-            Case BreezeHourlyParameterEnum.OilEmissStdFfactor
+            Case BreezeHourlyParameterEnum.Unit_FwFactor
                 minExpectedValue.SetAllValues(CType(10000D, Common.General.TermiteDecimal), False)
                 maxExpectedValue.SetAllValues(CType(11950D, Common.General.TermiteDecimal), False)
         End Select

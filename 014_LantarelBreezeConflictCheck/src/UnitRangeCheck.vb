@@ -82,13 +82,13 @@ Module UnitRangeCheck
                     Run = Run And CheckRange_MATSLoad(mp, breezeRecords, unitStartTimeBreezeRec, dpaOpTime, rawHourlyData, conflicts)
                     Run = Run And CheckRange_HIRate(mp, breezeRecords, unitStartTimeBreezeRec, usp, rawHourlyData, dpaOpTime, timeIsNoneZero, conflicts)
                     Run = Run And CheckRange_HIRateFormulaID(mp, breezeRecords, unitStartTimeBreezeRec, usp, rawHourlyData, dpaOpTime, timeIsNoneZero, conflicts)
-                    Run = Run And RangeCheck.CheckFFactorValue(DataImport.BreezeHourlyParameterEnum.cFd, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0173")
-                    Run = Run And RangeCheck.CheckFFactorValue(DataImport.BreezeHourlyParameterEnum.cFw, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0174")
-                    Run = Run And RangeCheck.CheckFFactorValue(DataImport.BreezeHourlyParameterEnum.cFc, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0175")
+                    Run = Run And RangeCheck.CheckFFactorValue(DataImport.BreezeHourlyParameterEnum.Unit_FdFactor, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0173")
+                    Run = Run And RangeCheck.CheckFFactorValue(DataImport.BreezeHourlyParameterEnum.Unit_FwFactor, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0174")
+                    Run = Run And RangeCheck.CheckFFactorValue(DataImport.BreezeHourlyParameterEnum.Unit_FcFactor, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0175")
                     Run = Run And CheckRange_Bin(mp, breezeRecords, unitStartTimeBreezeRec, usp, rawHourlyData, dpaOpTime, conflicts)
                     Run = Run And CheckRange_FuelType(mp, breezeRecords, unitStartTimeBreezeRec, usp, rawHourlyData, dpaOpTime, conflicts)
-                    Run = Run And CheckRange_Bypass(DataImport.BreezeHourlyParameterEnum.cUnitSO2MassRemovalBypass, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0176")
-                    Run = Run And CheckRange_Bypass(DataImport.BreezeHourlyParameterEnum.cUnitNOxRemovalBypass, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0177")
+                    Run = Run And CheckRange_Bypass(DataImport.BreezeHourlyParameterEnum.Unit_SO2Bypass, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0176")
+                    Run = Run And CheckRange_Bypass(DataImport.BreezeHourlyParameterEnum.Unit_NOxBypass, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0177")
                     Run = Run And CheckRange_Bypass(DataImport.BreezeHourlyParameterEnum.cUnitHgRemovalBypass, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0178")
                 End If
             End If
@@ -230,11 +230,11 @@ Module UnitRangeCheck
 
         'first check that we have all the required info
 
-        key = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.cMATSLoad, Nothing)
+        key = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.Unit_MATSLoad, Nothing)
         breezeRec = BreezeRecords.ItemOrNothing(key)
         ' There is nothing to check when the record is absent, the data source type is MATS, or
         ' the parameter is not defined.
-        If breezeRec Is Nothing OrElse breezeRec.DataSourceType = DataImport.DataSourceTypeEnum.cMATS OrElse breezeRec.Parameter = DataImport.BreezeHourlyParameterEnum.cNotDefined Then
+        If breezeRec Is Nothing OrElse breezeRec.DataSourceType = DataImport.DataSourceTypeEnum.Constant OrElse breezeRec.Parameter = DataImport.BreezeHourlyParameterEnum.Unknown Then
             'Don't validate IF there is no BreezeHourly record (is OK), OR the data source is "MATS" (LME data) OR MATS Load is not being reported
             Return recOK
         End If
@@ -326,7 +326,7 @@ Module UnitRangeCheck
                     Dim loadMax As TermiteDecimal = TermiteDecimal.Null
                     ' The allowance for a non-operating hour is a share of the plan's max load,
                     ' and it depends on that max load's unit of measure.
-                    If Not maxUnitLoad Is Nothing AndAlso maxUnitLoad.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.Undefined Then
+                    If Not maxUnitLoad Is Nothing AndAlso maxUnitLoad.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.novalue Then
                         'default ranges are 3% of capacity for max load code MW and 4 and 8 percent of capacity for max load codes of MMBTUPH and LBSPH
                         If maxUnitLoad.MaximumLoadUnitsOfMeasureCode = MaximumLoadUnitsOfMeasureCodeType.MW Then
                             ' MW capacity allows 3% truncated to a whole number, with a floor of
@@ -336,13 +336,13 @@ Module UnitRangeCheck
                             If loadMax < 1 Then
                                 loadMax = 1
                             End If
-                        ElseIf maxUnitLoad.MaximumLoadUnitsOfMeasureCode = MaximumLoadUnitsOfMeasureCodeType.MMBTUPH Then
+                        ElseIf maxUnitLoad.MaximumLoadUnitsOfMeasureCode = MaximumLoadUnitsOfMeasureCodeType.MMBTUHR Then
                             ' CInt rounds to the nearest whole number, with ties going to even,
                             ' instead of truncating like Fix above. For example, 1000 mmBtu/hr
                             ' gives a limit of 40. A capacity below 12.5 rounds to 0 and is then
                             ' treated as having no limit.
                             loadMax = CInt(maxLoad.Value * 0.04)
-                        ElseIf maxUnitLoad.MaximumLoadUnitsOfMeasureCode = MaximumLoadUnitsOfMeasureCodeType.LBSPH Then
+                        ElseIf maxUnitLoad.MaximumLoadUnitsOfMeasureCode = MaximumLoadUnitsOfMeasureCodeType.KLBHR Then
                             ' Eight percent, rounded the same way as the MMBTUPH case. For
                             ' example, 500 lb/hr gives 40.
                             loadMax = CInt(maxLoad.Value * 0.08)
@@ -426,7 +426,7 @@ Module UnitRangeCheck
     ''' </summary>
     Private Function CheckRange_HIRate(ByVal mp As MonitoringPlan, ByVal breezeRecords As DataImport.BreezeHourlyConfigDictionary, ByVal unitTimeBreezeRec As DataImport.BreezeHourlyConfigRecord, ByVal usp As IUnitStackPipe, ByVal rawHourlyData As Common.General.DPADictionary, ByVal dpaUnitTime As Common.General.IDPANumeric, ByVal unitOpDuringQuarter As Boolean, ByVal conflicts As ConflictCollection) As Boolean
         Dim recOK As Boolean = True
-        Dim key As String = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.cUnitHeatInputOfMEC, Nothing)
+        Dim key As String = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.Unit_HIRate, Nothing)
         Dim hirateBreezeRec As DataImport.BreezeHourlyConfigRecord = breezeRecords.ItemOrNothing(key)
 
         'first check that we have all the required info
@@ -529,7 +529,7 @@ Module UnitRangeCheck
     ''' </summary>
     Private Function CheckRange_HIRateFormulaID(ByVal mp As MonitoringPlan, ByVal breezeRecords As DataImport.BreezeHourlyConfigDictionary, ByVal unitTimeBreezeRec As DataImport.BreezeHourlyConfigRecord, ByVal usp As IUnitStackPipe, ByVal rawHourlyData As Common.General.DPADictionary, ByVal dpaUnitTime As Common.General.IDPANumeric, ByVal unitOpDuringQuarter As Boolean, ByVal conflicts As ConflictCollection) As Boolean
         Dim recOK As Boolean = True
-        Dim key As String = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.cFormulaIDHeatInput, Nothing)
+        Dim key As String = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.Unit_HIRateFormulaID, Nothing)
         Dim heatInputBreezeRec As DataImport.BreezeHourlyConfigRecord = breezeRecords.ItemOrNothing(key)
 
         'first check that we have all the required info
@@ -599,7 +599,7 @@ Module UnitRangeCheck
     ''' </summary>
     Private Function CheckRange_Bin(ByVal mp As MonitoringPlan, ByVal breezeRecords As DataImport.BreezeHourlyConfigDictionary, ByVal unitTimeBreezeRec As DataImport.BreezeHourlyConfigRecord, ByVal usp As IUnitStackPipe, ByVal rawHourlyData As Common.General.DPADictionary, ByVal dpaUnitTime As Common.General.IDPANumeric, ByVal conflicts As ConflictCollection) As Boolean
         Dim recOK As Boolean = True
-        Dim key As String = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.cHourlyUnitBypassHour, Nothing)
+        Dim key As String = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.Unit_Bin, Nothing)
         Dim binBreezeRec As DataImport.BreezeHourlyConfigRecord = breezeRecords.ItemOrNothing(key)
 
         'first check that we have all the required info
@@ -656,7 +656,7 @@ Module UnitRangeCheck
     ''' </summary>
     Private Function CheckRange_FuelType(ByVal mp As MonitoringPlan, ByVal breezeRecords As DataImport.BreezeHourlyConfigDictionary, ByVal unitTimeBreezeRec As DataImport.BreezeHourlyConfigRecord, ByVal usp As IUnitStackPipe, ByVal rawHourlyData As Common.General.DPADictionary, ByVal dpaUnitTime As Common.General.IDPANumeric, ByVal conflicts As ConflictCollection) As Boolean
         Dim recOK As Boolean = True
-        Dim key As String = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.cUnitFuelCodeHIC, Nothing)
+        Dim key As String = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.Unit_Fuel, Nothing)
         Dim fuelTypeBreezeRec As DataImport.BreezeHourlyConfigRecord = breezeRecords.ItemOrNothing(key)
 
         'first check that we have all the required info
@@ -664,7 +664,7 @@ Module UnitRangeCheck
         If fuelTypeBreezeRec Is Nothing Then
             'if missing, we shouldn't validate
             Return True
-        ElseIf fuelTypeBreezeRec.DataSourceType = DataImport.DataSourceTypeEnum.cMATS Then
+        ElseIf fuelTypeBreezeRec.DataSourceType = DataImport.DataSourceTypeEnum.Constant Then
             Return True
         End If
 

@@ -21,8 +21,28 @@ Public Class ConflictCheckTests
         Return String.Join(vbTab, fields)
     End Function
 
-    Private Function Key(ByVal param As BreezeHourlyParameterEnum) As String
-        Return HourlyParameterFunctions.AssembleItemName(1234, "1", param)
+    Private Function Key(ByVal param As BreezeHourlyParameterEnum, Optional ByVal fuel As String = Nothing) As String
+        Return HourlyParameterFunctions.AssembleItemName(1234, "1", param, fuel)
+    End Function
+
+    ''' <summary>
+    ''' Adds a record of unit 1 with the given data source and the hourly data the record reads
+    ''' from it; a blank source leaves every hour null.
+    ''' </summary>
+    Private Function AddRecord(ByVal records As BreezeHourlyConfigDictionary, ByVal raw As DPADictionary, ByVal param As BreezeHourlyParameterEnum,
+                               ByVal source As String, Optional ByVal fuel As String = Nothing) As IDPA
+        Dim rec As New BreezeHourlyConfigRecord(Key(param, fuel), source)
+        records.Add(rec.ItemName, rec)
+        Dim dpa As IDPA = If(rec.GetDPAForQuarter(mPlant.Plan, mQuarter, Nothing, True, False), New DPANumeric(Of TermiteDecimal)("test", mQuarter, rec.ItemName))
+        raw.Add(dpa.Key, dpa)
+        Return dpa
+    End Function
+
+    Private Function FindHourlyConflicts(ByVal records As BreezeHourlyConfigDictionary, ByVal raw As DPADictionary, Optional ByVal di As DIWrapper = Nothing,
+                                         Optional ByVal lkPeriods As IList(Of Lantarel.Breeze.General.ILKAnalyzerUsagePeriod) = Nothing) As ConflictCollection
+        Dim conflicts As ConflictCollection = Nothing
+        ConflictChecksMain.FindHourlyConflicts(di, mPlant.Plan, records, raw, mPlant.Root, lkPeriods, Nothing, conflicts)
+        Return conflicts
     End Function
 
     ''' <summary>
@@ -31,7 +51,7 @@ Public Class ConflictCheckTests
     Private Sub CleanHourlyData(ByRef records As BreezeHourlyConfigDictionary, ByRef raw As DPADictionary)
         records = New BreezeHourlyConfigDictionary
         raw = New DPADictionary
-        For Each rec As BreezeHourlyConfigRecord In {New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.SO2_LBH), "1-405-2-00-02"),
+        For Each rec As BreezeHourlyConfigRecord In {New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.SO2ppm_VMC), "1-405-2-00-02"),
                                                     New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.Unit_NOxControlStatus), "1-405-2-00-03")}
             records.Add(rec.ItemName, rec)
         Next
@@ -40,7 +60,7 @@ Public Class ConflictCheckTests
             dpa.SetAllValues(New TermiteDecimal(1D))
             raw.Add(dpa.Key, dpa)
         Next
-        Dim so2 As New DPANumeric(Of TermiteDecimalMC)("test", mQuarter, Key(BreezeHourlyParameterEnum.SO2_LBH))
+        Dim so2 As New DPANumeric(Of TermiteDecimalMC)("test", mQuarter, Key(BreezeHourlyParameterEnum.SO2ppm_VMC))
         so2.SetAllValues(New TermiteDecimalMC(100D, MCFunctions.MCEnum.MC_Normal))
         raw.Add(so2.Key, so2)
     End Sub
@@ -55,7 +75,7 @@ Public Class ConflictCheckTests
 
         ' SO2 above the full-scale range; the NOx add-on controls off one hour, not reported another.
         Dim hour As Date = mQuarter.AddHours(10)
-        DirectCast(raw.ItemOrNothing(Key(BreezeHourlyParameterEnum.SO2_LBH)), IDPANumeric).SetVMC(hour, New TermiteDecimalMC(600D, MCFunctions.MCEnum.MC_Normal))
+        DirectCast(raw.ItemOrNothing(Key(BreezeHourlyParameterEnum.SO2ppm_VMC)), IDPANumeric).SetVMC(hour, New TermiteDecimalMC(600D, MCFunctions.MCEnum.MC_Normal))
         Dim status As IDPANumeric = DirectCast(raw.ItemOrNothing(Key(BreezeHourlyParameterEnum.Unit_NOxControlStatus)), IDPANumeric)
         status.SetValue(hour.AddHours(1), New TermiteDecimal(0D))
         status.SetValue(hour.AddHours(2), TermiteDecimal.Null)
@@ -64,7 +84,7 @@ Public Class ConflictCheckTests
         Assert.Equal({"BCC-0113 " & hour.ToString("yyyyMMddHH"), "BCC-0482 " & hour.AddHours(1).ToString("yyyyMMddHH"), "BCC-0481 " & hour.AddHours(2).ToString("yyyyMMddHH")},
                      conflicts.OrderBy(Function(c) c.TStamp).Select(Function(c) c.SourceLocation & " " & c.TStamp.ToString("yyyyMMddHH")).ToArray())
         Dim outOfRange As OneConflict = conflicts.First()
-        Assert.Equal("1.SO2.LBH (600) is greater than the full-scale high range (500).", outOfRange.Desc)
+        Assert.Equal("1.SO2PPM.VMC (600) is greater than the full-scale high range (500).", outOfRange.Desc)
         Assert.Equal(ConflictSeverity.OnlineWarning, outOfRange.Severity)
     End Sub
 
@@ -94,12 +114,12 @@ Public Class ConflictCheckTests
     <Fact>
     Public Sub OutOfControlHoursWithValidSO2DataAreSerious()
         Dim records As New BreezeHourlyConfigDictionary
-        Dim calStatusRec As New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.So2Rate_LBPerHour_QualifierCalStatus_VMC22007), "FROMCALDATA")
+        Dim calStatusRec As New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.SO2ppm_QACalStatusHighRange), "FROMCALDATA")
         records.Add(calStatusRec.ItemName, calStatusRec)
         Dim raw As New DPADictionary
-        Dim opTime As New DPANumeric(Of TermiteDecimal)("test", mQuarter, Key(BreezeHourlyParameterEnum.UnitOperationHours_Hours_CalculatedQuality_UnitOpTime_VMC1001))
+        Dim opTime As New DPANumeric(Of TermiteDecimal)("test", mQuarter, Key(BreezeHourlyParameterEnum.Unit_Time))
         opTime.SetAllValues(New TermiteDecimal(1D))
-        Dim so2 As New DPANumeric(Of TermiteDecimalMC)("test", mQuarter, Key(BreezeHourlyParameterEnum.So2Rate_LBPerHour_CalculatedQuality_VMC22001))
+        Dim so2 As New DPANumeric(Of TermiteDecimalMC)("test", mQuarter, Key(BreezeHourlyParameterEnum.SO2ppm_VMC))
         so2.SetAllValues(New TermiteDecimalMC(100D, MCFunctions.MCEnum.MC_Normal))
         ' The cal status text as the data import writes it: out of control after an expired cal in
         ' a unit's first hours, after a failed cal, and a cal failing in the hour.
@@ -116,6 +136,69 @@ Public Class ConflictCheckTests
 
         Assert.Equal({"BCC-0225 05 Serious", "BCC-0234 05 Info", "BCC-0226 06 Serious", "BCC-0227 06 Info", "BCC-0222 07 OnlineWarning"},
                      conflicts.Select(Function(c) c.SourceLocation & " " & c.TStamp.ToString("HH") & " " & c.Severity.ToString()).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub UnitSettingsOutsideTheirRangesAreFound()
+        Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Unit_Time, "1")
+        For Each item In {(BreezeHourlyParameterEnum.Unit_FcFactor, "2500"), (BreezeHourlyParameterEnum.Unit_Bin, "12"), (BreezeHourlyParameterEnum.Unit_SO2Bypass, ""),
+                          (BreezeHourlyParameterEnum.Unit_MATSLoad, ""), (BreezeHourlyParameterEnum.Unit_HIRate, "0.05"), (BreezeHourlyParameterEnum.Unit_HIRateFormulaID, "F99"),
+                          (BreezeHourlyParameterEnum.Unit_Fuel, "XYZ"), (BreezeHourlyParameterEnum.SO2ppm_Bias, "0.9")}
+            AddRecord(records, raw, item.Item1, item.Item2)
+        Next
+
+        Dim found As IEnumerable(Of String) = FindHourlyConflicts(records, raw).Select(Function(c) c.SourceLocation).Distinct()
+
+        ' The unit Fc-factor, bin, SO2 bypass flag, MATS load, heat input rate, its formula and the
+        ' fuel code of unit 1, and the SO2 bias factor.
+        Assert.Superset(New HashSet(Of String)({"BCC-0154, BCC-0175", "BCC-0203", "BCC-0156, BCC-0176", "BCC-0445", "BCC-0153, BCC-0193", "BCC-0198", "BCC-0207", "BCC-0004"}),
+                      New HashSet(Of String)(found))
+    End Sub
+
+    <Fact>
+    Public Sub GasDataIsCheckedAgainstTheGasOpTime()
+        ' Natural gas burns every hour but one; its flow reads 0 scfh and its Fd-factor 9500.
+        Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Unit_Time, "1")
+        Dim hour As Date = mQuarter.AddHours(30)
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Gas_Time, "1", "PNG").SetValue(hour, New TermiteDecimal(0D))
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Gas_FlowVMC, "0", "PNG")
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Gas_FdFactor, "9500", "PNG")
+
+        Dim conflicts As ConflictCollection = FindHourlyConflicts(records, raw)
+
+        Assert.Contains(conflicts, Function(c) c.SourceLocation = "BCC-0152, BCC-0017" AndAlso c.Severity = ConflictSeverity.Serious)
+        Assert.Contains(conflicts, Function(c) c.SourceLocation = "BCC-0154, BCC-0010")
+        Assert.Equal(hour, Assert.Single(conflicts, Function(c) c.SourceLocation = "BCC-0100").TStamp)
+    End Sub
+
+    <Fact>
+    Public Sub MATSStartupCodeInAnOfflineHourIsFound()
+        Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
+        Dim hour As Date = mQuarter.AddHours(7)
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Unit_Time, "1").SetValue(hour, New TermiteDecimal(0D))
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Unit_MATSSUSDFlag, CStr(PCFunctions.PCEnum.PC_Startup))
+
+        Dim conflicts As ConflictCollection
+        Using di As DIWrapper = mPlant.OpenDI()
+            conflicts = FindHourlyConflicts(records, raw, di)
+        End Using
+
+        Assert.Equal(hour, Assert.Single(conflicts, Function(c) c.SourceLocation = "BCC-0438").TStamp)
+    End Sub
+
+    <Fact>
+    Public Sub LikeKindAnalyzerHoursAreReported()
+        Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Unit_Time, "1")
+        AddRecord(records, raw, BreezeHourlyParameterEnum.SO2ppm_CID, "A01")
+        Dim period As New Lantarel.Breeze.General.BreezeConfigFacilityUnitLKAnalyzerUsagePeriod With {
+            .OriginalCID = "A01", .LikeKindCID = "A09", .UnitStackID = "1", .FirstDateHour = mQuarter.AddHours(5), .LastDateHour = mQuarter.AddHours(6)}
+
+        Dim conflicts As ConflictCollection = FindHourlyConflicts(records, raw, Nothing, {period})
+
+        Assert.Equal({mQuarter.AddHours(5), mQuarter.AddHours(6)}, conflicts.Where(Function(c) c.SourceLocation = "BCC-0304").Select(Function(c) c.TStamp).ToArray())
     End Sub
 
     ''' <summary>

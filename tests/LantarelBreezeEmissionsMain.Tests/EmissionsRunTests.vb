@@ -58,8 +58,9 @@ Public Class EmissionsRunTests
         Using em As New Main()
             em.InputOptions = mPlant.Options()
             Dim results As Dictionary(Of String, Boolean) = RunQuarter(em)
-            ' No calibrations or interference checks are in the host data (Step08).
-            Assert.Equal(New String() {}, results.Where(Function(r) Not r.Value AndAlso r.Key <> "08").Select(Function(r) r.Key).ToArray())
+            ' Every step succeeds on the plant's data (its cals pass, the monitors report process
+            ' down while the unit is off), so each step that returns False names a fault.
+            Assert.Equal(New String() {}, results.Where(Function(r) Not r.Value).Select(Function(r) r.Key).ToArray())
             Return XDocument.Load(em.InputOptions.EmissionsFile)
         End Using
     End Function

@@ -6,8 +6,10 @@ Imports Lantarel.Breeze.EmissionsMain
 ''' One test's plant, written to a temporary folder: a monitoring plan (ORIS 1234, coal unit 1
 ''' with SO2, NOx, CO2 and flow monitors), the facility settings of an emissions run, and the
 ''' host's data folder for DAHS 1 (site PLANT1, found through Cedar5.INI and
-''' CEDAR5_SYSTEM_FOLDER) holding the Breeze configuration and the hourly data of the first
-''' three days of 2020. Messages raised meanwhile are kept.
+''' CEDAR5_SYSTEM_FOLDER) holding the Breeze configuration, the hourly data of the first three
+''' days of 2020 (the monitors report process down, MC 13, while the unit is off for the rest of
+''' the quarter) and the daily calibrations and flow interference checks of those days. Messages
+''' raised meanwhile are kept.
 ''' </summary>
 Public Class PlantFixture
     Implements IDisposable
@@ -39,7 +41,7 @@ Public Class PlantFixture
         "<MonitoringSpanData><ComponentTypeCode>SO2</ComponentTypeCode><SpanScaleCode>H</SpanScaleCode><MPCValue>450</MPCValue><SpanValue>500</SpanValue><FullScaleRange>500</FullScaleRange><SpanUnitsOfMeasureCode>PPM</SpanUnitsOfMeasureCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSpanData>" &
         "<MonitoringSpanData><ComponentTypeCode>NOX</ComponentTypeCode><SpanScaleCode>H</SpanScaleCode><MPCValue>450</MPCValue><SpanValue>500</SpanValue><FullScaleRange>500</FullScaleRange><SpanUnitsOfMeasureCode>PPM</SpanUnitsOfMeasureCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSpanData>" &
         "<MonitoringSpanData><ComponentTypeCode>CO2</ComponentTypeCode><SpanScaleCode>H</SpanScaleCode><MPCValue>14</MPCValue><SpanValue>20</SpanValue><FullScaleRange>20</FullScaleRange><SpanUnitsOfMeasureCode>PCT</SpanUnitsOfMeasureCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSpanData>" &
-        "<MonitoringSpanData><ComponentTypeCode>FLOW</ComponentTypeCode><SpanScaleCode>H</SpanScaleCode><MPFValue>30000000</MPFValue><FlowSpanValue>30000000</FlowSpanValue><FlowFullScaleRange>35000000</FlowFullScaleRange><SpanUnitsOfMeasureCode>SCFH</SpanUnitsOfMeasureCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSpanData>" &
+        "<MonitoringSpanData><ComponentTypeCode>FLOW</ComponentTypeCode><SpanScaleCode>H</SpanScaleCode><MPFValue>30000000</MPFValue><SpanValue>30000000</SpanValue><FlowSpanValue>30000000</FlowSpanValue><FlowFullScaleRange>35000000</FlowFullScaleRange><SpanUnitsOfMeasureCode>SCFH</SpanUnitsOfMeasureCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSpanData>" &
         "<MonitoringLoadData><MaximumLoadValue>200</MaximumLoadValue><MaximumLoadUnitsOfMeasureCode>MW</MaximumLoadUnitsOfMeasureCode><LowerOperationBoundary>20</LowerOperationBoundary><UpperOperationBoundary>200</UpperOperationBoundary><NormalLevelCode>H</NormalLevelCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringLoadData>" &
         "<ComponentData><ComponentID>A01</ComponentID><ComponentTypeCode>SO2</ComponentTypeCode><SampleAcquisitionMethodCode>DAHS</SampleAcquisitionMethodCode><BasisCode>W</BasisCode></ComponentData>" &
         "<ComponentData><ComponentID>A02</ComponentID><ComponentTypeCode>NOX</ComponentTypeCode><SampleAcquisitionMethodCode>DAHS</SampleAcquisitionMethodCode><BasisCode>W</BasisCode></ComponentData>" &
@@ -56,7 +58,7 @@ Public Class PlantFixture
 
     ''' <summary>Host PIDs (CeDAR unit 1, hourly averages) of the raw hourly data.</summary>
     Public Const PidOpTime As Integer = 140520001, PidLoad As Integer = 140620001, PidSO2 As Integer = 130120001,
-                 PidNOx As Integer = 130220001, PidCO2 As Integer = 130320001, PidFlow As Integer = 130420001
+                 PidNOx As Integer = 130220001, PidCO2 As Integer = 130320001, PidFlow As Integer = 130420001, PidFlowIntf As Integer = 130420002
 
     Public Sub New()
         AddHandler MessageRaising.LantarelMessage, mHandler
@@ -66,7 +68,8 @@ Public Class PlantFixture
         Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Root)
         File.WriteAllText(Path.Combine(Root, "plan.xml"), PlanXml)
         WriteTable("units", "Unit=1" & vbTab & "ORIS=1234" & vbTab & "EDRUnitID=1")
-        WriteTable("params", {PidOpTime, PidLoad, PidSO2, PidNOx, PidCO2, PidFlow}.Select(Function(p) "PID=" & p & vbTab & "Name=P" & p & vbTab & "IntervalType=h").ToArray())
+        WriteTable("params", {PidOpTime, PidLoad, PidSO2, PidNOx, PidCO2, PidFlow, PidFlowIntf}.Select(Function(p) "PID=" & p & vbTab & "Name=P" & p & vbTab & "IntervalType=h" &
+            If(p = PidFlowIntf, vbTab & "Lists=75IntfCheck", If({PidSO2, PidNOx, PidCO2, PidFlow}.Contains(p), vbTab & "Lists=75Cal", ""))).ToArray())
         Dim config As New List(Of String)
         Dim id As Integer = 0
         For Each item As String() In {
@@ -87,7 +90,39 @@ Public Class PlantFixture
         WriteValues(PidNOx, OpHours, Function(h) 150D, Function(h) 0)
         WriteValues(PidCO2, OpHours, Function(h) 10D, Function(h) 0)
         WriteValues(PidFlow, OpHours, Function(h) 10000000D, Function(h) 0)
+
+        ' On each day the unit runs, at 08:00: a passing daily calibration of each monitor (zero
+        ' and upscale reference and measured values) and the flow monitor's interference check.
+        Dim tests As New List(Of String)
+        For day As Integer = 0 To OpHours \ 24 - 1
+            Dim at As Date = Quarter.AddDays(day).AddHours(8)
+            tests.Add(DailyCal(tests.Count + 1, at, PidSO2, "A01", "HIGH", "500", {"0", "1"}, {"450", "452"}, "SO2,BALN"))
+            tests.Add(DailyCal(tests.Count + 1, at, PidNOx, "A02", "HIGH", "500", {"0", "1"}, {"450", "447"}, "NO,BALN"))
+            tests.Add(DailyCal(tests.Count + 1, at, PidCO2, "A03", "HIGH", "20", {"0", "0.1"}, {"18", "18.2"}, "CO2,BALN"))
+            tests.Add(DailyCal(tests.Count + 1, at, PidFlow, "A04", "HIGH", "30000000", {"0", "100000"}, {"15000000", "15200000"}, Nothing))
+            tests.Add(DailyCal(tests.Count + 1, at, PidFlowIntf, "A04", "INTFCHECK", "30000000", {"0", "0"}, {"15000000", "15000000"}, Nothing))
+        Next
+        WriteTable("dailyqa", tests.ToArray())
     End Sub
+
+    Private Shared Function Row(ByVal ParamArray fields As String()) As String
+        Return String.Join(vbTab, fields)
+    End Function
+
+    Private Shared Function Injection(ByVal level As String, ByVal at As Date, ByVal pid As Integer, ByVal cid As String, ByVal scale As String, ByVal gas As String, ByVal span As String) As String
+        Return Row(level & ".AffectedPID=" & pid, level & ".CalibrationPID=" & pid, level & ".ComponentID=" & cid, level & ".AnalyzerScale=" & scale,
+                   level & ".GasLevel=" & gas, level & ".OnlineStatus=ONLINE", level & ".InstrumentSpan=" & span,
+                   level & ".TStamp=" & at.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture),
+                   level & ".InjectionEndTime=" & at.AddMinutes(If(level = "Zero", 5, 12)).ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture))
+    End Function
+
+    ''' <summary>A dailyqa row: the zero and upscale injections, with the gas cylinder when one is named.</summary>
+    Private Shared Function DailyCal(ByVal id As Integer, ByVal at As Date, ByVal pid As Integer, ByVal cid As String, ByVal scale As String, ByVal span As String,
+                                     ByVal zero As String(), ByVal upscale As String(), ByVal gasCode As String) As String
+        Return Row("ID=" & id, "Zero=1", Injection("Zero", at, pid, cid, scale, "ZERO", span), "Zero.ReferenceValue=" & zero(0), "Zero.MeasuredValue=" & zero(1),
+                   "Upscale=1", Injection("Upscale", at, pid, cid, scale, "HIGH", span), "Upscale.ReferenceValue=" & upscale(0), "Upscale.MeasuredValue=" & upscale(1),
+                   If(gasCode Is Nothing, "", Row("Upscale.CylinderID=CC" & cid, "Upscale.CylinderVendorID=V1", "Upscale.GasTypeCode=" & gasCode, "Upscale.CylinderExpirationDate=2022-01-01")))
+    End Function
 
     ''' <summary>A host table: one row a line, tab-separated Name=Value fields.</summary>
     Public Sub WriteTable(ByVal table As String, ByVal ParamArray rows As String())
@@ -95,13 +130,13 @@ Public Class PlantFixture
     End Sub
 
     ''' <summary>
-    ''' A PID's hourly data points from the start of the quarter, with their monitor codes (a null
-    ''' value is left out).
+    ''' A PID's hourly data points for the quarter: the first hours with their values and monitor
+    ''' codes (a null value is left out), the rest with MC 13 (process down) and no value.
     ''' </summary>
     Public Sub WriteValues(ByVal pid As Integer, ByVal hours As Integer, ByVal value As Func(Of Integer, Decimal?), ByVal mc As Func(Of Integer, Integer))
         File.WriteAllLines(Path.Combine(Root, "plant1", "values", pid & ".txt"),
-            Enumerable.Range(0, hours).Select(Function(h) "T=" & Quarter.AddHours(h).ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture) &
-                If(value(h).HasValue, vbTab & "V=" & value(h).Value.ToString(CultureInfo.InvariantCulture), "") & vbTab & "MC=" & mc(h)))
+            Enumerable.Range(0, QuarterHours).Select(Function(h) "T=" & Quarter.AddHours(h).ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture) &
+                If(h < hours AndAlso value(h).HasValue, vbTab & "V=" & value(h).Value.ToString(CultureInfo.InvariantCulture), "") & vbTab & "MC=" & If(h < hours, mc(h), MCFunctions.MCEnum.MC_ProcessDown)))
     End Sub
 
     ''' <summary>The input options of an emissions run for unit 1 in the first quarter of 2020.</summary>

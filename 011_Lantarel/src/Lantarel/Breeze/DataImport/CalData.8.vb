@@ -435,6 +435,11 @@ Partial Public Class CalData
                     upscaleRelPass = doUpscale AndAlso upscaleDiff <= 10
                 End If
 
+            ' flow (Pass if calibration error is <= 3)
+            Case SpanComponentTypeCodeType.FLOW
+                zeroAbsPass = doZero AndAlso zeroCEVal <= 3
+                upscaleAbsPass = doUpscale AndAlso upscaleCEVal <= 3
+
             ' opacity (Pass if rounded calibration error is <= 8)
             Case SpanComponentTypeCodeType.OpacityNoSystems
                 ' CE is rounded again to a whole number before the check, so 8.4 passes and 8.5
