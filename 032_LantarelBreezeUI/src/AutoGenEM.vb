@@ -193,9 +193,9 @@ Public Class AutoGenEM
 
     ''' <summary>
     ''' Shows an error and returns Nothing if any part of the configuration cannot be read into the
-    ''' QFU.
+    ''' QFU. SelectQFUDialog builds its QFU here too.
     ''' </summary>
-    Private Shared Function GetQFU(ByVal firstDateInQtr As Date, ByVal f As BreezeConfigFacility, ByVal u As BreezeConfigFacilityUnit, ByVal d As BreezeConfigFacilityDahsInfo) As UserQFU
+    Friend Shared Function GetQFU(ByVal firstDateInQtr As Date, ByVal f As BreezeConfigFacility, ByVal u As BreezeConfigFacilityUnit, ByVal d As BreezeConfigFacilityDahsInfo) As UserQFU
         Dim result As New UserQFU
         Try
             result.FirstDateInQuarter = firstDateInQtr
@@ -214,9 +214,26 @@ Public Class AutoGenEM
                 result.DataImportOverridePeriods.Add(CType(aPeriod.Clone2, IDataImportOverridePeriod))
             Next
 
+            For Each aTTTTUnit As BreezeConfigSubpartTTTTUnit In (u.SubpartTTTTUnits)
+                result.SubpartTTTTUnits.Add(aTTTTUnit.Clone2)
+            Next
+
             result.ConfigDB = d.CedarConfigDB
             result.DataDB = d.CedarDataDB
             result.UserDB = d.CedarUserDB
+
+            ' Without CeDAR 4 database names the data is CeDAR 5's: the site and connections of its
+            ' first DAHS (Cedar5.INI).
+            If Not result.AccessDBFileDefined Then
+                Using dw As New Common.CedarAxBridge.DIWrapper(0, My.Application.Info.ProductName, Common.CedarAxBridge.COMWrapperVersion.Cedar5Wrapper)
+                    If dw.SetupIsOK Then
+                        result.SQLSiteID = dw.SelectedDahs_SiteID
+                        result.SQLConfigConnection = dw.SelectedDahs_ConfigConnection
+                        result.SQLDataConnection = dw.SelectedDahs_DataConnection
+                        result.SQLShortTermDataConnection = dw.SelectedDahs_DataShortTermConnection
+                    End If
+                End Using
+            End If
 
             Return result
         Catch ex As Exception

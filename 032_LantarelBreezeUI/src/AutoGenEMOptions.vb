@@ -118,7 +118,7 @@ Public Class AutoGenEMOptions
 
     Public ReadOnly Property FirstDateInQuarter As Date
         Get
-            Return CalendarRoutines.GetFirstDateInQuarter(mYear, mQuarter)
+            Return CalendarRoutines.GetFirstDateInQuarter(New Date(mYear, mQuarter * 3, 1))
         End Get
     End Property
 

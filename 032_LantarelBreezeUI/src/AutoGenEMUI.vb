@@ -125,6 +125,10 @@ Public Class AutoGenEMUI
     inputs.CedarConfigDB = mSelectedQFU.ConfigDB
     inputs.CedarDataDB = mSelectedQFU.DataDB
     inputs.CedarUserDB = mSelectedQFU.UserDB
+    inputs.SQLSiteID = mSelectedQFU.SQLSiteID
+    inputs.SQLConfigConnection = mSelectedQFU.SQLConfigConnection
+    inputs.SQLDataConnection = mSelectedQFU.SQLDataConnection
+    inputs.SQLShortTermDataConnection = mSelectedQFU.SQLShortTermDataConnection
     inputs.StopForErrors = False
     inputs.MakeCsvFiles = False
     inputs.EmissionsFile = newXmlFilename

@@ -184,7 +184,7 @@ Public Class EmissionsGenerator
     End Function
     Private Function DoTheRealWork() As EmissionsGenerationResult
         Const cFuncName As String = "mfiw_DoTheRealWork"
-        Dim emissionsMain As Main = Nothing
+        Dim emissionsMain As Breeze.EmissionsMain.Main = Nothing
         Dim statusForStep As Boolean
         Dim result As EmissionsGenerationResult = EmissionsGenerationResult.Failed
         Dim overallSuccess As Boolean = True
@@ -192,7 +192,7 @@ Public Class EmissionsGenerator
         UpdateProgress(3, "Initializing...")
 
         If CancelRequested Then Return EmissionsGenerationResult.Cancelled
-        emissionsMain = New Main
+        emissionsMain = New Breeze.EmissionsMain.Main
         emissionsMain.InputOptions = InputOptions
         ' A call without a description closes the current interval. It writes the suppression
         ' summary and resets the counts, so the 100-message limit applies per interval rather than
@@ -558,7 +558,7 @@ Public Class EmissionsGenerator
 
         Return result
     End Function
-    Private Function WriteCsvFiles(ByVal emissionsMain As Main) As Boolean
+    Private Function WriteCsvFiles(ByVal emissionsMain As Breeze.EmissionsMain.Main) As Boolean
         'Writes out the Csv files
         If emissionsMain.InputOptions.MakeCsvFiles Then
             Dim statusForStep As Boolean

@@ -11,8 +11,8 @@ Partial Class Main
                 components.Dispose()
             End If
             If mMsgWindow IsNot Nothing Then
-                mMsgWindow.AppIsClosing = True
-                mMsgWindow.Close()
+                ' The message window (022) only hides itself on Close; disposing it closes it for good.
+                mMsgWindow.Dispose()
                 mMsgWindow = Nothing
             End If
         Finally

@@ -501,9 +501,9 @@ Public Class Main
                     enableUsesFlow = enableUsesFlow OrElse unit.DoesMonSystemTypeUseComponentType_(mSelectedQFU.FirstDateInQuarter, SystemTypeCodeType.FLOW, MonSysFilter.None, ComponentTypeCodeType.FLOW, Nothing)
 
                     ' Uses Appendix E.
-                    enableAppE = enableAppE AndAlso unit.IsMonMethodDefined_(MonMethodCategory.AppE, mSelectedQFU.FirstDateInQuarter, Common.General.CalendarRoutines.GetLastDateTimeInQuarter(mSelectedQFU.FirstDateInQuarter))
+                    enableAppE = enableAppE AndAlso unit.IsMonMethodDefined_(MonMethodCategory.NOxRate_AE, mSelectedQFU.FirstDateInQuarter, Common.General.CalendarRoutines.GetLastDateTimeInQuarter(mSelectedQFU.FirstDateInQuarter))
                     ' Reports MATS
-                    enableReportsMATS = enableReportsMATS OrElse unit.IsMonMethodDefined_(MonMethodCategory.AnnualAlternative, mSelectedQFU.FirstDateInQuarter, Common.General.CalendarRoutines.GetLastDateTimeInQuarter(mSelectedQFU.FirstDateInQuarter))
+                    enableReportsMATS = enableReportsMATS OrElse unit.IsMonMethodDefined_(MonMethodCategory.MATS_Any, mSelectedQFU.FirstDateInQuarter, Common.General.CalendarRoutines.GetLastDateTimeInQuarter(mSelectedQFU.FirstDateInQuarter))
 
                     ' Can update qualifications.
                     For Each monQual As MonitoringQualificationData In unit.MonitoringQualificationData
@@ -703,7 +703,7 @@ Public Class Main
 
     Public Sub ClearMsgWindow()
         If mMsgWindow IsNot Nothing Then
-            Call mMsgWindow.ClearEntries()
+            Call mMsgWindow.ClearMessages()
         End If
     End Sub
 

@@ -7,7 +7,7 @@ namespace Lantarel.Breeze.UI
 {
     public class Program
     {
-        static MainForm mMainForm;
+        static Main mMainForm;
 
         /// <summary>
         /// The main entry point for the application.
@@ -21,13 +21,20 @@ namespace Lantarel.Breeze.UI
                 Xceed.Grid.Licenser.LicenseKey = "YOUR-GRID-LICENSE-KEY";
 
                 // Bring over the settings of a previous version once, if there are any.
-                if (!Properties.Settings1.Default.IsUpgraded && Properties.Settings1.Default.GetPreviousVersion("FacilityFile") != null)
+                try
                 {
-                    // Upgrade copies the previous version's values and IsUpgraded is then saved,
-                    // so the copy runs only once and later edits are not overwritten.
-                    Properties.Settings1.Default.Upgrade();
-                    Properties.Settings1.Default.IsUpgraded = true;
-                    Properties.Settings1.Default.Save();
+                    if (!Properties.Settings1.Default.IsUpgraded && Properties.Settings1.Default.GetPreviousVersion("FacilityFile") != null)
+                    {
+                        // Upgrade copies the previous version's values and IsUpgraded is then saved,
+                        // so the copy runs only once and later edits are not overwritten.
+                        Properties.Settings1.Default.Upgrade();
+                        Properties.Settings1.Default.IsUpgraded = true;
+                        Properties.Settings1.Default.Save();
+                    }
+                }
+                catch (NotImplementedException)
+                {
+                    // Mono keeps no settings of earlier versions (GetPreviousVersion is not implemented there).
                 }
                 string[] cmdLineParams = Environment.GetCommandLineArgs();
                 // e.g., /?
@@ -79,7 +86,7 @@ namespace Lantarel.Breeze.UI
                 // the process; it has to be set before the first form is created.
                 Application.SetUnhandledExceptionMode(UnhandledExceptionMode.CatchException);
                 AppDomain.CurrentDomain.UnhandledException += new System.UnhandledExceptionEventHandler(CurrentDomain_UnhandledException);
-                mMainForm = new MainForm();
+                mMainForm = new Main();
                 Application.Run(mMainForm);
             }
             catch (Exception ex)

@@ -162,9 +162,9 @@ Public Class QAGeneratorUI
                 ' ComponentID as it is.
                 Select Case singleTest.TestTypeCode
                     'These three tests are related to a monitoring system.
-                    Case TestTypeCodeType.NOXCO2DAHS,
-                         TestTypeCodeType.FF2LINEEQN,
-                         TestTypeCodeType.FFACCUALTERNATE
+                    Case TestTypeCodeType.DAHS,
+                         TestTypeCodeType.FF2LTST,
+                         TestTypeCodeType.FFACCTT
                         row.Cells(MCONST_XGCFIELD_MID).Value = singleTest.MonitoringSystemID
                         If String.IsNullOrEmpty(singleTest.ComponentID) Then
                             row.Cells(MCONST_XGCFIELD_CID).Value = "---"
@@ -174,7 +174,7 @@ Public Class QAGeneratorUI
 
                     'These two tests have both a monitoring system and a component at that monitoring system.
                     Case TestTypeCodeType.RATA,
-                         TestTypeCodeType.CGA
+                         TestTypeCodeType.QGA
                         row.Cells(MCONST_XGCFIELD_MID).Value = singleTest.MonitoringSystemID
                         row.Cells(MCONST_XGCFIELD_CID).Value = singleTest.ComponentID
 
