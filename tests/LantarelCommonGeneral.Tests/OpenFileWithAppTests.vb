@@ -31,3 +31,14 @@ Public Class OpenFileWithAppTests
     End Sub
 
 End Class
+
+Public Class MsgBoxTimeoutTests
+
+    <Fact>
+    Public Sub AnUnansweredTimedBoxGivesTheDefaultResult()
+        Dim started As Date = Date.Now
+        Assert.Equal(MsgBoxResult.Cancel, MsgBoxMethods.MsgBoxTimeout(Nothing, "Job failed", MsgBoxStyle.OkCancel, "Breeze", 300, MsgBoxResult.Cancel))
+        Assert.True((Date.Now - started).TotalMilliseconds >= 250)
+    End Sub
+
+End Class
