@@ -19,8 +19,6 @@ Namespace Aspose.Cells
     End Class
 
     Public Enum FileFormatType
-        Excel97To2003
-        Xlsx
         Pdf
     End Enum
 
@@ -130,20 +128,7 @@ Namespace Aspose.Cells
         ''' Dates, numbers, booleans and text are stored as such, keeping the template's cell
         ''' style; Nothing blanks the cell.
         ''' </summary>
-        Public Property Value As Object
-            Get
-                Select Case mCell.CellType
-                    Case CellType.Numeric
-                        If DateUtil.IsCellDateFormatted(mCell) Then Return mCell.DateCellValue
-                        Return mCell.NumericCellValue
-                    Case CellType.String
-                        Return mCell.StringCellValue
-                    Case CellType.Boolean
-                        Return mCell.BooleanCellValue
-                    Case Else
-                        Return Nothing
-                End Select
-            End Get
+        Public WriteOnly Property Value As Object
             Set(ByVal v As Object)
                 If v Is Nothing Then
                     mCell.SetBlank()

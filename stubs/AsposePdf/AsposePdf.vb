@@ -11,17 +11,9 @@ Imports PdfSharp.Pdf.IO
 Namespace Aspose.Pdf
 
     Public Class License
-        Private mEmbedded As Boolean
         Private mLicenseName As String
 
         Public Property Embedded As Boolean
-            Get
-                Return mEmbedded
-            End Get
-            Set(ByVal value As Boolean)
-                mEmbedded = value
-            End Set
-        End Property
 
         Public Sub SetLicense(ByVal licenseName As String)
             mLicenseName = licenseName

@@ -55,7 +55,7 @@ Public MustInherit Class HostComponent
         mProblems.Add(text)
     End Sub
 
-    Public Overridable Sub Teardown()
+    Public Sub Teardown()
         mDahs = Nothing
         mFolder = Nothing
         mDahsID = 0

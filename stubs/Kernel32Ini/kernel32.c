@@ -1,5 +1,5 @@
 /* Stand-in for the Windows kernel32 INI call GetPrivateProfileString, which Linux lacks.
-   Built as libkernel32.so by Kernel32Ini.vbproj and copied beside each program that references
+   Built as libkernel32.so by Kernel32Ini.csproj and copied beside each program that references
    that project; Mono resolves the code's `Declare ... Lib "kernel32"` / DllImport("kernel32") to
    it there. Strings come as Mono marshals Auto/Ansi strings on Linux (UTF-8, NUL-terminated).
    Only the form the callers use (ZZDahsIniMain): one key of one section. As on Windows: section

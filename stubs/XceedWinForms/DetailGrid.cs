@@ -66,7 +66,6 @@ namespace Xceed.Grid
         }
 
         public void Expand() => Collapsed = false;
-        public void Collapse() => Collapsed = true;
 
         public string Title { get; set; }
 

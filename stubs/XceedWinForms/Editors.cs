@@ -8,12 +8,11 @@ using System.Windows.Forms;
 
 namespace Xceed.Editors
 {
-    public enum EnhancedBorderStyle { None, FixedSingle, ThemeControlLoose }
+    public enum EnhancedBorderStyle { None, ThemeControlLoose }
 
     /// <summary>A button for a WinTextBox's side.</summary>
     public class WinButton : Button
     {
-        public WinButton() : this("") { }
         public WinButton(string text)
         {
             Text = text;
@@ -55,8 +54,6 @@ namespace Xceed.Editors
     public class WinTextBox : Control
     {
         private readonly EnhancedBorderStyle mBorderStyle;
-
-        public WinTextBox() : this(EnhancedBorderStyle.ThemeControlLoose) { }
 
         public WinTextBox(EnhancedBorderStyle borderStyle)
         {

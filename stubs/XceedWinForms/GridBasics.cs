@@ -13,19 +13,18 @@ namespace Xceed.Grid
     }
 
     public enum HorizontalAlignment { Default, Left, Center, Right }
-    public enum VerticalAlignment { Default, Top, Center, Bottom, Near = Top, Far = Bottom }
+    public enum VerticalAlignment { Default, Top, Center, Near = Top }
     /// <summary>How a row fits its height to its text; None and RowHeight keep the set height.</summary>
     public enum AutoHeightMode { None, RowHeight, WrapText, UseColumnWidth, InRowsWithText, Header }
-    public enum GridScrollBars { None, Horizontal, Vertical, Both, Auto }
-    public enum UIVirtualizationMode { None, Rows }
-    public enum ImageStyle { Actual, Stretch, Tile }
-    public enum VisualGridElementState { Idle, Selected }
+    public enum GridScrollBars { None, Vertical, Auto }
+    public enum UIVirtualizationMode { None }
+    public enum ImageStyle { Actual }
+    public enum VisualGridElementState { Idle }
 
     [AttributeUsage(AttributeTargets.All)]
     public sealed class ApplyToDesignerAttribute : Attribute
     {
-        public ApplyToDesignerAttribute(bool apply) { Apply = apply; }
-        public bool Apply { get; }
+        public ApplyToDesignerAttribute(bool apply) { }
     }
 
     public class GridPaintEventArgs : EventArgs

@@ -192,17 +192,8 @@ namespace Xceed.Grid
         /// <summary>The text the cell shows.</summary>
         internal string GetDisplayText() => ResolveViewer().GetText(this);
 
-        internal int GetFittedWidth()
-        {
-            CellViewerManager viewer = ResolveViewer();
-            return viewer.GetFittedWidth(this);
-        }
-
-        internal int GetFittedHeight(int width)
-        {
-            CellViewerManager viewer = ResolveViewer();
-            return viewer.GetFittedHeight(this, width);
-        }
+        internal int GetFittedWidth() => ResolveViewer().GetFittedWidth(this);
+        internal int GetFittedHeight(int width) => ResolveViewer().GetFittedHeight(this, width);
     }
 
     /// <summary>A cell of a data row (or of a grid's DataRowTemplate).</summary>

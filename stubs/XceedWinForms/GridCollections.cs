@@ -19,20 +19,16 @@ namespace Xceed.Grid.Collections
 
         public int Add(Row row)
         {
-            Insert(Items.Count, row);
+            if (row != null && !Items.Contains(row))
+            {
+                Attach(row);
+                Items.Add(row);
+                OnChanged();
+            }
             return Items.Count - 1;
         }
 
-        public void Insert(int index, Row row)
-        {
-            if (row == null || Items.Contains(row)) return;
-            Attach(row);
-            Items.Insert(index, row);
-            OnChanged();
-        }
-
         public bool Contains(Row row) => Items.Contains(row);
-        public int IndexOf(Row row) => Items.IndexOf(row);
 
         public void Remove(Row row)
         {
@@ -126,7 +122,6 @@ namespace Xceed.Grid.Collections
 
         public int Count => mItems.Count;
         public DataRow this[int index] => mItems[index];
-        public int IndexOf(DataRow row) => mItems.IndexOf(row);
 
         public IEnumerator<DataRow> GetEnumerator() => mItems.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
@@ -225,8 +220,6 @@ namespace Xceed.Grid.Collections
         /// <summary>The cell of the column with this field name, or Nothing.</summary>
         public Cell this[string fieldName] =>
             Synced.Find(c => string.Equals(c.FieldName, fieldName, StringComparison.OrdinalIgnoreCase));
-
-        public int IndexOf(Cell cell) => Synced.IndexOf(cell);
 
         /// <summary>The index of the cell of the column with this field name, or -1.</summary>
         public int IndexOf(string fieldName) =>

@@ -343,8 +343,8 @@ namespace Xceed.Grid
 
         private void UpdateScrollBars()
         {
-            bool allowV = mScrollBars == GridScrollBars.Vertical || mScrollBars == GridScrollBars.Both || mScrollBars == GridScrollBars.Auto;
-            bool allowH = mScrollBars == GridScrollBars.Horizontal || mScrollBars == GridScrollBars.Both || mScrollBars == GridScrollBars.Auto;
+            bool allowV = mScrollBars != GridScrollBars.None;
+            bool allowH = mScrollBars == GridScrollBars.Auto;
             int width = ClientSize.Width, height = ClientSize.Height;
             bool showV = allowV && mPinnedHeight + mContentHeight > height;
             bool showH = allowH && mContentWidth > width - (showV ? mVScroll.Width : 0);
@@ -565,7 +565,7 @@ namespace Xceed.Grid
                     using (var brush = new SolidBrush(back)) g.FillRectangle(brush, local);
                 }
                 if (cell.BackgroundImage != null)
-                    GridPainter.DrawImage(g, cell.BackgroundImage, local, cell.BackgroundImageAlignment, cell.BackgroundImageStyle);
+                    GridPainter.DrawImage(g, cell.BackgroundImage, local, cell.BackgroundImageAlignment);
                 viewer.PaintForeground(cell, e, selected && !handled ? SystemColors.HighlightText : cell.ForeColor);
                 g.DrawLine(SystemPens.ControlLight, local.Right - 1, 0, local.Right - 1, local.Bottom - 1);
                 g.DrawLine(SystemPens.ControlLight, 0, local.Bottom - 1, local.Right - 1, local.Bottom - 1);
@@ -680,13 +680,8 @@ namespace Xceed.Grid
 
         private void SortOn(DetailGrid grid, Column column)
         {
-            DetailGrid owner = grid;
-            if (owner.SortColumn == column) owner.SortDescending = !owner.SortDescending;
-            else
-            {
-                owner.SortColumn = column;
-                owner.SortDescending = false;
-            }
+            grid.SortDescending = grid.SortColumn == column && !grid.SortDescending;
+            grid.SortColumn = column;
             LayoutChanged();
         }
 

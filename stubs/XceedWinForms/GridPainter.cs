@@ -27,8 +27,7 @@ namespace Xceed.Grid
             {
                 format.Alignment = horizontal == HorizontalAlignment.Center ? StringAlignment.Center
                     : horizontal == HorizontalAlignment.Right ? StringAlignment.Far : StringAlignment.Near;
-                format.LineAlignment = vertical == VerticalAlignment.Top ? StringAlignment.Near
-                    : vertical == VerticalAlignment.Bottom ? StringAlignment.Far : StringAlignment.Center;
+                format.LineAlignment = vertical == VerticalAlignment.Top ? StringAlignment.Near : StringAlignment.Center;
                 format.Trimming = column?.Trimming ?? StringTrimming.EllipsisCharacter;
                 if (!wrap) format.FormatFlags |= StringFormatFlags.NoWrap;
                 if (column == null || column.ClipPartialLine) format.FormatFlags |= StringFormatFlags.LineLimit;
@@ -36,19 +35,9 @@ namespace Xceed.Grid
             }
         }
 
-        internal static void DrawImage(Graphics g, Image image, Rectangle area, ContentAlignment alignment, ImageStyle style)
+        internal static void DrawImage(Graphics g, Image image, Rectangle area, ContentAlignment alignment)
         {
             if (image == null) return;
-            if (style == ImageStyle.Stretch)
-            {
-                g.DrawImage(image, area);
-                return;
-            }
-            if (style == ImageStyle.Tile)
-            {
-                using (var brush = new TextureBrush(image)) g.FillRectangle(brush, area);
-                return;
-            }
             int x = area.Left, y = area.Top;
             int a = (int)alignment;
             if ((a & 0x222) != 0) x = area.Left + (area.Width - image.Width) / 2;          // center column

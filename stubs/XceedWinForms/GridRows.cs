@@ -57,7 +57,6 @@ namespace Xceed.Grid
         /// <summary>Scrolls the grid so the row shows, expanding the detail grids above it.</summary>
         public void BringIntoView() => GridControl?.BringIntoView(this);
 
-        public int GetFittedHeight() => GetFittedHeight(AutoHeightMode.WrapText);
         public virtual int GetFittedHeight(AutoHeightMode mode) => Height;
 
         /// <summary>Takes the row out of its grid; a bound data row also deletes its record.</summary>
@@ -262,8 +261,6 @@ namespace Xceed.Grid
             return copy;
         }
 
-        internal void CopyValuesTo(ColumnManagerRow copy) => CopyCellsTo(copy);
-
         void ISupportInitialize.BeginInit() { }
         void ISupportInitialize.EndInit() { }
     }
@@ -271,7 +268,6 @@ namespace Xceed.Grid
     /// <summary>A row showing one line of text across the grid, such as a title.</summary>
     public class TextRow : Row
     {
-        public TextRow() : this("") { }
         public TextRow(string text) { Text = text; }
 
         public string Text { get; set; }
@@ -358,16 +354,8 @@ namespace Xceed.Grid
         internal override Color InheritedForeColor => mTemplate?.ForeColor ?? SystemColors.ControlText;
         internal override Font InheritedFont => mTemplate?.OwnFont ?? Row?.Font ?? base.InheritedFont;
 
-        public VisualStyle GetDisplayVisualStyle(VisualGridElementState state)
-        {
-            bool selected = state == VisualGridElementState.Selected;
-            return new VisualStyle
-            {
-                BackColor = selected ? SystemColors.Highlight : BackColor,
-                ForeColor = selected ? SystemColors.HighlightText : ForeColor,
-                Font = Font
-            };
-        }
+        public VisualStyle GetDisplayVisualStyle(VisualGridElementState state) =>
+            new VisualStyle { BackColor = BackColor, ForeColor = ForeColor, Font = Font };
 
         protected virtual RowSelector CreateInstance(Row parentRow) => new RowSelector(this, parentRow);
         internal RowSelector CreateFor(Row parentRow) => CreateInstance(parentRow);
@@ -376,7 +364,7 @@ namespace Xceed.Grid
         {
             using (var brush = new SolidBrush(BackColor)) e.Graphics.FillRectangle(brush, e.DisplayRectangle);
             if (BackgroundImage != null)
-                GridPainter.DrawImage(e.Graphics, BackgroundImage, e.DisplayRectangle, BackgroundImageAlignment, ImageStyle.Actual);
+                GridPainter.DrawImage(e.Graphics, BackgroundImage, e.DisplayRectangle, BackgroundImageAlignment);
         }
 
         /// <summary>Marks the current row with a triangle and the insertion row with a star.</summary>

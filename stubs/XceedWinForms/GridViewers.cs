@@ -54,7 +54,7 @@ namespace Xceed.Grid.Viewers
 
         internal void PaintBackground(Cell cell, GridPaintEventArgs e, ref bool handled) => PaintCellBackground(cell, e, ref handled);
 
-        internal virtual string Format { get; set; }
+        internal string Format { get; set; }
         internal virtual HorizontalAlignment DefaultAlignment => HorizontalAlignment.Left;
 
         internal virtual string GetText(Cell cell)

@@ -38,8 +38,7 @@ namespace Xceed.SmartUI
 
         public int Count => mItems.Count;
         public SmartItem this[int index] => mItems[index];
-        public int IndexOf(SmartItem item) => mItems.IndexOf(item);
-        public bool Contains(SmartItem item) => mItems.Contains(item);
+        internal int IndexOf(SmartItem item) => mItems.IndexOf(item);
 
         public int Add(SmartItem item)
         {
@@ -52,7 +51,7 @@ namespace Xceed.SmartUI
             foreach (SmartItem item in items) Add(item);
         }
 
-        public void Insert(int index, SmartItem item)
+        internal void Insert(int index, SmartItem item)
         {
             item.ParentItems?.Remove(item);
             item.ParentItems = this;
@@ -143,7 +142,7 @@ namespace Xceed.SmartUI
             }
         }
 
-        public bool Selected => Control != null && Control.SelectedItem == this;
+        internal bool Selected => Control != null && Control.SelectedItem == this;
 
         /// <summary>Makes this the pane's selected item.</summary>
         public void Select() => Control?.SelectItem(this);
@@ -336,14 +335,12 @@ namespace Xceed.SmartUI.Controls.ExplorerTaskPane
     /// <summary>The task pane: a column of collapsible groups.</summary>
     public class SmartExplorerTaskPane : SmartControl
     {
-        public SmartExplorerTaskPane() { }
         public SmartExplorerTaskPane(IContainer container) { container?.Add(this); }
     }
 
     /// <summary>A collapsible group with a header band; SpecialGroup gives it the strong look.</summary>
     public class Group : SmartItem
     {
-        public Group() : this("") { }
         public Group(string text) : base(text) { }
 
         public bool SpecialGroup
@@ -367,14 +364,12 @@ namespace Xceed.SmartUI.Controls.OfficeTaskPane
     /// <summary>A titled group of tasks inside a pane group.</summary>
     public class Group : SmartItem
     {
-        public Group() : this("") { }
         public Group(string text) : base(text) { }
         internal override ItemKind Kind => ItemKind.SubGroup;
     }
 
     public class Task : SmartItem
     {
-        public Task() : this("") { }
         public Task(string text) : base(text) { }
     }
 }
@@ -386,7 +381,6 @@ namespace Xceed.SmartUI.Controls.OptionList
     {
         private bool mChecked;
 
-        public CheckBoxNode() : this("") { }
         public CheckBoxNode(string text) : base(text) { }
 
         public bool Checked

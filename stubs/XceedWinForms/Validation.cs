@@ -7,9 +7,6 @@ namespace Xceed.Validation
 {
     public class ValidationProvider : Component, ISupportInitialize
     {
-        public ValidationProvider() { }
-        public ValidationProvider(IContainer container) { container?.Add(this); }
-
         /// <summary>The icon shown beside a control that fails validation.</summary>
         public Icon Icon { get; set; }
 
