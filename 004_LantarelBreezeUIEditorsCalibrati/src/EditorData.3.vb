@@ -132,7 +132,7 @@ Partial Class EditorData
                             If xrow.Conflicts Is Nothing Then
                                 xrow.Conflicts = New CalConflictList
                             End If
-                            DirectCast(xrow.Conflicts, List(Of OneCalConflict)).Add(xConflict)
+                            xrow.Conflicts.Add(xConflict)
                         End If
                     End If
                 End If
@@ -218,7 +218,7 @@ Partial Class EditorData
                 For Each onecr As OneCalConflict In conflicts
                     If onecr.AffectedEntries.Contains(CalAffectedEntry.ZeroDuplicate) OrElse onecr.AffectedEntries.Contains(CalAffectedEntry.SpanDuplicate) Then
                         ' special conflict for the cals only
-                        DirectCast(miscConflicts, List(Of OneCalConflict)).Add(onecr)
+                        miscConflicts.Add(onecr)
                     End If
                     ' Either pass entry, good or bad, puts the warning icon in the pass cell.
                     If onecr.AffectedEntries.Contains(CalAffectedEntry.BadPass_3_1_2) OrElse onecr.AffectedEntries.Contains(CalAffectedEntry.Pass_3_1_2) Then

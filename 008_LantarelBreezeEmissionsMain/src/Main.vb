@@ -500,7 +500,7 @@ Public Class Main
         Else
             Dim seriousConflictCount As Integer = 0
             Dim totalConflictCount As Integer = 0
-            ' Severity Error_ counts as serious and Warning as non-serious. Any other severity is
+            ' Severity Serious counts as serious and Warning as non-serious. Any other severity is
             ' neither counted nor reported.
             For Each conflict As OneCalConflict In calConflicts
                 If conflict.Severity = CalConflictSeverity.Serious Then
@@ -604,7 +604,7 @@ Public Class Main
 
         Dim seriousConflictCount As Integer = 0
         Dim totalConflictCount As Integer = 0
-        ' Serious conflicts are errors, while UnverifiedData and Warning are both reported as
+        ' Serious conflicts are errors, while offline and online warnings are both reported as
         ' warnings. Other severities are ignored.
         For Each conflict As OneConflict In mConflicts
             If conflict.Severity = ConflictSeverity.Serious Then

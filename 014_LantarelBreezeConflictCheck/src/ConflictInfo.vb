@@ -278,7 +278,7 @@ Public Class CalConflictList
     End Property
     '*****************************************************************************
     '*****************************************************************************
-    Public Shadows Sub Add(ByVal sourceCodeLocation As String, ByVal description As String, _
+    Public Overloads Sub Add(ByVal sourceCodeLocation As String, ByVal description As String, _
                            ByVal severity As CalConflictSeverity, _
                            ByVal affectedTest As IDailyQAData, _
                            ByVal affectedEntries As List(Of CalAffectedEntry), _

@@ -117,7 +117,7 @@ Module MCAndOutOfRangeCheck
 
                         'For parameters with a backup, get the corresponding backup data
                         If isGoodToGo Then
-                            ' Only NOx, O2 and temperature have a pitot-backup counterpart.
+                            ' Only NOx, dry O2 and wet O2 have a pitot-backup counterpart.
                             ' breezeRecordPB stays Nothing when the backup record is absent from
                             ' breezeRecords, and the unit status check then judges the main
                             ' monitor alone.
@@ -226,7 +226,7 @@ Module MCAndOutOfRangeCheck
                 componentType = SpanComponentTypeCodeType.Flow
             Case BreezeHourlyParameterEnum.CO2_VMC, BreezeHourlyParameterEnum.CO2_PB_VMC
                 componentType = SpanComponentTypeCodeType.CO2
-            ' Temperature and its backup are checked against the O2 span entries.
+            ' Wet O2 and its backup are checked against the O2 span entries.
             Case BreezeHourlyParameterEnum.O2Dry_VMC, BreezeHourlyParameterEnum.O2Dry_PB_VMC, BreezeHourlyParameterEnum.O2Wet_VMC, BreezeHourlyParameterEnum.O2Wet_PB_VMC
                 componentType = SpanComponentTypeCodeType.O2
             Case BreezeHourlyParameterEnum.HEAD_FLOW_PRESSURE_
@@ -511,7 +511,7 @@ Module MCAndOutOfRangeCheck
                             End If
 
                         Case BreezeHourlyParameterEnum.O2Dry_VMC, BreezeHourlyParameterEnum.O2Dry_PB_VMC, BreezeHourlyParameterEnum.O2Wet_VMC, BreezeHourlyParameterEnum.O2Wet_PB_VMC
-                            ' Temperature shares the O2 rule. The IsNull guard is needed because
+                            ' Wet O2 shares the dry O2 rule. The IsNull guard is needed because
                             ' ValueOrZero would turn a null reading into 0, which is below 19.
                             If Not vmcValue.IsNull AndAlso vmcValue.ValueOrZero < 19 Then
                                 offlineConflicts.Add("BCC-0117", _

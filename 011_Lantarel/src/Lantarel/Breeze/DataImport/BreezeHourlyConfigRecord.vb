@@ -89,12 +89,6 @@ Namespace Lantarel.Breeze.DataImport
         Public ReadOnly Property DataImportOverridePeriods As New List(Of IDataImportOverridePeriod)
 
 #Region "Data source"
-        Public ReadOnly Property DataSource As BreezeHourlyDataSource
-            Get
-                Return mDataSource
-            End Get
-        End Property
-
         Public ReadOnly Property DataSourceType As DataSourceTypeEnum
             Get
                 Return mDataSource.Type

@@ -21,12 +21,11 @@ Namespace Lantarel.Breeze.DataImport
         Public ReadOnly Property PID As Integer
         Public ReadOnly Property Number As Decimal
         Public ReadOnly Property [Date] As Date
-        Public ReadOnly Property Items As String()
 
         Public Sub New(ByVal text As String)
             _Text = If(text, "").Trim()
             Dim inv As CultureInfo = CultureInfo.InvariantCulture
-            _Items = Array.ConvertAll(_Text.Split(","c), Function(s) s.Trim())
+            Dim items As String() = Array.ConvertAll(_Text.Split(","c), Function(s) s.Trim())
             If _Text.Length = 0 Then
                 _Type = DataSourceTypeEnum.Unknown
             ElseIf _Text.Contains("-"c) AndAlso PIDFunctions.IsPID(_Text) Then
@@ -36,11 +35,11 @@ Namespace Lantarel.Breeze.DataImport
                 _Type = DataSourceTypeEnum.Number
             ElseIf Date.TryParse(_Text, inv, DateTimeStyles.None, _Date) Then
                 _Type = DataSourceTypeEnum.Date
-            ElseIf _Items.Length = 1 AndAlso Char.IsLetter(_Text(0)) AndAlso [Enum].TryParse(_Text, True, _Constant) AndAlso _Constant <> DataSourceConstantEnum.None Then
+            ElseIf items.Length = 1 AndAlso Char.IsLetter(_Text(0)) AndAlso [Enum].TryParse(_Text, True, _Constant) AndAlso _Constant <> DataSourceConstantEnum.None Then
                 _Type = DataSourceTypeEnum.Constant
-            ElseIf _Items.Length > 1 Then
+            ElseIf items.Length > 1 Then
                 Dim n As Decimal
-                _Type = If(Array.TrueForAll(_Items, Function(s) Decimal.TryParse(s, NumberStyles.Float, inv, n)), DataSourceTypeEnum.NumberList, DataSourceTypeEnum.StringList)
+                _Type = If(Array.TrueForAll(items, Function(s) Decimal.TryParse(s, NumberStyles.Float, inv, n)), DataSourceTypeEnum.NumberList, DataSourceTypeEnum.StringList)
             Else
                 _Type = DataSourceTypeEnum.String
             End If

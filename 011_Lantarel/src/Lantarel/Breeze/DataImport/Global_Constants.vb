@@ -47,7 +47,6 @@ Namespace Lantarel.Breeze.DataImport
         MiscConstant = Constant
         Gaps = PID
         Operating = PID
-        cMATS = 8 ' a MATS (LME) source; no data source text gives it
         DIValue = Constant ' caller spelling (028's ColumnTag)
     End Enum
 

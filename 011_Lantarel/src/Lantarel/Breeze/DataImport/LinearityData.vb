@@ -76,7 +76,7 @@ Namespace Lantarel.Breeze.DataImport
                         ' be numeric and above 0 to build their WHERE clause.
                         tsdLin.Tag = iThisRecID
 
-                        ' Fields that CGALin does not hold are set empty. LEE is the type the save
+                        ' Fields that CGALin does not hold are set empty. LINE is the type the save
                         ' routines require.
                         tsdLin.MonitoringSystemID = ""
                         tsdLin.TestDescription = ""
