@@ -145,16 +145,17 @@ Public Class ReportTests
 
     <Fact>
     Public Sub SubmitUploadsTheFileToTheSettingsFtpSite()
-        Using ftp As New LocalFtpServer
+        Directory.CreateDirectory(Path.Combine(mDir, "ftp", "incoming"))
+        Using ftp As New LocalFtpServer(Path.Combine(mDir, "ftp"), "aer", "secret")
             Try
-                Settings()("FTPSite") = "ftp://127.0.0.1:" & ftp.Port & "/incoming"
+                Settings()("FTPSite") = ftp.Url & "/incoming"
                 Settings()("FTPUser") = "aer"
                 Settings()("FTPPassword") = "secret"
                 Using form As frmMain = OpenForm()
                     Ctl(Of Button)(form, "cmdCreate").PerformClick()
                     Ctl(Of Button)(form, "cmdSubmit").PerformClick()
                 End Using
-                Assert.Equal(File.ReadAllBytes(Path.Combine(mOutDir, FileName)), ftp.Files(FileName))
+                Assert.Equal(File.ReadAllBytes(Path.Combine(mOutDir, FileName)), File.ReadAllBytes(Path.Combine(ftp.Root, "incoming", FileName)))
             Finally
                 Settings()("FTPSite") = ""
                 Settings()("FTPUser") = ""

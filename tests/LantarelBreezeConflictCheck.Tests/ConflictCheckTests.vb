@@ -17,10 +17,6 @@ Public Class ConflictCheckTests
         mPlant.Dispose()
     End Sub
 
-    Private Shared Function Row(ByVal ParamArray fields As String()) As String
-        Return String.Join(vbTab, fields)
-    End Function
-
     Private Function Key(ByVal param As BreezeHourlyParameterEnum, Optional ByVal fuel As String = Nothing) As String
         Return HourlyParameterFunctions.AssembleItemName(1234, "1", param, fuel)
     End Function
@@ -202,19 +198,11 @@ Public Class ConflictCheckTests
     End Sub
 
     ''' <summary>
-    ''' One daily cal of SO2 analyzer A01 in the host's data: online, zero then upscale injection
-    ''' (reference 400, measured as given), with its upscale cylinder.
+    ''' One daily cal of SO2 analyzer A01 in the host's data on the given day of February: online,
+    ''' zero then upscale injection (reference 400, measured as given), with its upscale cylinder.
     ''' </summary>
-    Private Function DailyCal(ByVal id As Integer, ByVal day As Integer, ByVal upscaleMeasured As String, ByVal cylinderExpires As String) As String
-        Dim tstamp As String = String.Format("2020-02-{0:00}T08:", day)
-        Dim injection As Func(Of String, String, String, String) =
-            Function(level, gas, values) Row(level & "=1", level & ".AffectedPID=" & cSO2, level & ".CalibrationPID=" & cSO2,
-                level & ".ComponentID=A01", level & ".AnalyzerScale=HIGH", level & ".GasLevel=" & gas, level & ".OnlineStatus=ONLINE",
-                level & ".TStamp=" & tstamp & "00:00", level & ".InstrumentSpan=500", values)
-        Return Row("ID=" & id,
-            injection("Zero", "ZERO", Row("Zero.InjectionEndTime=" & tstamp & "05:00", "Zero.ReferenceValue=0", "Zero.MeasuredValue=2")),
-            injection("Upscale", "HIGH", Row("Upscale.InjectionEndTime=" & tstamp & "12:00", "Upscale.ReferenceValue=400", "Upscale.MeasuredValue=" & upscaleMeasured,
-                "Upscale.CylinderID=CC1234", "Upscale.CylinderVendorID=V1", "Upscale.GasTypeCode=SO2,BALN", "Upscale.CylinderExpirationDate=" & cylinderExpires)))
+    Private Shared Function DailyCal(ByVal id As Integer, ByVal day As Integer, ByVal upscaleMeasured As String, ByVal cylinderExpires As String) As String
+        Return HostRows.DailyCal(id, New Date(2020, 2, day, 8, 0, 0), cSO2, "A01", "HIGH", "500", {"0", "2"}, {"400", upscaleMeasured}, "SO2,BALN", "ONLINE", cylinderExpires)
     End Function
 
     ''' <summary>

@@ -20,10 +20,6 @@ Public Class DataImportTests
         mPlant.Dispose()
     End Sub
 
-    Private Shared Function Row(ByVal ParamArray fields As String()) As String
-        Return String.Join(vbTab, fields)
-    End Function
-
     ''' <summary>
     ''' Hourly op time 1 for the quarter of unit 1, as the import reads it before the cals.
     ''' </summary>
@@ -102,13 +98,7 @@ Public Class DataImportTests
     <Fact>
     Public Sub AQuartersDailyCalibrationsAreReadAndMarkTheirHour()
         mPlant.WriteTable("params", Row("PID=" & cSO2, "Name=SO2 Cal", "Lists=75Cal"))
-        Dim injection As Func(Of String, String, String, String, String) =
-            Function(level, gas, endTime, values) Row(level & "=1", level & ".AffectedPID=" & cSO2, level & ".CalibrationPID=" & cSO2,
-                level & ".ComponentID=A01", level & ".AnalyzerScale=HIGH", level & ".GasLevel=" & gas, level & ".OnlineStatus=ONLINE",
-                level & ".TStamp=2020-02-10T08:00:00", level & ".InjectionEndTime=" & endTime, level & ".InstrumentSpan=500", values)
-        mPlant.WriteTable("dailyqa", Row("ID=1",
-            injection("Zero", "ZERO", "2020-02-10T08:05:00", Row("Zero.ReferenceValue=0", "Zero.MeasuredValue=2")),
-            injection("Upscale", "HIGH", "2020-02-10T08:12:00", Row("Upscale.ReferenceValue=400", "Upscale.MeasuredValue=405"))))
+        mPlant.WriteTable("dailyqa", DailyCal(1, New Date(2020, 2, 10, 8, 0, 0), cSO2, "A01", "HIGH", "500", {"0", "2"}, {"400", "405"}, Nothing))
         Dim config As New BreezeHourlyConfigDictionary
         Dim calStatus As New BreezeHourlyConfigRecord("001234.1.SO2PPM.QACALSTATUSHIGHRANGE", "FROMCALDATA")
         config.Add(calStatus.ItemName, calStatus)
@@ -144,19 +134,7 @@ Public Class DataImportTests
     <Fact>
     Public Sub ALinearityTestIsReadWithItsSummaryComputed()
         mPlant.WriteTable("params", Row("PID=" & cSO2, "Name=SO2 Lin", "Lists=75Linearity"))
-        Dim injections As New List(Of String)
-        Dim levels = {Tuple.Create("LOW", 50D, 53D), Tuple.Create("MID", 250D, 252D), Tuple.Create("HIGH", 400D, 402D)}
-        For Each level In levels
-            For run As Integer = 0 To 2
-                Dim idx As Integer = injections.Count
-                injections.Add(Row("Inj" & idx & "=1", "Inj" & idx & ".GasLevel=" & level.Item1,
-                    "Inj" & idx & ".InjectionTime=2020-02-15T10:" & (10 + idx * 5).ToString("00") & ":00",
-                    "Inj" & idx & ".ReferenceValue=" & level.Item2.ToString(Globalization.CultureInfo.InvariantCulture),
-                    "Inj" & idx & ".CEMSResponse=" & level.Item3.ToString(Globalization.CultureInfo.InvariantCulture)))
-            Next run
-        Next level
-        mPlant.WriteTable("cgalin", Row("ID=1", "CGALinPID=" & cSO2, "TStamp=2020-02-15T10:00:00", "ComponentID=A01",
-                                        "AnalyzerScale=HIGH", "Reasons=QA", String.Join(vbTab, injections)))
+        mPlant.WriteTable("cgalin", LinearityRow(cSO2))
 
         Dim tests As List(Of TestSummaryData)
         Using di As DIWrapper = mPlant.OpenDI()

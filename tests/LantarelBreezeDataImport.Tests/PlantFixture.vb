@@ -4,17 +4,13 @@ Imports Lantarel.Breeze.XmlMonPlan
 
 ''' <summary>
 ''' One test's plant: a monitoring plan (ORIS 1234, unit 1 with SO2 analyzer A01 of span 500 in
-''' system 100, common stack CS001) and a host data folder for DAHS 1 (site PLANT1), found
-''' through Cedar5.INI and CEDAR5_SYSTEM_FOLDER, whose CeDAR unit 1 is EDR unit 1. Messages
-''' raised meanwhile are kept.
+''' system 100, common stack CS001) in the bridge tests' host data folder, whose DAHS 1 (site
+''' PLANT1) has CeDAR unit 1 as EDR unit 1. Messages raised meanwhile are kept.
 ''' </summary>
 Public Class PlantFixture
-    Implements IDisposable
+    Inherits TestHost
 
-    Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "bdi-" & Guid.NewGuid().ToString("N"))
-    Public ReadOnly Messages As New List(Of MessageEventArgs)
     Public ReadOnly Plan As MonitoringPlan
-    Private ReadOnly mHandler As MessageRaising.LantarelMessageEventHandler = Sub(s, e) Messages.Add(e)
 
     Private Const PlanXml As String =
         "<?xml version=""1.0"" encoding=""utf-8""?><MonitoringPlan><ORISCode>1234</ORISCode><Version>1.2</Version>" &
@@ -30,10 +26,6 @@ Public Class PlantFixture
         "<MonitoringLocationData><StackPipeID>CS001</StackPipeID><StackPipeData><ActiveDate>2019-01-01</ActiveDate></StackPipeData></MonitoringLocationData></MonitoringPlan>"
 
     Public Sub New()
-        AddHandler MessageRaising.LantarelMessage, mHandler
-        Directory.CreateDirectory(Path.Combine(Root, "plant1"))
-        File.WriteAllLines(Path.Combine(Root, "Cedar5.INI"), {"[Dahs1]", "SiteID=PLANT1", "DahsComputerName=localhost", "CedarDir=plant1"})
-        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Root)
         WriteTable("units", "Unit=1" & vbTab & "ORIS=1234" & vbTab & "EDRUnitID=1")
         File.WriteAllText(Path.Combine(Root, "plan.xml"), PlanXml)
         Dim wrapper As New MonPlanWrapper()
@@ -45,7 +37,7 @@ Public Class PlantFixture
     ''' A host table file: one row per line, tab-separated Name=Value fields.
     ''' </summary>
     Public Sub WriteTable(ByVal table As String, ByVal ParamArray rows As String())
-        File.WriteAllLines(Path.Combine(Root, "plant1", table & ".txt"), rows)
+        File.WriteAllLines(Path.Combine(DataFolder(1), table & ".txt"), rows)
     End Sub
 
     ''' <summary>
@@ -58,10 +50,4 @@ Public Class PlantFixture
     Public Function HasMessage(ByVal id As String, ByVal detail As String) As Boolean
         Return Messages.Any(Function(m) m.SourceLocation = id AndAlso m.DetailText.Contains(detail))
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        RemoveHandler MessageRaising.LantarelMessage, mHandler
-        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Nothing)
-        Directory.Delete(Root, True)
-    End Sub
 End Class

@@ -3,16 +3,15 @@ Imports System.IO
 Imports Lantarel.Breeze.EmissionsMain
 
 ''' <summary>
-''' One test's plant, written to a temporary folder: a monitoring plan (ORIS 1234, coal unit 1
-''' with SO2, NOx, CO2 and flow monitors), the facility settings of an emissions run, and the
-''' host's data folder for DAHS 1 (site PLANT1, found through Cedar5.INI and
-''' CEDAR5_SYSTEM_FOLDER) holding the Breeze configuration, the hourly data of the first three
+''' One test's plant, written to the bridge tests' host data folder: a monitoring plan (ORIS 1234,
+''' coal unit 1 with SO2, NOx, CO2 and flow monitors), the facility settings of an emissions run,
+''' and the data folder of DAHS 1 (site PLANT1) holding the Breeze configuration, the hourly data of the first three
 ''' days of 2020 (the monitors report process down, MC 13, while the unit is off for the rest of
 ''' the quarter) and the daily calibrations and flow interference checks of those days. Messages
 ''' raised meanwhile are kept.
 ''' </summary>
 Public Class PlantFixture
-    Implements IDisposable
+    Inherits TestHost
 
     Public Shared ReadOnly Quarter As New Date(2020, 1, 1)
     Public Const OpHours As Integer = 72
@@ -20,9 +19,6 @@ Public Class PlantFixture
     ''' <summary>The hour whose SO2 monitor was down.</summary>
     Public Shared ReadOnly MissingSO2Hour As New Date(2020, 1, 2, 10, 0, 0)
 
-    Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "bem-" & Guid.NewGuid().ToString("N"))
-    Public ReadOnly Messages As New List(Of MessageEventArgs)
-    Private ReadOnly mHandler As MessageRaising.LantarelMessageEventHandler = Sub(s, e) Messages.Add(e)
 
     Private Shared ReadOnly PlanXml As String =
         "<?xml version=""1.0"" encoding=""utf-8""?><MonitoringPlan><ORISCode>1234</ORISCode><Version>1.2</Version>" &
@@ -61,11 +57,8 @@ Public Class PlantFixture
                  PidNOx As Integer = 130220001, PidCO2 As Integer = 130320001, PidFlow As Integer = 130420001, PidFlowIntf As Integer = 130420002
 
     Public Sub New()
-        AddHandler MessageRaising.LantarelMessage, mHandler
-        Directory.CreateDirectory(Path.Combine(Root, "plant1", "values"))
+        Directory.CreateDirectory(Path.Combine(DataFolder(1), "values"))
         Directory.CreateDirectory(Path.Combine(Root, "unit"))
-        File.WriteAllLines(Path.Combine(Root, "Cedar5.INI"), {"[Dahs1]", "SiteID=PLANT1", "DahsComputerName=localhost", "CedarDir=plant1"})
-        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Root)
         File.WriteAllText(Path.Combine(Root, "plan.xml"), PlanXml)
         WriteTable("units", "Unit=1" & vbTab & "ORIS=1234" & vbTab & "EDRUnitID=1")
         WriteTable("params", {PidOpTime, PidLoad, PidSO2, PidNOx, PidCO2, PidFlow, PidFlowIntf}.Select(Function(p) "PID=" & p & vbTab & "Name=P" & p & vbTab & "IntervalType=h" &
@@ -105,28 +98,9 @@ Public Class PlantFixture
         WriteTable("dailyqa", tests.ToArray())
     End Sub
 
-    Private Shared Function Row(ByVal ParamArray fields As String()) As String
-        Return String.Join(vbTab, fields)
-    End Function
-
-    Private Shared Function Injection(ByVal level As String, ByVal at As Date, ByVal pid As Integer, ByVal cid As String, ByVal scale As String, ByVal gas As String, ByVal span As String) As String
-        Return Row(level & ".AffectedPID=" & pid, level & ".CalibrationPID=" & pid, level & ".ComponentID=" & cid, level & ".AnalyzerScale=" & scale,
-                   level & ".GasLevel=" & gas, level & ".OnlineStatus=ONLINE", level & ".InstrumentSpan=" & span,
-                   level & ".TStamp=" & at.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture),
-                   level & ".InjectionEndTime=" & at.AddMinutes(If(level = "Zero", 5, 12)).ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture))
-    End Function
-
-    ''' <summary>A dailyqa row: the zero and upscale injections, with the gas cylinder when one is named.</summary>
-    Private Shared Function DailyCal(ByVal id As Integer, ByVal at As Date, ByVal pid As Integer, ByVal cid As String, ByVal scale As String, ByVal span As String,
-                                     ByVal zero As String(), ByVal upscale As String(), ByVal gasCode As String) As String
-        Return Row("ID=" & id, "Zero=1", Injection("Zero", at, pid, cid, scale, "ZERO", span), "Zero.ReferenceValue=" & zero(0), "Zero.MeasuredValue=" & zero(1),
-                   "Upscale=1", Injection("Upscale", at, pid, cid, scale, "HIGH", span), "Upscale.ReferenceValue=" & upscale(0), "Upscale.MeasuredValue=" & upscale(1),
-                   If(gasCode Is Nothing, "", Row("Upscale.CylinderID=CC" & cid, "Upscale.CylinderVendorID=V1", "Upscale.GasTypeCode=" & gasCode, "Upscale.CylinderExpirationDate=2022-01-01")))
-    End Function
-
     ''' <summary>A host table: one row a line, tab-separated Name=Value fields.</summary>
     Public Sub WriteTable(ByVal table As String, ByVal ParamArray rows As String())
-        File.WriteAllLines(Path.Combine(Root, "plant1", table & ".txt"), rows)
+        File.WriteAllLines(Path.Combine(DataFolder(1), table & ".txt"), rows)
     End Sub
 
     ''' <summary>
@@ -134,7 +108,7 @@ Public Class PlantFixture
     ''' codes (a null value is left out), the rest with MC 13 (process down) and no value.
     ''' </summary>
     Public Sub WriteValues(ByVal pid As Integer, ByVal hours As Integer, ByVal value As Func(Of Integer, Decimal?), ByVal mc As Func(Of Integer, Integer))
-        File.WriteAllLines(Path.Combine(Root, "plant1", "values", pid & ".txt"),
+        File.WriteAllLines(Path.Combine(DataFolder(1), "values", pid & ".txt"),
             Enumerable.Range(0, QuarterHours).Select(Function(h) "T=" & Quarter.AddHours(h).ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture) &
                 If(h < hours AndAlso value(h).HasValue, vbTab & "V=" & value(h).Value.ToString(CultureInfo.InvariantCulture), "") & vbTab & "MC=" & If(h < hours, mc(h), MCFunctions.MCEnum.MC_ProcessDown)))
     End Sub
@@ -157,10 +131,4 @@ Public Class PlantFixture
     Public Function HasMessage(ByVal id As String) As Boolean
         Return Messages.Any(Function(m) m.SourceLocation = id)
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        RemoveHandler MessageRaising.LantarelMessage, mHandler
-        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Nothing)
-        Directory.Delete(Root, True)
-    End Sub
 End Class

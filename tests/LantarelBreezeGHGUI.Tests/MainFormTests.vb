@@ -11,54 +11,17 @@ Imports Lantarel.Breeze.XmlEmissions
 Public Class MainFormTests
     Implements IDisposable
 
-    Private ReadOnly mAnswers As New Queue(Of Action(Of Form))
-    Private mUnexpected As String
-    Private ReadOnly mTimer As New Timer With {.Interval = 100}
+    Private ReadOnly mDialogs As New DialogAnswers
     Private ReadOnly mForm As New MainForm
     Private ReadOnly mLastYear As Integer = DateTime.Now.Year - 1
 
     Public Sub New()
-        AddHandler mTimer.Tick, AddressOf Answer
         mForm.Show()
-        mTimer.Start()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        mTimer.Stop()
+        mDialogs.Dispose()
         mForm.Dispose()
-    End Sub
-
-    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
-        Dim dialog = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
-        If dialog Is Nothing Then Return
-        If mAnswers.Count = 0 Then
-            mUnexpected &= dialog.Text & ": " & String.Join(" ", AllControls(dialog).OfType(Of Label)().Select(Function(l) l.Text)) & vbNewLine
-            dialog.Close()
-        Else
-            ' Answered after this tick, since a timer does not tick while its handler runs.
-            Dim act = mAnswers.Dequeue()
-            dialog.BeginInvoke(Sub() act(dialog))
-        End If
-    End Sub
-
-    Private Shared Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
-    End Function
-
-    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
-        Return CType(parent.Controls.Find(name, True).Single(), T)
-    End Function
-
-    Private Shared Sub Click(ByVal dialog As Form, ByVal buttonText As String)
-        AllControls(dialog).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = buttonText).PerformClick()
-    End Sub
-
-    ''' <summary>Types the path into a file dialog's name box and presses its Open/Save button.</summary>
-    Private Sub AnswerFileDialog(ByVal path As String, ByVal buttonText As String)
-        mAnswers.Enqueue(Sub(d)
-                             AllControls(d).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
-                             Click(d, buttonText)
-                         End Sub)
     End Sub
 
     Private Sub TaskPanelClick(ByVal action As MainTaskPanel.MainTaskPanelAction)
@@ -67,12 +30,12 @@ Public Class MainFormTests
 
     ''' <summary>Add Unit with the given unit type button, for ORIS 3, unit/stack/pipe 1.</summary>
     Private Sub AddPart75Unit(ByVal unitTypeButton As String)
-        mAnswers.Enqueue(Sub(d)
-                             Find(Of RadioButton)(d, unitTypeButton).Checked = True
-                             Find(Of TextBox)(d, "Part75OrisTextbox").Text = "3"
-                             Find(Of TextBox)(d, "Part75UspIDTextbox").Text = "1"
-                             Click(d, "OK")
-                         End Sub)
+        mDialogs.Answers.Enqueue(Sub(d)
+                                     Find(Of RadioButton)(d, unitTypeButton).Checked = True
+                                     Find(Of TextBox)(d, "Part75OrisTextbox").Text = "3"
+                                     Find(Of TextBox)(d, "Part75UspIDTextbox").Text = "1"
+                                     Click(d, "OK")
+                                 End Sub)
         TaskPanelClick(MainTaskPanel.MainTaskPanelAction.AddUnit)
     End Sub
 
@@ -86,9 +49,9 @@ Public Class MainFormTests
         Assert.True(w.WriteToFile(inFile))
 
         ' Import: discard changes? Yes; the file; change the report year? Yes.
-        mAnswers.Enqueue(Sub(d) Click(d, "Yes"))
-        AnswerFileDialog(inFile, "Open")
-        mAnswers.Enqueue(Sub(d) Click(d, "Yes"))
+        mDialogs.AnswerButton("Yes")
+        mDialogs.AnswerFileDialog(inFile, "Open")
+        mDialogs.AnswerButton("Yes")
         TaskPanelClick(MainTaskPanel.MainTaskPanelAction.ImportGHGXmlFile)
         Assert.True(Find(Of Control)(mForm, "SubpartAFacilityInfo1").Visible)
 
@@ -113,10 +76,10 @@ Public Class MainFormTests
         Assert.Contains(AllControls(rollup).OfType(Of ListView)().Single().Items.Cast(Of ListViewItem)(),
                         Function(i) i.SubItems(1).Text.StartsWith("Total non-biogenic") AndAlso i.SubItems(2).Text = "1002.7")
 
-        AnswerFileDialog(outFile, "Save")
+        mDialogs.AnswerFileDialog(outFile, "Save")
         TaskPanelClick(MainTaskPanel.MainTaskPanelAction.SaveGHGXmlToFile)
-        Assert.Null(mUnexpected)
-        Assert.Equal(0, mAnswers.Count)
+        Assert.Null(mDialogs.Unexpected)
+        Assert.Equal(0, mDialogs.Answers.Count)
 
         Dim r As New GHGWrapper
         Assert.True(r.ReadFromFile(outFile))
@@ -161,9 +124,9 @@ Public Class MainFormTests
             Find(Of TextBox)(editor, "Part75ImportFolderTextbox").Text = folder
             Find(Of Button)(editor, "FindFilesButton").PerformClick()
             Assert.Equal(Path.Combine(folder, "q4.xml"), Find(Of TextBox)(editor, "Part75ImportQ4XmlFileTextbox").Text)
-            mAnswers.Enqueue(Sub(d) Click(d, "Yes"))  ' delete the unit's empty fuel
+            mDialogs.AnswerButton("Yes")  ' delete the unit's empty fuel
             Find(Of Button)(editor, "ImportDataButton").PerformClick()
-            Assert.Null(mUnexpected)
+            Assert.Null(mDialogs.Unexpected)
 
             Dim p75 = editor.Unit.Part75Details
             Assert.Equal("100", p75.UITotalAnnualHeatInput_)

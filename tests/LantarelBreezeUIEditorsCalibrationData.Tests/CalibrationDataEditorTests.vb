@@ -28,33 +28,16 @@ Public Class CalibrationDataEditorTests
         mPlant.Dispose()
     End Sub
 
-    Private Shared Function Row(ByVal ParamArray fields As String()) As String
-        Return String.Join(vbTab, fields)
-    End Function
-
     ''' <summary>
     ''' One daily cal of SO2 analyzer A01 (span 500), offline (the unit has no op time): zero then upscale injection
     ''' (reference 400, measured as given), with its upscale cylinder.
     ''' </summary>
     Private Shared Function DailyCal(ByVal id As Integer, ByVal day As Integer, ByVal upscaleMeasured As String) As String
-        Dim tstamp As String = String.Format("2020-02-{0:00}T08:", day)
-        Dim injection As Func(Of String, String, String, String) =
-            Function(level, gas, values) Row(level & "=1", level & ".AffectedPID=" & cSO2, level & ".CalibrationPID=" & cSO2,
-                level & ".ComponentID=A01", level & ".AnalyzerScale=HIGH", level & ".GasLevel=" & gas, level & ".OnlineStatus=OFFLINE",
-                level & ".TStamp=" & tstamp & "00:00", level & ".InstrumentSpan=500", values)
-        Return Row("ID=" & id,
-            injection("Zero", "ZERO", Row("Zero.InjectionEndTime=" & tstamp & "05:00", "Zero.ReferenceValue=0", "Zero.MeasuredValue=2")),
-            injection("Upscale", "HIGH", Row("Upscale.InjectionEndTime=" & tstamp & "12:00", "Upscale.ReferenceValue=400", "Upscale.MeasuredValue=" & upscaleMeasured,
-                "Upscale.CylinderID=CC1234", "Upscale.CylinderVendorID=V1", "Upscale.GasTypeCode=SO2,BALN", "Upscale.CylinderExpirationDate=2022-01-01")))
+        Return HostRows.DailyCal(id, New Date(2020, 2, day, 8, 0, 0), cSO2, "A01", "HIGH", "500", {"0", "2"}, {"400", upscaleMeasured}, "SO2,BALN", "OFFLINE")
     End Function
 
-    Private Function Find(Of T As Class)(ByVal parent As Control, ByVal name As String) As T
-        For Each c As Control In parent.Controls
-            If c.Name = name AndAlso TypeOf c Is T Then Return DirectCast(CObj(c), T)
-            Dim inner As T = Find(Of T)(c, name)
-            If inner IsNot Nothing Then Return inner
-        Next
-        Return Nothing
+    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
+        Return CType(parent.Controls.Find(name, True).Single(), T)
     End Function
 
     Private Sub Click(ByVal toolStrip As String, ByVal button As String)

@@ -31,10 +31,6 @@ Public Class HourlyDataEditorTests
         mPlant.Dispose()
     End Sub
 
-    Private Shared Function Row(ByVal ParamArray fields As String()) As String
-        Return String.Join(vbTab, fields)
-    End Function
-
     ''' <summary>
     ''' A plan of one load-based unit with NOx controls (SCR) and no monitors.
     ''' </summary>

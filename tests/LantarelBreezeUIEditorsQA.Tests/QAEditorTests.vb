@@ -22,29 +22,21 @@ Public Class QAEditorTests
     Private ReadOnly mPlan As MonitoringPlan
     Private ReadOnly mForm As New Form With {.Width = 1000, .Height = 700}
     Private ReadOnly mOldContext As SynchronizationContext = SynchronizationContext.Current
-    Private ReadOnly mAnswers As New Queue(Of Action(Of Form))
-    Private mUnexpected As String
-    Private ReadOnly mTimer As New System.Windows.Forms.Timer With {.Interval = 100}
+    Private ReadOnly mDialogs As New DialogAnswers
 
     Public Sub New()
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim wrapper As New MonPlanWrapper()
         wrapper.ReadFromFile(Path.Combine(mPlant.Root, "plan.xml"))
         mPlan = wrapper.RawMP
-        AddHandler mTimer.Tick, AddressOf Answer
-        mTimer.Start()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        mTimer.Stop()
+        mDialogs.Dispose()
         mForm.Dispose()
         SynchronizationContext.SetSynchronizationContext(mOldContext)
         mPlant.Dispose()
     End Sub
-
-    Private Shared Function Row(ByVal ParamArray fields As String()) As String
-        Return String.Join(vbTab, fields)
-    End Function
 
     Private Sub Show(ByVal editor As Control)
         editor.Dock = DockStyle.Fill
@@ -52,41 +44,9 @@ Public Class QAEditorTests
         mForm.Show()
     End Sub
 
-    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
-        Dim dialog = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
-        If dialog Is Nothing Then Return
-        If mAnswers.Count = 0 Then
-            mUnexpected &= dialog.Text & ": " & String.Join(" ", AllControls(dialog).OfType(Of Label)().Select(Function(l) l.Text)) & vbNewLine
-            dialog.Close()
-        Else
-            Dim act = mAnswers.Dequeue()
-            dialog.BeginInvoke(Sub() act(dialog))
-        End If
-    End Sub
-
-    Private Shared Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
-    End Function
-
-    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
-        Return CType(parent.Controls.Find(name, True).Single(), T)
-    End Function
-
     Private Shared Function Item(ByVal parent As Control, ByVal name As String) As ToolStripItem
         Return AllControls(parent).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).Single(Function(i) i.Name = name)
     End Function
-
-    Private Sub AnswerButton(ByVal buttonText As String)
-        mAnswers.Enqueue(Sub(d) AllControls(d).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = buttonText).PerformClick())
-    End Sub
-
-    ''' <summary>Types the path into a file dialog's name box and presses its Save button.</summary>
-    Private Sub AnswerSaveDialog(ByVal file As String)
-        mAnswers.Enqueue(Sub(d)
-                             AllControls(d).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                             AllControls(d).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
-                         End Sub)
-    End Sub
 
     ''' <summary>Runs the message loop until the condition holds (the editors' workers report back through it).</summary>
     Private Shared Sub WaitFor(ByVal condition As Func(Of Boolean))
@@ -108,17 +68,7 @@ Public Class QAEditorTests
     ''' </summary>
     Private Sub WriteLinearity()
         mPlant.WriteTable("params", Row("PID=" & cSO2Lin, "Name=SO2 Lin", "Lists=75Linearity"))
-        Dim injections As New List(Of String)
-        For Each level In {Tuple.Create("LOW", "50", "53"), Tuple.Create("MID", "250", "252"), Tuple.Create("HIGH", "400", "402")}
-            For run As Integer = 0 To 2
-                Dim idx As Integer = injections.Count
-                injections.Add(Row("Inj" & idx & "=1", "Inj" & idx & ".GasLevel=" & level.Item1,
-                    "Inj" & idx & ".InjectionTime=2020-02-15T10:" & (10 + idx * 5).ToString("00") & ":00",
-                    "Inj" & idx & ".ReferenceValue=" & level.Item2, "Inj" & idx & ".CEMSResponse=" & level.Item3))
-            Next run
-        Next level
-        mPlant.WriteTable("cgalin", Row("ID=1", "CGALinPID=" & cSO2Lin, "TStamp=2020-02-15T10:00:00", "ComponentID=A01",
-                                        "AnalyzerScale=HIGH", "Reasons=QA", String.Join(vbTab, injections)))
+        mPlant.WriteTable("cgalin", LinearityRow(cSO2Lin))
     End Sub
 
     <Fact>
@@ -143,7 +93,7 @@ Public Class QAEditorTests
             Item(editor, "tsbSaveEdits").PerformClick()
             WaitFor(Function() Item(editor, "tsbSaveEdits").Enabled)
         End Using
-        Assert.Null(mUnexpected)
+        Assert.Null(mDialogs.Unexpected)
 
         Using di As DIWrapper = OpenDI()
             Dim saved As TestSummaryData = Assert.Single(LinearityData.GetLinearitiesForQuarter(mPlan, di, PlantFixture.Quarter))
@@ -187,11 +137,11 @@ Public Class QAEditorTests
     Public Sub TheLoadEvaluationOfThePastQuartersIsSavedAsAPdf()
         Dim evaluator As EvaluatorLoad = RunLoadEvaluation()
         Dim pdfFile As String = Path.Combine(mPlant.Root, "unit", "load.pdf")
-        AnswerSaveDialog(pdfFile)
-        AnswerButton("No")    ' View load evaluation file?
+        mDialogs.AnswerFileDialog(pdfFile, "Save")
+        mDialogs.AnswerButton("No")    ' View load evaluation file?
         Item(evaluator, "tsbSaveEval").PerformClick()
-        WaitFor(Function() mAnswers.Count = 0 AndAlso Item(evaluator, "tsbSaveEval").Enabled)
-        Assert.Null(mUnexpected)
+        WaitFor(Function() mDialogs.Answers.Count = 0 AndAlso Item(evaluator, "tsbSaveEval").Enabled)
+        Assert.Null(mDialogs.Unexpected)
 
         Dim psi As New ProcessStartInfo("pdftotext", "-layout """ & pdfFile & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Dim text As String
@@ -212,10 +162,10 @@ Public Class QAEditorTests
         ' Mid loads were the most frequent: the plan's normal level (high) is to change.
         Dim saveMP As ToolStripItem = Item(evaluator, "tsbSaveMP")
         Assert.True(saveMP.Visible)
-        AnswerButton("No")    ' View load evaluations' file?
+        mDialogs.AnswerButton("No")    ' View load evaluations' file?
         saveMP.PerformClick()
-        WaitFor(Function() mAnswers.Count = 0 AndAlso saveMP.Enabled)
-        Assert.Null(mUnexpected)
+        WaitFor(Function() mDialogs.Answers.Count = 0 AndAlso saveMP.Enabled)
+        Assert.Null(mDialogs.Unexpected)
 
         Dim saved As New MonPlanWrapper()
         Assert.True(saved.ReadFromFile(Assert.Single(Directory.GetFiles(Path.Combine(mPlant.Root, "unit", "edr"), "2020Q2_1234_1 MP Load Eval gen*.xml"))))

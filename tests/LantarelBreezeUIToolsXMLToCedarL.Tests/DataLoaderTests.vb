@@ -2,8 +2,8 @@ Imports System.IO
 
 ''' <summary>
 ''' Load Data and the "*" buttons of the loader against the host stand-in (stubs/C5WrapperDN), in a
-''' host data folder made for each test: Cedar5.INI names site PLANT1, found through
-''' CEDAR5_SYSTEM_FOLDER, with its data in plant1.
+''' host data folder made for each test by the bridge's TestHost: Cedar5.INI names site PLANT1,
+''' found through CEDAR5_SYSTEM_FOLDER, with its data in plant1.
 ''' </summary>
 <Collection("Host")>
 Public Class DataLoaderTests
@@ -14,18 +14,11 @@ Public Class DataLoaderTests
     Private Const cAnalyzer As Integer = 308820509
     Private Const cZeroCal As Integer = 308820510
     Private Const cUpscaleCal As Integer = 308820511
-    Private ReadOnly mRoot As String = Path.Combine(Path.GetTempPath(), "xtcl-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly mXml As String = Path.Combine(mRoot, "emissions.xml")
-
-    Public Sub New()
-        Directory.CreateDirectory(Path.Combine(mRoot, "plant1"))
-        File.WriteAllLines(Path.Combine(mRoot, "Cedar5.INI"), {"[Dahs1]", "SiteID=PLANT1", "CedarDir=plant1"})
-        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", mRoot)
-    End Sub
+    Private ReadOnly mHost As New TestHost()
+    Private ReadOnly mXml As String = Path.Combine(mHost.Root, "emissions.xml")
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Nothing)
-        Directory.Delete(mRoot, True)
+        mHost.Dispose()
     End Sub
 
     Private Shared Function Hour(ByVal unit As String, ByVal hr As Integer, ByVal so2 As String, ByVal flow As String) As String
@@ -52,7 +45,7 @@ Public Class DataLoaderTests
     End Sub
 
     Private Sub WriteParams(ByVal ParamArray rows As String())
-        File.WriteAllLines(Path.Combine(mRoot, "plant1", "params.txt"), rows)
+        File.WriteAllLines(Path.Combine(mHost.DataFolder(1), "params.txt"), rows)
     End Sub
 
     Private Function NewLoader() As DataLoader
@@ -121,7 +114,7 @@ Public Class DataLoaderTests
         Dim dl As DataLoader = NewLoader()
         dl.CedarVersionToTarget = DataLoader.CedarTargetVersionEnum.Cedar4
         dl.Cedar4ConfigDB = "cedmaster.mdb"
-        dl.Cedar4DataDB = Path.Combine(mRoot, "plant1", "cem2024.ced")
+        dl.Cedar4DataDB = Path.Combine(mHost.DataFolder(1), "cem2024.ced")
         dl.Cedar4UserDB = "cedaruser.mdb"
         dl.SO2Info.Init("SO2 ppm", cSO2, 0)
 
@@ -153,6 +146,6 @@ Public Class DataLoaderTests
 
         Assert.False(dl.Load(True))
 
-        Assert.False(File.Exists(Path.Combine(mRoot, "plant1", "values", cSO2 & ".txt")))
+        Assert.False(File.Exists(Path.Combine(mHost.DataFolder(1), "values", cSO2 & ".txt")))
     End Sub
 End Class

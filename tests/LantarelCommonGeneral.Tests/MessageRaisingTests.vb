@@ -1,5 +1,9 @@
 Imports Lantarel.Common.General
 
+' These tests count what reaches the process-wide message event, which the DPA tests also raise
+' messages on (WriteToCSV's refusal): one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class MessageRaisingTests
 
     <Fact>

@@ -3,26 +3,19 @@ Imports PdfSharp.Pdf
 Imports PdfSharp.Pdf.IO
 
 ''' <summary>
-''' Runs PDFFormGen.exe as the README starts it, against a host data folder (Cedar5.INI found
-''' through CEDAR5_SYSTEM_FOLDER) that the test writes: values through 006's DIWrapper,
-''' occurrences as the stand-in's plain file.
+''' Runs PDFFormGen.exe as the README starts it, against the host data folder of the bridge's
+''' TestHost (Cedar5.INI found through CEDAR5_SYSTEM_FOLDER): values written through 006's
+''' DIWrapper, occurrences as the stand-in's plain file.
 ''' </summary>
 Public Class FormFillTests
     Implements IDisposable
 
     Private Const cFlow As Integer = 308820507
-    Private ReadOnly mRoot As String = Path.Combine(Path.GetTempPath(), "pfg-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mHost As New TestHost()
     Private ReadOnly mStart As New Date(2024, 1, 1, 0, 0, 0)
 
-    Public Sub New()
-        Directory.CreateDirectory(Path.Combine(mRoot, "plant1"))
-        File.WriteAllLines(Path.Combine(mRoot, "Cedar5.INI"), {"[Dahs1]", "SiteID=PLANT1", "CedarDir=plant1"})
-        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", mRoot)
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Nothing)
-        Directory.Delete(mRoot, True)
+        mHost.Dispose()
     End Sub
 
     ''' <summary>
@@ -82,18 +75,18 @@ Public Class FormFillTests
         End Using
         ' Downtimes of the monitor in the host's occurrence file: one whose reason the field's
         ' search words match, one that they don't.
-        File.WriteAllLines(Path.Combine(mRoot, "plant1", "occurrences.txt"), {
+        File.WriteAllLines(Path.Combine(mHost.DataFolder(1), "occurrences.txt"), {
             String.Join(vbTab, "ID=1", "AffectedPID=308820507", "StartDate=2024-01-01T05:00:00", "Duration=135", "HasDowntime=True", "Downtime_PID=308831001", "Downtime_Reason=Scheduled maintenance"),
             String.Join(vbTab, "ID=2", "AffectedPID=308820507", "StartDate=2024-01-01T09:00:00", "Duration=30", "HasDowntime=True", "Downtime_PID=308831001", "Downtime_Reason=Probe failure")})
         Dim config As New PDFFormGen.XDP_Config()
         config.Add(New PDFFormGen.XDP_ConfigField("Flow", PDFFormGen.XDP_ConfigField.Field_Type.FTText, "?", "", PDFFormGen.XDP_ConfigField.Source_Code.SCPID, PDFFormGen.XDP_ConfigField.Source_Type.STPID, "[3-088-2-05-07]"))
         config.Add(New PDFFormGen.XDP_ConfigField("DT_Maint", PDFFormGen.XDP_ConfigField.Field_Type.FTText, "?", "HH:MM", PDFFormGen.XDP_ConfigField.Source_Code.SCDowntime, PDFFormGen.XDP_ConfigField.Source_Type.STCalculation, "[3-088-3-10-01];""Maint|Service"""))
-        Dim configFile As String = Path.Combine(mRoot, "config.xml")
+        Dim configFile As String = Path.Combine(mHost.Root, "config.xml")
         Using fs As New FileStream(configFile, FileMode.Create)
             Call New Xml.Serialization.XmlSerializer(GetType(PDFFormGen.XDP_Config)).Serialize(fs, config)
         End Using
-        Dim template As String = Path.Combine(mRoot, "template.pdf")
-        Dim report As String = Path.Combine(mRoot, "report.pdf")
+        Dim template As String = Path.Combine(mHost.Root, "template.pdf")
+        Dim report As String = Path.Combine(mHost.Root, "report.pdf")
         MakeTemplate(template, "Unit1_Flow", "Unit1_DT_Maint")
 
         Dim output As String = Nothing
