@@ -1,4 +1,5 @@
 Imports Lantarel.Breeze.General
+Imports ComboElement = Lantarel.Breeze.UI.Editors.QA.frmSelectOneItem.ComboElement
 
 Namespace Lantarel.Breeze.UI
 ''' <summary>
@@ -37,7 +38,7 @@ Public Class SelectQFUDialog
         ' A file that can't be read leaves the lists empty; the reason is raised as a message.
         If mConfig.ReadFromFile(My.Settings.FacilityFile, True) Then
             For Each facility As BreezeConfigFacility In mConfig.Facilities
-                cboFacility.Items.Add(New ListItem(facility, facility.ORIS & " " & facility.FacilityName))
+                cboFacility.Items.Add(New ComboElement(facility.ORIS & " " & facility.FacilityName, facility))
             Next
         End If
         SetQFU(Nothing, 0, Nothing)
@@ -106,8 +107,8 @@ Public Class SelectQFUDialog
 
     Private Sub cboFacility_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboFacility.SelectedIndexChanged
         cboUnit.Items.Clear()
-        For Each unit As BreezeConfigFacilityUnit In CType(CType(cboFacility.SelectedItem, ListItem).Value, BreezeConfigFacility).Units
-            cboUnit.Items.Add(New ListItem(unit, unit.UnitID))
+        For Each unit As BreezeConfigFacilityUnit In CType(CType(cboFacility.SelectedItem, ComboElement).Item, BreezeConfigFacility).Units
+            cboUnit.Items.Add(New ComboElement(unit.UnitID, unit))
         Next
         If cboUnit.Items.Count > 0 Then cboUnit.SelectedIndex = 0
         btnOK.Enabled = cboUnit.Items.Count > 0
@@ -119,37 +120,22 @@ Public Class SelectQFUDialog
 
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
         Dim firstDate As Date = New Date(CInt(nudYear.Value), cboQuarter.SelectedIndex * 3 + 1, 1)
-        Dim facility As BreezeConfigFacility = CType(CType(cboFacility.SelectedItem, ListItem).Value, BreezeConfigFacility)
+        Dim facility As BreezeConfigFacility = CType(CType(cboFacility.SelectedItem, ComboElement).Item, BreezeConfigFacility)
         Dim dahsInfo As BreezeConfigFacilityDahsInfo = facility.FindDahsInfo(firstDate)
         If dahsInfo Is Nothing Then
             MsgBox(String.Format("Can't find DAHS info for {0}q{1} for ORIS '{2}' in facility configuration file '{3}'.", firstDate.Year, cboQuarter.SelectedIndex + 1, facility.ORIS, My.Settings.FacilityFile), MsgBoxStyle.Exclamation, My.Application.Info.ProductName)
             Exit Sub
         End If
-        mSelectedQFU = AutoGenEM.GetQFU(firstDate, facility, CType(CType(cboUnit.SelectedItem, ListItem).Value, BreezeConfigFacilityUnit), dahsInfo)
+        mSelectedQFU = AutoGenEM.GetQFU(firstDate, facility, CType(CType(cboUnit.SelectedItem, ComboElement).Item, BreezeConfigFacilityUnit), dahsInfo)
         DialogResult = DialogResult.OK
     End Sub
 
     Private Shared Function FindItem(Of T)(ByVal combo As ComboBox, ByVal match As Func(Of T, Boolean)) As Integer
         For i As Integer = 0 To combo.Items.Count - 1
-            If match(CType(CType(combo.Items(i), ListItem).Value, T)) Then Return i
+            If match(CType(CType(combo.Items(i), ComboElement).Item, T)) Then Return i
         Next
         Return -1
     End Function
-
-    ''' <summary>
-    ''' A list entry: the configuration item and the text shown for it.
-    ''' </summary>
-    Private Class ListItem
-        Public ReadOnly Value As Object
-        Private ReadOnly mText As String
-        Public Sub New(ByVal value As Object, ByVal text As String)
-            Me.Value = value
-            mText = text
-        End Sub
-        Public Overrides Function ToString() As String
-            Return mText
-        End Function
-    End Class
 
 End Class
 End Namespace

@@ -4,10 +4,10 @@ Option Explicit On
 Namespace Lantarel.Breeze.UI.Properties
 
     ''' <summary>
-    ''' The user settings of the Breeze program. The program's C# start (Program.cs) keeps the same
-    ''' settings in its Properties.Settings1; this class has that class's full name, so both read and
-    ''' write one section of the program's user.config: a value set through one is read through the
-    ''' other. My.Settings is this class's Default.
+    ''' The user settings of the Breeze program that the VB part reads. The program's C# start
+    ''' (Program.cs) keeps them, and IsUpgraded, in its Properties.Settings1; this class has that
+    ''' class's full name, so both read and write one section of the program's user.config: a value
+    ''' set through one is read through the other. My.Settings is this class's Default.
     ''' </summary>
     <Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()> _
     Friend NotInheritable Class Settings1
@@ -49,17 +49,6 @@ Namespace Lantarel.Breeze.UI.Properties
             End Get
             Set(ByVal value As String)
                 Me("FacilityFile") = value
-            End Set
-        End Property
-
-        <Global.System.Configuration.UserScopedSettingAttribute(), _
-         Global.System.Configuration.DefaultSettingValueAttribute("False")> _
-        Public Property IsUpgraded() As Boolean
-            Get
-                Return CType(Me("IsUpgraded"), Boolean)
-            End Get
-            Set(ByVal value As Boolean)
-                Me("IsUpgraded") = value
             End Set
         End Property
 
