@@ -476,7 +476,7 @@ Public Class ChannelListRefreshRequestCore
             ' Ignore this event if the interval object is no longer needed
             ' -------------------------------------------------
             If mIntervalOneSecond Is Nothing Then Exit Sub
-            If Not mIntervalOneSecond.Enabled Then Exit Sub
+            If mIntervalOneSecond.NotNeeded Then Exit Sub
 
             ' --------------------------------------------------------
             ' Based upon the current state, act

@@ -28,7 +28,7 @@ Public Class ClockInterval
     Friend ReadOnly IntervalMilliseconds As Integer
     ''' <summary>When a repeating or run-once interval next comes due, on the owner's clock.</summary>
     Friend NextFireTime As Date
-    Friend IsNotNeeded As Boolean
+    Private mNotNeeded As Boolean
 
     Friend Sub New(owner As ClockIntervals, name As String, parent As Object, enabledMode As EnabledEnum,
                    intervalMilliseconds As Integer, globalSequenceNumber As Integer, localSequenceNumber As Integer,
@@ -52,7 +52,7 @@ Public Class ClockInterval
     ''' </summary>
     Public Property Enabled As Boolean
         Get
-            If Not mEnabled OrElse IsNotNeeded Then Return False
+            If Not mEnabled OrElse mNotNeeded Then Return False
             If mEnabledMode = EnabledEnum.IfParentInstanceIsEnabled Then
                 Dim parentInterval As ClockInterval = TryCast(If(mParent, mOwner.Parent), ClockInterval)
                 If parentInterval IsNot Nothing Then Return parentInterval.Enabled
@@ -68,6 +68,13 @@ Public Class ClockInterval
     Public ReadOnly Property IntervalSeconds As Integer
         Get
             Return IntervalMilliseconds \ 1000
+        End Get
+    End Property
+
+    ''' <summary>True once the interval has left its ClockIntervals: it never fires again.</summary>
+    Public ReadOnly Property NotNeeded As Boolean
+        Get
+            Return mNotNeeded
         End Get
     End Property
 
@@ -101,14 +108,14 @@ Public Class ClockInterval
     Private Sub FastTimerTick(state As Object)
         Fire()
         SyncLock mFastTimerLock
-            If Not IsNotNeeded Then mFastTimer.Change(IntervalMilliseconds, Timeout.Infinite)
+            If Not mNotNeeded Then mFastTimer.Change(IntervalMilliseconds, Timeout.Infinite)
         End SyncLock
     End Sub
 
     ''' <summary>Called when the interval leaves its ClockIntervals: it never fires again.</summary>
     Friend Sub Retire()
         SyncLock mFastTimerLock
-            IsNotNeeded = True
+            mNotNeeded = True
             If mFastTimer IsNot Nothing Then mFastTimer.Dispose()
         End SyncLock
     End Sub
