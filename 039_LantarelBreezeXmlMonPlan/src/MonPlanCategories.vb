@@ -37,7 +37,6 @@ Public Enum FormulaCategory
     PMRateUsingO2
     PMRateUsingO2Dry
     PMRateUsingO2Wet
-    ' Further caller spellings; the queries treat them as matching nothing.
     ' Caller spellings of the members above.
     CO2MassFromF2 = CO2MassUsingF2
     CO2MassFromF11 = CO2MassUsingF11

@@ -101,14 +101,10 @@ Public Enum ComponentTypeCodeType
     ACAS
     DARS
     DILUENT
-    DILUENTGASFLOW
     F
     FF
-    FLOWTEMPERATURE
-    FUELCO2FQ
     GC
     HGKS
-    LOAD
     LOADLEVEL
     NOXR
     NonStandard
@@ -117,21 +113,9 @@ Public Enum ComponentTypeCodeType
     REC
     REC_OUT
     SO2_OUT
-    THERMTBD
-    CO2Concentration
     CarbonDioxide
-    DELTA_P
-    DeltaP_H2O
-    FlowRate
     FuelFlow
-    MoistureMonitor
-    NOXConcentration
-    O2Concentration
     Oxygen
-    PARTICULATE
-    PARTICULATE_MATTER
-    SO2Concentration
-    StackFlow
     SulfurDioxide
 End Enum
 
@@ -474,21 +458,18 @@ Public Enum MaximumLoadUnitsOfMeasureCodeType
     CFACTSUSD
     kg_per_hr
     klbperhr
-    LBSPH
     LoadinMeasureofElectricalOutput_MW
     MaximumAmpacityMeasure_amps
     MBTUperhr
     Mlb_hr
     MMBTU
     mmBtuperhr
-    MMBTUPH
     MWe
     MWH
     NA
     NoCodeApplies
     NONE
     SteamLoad_KRB
-    Undefined
     Undetermined
 End Enum
 
@@ -527,10 +508,7 @@ Public Enum MethodCodeType
     CPMS
     CS
     DAHPF
-    EMAF
     F61
-    HG
-    HGS
     PMS
     Read_Directly_0
 End Enum
@@ -564,11 +542,9 @@ Public Enum MethodParameterCodeType
     F21
     F22
     GLBPSIA
-    GLOAD
     INLHT2OA
     INLSPDA
     LBPSIA
-    LOAD
     Load_Flow_9
     NOXC
     NOXS
@@ -578,12 +554,9 @@ Public Enum MethodParameterCodeType
     PM_CFR98_53_CORR_30BLR_OP
     PM_RATE_CFR98_53_CORR
     SO2C
-    SO2MASS
-    SO2PmassRate_T
     SO2R
     SO2_MATS
     ' Caller spellings of the members above.
-    HEAT_INPUT = HI
     MOIS = H2O
 End Enum
 
@@ -954,64 +927,45 @@ Public Enum SystemTypeCodeType
     ST
     ' Caller spellings with no code of their own above.
     _36
-    ADDITIONAL_CO2
     AE
     AFM
     ASCII
     BFL
-    BYPASS
     CEM
-    CEMS_HCL
-    CEMS_HF
     CH4
     CO2Diluent
     CO2Stack
     DIL
-    DILUENT
     DP
     FD
     FFM_Thermal
-    FFM_Volume
     FG
     FLOWRATE
-    FUEL_FLOW
     FuelFlowMeter
     FuelFlowMeterBoilerOpState
     FuelFlowMeterTurbineOpState
     GAD
     GFM_UncertifiedGCV_ParametricMonitoring
     HI
-    Mass_Oil_Feed_Rate
-    MFM
-    MoistureAM
-    MoistureDM
-    MoistureRM
     MS
     MTC
     NA
     NH3
     NOX_RATE
     NOXR
-    NOXR_PEI
     O2Diluent
     O2Stack
     OIL
     OIL_VOLUMETRIC_FLOW_SYSTEM
     OilFlow
-    OPACITY
     OPC
     P
     Primary_Pilot_Fuel_Flow_16
     RATA
     Secondary_Backup_Fuel_Flow_17
     SO2AndNOX
-    SO2HIGH
-    SO2LOW
     SO2R
-    THERMTBD
     THG
-    Volumetric_Oil_Feed_Rate
-    WATERTBD
 End Enum
 
 '''<remarks/>

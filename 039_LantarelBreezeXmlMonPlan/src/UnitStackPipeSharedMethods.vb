@@ -1147,7 +1147,7 @@ Friend Class UnitStackPipeSharedMethods
         Dim ctr As Integer = 0
         Dim previousOpCondCode As OperatingConditionCodeType = OperatingConditionCodeType.novalue
 
-        Dim dpa As New DPA(Of MonitoringDefaultData)("[BXMP-0014]", qtrBeginDate)
+        Dim dpa As New DPA(Of MonitoringDefaultData)("[BXMP-0014]", qtrBeginDate, Nothing)
         For Each md As MonitoringDefaultData In usp.MonitoringDefaultData
             If md.ParameterCode <> parameterCode Then Continue For
             ' Records wholly outside the quarter are skipped.
