@@ -416,17 +416,17 @@ Public Class DBILMain
         Return GetConnectionStringCore(mConnectionStrings_RealtimeDB, "RealtimeDB", siteID, maxConnectTimeout)
     End Function
 
-    Public Function TestConnections2(Optional ByVal siteID As String = Nothing, Optional ByVal testReadWriteConnections As Boolean = True, Optional ByVal configRequired As Boolean = True, Optional ByVal alarmsRequired As Boolean = True, Optional ByVal dataRequired As Boolean = True, Optional ByVal dataShortTermRequired As Boolean = True, Optional ByVal realtimeRequired As Boolean = True, Optional ByVal attemptReconnection As Boolean = False) As Boolean
+    Public Function TestConnections2(Optional ByVal siteID As String = Nothing, Optional ByVal testReadWriteConnections As Boolean = True, Optional ByVal testConfigDBConnection As Boolean = True, Optional ByVal testAlarmDBConnection As Boolean = True, Optional ByVal testDataDBConnection As Boolean = True, Optional ByVal testDataSTDBConnection As Boolean = True, Optional ByVal testRealtimeDBConnection As Boolean = True, Optional ByVal attemptReconnection As Boolean = False) As Boolean
         Dim result As Boolean = True
 
         Try
 
             If Not String.IsNullOrEmpty(siteID) Then
-                result = result And TestConnections_OneSiteID(siteID, testReadWriteConnections, configRequired, alarmsRequired, dataRequired, dataShortTermRequired, realtimeRequired)
+                result = result And TestConnections_OneSiteID(siteID, testReadWriteConnections, testConfigDBConnection, testAlarmDBConnection, testDataDBConnection, testDataSTDBConnection, testRealtimeDBConnection)
             Else
                 ' Test all connections for all Sites.
                 For Each s As String In mConnectionStrings_ConfigDB.Keys
-                    result = result And TestConnections_OneSiteID(s, testReadWriteConnections, configRequired, alarmsRequired, dataRequired, dataShortTermRequired, realtimeRequired)
+                    result = result And TestConnections_OneSiteID(s, testReadWriteConnections, testConfigDBConnection, testAlarmDBConnection, testDataDBConnection, testDataSTDBConnection, testRealtimeDBConnection)
                 Next
             End If
         Catch ex As Exception
@@ -434,7 +434,7 @@ Public Class DBILMain
         End Try
 
         ' A failed test is made once more when the caller asks for a reconnection attempt.
-        If Not result AndAlso attemptReconnection Then Return TestConnections2(siteID, testReadWriteConnections, configRequired, alarmsRequired, dataRequired, dataShortTermRequired, realtimeRequired, False)
+        If Not result AndAlso attemptReconnection Then Return TestConnections2(siteID, testReadWriteConnections, testConfigDBConnection, testAlarmDBConnection, testDataDBConnection, testDataSTDBConnection, testRealtimeDBConnection, False)
         Return result
     End Function
 

@@ -68,13 +68,13 @@ Public Class ConnectionStringTests
     End Sub
 
     <Fact>
-    Public Sub ConnectionTestsFailOnlyForRequiredDatabasesWithoutAConnectionString()
+    Public Sub ConnectionTestsFailOnlyForTestedDatabasesWithoutAConnectionString()
         Using dbil As New DBILMain("C6 HealthMonitor")
             Assert.True(dbil.SetupSiteID("SITE1", "", "", "", "", "", realtimeDatabaseRequired:=False, addTablesForAutoOutputDB:=False))
-            Assert.False(dbil.TestConnections2("SITE1", configRequired:=True, alarmsRequired:=False, dataRequired:=False,
-                                               dataShortTermRequired:=False, realtimeRequired:=False, attemptReconnection:=True))
-            Assert.True(dbil.TestConnections2("SITE1", configRequired:=False, alarmsRequired:=False, dataRequired:=False,
-                                              dataShortTermRequired:=False, realtimeRequired:=False))
+            Assert.False(dbil.TestConnections2("SITE1", testConfigDBConnection:=True, testAlarmDBConnection:=False, testDataDBConnection:=False,
+                                               testDataSTDBConnection:=False, testRealtimeDBConnection:=False, attemptReconnection:=True))
+            Assert.True(dbil.TestConnections2("SITE1", testConfigDBConnection:=False, testAlarmDBConnection:=False, testDataDBConnection:=False,
+                                              testDataSTDBConnection:=False, testRealtimeDBConnection:=False))
             Assert.False(dbil.TestConfigDBReadOnlyConnection("SITE1"))
         End Using
     End Sub

@@ -1,4 +1,6 @@
 Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Runtime.Serialization
 Imports System.Threading
@@ -132,25 +134,35 @@ Public Class HealthMonitorTests
     End Sub
 
     ''' <summary>
-    ''' Writes Cedar5.INI with two DAS sections of one site and reads the setup for DAHS 1: the
-    ''' arguments of ReadDasSetupFromIniFile, its out values filled in.
+    ''' Writes Cedar5.INI with two DAS sections of one site, the second one's databases on
+    ''' dahs2Server, and points CEDAR5_SYSTEM_FOLDER at it; returns its folder.
     ''' </summary>
-    Private Shared Function ReadDasSetup(dahs1Extra As String, dahs2Role As String) As Object()
+    Private Shared Function WriteIni(dahs1Extra As String, dahs2Extra As String, Optional dahs2Server As String = "hostb") As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), "hmtest-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
-        Dim section = Function(id As Integer, host As String, extra As String) _
+        Dim section = Function(id As Integer, host As String, server As String, extra As String) _
             $"[Dahs{id}]{vbLf}SiteID=S1{vbLf}DahsComputerName={host}{vbLf}CedarDir={dir}{vbLf}LogsDir={dir}{vbLf}" &
-            String.Concat({"Alarms", "Config", "Data", "DataShortTerm", "Realtime"}.Select(Function(db) $"SQL{db}=Data Source={host};Initial Catalog={db}{vbLf}")) &
+            String.Concat({"Alarms", "Config", "Data", "DataShortTerm", "Realtime"}.Select(Function(db) $"SQL{db}=Data Source={server};Initial Catalog={db}{vbLf}")) &
             extra & vbLf
-        File.WriteAllText(Path.Combine(dir, "Cedar5.INI"), section(1, "hosta", dahs1Extra) & section(2, "hostb", "RedundantDasRole=" & dahs2Role))
+        File.WriteAllText(Path.Combine(dir, "Cedar5.INI"), section(1, "hosta", "hosta", dahs1Extra) & section(2, "hostb", dahs2Server, dahs2Extra))
         Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", dir)
+        Return dir
+    End Function
+
+    Private Shared Sub DeleteIni(dir As String)
+        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Nothing)
+        Directory.Delete(dir, True)
+    End Sub
+
+    ''' <summary>Reads the setup for DAHS 1: the arguments of ReadDasSetupFromIniFile, its out values filled in.</summary>
+    Private Shared Function ReadDasSetup(dahs1Extra As String, dahs2Role As String) As Object()
+        Dim dir As String = WriteIni(dahs1Extra, "RedundantDasRole=" & dahs2Role)
         Try
             Dim args As Object() = {New ZZSelectedDahs(1, [readOnly]:=True), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing}
             Assert.True(CBool(GetType(HMMain).GetMethod("ReadDasSetupFromIniFile", NonPublicInstance).Invoke(NewEngine(Nothing), args)))
             Return args
         Finally
-            Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Nothing)
-            Directory.Delete(dir, True)
+            DeleteIni(dir)
         End Try
     End Function
 
@@ -174,5 +186,24 @@ Public Class HealthMonitorTests
         Assert.True(CBool(setup(9)))
         Assert.Equal(ZZIniFileWrapper.RedundantDasRoleOptions.Standalone, setup(1))
         Assert.Equal(New Object() {False, False, False, "", ""}, New Object() {setup(3), setup(4), setup(5), setup(7), setup(8)})
+    End Sub
+
+    <Fact>
+    Public Sub FirstHealthCheckReportsTheOtherDasDatabasesUnreachable()
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Dim deadPort As Integer = CType(listener.LocalEndpoint, IPEndPoint).Port
+        listener.Stop()
+        Dim dir As String = WriteIni("RedundantDasRole=Primary" & vbLf & "RedundantDASSyncCompareEnabled=0" & vbLf & "RedundantDASSyncMergeEnabled=0",
+                                     "RedundantDasRole=Secondary", $"127.0.0.1,{deadPort};Connect Timeout=1")
+        Try
+            Dim engine = NewEngine(NoServerDbil())
+            GetType(HMMain).GetField("mSelectedLocalDas", NonPublicInstance).SetValue(engine, New ZZSelectedDahs(1, [readOnly]:=True))
+            GetType(HMMain).GetMethod("PerformInitializationForFirstHealthCheck", NonPublicInstance).Invoke(engine, Nothing)
+        Finally
+            DeleteIni(dir)
+        End Try
+
+        Assert.Contains(mMessages, Function(m) m.SourceLocation = "C6HM-0038")
     End Sub
 End Class

@@ -174,8 +174,6 @@ namespace Lantarel.C6.HealthMonitor.Engine
 
       MessageRaising.RaiseMessage(SeverityLevel.Informational, "C6HM-0022", "Testing database connections...");
       if ( !mDBILLocal.TestConnections2(SiteID, 
-                                        configRequired: true, alarmsRequired: true, dataRequired: true,
-                                        dataShortTermRequired: true, realtimeRequired: true,
                                         attemptReconnection: true) )
       {
         MessageRaising.RaiseMessage(SeverityLevel.Error, "C6HM-0023", "Cannot connect to database(s).");
@@ -518,11 +516,9 @@ namespace Lantarel.C6.HealthMonitor.Engine
           {
             MessageRaising.RaiseMessage(SeverityLevel.Informational, "C6HM-0037", "Testing remote database connection...");
             if ( !mDBILRemote.TestConnections2(SiteID,
-                                               configRequired: false,
-                                               alarmsRequired: false,
-                                               dataRequired: false,
-                                               dataShortTermRequired: false,
-                                               realtimeRequired: false,
+                                               testConfigDBConnection: false,
+                                               testDataDBConnection: false,
+                                               testDataSTDBConnection: false,
                                                attemptReconnection: true) )
             {
               MessageRaising.RaiseMessage(SeverityLevel.Exception, "C6HM-0038", "Cannot connect to remote database");
