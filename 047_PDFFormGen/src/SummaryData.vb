@@ -64,7 +64,7 @@ Public Class SummaryData
             For Each tempSummaryItem In Me.mSummaryItemDictionary.Values
                 ' Reset for every category so a match from the previous item is not carried over.
                 blnMatch = False
-                If tempSummaryItem.SearchArray.GetUpperBound(0) > 0 Then
+                If tempSummaryItem.SearchArray.GetUpperBound(0) >= 0 Then
                     For intItem As Integer = 0 To tempSummaryItem.SearchArray.GetUpperBound(0)
                         ' This is a case-insensitive substring test, so a search word found
                         ' anywhere in the reason text counts as a match.

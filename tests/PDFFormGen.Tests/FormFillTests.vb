@@ -80,7 +80,7 @@ Public Class FormFillTests
             String.Join(vbTab, "ID=2", "AffectedPID=308820507", "StartDate=2024-01-01T09:00:00", "Duration=30", "HasDowntime=True", "Downtime_PID=308831001", "Downtime_Reason=Probe failure")})
         Dim config As New PDFFormGen.XDP_Config()
         config.Add(New PDFFormGen.XDP_ConfigField("Flow", PDFFormGen.XDP_ConfigField.Field_Type.FTText, "?", "", PDFFormGen.XDP_ConfigField.Source_Code.SCPID, PDFFormGen.XDP_ConfigField.Source_Type.STPID, "[3-088-2-05-07]"))
-        config.Add(New PDFFormGen.XDP_ConfigField("DT_Maint", PDFFormGen.XDP_ConfigField.Field_Type.FTText, "?", "HH:MM", PDFFormGen.XDP_ConfigField.Source_Code.SCDowntime, PDFFormGen.XDP_ConfigField.Source_Type.STCalculation, "[3-088-3-10-01];""Maint|Service"""))
+        config.Add(New PDFFormGen.XDP_ConfigField("DT_Maint", PDFFormGen.XDP_ConfigField.Field_Type.FTText, "?", "HH:MM", PDFFormGen.XDP_ConfigField.Source_Code.SCDowntime, PDFFormGen.XDP_ConfigField.Source_Type.STCalculation, "[3-088-3-10-01];""Maint"""))
         Dim configFile As String = Path.Combine(mHost.Root, "config.xml")
         Using fs As New FileStream(configFile, FileMode.Create)
             Call New Xml.Serialization.XmlSerializer(GetType(PDFFormGen.XDP_Config)).Serialize(fs, config)
