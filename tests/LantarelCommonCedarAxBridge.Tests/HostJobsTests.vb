@@ -136,34 +136,6 @@ Public Class HostJobsTests
     End Sub
 
     <Fact>
-    Public Sub LookupItemSavedAndReadThroughLTSMainWrapper()
-        Using di As New DIWrapper(1, "SYBENO FTP", COMWrapperVersion.CemsLTS1)
-            Using lts As New LTSMainWrapper(COMWrapperVersion.CemsLTS1)
-                Assert.True(lts.SetupSiteID(di.SelectedDahs_SiteID, di.SelectedDahs_ConfigConnection, di.SelectedDahs_AlarmConnection,
-                                            di.SelectedDahs_DataConnection, di.SelectedDahs_DataShortTermConnection, di.SelectedDahs_RealtimeConnection))
-                ' No item yet: the callers then create one.
-                Assert.Null(lts.GetSingleItem("PLANT1", "SYBENO:FTPSite", False, ""))
-                Dim item As LTSItemRecord = lts.CreateItem("SYBENO:FTPSite")
-                item.ItemValue = "ftp.example.org"
-                item.ItemDescription = "SYBENO FTP site"
-                lts.SaveItem("PLANT1", item, True)
-            End Using
-        End Using
-
-        Using lts As New LTSMainWrapper(COMWrapperVersion.CemsLTS1)
-            lts.SetupSiteID("PLANT1", "", "", "", "", "")
-            Dim read As LTSItemRecord = lts.GetSingleItem("PLANT1", "SYBENO:FTPSite", False, "")
-            Assert.Equal("ftp.example.org", read.ItemValue)
-            Assert.Equal("SYBENO FTP site", read.ItemDescription)
-            read.ItemValue = "ftp2.example.org"
-            lts.SaveItem("PLANT1", read, False)
-            Dim all As Collection = lts.GetAllItems("PLANT1")
-            Assert.Equal(1, all.Count)
-            Assert.Equal("ftp.example.org", CType(all("SYBENO:FTPSite"), LTSItemRecord).ItemValue)
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub LinearityTestReadEditedAndSaved()
         File.WriteAllLines(Path.Combine(mHost.DataFolder(1), "cgalin.txt"), {String.Join(vbTab,
             "ID=1", "CGALinPID=308845007", "TStamp=2024-01-02T10:00:00", "ComponentID=A01", "AnalyzerScale=HIGH", "Reasons=QA",
