@@ -32,7 +32,7 @@ Public Class CedarDBAlarms
     Public ReadOnly Property DBDescription() As String Implements ICedarDB.DBDescription
         <System.Diagnostics.DebuggerStepThrough()>
         Get
-            Return "RealtimeDB"
+            Return "AlarmsDB"
         End Get
     End Property
 
