@@ -48,7 +48,7 @@ Public Enum FormulaCategory
     FW_WET = AnyFormulaUsingFwFactor
     Fc_CO2 = AnyFormulaUsingFcFactor
     Fc_NOx = AnyFormulaUsingFcFactor
-    Fc_SO2 = AnyFormulaUsingFcFactor
+    Fc_SO2 = SO2RateUsingCO2
     Fd_CO2 = AnyFormulaUsingFdFactor
     Fd_NOx = AnyFormulaUsingFdFactor
     Fd_O2 = AnyFormulaUsingFdFactor
@@ -87,6 +87,8 @@ Public Enum MonMethodCategory
     SO2_F23
     SO2_any
     Flow_CEM
+    CEMS
+    MoistureCEM
     SubstData_NLBOP
     SubstData_AnyFuelSpecific
     NOxBypassData_MER
@@ -103,23 +105,16 @@ Public Enum MonMethodCategory
     AMD
     AnnualAlternative
     AppE
-    ARM_O2Rate
     Calc_CO2
     CalcCEM_diluent
     CEMCO2
     CEMMoisture_MeasuredValue
-    CEMS
     EqP19
     Est_AppendixD_SO2
     Est_gasline
     Est_gasline_F21
     Est_gasline_Linearity
-    Est_measuring
-    Est_O2CO2
     Est_sorbent
-    F5_DilCEM
-    F5_DiluentProxy
-    F5_SpecialProceduresMode
     FUEL_FLOW
     FuelFlowAD
     FuelFlowAppD
@@ -141,20 +136,12 @@ Public Enum MonMethodCategory
     LMEAppEEndOfPipe
     LMEImplicitReporting_SO2ppm_Flow
     MassFlowRate
-    MethodEmployed
     MODC08
     MODC09
     MODC11
-    Moisture
     Moisture_Manual
-    Moisture_Measured
     MoistureCalc_H2OMonitor
     MoistureCalc_Wet_Dry_Basis_Method
-    MoistureCEM
-    MoistureDefault
-    MoistureFormula
-    MoistureFromDefaults
-    MoistureMeas
     MonitoringMATSSUSDFlag
     NOx_PBA
     NOX_RATE
@@ -169,8 +156,6 @@ Public Enum MonMethodCategory
     SO2LTom7
     SO2PmassRateMEC_Annual
     StackCorr2StdMET
-    StackFlowAndH2OValue
-    StackFlowMoistureO2
     SulfurDioxide
     ' Caller spellings of the members above.
     NOxMassRATO = NOxMass_CEM
@@ -202,6 +187,21 @@ Public Enum MonMethodCategory
     HeatInput = HI_any
     UnitStackPipeHIRate = HI_any
     Part75HIT = HI_CEM
+    ARM_O2Rate = Moisture_Sensor
+    Est_measuring = Moisture_Sensor
+    Moisture = Moisture_Sensor
+    StackFlowAndH2OValue = Moisture_Sensor
+    F5_SpecialProceduresMode = Moisture_Sensor
+    StackFlowMoistureO2 = Moisture_WetDryO2
+    Est_O2CO2 = Moisture_WetDryO2
+    MoistureFormula = Moisture_WetDryO2
+    F5_DiluentProxy = Moisture_WetDryO2
+    MethodEmployed = Moisture_Default
+    MoistureDefault = Moisture_Default
+    MoistureFromDefaults = Moisture_Default
+    F5_DilCEM = Moisture_Default
+    MoistureMeas = MoistureCEM
+    Moisture_Measured = MoistureCEM
     SO2ppm_AND_CO2percent_AND_Flow_F1 = SO2_CEM
     SO2ppm_AND_CO2percent_AND_Flow_MeasF2 = SO2_CEM
     SO2PmassRateMEC = SO2_CEMF23

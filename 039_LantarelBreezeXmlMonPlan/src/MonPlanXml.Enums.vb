@@ -153,25 +153,26 @@ Public Enum DefaultParameterCodeType
     O2X
     SO2X
     ' Caller spellings with no code of their own above.
-    CO2CAP
-    DM
     GFF
     HIF
-    MAFLG_ORCOMASSEMIRATE_DILUENTCAP
     MER
     MercuryEmissionRate
-    MNH2O
-    MOIS
-    MOIST_ANNFS
-    MOISTDEFAULT
-    MOS
-    MXH2O
-    O2CAP
     OILM
     SO2
-    NOxConcentration
-    NOxRate
     StackFlow
+    ' Caller spellings of the members above.
+    NOxConcentration = NOCX
+    NOxRate = NORX
+    CO2CAP = CO2N
+    DM = CO2N
+    MAFLG_ORCOMASSEMIRATE_DILUENTCAP = CO2N
+    O2CAP = O2X
+    MOIS = H2O
+    MOS = H2O
+    MOISTDEFAULT = H2O
+    MOIST_ANNFS = H2O
+    MNH2O = H2ON
+    MXH2O = H2OX
 End Enum
 
 '''<remarks/>
@@ -186,17 +187,18 @@ Public Enum DefaultPurposeCodeType
     PC
     PM
     ' Caller spellings with no code of their own above.
-    BACKUP
     DATASUB
     DFF
-    MATS
-    MATSTACK
     MEC
-    MS
     MXEM
-    Maximum
-    NoReplacementAvail
-    UseAtAllTimes
+    ' Caller spellings of the members above.
+    Maximum = MD
+    BACKUP = DC
+    MATS = DC
+    UseAtAllTimes = DC
+    MS = PM
+    MATSTACK = PM
+    NoReplacementAvail = PM
 End Enum
 
 '''<remarks/>
@@ -507,10 +509,11 @@ Public Enum MethodCodeType
     AD4
     CPMS
     CS
-    DAHPF
     F61
     PMS
     Read_Directly_0
+    ' Caller spellings of the members above.
+    DAHPF = CEM
 End Enum
 
 '''<remarks/>
@@ -547,7 +550,6 @@ Public Enum MethodParameterCodeType
     LBPSIA
     Load_Flow_9
     NOXC
-    NOXS
     PM
     PMC
     PMR
@@ -558,6 +560,7 @@ Public Enum MethodParameterCodeType
     SO2_MATS
     ' Caller spellings of the members above.
     MOIS = H2O
+    NOXS = HI
 End Enum
 
 '''<remarks/>

@@ -861,6 +861,15 @@ Friend Class UnitStackPipeSharedMethods
                         If monmethod.MonitoringMethodCode = MethodCodeType.CEM Then Return True
                 End Select
 
+            Case MonMethodCategory.CEMS
+                ' Any parameter monitored by CEMS.
+                If monmethod.MonitoringMethodCode = MethodCodeType.CEM OrElse monmethod.MonitoringMethodCode = MethodCodeType.CEMF23 Then Return True
+
+            Case MonMethodCategory.MoistureCEM
+                ' Hourly moisture from a monitor: a moisture sensor or wet and dry O2 analyzers.
+                If monmethod.ParameterCode = MethodParameterCodeType.H2O AndAlso _
+                        (monmethod.MonitoringMethodCode = MethodCodeType.MMS OrElse monmethod.MonitoringMethodCode = MethodCodeType.MWD) Then Return True
+
             Case MonMethodCategory.SubstData_NLBOP
                 If monmethod.SubstituteDataCode = SubstituteDataCodeType.NLBOP Then Return True
 

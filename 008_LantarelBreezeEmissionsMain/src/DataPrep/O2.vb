@@ -609,8 +609,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 				End If
 			Next
 
-			' Get the NOx concentration MDP start date (there is no separate MDP start date for O2)
-			Dim mdpStartList As MDPStartDateList = usp.MDPStartDates_().NOxConc
+			' Get the O2 MDP start date (O2.MDPSTART)
+			Dim mdpStartList As MDPStartDateList = usp.MDPStartDates_().O2Conc
 			Dim mdpStart As DateTime = mdpStartList.EarliestDate
 
 			' An empty list also triggers this error, not just several dates.

@@ -597,12 +597,11 @@ Public Class UnitHIRateFromCEM
       End If
 
       ' Moisture is required only when a moisture-correcting formula (F-16, F-17 or F-18) and a
-      ' moisture method both exist in the quarter.
+      ' measured moisture method both exist in the quarter; a default moisture comes from the plan.
       If (usp.IsFormulaDefined_(EquationCodeType.F16, firstDateInQuarter, lastDateInQuarter) _
       OrElse usp.IsFormulaDefined_(EquationCodeType.F17, firstDateInQuarter, lastDateInQuarter) _
       OrElse usp.IsFormulaDefined_(EquationCodeType.F18, firstDateInQuarter, lastDateInQuarter)) _
-      AndAlso (usp.IsMonMethodDefined_(MonMethodCategory.MoistureCEM, firstDateInQuarter, lastDateInQuarter) _
-      OrElse usp.IsMonMethodDefined_(MonMethodCategory.MoistureDefault, firstDateInQuarter, lastDateInQuarter)) Then
+      AndAlso usp.IsMonMethodDefined_(MonMethodCategory.MoistureCEM, firstDateInQuarter, lastDateInQuarter) Then
         If dpaMoisture Is Nothing Then
           MessageRaising.RaiseMessage(SeverityLevel.Severe, "BEM-0621", _
                                 "Unit moisture data is missing. Can't prepare unit heat input data.", _

@@ -67,8 +67,8 @@ Namespace Lantarel.Breeze.DataImport
           If usp.MDPStartDates_.O2Conc.Count > 0 Then : MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0228", "A Breeze O2.MDPSTART record is only needed for a unit that calculates heat input using O2.", "ORIS=" & mp.ORISCode_, "Unit ID=" & usp.ID_) : retVal = False : End If
         End If
 
-        ' Either the default or the measured moisture method requires the record.
-        If usp.IsMonMethodDefined_(MonMethodCategory.MoistureDefault, firstTStamp, lastTStamp) OrElse usp.IsMonMethodDefined_(MonMethodCategory.MoistureMeas, firstTStamp, lastTStamp) Then
+        ' A measured moisture method requires the record; a default moisture has no missing data.
+        If usp.IsMonMethodDefined_(MonMethodCategory.MoistureMeas, firstTStamp, lastTStamp) Then
           If usp.MDPStartDates_.Moisture.Count = 0 Then : MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0229", "The monitor plan indicates that moisture is monitored, but Breeze MOISTURE.MDPSTART record is missing.", "ORIS=" & mp.ORISCode_, "Unit ID=" & usp.ID_) : retVal = False : End If
         Else
           If usp.MDPStartDates_.Moisture.Count > 0 Then : MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0230", "A Breeze MOISTURE.MDPSTART record is only needed for a unit that monitors moisture.", "ORIS=" & mp.ORISCode_, "Unit ID=" & usp.ID_) : retVal = False : End If
