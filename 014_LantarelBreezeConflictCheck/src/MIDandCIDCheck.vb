@@ -394,7 +394,7 @@ Module MIDandCIDCheck
             Case BreezeHourlyParameterEnum.Flow_CID
                 retval = (c.ComponentTypeCode = ComponentTypeCodeType.FLOW)
             Case BreezeHourlyParameterEnum.Moisture_CID
-                retval = (c.ComponentTypeCode = ComponentTypeCodeType.H2O) OrElse (c.ComponentTypeCode = ComponentTypeCodeType.LOADLEVEL)
+                retval = (c.ComponentTypeCode = ComponentTypeCodeType.H2O)
             Case BreezeHourlyParameterEnum.NOxppm_CID, BreezeHourlyParameterEnum.NOxppm_Sys2_CID
                 retval = (c.ComponentTypeCode = ComponentTypeCodeType.NOX)
             Case BreezeHourlyParameterEnum.O2Dry_CID, BreezeHourlyParameterEnum.O2Dry_PB_CID, _

@@ -108,6 +108,34 @@ Public Class ConflictCheckTests
     End Sub
 
     <Fact>
+    Public Sub AMoistureCIDMustNameAMoistureSensor()
+        ' Unit 1 has a load-level component A07 and no moisture sensor; MOISTURE.CID names A07.
+        Dim planFile As String = System.IO.Path.Combine(mPlant.Root, "loadlevel.xml")
+        System.IO.File.WriteAllText(planFile, "<?xml version=""1.0"" encoding=""utf-8""?><MonitoringPlan><ORISCode>1234</ORISCode><Version>1.2</Version>" &
+            "<MonitoringLocationData><UnitID>1</UnitID><UnitData><NonLoadBasedIndicator>0</NonLoadBasedIndicator>" &
+            "<ComponentData><ComponentID>A07</ComponentID><ComponentTypeCode>LOADLEVEL</ComponentTypeCode><SampleAcquisitionMethodCode>DAHS</SampleAcquisitionMethodCode></ComponentData>" &
+            "</UnitData></MonitoringLocationData></MonitoringPlan>")
+        Dim wrapper As New MonPlanWrapper()
+        wrapper.ReadFromFile(planFile)
+        Dim records As New BreezeHourlyConfigDictionary
+        Dim rec As New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.Moisture_CID), "A07")
+        records.Add(rec.ItemName, rec)
+        Dim raw As New DPADictionary
+        Dim cids As New DPA(Of String)("test", mQuarter, rec.ItemName)
+        cids.SetAllValues("A07")
+        raw.Add(cids.Key, cids)
+        Dim opTime As New DPANumeric(Of TermiteDecimal)("test", mQuarter, Key(BreezeHourlyParameterEnum.Unit_Time))
+        opTime.SetAllValues(New TermiteDecimal(1D))
+        raw.Add(opTime.Key, opTime)
+        Dim conflicts As ConflictCollection = Nothing
+
+        Assert.True(ConflictChecksMain.FindHourlyConflicts(Nothing, wrapper.RawMP, records, raw, mPlant.Root, Nothing, Nothing, conflicts))
+
+        Assert.Equal({"BCC-0136 Component A07 type is 'LOADLEVEL', but this is not appropriate for this parameter (1.MOISTURE.CID)."},
+                     conflicts.Select(Function(c) c.SourceLocation & " " & c.Desc).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub OutOfControlHoursWithValidSO2DataAreSerious()
         Dim records As New BreezeHourlyConfigDictionary
         Dim calStatusRec As New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.SO2ppm_QACalStatusHighRange), "FROMCALDATA")

@@ -123,6 +123,20 @@ Public Class EmissionsRunTests
     End Sub
 
     <Fact>
+    Public Sub AnO2DiluentTurbineGetsNOxRateHeatInputAndNOxMassEveryHour()
+        O2DiluentTurbine.Write(mPlant)
+        Dim doc As XDocument = RunQuarter()
+
+        Dim operating = doc.Root.Elements("HourlyOperatingData").Where(Function(h) h.Element("OperatingTime").Value <> "0").ToList()
+        Assert.Equal(PlantFixture.OpHours, operating.Count)
+        For Each hod As XElement In operating
+            Assert.Equal(0.057D, Dec(Value(hod, "DerivedHourlyValueData", "NOXR", "AdjustedHourlyValue")))   ' F-5: 1.194E-7 * 18 * 8710 * 20.9 / (20.9 - 14)
+            Assert.Equal(1023.4D, Dec(Value(hod, "DerivedHourlyValueData", "HI", "AdjustedHourlyValue")))    ' F-18: 3.0E7 * 90 / (100 * 8710) * (20.9 - 14) / 20.9
+            Assert.Equal(58.3D, Dec(Value(hod, "DerivedHourlyValueData", "NOX", "AdjustedHourlyValue")))     ' F-24A: 0.057 * 1023.4
+        Next
+    End Sub
+
+    <Fact>
     Public Sub MissingFlowTakesTheLoadRangeAverageIntoTheDerivedValues()
         ' Flow rises by 1.0E5 scfh an hour; hours 40 and 41 are down. Load alternates between two
         ' load ranges (100 MW even hours, 150 MW odd hours).
