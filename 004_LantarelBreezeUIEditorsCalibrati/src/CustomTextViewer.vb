@@ -65,9 +65,9 @@ Public Class CustomTextViewer
 					showEditable = If(rt.Calibration.HasUpscaleInjectionRecord _
 					  AndAlso Not rt.Calibration.IsInterferenceTest, _
 					  rt.Calibration.ComponentType.HasValue _
-					  AndAlso (rt.Calibration.ComponentType.Value = Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.Oxygen _
-					  OrElse rt.Calibration.ComponentType.Value = Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.CarbonDioxide _
-					  OrElse rt.Calibration.ComponentType.Value = Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.SulfurDioxide), True)
+					  AndAlso (rt.Calibration.ComponentType.Value = Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.O2 _
+					  OrElse rt.Calibration.ComponentType.Value = Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.CO2 _
+					  OrElse rt.Calibration.ComponentType.Value = Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.SO2), True)
 					fixedParamColor = cell.ParentColumn.BackColor
 				End If
 		End Select

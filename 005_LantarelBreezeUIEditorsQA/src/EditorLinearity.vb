@@ -1145,7 +1145,7 @@ Public Class EditorLinearity
                     mnodComponent = muspUnitStack.FindComponent_(mtsdTestSummary.ComponentID)
                     If mnodComponent IsNot Nothing Then
                         Select Case mnodComponent.ComponentTypeCode
-                            Case XmlMonPlan.ComponentTypeCodeType.DILUENT
+                            Case XmlMonPlan.ComponentTypeCodeType.O2
                                 mstrGasType = GasTypeCodeUtilities.CylinderGasComponentsEnum.O2.ToString & "," &
                                         GasTypeCodeUtilities.CylinderGasComponentsEnum.BALN.ToString
                             Case XmlMonPlan.ComponentTypeCodeType.HG

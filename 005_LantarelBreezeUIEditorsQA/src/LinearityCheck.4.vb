@@ -29,7 +29,7 @@ Partial Public Class LinearityCheck
 
         If Me.mmcsComponent IsNot Nothing Then
             Select Case Me.mmcsComponent.ComponentTypeCode
-                Case XmlMonPlan.ComponentTypeCodeType.SO2, XmlMonPlan.ComponentTypeCodeType.NOXR
+                Case XmlMonPlan.ComponentTypeCodeType.SO2, XmlMonPlan.ComponentTypeCodeType.NOX
                     Me.DisplayErrorLimits(0.5D, 5)
                 Case Else
                     Me.DisplayErrorLimits(5, 5)

@@ -101,7 +101,7 @@ Module QAUIUtilities
                     Select Case ms.SystemTypeCode
                         ' Only these system types are offered for a RATA; systems of other types
                         ' are skipped even when active.
-                        Case SystemTypeCodeType.FLOW, SystemTypeCodeType.DIL, SystemTypeCodeType.DP, SystemTypeCodeType.HG,
+                        Case SystemTypeCodeType.FLOW, SystemTypeCodeType.CO2, SystemTypeCodeType.DP, SystemTypeCodeType.HG,
                           SystemTypeCodeType.HCL, SystemTypeCodeType.HF, SystemTypeCodeType.O2, SystemTypeCodeType.H2O,
                           SystemTypeCodeType.NH3, SystemTypeCodeType.OPC, SystemTypeCodeType.SO2
                             Dim muspSelection As New MonSysUSP_Selection : muspSelection.UnitStackPipe = usp : muspSelection.MonitorSystem = ms

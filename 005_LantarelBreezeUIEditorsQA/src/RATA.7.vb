@@ -163,7 +163,7 @@ Partial Public Class RATA
                             dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.CO2_O2
                         Case SystemTypeCodeType.FLOW
                             dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.Flow
-                        Case SystemTypeCodeType.NOXR
+                        Case SystemTypeCodeType.NOX
                             'The default refcode doesn't matter here as long as it is valid for the noxr system type
                             dprTempDP = DataPrep_RATA.SystemTypeCodeEnum.NOx
                         Case SystemTypeCodeType.SO2AndNOX

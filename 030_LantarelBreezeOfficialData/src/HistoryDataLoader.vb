@@ -484,7 +484,7 @@ Namespace Lantarel.Breeze.OfficialData
                             ' This looks up the primary bypass NOXR system in effect at this hour.
                             ' If there is none, midForPrimaryBypass stays empty, and a non-empty
                             ' MID can never match it, so the hour counts as MAIN.
-                            Dim msd As MonitoringSystemData = mp.FindUnitStackPipe_(uspID).FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOXR, dpaNOxRateMID.TimestampForIndex(idx))
+                            Dim msd As MonitoringSystemData = mp.FindUnitStackPipe_(uspID).FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, dpaNOxRateMID.TimestampForIndex(idx))
 
                             If msd IsNot Nothing Then
                                 midForPrimaryBypass = msd.MID_()

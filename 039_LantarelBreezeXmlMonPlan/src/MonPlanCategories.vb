@@ -106,9 +106,6 @@ Public Enum MonMethodCategory
     AnnualAlternative
     AppE
     Calc_CO2
-    CalcCEM_diluent
-    CEMCO2
-    CEMMoisture_MeasuredValue
     EqP19
     Est_AppendixD_SO2
     Est_gasline
@@ -140,11 +137,8 @@ Public Enum MonMethodCategory
     MODC09
     MODC11
     Moisture_Manual
-    MoistureCalc_H2OMonitor
-    MoistureCalc_Wet_Dry_Basis_Method
     MonitoringMATSSUSDFlag
     NOx_PBA
-    NOX_RATE
     NOx_UMB
     NOxConcAndEquationsOr_NOxFlowAndFuelFlow
     OP_BINS
@@ -202,6 +196,12 @@ Public Enum MonMethodCategory
     F5_DilCEM = Moisture_Default
     MoistureMeas = MoistureCEM
     Moisture_Measured = MoistureCEM
+    MoistureCalc_H2OMonitor = Moisture_Sensor
+    MoistureCalc_Wet_Dry_Basis_Method = Moisture_WetDryO2
+    CEMMoisture_MeasuredValue = Moisture_Default
+    CEMCO2 = CO2_CEM
+    NOX_RATE = NOxRate_CEM
+    CalcCEM_diluent = NOxRate_AE
     SO2ppm_AND_CO2percent_AND_Flow_F1 = SO2_CEM
     SO2ppm_AND_CO2percent_AND_Flow_MeasF2 = SO2_CEM
     SO2PmassRateMEC = SO2_CEMF23
@@ -232,9 +232,6 @@ Public Enum MonSysFilter
     none
     DisallowPB
     AllowOnlyPB
-    ' Further caller spellings; the queries treat them as matching nothing.
-    System21001
-    System21004
     ' Caller spellings of the members above.
     [Default] = none
 End Enum

@@ -34,7 +34,6 @@ Public Enum BasisCodeType
     W
     ' Caller spellings with no code of their own above.
     H
-    DefaultNoMissing
     ' Caller spellings of the members above.
     none = novalue
     UNDEFINED = novalue
@@ -51,6 +50,7 @@ Public Enum BasisCodeType
     DryBasis = D
     WET = W
     WetBasis = W
+    DefaultNoMissing = B
 End Enum
 
 '''<remarks/>
@@ -100,23 +100,17 @@ Public Enum ComponentTypeCodeType
     SO3
     ACAS
     DARS
-    DILUENT
     F
     FF
     GC
     HGKS
     LOADLEVEL
-    NOXR
     NonStandard
-    O2Wet
     OtherFlowMonitor
     REC
     REC_OUT
     SO2_OUT
-    CarbonDioxide
     FuelFlow
-    Oxygen
-    SulfurDioxide
 End Enum
 
 '''<remarks/>
@@ -549,7 +543,6 @@ Public Enum MethodParameterCodeType
     INLSPDA
     LBPSIA
     Load_Flow_9
-    NOXC
     PM
     PMC
     PMR
@@ -561,6 +554,7 @@ Public Enum MethodParameterCodeType
     ' Caller spellings of the members above.
     MOIS = H2O
     NOXS = HI
+    NOXC = NOX
 End Enum
 
 '''<remarks/>
@@ -806,13 +800,11 @@ Public Enum SystemDesignationCodeType
     AFM
     AMS
     BackupNonRedundant
-    BAK
     BypassApproach
     BYP
     C
     CEM
     CEMNitricAcid
-    DAHS
     DAS
     DefaultHiGas
     DPH
@@ -827,7 +819,6 @@ Public Enum SystemDesignationCodeType
     NB
     OT
     PEFS
-    PRM
     SI
     SOT
     ReservePrimaryGasFlowMoni
@@ -841,6 +832,9 @@ Public Enum SystemDesignationCodeType
     PRIMARYBYPASS = PB
     PrimaryBackup = PB
     RedundantBackup = RB
+    PRM = P
+    BAK = B
+    DAHS = RM
 End Enum
 
 '''<remarks/>
@@ -938,7 +932,6 @@ Public Enum SystemTypeCodeType
     CH4
     CO2Diluent
     CO2Stack
-    DIL
     DP
     FD
     FFM_Thermal
@@ -954,8 +947,6 @@ Public Enum SystemTypeCodeType
     MTC
     NA
     NH3
-    NOX_RATE
-    NOXR
     O2Diluent
     O2Stack
     OIL

@@ -143,8 +143,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 If (Not doLoadNOxRate) Then Continue For
                 ' The primary bypass system is looked up at both the first and the last hour of
                 ' the quarter, so one that starts or ends inside the quarter still counts.
-                doLoadNOxRateStackType = (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOXR, firstDateInReportingQuarter) IsNot Nothing OrElse _
-                                          usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOXR, lastDateInReportingQuarter) IsNot Nothing)
+                doLoadNOxRateStackType = (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstDateInReportingQuarter) IsNot Nothing OrElse _
+                                          usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastDateInReportingQuarter) IsNot Nothing)
 
               Case MethodParameterCodeType.HI
                 doLoadCEMD = True
@@ -1166,7 +1166,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                       String.Format("Cannot find NOx rate MID '{0}' in monitoring plan. Cannot determine stack type.", mid), _
                                       New String() {"Hour=" & mdaNOxRateMID.IndexToDate(i).ToString("yyyy/MM/dd HH:00")})
 
-        ElseIf (mon.SystemTypeCode <> SystemTypeCodeType.NOXR) Then
+        ElseIf (mon.SystemTypeCode <> SystemTypeCodeType.NOX) Then
           MessageRaising.RaiseMessage(SeverityLevel.Warning, _
                                       "BEM-1247", _
                                       String.Format("Monitoring system '{0}' is not for NOx emission rate. Cannot determine stack type.", mid), _

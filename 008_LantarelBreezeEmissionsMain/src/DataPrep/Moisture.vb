@@ -522,7 +522,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' isFlow in this method tests StackFlowMoistureO2, i.e. moisture calculated from
                 ' O2, unlike the flag of the same name in PrepareData1_OneUSP. The bypass NOX rate
                 ' system is only looked for at the first and last hour of the quarter.
-                If isFlow AndAlso (Not usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX_RATE, firstDateInQuarter) Is Nothing OrElse Not usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX_RATE, lastDateTimeInQuarter) Is Nothing) Then
+                If isFlow AndAlso (Not usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstDateInQuarter) Is Nothing OrElse Not usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastDateTimeInQuarter) Is Nothing) Then
                     RaiseMessage(SeverityLevel.Error, "BEM-1177", "Primary Bypass NOX rate system is defined, and moisture is calculated from O2. The software is not prepared to handle this combination.")
                     success = False
                     ' Returns before Setup, so no PMA array is created or saved for this

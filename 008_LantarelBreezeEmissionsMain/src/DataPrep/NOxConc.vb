@@ -50,7 +50,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
       Dim raw_isPrimaryBypassDefined As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOx_PBA, firstDateInQuarter, lastDateInQuarter)
       Dim raw_isUnmonitoredBypassDefined As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOx_UMB, firstDateInQuarter, lastDateInQuarter)
       ' Only the quarter's first and last hours are probed for a NOXR primary bypass system.
-      Dim isNOxPBDefined As Boolean = (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOXR, firstDateInQuarter) IsNot Nothing) OrElse (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOXR, lastDateInQuarter) IsNot Nothing)
+      Dim isNOxPBDefined As Boolean = (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstDateInQuarter) IsNot Nothing) OrElse (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastDateInQuarter) IsNot Nothing)
 
       ' The bypass pass stops here when no such system is found. The main pass always goes on.
       If usePBData AndAlso Not isNOxPBDefined Then
@@ -236,7 +236,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
           Dim monMethCode As MCFunctions.MCEnum = dpaRawVMC.GetMC(i)
 
           ' Check for primary bypass during the hour - if so then we need to do the primary bypass VMC checks
-          If usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOXR, tstamp) IsNot Nothing Then
+          If usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, tstamp) IsNot Nothing Then
             If dpaRawVMCOtherStack Is Nothing Then
               MessageRaising.RaiseMessage(SeverityLevel.SoftwareException, "BEM-1180", "NOx Primary Bypass monitoring system is defined, but raw data for 'other stack' is not available.", New String() {"Key=" & dpaRawVMC.Key})
               success = False
@@ -534,7 +534,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
         Return success
       End If
 
-      Dim isNOxPBDefined As Boolean = (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOXR, firstDateInQuarter) IsNot Nothing) OrElse (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOXR, lastDateInQuarter) IsNot Nothing)
+      Dim isNOxPBDefined As Boolean = (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstDateInQuarter) IsNot Nothing) OrElse (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastDateInQuarter) IsNot Nothing)
       ' Get all the raw and report HourlyData needed for prep, and do basic validation
       Dim rawKDMain As New RawKeysAndDPAs
       Dim repKD As New ReportKeysAndDPAs

@@ -46,8 +46,8 @@ Public Class MHVO2Conc
       Dim lastDateInQuarter As DateTime
       lastDateInQuarter = Common.General.CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
       ' The primary bypass NOXR system is looked up only at the quarter's first and last dates.
-      Dim pmbNoxRateDefined As Boolean = usp.FindPrimaryBypassMonSystem_(Breeze.XmlMonPlan.SystemTypeCodeType.NOXR, firstDateInQuarter) IsNot Nothing OrElse _
-                                         usp.FindPrimaryBypassMonSystem_(Breeze.XmlMonPlan.SystemTypeCodeType.NOXR, lastDateInQuarter) IsNot Nothing
+      Dim pmbNoxRateDefined As Boolean = usp.FindPrimaryBypassMonSystem_(Breeze.XmlMonPlan.SystemTypeCodeType.NOX, firstDateInQuarter) IsNot Nothing OrElse _
+                                         usp.FindPrimaryBypassMonSystem_(Breeze.XmlMonPlan.SystemTypeCodeType.NOX, lastDateInQuarter) IsNot Nothing
       ' A missing bypass system ends the bypass pass with an INFO message and does not mark a
       ' failure.
       If (usePBData = True) AndAlso (pmbNoxRateDefined = False) Then

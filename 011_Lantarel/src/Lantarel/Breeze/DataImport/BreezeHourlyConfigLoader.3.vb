@@ -328,8 +328,8 @@ Partial Public Class BreezeHourlyConfigLoader
             Dim lstOfComps2 As ComponentData() ' component activation/deactivation dates unless only one system/range exists.
             ' A component found at either end of the period is enough. Nothing and an empty array
             ' both count as none.
-            lstOfComps = usp.FindComponentsInUse_(firstTStamp, ComponentTypeCodeType.O2Wet, False, True, False)
-            lstOfComps2 = usp.FindComponentsInUse_(lastTStamp, ComponentTypeCodeType.O2Wet, False, True, False)
+            lstOfComps = usp.FindComponentsInUse_(firstTStamp, ComponentTypeCodeType.O2, False, True, False)
+            lstOfComps2 = usp.FindComponentsInUse_(lastTStamp, ComponentTypeCodeType.O2, False, True, False)
             If (lstOfComps Is Nothing OrElse lstOfComps.Length = 0) AndAlso _
                (lstOfComps2 Is Nothing OrElse lstOfComps2.Length = 0) Then
                 RaiseMessage(SeverityLevel.Error, note9, "Wet O2 is needed, but the monitoring plan does not include a wet O2 component for the unit/stack.", _
