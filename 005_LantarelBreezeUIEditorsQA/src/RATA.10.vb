@@ -150,8 +150,8 @@ Partial Public Class RATA
 
                                 ' Math.Round rounds halves to even: at 3 places 0.1245 becomes
                                 ' 0.124, at 1 place 2.25 becomes 2.2.
-                                Case SystemTypeCodeType.SO2, SystemTypeCodeType.O2, SystemTypeCodeType.O2Diluent, SystemTypeCodeType.O2Stack, _
-                                    SystemTypeCodeType.CO2, SystemTypeCodeType.CO2Diluent, SystemTypeCodeType.CO2Stack
+                                Case SystemTypeCodeType.SO2, SystemTypeCodeType.O2, _
+                                    SystemTypeCodeType.CO2
                                     ' 3 decimal places for these pollutant(s)
                                     decValue = Math.Round(decValue, 3)
                                     strFormat = "{0:F3}"
@@ -198,8 +198,8 @@ Partial Public Class RATA
                         If Not mmsdSystem Is Nothing Then
                             Select Case mmsdSystem.SystemTypeCode
 
-                                Case SystemTypeCodeType.SO2, SystemTypeCodeType.O2, SystemTypeCodeType.O2Diluent, SystemTypeCodeType.O2Stack, _
-                                    SystemTypeCodeType.CO2, SystemTypeCodeType.CO2Diluent, SystemTypeCodeType.CO2Stack
+                                Case SystemTypeCodeType.SO2, SystemTypeCodeType.O2, _
+                                    SystemTypeCodeType.CO2
                                     ' 3 decimal places for these pollutant(s)
 
                                     decValue = Math.Round(decValue, 3)

@@ -930,8 +930,6 @@ Public Enum SystemTypeCodeType
     BFL
     CEM
     CH4
-    CO2Diluent
-    CO2Stack
     DP
     FD
     FFM_Thermal
@@ -947,8 +945,6 @@ Public Enum SystemTypeCodeType
     MTC
     NA
     NH3
-    O2Diluent
-    O2Stack
     OIL
     OIL_VOLUMETRIC_FLOW_SYSTEM
     OilFlow
