@@ -34,7 +34,6 @@ Public Enum BasisCodeType
     W
     ' Caller spellings with no code of their own above.
     H
-    DefaultNoMissing
     ' Caller spellings of the members above.
     none = novalue
     UNDEFINED = novalue
@@ -51,6 +50,7 @@ Public Enum BasisCodeType
     DryBasis = D
     WET = W
     WetBasis = W
+    DefaultNoMissing = B
 End Enum
 
 '''<remarks/>
@@ -100,23 +100,17 @@ Public Enum ComponentTypeCodeType
     SO3
     ACAS
     DARS
-    DILUENT
     F
     FF
     GC
     HGKS
     LOADLEVEL
-    NOXR
     NonStandard
-    O2Wet
     OtherFlowMonitor
     REC
     REC_OUT
     SO2_OUT
-    CarbonDioxide
     FuelFlow
-    Oxygen
-    SulfurDioxide
 End Enum
 
 '''<remarks/>
@@ -153,25 +147,26 @@ Public Enum DefaultParameterCodeType
     O2X
     SO2X
     ' Caller spellings with no code of their own above.
-    CO2CAP
-    DM
     GFF
     HIF
-    MAFLG_ORCOMASSEMIRATE_DILUENTCAP
     MER
     MercuryEmissionRate
-    MNH2O
-    MOIS
-    MOIST_ANNFS
-    MOISTDEFAULT
-    MOS
-    MXH2O
-    O2CAP
     OILM
     SO2
-    NOxConcentration
-    NOxRate
     StackFlow
+    ' Caller spellings of the members above.
+    NOxConcentration = NOCX
+    NOxRate = NORX
+    CO2CAP = CO2N
+    DM = CO2N
+    MAFLG_ORCOMASSEMIRATE_DILUENTCAP = CO2N
+    O2CAP = O2X
+    MOIS = H2O
+    MOS = H2O
+    MOISTDEFAULT = H2O
+    MOIST_ANNFS = H2O
+    MNH2O = H2ON
+    MXH2O = H2OX
 End Enum
 
 '''<remarks/>
@@ -186,17 +181,18 @@ Public Enum DefaultPurposeCodeType
     PC
     PM
     ' Caller spellings with no code of their own above.
-    BACKUP
     DATASUB
     DFF
-    MATS
-    MATSTACK
     MEC
-    MS
     MXEM
-    Maximum
-    NoReplacementAvail
-    UseAtAllTimes
+    ' Caller spellings of the members above.
+    Maximum = MD
+    BACKUP = DC
+    MATS = DC
+    UseAtAllTimes = DC
+    MS = PM
+    MATSTACK = PM
+    NoReplacementAvail = PM
 End Enum
 
 '''<remarks/>
@@ -507,10 +503,11 @@ Public Enum MethodCodeType
     AD4
     CPMS
     CS
-    DAHPF
     F61
     PMS
     Read_Directly_0
+    ' Caller spellings of the members above.
+    DAHPF = CEM
 End Enum
 
 '''<remarks/>
@@ -546,8 +543,6 @@ Public Enum MethodParameterCodeType
     INLSPDA
     LBPSIA
     Load_Flow_9
-    NOXC
-    NOXS
     PM
     PMC
     PMR
@@ -558,6 +553,8 @@ Public Enum MethodParameterCodeType
     SO2_MATS
     ' Caller spellings of the members above.
     MOIS = H2O
+    NOXS = HI
+    NOXC = NOX
 End Enum
 
 '''<remarks/>
@@ -803,13 +800,11 @@ Public Enum SystemDesignationCodeType
     AFM
     AMS
     BackupNonRedundant
-    BAK
     BypassApproach
     BYP
     C
     CEM
     CEMNitricAcid
-    DAHS
     DAS
     DefaultHiGas
     DPH
@@ -824,7 +819,6 @@ Public Enum SystemDesignationCodeType
     NB
     OT
     PEFS
-    PRM
     SI
     SOT
     ReservePrimaryGasFlowMoni
@@ -838,6 +832,9 @@ Public Enum SystemDesignationCodeType
     PRIMARYBYPASS = PB
     PrimaryBackup = PB
     RedundantBackup = RB
+    PRM = P
+    BAK = B
+    DAHS = RM
 End Enum
 
 '''<remarks/>
@@ -933,9 +930,6 @@ Public Enum SystemTypeCodeType
     BFL
     CEM
     CH4
-    CO2Diluent
-    CO2Stack
-    DIL
     DP
     FD
     FFM_Thermal
@@ -951,10 +945,6 @@ Public Enum SystemTypeCodeType
     MTC
     NA
     NH3
-    NOX_RATE
-    NOXR
-    O2Diluent
-    O2Stack
     OIL
     OIL_VOLUMETRIC_FLOW_SYSTEM
     OilFlow
