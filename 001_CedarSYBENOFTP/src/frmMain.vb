@@ -586,7 +586,7 @@ Public Class frmMain
                 blncommaseperated = pids(tmpint).ValueFlagCommaSeperated
                 intinterval = pids(tmpint).Interval
                 If intinterval = 86400 Then 'daily reading
-                    dpaData = di.Param_GetDPA_StringMC(tmpint, reportDate, 1, Lantarel.Common.General.TimeInterval.OneHour, "")
+                    dpaData = di.Param_GetDPA_StringMC(tmpint, reportDate.Date, 1, Lantarel.Common.General.TimeInterval.OneHour, "")
                 Else 'hourly
                     dpaData = di.Param_GetDPA_StringMC(tmpint, reportDate.Date, 24, Lantarel.Common.General.TimeInterval.OneHour, "")
                 End If

@@ -92,13 +92,13 @@ Friend Class frmSettings
             MsgBox("Password confirmation failed.", MsgBoxStyle.Exclamation)
         Else
             OKConfirmed = True
-            ' Hiding a modal form ends ShowDialog in the caller.
-            Me.Visible = False
+            ' Setting the result ends ShowDialog in the caller; the form stays for it to read.
+            Me.DialogResult = Windows.Forms.DialogResult.OK
         End If
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         OKConfirmed = False
-        Me.Visible = False
+        Me.DialogResult = Windows.Forms.DialogResult.Cancel
     End Sub
 End Class

@@ -393,9 +393,10 @@ Public Class frmGasCodeEditor
     Private Sub frmGasCodeEditor_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         'Do not actually close the form.  Just set the Values and hide the form ... so I don't have to create another form
         'prevent the form from actually closing, just hide it instead
-        If e.CloseReason = CloseReason.UserClosing Then
-            ' Only a user close is cancelled. The form is hidden instead, so the same instance can
-            ' be shown again and GasCode still read afterwards. Other close reasons close it for
+        If e.CloseReason = CloseReason.UserClosing AndAlso Not Me.Modal Then
+            ' Only a user close of the form shown modeless is cancelled. The form is hidden
+            ' instead, so the same instance can be shown again and GasCode still read afterwards;
+            ' closing the dialog (ShowDialog) hides it anyway. Other close reasons close it for
             ' real.
             e.Cancel = True
             Me.Visible = False

@@ -127,13 +127,14 @@ Public Class frmLinearityComments
         ' Stores the current text in the selected entry before hiding, so GetComments sees the
         ' last edit.
         txtComments_Validated(Me, New System.EventArgs)
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub frmLinearityComments_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' A user close only hides the form, keeping its entries and comments for GetComments.
-        ' Other close reasons proceed.
-        If (e.CloseReason = CloseReason.UserClosing) Then
+        ' A user close of the form shown modeless only hides it, keeping its entries and comments
+        ' for GetComments; closing the dialog (ShowDialog) hides it anyway. Other close reasons
+        ' proceed.
+        If (e.CloseReason = CloseReason.UserClosing) AndAlso Not Me.Modal Then
             e.Cancel = True
             Me.Hide()
         End If

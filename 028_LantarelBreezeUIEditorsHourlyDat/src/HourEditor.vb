@@ -384,14 +384,14 @@ Friend Class HourEditor
 
 
     Private Sub buttonOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles buttonOK.Click
-        Me.Hide()
+        Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
 
     Private Sub buttonCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles buttonCancel.Click
         ' mChanges is kept on Cancel, so the caller must check Cancelled before using GetChanges.
         Me.mCancelled = True
-        Me.Hide()
+        Me.DialogResult = Windows.Forms.DialogResult.Cancel
     End Sub
 
 

@@ -2,8 +2,11 @@ Imports System.IO
 
 ''' <summary>
 ''' The /AUTO job as the program runs it: CedarSYBENOFTP.exe in its own process, with a host data
-''' folder (Cedar5.INI, parameters, values, the SYBENO:FTP lookup items) and a local FTP server.
+''' folder (Cedar5.INI, parameters, values, the SYBENO:FTP lookup items) and a local FTP server;
+''' and the window's jobs, shown in this process (one collection with the INI tests, since the host
+''' folder is named by an environment variable).
 ''' </summary>
+<Collection("Host folder")>
 Public Class AutoSubmitTests
     Implements IDisposable
 
@@ -90,7 +93,42 @@ Public Class AutoSubmitTests
         Assert.Equal({"Source=SYBENOFTP-0001 Message=Did not submit SYBENO FTP data for '" & mDay.ToShortDateString() & "'; did not delete existing file"}, Alarms())
     End Sub
 
+    Private Function OpenWindow() As frmMain
+        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", mRoot)
+        Dim form As New frmMain
+        form.Show()
+        Return form
+    End Function
+
+    <Fact>
+    Public Sub SubmitOfADayChosenInThePickerHasItsDailyRow()
+        Using form As frmMain = OpenWindow()
+            ' A day chosen in the picker keeps the picker's time of day.
+            Find(Of DateTimePicker)(form, "dtmPicker").Value = mDay.AddHours(14).AddMinutes(37)
+            Find(Of Button)(form, "cmdSubmitFTP").PerformClick()
+        End Using
+
+        Dim rows As String() = File.ReadAllLines(Path.Combine(mRoot, "ftp", "incoming", mFileName))
+        Assert.Equal("FUEL," & mDay.ToString("MM-dd-yyyy") & ",00,350.2,A", rows.Last())
+    End Sub
+
+    <Fact>
+    Public Sub SettingsSavedWithOKLeaveTheWindowUsable()
+        Using dialogs As New DialogAnswers, form As frmMain = OpenWindow()
+            dialogs.Answers.Enqueue(Sub(d)
+                                        Find(Of TextBox)(d, "txtFilePrefix").Text = "PLANTY"
+                                        Click(d, "OK")
+                                    End Sub)
+            Dim fileMenu = CType(Find(Of MenuStrip)(form, "MenuStrip1").Items("FileToolStripMenuItem"), ToolStripMenuItem)
+            fileMenu.DropDownItems("SettingsToolStripMenuItem").PerformClick()
+            Assert.Null(dialogs.Unexpected)
+            Assert.True(form.Enabled)
+        End Using
+        Assert.Contains("Name=SYBENO:FTP:FileNamePrefix" & vbTab & "Value=PLANTY", File.ReadAllText(Path.Combine(mData, "lookup.txt")))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Nothing)
         mServer.Dispose()
         Directory.Delete(mRoot, True)
     End Sub

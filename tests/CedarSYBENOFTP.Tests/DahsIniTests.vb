@@ -2,8 +2,10 @@ Imports System.IO
 
 ''' <summary>
 ''' ZZDahsIniMain reading Cedar5.INI through the kernel32 INI call (stubs/Kernel32Ini here). One
-''' class: the INI is found through the environment variable CEDAR5_SYSTEM_FOLDER.
+''' collection with the window tests: the INI is found through the environment variable
+''' CEDAR5_SYSTEM_FOLDER.
 ''' </summary>
+<Collection("Host folder")>
 Public Class DahsIniTests
     Implements IDisposable
 

@@ -64,6 +64,18 @@ Public Class GasCodeTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub GasCodeEditorEndsWithOKAndLeavesItsOwnerUsable()
+        Using owner As New Form, dialogs As New DialogAnswers, editor As New frmGasCodeEditor
+            owner.Show()
+            editor.GasCode = "SO2,BALN"
+            dialogs.AnswerButton("OK")
+            Assert.Equal(DialogResult.OK, editor.ShowDialog(owner))
+            Assert.True(owner.Enabled)
+            Assert.Equal("SO2,BALN", editor.GasCode)
+        End Using
+    End Sub
+
 End Class
 
 Public Class MODCTests

@@ -95,6 +95,18 @@ Public Class HourlyDataEditorTests
     End Sub
 
     <Fact>
+    Public Sub TheHourEditorEndsWithOKAndLeavesTheEditorUsable()
+        Using di As DIWrapper = OpenPlant(), dialogs As New DialogAnswers
+            Assert.True(mEditor.LoadData(di, mQuarter, UnitPlan(), "1", mPlant.Root, New List(Of ILKAnalyzerUsagePeriod), New List(Of IDataImportOverridePeriod)))
+            Grid("gcHours").CurrentRow = Grid("gcHours").DataRows(10)
+            dialogs.AnswerButton("OK")
+            DirectCast(mEditor.Controls.Find("HourlyDataToolStrip", True).Single(), ToolStrip).Items("ButtonEdit").PerformClick()
+            Assert.Null(dialogs.Unexpected)
+            Assert.True(mForm.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AConflictIsListedAndItsHoursCanBeShownAlone()
         Using di As DIWrapper = OpenPlant()
             di.Param_WriteVMC_Null(cNOxControls, mQuarter.AddHours(20), MCFunctions.MCEnum.MC_Normal)
