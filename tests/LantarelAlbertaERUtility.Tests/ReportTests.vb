@@ -144,6 +144,32 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub PreviewOpensTheCreatedFile()
+        ' The desktop's opener, found first on the PATH, notes the file it is given.
+        Dim bin As String = Path.Combine(mDir, "bin")
+        Dim opened As String = Path.Combine(mDir, "opened.txt")
+        Dim oldPath As String = Environment.GetEnvironmentVariable("PATH")
+        Directory.CreateDirectory(bin)
+        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & opened & """" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(bin, "xdg-open") & """").WaitForExit()
+        Try
+            Environment.SetEnvironmentVariable("PATH", bin & ":" & oldPath)
+            Using dialogs As New DialogAnswers, form As frmMain = OpenForm()
+                Ctl(Of Button)(form, "cmdCreate").PerformClick()
+                Ctl(Of Button)(form, "cmdPreview").PerformClick()
+                Assert.Null(dialogs.Unexpected)
+            End Using
+            Dim waited As Stopwatch = Stopwatch.StartNew()
+            Do Until File.Exists(opened) OrElse waited.Elapsed.TotalSeconds > 20
+                Threading.Thread.Sleep(100)
+            Loop
+            Assert.Equal(mOutDir & "/" & FileName, File.ReadAllText(opened).TrimEnd())
+        Finally
+            Environment.SetEnvironmentVariable("PATH", oldPath)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SubmitUploadsTheFileToTheSettingsFtpSite()
         Directory.CreateDirectory(Path.Combine(mDir, "ftp", "incoming"))
         Using ftp As New LocalFtpServer(Path.Combine(mDir, "ftp"), "aer", "secret")
