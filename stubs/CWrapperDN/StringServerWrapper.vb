@@ -1,8 +1,10 @@
 ' STAND-IN for the data-acquisition host's COM server "CWrapperDN.StringServerWrapper" (version 4;
 ' C5WrapperDN.StringServerWrapper inherits it). It answers from Cedar5.INI (see HostComponent): the
-' DAHS sections there are the DAHSes this machine knows. There is no DAHS selection window here.
+' DAHS sections there are the DAHSes this machine knows; GetDahsIDFromUser lists them to choose from.
 
+Imports System.Drawing
 Imports System.IO
+Imports System.Windows.Forms
 
 Public Class StringServerWrapper
     Inherits HostComponent
@@ -42,12 +44,40 @@ Public Class StringServerWrapper
     End Function
 
     ''' <summary>
-    ''' No window to choose in: the initial DAHS when it is defined, else the first one.
+    ''' Asks the user for a DAHS: a window lists the DAHS sections (ID, SiteID, description) with
+    ''' the default selected, the initial DAHS when it is defined, else the first one. OK (or a
+    ''' double-click) gives the one chosen, Cancel the default; with one DAHS only, that one is
+    ''' given without asking. False when Cedar5.INI defines none.
     ''' </summary>
     Public Function GetDahsIDFromUser(ByVal initialDahsID As Integer, ByRef userSelectedDahsID As Integer) As Boolean
         Dim sections = ReadDahsSections()
         If sections.Count = 0 Then Return False
         userSelectedDahsID = If(sections.ContainsKey(initialDahsID), initialDahsID, sections.Keys.First())
+        If sections.Count = 1 Then Return True
+
+        Using window As New Form With {.Text = "Select DAHS", .ClientSize = New Size(420, 200), .FormBorderStyle = FormBorderStyle.FixedDialog,
+                                       .MinimizeBox = False, .MaximizeBox = False, .ShowInTaskbar = False, .StartPosition = FormStartPosition.CenterScreen}
+            Dim list As New ListView With {.View = View.Details, .FullRowSelect = True, .MultiSelect = False, .HideSelection = False,
+                                           .Location = New Point(8, 8), .Size = New Size(404, 146)}
+            list.Columns.Add("DAHS", 50)
+            list.Columns.Add("Site ID", 110)
+            list.Columns.Add("Description", 220)
+            For Each section In sections.Values
+                Dim item As ListViewItem = list.Items.Add(section("DahsID"))
+                item.SubItems.Add(section("SiteID"))
+                item.SubItems.Add(Field(section, "DahsDescription"))
+                item.Selected = (CInt(section("DahsID")) = userSelectedDahsID)
+            Next section
+            Dim ok As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Location = New Point(256, 164)}
+            Dim cancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel, .Location = New Point(337, 164)}
+            AddHandler list.DoubleClick, Sub() window.DialogResult = DialogResult.OK
+            window.Controls.AddRange(New Control() {list, ok, cancel})
+            window.AcceptButton = ok
+            window.CancelButton = cancel
+            If window.ShowDialog() = DialogResult.OK AndAlso list.SelectedItems.Count = 1 Then
+                userSelectedDahsID = CInt(list.SelectedItems(0).Text)
+            End If
+        End Using
         Return True
     End Function
 

@@ -8,6 +8,7 @@ Imports Lantarel.PADEPEDRUtility
 ''' data, linearity tests and opacity occurrences into the records that are written to the file.
 ''' The test lays out the host's data folder and writes the lookup items itself.
 ''' </summary>
+<Collection("Host")>
 Public Class CreateEDRTests
 
     Private Const SO2 As Integer = 101030001          ' 1-010-3-00-01
@@ -27,7 +28,7 @@ Public Class CreateEDRTests
             level, ref, m, "2000-01-01 00:00:00")))
     End Function
 
-    Private Shared Sub WriteHostData(ByVal dir As String, ByVal qstart As Date, ByVal hours As Integer)
+    Friend Shared Sub WriteHostData(ByVal dir As String, ByVal qstart As Date, ByVal hours As Integer)
         Dim data As String = Path.Combine(dir, "data")
         Directory.CreateDirectory(data)
         File.WriteAllLines(Path.Combine(dir, "Cedar5.INI"), {"[Dahs1]", "SiteID=SITE1", "CedarDir=data"})
