@@ -46,14 +46,12 @@ Public Class StringServerWrapper
     ''' <summary>
     ''' Asks the user for a DAHS: a window lists the DAHS sections (ID, SiteID, description) with
     ''' the default selected, the initial DAHS when it is defined, else the first one. OK (or a
-    ''' double-click) gives the one chosen, Cancel the default; with one DAHS only, that one is
-    ''' given without asking. False when Cedar5.INI defines none.
+    ''' double-click) gives the one chosen, Cancel the default. False when Cedar5.INI defines none.
     ''' </summary>
     Public Function GetDahsIDFromUser(ByVal initialDahsID As Integer, ByRef userSelectedDahsID As Integer) As Boolean
         Dim sections = ReadDahsSections()
         If sections.Count = 0 Then Return False
         userSelectedDahsID = If(sections.ContainsKey(initialDahsID), initialDahsID, sections.Keys.First())
-        If sections.Count = 1 Then Return True
 
         Using window As New Form With {.Text = "Select DAHS", .ClientSize = New Size(420, 200), .FormBorderStyle = FormBorderStyle.FixedDialog,
                                        .MinimizeBox = False, .MaximizeBox = False, .ShowInTaskbar = False, .StartPosition = FormStartPosition.CenterScreen}

@@ -93,9 +93,12 @@ Public Class CreateReportTests
             WriteHostData(dir, qstart)
             WriteTemplate(template)
 
-            Using form As New frmMain
+            Using form As New frmMain, answers As New DialogAnswers
                 GetType(frmMain).GetField("mSuppressMsgBox", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(form, True)
+                ' The host asks for the DAHS at start: its one DAHS is taken.
+                answers.AnswerButton("OK")
                 form.Show()
+                Assert.Null(answers.Unexpected) : Assert.Empty(answers.Answers)
                 Dim tabs As TabControl = Ctl(Of TabControl)(form, "tbcUnits")
                 Assert.Equal({"Unit 1", "Facility"}, tabs.TabPages.Cast(Of TabPage).Select(Function(t) t.Text).ToArray())
                 Dim reports As CheckedListBox = Ctl(Of CheckedListBox)(form, "CheckedListBox1")
