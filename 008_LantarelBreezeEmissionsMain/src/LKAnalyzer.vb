@@ -70,15 +70,15 @@ Namespace RecordCheck
                 If usp.IsComponentActive_(ComponentTypeCodeType.CO2, firstDateInQuarter, lcDateFirst, BasisCodeType.Unknown) Then
                     ' Plain And, not AndAlso, so every active parameter is still checked and
                     ' raises its messages after an earlier one returned False.
-                    ok = ok And CheckFor720HoursOfLKUsage_OneParam(mp, usp, firstDateInQuarter, "CO2", historyData, HistoryLoadableHourlyParameter.CO2_ValueWithMC, emissionsData, XmlEmissions.MonitorHourlyParameterCodeType.CO2)
+                    ok = ok And CheckFor720HoursOfLKUsage_OneParam(mp, usp, firstDateInQuarter, "CO2", historyData, HistoryLoadableHourlyParameter.CO2_MODC, emissionsData, XmlEmissions.MonitorHourlyParameterCodeType.CO2)
                 End If
 
                 If usp.IsComponentActive_(ComponentTypeCodeType.NOx, firstDateInQuarter, lcDateFirst, BasisCodeType.Unknown) Then
-                    ok = ok And CheckFor720HoursOfLKUsage_OneParam(mp, usp, firstDateInQuarter, "NOx ppm", historyData, HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC, emissionsData, XmlEmissions.MonitorHourlyParameterCodeType.NOx)
+                    ok = ok And CheckFor720HoursOfLKUsage_OneParam(mp, usp, firstDateInQuarter, "NOx ppm", historyData, HistoryLoadableHourlyParameter.NOxppm_MODC, emissionsData, XmlEmissions.MonitorHourlyParameterCodeType.NOx)
                 End If
 
                 If usp.IsComponentActive_(ComponentTypeCodeType.SO2, firstDateInQuarter, lcDateFirst, BasisCodeType.Unknown) Then
-                    ok = ok And CheckFor720HoursOfLKUsage_OneParam(mp, usp, firstDateInQuarter, "SO2 ppm", historyData, HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC, emissionsData, XmlEmissions.MonitorHourlyParameterCodeType.SO2)
+                    ok = ok And CheckFor720HoursOfLKUsage_OneParam(mp, usp, firstDateInQuarter, "SO2 ppm", historyData, HistoryLoadableHourlyParameter.SO2ppm_MODC, emissionsData, XmlEmissions.MonitorHourlyParameterCodeType.SO2)
                 End If
 
                 ' An O2 component with basis Both passes this test and the wet test below. It is
@@ -90,7 +90,7 @@ Namespace RecordCheck
                     ' Only O2 passes a moisture basis. CO2, NOx and SO2 use the default Unknown,
                     ' which matches hourly values of any basis.
                     ok = ok And CheckFor720HoursOfLKUsage_OneParam(mp, usp, firstDateInQuarter, _
-                                                                 "Dry O2", historyData, HistoryLoadableHourlyParameter.O2Dry_ValueWithMC, emissionsData, _
+                                                                 "Dry O2", historyData, HistoryLoadableHourlyParameter.O2Dry_MODC, emissionsData, _
                                                                   XmlEmissions.MonitorHourlyParameterCodeType.O2, XmlEmissions.MoistureBasisType.Dry)
                 End If
 
@@ -98,7 +98,7 @@ Namespace RecordCheck
                   OrElse usp.IsComponentActive_(ComponentTypeCodeType.O2, firstDateInQuarter, lcDateFirst, BasisCodeType.Both) Then
 
                     ok = ok And CheckFor720HoursOfLKUsage_OneParam(mp, usp, firstDateInQuarter, _
-                                                                 "Wet O2", historyData, HistoryLoadableHourlyParameter.O2Wet_ValueWithMC, emissionsData, _
+                                                                 "Wet O2", historyData, HistoryLoadableHourlyParameter.O2Wet_MODC, emissionsData, _
                                                                   XmlEmissions.MonitorHourlyParameterCodeType.O2, XmlEmissions.MoistureBasisType.Wet)
                 End If
             Next

@@ -2,6 +2,7 @@ Imports System.Globalization
 Imports System.IO
 Imports System.Xml.Linq
 Imports Lantarel.Breeze.EmissionsMain
+Imports Lantarel.Breeze.XmlEmissions
 
 ''' <summary>
 ''' The emissions run of one unit and quarter, step by step as the emissions generator calls it,
@@ -162,6 +163,32 @@ Public Class EmissionsRunTests
         Assert.Equal(0.322D, Summary(doc, "NOXR"))
         Assert.Equal("YearToDateTotal", doc.Root.Elements("SummaryValueData").First().Elements().Last().Name.LocalName)
         Assert.Equal(Summary(doc, "HIT"), Dec(doc.Root.Elements("SummaryValueData").Single(Function(s) s.Element("ParameterCode").Value = "HIT").Element("YearToDateTotal").Value))
+    End Sub
+
+    <Fact>
+    Public Sub TheSecondQuarterCountsTheLikeKindAnalyzerHoursOfTheFirstQuartersOfficialFile()
+        ' The official file of the first quarter: 5 operating hours whose SO2 was measured by a
+        ' like-kind analyzer (MODC 17).
+        Dim q1 As New Emissions With {.ORISCode = "1234", .Year = "2020", .Quarter = QuarterType.Quarter1, .Version_ = Emissions.EmissionsSchemaVersionType_.V18}
+        For h As Integer = 0 To 4
+            Dim hod As New HourlyOperatingData With {.UnitStackPipeID_ = "1", .DateHour_ = PlantFixture.Quarter.AddHours(h), .OperatingTime_ = 1D}
+            hod.MonitorHourlyValueData.Add(New MonitorHourlyValueData With {
+                .ParameterCode = MonitorHourlyParameterCodeType.SO2C, .MODCCode = MODCCodeType.Item17})
+            q1.HourlyOperatingData.Add(hod)
+        Next
+        q1.SummaryValueData.Add(New SummaryValueData With {.UnitStackPipeID_ = "1", .ParameterCode = SummaryValueParameterCodeType.OPTIME})
+        Dim options As InputOptions = mPlant.Options()
+        Directory.CreateDirectory(options.BreezeOfficialDataFolder)
+        Assert.True(New EmissionsWrapper(q1).WriteToFile(Path.Combine(options.BreezeOfficialDataFolder, "2020Q1.xml")))
+
+        options.FirstDateInQuarter = New Date(2020, 4, 1)
+        Using em As New Main()
+            em.InputOptions = options
+            Assert.True(em.Step01_LoadCedarDI() And em.Step02_LoadMonPlan() And em.Step03_VerifyInputOptions())
+            Assert.True(em.Step35_CheckCumulativeAnnualLKHours())
+        End Using
+        Assert.False(mPlant.HasMessage("BEM-0932"))
+        Assert.Contains("SO2 ppm has been measured with a like-kind analyzer for 5 hours in 2020 (0 hours in Q2).", mPlant.Messages.Single(Function(m) m.SourceLocation = "BEM-0924").BasicText)
     End Sub
 
     <Fact>
