@@ -84,7 +84,7 @@ Partial Public Class EditorFFTLBase
 
         tscmbFTLGHR.Items.Add(MCONST_COMBO_FTL)
         tscmbFTLGHR.Items.Add(MCONST_COMBO_GHR)
-        tscmbFinishTime.SelectedItem = MCONST_COMBO_FTL
+        tscmbFTLGHR.SelectedItem = MCONST_COMBO_FTL
 
         SetOptionBar(Nothing)
 

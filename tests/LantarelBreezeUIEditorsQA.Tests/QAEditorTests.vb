@@ -103,6 +103,17 @@ Public Class QAEditorTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AWindowHoldingTheHiddenFuelFlowToLoadEditorCloses()
+        ' As the main window holds it: added, hidden, never set up.
+        Dim editor As New EditorFFTLBase
+        Show(editor)
+        editor.Visible = False
+        mForm.Close()
+        Assert.Null(mDialogs.Unexpected)
+        Assert.True(mForm.IsDisposed)
+    End Sub
+
     ''' <summary>
     ''' The emissions file of the first quarter of 2020 for unit 1 (load bounds 20 to 200 MW, normal
     ''' level high): 2 operating hours at 50 MW (low), 5 at 100 (mid), 3 at 190 (high) and 1 at 250,
