@@ -558,14 +558,17 @@ Public Class DIWrapper
     End Function
 
     ''' <summary>
-    ''' Makes a QA test; it is stored by SaveQATest. A zero date (12/30/1899) leaves a time unset.
+    ''' Makes a QA test and stores it; SaveQATest then updates the stored row. A zero date
+    ''' (12/30/1899) leaves a time unset.
     ''' </summary>
     Public Function CreateQATest(ByVal tagID As Integer, ByVal sourceTagID As Integer, ByVal parameter As String, ByVal spanScale As String, ByVal testType As String, ByVal startTStamp As Date, ByVal endTStamp As Date, ByVal result As String, ByVal testInfo As String) As QATestRecord
-        Return New QATestRecord With {
+        Dim test As New QATestRecord With {
             .TagID = tagID, .SourceTagID = sourceTagID, .Parameter = parameter, .SpanScale = spanScale,
             .TestType = testType, .Result = result, .XValue = testInfo,
             .QAStartDate = If(startTStamp = Date.FromOADate(0), Nothing, CType(startTStamp, Date?)),
             .QAEndDate = If(endTStamp = Date.FromOADate(0), Nothing, CType(endTStamp, Date?))}
+        SaveRecord("qatests", test)
+        Return test
     End Function
 
     Public Function SaveQATest(ByVal test As QATestRecord) As Boolean

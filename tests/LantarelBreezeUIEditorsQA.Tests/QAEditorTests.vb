@@ -104,6 +104,33 @@ Public Class QAEditorTests
     End Sub
 
     <Fact>
+    Public Sub ANewRataIsInTheHostDataAfterOneSave()
+        Dim editor As New EditorRATA
+        Show(editor)
+        ' The host's unit parameter (type 25) of CeDAR unit 1, whose ORIS the save looks up.
+        File.AppendAllLines(Path.Combine(mPlant.DataFolder(1), "params.txt"), {Row("PID=100020001", "Type=25", "Name=Unit 1")})
+        Dim stored As Func(Of String()) = Function() File.ReadAllLines(Path.Combine(mPlant.DataFolder(1), "qatests.txt")).Where(Function(r) r.Contains("TestType=ECMPSRATA")).ToArray()
+        Using di As DIWrapper = OpenDI()
+            editor.SetUp(di, mPlan, mPlant.Options())
+            ' Select System: the flow system, then a second load level.
+            mDialogs.Answers.Enqueue(Sub(d)
+                                         Dim systems As ComboBox = AllControls(d).OfType(Of ComboBox)().Single()
+                                         systems.SelectedIndex = systems.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = "400 (FLOW)")
+                                         Click(d, "OK")
+                                     End Sub)
+            Item(editor, "tsbCreate").PerformClick()
+            Item(editor, "tsbAddNode").PerformClick()
+            For save As Integer = 1 To 2
+                Item(editor, "tsbSave").PerformClick()
+                WaitFor(Function() Item(editor, "tsbSave").Enabled)
+                ' The first save stores the test; the second updates it.
+                Assert.Contains("Parameter=FLOW", Assert.Single(stored()))
+            Next
+        End Using
+        Assert.Null(mDialogs.Unexpected)
+    End Sub
+
+    <Fact>
     Public Sub AWindowHoldingTheHiddenFuelFlowToLoadEditorCloses()
         ' As the main window holds it: added, hidden, never set up.
         Dim editor As New EditorFFTLBase
