@@ -4,10 +4,12 @@ Namespace Lantarel.Common.General
     Public Module Conversion
 
         ''' <summary>
-        ''' Converts value to T at run time.
+        ''' Converts value to T at run time, by the language's conversions (those a type declares
+        ''' included: a TermiteDecimal into a Decimal?, an Integer into a TermiteDecimal).
         ''' </summary>
         Public Function LateCType(Of T)(ByVal value As Object) As T
-            Return CType(value, T)
+            If value Is Nothing OrElse TypeOf value Is T Then Return CType(value, T)
+            Return CTypeDynamic(Of T)(value)
         End Function
 
         ''' <summary>

@@ -267,19 +267,19 @@ Namespace Lantarel.Common.General
         End Function
 
         Private Sub IDPA_SetValue(ByVal index As Integer, ByVal value As Object) Implements IDPA.SetValue
-            SetValue(index, CType(value, T))
+            SetValue(index, LateCType(Of T)(value))
         End Sub
 
         Private Sub IDPA_SetValue(ByVal tstamp As Date, ByVal value As Object) Implements IDPA.SetValue
-            SetValue(tstamp, CType(value, T))
+            SetValue(tstamp, LateCType(Of T)(value))
         End Sub
 
         Private Sub IDPA_SetAllValues(ByVal value As Object, ByVal cloneValue As Boolean) Implements IDPA.SetAllValues
-            SetAllValues(CType(value, T), cloneValue)
+            SetAllValues(LateCType(Of T)(value), cloneValue)
         End Sub
 
         Private Sub IDPA_SetValues(ByVal firstTStamp As Date, ByVal lastTStamp As Date, ByVal value As Object, ByVal cloneValue As Boolean) Implements IDPA.SetValues
-            SetValues(firstTStamp, lastTStamp, CType(value, T), cloneValue)
+            SetValues(firstTStamp, lastTStamp, LateCType(Of T)(value), cloneValue)
         End Sub
 
 #End Region

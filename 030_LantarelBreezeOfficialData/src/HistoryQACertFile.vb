@@ -204,9 +204,9 @@ Namespace Lantarel.Breeze.OfficialData
                                     mLastTestDateTime = GetLastDateTimeInQuarter(sum.FirstDateInQuarter_.Value)
                                 End If
                             End If
-                        Case TestTypeCodeType.RELAT, TestTypeCodeType.FFACC, TestTypeCodeType.FFACC07, TestTypeCodeType.PEI
-                            ' These tests carry only an end time, so it is used for both the
-                            ' earliest and the latest bound.
+                        Case TestTypeCodeType.RELAT, TestTypeCodeType.FFACC, TestTypeCodeType.FFACC07, TestTypeCodeType.PEI, TestTypeCodeType.APPE
+                            ' These tests are placed at their end time (as the collection places them),
+                            ' so it is used for both the earliest and the latest bound.
                             If sum.EndDateTime_.HasValue Then
                                 If sum.EndDateTime_.Value > mLastTestDateTime Then
                                     mLastTestDateTime = sum.EndDateTime_.Value

@@ -478,8 +478,8 @@ Namespace Lantarel.Breeze.OfficialData
             ' on an unknown name.
             If Array.IndexOf([Enum].GetNames(GetType(SystemFuelCodeType)), fuel) >= 0 Then
                 coalCodeType = SystemFuelCodeType.Parse(GetType(SystemFuelCodeType), fuel)
-                ' OtherSolidFuel is refused and the empty DPA is returned.
-                If coalCodeType = SystemFuelCodeType.OtherSolidFuel Then
+                ' MIX is refused and the empty DPA is returned.
+                If coalCodeType = SystemFuelCodeType.MIX Then
                     RaiseMessage(SeverityLevel.Severe, UserDisplayLevel.Developer, "BOD-0094", "Software is not prepared to handle mixed Appendix E correlation curves.")
                     Return myDPA
                 End If
@@ -511,7 +511,7 @@ Namespace Lantarel.Breeze.OfficialData
                             ' other fuel code reads the gas record. The first MID found is kept
                             ' for the whole test, and a different MID in a later run is reported
                             ' and ignored.
-                            If (coalCodeType = SystemFuelCodeType.DistillateOil) Or (coalCodeType = SystemFuelCodeType.OtherOil) Or (coalCodeType = SystemFuelCodeType.Residual) Then
+                            If (coalCodeType = SystemFuelCodeType.DSL) Or (coalCodeType = SystemFuelCodeType.OOL) Or (coalCodeType = SystemFuelCodeType.OIL) Then
 
                                 If appecr.AppendixEHeatInputFromOilData IsNot Nothing Then
                                     If flowMonSysID = "" Then

@@ -99,30 +99,21 @@ Public Enum MonMethodCategory
     MATS_PM_CEM
     MATS_Any
     MATS_RequiresMW
+    LME
     ' Further caller spellings; the queries treat them as matching nothing.
-    AMD
     AnnualAlternative
-    AppE
     ARM_O2Rate
     Calc_CO2
     CalcCEM_diluent
     CEMCO2
     CEMMoisture_MeasuredValue
     CEMS
-    EqP19
-    Est_AppendixD_SO2
-    Est_gasline
-    Est_gasline_F21
-    Est_gasline_Linearity
     Est_measuring
     Est_O2CO2
     Est_sorbent
     F5_DilCEM
     F5_DiluentProxy
     F5_SpecialProceduresMode
-    FUEL_FLOW
-    FuelFlowAD
-    FuelFlowAppD
     FuelFlowDefaultGasOil
     FuelFlowFCM
     FuelFlowLTFF
@@ -132,15 +123,8 @@ Public Enum MonMethodCategory
     FuelFlowVFM
     GasHeatInput
     GasOilAdjust
-    HourlyFuelFlow
     HourlyHeatInputRate_HIT
-    HourlyOilFlow
-    LEE
-    LME
-    LMEAppE
-    LMEAppEEndOfPipe
     LMEImplicitReporting_SO2ppm_Flow
-    MassFlowRate
     MethodEmployed
     MODC08
     MODC09
@@ -155,9 +139,7 @@ Public Enum MonMethodCategory
     MoistureFormula
     MoistureFromDefaults
     MoistureMeas
-    MonitoringMATSSUSDFlag
     NOx_PBA
-    NOX_RATE
     NOx_UMB
     NOxConcAndEquationsOr_NOxFlowAndFuelFlow
     OP_BINS
@@ -171,7 +153,6 @@ Public Enum MonMethodCategory
     StackCorr2StdMET
     StackFlowAndH2OValue
     StackFlowMoistureO2
-    SulfurDioxide
     ' Caller spellings of the members above.
     NOxMassRATO = NOxMass_CEM
     FlowRATO = Flow_CEM
@@ -187,7 +168,7 @@ Public Enum MonMethodCategory
     SO2_EmissionsUsingF23andFlow = SO2_F23
     NOxEmissionRate = NOxRate_CEM
     TotalNOx = NOxRate_CEM
-    NOxRATE = NOxRate_any
+    NOxRATE = NOxRate_CEM
     TotalNOx_AE = NOxRate_AE
     NOxRateAE = NOxRate_AE
     RateAppendixE = NOxRate_AE
@@ -199,7 +180,7 @@ Public Enum MonMethodCategory
     MHV = CO2_CEM
     DHV = CO2_any
     HEAT = HI_any
-    HeatInput = HI_any
+    HeatInput = HI_ADCALC
     UnitStackPipeHIRate = HI_any
     Part75HIT = HI_CEM
     SO2ppm_AND_CO2percent_AND_Flow_F1 = SO2_CEM
@@ -224,6 +205,25 @@ Public Enum MonMethodCategory
     FuelFlowID = CO2_AD
     FFacHIHODeriv_AppendixD = HI_CEM
     FFacHIStackEmissRateDeriv_BypassApproach = HI_any
+    AppE = NOxRate_AE
+    LMEAppEEndOfPipe = NOxRate_AE
+    NOX_RATE = NOxRate_CEM
+    AMD = NOxRate_AE
+    Est_AppendixD_SO2 = SO2_AD
+    LMEAppE = SO2_AD
+    SulfurDioxide = SO2_AD
+    EqP19 = CO2_AD
+    Est_gasline = AnyAD
+    Est_gasline_Linearity = AnyAD
+    FuelFlowAD = AnyAD
+    FuelFlowAppD = AnyAD
+    HourlyFuelFlow = AnyAD
+    HourlyOilFlow = AnyAD
+    MassFlowRate = AnyAD
+    Est_gasline_F21 = HI_ADCALC
+    FUEL_FLOW = SubstData_AnyFuelSpecific
+    MonitoringMATSSUSDFlag = MATS_Any
+    LEE = MATS_RequiresMW
 End Enum
 
 '''<remarks/>

@@ -158,8 +158,6 @@ Public Enum DefaultParameterCodeType
     GFF
     HIF
     MAFLG_ORCOMASSEMIRATE_DILUENTCAP
-    MER
-    MercuryEmissionRate
     MNH2O
     MOIS
     MOIST_ANNFS
@@ -169,9 +167,12 @@ Public Enum DefaultParameterCodeType
     O2CAP
     OILM
     SO2
-    NOxConcentration
-    NOxRate
     StackFlow
+    ' Caller spellings of the members above.
+    MER = NORX
+    MercuryEmissionRate = NORX
+    NOxRate = NORX
+    NOxConcentration = NOCX
 End Enum
 
 '''<remarks/>
@@ -187,16 +188,17 @@ Public Enum DefaultPurposeCodeType
     PM
     ' Caller spellings with no code of their own above.
     BACKUP
-    DATASUB
     DFF
     MATS
     MATSTACK
     MEC
     MS
     MXEM
-    Maximum
     NoReplacementAvail
     UseAtAllTimes
+    ' Caller spellings of the members above.
+    DATASUB = MD
+    Maximum = MD
 End Enum
 
 '''<remarks/>
@@ -276,12 +278,8 @@ Public Enum EquationCodeType
     PM1
     PM2
     PM3
-    EmissionRateDefault
     EmissionRateDefaultNaturalGasSO2
-    EmissionRateMolWtRICH
     HeatInputFlow
-    HeatInputRateFromFuelFlow
-    F_21D_CommonPipeHeatInput_Appor_UnitLevelFuel_Flow_Meas
     ' Caller spellings of the members above.
     Null = Blank
     F1996_19_6 = Item196
@@ -293,6 +291,10 @@ Public Enum EquationCodeType
     F_24A = F24A
     F_26A = F26A
     F_26B = F26B
+    EmissionRateDefault = D5
+    EmissionRateMolWtRICH = D4
+    HeatInputRateFromFuelFlow = D6
+    F_21D_CommonPipeHeatInput_Appor_UnitLevelFuel_Flow_Meas = F21D
 End Enum
 
 '''<remarks/>
@@ -873,13 +875,6 @@ Public Enum SystemFuelCodeType
     W
     WL
     MIX
-    ' Caller spellings with no code of their own above.
-    DFO
-    DistillateOil
-    None
-    OtherOil
-    OtherSolidFuel
-    Residual
 End Enum
 
 '''<remarks/>
@@ -927,7 +922,6 @@ Public Enum SystemTypeCodeType
     ST
     ' Caller spellings with no code of their own above.
     _36
-    AE
     AFM
     ASCII
     BFL
@@ -966,6 +960,8 @@ Public Enum SystemTypeCodeType
     SO2AndNOX
     SO2R
     THG
+    ' Caller spellings of the members above.
+    AE = NOXE
 End Enum
 
 '''<remarks/>

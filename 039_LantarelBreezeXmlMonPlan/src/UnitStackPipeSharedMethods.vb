@@ -922,6 +922,10 @@ Friend Class UnitStackPipeSharedMethods
                 ' Only SO2RE counts here. PM and SO2RH do not.
                 If monmethod.ParameterCode = MethodParameterCodeType.SO2RE Then Return True
 
+            Case MonMethodCategory.LME
+                ' A low mass emitter: any parameter by the LME method.
+                If monmethod.MonitoringMethodCode = MethodCodeType.LME Then Return True
+
         End Select
         Return False
     End Function

@@ -44,7 +44,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
             'Only calculate NOx mass emissions if monitoring plan has a NOx concentration or NOx rate method defined for the quarter.
             Dim monMethodExists As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxConcentration, firstDateInQuarter, lastDateInQuarter)
-            Dim monSysExists As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate, firstDateInQuarter, lastDateInQuarter)
+            Dim monSysExists As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate_any, firstDateInQuarter, lastDateInQuarter)
             ' This returns True with no arrays created when neither method appears anywhere in the
             ' quarter. The per-hour checks below then decide which method applies to each hour.
             If Not monMethodExists AndAlso Not monSysExists Then Return retval 'Not enough info to calc NOx mass emissions
@@ -70,7 +70,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                     'Figure out what F equation to use for calculating NOx mass rates for this hour.  Call specific routine to code actual calcs.
                     monMethodExists = usp.IsMonMethodDefined_(MonMethodCategory.NOxConcentration, timestamp)
-                    monSysExists = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate, timestamp)
+                    monSysExists = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate_any, timestamp)
                     ' When both a NOx concentration method and a NOx rate method are defined for
                     ' the same hour, the concentration method wins and F-24A is never tried. An
                     ' operating hour with neither method defined is skipped silently, with no
@@ -296,7 +296,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                 'Determine whether we need data for NOx concentration method, emission rate method, or heat input formula.
                 Dim needNOxppmData As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxConcentration, firstDateInQuarter, lastDateInQuarter)
-                Dim needNOxRateData As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate, firstDateInQuarter, lastDateInQuarter)
+                Dim needNOxRateData As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate_any, firstDateInQuarter, lastDateInQuarter)
                 Dim aeFormulaExists As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxRateAE, firstDateInQuarter, lastDateInQuarter)
                 Dim hiFormulaExists As Boolean = usp.IsFormulaDefined_(EquationCodeType.F_26B, firstDateInQuarter, lastDateInQuarter)
                 ' Moisture data is needed only when F-26B appears in the quarter together with a

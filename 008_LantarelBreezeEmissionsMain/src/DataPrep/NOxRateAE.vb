@@ -213,14 +213,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0714", String.Format("Fuel type '{0}' is an invalid system fuel code.  Can't prepare Appendix E NOx emission rate data for unit {1}.", FuelType, unit.ID_))
                     isOK = False
                 End If
-                ' None and MIX are neither gas nor oil. DFO, OIL and OOL are oil, and every other
+                ' NFS and MIX are neither gas nor oil. DSL, OIL and OOL are oil, and every other
                 ' defined code is treated as gas. A fuel that is neither fails with BEM-0716
                 ' further down.
                 Select Case sysFuel
-                    Case SystemFuelCodeType.None, SystemFuelCodeType.MIX
+                    Case SystemFuelCodeType.NFS, SystemFuelCodeType.MIX
                         IsGasFuel = False
                         IsOilFuel = False
-                    Case SystemFuelCodeType.DFO, SystemFuelCodeType.OIL, SystemFuelCodeType.OOL
+                    Case SystemFuelCodeType.DSL, SystemFuelCodeType.OIL, SystemFuelCodeType.OOL
                         IsGasFuel = False
                         IsOilFuel = True
                     Case Else

@@ -173,7 +173,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep.SummaryValues
             Dim quarterRate As Decimal
 
             If Not mp.ReportsAcidRainProgram_ Then Return success
-            If Not usp.IsMonMethodDefined_(MonMethodCategory.NOxRate, firstDateInQuarter, lastDateInQuarter) Then Return success
+            If Not usp.IsMonMethodDefined_(MonMethodCategory.NOxRate_any, firstDateInQuarter, lastDateInQuarter) Then Return success
 
             'average the hourly NOx rates for the quarter
             Dim results As General.SummarizedResults = Nothing

@@ -860,7 +860,7 @@ Partial Public Class BreezeHourlyConfigLoader
             ' Both flags are computed once per unit/stack and shared by all of its gas flow
             ' systems.
             Dim isADUsedForSO2 As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.Est_AppendixD_SO2, firstTStamp, lastTStamp)
-            Dim isFormulaF21BUsed As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.CalcCEM_diluent, firstTStamp, lastTStamp)
+            Dim isAEUsedForNOxRate As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate_AE, firstTStamp, lastTStamp)
 
             If usp.IsUnit_ Then
                 Dim countGasFuelFlow As Integer = mp.PipeIDsForUnit_(usp.ID_, firstTStamp, lastTStamp).Count
@@ -905,7 +905,7 @@ Partial Public Class BreezeHourlyConfigLoader
                         ' messages for the system are raised. The formula flags are set before the
                         ' second check runs.
                         success = success And CheckRecords_Gas_DetermineAppendixDSO2FormulaToUse(records, mp, firstTStamp, lastTStamp, usp, mss, isADUsedForSO2)
-                        success = success And CheckRecords_Gas_OneMonSystem(records, mp, firstTStamp, lastTStamp, usp, mss, isFormulaF21BUsed)
+                        success = success And CheckRecords_Gas_OneMonSystem(records, mp, firstTStamp, lastTStamp, usp, mss, isAEUsedForNOxRate)
                     End If
 
                 End If

@@ -334,9 +334,9 @@ Partial Public Class BreezeHourlyConfigLoader
             ' Records are looked up by the plan's ORIS code and the unit ID. A record stored under
             ' any other ORIS code is not seen here.
             rec = records.ItemOrNothing(mp.ORISCode_, unitStackPipe.ID_, BreezeHourlyParameterEnum.Unit_MATSSUSDFlag, Nothing)
-            ' A defined LME method anywhere in the window is what marks the unit as needing the
-            ' MATS SUSD flag.
-            isUsingSusd = unitStackPipe.IsMonMethodDefined_(MonMethodCategory.LME, firstTStamp, lastTStamp)
+            ' A MATS method anywhere in the window is what marks the unit as needing the MATS
+            ' SUSD flag.
+            isUsingSusd = unitStackPipe.IsMonMethodDefined_(MonMethodCategory.MATS_Any, firstTStamp, lastTStamp)
             If rec Is Nothing AndAlso isUsingSusd Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0520",
                                             "The monitoring plan indicates that MATS are to be reported, but Unit.MATSSUSDFlag is missing from the Breeze hourly config records.",
