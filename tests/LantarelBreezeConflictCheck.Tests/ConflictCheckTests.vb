@@ -170,6 +170,28 @@ Public Class ConflictCheckTests
     End Sub
 
     <Fact>
+    Public Sub GasGCVOutsideItsExpectedRangeIsFound()
+        ' Unit 1's heat input by Appendix D from a natural gas flowmeter (system 200); the gas burns
+        ' every hour at 80000 Btu/100 scf, below the 90000 expected of it.
+        Dim unit As UnitData = mPlant.Plan.FindUnit_("1")
+        unit.MonitoringMethodData.Add(New MonitoringMethodData With {.ParameterCode = MethodParameterCodeType.HI, .MonitoringMethodCode = MethodCodeType.AD, .BeginDate = New Date(2019, 1, 1), .BeginHour = "0"})
+        unit.MonitoringSystemData.Add(New MonitoringSystemData With {.MonitoringSystemID = "200", .SystemTypeCode = SystemTypeCodeType.GAS, .SystemDesignationCode = SystemDesignationCodeType.P,
+                                                                     .FuelCode = SystemFuelCodeType.PNG, .BeginDate = "2019-01-01", .BeginHour = "0"})
+        Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Unit_Time, "1")
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Gas_Time, "1", "PNG")
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Gas_MID, "200", "PNG")
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Gas_FlowVMC, "1500", "PNG")
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Gas_GCV, "80000", "PNG")
+
+        Dim conflicts As ConflictCollection = FindHourlyConflicts(records, raw)
+
+        Dim low As OneConflict = conflicts.First(Function(c) c.SourceLocation = "BCC-0153, BCC-0032")
+        Assert.Equal("1.GAS(PNG).GCV (80000) is less than the expected range (90000-110000 btu/100scf).", low.Desc)
+        Assert.False(mPlant.HasMessage("BCC-0104", ""))
+    End Sub
+
+    <Fact>
     Public Sub MATSStartupCodeInAnOfflineHourIsFound()
         Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
         Dim hour As Date = mQuarter.AddHours(7)

@@ -165,6 +165,23 @@ Public Class EmissionsRunTests
     End Sub
 
     <Fact>
+    Public Sub AUnitReportingMATSGetsItsStartupAndShutdownHours()
+        ' The unit also reports MATS SO2 (SO2RH by CEM); its MATS operating code reads start-up in
+        ' hour 0 and shutdown in hour 71.
+        Dim planFile As String = Path.Combine(mPlant.Root, "plan.xml")
+        File.WriteAllText(planFile, File.ReadAllText(planFile).Replace("<MonitoringFormulaData>",
+            "<MonitoringMethodData><ParameterCode>SO2RH</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringMethodData><MonitoringFormulaData>"))
+        Const pidCode As Integer = 140720001
+        File.AppendAllLines(Path.Combine(mPlant.DataFolder(1), "params.txt"), {"PID=" & pidCode & vbTab & "Name=P" & pidCode & vbTab & "IntervalType=h"})
+        File.AppendAllLines(Path.Combine(mPlant.DataFolder(1), "breezeecmps.txt"), {"ID=99" & vbTab & "ItemName=001234.1.UNIT.MATSSUSDFLAG" & vbTab & "DataSource=1-407-2-00-01"})
+        mPlant.WriteValues(pidCode, PlantFixture.OpHours, Function(h) If(h = 0, 3D, If(h = 71, 4D, 1D)), Function(h) 0)
+        Dim doc As XDocument = RunQuarter()
+        Assert.Equal("U", Hour(doc, PlantFixture.Quarter).Element("MATSStartupShutdownFlag").Value)
+        Assert.Equal("", Hour(doc, PlantFixture.Quarter.AddHours(1)).Element("MATSStartupShutdownFlag").Value)
+        Assert.Equal("D", Hour(doc, PlantFixture.Quarter.AddHours(71)).Element("MATSStartupShutdownFlag").Value)
+    End Sub
+
+    <Fact>
     Public Sub StepsStopWhenTheirInputIsMissingOrTheFileExists()
         Using em As New Main()
             em.InputOptions = mPlant.Options()
