@@ -55,8 +55,8 @@ Namespace Lantarel.Breeze.EmissionsMain
 
         <DebuggerStepThrough()> _
         Private Shared Function GetParamGroupForParam(ByVal param As ReportedHourlyDataParameterEnum) As ReportedHourlyDataParameterGroupEnum
-            ' Drops the last two digits: 90250005 \ 100 * 100 = 90250000, NOxppm_Sys2.
-            Return CType(CInt(param) \ 100 * 100, ReportedHourlyDataParameterGroupEnum)
+            ' Drops the last two digits: (90250005 \ 100) * 100 = 90250000, NOxppm_Sys2.
+            Return CType((CInt(param) \ 100) * 100, ReportedHourlyDataParameterGroupEnum)
         End Function
     End Class
 
