@@ -109,8 +109,8 @@ Public Class Main
       For Each mon As MonitoringMethodData In usp.MonitoringMethodData
         If mon.MonitoringMethodCode = MethodCodeType.CPMS Then
           Select Case mon.ParameterCode
-            Case MethodParameterCodeType.LBPSIA, MethodParameterCodeType.GLBPSIA, MethodParameterCodeType.INLHT2OA, MethodParameterCodeType.INLSPDA
-              ' The first CPMS record for a parameter is taken only if the method is defined
+            Case MethodParameterCodeType.SO2RH, MethodParameterCodeType.SO2RE, MethodParameterCodeType.INLHT2OA, MethodParameterCodeType.INLSPDA
+              ' The first CEM record for a parameter is taken only if the method is defined
               ' within the quarter. After that, any record with a later BeginDateHour_ replaces
               ' the stored date.
               If monMethDict.ContainsKey(mon.ParameterCode) = False AndAlso usp.IsMonMethodDefined_(mon.ParameterCode, mon.MonitoringMethodCode, mFirstDateInQuarter, lastDateInQuarter) Then
@@ -150,9 +150,9 @@ Public Class Main
         Dim historyLoadData As HistoryLoadableHourlyParameter = 0
 
         Select Case p
-          Case MethodParameterCodeType.LBPSIA
+          Case MethodParameterCodeType.SO2RH
             historyLoadData = HistoryLoadableHourlyParameter.SO2MATSlbmmBtu_ValueRawWithMC
-          Case MethodParameterCodeType.GLBPSIA
+          Case MethodParameterCodeType.SO2RE
             historyLoadData = HistoryLoadableHourlyParameter.SO2MATSlbMW_ValueRawWithMC
           Case MethodParameterCodeType.INLHT2OA
             historyLoadData = HistoryLoadableHourlyParameter.PMMATSlbmmBtu_ValueRawWithMC
@@ -282,7 +282,7 @@ Public Class Main
         Dim Ref2Key As ReportedHourlyDataParameterEnum = 0
 
         Select Case mpc
-          Case MethodParameterCodeType.LBPSIA, MethodParameterCodeType.GLBPSIA
+          Case MethodParameterCodeType.SO2RH, MethodParameterCodeType.SO2RE
             Ref1Key = ReportedHourlyDataParameterEnum.MATS_SO2Rate_Value
             Ref2Key = ReportedHourlyDataParameterEnum.MATS_SO2Rate_MODC
 

@@ -316,10 +316,11 @@ Public Enum FormulaParameterCodeType
     SO2RE
     SO2RH
     ' Caller spellings with no code of their own above.
-    F25
-    F26
     LBMMBTU
     LBMWH
+    ' Caller spellings of the members above.
+    F25 = SO2RE
+    F26 = SO2RH
 End Enum
 
 '''<remarks/>
@@ -507,12 +508,13 @@ Public Enum MethodCodeType
     HG_SORBENT_MONITOR
     NOx
     AD4
-    CPMS
-    CS
     DAHPF
-    F61
     PMS
     Read_Directly_0
+    ' Caller spellings of the members above.
+    F61 = CEM
+    CPMS = CEM
+    CS = CEM
 End Enum
 
 '''<remarks/>
@@ -541,12 +543,8 @@ Public Enum MethodParameterCodeType
     SO2RH
     ' Caller spellings with no code of their own above.
     EP
-    F21
-    F22
-    GLBPSIA
     INLHT2OA
     INLSPDA
-    LBPSIA
     Load_Flow_9
     NOXC
     NOXS
@@ -557,7 +555,6 @@ Public Enum MethodParameterCodeType
     PM_RATE_CFR98_53_CORR
     SO2C
     SO2R
-    SO2_MATS
     ' Caller spellings of the members above.
     MOIS = H2O
 End Enum

@@ -165,12 +165,13 @@ Public Class EmissionsRunTests
     End Sub
 
     <Fact>
-    Public Sub AUnitReportingMATSGetsItsStartupAndShutdownHours()
-        ' The unit also reports MATS SO2 (SO2RH by CEM); its MATS operating code reads start-up in
-        ' hour 0 and shutdown in hour 71.
+    Public Sub AUnitReportingMATSGetsItsSO2RateAndStartupAndShutdownHours()
+        ' The unit also reports its MATS SO2 rate (SO2RH by CEM, formula 19-6); its MATS operating
+        ' code reads start-up in hour 0 and shutdown in hour 71.
         Dim planFile As String = Path.Combine(mPlant.Root, "plan.xml")
-        File.WriteAllText(planFile, File.ReadAllText(planFile).Replace("<MonitoringFormulaData>",
-            "<MonitoringMethodData><ParameterCode>SO2RH</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringMethodData><MonitoringFormulaData>"))
+        File.WriteAllText(planFile, File.ReadAllText(planFile).Replace("<MonitoringFormulaData><FormulaID>F01<",
+            "<MonitoringMethodData><ParameterCode>SO2RH</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringMethodData>" &
+            "<MonitoringFormulaData><FormulaID>F09</FormulaID><ParameterCode>SO2RH</ParameterCode><FormulaCode>19-6</FormulaCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringFormulaData><MonitoringFormulaData><FormulaID>F01<"))
         Const pidCode As Integer = 140720001
         File.AppendAllLines(Path.Combine(mPlant.DataFolder(1), "params.txt"), {"PID=" & pidCode & vbTab & "Name=P" & pidCode & vbTab & "IntervalType=h"})
         File.AppendAllLines(Path.Combine(mPlant.DataFolder(1), "breezeecmps.txt"), {"ID=99" & vbTab & "ItemName=001234.1.UNIT.MATSSUSDFLAG" & vbTab & "DataSource=1-407-2-00-01"})
@@ -179,6 +180,11 @@ Public Class EmissionsRunTests
         Assert.Equal("U", Hour(doc, PlantFixture.Quarter).Element("MATSStartupShutdownFlag").Value)
         Assert.Equal("", Hour(doc, PlantFixture.Quarter.AddHours(1)).Element("MATSStartupShutdownFlag").Value)
         Assert.Equal("D", Hour(doc, PlantFixture.Quarter.AddHours(71)).Element("MATSStartupShutdownFlag").Value)
+        ' 19-6: 1.66E-7 * 191 ppm * 1800 * 100 / 10 % CO2 = 0.571 lb/mmBtu.
+        Dim mats As XElement = Hour(doc, PlantFixture.Quarter.AddHours(1)).Element("MATSDerivedHourlyValueData")
+        Assert.Equal("SO2RH", mats.Element("ParameterCode").Value)
+        Assert.Equal(0.571D, Decimal.Parse(mats.Element("UnadjustedHourlyValue").Value, NumberStyles.Float, CultureInfo.InvariantCulture))
+        Assert.Equal("36", mats.Element("MODCCode").Value)
     End Sub
 
     <Fact>

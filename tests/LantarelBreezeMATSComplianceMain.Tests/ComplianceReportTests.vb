@@ -7,9 +7,10 @@ Imports QuarterType = Lantarel.Breeze.XmlEmissions.QuarterType
 Imports ComplianceMain = Lantarel.Breeze.MATSComplianceMain.Main
 
 ''' <summary>
-''' Unit 1 of ORIS 1234 monitors LBPSIA by CPMS; the report covers the first quarter of 2024. Each
-''' operating day runs hours 10 and 11, whose MATS SO2 rates (MODC 36) are averaged over the last
-''' 30 MATS operating days, the earlier ones read from the official file of the quarter before.
+''' Unit 1 of ORIS 1234 monitors its MATS SO2 rate (SO2RH) by CEM; the report covers the first
+''' quarter of 2024. Each operating day runs hours 10 and 11, whose MATS SO2 rates (MODC 36) are
+''' averaged over the last 30 MATS operating days, the earlier ones read from the official file of
+''' the quarter before.
 ''' </summary>
 Public Class ComplianceReportTests
     Implements IDisposable
@@ -32,7 +33,7 @@ Public Class ComplianceReportTests
     Private Function Plan(ByVal methodBegin As Date) As MonitoringPlan
         Dim file As String = Path.Combine(mFolder, "plan.xml")
         System.IO.File.WriteAllText(file, "<MonitoringPlan><ORISCode>1234</ORISCode><Version>1.2</Version><MonitoringLocationData><UnitID>1</UnitID><UnitData>" &
-            "<NonLoadBasedIndicator>0</NonLoadBasedIndicator><MonitoringMethodData><ParameterCode>LBPSIA</ParameterCode><MonitoringMethodCode>CPMS</MonitoringMethodCode>" &
+            "<NonLoadBasedIndicator>0</NonLoadBasedIndicator><MonitoringMethodData><ParameterCode>SO2RH</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode>" &
             "<BeginDate>" & methodBegin.ToString("yyyy-MM-dd") & "</BeginDate><BeginHour>0</BeginHour></MonitoringMethodData></UnitData></MonitoringLocationData></MonitoringPlan>")
         Dim wrapper As New MonPlanWrapper()
         Assert.True(wrapper.ReadFromFile(file, False))
@@ -124,7 +125,7 @@ Public Class ComplianceReportTests
 
         Assert.True(rows.ContainsKey("ORIS: 1234"))
         Assert.True(rows.ContainsKey("Period: Q1 2024"))
-        Assert.True(rows.ContainsKey("30-Day Average: 1 LBPSIA"))
+        Assert.True(rows.ContainsKey("30-Day Average: 1 SO2RH"))
         Assert.Equal(New String() {"Day", "January", "February", "March"}, rows("Day"))
         Assert.Equal(New String() {"1", "OFFLINE", "OFFLINE", "OFFLINE"}, rows("1"))
         ' Jan 2 pushes Nov 1 out: (29 days x 2 hours x 1 + 2 x 4) / 60.

@@ -443,7 +443,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
         ''' <summary>
         ''' Fills the MATS SO2 rate, MODC and formula ID for one unit or stack. It collects the F61
-        ''' methods for F21 (lb/MWh) or F22 (lb/mmBtu) that touch the quarter, then walks them in
+        ''' methods for SO2RE (lb/MWh) or SO2RH (lb/mmBtu) that touch the quarter, then walks them in
         ''' begin-hour order. For each method it fills hours formula by formula until the formula
         ''' end, the method end or the quarter end.
         ''' </summary>
@@ -473,9 +473,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             sortedMatsMethodologies = New SortedList(Of Date, MonitoringMethodData)
             'Loop through method defined in the quarter specified by firstDateInQuarter & lastDateInQuarter
             For Each mmData In usp.MonitoringMethodData()
-                'Looking for methods F21 and F22
-                If mmData.ParameterCode = MethodParameterCodeType.F21 OrElse _
-                    mmData.ParameterCode = MethodParameterCodeType.F22 Then
+                'Looking for methods SO2RE and SO2RH
+                If mmData.ParameterCode = MethodParameterCodeType.SO2RE OrElse _
+                    mmData.ParameterCode = MethodParameterCodeType.SO2RH Then
                     'Looking for MATS calculation F61
                     If mmData.MonitoringMethodCode = MethodCodeType.F61 Then
                         'Make sure this method is defined within the job run quarter
@@ -539,8 +539,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                         cyclingDPATStamp = mmData.BeginDateHour_
                     End If
                     Select Case mmData.ParameterCode
-                        Case MethodParameterCodeType.F21
-                            'S-4 formula is needed for the F21 method which is used to determine lb/MWh emission rate
+                        Case MethodParameterCodeType.SO2RE
+                            'S-4 formula is needed for the SO2RE method which is used to determine lb/MWh emission rate
                             If usp.FindFormula_(EquationCodeType.S4, cyclingDPATStamp) Is Nothing Then
                                 ' A missing S-4 is only an Error: successful is left unchanged and
                                 ' S-4 is still applied in code.
@@ -558,7 +558,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                     " lb/MWh.", "Formula Start=" & cyclingDPATStamp.ToString())
                                 successful = False
                             End If
-                        Case MethodParameterCodeType.F22
+                        Case MethodParameterCodeType.SO2RH
                             'Get the formula that calculates/derives the SO2 lb/mmBtu emission rate
                             firstSO2Formula = SO2MATS.FindFirstReportableSO2Formula(usp, _
                                                 FormulaParameterCodeType.F26, cyclingDPATStamp)
@@ -646,7 +646,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                             cyclingDPATStamp = reportKDAs.dpaValue.TimestampForIndex(cyclingBegin)
                             'Is the unit defined to report MATS SO2 lb/MWh
                             Select Case mmData.ParameterCode
-                                Case MethodParameterCodeType.F21
+                                Case MethodParameterCodeType.SO2RE
                                     'We need the smart formula requiring F-4
                                     If usp.FindFormula_(EquationCodeType.S4, cyclingDPATStamp) Is Nothing Then
                                         RaiseMessage(SeverityLevel.Error, "BEM-1075", _
@@ -663,7 +663,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                             " lb/MWh.", "Formula Start=" & cyclingDPATStamp.ToString())
                                         successful = False
                                     End If
-                                Case MethodParameterCodeType.F22
+                                Case MethodParameterCodeType.SO2RH
                                     'Get the formula that calculates/derives the SO2 lb/mmBtu emission rate
                                     firstSO2Formula = SO2MATS.FindFirstReportableSO2Formula(usp, _
                                                         FormulaParameterCodeType.F26, cyclingDPATStamp)

@@ -8,7 +8,7 @@ Imports Lantarel.Common.General
 Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
     ''' <summary>
     ''' Adds SO2 MATS derived hourly values to existing hourly operating records, one per reported
-    ''' hour within each SO2 or SO2_MATS CS method active in the quarter.
+    ''' hour within each SO2RH or SO2RE CEM method active in the quarter.
     ''' </summary>
     Public Class MATSDHVSO2
 
@@ -40,8 +40,8 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             Dim mmdlist As New SortedList(Of Date, MonitoringMethodData)
             For Each mmd As MonitoringMethodData In usp.MonitoringMethodData
                 Select Case mmd.ParameterCode
-                    ' Only the CS method code is accepted here, for both SO2 parameter codes.
-                    Case MethodParameterCodeType.SO2, MethodParameterCodeType.SO2_MATS
+                    ' Only the CEM method code is accepted here, for both MATS SO2 rate codes.
+                    Case MethodParameterCodeType.SO2RH, MethodParameterCodeType.SO2RE
                         Select Case mmd.MonitoringMethodCode
                             Case MethodCodeType.CS
                                 If (mmd.BeginDateHour_ >= firstDateInQuarter OrElse mmd.EndDateHour_ >= firstDateInQuarter) _
@@ -77,11 +77,11 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
 
             For Each mmd As MonitoringMethodData In mmdlist.Values
 
-                ' Reset for every method so an SO2_MATS choice does not carry into the next
-                ' method. SO2 methods report SO2_LME_MASS, and SO2_MATS methods report
+                ' Reset for every method so an SO2RE choice does not carry into the next
+                ' method. SO2RH methods report SO2_LME_MASS, and SO2RE methods report
                 ' SO2_MATS_HOUR_REP.
                 MATSDHVParamCode = MATSDerivedHourlyParameterCodeType.SO2_LME_MASS
-                If mmd.ParameterCode = MethodParameterCodeType.SO2_MATS Then MATSDHVParamCode = MATSDerivedHourlyParameterCodeType.SO2_MATS_HOUR_REP
+                If mmd.ParameterCode = MethodParameterCodeType.SO2RE Then MATSDHVParamCode = MATSDerivedHourlyParameterCodeType.SO2_MATS_HOUR_REP
 
                 ' Only moves forward. Hours already covered by an earlier, overlapping method stay
                 ' with that method.
