@@ -101,7 +101,6 @@ Public Enum MonMethodCategory
     MATS_RequiresMW
     LME
     ' Further caller spellings; the queries treat them as matching nothing.
-    AnnualAlternative
     ARM_O2Rate
     Calc_CO2
     CalcCEM_diluent
@@ -116,11 +115,8 @@ Public Enum MonMethodCategory
     F5_SpecialProceduresMode
     FuelFlowDefaultGasOil
     FuelFlowFCM
-    FuelFlowLTFF
     FuelFlowMeasGas
     FuelFlowMeasOil
-    FuelFlowMFM
-    FuelFlowVFM
     GasHeatInput
     GasOilAdjust
     HourlyHeatInputRate_HIT
@@ -142,11 +138,7 @@ Public Enum MonMethodCategory
     NOx_PBA
     NOx_UMB
     NOxConcAndEquationsOr_NOxFlowAndFuelFlow
-    OP_BINS
     PercentMonitorAvailability
-    PMF_PMR
-    SO2_F_Equation
-    SO2_Rate
     SO2ConcOnly
     SO2LTom7
     SO2PmassRateMEC_Annual
@@ -224,6 +216,11 @@ Public Enum MonMethodCategory
     FUEL_FLOW = SubstData_AnyFuelSpecific
     MonitoringMATSSUSDFlag = MATS_Any
     LEE = MATS_RequiresMW
+    PMF_PMR = MATS_PM_CEM
+    OP_BINS = SubstData_NLBOP
+    SO2_F_Equation = SO2_F23
+    SO2_Rate = SO2_CEMF23
+    FuelFlowLTFF = LME
 End Enum
 
 '''<remarks/>
@@ -232,9 +229,6 @@ Public Enum MonSysFilter
     none
     DisallowPB
     AllowOnlyPB
-    ' Further caller spellings; the queries treat them as matching nothing.
-    System21001
-    System21004
     ' Caller spellings of the members above.
     [Default] = none
 End Enum

@@ -191,7 +191,6 @@ Public Enum DefaultPurposeCodeType
     DFF
     MATS
     MATSTACK
-    MEC
     MS
     MXEM
     NoReplacementAvail
@@ -199,6 +198,7 @@ Public Enum DefaultPurposeCodeType
     ' Caller spellings of the members above.
     DATASUB = MD
     Maximum = MD
+    MEC = F23
 End Enum
 
 '''<remarks/>
@@ -266,15 +266,6 @@ Public Enum EquationCodeType
     <System.Xml.Serialization.XmlEnumAttribute("D-12")> D12
     <System.Xml.Serialization.XmlEnumAttribute("D-15A")> D15A
     ' Caller spellings with no code of their own above.
-    F4_CO2
-    F5_CO2
-    F6_CO2
-    F7_CO2
-    F7F
-    F51A
-    F51B
-    F1_HI
-    F2_HI
     PM1
     PM2
     PM3
@@ -669,7 +660,6 @@ Public Enum SpanComponentTypeCodeType
     LELNoSystems
     OpacityNoSystems
     Pressure
-    FT
     DILUENT
     ' Caller spellings of the members above.
     O2dry = O2
@@ -727,7 +717,6 @@ Public Enum SpanUnitsOfMeasureCodeType
     KPPM
     MGM3
     MGNM3
-    PPMV
     UGM3
     UGNM3
     ' Caller spellings of the members above.
@@ -736,6 +725,7 @@ Public Enum SpanUnitsOfMeasureCodeType
     Delta_P_in_H2O = INH2O
     PERCENT = PCT
     VOLP = PCT
+    PPMV = PPM
 End Enum
 
 '''<remarks/>
@@ -799,33 +789,14 @@ Public Enum SystemDesignationCodeType
     RB
     RM
     ' Caller spellings with no code of their own above.
-    AFM
-    AMS
     BackupNonRedundant
     BAK
     BypassApproach
     BYP
-    C
-    CEM
-    CEMNitricAcid
     DAHS
-    DAS
     DefaultHiGas
-    DPH
-    DPL
-    DPO
-    F
     FSAV
-    G
-    IFG
-    LME
-    LMEImplicitReporting
-    NB
-    OT
-    PEFS
     PRM
-    SI
-    SOT
     ReservePrimaryGasFlowMoni
     ' Caller spellings of the members above.
     Null = novalue
@@ -947,8 +918,6 @@ Public Enum SystemTypeCodeType
     O2Diluent
     O2Stack
     OIL
-    OIL_VOLUMETRIC_FLOW_SYSTEM
-    OilFlow
     OPC
     P
     Primary_Pilot_Fuel_Flow_16
@@ -957,8 +926,6 @@ Public Enum SystemTypeCodeType
     SO2AndNOX
     SO2R
     THG
-    ' Caller spellings of the members above.
-    AE = NOXE
 End Enum
 
 '''<remarks/>

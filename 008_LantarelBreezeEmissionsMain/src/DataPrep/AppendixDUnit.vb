@@ -1639,7 +1639,7 @@ Public Class AppendixDUnit
 
                 ' For oil, the SOD code key depends on whether a volumetric flow system is defined
                 ' for this fuel in the quarter. Otherwise the mass flow code is used.
-                If usp.IsMonitoringSystemDefined_(OIL_VOLUMETRIC_FLOW_SYSTEM, fuelCode, firstDateInQuarter, lastDateInQuarter) Then
+                If usp.IsMonitoringSystemDefined_(OILV, fuelCode, firstDateInQuarter, lastDateInQuarter) Then
                     keyCodeFuelFlowSODCode = ReportedHourlyDataParameterEnum.Oil_VolFlowRateCode
                 Else
                     keyCodeFuelFlowSODCode = ReportedHourlyDataParameterEnum.Oil_MassFlowRateCode
@@ -1956,7 +1956,7 @@ Public Class AppendixDUnit
                 ' Oil time uses the same raw item either way. The flow item is the volumetric one
                 ' when a volumetric oil flow system is defined in the quarter, and the mass one
                 ' otherwise.
-                If usp.IsMonitoringSystemDefined_(SystemTypeCodeType.OIL_VOLUMETRIC_FLOW_SYSTEM, fuel, firstDateInQuarter, CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)) Then
+                If usp.IsMonitoringSystemDefined_(SystemTypeCodeType.OILV, fuel, firstDateInQuarter, CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)) Then
                     keyFuelTime = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Oil_Time, fuel)
                     keyFuelFlow = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Oil_VolFlowVMC, fuel)
                 Else

@@ -879,7 +879,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     curveMID = msd.MID_
                 Else
                     For Each sd In usp_Unit.MonitoringSystemData
-                        If sd.SystemTypeCode = SystemTypeCodeType.AE AndAlso sd.FuelCode_ = kdFuel.FuelType AndAlso sd.IsSystemActive(hourTimestamp) Then
+                        If sd.SystemTypeCode = SystemTypeCodeType.NOXE AndAlso sd.FuelCode_ = kdFuel.FuelType AndAlso sd.IsSystemActive(hourTimestamp) Then
                             curveMID = sd.MID_
                             Exit For
                         End If

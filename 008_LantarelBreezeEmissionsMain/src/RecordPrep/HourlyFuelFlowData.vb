@@ -256,7 +256,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
       Dim sodDate As Date = GetLastDateTimeInQuarter(firstDateInQuarter)
       Dim rk As New DataPrep.AppendixDOil.ReportKeysAndDPAs
       Dim aekf As New AEReportKeysAndDPAsForFuel
-      Dim findVF As Boolean = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.OilFlow, fuelCode, firstDateInQuarter, sodDate)
+      Dim findVF As Boolean = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.OILV, fuelCode, firstDateInQuarter, sodDate)
       ' An ignition-only fuel may have no oil flow system. Its volumetric data then counts as
       ' present if the reported data holds its volumetric flow rate code key.
       If findVF = False Then

@@ -326,11 +326,11 @@ Namespace Lantarel.Breeze.DataImport
 
                 ' Both flags are computed once per unit/stack/pipe and passed to every per-fuel
                 ' check below.
-                Dim isVolFCMUsed As Boolean = _
-                    unitStackPipe.IsMonMethodDefined_(XmlMonPlan.MonMethodCategory.FuelFlowVFM, firstTStamp, lastTStamp)
+                Dim isADUsedForSO2 As Boolean = _
+                    unitStackPipe.IsMonMethodDefined_(XmlMonPlan.MonMethodCategory.SO2_AD, firstTStamp, lastTStamp)
 
-                Dim isMassFCMUsed As Boolean = _
-                    unitStackPipe.IsMonMethodDefined_(XmlMonPlan.MonMethodCategory.FuelFlowMFM, firstTStamp, lastTStamp)
+                Dim isAEUsedForNOxRate As Boolean = _
+                    unitStackPipe.IsMonMethodDefined_(XmlMonPlan.MonMethodCategory.NOxRate_AE, firstTStamp, lastTStamp)
 
                 'check every oil system of the unitStackPipe
                 For Each oilSystem As XmlMonPlan.MonitoringSystemData In unitStackPipe.MonitoringSystemData
@@ -341,7 +341,7 @@ Namespace Lantarel.Breeze.DataImport
                             ' VB And does not short-circuit, so every system is checked and
                             ' reported even after an earlier failure. AndAlso would skip the
                             ' remaining checks once ok is False.
-                            ok = ok And CheckRecords_Oil_OneMonSystem(records, mp, firstTStamp, lastTStamp, unitStackPipe, oilSystem.FuelCode_, isVolFCMUsed, isMassFCMUsed, False)
+                            ok = ok And CheckRecords_Oil_OneMonSystem(records, mp, firstTStamp, lastTStamp, unitStackPipe, oilSystem.FuelCode_, isADUsedForSO2, isAEUsedForNOxRate, False)
                         End If
                     End If
                 Next
@@ -364,7 +364,7 @@ Namespace Lantarel.Breeze.DataImport
                                 ' The final True marks a fuel with no OILV or OILM system in the
                                 ' period, unlike the per-system call above. As there, And keeps
                                 ' checking every fuel after a failure.
-                                ok = ok And CheckRecords_Oil_OneMonSystem(records, mp, firstTStamp, lastTStamp, unitStackPipe, unitFuelRecord.FuelCode_, isVolFCMUsed, isMassFCMUsed, True)
+                                ok = ok And CheckRecords_Oil_OneMonSystem(records, mp, firstTStamp, lastTStamp, unitStackPipe, unitFuelRecord.FuelCode_, isADUsedForSO2, isAEUsedForNOxRate, True)
                             End If
                         End If
                     Next
