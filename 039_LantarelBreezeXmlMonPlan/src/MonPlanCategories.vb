@@ -101,56 +101,30 @@ Public Enum MonMethodCategory
     MATS_PM_CEM
     MATS_Any
     MATS_RequiresMW
+    LME
     ' Further caller spellings; the queries treat them as matching nothing.
-    AMD
-    AnnualAlternative
-    AppE
     Calc_CO2
-    EqP19
-    Est_AppendixD_SO2
-    Est_gasline
-    Est_gasline_F21
-    Est_gasline_Linearity
     Est_sorbent
-    FUEL_FLOW
-    FuelFlowAD
-    FuelFlowAppD
     FuelFlowDefaultGasOil
     FuelFlowFCM
-    FuelFlowLTFF
     FuelFlowMeasGas
     FuelFlowMeasOil
-    FuelFlowMFM
-    FuelFlowVFM
     GasHeatInput
     GasOilAdjust
-    HourlyFuelFlow
     HourlyHeatInputRate_HIT
-    HourlyOilFlow
-    LEE
-    LME
-    LMEAppE
-    LMEAppEEndOfPipe
     LMEImplicitReporting_SO2ppm_Flow
-    MassFlowRate
     MODC08
     MODC09
     MODC11
     Moisture_Manual
-    MonitoringMATSSUSDFlag
     NOx_PBA
     NOx_UMB
     NOxConcAndEquationsOr_NOxFlowAndFuelFlow
-    OP_BINS
     PercentMonitorAvailability
-    PMF_PMR
-    SO2_F_Equation
-    SO2_Rate
     SO2ConcOnly
     SO2LTom7
     SO2PmassRateMEC_Annual
     StackCorr2StdMET
-    SulfurDioxide
     ' Caller spellings of the members above.
     NOxMassRATO = NOxMass_CEM
     FlowRATO = Flow_CEM
@@ -166,7 +140,7 @@ Public Enum MonMethodCategory
     SO2_EmissionsUsingF23andFlow = SO2_F23
     NOxEmissionRate = NOxRate_CEM
     TotalNOx = NOxRate_CEM
-    NOxRATE = NOxRate_any
+    NOxRATE = NOxRate_CEM
     TotalNOx_AE = NOxRate_AE
     NOxRateAE = NOxRate_AE
     RateAppendixE = NOxRate_AE
@@ -178,7 +152,7 @@ Public Enum MonMethodCategory
     MHV = CO2_CEM
     DHV = CO2_any
     HEAT = HI_any
-    HeatInput = HI_any
+    HeatInput = HI_ADCALC
     UnitStackPipeHIRate = HI_any
     Part75HIT = HI_CEM
     ARM_O2Rate = Moisture_Sensor
@@ -201,7 +175,6 @@ Public Enum MonMethodCategory
     CEMMoisture_MeasuredValue = Moisture_Default
     CEMCO2 = CO2_CEM
     NOX_RATE = NOxRate_CEM
-    CalcCEM_diluent = NOxRate_AE
     SO2ppm_AND_CO2percent_AND_Flow_F1 = SO2_CEM
     SO2ppm_AND_CO2percent_AND_Flow_MeasF2 = SO2_CEM
     SO2PmassRateMEC = SO2_CEMF23
@@ -224,6 +197,28 @@ Public Enum MonMethodCategory
     FuelFlowID = CO2_AD
     FFacHIHODeriv_AppendixD = HI_CEM
     FFacHIStackEmissRateDeriv_BypassApproach = HI_any
+    LMEAppEEndOfPipe = NOxRate_AE
+    AMD = NOxRate_AE
+    Est_AppendixD_SO2 = SO2_AD
+    LMEAppE = SO2_AD
+    SulfurDioxide = SO2_AD
+    EqP19 = CO2_AD
+    Est_gasline = AnyAD
+    Est_gasline_Linearity = AnyAD
+    FuelFlowAD = AnyAD
+    FuelFlowAppD = AnyAD
+    HourlyFuelFlow = AnyAD
+    HourlyOilFlow = AnyAD
+    MassFlowRate = AnyAD
+    Est_gasline_F21 = HI_ADCALC
+    FUEL_FLOW = SubstData_AnyFuelSpecific
+    MonitoringMATSSUSDFlag = MATS_Any
+    LEE = MATS_RequiresMW
+    PMF_PMR = MATS_PM_CEM
+    OP_BINS = SubstData_NLBOP
+    SO2_F_Equation = SO2_F23
+    SO2_Rate = SO2_CEMF23
+    FuelFlowLTFF = LME
 End Enum
 
 '''<remarks/>

@@ -149,14 +149,14 @@ Public Enum DefaultParameterCodeType
     ' Caller spellings with no code of their own above.
     GFF
     HIF
-    MER
-    MercuryEmissionRate
     OILM
     SO2
     StackFlow
     ' Caller spellings of the members above.
     NOxConcentration = NOCX
     NOxRate = NORX
+    MER = NORX
+    MercuryEmissionRate = NORX
     CO2CAP = CO2N
     DM = CO2N
     MAFLG_ORCOMASSEMIRATE_DILUENTCAP = CO2N
@@ -181,12 +181,12 @@ Public Enum DefaultPurposeCodeType
     PC
     PM
     ' Caller spellings with no code of their own above.
-    DATASUB
     DFF
-    MEC
     MXEM
     ' Caller spellings of the members above.
     Maximum = MD
+    DATASUB = MD
+    MEC = F23
     BACKUP = DC
     MATS = DC
     UseAtAllTimes = DC
@@ -260,24 +260,11 @@ Public Enum EquationCodeType
     <System.Xml.Serialization.XmlEnumAttribute("D-12")> D12
     <System.Xml.Serialization.XmlEnumAttribute("D-15A")> D15A
     ' Caller spellings with no code of their own above.
-    F4_CO2
-    F5_CO2
-    F6_CO2
-    F7_CO2
-    F7F
-    F51A
-    F51B
-    F1_HI
-    F2_HI
     PM1
     PM2
     PM3
-    EmissionRateDefault
     EmissionRateDefaultNaturalGasSO2
-    EmissionRateMolWtRICH
     HeatInputFlow
-    HeatInputRateFromFuelFlow
-    F_21D_CommonPipeHeatInput_Appor_UnitLevelFuel_Flow_Meas
     ' Caller spellings of the members above.
     Null = Blank
     F1996_19_6 = Item196
@@ -289,6 +276,10 @@ Public Enum EquationCodeType
     F_24A = F24A
     F_26A = F26A
     F_26B = F26B
+    EmissionRateDefault = D5
+    EmissionRateMolWtRICH = D4
+    HeatInputRateFromFuelFlow = D6
+    F_21D_CommonPipeHeatInput_Appor_UnitLevelFuel_Flow_Meas = F21D
 End Enum
 
 '''<remarks/>
@@ -310,10 +301,11 @@ Public Enum FormulaParameterCodeType
     SO2RE
     SO2RH
     ' Caller spellings with no code of their own above.
-    F25
-    F26
     LBMMBTU
     LBMWH
+    ' Caller spellings of the members above.
+    F25 = SO2RE
+    F26 = SO2RH
 End Enum
 
 '''<remarks/>
@@ -501,13 +493,13 @@ Public Enum MethodCodeType
     HG_SORBENT_MONITOR
     NOx
     AD4
-    CPMS
-    CS
-    F61
     PMS
     Read_Directly_0
     ' Caller spellings of the members above.
     DAHPF = CEM
+    F61 = CEM
+    CPMS = CEM
+    CS = CEM
 End Enum
 
 '''<remarks/>
@@ -536,12 +528,8 @@ Public Enum MethodParameterCodeType
     SO2RH
     ' Caller spellings with no code of their own above.
     EP
-    F21
-    F22
-    GLBPSIA
     INLHT2OA
     INLSPDA
-    LBPSIA
     Load_Flow_9
     PM
     PMC
@@ -550,7 +538,6 @@ Public Enum MethodParameterCodeType
     PM_RATE_CFR98_53_CORR
     SO2C
     SO2R
-    SO2_MATS
     ' Caller spellings of the members above.
     MOIS = H2O
     NOXS = HI
@@ -667,7 +654,6 @@ Public Enum SpanComponentTypeCodeType
     LELNoSystems
     OpacityNoSystems
     Pressure
-    FT
     DILUENT
     ' Caller spellings of the members above.
     O2dry = O2
@@ -725,7 +711,6 @@ Public Enum SpanUnitsOfMeasureCodeType
     KPPM
     MGM3
     MGNM3
-    PPMV
     UGM3
     UGNM3
     ' Caller spellings of the members above.
@@ -734,6 +719,7 @@ Public Enum SpanUnitsOfMeasureCodeType
     Delta_P_in_H2O = INH2O
     PERCENT = PCT
     VOLP = PCT
+    PPMV = PPM
 End Enum
 
 '''<remarks/>
@@ -797,30 +783,11 @@ Public Enum SystemDesignationCodeType
     RB
     RM
     ' Caller spellings with no code of their own above.
-    AFM
-    AMS
     BackupNonRedundant
     BypassApproach
     BYP
-    C
-    CEM
-    CEMNitricAcid
-    DAS
     DefaultHiGas
-    DPH
-    DPL
-    DPO
-    F
     FSAV
-    G
-    IFG
-    LME
-    LMEImplicitReporting
-    NB
-    OT
-    PEFS
-    SI
-    SOT
     ReservePrimaryGasFlowMoni
     ' Caller spellings of the members above.
     Null = novalue
@@ -870,13 +837,6 @@ Public Enum SystemFuelCodeType
     W
     WL
     MIX
-    ' Caller spellings with no code of their own above.
-    DFO
-    DistillateOil
-    None
-    OtherOil
-    OtherSolidFuel
-    Residual
 End Enum
 
 '''<remarks/>
@@ -924,7 +884,6 @@ Public Enum SystemTypeCodeType
     ST
     ' Caller spellings with no code of their own above.
     _36
-    AE
     AFM
     ASCII
     BFL
@@ -946,8 +905,6 @@ Public Enum SystemTypeCodeType
     NA
     NH3
     OIL
-    OIL_VOLUMETRIC_FLOW_SYSTEM
-    OilFlow
     OPC
     P
     Primary_Pilot_Fuel_Flow_16

@@ -62,8 +62,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 If (usp.IsFormulaDefined_(FormulaCategory.Fd_CO2, firstDateInQuarter, lastDateInQuarter)) OrElse _
                     (usp.IsFormulaDefined_(FormulaCategory.Fd_O2, firstDateInQuarter, lastDateInQuarter)) OrElse _
                     (usp.IsFormulaDefined_(FormulaCategory.Fd_NOx, firstDateInQuarter, lastDateInQuarter)) OrElse _
-                    (usp.IsFormulaDefined_(FormulaCategory.Fd_SO2, firstDateInQuarter, lastDateInQuarter)) OrElse _
-                    (usp.IsFormulaDefined_(FormulaCategory.Fc_SO2, firstDateInQuarter, lastDateInQuarter)) Then
+                    (usp.IsFormulaDefined_(FormulaCategory.Fd_SO2, firstDateInQuarter, lastDateInQuarter)) Then
 
                     If usp.IsMonMethodDefined_(MonMethodCategory.CEMS, firstDateInQuarter, lastDateInQuarter) Then
 
