@@ -150,9 +150,7 @@ Namespace Lantarel.Breeze.QACertMain
                 Return Nothing
             Else
                 'Make sure this is a fuel flow system
-                If msFuelSystem.SystemTypeCode <> SystemTypeCodeType.FuelFlowMeter _
-                    And msFuelSystem.SystemTypeCode <> SystemTypeCodeType.FuelFlowMeterBoilerOpState _
-                    And msFuelSystem.SystemTypeCode <> SystemTypeCodeType.FuelFlowMeterTurbineOpState Then
+                If Not (msFuelSystem.IsGasFlowSystem_ OrElse msFuelSystem.IsOilFlowSystem_) Then
                     RaiseMessage(SeverityLevel.Severe, "BQAM-0193", "Attempting to evaluate Fuel Flow-to-Load data with a non-fuel '" & msFuelSystem.SystemTypeCode.ToString & "' monitoring system.")
                     Return Nothing
                 End If
@@ -387,9 +385,7 @@ Namespace Lantarel.Breeze.QACertMain
                 Return Nothing
             Else
                 'Make sure this is a fuel flow system
-                If msFuelSystem.SystemTypeCode <> SystemTypeCodeType.FuelFlowMeter _
-                    And msFuelSystem.SystemTypeCode <> SystemTypeCodeType.FuelFlowMeterBoilerOpState _
-                    And msFuelSystem.SystemTypeCode <> SystemTypeCodeType.FuelFlowMeterTurbineOpState Then
+                If Not (msFuelSystem.IsGasFlowSystem_ OrElse msFuelSystem.IsOilFlowSystem_) Then
                     RaiseMessage(SeverityLevel.Severe, "BQAM-0207", "Attempting to evaluate Fuel Flow-to-Load data with a non-fuel '" & msFuelSystem.SystemTypeCode.ToString & "' monitoring system.")
                     Return Nothing
                 End If
@@ -610,9 +606,7 @@ Namespace Lantarel.Breeze.QACertMain
                 Return Nothing
             Else
                 'Make sure this is a fuel flow system
-                If msFuelSystem.SystemTypeCode <> SystemTypeCodeType.FuelFlowMeter _
-                    And msFuelSystem.SystemTypeCode <> SystemTypeCodeType.FuelFlowMeterBoilerOpState _
-                    And msFuelSystem.SystemTypeCode <> SystemTypeCodeType.FuelFlowMeterTurbineOpState Then
+                If Not (msFuelSystem.IsGasFlowSystem_ OrElse msFuelSystem.IsOilFlowSystem_) Then
                     RaiseMessage(SeverityLevel.Severe, "BQAM-0270", "Attempting to evaluate Fuel Flow-to-Load data with a non-fuel '" & msFuelSystem.SystemTypeCode.ToString & "' monitoring system.")
                     Return Nothing
                 End If
@@ -808,9 +802,7 @@ Namespace Lantarel.Breeze.QACertMain
                 Return Nothing
             Else
                 'Make sure this is a fuel flow system
-                If msFuelSystem.SystemTypeCode <> SystemTypeCodeType.FuelFlowMeter _
-                    And msFuelSystem.SystemTypeCode <> SystemTypeCodeType.FuelFlowMeterBoilerOpState _
-                    And msFuelSystem.SystemTypeCode <> SystemTypeCodeType.FuelFlowMeterTurbineOpState Then
+                If Not (msFuelSystem.IsGasFlowSystem_ OrElse msFuelSystem.IsOilFlowSystem_) Then
                     RaiseMessage(SeverityLevel.Severe, "BQAM-0305", "Attempting to evaluate Fuel Flow-to-Load data with a non-fuel '" & msFuelSystem.SystemTypeCode.ToString & "' monitoring system.")
                     Return Nothing
                 End If
@@ -1014,11 +1006,11 @@ Namespace Lantarel.Breeze.QACertMain
                         Select Case uomUSPLoad
                             Case MaximumLoadUnitsOfMeasureCodeType.MaximumAmpacityMeasure_amps
                                 Select Case msFuelSystem.SystemTypeCode
-                                    Case SystemTypeCodeType.FuelFlowMeter
+                                    Case SystemTypeCodeType.FuelFlowMeter, SystemTypeCodeType.GAS
                                         tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.lbPerHr_Btu
-                                    Case SystemTypeCodeType.FuelFlowMeterBoilerOpState
+                                    Case SystemTypeCodeType.FuelFlowMeterBoilerOpState, SystemTypeCodeType.OILM
                                         tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.lbPerHr_klb
-                                    Case SystemTypeCodeType.FuelFlowMeterTurbineOpState
+                                    Case SystemTypeCodeType.FuelFlowMeterTurbineOpState, SystemTypeCodeType.OILV
                                         ' Acid Rain turbine systems use the same klb units as
                                         ' boiler systems.
                                         If mpMonPlan.ReportsAcidRainProgram_ Then
@@ -1033,11 +1025,11 @@ Namespace Lantarel.Breeze.QACertMain
                                 End Select
                             Case MaximumLoadUnitsOfMeasureCodeType.LoadinMeasureofElectricalOutput_MW
                                 Select Case msFuelSystem.SystemTypeCode
-                                    Case SystemTypeCodeType.FuelFlowMeter
+                                    Case SystemTypeCodeType.FuelFlowMeter, SystemTypeCodeType.GAS
                                         tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.MMBtuPerHr_Btu
-                                    Case SystemTypeCodeType.FuelFlowMeterBoilerOpState
+                                    Case SystemTypeCodeType.FuelFlowMeterBoilerOpState, SystemTypeCodeType.OILM
                                         tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.MMBtuPerHr_Klb
-                                    Case SystemTypeCodeType.FuelFlowMeterTurbineOpState
+                                    Case SystemTypeCodeType.FuelFlowMeterTurbineOpState, SystemTypeCodeType.OILV
                                         If mpMonPlan.ReportsAcidRainProgram_ Then
                                             tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.MMBtuPerHr_Klb
                                         Else
@@ -1050,11 +1042,11 @@ Namespace Lantarel.Breeze.QACertMain
                                 End Select
                             Case MaximumLoadUnitsOfMeasureCodeType.SteamLoad_KRB
                                 Select Case msFuelSystem.SystemTypeCode
-                                    Case SystemTypeCodeType.FuelFlowMeter
+                                    Case SystemTypeCodeType.FuelFlowMeter, SystemTypeCodeType.GAS
                                         tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.klbPerHr_Btu
-                                    Case SystemTypeCodeType.FuelFlowMeterBoilerOpState
+                                    Case SystemTypeCodeType.FuelFlowMeterBoilerOpState, SystemTypeCodeType.OILM
                                         tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.klbPerHr_Klb
-                                    Case SystemTypeCodeType.FuelFlowMeterTurbineOpState
+                                    Case SystemTypeCodeType.FuelFlowMeterTurbineOpState, SystemTypeCodeType.OILV
                                         If mpMonPlan.ReportsAcidRainProgram_ Then
                                             tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.klbPerHr_Klb
                                         Else

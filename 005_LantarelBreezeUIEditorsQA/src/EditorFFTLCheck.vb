@@ -1156,10 +1156,9 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                 miqadData.ExcludeLowLoad = True
                 miqadData.CheckSummary = ffftlEval
                 bgwResults.CheckData = miqadData
-                ' Reaching this point sets the result to None whatever was recorded earlier. The
-                ' completed handler therefore adds the row even after a report, history-folder or
-                ' baseline error.
-                bgwResults.ErrorType = BGW_CreateFFTLResults.FFTLCreateErrorType.None
+                ' A report, history-folder or baseline error recorded earlier stays, so the
+                ' completed handler shows it instead of adding the row.
+                If bgwResults.ErrorType = BGW_CreateFFTLResults.FFTLCreateErrorType.Failed Then bgwResults.ErrorType = BGW_CreateFFTLResults.FFTLCreateErrorType.None
 
             Else
                 ' A cancel seen at this point leaves CheckData unset.

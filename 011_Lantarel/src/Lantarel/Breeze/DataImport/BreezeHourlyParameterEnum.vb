@@ -27,9 +27,9 @@ Namespace Lantarel.Breeze.DataImport
     End Enum
 
     ''' <summary>
-    ''' Hourly parameters. The name is the item name's PARAM_SUBPARAM text (AssembleShortItemName,
-    ''' ParseItemName), so every name has its own value: no aliases. Names from 5001 on belong to no
-    ''' group of BreezeHourlyParameterGroupEnum.
+    ''' Hourly parameters. The first name of a value is the item name's PARAM_SUBPARAM text
+    ''' (AssembleShortItemName, ParseItemName); the caller spellings at the end name the member of
+    ''' the same meaning. Names from 5001 on belong to no group of BreezeHourlyParameterGroupEnum.
     ''' </summary>
     Public Enum BreezeHourlyParameterEnum
         Unknown = 0
@@ -245,41 +245,47 @@ Namespace Lantarel.Breeze.DataImport
         ' OPACITY_PCT_
         OPACITY_PCT_ = 1701
 
-        ' Caller spellings outside the groups
-        AVGSPEED = 5005
-        CO2B = 5023
-        CO2CNC = 5026
-        CO2M = 5033
+        ' Caller spellings outside the groups: things this version does not import
         Co2Mass_ton_QA_VMC24005 = 5034
         cUnitHgRemovalBypass = 5047
-        GasFF_UncertifiedGCVQualifiedGas_SCFH = 5076
         GasFF_UncertifiedGCVQualifiedGas_SCFH_tentative = 5077
-        GasFFOpTime_UncertifiedGCVQualifiedGas_Hr = 5080
-        GasFlowSurrogate = 5083
-        GrossUnitLoad = 5103
-        H2OPCT = 5104
         HEAD_FLOW_PRESSURE_ = 5105
         HeatInput_BypassStackStatus = 5106
-        HourlyGrossLoad = 5109
-        Load = 5113
         Mon_Time = 5117
-        NOXB = 5124
-        NOXCNC = 5126
-        NOXM = 5132
         NoxMass_lb_QA_VMC20006 = 5133
-        O2B = 5141
-        O2CNC = 5143
-        O2M = 5154
         O2Mass_lb_QA_VMC26004 = 5155
         O2MassWet_lb_QA_VMC27004 = 5156
-        O2WCNC = 5157
         PercentLoad_BypassStackStatus = 5188
-        PMCNC = 5189
-        SO2CNC = 5204
-        ThermalOutput = 5216
         UseMonSysSameAsOpTime = 5227
         VolumetricFlow_HeatInputBasedSpan = 5229
         VolumetricFlow_LoadBasedSpan = 5230
+
+        ' Caller spellings of the members above: the unit's load, ...
+        GrossUnitLoad = Unit_Load
+        HourlyGrossLoad = Unit_Load
+        Load = Unit_Load
+        ThermalOutput = Unit_Load
+        ' ... a monitor's hourly component ID (014's calibration checks), ...
+        AVGSPEED = Flow_CID
+        CO2CNC = CO2_CID
+        H2OPCT = Moisture_CID
+        NOXCNC = NOxppm_CID
+        O2CNC = O2Dry_CID
+        O2WCNC = O2Wet_CID
+        PMCNC = PMmgscm_CID
+        SO2CNC = SO2ppm_CID
+        ' ... a main (M) or bypass (B) stack monitor's value and code, ...
+        CO2B = CO2_PB_VMC
+        CO2M = CO2_VMC
+        NOXB = NOxppm_PB_VMC
+        NOXM = NOxppm_VMC
+        O2B = O2Dry_PB_VMC
+        O2M = O2Dry_VMC
+        ' ... and the gas flow measured with an uncertified GCV, which stands in for the certified
+        ' flow (the loader takes one of FLOWVMC and UNCERTIFIEDFLOWVMC), and the gas's time.
+        GasFF_UncertifiedGCVQualifiedGas_SCFH = Gas_UncertifiedFlowVMC
+        GasFlowSurrogate = Gas_UncertifiedFlowVMC
+        GasFFOpTime_UncertifiedGCVQualifiedGas_Hr = Gas_Time
     End Enum
 
 End Namespace
