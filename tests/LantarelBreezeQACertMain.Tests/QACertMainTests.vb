@@ -4,6 +4,8 @@ Imports Lantarel.Breeze.QACertMain
 Imports Lantarel.Breeze.XmlQACert
 Imports IndicatorType = Lantarel.Breeze.XmlQACert.IndicatorType
 Imports MonitoringPlan = Lantarel.Breeze.XmlMonPlan.MonitoringPlan
+Imports ReportedHourlyData = Lantarel.Breeze.EmissionsMain.ReportedHourlyData
+Imports ReportedHourlyDataParameterEnum = Lantarel.Breeze.EmissionsMain.ReportedHourlyDataParameterEnum
 
 Public Class QACertMainTests
     Implements IDisposable
@@ -175,5 +177,32 @@ Public Class QACertMainTests
         Assert.Equal({34, 33, 33}, {counts(MonitoringPlanEvaluations.LoadLevelCountSummary.LoadLevelEnum.Low),
                                     counts(MonitoringPlanEvaluations.LoadLevelCountSummary.LoadLevelEnum.Mid),
                                     counts(MonitoringPlanEvaluations.LoadLevelCountSummary.LoadLevelEnum.High)})
+    End Sub
+    <Fact>
+    Public Sub AFuelFlowToLoadCheckIsEvaluatedOnThePlansGasSystem()
+        ' The quarter's first 200 hours on pipeline gas through system 300 (GAS): 1500 hscf/h at
+        ' 150 MW, the baseline's ratio of 10.
+        Dim hours As Integer = CInt((QAPlantFixture.Quarter.AddMonths(3) - QAPlantFixture.Quarter).TotalHours)
+        Dim report As New DPADictionary
+        For Each p In {(ReportedHourlyDataParameterEnum.Unit_Load, CStr(Nothing), 150D), (ReportedHourlyDataParameterEnum.Gas_Time, "PNG", 1D),
+                       (ReportedHourlyDataParameterEnum.Gas_FlowRate, "PNG", 1500D), (ReportedHourlyDataParameterEnum.Gas_FlowRateCode, "PNG", 0D),
+                       (ReportedHourlyDataParameterEnum.Gas_HIRate, "PNG", 153D)}
+            Dim key As String = ReportedHourlyData.AssembleKey(1234, "1", p.Item1, p.Item2)
+            Dim dpa As New DPANumeric(Of TermiteDecimal)(key, QAPlantFixture.Quarter, hours, TimeInterval.OneHour, key)
+            dpa.SetAllValues(New TermiteDecimal(0D), True)
+            dpa.SetValues(QAPlantFixture.Quarter, QAPlantFixture.Quarter.AddHours(199), New TermiteDecimal(p.Item3), True)
+            report.Add(key, dpa)
+        Next
+        Dim baseline As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.FF2LBAS, .MonitoringSystemID = "300", .TestNumber = "FFB-300"}
+        baseline.Items.Add(New FuelFlowToLoadBaselineData With {.BaselineFuelFlowToLoadRatio_ = 10D})
+
+        Dim data As DPADictionary = Nothing
+        Dim check As TestSummaryData = DataPrep_FFTL.GetFFTLEvaluation(mPlant.Plan, mPlant.Plan.FindUnitStackPipe_("1"), "300", baseline, report, data)
+
+        Assert.NotNull(check)
+        Assert.Equal(TestSummaryTestResultCodeType.PASSED, check.TestResultCode)
+        Dim result As FuelFlowToLoadTestData = DirectCast(Assert.Single(check.Items), FuelFlowToLoadTestData)
+        Assert.Equal(200D, result.NumberOfHoursUsed_.Value)
+        Assert.Equal(0D, result.AverageDifference_.Value)
     End Sub
 End Class

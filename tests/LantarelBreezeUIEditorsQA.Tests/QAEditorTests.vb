@@ -177,4 +177,56 @@ Public Class QAEditorTests
         Assert.Equal("2020-04-01", loads(1).LoadAnalysisDate)
     End Sub
 
+    <Fact>
+    Public Sub CalcOpLevelUsageCountsTheUnitsLoadsOfTheChosenDates()
+        Dim editor As New EditorRATA
+        Show(editor)
+        Using di As DIWrapper = OpenDI()
+            editor.SetUp(di, mPlan, mPlant.Options())
+            ' A RATA of flow system 400, whose single-load claim covers 1 and 2 January.
+            mDialogs.Answers.Enqueue(Sub(d)
+                                         Dim systems As ComboBox = AllControls(d).OfType(Of ComboBox)().Single()
+                                         systems.SelectedIndex = systems.Items.Count - 1
+                                         Click(d, "OK")
+                                     End Sub)
+            Item(editor, "tsbCreate").PerformClick()
+            Item(editor, "tsbAddTestQual").PerformClick()
+            AllControls(editor).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).Single(Function(i) i.Text = "Qualification").PerformClick()
+            Find(Of TextBox)(editor, "txtBeginHistoryDate").Text = "2020-01-01"
+            Find(Of TextBox)(editor, "txtEndHistoryDate").Text = "2020-01-02"
+            Item(editor, "tsbCalcLoadPercentages").PerformClick()
+            WaitFor(Function() Item(editor, "tsbCalcLoadPercentages").Enabled)
+        End Using
+        Assert.Null(mDialogs.Unexpected)
+
+        ' The unit ran those 48 hours at 100 MW (mid) and 150 MW (high) in turn, between
+        ' boundaries of 20 and 200.
+        Dim qual As TestQualificationData = Assert.Single(Assert.Single(editor.QATests).TestQualificationData)
+        Assert.Equal({50D, 50D, 0D}, {qual.HighLoadPercentage_.Value, qual.MidLoadPercentage_.Value, qual.LowLoadPercentage_.Value})
+    End Sub
+
+    <Fact>
+    Public Sub AFuelFlowToLoadCheckWithoutABaselineIsNotCreated()
+        ' The plant's plan with a pipeline gas system; the official data folder holds no baseline.
+        Dim planFile As String = Path.Combine(mPlant.Root, "plan.xml")
+        File.WriteAllText(planFile, File.ReadAllText(planFile).Replace("</UnitData>",
+            "<MonitoringSystemData><MonitoringSystemID>500</MonitoringSystemID><SystemTypeCode>GAS</SystemTypeCode><SystemDesignationCode>P</SystemDesignationCode><FuelCode>PNG</FuelCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSystemData></UnitData>"))
+        Dim wrapper As New MonPlanWrapper()
+        Assert.True(wrapper.ReadFromFile(planFile))
+        Dim editor As New EditorFFTLCheck
+        Show(editor)
+        editor.Setup(wrapper.RawMP, mPlant.Options(), Nothing)
+        Dim told As String = Nothing
+        mDialogs.Answers.Enqueue(Sub(d)
+                                     told = CStr(d.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(d))
+                                     Click(d, "OK")
+                                 End Sub)
+        Item(editor, "tsbCreate").PerformClick()
+        WaitFor(Function() Item(editor, "tsbCreate").Enabled)
+
+        Assert.Null(mDialogs.Unexpected)
+        Assert.Equal("No baseline data found in official data folder.", told)
+        Assert.Empty(editor.QATests)
+    End Sub
+
 End Class
