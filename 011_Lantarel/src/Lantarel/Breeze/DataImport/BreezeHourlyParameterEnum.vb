@@ -198,17 +198,13 @@ Namespace Lantarel.Breeze.DataImport
         Oil_FcFactor = 1304
         Oil_FdFactor = 1305
         Oil_GCV = 1306
-        Oil_GCV_30006 = 1307
-        Oil_GCVCode_30007 = 1308
         Oil_GCVSource = 1309
-        Oil_MassFlow_30002 = 1310
         Oil_MassFlowVMC = 1311
         Oil_MDPStart = 1312
         Oil_MID = 1313
         Oil_Sulfur = 1314
         Oil_SulfurSource = 1315
         Oil_Time = 1316
-        Oil_Time_30001 = 1317
         Oil_VolFlowUOM = 1318
         Oil_VolFlowVMC = 1319
 
@@ -286,6 +282,11 @@ Namespace Lantarel.Breeze.DataImport
         GasFF_UncertifiedGCVQualifiedGas_SCFH = Gas_UncertifiedFlowVMC
         GasFlowSurrogate = Gas_UncertifiedFlowVMC
         GasFFOpTime_UncertifiedGCVQualifiedGas_Hr = Gas_Time
+        ' An oil's time, mass flow, GCV and GCV code under their parameter codes (008's Appendix D).
+        Oil_Time_30001 = Oil_Time
+        Oil_MassFlow_30002 = Oil_MassFlowVMC
+        Oil_GCV_30006 = Oil_GCV
+        Oil_GCVCode_30007 = Oil_GCVSource
     End Enum
 
 End Namespace
