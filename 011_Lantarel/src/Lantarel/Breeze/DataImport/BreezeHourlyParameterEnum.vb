@@ -36,7 +36,6 @@ Namespace Lantarel.Breeze.DataImport
 
         ' NOxppm
         NOxppm_Bias = 101
-        NOxppm_BiasFactor = 102
         NOxppm_CID = 103
         NOxppm_MID = 104
         NOxppm_PB_VMC = 105
@@ -52,16 +51,13 @@ Namespace Lantarel.Breeze.DataImport
         NOxppm_QAOpHrsSinceOnlineCalLowRange = 115
         NOxppm_Sys2_CID = 116
         NOxppm_VMC = 117
-        NOxppm_VMC_OtherStack = 118
 
         ' NOxRate
         NOxRate = 201
         NOxRate_AEParamStatus = 202
         NOxRate_Bias = 203
-        NOxRate_Bias_PB = 204
         NOxRate_MDPStart = 205
         NOxRate_MID = 206
-        NOxRate_MID_PB = 207
         NOxRate_PB_Bias = 208
         NOxRate_PB_MID = 209
 
@@ -215,7 +211,6 @@ Namespace Lantarel.Breeze.DataImport
         Unit_FlowBypass = 1404
         Unit_Fuel = 1405
         Unit_FwFactor = 1406
-        Unit_HeatInputRate_MID = 1407
         Unit_HIRate = 1408
         Unit_HIRateFormulaID = 1409
         Unit_HIRateMID = 1410
@@ -224,7 +219,6 @@ Namespace Lantarel.Breeze.DataImport
         Unit_MATSSUSDFlag = 1413
         Unit_NOxBypass = 1414
         Unit_NOxControlStatus = 1415
-        Unit_OpBin = 1417
         Unit_SO2Bypass = 1419
         Unit_SO2ControlStatus = 1420
         Unit_Time = 1421
@@ -287,6 +281,14 @@ Namespace Lantarel.Breeze.DataImport
         Oil_MassFlow_30002 = Oil_MassFlowVMC
         Oil_GCV_30006 = Oil_GCV
         Oil_GCVCode_30007 = Oil_GCVSource
+        ' 008's other spellings of a group's items: NOx bias, the bypass (PB) stack's NOx VMC, NOx
+        ' rate MID and bias, the unit's heat input rate MID and its op bins.
+        NOxppm_BiasFactor = NOxppm_Bias
+        NOxppm_VMC_OtherStack = NOxppm_PB_VMC
+        NOxRate_Bias_PB = NOxRate_PB_Bias
+        NOxRate_MID_PB = NOxRate_PB_MID
+        Unit_HeatInputRate_MID = Unit_HIRateMID
+        Unit_OpBin = Unit_Bin
     End Enum
 
 End Namespace
