@@ -1006,13 +1006,13 @@ Namespace Lantarel.Breeze.QACertMain
                         Select Case uomUSPLoad
                             Case MaximumLoadUnitsOfMeasureCodeType.MaximumAmpacityMeasure_amps
                                 Select Case msFuelSystem.SystemTypeCode
-                                    Case SystemTypeCodeType.FuelFlowMeter, SystemTypeCodeType.GAS
+                                    Case SystemTypeCodeType.GAS
                                         tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.lbPerHr_Btu
-                                    Case SystemTypeCodeType.FuelFlowMeterBoilerOpState, SystemTypeCodeType.OILM
+                                    Case SystemTypeCodeType.OILM
                                         tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.lbPerHr_klb
-                                    Case SystemTypeCodeType.FuelFlowMeterTurbineOpState, SystemTypeCodeType.OILV
-                                        ' Acid Rain turbine systems use the same klb units as
-                                        ' boiler systems.
+                                    Case SystemTypeCodeType.OILV
+                                        ' Under Acid Rain a volumetric oil system takes the mass
+                                        ' oil system's units.
                                         If mpMonPlan.ReportsAcidRainProgram_ Then
                                             tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.lbPerHr_klb
                                         Else
@@ -1025,11 +1025,11 @@ Namespace Lantarel.Breeze.QACertMain
                                 End Select
                             Case MaximumLoadUnitsOfMeasureCodeType.LoadinMeasureofElectricalOutput_MW
                                 Select Case msFuelSystem.SystemTypeCode
-                                    Case SystemTypeCodeType.FuelFlowMeter, SystemTypeCodeType.GAS
+                                    Case SystemTypeCodeType.GAS
                                         tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.MMBtuPerHr_Btu
-                                    Case SystemTypeCodeType.FuelFlowMeterBoilerOpState, SystemTypeCodeType.OILM
+                                    Case SystemTypeCodeType.OILM
                                         tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.MMBtuPerHr_Klb
-                                    Case SystemTypeCodeType.FuelFlowMeterTurbineOpState, SystemTypeCodeType.OILV
+                                    Case SystemTypeCodeType.OILV
                                         If mpMonPlan.ReportsAcidRainProgram_ Then
                                             tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.MMBtuPerHr_Klb
                                         Else
@@ -1042,11 +1042,11 @@ Namespace Lantarel.Breeze.QACertMain
                                 End Select
                             Case MaximumLoadUnitsOfMeasureCodeType.SteamLoad_KRB
                                 Select Case msFuelSystem.SystemTypeCode
-                                    Case SystemTypeCodeType.FuelFlowMeter, SystemTypeCodeType.GAS
+                                    Case SystemTypeCodeType.GAS
                                         tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.klbPerHr_Btu
-                                    Case SystemTypeCodeType.FuelFlowMeterBoilerOpState, SystemTypeCodeType.OILM
+                                    Case SystemTypeCodeType.OILM
                                         tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.klbPerHr_Klb
-                                    Case SystemTypeCodeType.FuelFlowMeterTurbineOpState, SystemTypeCodeType.OILV
+                                    Case SystemTypeCodeType.OILV
                                         If mpMonPlan.ReportsAcidRainProgram_ Then
                                             tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.klbPerHr_Klb
                                         Else
@@ -1821,7 +1821,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 End If
                             ElseIf msData.IsOilFlowSystem_ AndAlso msData.IsSystemActive(datQtrStart, datQtrEnd) Then
                                 'Add the fuel flow and then also the total heat input
-                                If msData.SystemTypeCode = SystemTypeCodeType.FuelFlowMeterBoilerOpState Then
+                                If msData.SystemTypeCode = SystemTypeCodeType.OILM Then
                                     'For oil systems, always sum the cofire and oil system for the output
                                     strCurKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, uspTarget.ID_, ReportedHourlyDataParameterEnum.Oil_MassFlowRate, msData.FuelCode_)
                                     dpaCurDPA = TryCast(reportData.ItemOrNothing(strCurKey), IDPANumeric)
@@ -2179,7 +2179,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 diUnit.Add(msData, uspTarget)
 
                                 If blnIsFuel Then
-                                    If msData.SystemTypeCode = SystemTypeCodeType.FuelFlowMeterBoilerOpState Then
+                                    If msData.SystemTypeCode = SystemTypeCodeType.OILM Then
                                         'For oil systems, always sum the cofire and oil system for the output
                                         strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_MassFlowRate, Nothing)
                                         dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0283 Fuel Flow Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
@@ -2505,7 +2505,7 @@ Namespace Lantarel.Breeze.QACertMain
                         Case LoadableType.FuelRate
                             If msSystem.IsGasFlowSystem_() Then
                                 dataParam = HistoryLoadableHourlyParameter.Gas_FlowRate
-                            ElseIf msSystem.SystemTypeCode = SystemTypeCodeType.FuelFlowMeterBoilerOpState Then
+                            ElseIf msSystem.SystemTypeCode = SystemTypeCodeType.OILM Then
                                 dataParam = HistoryLoadableHourlyParameter.Oil_MassFlowRate
                             ElseIf mp.ReportsAcidRainProgram_ Then
                                 dataParam = HistoryLoadableHourlyParameter.Oil_MassFlowRate
@@ -2515,7 +2515,7 @@ Namespace Lantarel.Breeze.QACertMain
                         Case LoadableType.RateCode
                             If msSystem.IsGasFlowSystem_() Then
                                 dataParam = HistoryLoadableHourlyParameter.Gas_FlowRateCode
-                            ElseIf msSystem.SystemTypeCode = SystemTypeCodeType.FuelFlowMeterBoilerOpState Then
+                            ElseIf msSystem.SystemTypeCode = SystemTypeCodeType.OILM Then
                                 dataParam = HistoryLoadableHourlyParameter.Oil_MassFlowRateCode
                             Else
                                 dataParam = HistoryLoadableHourlyParameter.Oil_MassFlowRateCode
