@@ -27,16 +27,15 @@ Namespace Lantarel.Breeze.DataImport
     End Enum
 
     ''' <summary>
-    ''' Hourly parameters. The name is the item name's PARAM_SUBPARAM text (AssembleShortItemName,
-    ''' ParseItemName), so every name has its own value: no aliases. Names from 5001 on belong to no
-    ''' group of BreezeHourlyParameterGroupEnum.
+    ''' Hourly parameters. The first name of a value is the item name's PARAM_SUBPARAM text
+    ''' (AssembleShortItemName, ParseItemName); the caller spellings at the end name the member of
+    ''' the same meaning. Names from 5001 on belong to no group of BreezeHourlyParameterGroupEnum.
     ''' </summary>
     Public Enum BreezeHourlyParameterEnum
         Unknown = 0
 
         ' NOxppm
         NOxppm_Bias = 101
-        NOxppm_BiasFactor = 102
         NOxppm_CID = 103
         NOxppm_MID = 104
         NOxppm_PB_VMC = 105
@@ -52,16 +51,13 @@ Namespace Lantarel.Breeze.DataImport
         NOxppm_QAOpHrsSinceOnlineCalLowRange = 115
         NOxppm_Sys2_CID = 116
         NOxppm_VMC = 117
-        NOxppm_VMC_OtherStack = 118
 
         ' NOxRate
         NOxRate = 201
         NOxRate_AEParamStatus = 202
         NOxRate_Bias = 203
-        NOxRate_Bias_PB = 204
         NOxRate_MDPStart = 205
         NOxRate_MID = 206
-        NOxRate_MID_PB = 207
         NOxRate_PB_Bias = 208
         NOxRate_PB_MID = 209
 
@@ -198,17 +194,13 @@ Namespace Lantarel.Breeze.DataImport
         Oil_FcFactor = 1304
         Oil_FdFactor = 1305
         Oil_GCV = 1306
-        Oil_GCV_30006 = 1307
-        Oil_GCVCode_30007 = 1308
         Oil_GCVSource = 1309
-        Oil_MassFlow_30002 = 1310
         Oil_MassFlowVMC = 1311
         Oil_MDPStart = 1312
         Oil_MID = 1313
         Oil_Sulfur = 1314
         Oil_SulfurSource = 1315
         Oil_Time = 1316
-        Oil_Time_30001 = 1317
         Oil_VolFlowUOM = 1318
         Oil_VolFlowVMC = 1319
 
@@ -219,7 +211,6 @@ Namespace Lantarel.Breeze.DataImport
         Unit_FlowBypass = 1404
         Unit_Fuel = 1405
         Unit_FwFactor = 1406
-        Unit_HeatInputRate_MID = 1407
         Unit_HIRate = 1408
         Unit_HIRateFormulaID = 1409
         Unit_HIRateMID = 1410
@@ -228,7 +219,6 @@ Namespace Lantarel.Breeze.DataImport
         Unit_MATSSUSDFlag = 1413
         Unit_NOxBypass = 1414
         Unit_NOxControlStatus = 1415
-        Unit_OpBin = 1417
         Unit_SO2Bypass = 1419
         Unit_SO2ControlStatus = 1420
         Unit_Time = 1421
@@ -245,41 +235,60 @@ Namespace Lantarel.Breeze.DataImport
         ' OPACITY_PCT_
         OPACITY_PCT_ = 1701
 
-        ' Caller spellings outside the groups
-        AVGSPEED = 5005
-        CO2B = 5023
-        CO2CNC = 5026
-        CO2M = 5033
+        ' Caller spellings outside the groups: things this version does not import
         Co2Mass_ton_QA_VMC24005 = 5034
         cUnitHgRemovalBypass = 5047
-        GasFF_UncertifiedGCVQualifiedGas_SCFH = 5076
         GasFF_UncertifiedGCVQualifiedGas_SCFH_tentative = 5077
-        GasFFOpTime_UncertifiedGCVQualifiedGas_Hr = 5080
-        GasFlowSurrogate = 5083
-        GrossUnitLoad = 5103
-        H2OPCT = 5104
         HEAD_FLOW_PRESSURE_ = 5105
         HeatInput_BypassStackStatus = 5106
-        HourlyGrossLoad = 5109
-        Load = 5113
         Mon_Time = 5117
-        NOXB = 5124
-        NOXCNC = 5126
-        NOXM = 5132
         NoxMass_lb_QA_VMC20006 = 5133
-        O2B = 5141
-        O2CNC = 5143
-        O2M = 5154
         O2Mass_lb_QA_VMC26004 = 5155
         O2MassWet_lb_QA_VMC27004 = 5156
-        O2WCNC = 5157
         PercentLoad_BypassStackStatus = 5188
-        PMCNC = 5189
-        SO2CNC = 5204
-        ThermalOutput = 5216
         UseMonSysSameAsOpTime = 5227
         VolumetricFlow_HeatInputBasedSpan = 5229
         VolumetricFlow_LoadBasedSpan = 5230
+
+        ' Caller spellings of the members above: the unit's load, ...
+        GrossUnitLoad = Unit_Load
+        HourlyGrossLoad = Unit_Load
+        Load = Unit_Load
+        ThermalOutput = Unit_Load
+        ' ... a monitor's hourly component ID (014's calibration checks), ...
+        AVGSPEED = Flow_CID
+        CO2CNC = CO2_CID
+        H2OPCT = Moisture_CID
+        NOXCNC = NOxppm_CID
+        O2CNC = O2Dry_CID
+        O2WCNC = O2Wet_CID
+        PMCNC = PMmgscm_CID
+        SO2CNC = SO2ppm_CID
+        ' ... a main (M) or bypass (B) stack monitor's value and code, ...
+        CO2B = CO2_PB_VMC
+        CO2M = CO2_VMC
+        NOXB = NOxppm_PB_VMC
+        NOXM = NOxppm_VMC
+        O2B = O2Dry_PB_VMC
+        O2M = O2Dry_VMC
+        ' ... and the gas flow measured with an uncertified GCV, which stands in for the certified
+        ' flow (the loader takes one of FLOWVMC and UNCERTIFIEDFLOWVMC), and the gas's time.
+        GasFF_UncertifiedGCVQualifiedGas_SCFH = Gas_UncertifiedFlowVMC
+        GasFlowSurrogate = Gas_UncertifiedFlowVMC
+        GasFFOpTime_UncertifiedGCVQualifiedGas_Hr = Gas_Time
+        ' An oil's time, mass flow, GCV and GCV code under their parameter codes (008's Appendix D).
+        Oil_Time_30001 = Oil_Time
+        Oil_MassFlow_30002 = Oil_MassFlowVMC
+        Oil_GCV_30006 = Oil_GCV
+        Oil_GCVCode_30007 = Oil_GCVSource
+        ' 008's other spellings of a group's items: NOx bias, the bypass (PB) stack's NOx VMC, NOx
+        ' rate MID and bias, the unit's heat input rate MID and its op bins.
+        NOxppm_BiasFactor = NOxppm_Bias
+        NOxppm_VMC_OtherStack = NOxppm_PB_VMC
+        NOxRate_Bias_PB = NOxRate_PB_Bias
+        NOxRate_MID_PB = NOxRate_PB_MID
+        Unit_HeatInputRate_MID = Unit_HIRateMID
+        Unit_OpBin = Unit_Bin
     End Enum
 
 End Namespace
