@@ -1188,18 +1188,23 @@ Public Class CedarDBConfig
             'Got data?
             If (gotData = True) Then
 
-                'Read the data
-                If (rsData.Read()) Then
+                'Read the data: the procedure returns every record of the class, so the one whose
+                'record ID node holds strRecordID is looked for
+                Do While rsData.Read()
+                    Dim idNode As XElement = XElement.Parse("<r>" & rsData.GetStringSafe(0) & "</r>").Element(strXValueRecordIdNodeName)
+                    If idNode IsNot Nothing AndAlso String.Equals(idNode.Value, strRecordID, StringComparison.OrdinalIgnoreCase) Then
 
-                    'OK take the GUID
-                    recordGUID = rsData.GetGuidSafe(1)
+                        'OK take the GUID
+                        recordGUID = rsData.GetGuidSafe(1)
+                        Exit Do
 
-                End If
+                    End If
+                Loop
 
                 'Close reader
                 rsData.Close()
                 ' The reader is closed here because the caller runs its update command on the
-                ' same open connection. Only the GUID in column 1 of the first row is used.
+                ' same open connection. Only the GUID in column 1 of the matching row is used.
                 rsData = Nothing
 
             End If
