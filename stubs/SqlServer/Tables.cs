@@ -105,10 +105,14 @@ namespace SqlServerStandIn
             return rows;
         }
 
+        /// <summary>Writes the table into a new file put in the old one's place, so that a reader sees the
+        /// old rows or the new ones, never a file half written.</summary>
         public static void Write(string folder, string table, IEnumerable<Row> rows)
         {
-            File.WriteAllLines(Path.Combine(folder, table + ".txt"),
-                rows.Select(row => string.Join("\t", row.Fields.Select(f => f.Key + "=" + Escape(f.Value)))));
+            string file = Path.Combine(folder, table + ".txt"), written = file + ".new";
+            File.WriteAllLines(written, rows.Select(row => string.Join("\t", row.Fields.Select(f => f.Key + "=" + Escape(f.Value)))));
+            if (File.Exists(file)) File.Replace(written, file, null);
+            else File.Move(written, file);
         }
 
         static string Escape(string text)

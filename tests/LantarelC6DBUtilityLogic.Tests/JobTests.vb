@@ -152,4 +152,22 @@ Public Class JobTests
         Assert.Empty(Directory.GetFiles(mRoot, "*.bat"))
     End Sub
 
+    <Fact>
+    Public Sub ShortTermExtractWritesOneBcpLinePerTagTheDatabaseCounts()
+        Using sql As New SqlServerStandIn()
+            sql.AddRow("datapointsst", "SiteID=S1", "TagID=23001", "IntervalType=1m", "StartDate=2024-03-01T00:00:00")
+            sql.AddRow("datapointsst", "SiteID=S1", "TagID=23001", "IntervalType=1m", "StartDate=2024-03-01T00:01:00")
+            sql.AddRow("datapointsst", "SiteID=S1", "TagID=23002", "IntervalType=15m", "StartDate=2024-03-01T00:15:00")
+            sql.AddRow("datapointsst", "SiteID=S1", "TagID=23003", "IntervalType=1m", "StartDate=2024-03-02T00:00:00")
+            Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", sql.Folder)
+            Dim ini As New C5IniFileWrapper
+            Assert.True(ini.ReadCedarIni())
+            Dim captured As String = SeedBatch(mRoot & "\S1_ST\S1_ST.bat", mRoot)
+
+            Assert.True(New Extract(mLog, ini, "S1").Run(mRoot, "S1_ST", mStart, mEnd, New Collection From {"DataPointsST"}, delaySeconds:=0))
+            Assert.Equal({"([TagID] = '23001') AND ([IntervalType]='1m')", "([TagID] = '23002') AND ([IntervalType]='15m')"},
+                         CapturedLines(captured).Where(Function(l) l.Contains(" queryout ")).Select(Function(l) l.Substring(l.IndexOf("([TagID]"), l.IndexOf(" AND ([StartDate]") - l.IndexOf("([TagID]"))))
+        End Using
+    End Sub
+
 End Class

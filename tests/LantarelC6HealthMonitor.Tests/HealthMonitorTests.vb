@@ -175,4 +175,28 @@ Public Class HealthMonitorTests
         Assert.Equal(ZZIniFileWrapper.RedundantDasRoleOptions.Standalone, setup(1))
         Assert.Equal(New Object() {False, False, False, "", ""}, New Object() {setup(3), setup(4), setup(5), setup(7), setup(8)})
     End Sub
+
+    ''' <summary>
+    ''' The service's engine as it starts (the INI and the SQL Server stand-in's databases) up to its first
+    ''' health check, 15 s on; a standalone DAS writes its health rows and its sync alarms.
+    ''' </summary>
+    <Fact>
+    Public Sub FirstHealthCheckWritesTheHealthRowsAndAlarmsIntoTheDatabases()
+        Using sql As New SqlServerStandIn()
+            Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", sql.Folder)
+            Try
+                Using monitor As New HMMain("/DAHSID=1")
+                    Assert.True(SpinWait.SpinUntil(Function() sql.Rows("currenthealth").Any(Function(r) r("ItemName") = "DAS.HealthOK"), 40000))
+                End Using
+            Finally
+                Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Nothing)
+            End Try
+
+            Assert.Contains(sql.Rows("currenthealth"), Function(r) r("ItemName") = "DAS.Role" AndAlso r("ItemValue") = "STANDALONE")
+            Assert.Contains(sql.Rows("alarms"), Function(r) r("Category") = "DAS" AndAlso r("AlarmMsg").StartsWith("Redundant database synchronization is disabled."))
+            ' Each alarm delay the Config database lacks gets its own UserConfig item.
+            Assert.Equal({"<ItemName>HM:HealthFault:AlarmInitialDelay:Local</ItemName>", "<ItemName>HM:HealthFault:AlarmInitialDelay:Remote</ItemName>"},
+                         sql.Rows("userconfig").Select(Function(r) r("XValue").Substring(0, r("XValue").IndexOf("</ItemName>") + 11)))
+        End Using
+    End Sub
 End Class

@@ -3,12 +3,14 @@ Imports System.Net
 
 ''' <summary>
 ''' Starts the site with the README's command (046/host/serve.sh: nginx and fastcgi-mono-server4)
-''' on a free port of 127.0.0.1, with a Cedar5.INI written here, and stops it afterwards.
+''' on a free port of 127.0.0.1, with a Cedar5.INI written here whose databases are the SQL Server
+''' stand-in's, and stops both afterwards.
 ''' </summary>
 Public Class SiteFixture
     Implements IDisposable
 
     Public ReadOnly Port As Integer
+    Public ReadOnly Sql As New SqlServerStandIn()
     Private ReadOnly mFolder As String
     Private ReadOnly mServe As String
 
@@ -22,12 +24,13 @@ Public Class SiteFixture
         Directory.CreateDirectory(mFolder)
         ' Dahs2 lacks SQLConfig, so it cannot be used and must not be listed.
         Dim site As String = "DahsComputerName=DAS1" & vbLf & "CedarDir=" & mFolder & vbLf &
-            "SQLAlarms=Server=DAS1;Database=C6Alarms" & vbLf & "SQLData=Server=DAS1;Database=C6Data" & vbLf &
-            "SQLDataShortTerm=Server=DAS1;Database=C6DataST" & vbLf & "SQLRealtime=Server=DAS1;Database=C6Realtime" & vbLf
+            "SQLAlarms=" & Sql.ConnectionString("Alarms") & vbLf & "SQLData=" & Sql.ConnectionString("Data") & vbLf &
+            "SQLDataShortTerm=" & Sql.ConnectionString("DataShortTerm") & vbLf & "SQLRealtime=" & Sql.ConnectionString("Realtime") & vbLf
+        Dim config As String = "SQLConfig=" & Sql.ConnectionString("Config") & vbLf
         File.WriteAllText(Path.Combine(mFolder, "Cedar5.INI"),
-            "[Dahs1]" & vbLf & "SiteID=Plant1" & vbLf & site & "SQLConfig=Server=DAS1;Database=C6Config" & vbLf &
+            "[Dahs1]" & vbLf & "SiteID=Plant1" & vbLf & site & config &
             "[Dahs2]" & vbLf & "SiteID=PLANT2" & vbLf & site &
-            "[Dahs3]" & vbLf & "SiteID=PLANT3" & vbLf & site & "SQLConfig=Server=DAS1;Database=C6Config" & vbLf)
+            "[Dahs3]" & vbLf & "SiteID=PLANT3" & vbLf & site & config)
 
         Dim listener As New Sockets.TcpListener(IPAddress.Loopback, 0)
         listener.Start()
@@ -63,6 +66,7 @@ Public Class SiteFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         RunServe("stop " & Port)
+        Sql.Dispose()
         Try
             Directory.Delete(mFolder, True)
         Catch ex As IOException
@@ -117,5 +121,39 @@ Public Class SiteTests
     Public Sub DataRequestWithoutOperationShowsTheErrorPage()
         Dim html As String = mSite.Fetch("DataRequestHandler.ashx?siteid=PLANT3")
         Assert.Contains("missing operation in query string", html)
+    End Sub
+
+    <Fact>
+    Public Sub GetQATestsAnswersTheQATestsOfTheDataDatabase()
+        mSite.Sql.AddRow("qatests", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=PLANT3", "TagID=101", "Parameter=NOX", "TestType=LINE",
+                         "QAStartDate=2024-03-05T09:00:00", "Result=PASSED", "XValue=<InstSpan>500</InstSpan>")
+        mSite.Sql.AddRow("qatests", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=PLANT3", "TagID=102", "TestType=RATA", "QAStartDate=2024-04-10T08:00:00")
+
+        Dim xml As String = mSite.Fetch("DataRequestHandler.ashx?siteid=PLANT3&op=GetQATests&testtypes=LINE&firstdate=2024-03-01&lastdate=2024-03-31")
+        Assert.StartsWith("<QARecord>", xml)
+        Assert.Contains("<TagID>101</TagID><Parameter>NOX</Parameter><TestType>LINE</TestType>", xml)
+        Assert.Contains("<XValue><InstSpan>500</InstSpan></XValue>", xml)
+        Assert.DoesNotContain("RATA", xml)
+    End Sub
+
+    ''' <summary>
+    ''' The program that runs the reports is not here: the test answers the request's C5RGCOMMAND
+    ''' message in the Realtime database as it would, with the file it made.
+    ''' </summary>
+    <Fact>
+    Public Sub ReportRequestSendsTheFileThatAnswersItsMessage()
+        Dim report As String = Path.Combine(mSite.Sql.Folder, "report.csv")
+        File.WriteAllText(report, "Hour,NOx" & vbLf & "0,12.5" & vbLf)
+        Dim request = Task.Run(Function() mSite.Fetch("Report.axd?siteid=PLANT1&fmt=CSV&rpt=Daily"))
+        Dim message As Dictionary(Of String, String) = Nothing
+        Assert.True(Threading.SpinWait.SpinUntil(Function()
+                                                     message = mSite.Sql.Rows("messages").FirstOrDefault(Function(r) r("MsgClass") = "C5RGCOMMAND")
+                                                     Return message IsNot Nothing
+                                                 End Function, 30000))
+        Assert.Contains("cmdline=""/savetotempfile /siteid=PLANT1 /fmt=CSV /rpt=Daily """, message("MsgXValue"))
+
+        mSite.Sql.SetField("messages", "RecordID", message("RecordID"), "ResponseXValue", "<ActualFilename>" & report & "</ActualFilename>")
+        mSite.Sql.SetField("messages", "RecordID", message("RecordID"), "State", "DONE")
+        Assert.Equal("Hour,NOx" & vbLf & "0,12.5" & vbLf, request.Result)
     End Sub
 End Class

@@ -1,0 +1,36 @@
+Imports System.Threading
+Imports Lantarel.C6.IOS.Engine
+
+''' <summary>
+''' The engine as the service (012) and the tester (036) make it, from Cedar5.INI and its databases,
+''' here the SQL Server stand-in's tables.
+''' </summary>
+Public Class ServiceTests
+
+    <Fact>
+    Public Sub EngineLoadsItsChannelsFromTheDatabaseAndCarriesOutACommandMessage()
+        Using sql As New SqlServerStandIn()
+            sql.AddRow("config", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "ConfigClass=C6IODEVICE",
+                       "XValue=<DeviceID>1</DeviceID><DeviceName>PLC1</DeviceName><DriverName>ASGESRTP</DriverName><PLCType>GEPAC</PLCType><Connection>IP=127.0.0.1;</Connection><WatchdogTimeout>30</WatchdogTimeout>")
+            For Each id As Integer In {10101, 10102, 10103}
+                sql.AddRow("config", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "ConfigClass=C6IOCHANNEL",
+                           String.Format("XValue=<ChannelID>{0}</ChannelID><DeviceID>1</DeviceID><HWAddress>%R0000{1}</HWAddress><HWQty>1</HWQty><HWDataType>INT</HWDataType><DASDataType>INT</DASDataType><RefreshRate>10000</RefreshRate><HWRead>True</HWRead><HWWrite>True</HWWrite>", id, id Mod 10))
+            Next
+            Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", sql.Folder)
+            Try
+                Using engine As New IOSMain("/DAHSID=1")
+                    Assert.Equal({10101, 10102, 10103}, engine.ChannelsManager.Channels.Keys.OrderBy(Function(k) k))
+                    Dim message As String = Guid.NewGuid().ToString()
+                    sql.AddRow("messages", "RecordID=" & message, "SiteID=S1", "MsgClass=C6IOCOMMAND",
+                               "MsgXValue=<Command action=""SetDeviceSimulationMode"" id=""1"" value=""1""/><Command action=""WriteToChannel"" id=""C10101"" value=""42""/>")
+
+                    Assert.True(SpinWait.SpinUntil(Function() sql.Rows("currentio").Any(Function(r) r("IOID") = "C10101" AndAlso r.ContainsKey("NValue") AndAlso r("NValue") = "42"), 30000))
+                    Assert.Equal("DONE", sql.Rows("messages").Single()("State"))
+                End Using
+            Finally
+                Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Nothing)
+            End Try
+        End Using
+    End Sub
+
+End Class
