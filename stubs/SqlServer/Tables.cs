@@ -2,7 +2,7 @@
 // <table>.txt, in the host stand-in's style: one row a line, tab-separated Name=Value fields
 // (\t \n \r \\ escaped), a field left out when NULL. Dates are written yyyy-MM-ddTHH:mm:ss and read
 // in any invariant form; booleans True/False (1/0 read too). The files are read at each call and
-// written back at once, so rows may be added or changed by hand while the stand-in runs.
+// replaced whole when a call changes them, so rows may be added or changed by hand while it runs.
 
 using System;
 using System.Collections.Generic;

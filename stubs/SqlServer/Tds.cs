@@ -271,13 +271,10 @@ namespace SqlServerStandIn
             {
                 switch (type)
                 {
-                    case 0x26: case 0x68: case 0x6F: case 0x24: case 0x6D: case 0x6E: U8(); break;  // INTN BITN DATETIMN GUID FLTN MONEYN: length
-                    case 0x28: break;                                                               // DATEN
-                    case 0x29: case 0x2A: case 0x2B: U8(); break;                                   // TIMEN DATETIME2N DATETIMEOFFSETN: scale
-                    case 0x6A: case 0x6C: Pos += 3; break;                                          // DECIMALN NUMERICN: length, precision, scale
-                    case 0xA7: case 0xAF: case 0xE7: case 0xEF: Pos += 7; break;                    // (N)VARCHAR (N)CHAR: max length, collation
-                    case 0xA5: case 0xAD: Pos += 2; break;                                          // VARBINARY BINARY: max length
-                    case 0xF1:                                                                      // XML: schema present, then its three names
+                    case 0x26: case 0x68: case 0x6F: case 0x24: U8(); break;       // INTN BITN DATETIMN GUID: length
+                    case 0x28: break;                                              // DATEN
+                    case 0xA7: case 0xE7: Pos += 7; break;                         // VARCHAR NVARCHAR: max length, collation
+                    case 0xF1:                                                     // XML: schema present, then its three names
                         if (U8() != 0) { Pos += U8() * 2; Pos += U8() * 2; Pos += U16() * 2; }
                         break;
                     default: throw new SqlError(8016, string.Format("The stand-in does not read parameters of TDS type 0x{0:X2}.", type));
@@ -287,40 +284,28 @@ namespace SqlServerStandIn
             public object Value(byte[] typeInfo)
             {
                 byte type = typeInfo[0];
-                bool isMax = typeInfo.Length >= 3 && BitConverter.ToUInt16(typeInfo, 1) == 0xFFFF;
-                switch (type)
+                if (type == 0xA7 || type == 0xE7 || type == 0xF1)
                 {
-                    case 0xA7: case 0xAF: case 0xE7: case 0xEF: case 0xA5: case 0xAD: case 0xF1:
-                        byte[] bytes = isMax || type == 0xF1 ? Plp() : Short();
-                        if (bytes == null) return null;
-                        if (type == 0xA5 || type == 0xAD) return bytes;
-                        string text = (type == 0xA7 || type == 0xAF ? Ansi : Encoding.Unicode).GetString(bytes);
-                        return text.Length > 0 && text[0] == '\uFEFF' ? text.Substring(1) : text;
-                    case 0x28:
-                        if (U8() == 0) return null;
-                        byte[] d = Take(3);
-                        return new DateTime(1, 1, 1).AddDays(d[0] | d[1] << 8 | d[2] << 16);
+                    bool isMax = type == 0xF1 || BitConverter.ToUInt16(typeInfo, 1) == 0xFFFF;
+                    byte[] bytes = isMax ? Plp() : Short();
+                    if (bytes == null) return null;
+                    string text = (type == 0xA7 ? Ansi : Encoding.Unicode).GetString(bytes);
+                    return text.Length > 0 && text[0] == '\uFEFF' ? text.Substring(1) : text;
                 }
                 int length = U8();
                 if (length == 0) return null;
                 switch (type)
                 {
-                    case 0x26:
-                        return length == 1 ? U8() : length == 2 ? (int)(short)U16() : length == 4 ? (int)U32() : (object)(long)U64();
+                    case 0x26: return (int)U32();
                     case 0x68: return U8() != 0;
                     case 0x24: return new Guid(Take(16));
-                    case 0x6D: return length == 4 ? (double)BitConverter.ToSingle(Take(4), 0) : BitConverter.ToDouble(Take(8), 0);
-                    case 0x6F:
-                        if (length == 4) return new DateTime(1900, 1, 1).AddDays(U16()).AddMinutes(U16());
+                    case 0x28:
+                        byte[] d = Take(3);
+                        return new DateTime(1, 1, 1).AddDays(d[0] | d[1] << 8 | d[2] << 16);
+                    default:                                                       // DATETIMN: days since 1900, 1/300 s
                         int days = (int)U32();
                         return new DateTime(1900, 1, 1).AddDays(days).AddMilliseconds(Math.Round(U32() * 10 / 3.0));
-                    case 0x6A: case 0x6C:
-                        bool positive = U8() == 1;
-                        var magnitude = new BigInteger(Concat(Take(length - 1), new byte[] { 0 }));
-                        decimal value = (decimal)magnitude / (decimal)BigInteger.Pow(10, typeInfo[3]);
-                        return positive ? value : -value;
                 }
-                throw new SqlError(8016, string.Format("The stand-in does not read values of TDS type 0x{0:X2}.", type));
             }
 
             byte[] Short()
@@ -336,14 +321,6 @@ namespace SqlServerStandIn
                 uint chunk;
                 while ((chunk = U32()) != 0) result.Write(Take((int)chunk), 0, (int)chunk);
                 return result.ToArray();
-            }
-
-            static byte[] Concat(byte[] a, byte[] b)
-            {
-                var result = new byte[a.Length + b.Length];
-                a.CopyTo(result, 0);
-                b.CopyTo(result, a.Length);
-                return result;
             }
         }
 
@@ -479,16 +456,10 @@ namespace SqlServerStandIn
                 U32(0);
                 U16(0x0001);
                 Bytes(p.TypeInfo);
-                byte type = p.TypeInfo[0];
-                if (value == null) { U8(0); return; }
-                switch (type)
-                {
-                    case 0x26: U8(4); U32((uint)Convert.ToInt32(value)); break;
-                    case 0x68: U8(1); U8((byte)(Convert.ToBoolean(value) ? 1 : 0)); break;
-                    case 0x24: U8(16); Bytes(((Guid)value).ToByteArray()); break;
-                    case 0x6F: U8(8); DateTime8((DateTime)value); break;
-                    default: throw new SqlError(8016, string.Format("The stand-in does not return output parameters of TDS type 0x{0:X2}.", type));
-                }
+                if (p.TypeInfo[0] != 0x6F)
+                    throw new SqlError(8016, string.Format("The stand-in returns output parameters of TDS type DATETIMN only, not 0x{0:X2}.", p.TypeInfo[0]));
+                if (value == null) U8(0);
+                else { U8(8); DateTime8((DateTime)value); }
             }
         }
     }
