@@ -735,19 +735,19 @@ Namespace Lantarel.Breeze.QACertMain
                 ' end time is looked up at DateTime.MinValue.
                 If ms IsNot Nothing Then mlData = ms.FindMonitorLoad_(tsdReference.EndDateTime_.GetValueOrDefault)
                 Dim knLoad As Nullable(Of Decimal) = flrd.AverageGrossUnitLoad_
-                Dim enulmUnits As MaximumLoadUnitsOfMeasureCodeType = MaximumLoadUnitsOfMeasureCodeType.Blank
+                Dim enulmUnits As MaximumLoadUnitsOfMeasureCodeType = MaximumLoadUnitsOfMeasureCodeType.novalue
                 If mlData IsNot Nothing Then enulmUnits = mlData.MaximumLoadUnitsOfMeasureCode
                 Dim bUsingAdjusted As Boolean = False
                 If flcd.BiasAdjustedIndicator = XmlQACert.IndicatorType.Indicator_1 Then bUsingAdjusted = True
                 Dim knLimit As Nullable(Of Decimal) = Nothing
-                ' The small-load limits apply below 60 in kg_per_hr units or below 500 in Mlb_hr
-                ' units. Any other unit code, including Blank when no monitoring load is found,
-                ' gets the large limits. With no reference load there is no limit at all.
+                ' The small-load limits apply below 60 MW or below 500 klb/hr. Any other unit
+                ' code, including novalue when no monitoring load is found, gets the large
+                ' limits. With no reference load there is no limit at all.
                 If knLoad.HasValue Then
-                    If ((enulmUnits = MaximumLoadUnitsOfMeasureCodeType.kg_per_hr) AndAlso (knLoad.GetValueOrDefault < 60)) OrElse _
-                       ((enulmUnits = MaximumLoadUnitsOfMeasureCodeType.Mlb_hr) AndAlso (knLoad.GetValueOrDefault < 500)) Then
+                    If ((enulmUnits = MaximumLoadUnitsOfMeasureCodeType.MW) AndAlso (knLoad.GetValueOrDefault < 60)) OrElse _
+                       ((enulmUnits = MaximumLoadUnitsOfMeasureCodeType.KLBHR) AndAlso (knLoad.GetValueOrDefault < 500)) Then
                         ' Limits: small load 20 unadjusted and 15 bias-adjusted; otherwise 15
-                        ' unadjusted and 10 bias-adjusted. For example, load 450 in Mlb_hr with
+                        ' unadjusted and 10 bias-adjusted. For example, load 450 in klb/hr with
                         ' bias adjustment allows up to 15.
                         If Not bUsingAdjusted Then
                             knLimit = MCONST_UNADJUSTEDLIMIT_SMALL

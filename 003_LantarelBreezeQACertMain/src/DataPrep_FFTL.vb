@@ -223,7 +223,7 @@ Namespace Lantarel.Breeze.QACertMain
 
             ' The load units come from the monitor load record at the last hour of the data.
             uspLoadData = uspUnitPipe.FindMonitorLoad_(dpadFFTLData.FirstItem.EndDate)
-            If uspLoadData IsNot Nothing AndAlso uspLoadData.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.NoCodeApplies Then
+            If uspLoadData IsNot Nothing AndAlso uspLoadData.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.novalue Then
                 uomUSPLoad = uspLoadData.MaximumLoadUnitsOfMeasureCode
                 dblErrLimit = FuelFlowToLoadLimit(dxFFTLSum.Value.AverageUsedLoad, uomUSPLoad)
             End If
@@ -979,14 +979,14 @@ Namespace Lantarel.Breeze.QACertMain
             'If we have 168 hours set the data, otherwise leave the baseline values empty
             '-----------------------------------------------------------------------------------------
             If dxFFTLSum.Value.HoursUsed >= 168 Then
-                Dim uomUSPLoad As MaximumLoadUnitsOfMeasureCodeType = MaximumLoadUnitsOfMeasureCodeType.NoCodeApplies
+                Dim uomUSPLoad As MaximumLoadUnitsOfMeasureCodeType = MaximumLoadUnitsOfMeasureCodeType.novalue
                 Dim uspLoadData As MonitoringLoadData = Nothing
 
                 'Get the load units of measure for this unit/pipe
                 uspLoadData = uspUnitPipe.FindMonitorLoad_(dpadFFTLData.FirstItem.EndDate)
                 ' The load units come from the monitor load record at the last hour of the data.
-                ' If none is found, NoCodeApplies stops the baseline below.
-                If uspLoadData IsNot Nothing AndAlso uspLoadData.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.NoCodeApplies Then uomUSPLoad = uspLoadData.MaximumLoadUnitsOfMeasureCode
+                ' If none is found, novalue stops the baseline below.
+                If uspLoadData IsNot Nothing AndAlso uspLoadData.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.novalue Then uomUSPLoad = uspLoadData.MaximumLoadUnitsOfMeasureCode
 
                 tstdataFFTL.AverageLoad_ = dxFFTLSum.Value.AverageLoad
 
@@ -1004,60 +1004,60 @@ Namespace Lantarel.Breeze.QACertMain
                         End If
 
                         Select Case uomUSPLoad
-                            Case MaximumLoadUnitsOfMeasureCodeType.MaximumAmpacityMeasure_amps
+                            Case MaximumLoadUnitsOfMeasureCodeType.MW
                                 Select Case msFuelSystem.SystemTypeCode
                                     Case SystemTypeCodeType.GAS
-                                        tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.lbPerHr_Btu
+                                        tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item1
                                     Case SystemTypeCodeType.OILM
-                                        tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.lbPerHr_klb
+                                        tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item2
                                     Case SystemTypeCodeType.OILV
                                         ' Under Acid Rain a volumetric oil system takes the mass
                                         ' oil system's units.
                                         If mpMonPlan.ReportsAcidRainProgram_ Then
-                                            tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.lbPerHr_klb
+                                            tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item2
                                         Else
-                                            tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.lbPerHr_MWh
+                                            tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item3
                                         End If
                                     Case Else
                                         RaiseMessage(SeverityLevel.Warning, "BQAM-0323", "Invalid system used in determining fuel flow-to-load baseline, system '" _
                                         & msFuelSystem.MonitoringSystemID & "' is a '" & msFuelSystem.SystemTypeCode.ToString & "' system, and not a fuel system.")
                                         Return Nothing
                                 End Select
-                            Case MaximumLoadUnitsOfMeasureCodeType.LoadinMeasureofElectricalOutput_MW
+                            Case MaximumLoadUnitsOfMeasureCodeType.KLBHR
                                 Select Case msFuelSystem.SystemTypeCode
                                     Case SystemTypeCodeType.GAS
-                                        tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.MMBtuPerHr_Btu
+                                        tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item4
                                     Case SystemTypeCodeType.OILM
-                                        tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.MMBtuPerHr_Klb
+                                        tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item5
                                     Case SystemTypeCodeType.OILV
                                         If mpMonPlan.ReportsAcidRainProgram_ Then
-                                            tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.MMBtuPerHr_Klb
+                                            tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item5
                                         Else
-                                            tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.MMBtuPerHr_MWh
+                                            tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item6
                                         End If
                                     Case Else
                                         RaiseMessage(SeverityLevel.Warning, "BQAM-0324", "Invalid system used in determining fuel flow-to-load baseline, system '" _
                                         & msFuelSystem.MonitoringSystemID & "' is a '" & msFuelSystem.SystemTypeCode.ToString & "' system, and not a fuel system.")
                                         Return Nothing
                                 End Select
-                            Case MaximumLoadUnitsOfMeasureCodeType.SteamLoad_KRB
+                            Case MaximumLoadUnitsOfMeasureCodeType.MMBTUHR
                                 Select Case msFuelSystem.SystemTypeCode
                                     Case SystemTypeCodeType.GAS
-                                        tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.klbPerHr_Btu
+                                        tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item7
                                     Case SystemTypeCodeType.OILM
-                                        tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.klbPerHr_Klb
+                                        tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item8
                                     Case SystemTypeCodeType.OILV
                                         If mpMonPlan.ReportsAcidRainProgram_ Then
-                                            tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.klbPerHr_Klb
+                                            tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item8
                                         Else
-                                            tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.klbPerHr_MWh
+                                            tstdataFFTL.FuelFlowToLoadUOMCode = FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item9
                                         End If
                                     Case Else
                                         RaiseMessage(SeverityLevel.Warning, "BQAM-0325", "Invalid system used in determining fuel flow-to-load baseline, system '" _
                                         & msFuelSystem.MonitoringSystemID & "' is a '" & msFuelSystem.SystemTypeCode.ToString & "' system, and not a fuel system.")
                                         Return Nothing
                                 End Select
-                            Case MaximumLoadUnitsOfMeasureCodeType.NoCodeApplies
+                            Case MaximumLoadUnitsOfMeasureCodeType.novalue
                                 RaiseMessage(SeverityLevel.Warning, "BQAM-0326", "Unable to determine load units of measurement for USP '" & uspUnitPipe.ID_ & "'.")
                                 Return Nothing
                         End Select
@@ -1078,12 +1078,12 @@ Namespace Lantarel.Breeze.QACertMain
                         End If
 
                         Select Case uomUSPLoad
-                            Case MaximumLoadUnitsOfMeasureCodeType.MaximumAmpacityMeasure_amps
-                                tstdataFFTL.GHRUnitsOfMeasureCode = GHRUnitsOfMeasureCodeType.kBtuPerlb
-                            Case MaximumLoadUnitsOfMeasureCodeType.LoadinMeasureofElectricalOutput_MW
-                                tstdataFFTL.GHRUnitsOfMeasureCode = GHRUnitsOfMeasureCodeType.kBtuPerkWh
-                            Case MaximumLoadUnitsOfMeasureCodeType.SteamLoad_KRB
-                                tstdataFFTL.GHRUnitsOfMeasureCode = GHRUnitsOfMeasureCodeType.MMBtuPerHr_KlbPerHr
+                            Case MaximumLoadUnitsOfMeasureCodeType.MW
+                                tstdataFFTL.GHRUnitsOfMeasureCode = GHRUnitsOfMeasureCodeType.BTUKWH
+                            Case MaximumLoadUnitsOfMeasureCodeType.KLBHR
+                                tstdataFFTL.GHRUnitsOfMeasureCode = GHRUnitsOfMeasureCodeType.BTULB
+                            Case MaximumLoadUnitsOfMeasureCodeType.MMBTUHR
+                                tstdataFFTL.GHRUnitsOfMeasureCode = GHRUnitsOfMeasureCodeType.BTUKBTU
                             Case Else
                                 RaiseMessage(SeverityLevel.Warning, "BQAM-0327", "Unable to determine load units of measurement for USP '" & uspUnitPipe.ID_ & "'.")
                                 Return Nothing
@@ -1517,22 +1517,22 @@ Namespace Lantarel.Breeze.QACertMain
         ''' <remarks>BRS 1.9, CD-1, CR-28; 1.4.4.1.3.8</remarks>
         Public Function FuelFlowToLoadLimit(ByVal avgLoad As Nullable(Of Decimal), ByVal unitsLoad As Nullable(Of MaximumLoadUnitsOfMeasureCodeType)) As Nullable(Of Decimal)
             'Check to make sure the load is valid
-            If Not avgLoad.HasValue OrElse Not unitsLoad.HasValue OrElse unitsLoad = MaximumLoadUnitsOfMeasureCodeType.NoCodeApplies Then Return Nothing
+            If Not avgLoad.HasValue OrElse Not unitsLoad.HasValue OrElse unitsLoad = MaximumLoadUnitsOfMeasureCodeType.novalue Then Return Nothing
 
             'Do the check for the limit only if valid data is supplied
-            If (avgLoad > 50 AndAlso unitsLoad = MaximumLoadUnitsOfMeasureCodeType.MaximumAmpacityMeasure_amps) OrElse _
-                (avgLoad > 500 AndAlso unitsLoad = MaximumLoadUnitsOfMeasureCodeType.LoadinMeasureofElectricalOutput_MW) Then
-                ' Example: an average of 600 with MW units gives 10. An average of 400 MW, or 40
-                ' with amp units, gives 15.
+            If (avgLoad > 50 AndAlso unitsLoad = MaximumLoadUnitsOfMeasureCodeType.MW) OrElse _
+                (avgLoad > 500 AndAlso unitsLoad = MaximumLoadUnitsOfMeasureCodeType.KLBHR) Then
+                ' Example: an average of 60 MW, or 600 klb/hr, gives 10. An average of 40 MW, or
+                ' 400 klb/hr, gives 15.
                 Return 10
-            ElseIf unitsLoad = MaximumLoadUnitsOfMeasureCodeType.SteamLoad_KRB Then
-                ' Steam load gets no limit, which makes GetFFTLEvaluation return Nothing whenever
-                ' hours were used.
+            ElseIf unitsLoad = MaximumLoadUnitsOfMeasureCodeType.MMBTUHR Then
+                ' A thermal load (mmBtu/hr) gets no limit, which makes GetFFTLEvaluation return
+                ' Nothing whenever hours were used.
                 RaiseMessage(SeverityLevel.Warning, "BQAM-0219", "Cannot determine error limit for specified load measurement '" & unitsLoad.Value.ToString & "'.")
                 Return Nothing
             Else
-                ' Any other units get 15, as do amp loads at or below 50 and MW loads at or below
-                ' 500.
+                ' Any other units get 15, as do MW loads at or below 50 and klb/hr loads at or
+                ' below 500.
                 Return 15
             End If
         End Function

@@ -122,12 +122,12 @@ Namespace Lantarel.Breeze.QACertMain
             Else
                 MessageRaising.RaiseMessage(SeverityLevel.DebugWarn, "BQAM-0123", "Unable to determine units of measurement for load of Stack Flow-to-Load analysis for system '{0}'.", _
                                             New String() {msFlowSystem.MonitoringSystemID})
-                umUnitsOfMeasure = MaximumLoadUnitsOfMeasureCodeType.NA
+                umUnitsOfMeasure = MaximumLoadUnitsOfMeasureCodeType.novalue
             End If
 
             ' Returning here leaves dpadSFTLData filled, so the caller still has hourly data
             ' without a report.
-            If mldLoadData Is Nothing OrElse mldLoadData.MaximumLoadUnitsOfMeasureCode = MaximumLoadUnitsOfMeasureCodeType.NA Then
+            If mldLoadData Is Nothing OrElse mldLoadData.MaximumLoadUnitsOfMeasureCode = MaximumLoadUnitsOfMeasureCodeType.novalue Then
                 ' Error - handle error return
                 MessageRaising.RaiseMessage(SeverityLevel.DebugWarn, "BQAM-0124", "Unable to determine units of measurement for load for Stack Flow-to-Load analysis.")
                 Return Nothing
@@ -593,7 +593,7 @@ Namespace Lantarel.Breeze.QACertMain
                 strlFlowKeys.Add(strFlowKey)
                 Dim strlLoadKeys As New List(Of String)
                 If mldLoads IsNot Nothing Then
-                    If mldLoads.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.NA Then
+                    If mldLoads.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.novalue Then
                         strlLoadKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
                                                                         ReportedHourlyDataParameterEnum.Unit_Load, Nothing))
                     Else
@@ -649,7 +649,7 @@ Namespace Lantarel.Breeze.QACertMain
                 ' summed per hour.
                 Dim strlUnitIDs As List(Of String) = FindLoadUnitIDs(mpMonPlan, uscConfigs, strUSPID, dpaKeysAndLoadData.BeginDate)
                 If mldLoads IsNot Nothing Then
-                    If mldLoads.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.NA AndAlso strlUnitIDs.Count > 0 Then
+                    If mldLoads.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.novalue AndAlso strlUnitIDs.Count > 0 Then
                         For Each strUnitID As String In strlUnitIDs
                             strlLoadKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUnitID, _
                                                                             ReportedHourlyDataParameterEnum.Unit_Load, Nothing))
@@ -735,7 +735,7 @@ Namespace Lantarel.Breeze.QACertMain
                             ' GIGO with regard to the end date of the load data could cause a failure here ...
                             strlUnitIDs = FindLoadUnitIDs(mpMonPlan, uscConfigs, strUSPID, dtmTime)
                             If mldLoads IsNot Nothing Then
-                                If mldLoads.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.NA AndAlso strlUnitIDs.Count > 0 Then
+                                If mldLoads.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.novalue AndAlso strlUnitIDs.Count > 0 Then
                                     For Each strUnitID As String In strlUnitIDs
                                         strlLoadKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUnitID, _
                                                                                         ReportedHourlyDataParameterEnum.Unit_Load, Nothing))
@@ -1429,18 +1429,17 @@ Namespace Lantarel.Breeze.QACertMain
                 Dim decLimitUnadj As Decimal
                 Dim decLimitAdj As Decimal
 
-                ' A missing reference load or load units of NA or NONE give Nothing, which the
-                ' caller reports as NA.
-                If Not decReference.HasValue OrElse loadType = MaximumLoadUnitsOfMeasureCodeType.NA OrElse _
-                   loadType = MaximumLoadUnitsOfMeasureCodeType.NONE Then
+                ' A missing reference load or load units give Nothing, which the caller reports as
+                ' NA.
+                If Not decReference.HasValue OrElse loadType = MaximumLoadUnitsOfMeasureCodeType.novalue Then
                     Return Nothing
                 End If
 
-                ' AndAlso binds tighter than OrElse, so this reads as (MW and below 500) or (MWH
-                ' and below 60). For example, MW with a reference of 450 gets the small limits of
-                ' 20 and 15, while MW with 500 gets 15 and 10.
-                If loadType = MaximumLoadUnitsOfMeasureCodeType.MW AndAlso decReference.GetValueOrDefault < 500 OrElse _
-                   loadType = MaximumLoadUnitsOfMeasureCodeType.MWH AndAlso decReference.GetValueOrDefault < 60 Then
+                ' AndAlso binds tighter than OrElse, so this reads as (klb/hr and below 500) or
+                ' (MW and below 60), as DataCheck_SFTL checks it. For example, a reference of
+                ' 450 klb/hr gets the small limits of 20 and 15, while 500 klb/hr gets 15 and 10.
+                If loadType = MaximumLoadUnitsOfMeasureCodeType.KLBHR AndAlso decReference.GetValueOrDefault < 500 OrElse _
+                   loadType = MaximumLoadUnitsOfMeasureCodeType.MW AndAlso decReference.GetValueOrDefault < 60 Then
                     ' use "small limits"
                     decLimitUnadj = MCONST_UNADJUSTEDLIMIT_SMALL
                     decLimitAdj = MCONST_ADJUSTEDLIMIT_SMALL

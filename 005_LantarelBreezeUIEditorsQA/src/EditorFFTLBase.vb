@@ -1793,13 +1793,13 @@ Partial Public Class EditorFFTLBase
 
                     'Fuel Flow-to-load units
                     Select Case loadUOM
-                        Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MBTUperhr
+                        Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MMBTUHR
                             Select Case fftlData.FuelSystem.SystemTypeCode
                                 Case Is = XmlMonPlan.SystemTypeCodeType.GAS
                                     baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item7
-                                Case Is = XmlMonPlan.SystemTypeCodeType.OIL
+                                Case Is = XmlMonPlan.SystemTypeCodeType.OILV
                                     baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item9
-                                Case Is = XmlMonPlan.SystemTypeCodeType.MTC
+                                Case Is = XmlMonPlan.SystemTypeCodeType.OILM
                                     If mmpMonPlan.ReportsAcidRainProgram_ Then
                                         baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item9
                                     Else
@@ -1813,13 +1813,13 @@ Partial Public Class EditorFFTLBase
                             End Select
 
 
-                        Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.klbperhr
+                        Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.KLBHR
                             Select Case fftlData.FuelSystem.SystemTypeCode
                                 Case Is = XmlMonPlan.SystemTypeCodeType.GAS
                                     baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item4
-                                Case Is = XmlMonPlan.SystemTypeCodeType.OIL
+                                Case Is = XmlMonPlan.SystemTypeCodeType.OILV
                                     baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item6
-                                Case Is = XmlMonPlan.SystemTypeCodeType.MTC
+                                Case Is = XmlMonPlan.SystemTypeCodeType.OILM
                                     If mmpMonPlan.ReportsAcidRainProgram_ Then
                                         baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item6
                                     Else
@@ -1833,13 +1833,13 @@ Partial Public Class EditorFFTLBase
                                     baselineData.FuelFlowToLoadUOMCode = Nothing
                             End Select
 
-                        Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MWe
+                        Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MW
                             Select Case fftlData.FuelSystem.SystemTypeCode
                                 Case Is = XmlMonPlan.SystemTypeCodeType.GAS
                                     baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item1
-                                Case Is = XmlMonPlan.SystemTypeCodeType.OIL
+                                Case Is = XmlMonPlan.SystemTypeCodeType.OILV
                                     baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item3
-                                Case Is = XmlMonPlan.SystemTypeCodeType.MTC
+                                Case Is = XmlMonPlan.SystemTypeCodeType.OILM
                                     If mmpMonPlan.ReportsAcidRainProgram_ Then
                                         baselineData.FuelFlowToLoadUOMCode = XmlQACert.FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item3
                                     Else
@@ -1875,11 +1875,11 @@ Partial Public Class EditorFFTLBase
                     End If
 
                     Select Case loadUOM
-                        Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MBTUperhr
+                        Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MMBTUHR
                             baselineData.GHRUnitsOfMeasureCode = XmlQACert.GHRUnitsOfMeasureCodeType.MMBtuperMMBtu
-                        Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.klbperhr
+                        Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.KLBHR
                             baselineData.GHRUnitsOfMeasureCode = XmlQACert.GHRUnitsOfMeasureCodeType.BTULB
-                        Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MWe
+                        Case Is = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MW
                             baselineData.GHRUnitsOfMeasureCode = XmlQACert.GHRUnitsOfMeasureCodeType.kWh
                         Case Else
                             MessageRaising.RaiseMessage(SeverityLevel.Error, "BQIUI-0038",

@@ -463,7 +463,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                     curData.Cells(MCONST_XGCFIELD_TESTID).Value = qaMainData.CheckSummary.TestNumber
                     curData.Cells(MCONST_XGCFIELD_MID).Value = qaMainData.CheckSummary.MonitoringSystemID
                     If qaMainData.CheckSummary.TestResultCode <> XmlQACert.TestSummaryTestResultCodeType._UNDEFINED Then
-                        curData.Cells(MCONST_XGCFIELD_TESTRESULT).Value = qaMainData.CheckSummary.TestResultCode.ToString
+                        curData.Cells(MCONST_XGCFIELD_TESTRESULT).Value = Common.General.FirstEnumName(qaMainData.CheckSummary.TestResultCode)
                     Else
                         curData.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If
@@ -487,7 +487,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                     curData.Cells(MCONST_XGCFIELD_TESTID).Value = qaMainData.CheckSummary.TestNumber
                     curData.Cells(MCONST_XGCFIELD_MID).Value = qaMainData.CheckSummary.MonitoringSystemID
                     If qaMainData.CheckSummary.TestResultCode <> XmlQACert.TestSummaryTestResultCodeType._UNDEFINED Then
-                        curData.Cells(MCONST_XGCFIELD_TESTRESULT).Value = qaMainData.CheckSummary.TestResultCode.ToString
+                        curData.Cells(MCONST_XGCFIELD_TESTRESULT).Value = Common.General.FirstEnumName(qaMainData.CheckSummary.TestResultCode)
                     Else
                         curData.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If
@@ -511,7 +511,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                     curData.Cells(MCONST_XGCFIELD_TESTID).Value = qaMainData.CheckSummary.TestNumber
                     curData.Cells(MCONST_XGCFIELD_MID).Value = qaMainData.CheckSummary.MonitoringSystemID
                     If qaMainData.CheckSummary.TestResultCode <> XmlQACert.TestSummaryTestResultCodeType._UNDEFINED Then
-                        curData.Cells(MCONST_XGCFIELD_TESTRESULT).Value = qaMainData.CheckSummary.TestResultCode.ToString
+                        curData.Cells(MCONST_XGCFIELD_TESTRESULT).Value = Common.General.FirstEnumName(qaMainData.CheckSummary.TestResultCode)
                     Else
                         curData.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If
@@ -1541,7 +1541,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                         row.Cells(MCONST_XGCFIELD_TESTID).Value = qaData.TestNumber
                         row.Cells(MCONST_XGCFIELD_MID).Value = qaData.MonitoringSystemID
                         If qaData.TestResultCode <> XmlQACert.TestSummaryTestResultCodeType._UNDEFINED Then
-                            row.Cells(MCONST_XGCFIELD_TESTRESULT).Value = qaData.TestResultCode.ToString
+                            row.Cells(MCONST_XGCFIELD_TESTRESULT).Value = Common.General.FirstEnumName(qaData.TestResultCode)
                         Else
                             row.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                         End If
@@ -1812,7 +1812,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                     ' The maximum-load record used is the one found for the end date of the first
                     ' hourly array in Data.
                     monitorLoadData = fftlData.UnitPipe.FindMonitorLoad_(fftlData.Data.FirstItem.EndDate)
-                    If monitorLoadData IsNot Nothing AndAlso monitorLoadData.MaximumLoadUnitsOfMeasureCode <> XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType._UNDEFINED Then
+                    If monitorLoadData IsNot Nothing AndAlso monitorLoadData.MaximumLoadUnitsOfMeasureCode <> XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.novalue Then
                         Dim maxload As XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType = monitorLoadData.MaximumLoadUnitsOfMeasureCode
                         ' The error limit depends on the average used load and the maximum-load
                         ' unit. With no load record or an undefined unit, the limit stays empty.

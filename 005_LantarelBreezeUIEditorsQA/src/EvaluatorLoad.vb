@@ -275,7 +275,7 @@ Public Class EvaluatorLoad
                 xcRow.Tag = loadtag
                 xcRow.Cells(MCONST_XCGFIELD_USPID).Value = loadtag.USP.ID_
                 ' An undetermined unit of measure is shown as "---" instead of its enum name.
-                If loadtag.ExistingMonitorLoadData.MaximumLoadUnitsOfMeasureCode = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.Undetermined Then
+                If loadtag.ExistingMonitorLoadData.MaximumLoadUnitsOfMeasureCode = XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.novalue Then
                     xcRow.Cells(MCONST_XCGFIELD_UOM).Value = "---"
                 Else
                     xcRow.Cells(MCONST_XCGFIELD_UOM).Value = loadtag.ExistingMonitorLoadData.MaximumLoadUnitsOfMeasureCode.ToString
@@ -416,7 +416,7 @@ Public Class EvaluatorLoad
             ' Locations with no load record, or with an undetermined unit of measure, get an error
             ' message and no evaluation.
             Dim mload As XmlMonPlan.MonitoringLoadData = usp.FindMonitorLoad_(calcDate)
-            If mload IsNot Nothing AndAlso mload.MaximumLoadUnitsOfMeasureCode <> XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.Undetermined Then
+            If mload IsNot Nothing AndAlso mload.MaximumLoadUnitsOfMeasureCode <> XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.novalue Then
                 loadtag = New Load_Eval_RowTagData()
                 loadtag.USP = usp
                 loadtag.ExistingMonitorLoadData = mload
@@ -450,11 +450,11 @@ Public Class EvaluatorLoad
                     ' Nothing for the display data.
                     Dim nombertext As String = Nothing
                     Select Case mload.MaximumLoadUnitsOfMeasureCode
-                        Case XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.klbperhr
+                        Case XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.KLBHR
                             nombertext = "klb/hr"
-                        Case XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.mmBtuperhr
+                        Case XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MMBTUHR
                             nombertext = "mmBtu/hr"
-                        Case XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MWe
+                        Case XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MW
                             nombertext = "MW"
                     End Select
 

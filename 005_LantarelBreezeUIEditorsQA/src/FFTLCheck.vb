@@ -200,7 +200,7 @@ Public Class FFTLCheck
             End If
 
             If mtsdTestData.TestResultCode <> TestSummaryTestResultCodeType.None Then
-                cmbTestResult.Text = System.Enum.GetName(GetType(TestSummaryTestResultCodeType), mtsdTestData.TestResultCode)
+                cmbTestResult.Text = Common.General.FirstEnumName(mtsdTestData.TestResultCode)
             Else
                 cmbTestResult.Text = ""
             End If

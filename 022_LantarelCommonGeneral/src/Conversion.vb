@@ -26,5 +26,14 @@ Namespace Lantarel.Common.General
             Return If(useNameIfNoAttribute, value.ToString(), Nothing)
         End Function
 
+        ''' <summary>
+        ''' The first declared name of an enum value: the caller spellings joined to a member
+        ''' share its value, and ToString may return one of them.
+        ''' </summary>
+        Public Function FirstEnumName(ByVal value As [Enum]) As String
+            Dim field = value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static).FirstOrDefault(Function(f) value.Equals(f.GetValue(Nothing)))
+            Return If(field IsNot Nothing, field.Name, value.ToString())
+        End Function
+
     End Module
 End Namespace

@@ -1029,15 +1029,6 @@ Namespace Lantarel.Breeze.XmlQACert
         gal_MWh = Item3
         lb_1000lb = Item5
         Mmv_1000 = Item6
-        MMBtuPerHr_MWh = Item1
-        MMBtuPerHr_Klb = Item4
-        MMBtuPerHr_Btu = Item7
-        lbPerHr_MWh = Item2
-        lbPerHr_klb = Item5
-        lbPerHr_Btu = Item8
-        klbPerHr_MWh = Item3
-        klbPerHr_Klb = Item6
-        klbPerHr_Btu = Item9
     End Enum
 
     '''<summary>
@@ -1092,10 +1083,7 @@ Namespace Lantarel.Breeze.XmlQACert
         MMBtuperMMBtu = BTUKBTU
         Fuel_Btu_Load_KW = BTUKWH
         kWh = BTUKWH
-        kBtuPerkWh = BTUKWH
         Fuel_Btu_Load_lb = BTULB
-        kBtuPerlb = BTULB
-        MMBtuPerHr_KlbPerHr = BTULB
         None = Blank
         NullValue = Blank
         NoCodeApplies = Blank

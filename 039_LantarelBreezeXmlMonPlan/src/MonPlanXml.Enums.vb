@@ -441,24 +441,7 @@ Public Enum MaximumLoadUnitsOfMeasureCodeType
     MMBTUHR
     MW
     ' Caller spellings with no code of their own above.
-    _UNDEFINED
-    Blank
     CFACTSUSD
-    kg_per_hr
-    klbperhr
-    LoadinMeasureofElectricalOutput_MW
-    MaximumAmpacityMeasure_amps
-    MBTUperhr
-    Mlb_hr
-    MMBTU
-    mmBtuperhr
-    MWe
-    MWH
-    NA
-    NoCodeApplies
-    NONE
-    SteamLoad_KRB
-    Undetermined
 End Enum
 
 '''<remarks/>
@@ -893,18 +876,12 @@ Public Enum SystemTypeCodeType
     FD
     FFM_Thermal
     FG
-    FLOWRATE
-    FuelFlowMeter
-    FuelFlowMeterBoilerOpState
-    FuelFlowMeterTurbineOpState
     GAD
     GFM_UncertifiedGCV_ParametricMonitoring
     HI
     MS
-    MTC
     NA
     NH3
-    OIL
     OPC
     P
     Primary_Pilot_Fuel_Flow_16

@@ -47,8 +47,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 md.ParameterCode = MethodParameterCodeType.HFRE OrElse md.ParameterCode = MethodParameterCodeType.SO2RE) Then
                If md.BeginDateHour_ <= lastDateInQuarter AndAlso md.EndDateHour_ >= firstDateInQuarter Then
                   For Each ld As MonitoringLoadData In usp.MonitoringLoadData
-                     ' Load data whose maximum load is in MMBTU adds no span.
-                     If ld.BeginDateHour_ <= lastDateInQuarter AndAlso firstDateInQuarter <= ld.EndDateHour_ AndAlso ld.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.MMBTU Then
+                     ' Load data whose maximum load is in mmBtu/hr adds no span.
+                     If ld.BeginDateHour_ <= lastDateInQuarter AndAlso firstDateInQuarter <= ld.EndDateHour_ AndAlso ld.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.MMBTUHR Then
                         'calculate MW time
                         Dim mwBeginDate As Date = md.BeginDateHour_
                         Dim mwEndDate As Date = md.EndDateHour_
