@@ -140,7 +140,6 @@ Namespace Lantarel.Breeze.DataImport
         O2Dry_QAOpHrsSinceOnlineCal = 814
         O2Dry_QAOpHrsSinceOnlineCalLowRange = 815
         O2Dry_VMC = 816
-        O2Dry_VMC_OtherStack = 817
 
         ' O2Wet
         O2Wet_CID = 901
@@ -158,7 +157,6 @@ Namespace Lantarel.Breeze.DataImport
         O2Wet_QAOpHrsSinceOnlineCal = 913
         O2Wet_QAOpHrsSinceOnlineCalLowRange = 914
         O2Wet_VMC = 915
-        O2Wet_VMC_OtherStack = 916
 
         ' Moisture
         Moisture_CID = 1001
@@ -281,10 +279,12 @@ Namespace Lantarel.Breeze.DataImport
         Oil_MassFlow_30002 = Oil_MassFlowVMC
         Oil_GCV_30006 = Oil_GCV
         Oil_GCVCode_30007 = Oil_GCVSource
-        ' 008's other spellings of a group's items: NOx bias, the bypass (PB) stack's NOx VMC, NOx
-        ' rate MID and bias, the unit's heat input rate MID and its op bins.
+        ' 008's other spellings of a group's items: NOx bias, the bypass (PB) stack's NOx and O2
+        ' VMCs, NOx rate MID and bias, the unit's heat input rate MID and its op bins.
         NOxppm_BiasFactor = NOxppm_Bias
         NOxppm_VMC_OtherStack = NOxppm_PB_VMC
+        O2Dry_VMC_OtherStack = O2Dry_PB_VMC
+        O2Wet_VMC_OtherStack = O2Wet_PB_VMC
         NOxRate_Bias_PB = NOxRate_PB_Bias
         NOxRate_MID_PB = NOxRate_PB_MID
         Unit_HeatInputRate_MID = Unit_HIRateMID
