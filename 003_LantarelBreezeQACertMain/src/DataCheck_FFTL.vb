@@ -1276,7 +1276,7 @@ Namespace Lantarel.Breeze.QACertMain
                     If system.IsGasFlowSystem_ Then
                         ' may need to trap of heat rate is used, will show other checks
                         Select Case tsdFTL.FuelFlowToLoadUOMCode
-                            Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.lb_mmBtu, FuelFlowToLoadBaselineUnitsOfMeasureCodeType.scf_kw, FuelFlowToLoadBaselineUnitsOfMeasureCodeType.MCF_MWh
+                            Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item1, FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item4, FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item7
                                 ' valid codes
                             Case Else
                                 ' invalid
@@ -1289,7 +1289,7 @@ Namespace Lantarel.Breeze.QACertMain
 
                         ' BFL systems that do not report under the Acid Rain Program
                         Select Case tsdFTL.FuelFlowToLoadUOMCode
-                            Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.lb_1000lb, FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Mmv_1000, FuelFlowToLoadBaselineUnitsOfMeasureCodeType.gal_MWh
+                            Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item3, FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item5, FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item6
                                 ' valid codes
                             Case Else
                                 ' invalid
@@ -1301,7 +1301,7 @@ Namespace Lantarel.Breeze.QACertMain
                     Else
                         ' gas flow units are not allowed
                         Select Case tsdFTL.FuelFlowToLoadUOMCode
-                            Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.lb_mmBtu, FuelFlowToLoadBaselineUnitsOfMeasureCodeType.scf_kw, FuelFlowToLoadBaselineUnitsOfMeasureCodeType.MCF_MWh
+                            Case FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item1, FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item4, FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item7
                                 strMsg = String.Format("The units of measurement for the Fuel Flow-to-Load ratio for test '{0}' system '{1}' are incorrect.", tsdBaseline.TestNumber, tsdBaseline.MonitoringSystemID)
 
                                 If errors IsNot Nothing Then errors.Add(New FFTLConflicts(FFTLConflicts.FFTLConflictSeverityEnum.Warning, tsdBaseline.USPID, tsdBaseline.MonitoringSystemID, FFTLConflicts.FFTLConflictUserDisplayEnum.Yes, strMsg))

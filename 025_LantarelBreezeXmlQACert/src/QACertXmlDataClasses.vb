@@ -1023,12 +1023,6 @@ Namespace Lantarel.Breeze.XmlQACert
         NullValue = Blank
         NoCodeApplies = Blank
         _UNDEFINED = Blank
-        MCF_MWh = Item1
-        scf_kw = Item4
-        lb_mmBtu = Item7
-        gal_MWh = Item3
-        lb_1000lb = Item5
-        Mmv_1000 = Item6
     End Enum
 
     '''<summary>
