@@ -180,8 +180,9 @@ Public Class QACertMainTests
     End Sub
     <Fact>
     Public Sub AFuelFlowToLoadCheckIsEvaluatedOnThePlansGasSystem()
-        ' The quarter's first 200 hours on pipeline gas through system 300 (GAS): 1500 hscf/h at
-        ' 150 MW, the baseline's ratio of 10.
+        ' The quarter's first 400 hours on pipeline gas through system 300 (GAS): 1500 hscf/h at
+        ' 150 MW. The baseline takes the first 168 hours after G01's accuracy test, the check the
+        ' hours from the baseline's last one on.
         Dim hours As Integer = CInt((QAPlantFixture.Quarter.AddMonths(3) - QAPlantFixture.Quarter).TotalHours)
         Dim report As New DPADictionary
         For Each p In {(ReportedHourlyDataParameterEnum.Unit_Load, CStr(Nothing), 150D), (ReportedHourlyDataParameterEnum.Gas_Time, "PNG", 1D),
@@ -190,11 +191,19 @@ Public Class QACertMainTests
             Dim key As String = ReportedHourlyData.AssembleKey(1234, "1", p.Item1, p.Item2)
             Dim dpa As New DPANumeric(Of TermiteDecimal)(key, QAPlantFixture.Quarter, hours, TimeInterval.OneHour, key)
             dpa.SetAllValues(New TermiteDecimal(0D), True)
-            dpa.SetValues(QAPlantFixture.Quarter, QAPlantFixture.Quarter.AddHours(199), New TermiteDecimal(p.Item3), True)
+            dpa.SetValues(QAPlantFixture.Quarter, QAPlantFixture.Quarter.AddHours(399), New TermiteDecimal(p.Item3), True)
             report.Add(key, dpa)
         Next
-        Dim baseline As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.FF2LBAS, .MonitoringSystemID = "300", .TestNumber = "FFB-300"}
-        baseline.Items.Add(New FuelFlowToLoadBaselineData With {.BaselineFuelFlowToLoadRatio_ = 10D})
+        Dim accuracy As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.FFACC, .ComponentID = "G01", .TestNumber = "FFA-G01",
+                                                  .EndDateTime_ = QAPlantFixture.Quarter.AddHours(-1)}
+        Dim history As New Lantarel.Breeze.EmissionsMain.HistoryData(mPlant.HistoryPath)
+        Assert.True(history.Loader.Folder.ParseFiles())
+        Dim baseline As TestSummaryData = DataPrep_FFTL.GetFFTLBaseline(mPlant.Plan, mPlant.Plan.FindUnitStackPipe_("1"), "300", accuracy, Nothing, report, history, Nothing)
+
+        ' Gas against the plan's MW load: code 1, hscf/h per MW.
+        Dim base As FuelFlowToLoadBaselineData = DirectCast(Assert.Single(baseline.Items), FuelFlowToLoadBaselineData)
+        Assert.Equal(FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item1, base.FuelFlowToLoadUOMCode)
+        Assert.Equal(10D, base.BaselineFuelFlowToLoadRatio_.Value)
 
         Dim data As DPADictionary = Nothing
         Dim check As TestSummaryData = DataPrep_FFTL.GetFFTLEvaluation(mPlant.Plan, mPlant.Plan.FindUnitStackPipe_("1"), "300", baseline, report, data)
@@ -202,7 +211,7 @@ Public Class QACertMainTests
         Assert.NotNull(check)
         Assert.Equal(TestSummaryTestResultCodeType.PASSED, check.TestResultCode)
         Dim result As FuelFlowToLoadTestData = DirectCast(Assert.Single(check.Items), FuelFlowToLoadTestData)
-        Assert.Equal(200D, result.NumberOfHoursUsed_.Value)
+        Assert.Equal(233D, result.NumberOfHoursUsed_.Value)
         Assert.Equal(0D, result.AverageDifference_.Value)
     End Sub
 End Class

@@ -9,7 +9,7 @@ Imports QuarterType = Lantarel.Breeze.XmlEmissions.QuarterType
 
 ''' <summary>
 ''' One test's plant (ORIS 1234, unit 1 with SO2 analyzer A01 in system 100, NOx analyzer A02 and a
-''' pipeline gas system 300, peaking and gas-firing qualifications), the official data folder
+''' pipeline gas system 300 with fuel flowmeter G01, peaking and gas-firing qualifications), the official data folder
 ''' holding the unit's 2023 Q3 emissions file, and the raw hourly data of 2024 Q2 (the unit ran on
 ''' 7 and 8 May with both analyzers on line). Messages raised meanwhile are kept.
 ''' </summary>
@@ -35,7 +35,9 @@ Public Class QAPlantFixture
         "<ComponentData><ComponentID>A02</ComponentID><ComponentTypeCode>NOX</ComponentTypeCode><SampleAcquisitionMethodCode>DAHS</SampleAcquisitionMethodCode><BasisCode>W</BasisCode></ComponentData>" &
         "<MonitoringSystemData><MonitoringSystemID>100</MonitoringSystemID><SystemTypeCode>SO2</SystemTypeCode><SystemDesignationCode>P</SystemDesignationCode><FuelCode>NFS</FuelCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour>" &
         "<MonitoringSystemComponentData><ComponentID>A01</ComponentID><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSystemComponentData></MonitoringSystemData>" &
-        "<MonitoringSystemData><MonitoringSystemID>300</MonitoringSystemID><SystemTypeCode>GAS</SystemTypeCode><SystemDesignationCode>P</SystemDesignationCode><FuelCode>PNG</FuelCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSystemData>" &
+        "<ComponentData><ComponentID>G01</ComponentID><ComponentTypeCode>GFFM</ComponentTypeCode><SampleAcquisitionMethodCode>CF</SampleAcquisitionMethodCode></ComponentData>" &
+        "<MonitoringSystemData><MonitoringSystemID>300</MonitoringSystemID><SystemTypeCode>GAS</SystemTypeCode><SystemDesignationCode>P</SystemDesignationCode><FuelCode>PNG</FuelCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour>" &
+        "<MonitoringSystemComponentData><ComponentID>G01</ComponentID><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSystemComponentData></MonitoringSystemData>" &
         QualXml("PK", 4D, 6D, 8D) & QualXml("GF", 95D, 90D, 85D) &
         "</UnitData></MonitoringLocationData></MonitoringPlan>"
 
