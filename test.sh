@@ -15,7 +15,7 @@ Xvfb :$n -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
 xvfb_pid=$!
 trap 'kill $xvfb_pid 2>/dev/null' EXIT
 export DISPLAY=:$n
-for i in $(seq 50); do [ -e /tmp/.X11-unix/X$n ] && break; sleep 0.1; done
+for i in $(seq 300); do [ -e /tmp/.X11-unix/X$n ] && break; sleep 0.1; done
 # The test projects of the solution, each for at most 15 minutes.
 projects=$(grep -o 'tests\\[^"]*\.vbproj' Lantarel.sln | tr '\\' '/')
 export TEST_NAMES=$(for proj in $projects; do basename "$proj" .vbproj; done)
