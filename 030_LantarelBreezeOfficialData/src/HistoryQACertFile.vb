@@ -257,8 +257,10 @@ Namespace Lantarel.Breeze.OfficialData
 
                             End If
 
-                        Case TestTypeCodeType.CYCLE
-                            ' Marked as reference data even when the test has no dates.
+                        Case TestTypeCodeType.CYCLE, TestTypeCodeType.FF2LBAS
+                            ' Marked as reference data even when the test has no dates. A fuel
+                            ' flow-to-load baseline spans its begin to end hour and is the reference
+                            ' data that the collection's fuel flow-to-load queries require of a file.
                             mContainsReference = True
                             If sum.BeginDateHour_.HasValue Then
                                 If sum.BeginDateHour_.Value < mFirstTestDateTime Then

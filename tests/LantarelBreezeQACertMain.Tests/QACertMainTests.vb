@@ -182,7 +182,8 @@ Public Class QACertMainTests
     Public Sub AFuelFlowToLoadCheckIsEvaluatedOnThePlansGasSystem()
         ' The quarter's first 400 hours on pipeline gas through system 300 (GAS): 1500 hscf/h at
         ' 150 MW. The baseline takes the first 168 hours after G01's accuracy test, the check the
-        ' hours from the baseline's last one on.
+        ' hours from the baseline's last one on, with the baseline as the check editor finds it in
+        ' a later quarter: written to a QA/Cert file kept in the official data folder.
         Dim hours As Integer = CInt((QAPlantFixture.Quarter.AddMonths(3) - QAPlantFixture.Quarter).TotalHours)
         Dim report As New DPADictionary
         For Each p In {(ReportedHourlyDataParameterEnum.Unit_Load, CStr(Nothing), 150D), (ReportedHourlyDataParameterEnum.Gas_Time, "PNG", 1D),
@@ -205,8 +206,12 @@ Public Class QACertMainTests
         Assert.Equal(FuelFlowToLoadBaselineUnitsOfMeasureCodeType.Item1, base.FuelFlowToLoadUOMCode)
         Assert.Equal(10D, base.BaselineFuelFlowToLoadRatio_.Value)
 
+        Assert.True(NewQACert(New List(Of TestSummaryData) From {baseline}).Step_WriteRecordsToXMLFile(Path.Combine(mPlant.HistoryPath, "1234_1_2024Q2_QA.xml")))
+        Dim official As TestSummaryData = Assert.Single(mPlant.History().QACertFiles.GetTestSummarySortedList(1234, "1", TestTypeCodeType.Baseline_Fuel_Flow_to_Load,
+            QAPlantFixture.Quarter.AddMonths(6).AddHours(-1), HistoryQACertFileCollection.QATestReturnOptions.AllTests).Values)
+
         Dim data As DPADictionary = Nothing
-        Dim check As TestSummaryData = DataPrep_FFTL.GetFFTLEvaluation(mPlant.Plan, mPlant.Plan.FindUnitStackPipe_("1"), "300", baseline, report, data)
+        Dim check As TestSummaryData = DataPrep_FFTL.GetFFTLEvaluation(mPlant.Plan, mPlant.Plan.FindUnitStackPipe_("1"), "300", official, report, data)
 
         Assert.NotNull(check)
         Assert.Equal(TestSummaryTestResultCodeType.PASSED, check.TestResultCode)
