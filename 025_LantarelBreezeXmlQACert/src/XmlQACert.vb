@@ -499,7 +499,7 @@ Namespace Lantarel.Breeze.XmlQACert
         LINI = LINE
         GAS2 = OTHER
         LBAF = OTHER
-        BiasTest = OTHER
+        BiasTest = PEI
         ProtocolGasVerification = OTHER
         StackFlowToLoadAnalysis = F2LREF
         FT = F2LREF
