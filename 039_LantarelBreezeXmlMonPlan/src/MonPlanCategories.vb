@@ -105,10 +105,7 @@ Public Enum MonMethodCategory
     ' Further caller spellings; the queries treat them as matching nothing.
     Calc_CO2
     Est_sorbent
-    FuelFlowDefaultGasOil
     FuelFlowFCM
-    FuelFlowMeasGas
-    FuelFlowMeasOil
     GasHeatInput
     GasOilAdjust
     HourlyHeatInputRate_HIT
@@ -219,6 +216,9 @@ Public Enum MonMethodCategory
     SO2_F_Equation = SO2_F23
     SO2_Rate = SO2_CEMF23
     FuelFlowLTFF = LME
+    FuelFlowDefaultGasOil = AnyAD
+    FuelFlowMeasGas = AnyAD
+    FuelFlowMeasOil = AnyAD
 End Enum
 
 '''<remarks/>

@@ -147,12 +147,12 @@ Public Enum DefaultParameterCodeType
     O2X
     SO2X
     ' Caller spellings with no code of their own above.
-    GFF
     HIF
-    OILM
     SO2
     StackFlow
     ' Caller spellings of the members above.
+    GFF = BFF
+    OILM = BOF
     NOxConcentration = NOCX
     NOxRate = NORX
     MER = NORX
@@ -264,8 +264,8 @@ Public Enum EquationCodeType
     PM2
     PM3
     EmissionRateDefaultNaturalGasSO2
-    HeatInputFlow
     ' Caller spellings of the members above.
+    HeatInputFlow = F20
     Null = Blank
     F1996_19_6 = Item196
     F1996_19_7 = Item197
@@ -354,8 +354,9 @@ Public Enum IndicatorCodeType
     ' Caller spellings with no code of their own above.
     HighMass
     LowMass
-    OperatedSeparately_1
     Units_13a2iMonitoringMethodNotPlanned
+    ' Caller spellings of the members above.
+    OperatedSeparately_1 = E
 End Enum
 
 '''<remarks/>
@@ -477,8 +478,8 @@ Public Enum MethodCodeType
     NOx
     AD4
     PMS
-    Read_Directly_0
     ' Caller spellings of the members above.
+    Read_Directly_0 = AD
     DAHPF = CEM
     F61 = CEM
     CPMS = CEM
@@ -513,7 +514,6 @@ Public Enum MethodParameterCodeType
     EP
     INLHT2OA
     INLSPDA
-    Load_Flow_9
     PM
     PMC
     PMR
@@ -524,6 +524,7 @@ Public Enum MethodParameterCodeType
     ' Caller spellings of the members above.
     MOIS = H2O
     NOXS = HI
+    Load_Flow_9 = HI
     NOXC = NOX
 End Enum
 
@@ -873,9 +874,7 @@ Public Enum SystemTypeCodeType
     CEM
     CH4
     DP
-    FD
     FFM_Thermal
-    FG
     GAD
     GFM_UncertifiedGCV_ParametricMonitoring
     HI
@@ -884,11 +883,8 @@ Public Enum SystemTypeCodeType
     NH3
     OPC
     P
-    Primary_Pilot_Fuel_Flow_16
     RATA
-    Secondary_Backup_Fuel_Flow_17
     SO2AndNOX
-    SO2R
     THG
 End Enum
 

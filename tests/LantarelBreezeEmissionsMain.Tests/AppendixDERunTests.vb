@@ -132,6 +132,25 @@ Public Class AppendixDERunTests
         Assert.Equal(158.4D, Dec(FuelParameter(Hour(doc, 24), "HI"), "ParameterValueForFuel"))
     End Sub
 
+    <Fact>
+    Public Sub AppendixDGasUnitByF20SubstitutesAMissingFlowHour()
+        WritePlant(Plan(Method("HI", "AD") & Method("SO2", "AD"), Formula("F01", "HI", "F-20") & Formula("F02", "SO2", "D-5"), ""),
+                   ({"GAS(PNG).SO2DEFAULTRATE", "0.0006"}))
+        ' The flowmeter is down at 05:00.
+        mPlant.WriteValues(PidGasFlow, OpHours, Function(h) If(h = 5, CType(Nothing, Decimal?), If(h < 24, 1500D, 1530D)), Function(h) If(h = 5, MCFunctions.MCEnum.MC_PrimaryMalf, 0))
+        Dim doc As XDocument = RunQuarter()
+
+        ' The missing hour gets the 1500 hscf/h of the hours around it (source code 1), and heat
+        ' input by F-20 as any other hour: 1500 * 102000 / 10^6 = 153.0 mmBtu/h.
+        Dim missing As XElement = Hour(doc, 5)
+        Dim flow As XElement = missing.Element("HourlyFuelFlowData")
+        Assert.Equal(1500D, Dec(flow, "VolumetricFlowRate"))
+        Assert.Equal("1", flow.Element("SourceOfDataVolumetricCode").Value)
+        Assert.Equal(153D, Dec(FuelParameter(missing, "HI"), "ParameterValueForFuel"))
+        Assert.Equal("F01", FuelParameter(missing, "HI").Element("FormulaIdentifier").Value)
+        Assert.Equal(158.4D, Dec(FuelParameter(Hour(doc, 24), "HI"), "ParameterValueForFuel"))
+    End Sub
+
     Private Shared Function AELevel(ByVal level As Integer, ByVal heatInput As Decimal, ByVal noxRate As Decimal) As AppECorrelationTestSummaryData
         Dim lvl As New AppECorrelationTestSummaryData With {.OperatingLevelForRun_ = level, .AverageHourlyHeatInputRate_ = heatInput, .MeanReferenceValue_ = noxRate, .FFactor_ = 8710D}
         lvl.AppECorrelationTestRunData.Add(New AppECorrelationTestRunData With {.AppendixEHeatInputFromGasData = New AppendixEHeatInputFromGasData With {.MonitoringSystemID = "100"}})

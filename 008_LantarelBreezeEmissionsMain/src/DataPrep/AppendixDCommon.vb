@@ -725,15 +725,15 @@ Public Class AppendixDCommon
 
                             Dim knownFuelFlowHourlyID As HistoryLoadableHourlyParameter
                             Dim knownMaxFuelFlowHourlyID As HistoryLoadableHourlyParameter
-                            ' Gas uses FLGC, primary oil (system type 16) uses FLCA, and secondary
-                            ' oil (system type 17) uses FLCB.
+                            ' Gas uses the gas flow rate, a mass oil system (OILM) the oil mass
+                            ' flow rate and a volumetric oil system (OILV) the oil volume flow rate.
                             If monsystemdata.IsGasFlowSystem_ Then
                                 knownFuelFlowHourlyID = HistoryLoadableHourlyParameter.Gas_FlowRate
                                 knownMaxFuelFlowHourlyID = HistoryLoadableHourlyParameter.Gas_FlowRateMax
-                            ElseIf monsystemdata.SystemTypeCode = SystemTypeCodeType.Primary_Pilot_Fuel_Flow_16 Then
+                            ElseIf monsystemdata.SystemTypeCode = SystemTypeCodeType.OILM Then
                                 knownFuelFlowHourlyID = HistoryLoadableHourlyParameter.Oil_MassFlowRate
                                 knownMaxFuelFlowHourlyID = HistoryLoadableHourlyParameter.Oil_MassFlowRateMax
-                            ElseIf monsystemdata.SystemTypeCode = SystemTypeCodeType.Secondary_Backup_Fuel_Flow_17 Then
+                            ElseIf monsystemdata.SystemTypeCode = SystemTypeCodeType.OILV Then
                                 knownFuelFlowHourlyID = HistoryLoadableHourlyParameter.Oil_VolFlowRate
                                 knownMaxFuelFlowHourlyID = HistoryLoadableHourlyParameter.Oil_VolFlowRateMax
                             Else

@@ -74,11 +74,11 @@ Namespace Lantarel.Breeze.DataImport
           If usp.MDPStartDates_.Moisture.Count > 0 Then : MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0230", "A Breeze MOISTURE.MDPSTART record is only needed for a unit that monitors moisture.", "ORIS=" & mp.ORISCode_, "Unit ID=" & usp.ID_) : retVal = False : End If
         End If
 
-        ' Needs both a gas/oil fuel-flow method in the window and a primary FD or FG system at the
-        ' first or last hour. This flag gates only the oil warning; the gas warning below is
+        ' Needs both a gas/oil fuel-flow method in the window and a primary gas or oil system at
+        ' the first or last hour. This flag gates only the oil warning; the gas warning below is
         ' unconditional.
         isUnitMonitoringGasOrOil = (usp.IsMonMethodDefined_(MonMethodCategory.FuelFlowAppD, firstTStamp, lastTStamp) OrElse usp.IsMonMethodDefined_(MonMethodCategory.FuelFlowDefaultGasOil, firstTStamp, lastTStamp) _
-          OrElse usp.IsMonMethodDefined_(MonMethodCategory.FuelFlowLTFF, firstTStamp, lastTStamp)) AndAlso (usp.FindPrimaryMonSystem_(SystemTypeCodeType.FD, firstTStamp) IsNot Nothing OrElse usp.FindPrimaryMonSystem_(SystemTypeCodeType.FD, lastTStamp) IsNot Nothing OrElse usp.FindPrimaryMonSystem_(SystemTypeCodeType.FG, firstTStamp) IsNot Nothing OrElse usp.FindPrimaryMonSystem_(SystemTypeCodeType.FG, lastTStamp) IsNot Nothing)
+          OrElse usp.IsMonMethodDefined_(MonMethodCategory.FuelFlowLTFF, firstTStamp, lastTStamp)) AndAlso {SystemTypeCodeType.GAS, SystemTypeCodeType.OILM, SystemTypeCodeType.OILV}.Any(Function(t) usp.FindPrimaryMonSystem_(t, firstTStamp) IsNot Nothing OrElse usp.FindPrimaryMonSystem_(t, lastTStamp) IsNot Nothing)
         For Each mss As MonitoringSystemData In usp.MonitoringSystemData
           ' Inclusive overlap test between the system period and the import window. A system that
           ' ends exactly at firstTStamp still counts.
