@@ -447,7 +447,7 @@ Namespace Lantarel.Breeze.QACertMain
                 Case QualTypeCodeType.HgSorbentFiring
                     MessageRaising.RaiseMessage(SeverityLevel.Severe, "BQAM-0393", String.Format("Software is not prepared to prepare qualifications for type '{0}'.", qualType.ToString))
                     Return Nothing
-                Case QualTypeCodeType.LMEDesign, QualTypeCodeType.LMEOperating
+                Case QualTypeCodeType.LMEA, QualTypeCodeType.LMES
                     MessageRaising.RaiseMessage(SeverityLevel.Severe, "BQAM-0394", String.Format("Software is not prepared to handle LME data for qualification evaluation of type '{0}'.", qualType.ToString))
                     Return Nothing
                 Case QualTypeCodeType.Peaking, QualTypeCodeType.SeasonalPeaking

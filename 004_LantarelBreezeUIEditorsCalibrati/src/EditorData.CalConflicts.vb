@@ -15,8 +15,8 @@ Partial Friend Class EditorData
 
     ''' <summary>
     ''' The USP column is hidden when there is no monitoring plan or the plan is simplex. The
-    ''' CALTYPE column is shown only when at least one component of any unit, stack or pipe has type
-    ''' F or FuelFlow.
+    ''' CALTYPE column is shown only when at least one component of any unit, stack or pipe is a flow
+    ''' monitor (FLOW) or a fuel flowmeter (GFFM, OFFM).
     ''' </summary>
     Private Sub SetCalColumnVisibilities()
         If mMP Is Nothing Then
@@ -27,7 +27,7 @@ Partial Friend Class EditorData
             gcCalibrations.Columns(MCONST_CALCOLUMN_USP).Visible = Not mMP.IsSimplex_
             For Each uspt As Lantarel.Breeze.XmlMonPlan.IUnitStackPipe In mMP.UnitsStacksPipes_
                 For Each c As Lantarel.Breeze.XmlMonPlan.ComponentData In uspt.ComponentData
-                    If c.ComponentTypeCode = XmlMonPlan.ComponentTypeCodeType.F Or c.ComponentTypeCode = XmlMonPlan.ComponentTypeCodeType.FuelFlow Then
+                    If c.ComponentTypeCode = XmlMonPlan.ComponentTypeCodeType.FLOW Or c.ComponentTypeCode = XmlMonPlan.ComponentTypeCodeType.GFFM Or c.ComponentTypeCode = XmlMonPlan.ComponentTypeCodeType.OFFM Then
                         usp_visible = True
                         Exit For
                     End If
@@ -558,7 +558,7 @@ Partial Friend Class EditorData
             Dim tag As CalibrationRowTag = TryCast(dc.ParentRow.Tag, CalibrationRowTag)
 
             Dim isInterference As Boolean = (tag.Calibration IsNot Nothing AndAlso tag.Calibration.IsInterferenceTest)
-            Dim isFlowComponent As Boolean = (tag.Calibration IsNot Nothing AndAlso tag.Calibration.ComponentType.HasValue AndAlso (tag.Calibration.ComponentType.Value = XmlMonPlan.ComponentTypeCodeType.F OrElse tag.Calibration.ComponentType.Value = XmlMonPlan.ComponentTypeCodeType.FuelFlow OrElse tag.Calibration.ComponentType.Value = XmlMonPlan.ComponentTypeCodeType.OtherFlowMonitor))
+            Dim isFlowComponent As Boolean = (tag.Calibration IsNot Nothing AndAlso tag.Calibration.ComponentType.HasValue AndAlso (tag.Calibration.ComponentType.Value = XmlMonPlan.ComponentTypeCodeType.FLOW OrElse tag.Calibration.ComponentType.Value = XmlMonPlan.ComponentTypeCodeType.GFFM OrElse tag.Calibration.ComponentType.Value = XmlMonPlan.ComponentTypeCodeType.OFFM OrElse tag.Calibration.ComponentType.Value = XmlMonPlan.ComponentTypeCodeType.DP))
 
             Dim allowEdit As Boolean = True
             Dim warning As String = ""
@@ -593,7 +593,7 @@ Partial Friend Class EditorData
                      , MCONST_CALCOLUMN_SPANCYL_GASTYPE
                     allowEdit = (tag.Calibration IsNot Nothing AndAlso tag.Calibration.HasUpscaleInjectionRecord)
                     warning = "Values for missing calibration injections cannot be edited."
-                    ' Interference tests and flow components (F, FuelFlow, OtherFlowMonitor) both
+                    ' Interference tests and flow components (FLOW, GFFM, OFFM, DP) both
                     ' block cylinder fields, and both get the flow-component message.
                     If isInterference OrElse isFlowComponent Then
                         allowEdit = False

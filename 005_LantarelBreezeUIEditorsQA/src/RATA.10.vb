@@ -162,7 +162,7 @@ Partial Public Class RATA
                                     decValue = Math.Round(decValue, 1)
                                     strFormat = "{0:F1}"
 
-                                Case SystemTypeCodeType.HI
+                                Case SystemTypeCodeType.FLOW
                                     ' 0 decimal places for a flow data
                                     decValue = Math.Round(decValue / 1000) * 1000
                                     strFormat = "{0:F0}"
@@ -212,7 +212,7 @@ Partial Public Class RATA
                                     decValue = Math.Round(decValue, 1)
                                     strFormat = "{0:F1}"
 
-                                Case SystemTypeCodeType.HI
+                                Case SystemTypeCodeType.FLOW
                                     ' 0 decimal places for a flow data
 
                                     decValue = Math.Round(decValue / 1000) * 1000
@@ -434,9 +434,9 @@ Partial Public Class RATA
                             ' Either way, must be aligned to clock hour
                             Dim blnRunsAssociatedWithAHour As Boolean = False
                             If Not mmsdSystem Is Nothing Then
-                                ' The flow-to-load claim is checked only for HI systems, and for
+                                ' The flow-to-load claim is checked only for FLOW systems, and for
                                 ' other systems the flag stays False.
-                                If mmsdSystem.SystemTypeCode = SystemTypeCodeType.HI Then
+                                If mmsdSystem.SystemTypeCode = SystemTypeCodeType.FLOW Then
                                     If Not mtsdTestData.TestQualificationData Is Nothing Then
                                         For Each rdtCert As TestQualificationData In mtsdTestData.TestQualificationData
                                             blnRunsAssociatedWithAHour = (blnRunsAssociatedWithAHour OrElse (rdtCert.TestClaimCode = TestClaimCodeType.NLE))

@@ -268,7 +268,7 @@ Partial Public Class RATA
 
                             ' Preserve Single load on RATATraverseData re-calcs
                             '   when RAC is the claim
-                            If mmsdSystem IsNot Nothing AndAlso mmsdSystem.SystemTypeCode = SystemTypeCodeType.RATA _
+                            If mmsdSystem IsNot Nothing AndAlso mmsdSystem.SystemTypeCode = SystemTypeCodeType.FLOW _
                             AndAlso mtsdTestData.TestQualificationData IsNot Nothing Then
                                 ' A single RAC claim among the qualifications is enough to set the
                                 ' flag.

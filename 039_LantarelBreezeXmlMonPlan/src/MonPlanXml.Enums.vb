@@ -98,19 +98,14 @@ Public Enum ComponentTypeCodeType
     CO
     NH3
     SO3
-    ACAS
     DARS
-    F
-    FF
     GC
     HGKS
     LOADLEVEL
     NonStandard
-    OtherFlowMonitor
     REC
     REC_OUT
     SO2_OUT
-    FuelFlow
 End Enum
 
 '''<remarks/>
@@ -393,12 +388,9 @@ Public Enum LevelCodeType
     H
     L
     M
-    ' Caller spellings with no code of their own above.
-    ZERO
-    Normal
-    NormalLoad
     ' Caller spellings of the members above.
     None = novalue
+    ZERO = novalue
     NotDefined = novalue
     NotApplicable = novalue
     HIGH = H
@@ -409,6 +401,8 @@ Public Enum LevelCodeType
     LowLevel = L
     Medium = M
     Mid = M
+    Normal = M
+    NormalLoad = M
 End Enum
 
 '''<remarks/>
@@ -599,8 +593,6 @@ Public Enum QualTypeCodeType
     Equivalency
     Frequent_Ops
     HgSorbentFiring
-    LMEDesign
-    LMEOperating
     LMEQA
     LMETEST
     ParameterWindBack
@@ -877,13 +869,10 @@ Public Enum SystemTypeCodeType
     FFM_Thermal
     GAD
     GFM_UncertifiedGCV_ParametricMonitoring
-    HI
     MS
     NA
     NH3
-    OPC
     P
-    RATA
     SO2AndNOX
     THG
 End Enum

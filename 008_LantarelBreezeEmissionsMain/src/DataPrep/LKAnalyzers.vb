@@ -97,7 +97,7 @@ Public Class LKAnalyzers
         ElseIf (primaryComponent.ComponentTypeCode = ComponentTypeCodeType.SO2) Then
             returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.SO2ppm_CID, Nothing)
 
-        ElseIf (primaryComponent.ComponentTypeCode = ComponentTypeCodeType.FF) Then
+        ElseIf (primaryComponent.ComponentTypeCode = ComponentTypeCodeType.FLOW) Then
             returnKey = HourlyParameterFunctions.AssembleItemName(oris, uspID, BreezeHourlyParameterEnum.Flow_CID, Nothing)
 
         ElseIf (primaryComponent.ComponentTypeCode = ComponentTypeCodeType.O2) Then

@@ -725,7 +725,7 @@ Namespace Lantarel.Breeze.DataImport
             For Each uspThis As XmlMonPlan.IUnitStackPipe In mpMonPlan.UnitsStacksPipes_
                 For Each cdall As XmlMonPlan.ComponentData In uspThis.ComponentData
                     Select Case cdall.ComponentTypeCode
-                        Case XmlMonPlan.ComponentTypeCodeType.ACAS
+                        Case XmlMonPlan.ComponentTypeCodeType.PM
                             If Not (sCompIDsForPlan.Contains(cdall.ComponentID)) Then
                                 sCompIDsForPlan.Add(cdall.ComponentID)
                             End If
