@@ -273,9 +273,9 @@ Public Module CalibrationChecks
 
             If opTimeDict.ContainsKey(rawQACal.USPID) Then
                 qaUSP = mp.FindUnitStackPipe_(rawQACal.USPID)
-                ' This is True when a CEM bypass system exists at either end of the quarter.
-                hasBypassStack = Not qaUSP.FindPrimaryBypassMonSystem_(SystemTypeCodeType.CEM, firstDateInQuarter) Is Nothing _
-                    OrElse Not qaUSP.FindPrimaryBypassMonSystem_(SystemTypeCodeType.CEM, hasBypassStackEnd) Is Nothing
+                ' This is True when a NOX bypass system exists at either end of the quarter.
+                hasBypassStack = Not qaUSP.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstDateInQuarter) Is Nothing _
+                    OrElse Not qaUSP.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, hasBypassStackEnd) Is Nothing
                 Dim timeValues As IDPANumeric = opTimeDict(rawQACal.USPID)
                 ' The starting value is the operating time in the summary hour.
                 uspTotalOpTime = timeValues.GetValue_Decimal(rawQACal.SummaryTime)
@@ -417,13 +417,13 @@ Public Module CalibrationChecks
         ' 1. Does component exist in either main or bypass stack at the time of the calibration?
         ' If yes then attempt status check, if no then skip status check.
 
-        Dim mainUSPMonSys As MonitoringSystemData = usp.FindPrimaryMonSystem_(SystemTypeCodeType.CEM, ct.SummaryTime)
+        Dim mainUSPMonSys As MonitoringSystemData = usp.FindPrimaryMonSystem_(SystemTypeCodeType.NOX, ct.SummaryTime)
         If Not mainUSPMonSys Is Nothing Then
             If mainUSPMonSys.HasComponent_(ct.CID, ct.SummaryTime) Then
                 componentFoundInMain = True
             End If
         End If
-        Dim bypassUSPMonSys As MonitoringSystemData = usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.CEM, ct.SummaryTime)
+        Dim bypassUSPMonSys As MonitoringSystemData = usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, ct.SummaryTime)
         If Not bypassUSPMonSys Is Nothing Then
             If bypassUSPMonSys.HasComponent_(ct.CID, ct.SummaryTime) Then
                 componentFoundInBypass = True

@@ -860,10 +860,8 @@ Public Enum SystemTypeCodeType
     ST
     ' Caller spellings with no code of their own above.
     _36
-    AFM
     ASCII
     BFL
-    CEM
     CH4
     DP
     FFM_Thermal

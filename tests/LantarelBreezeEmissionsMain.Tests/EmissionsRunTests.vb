@@ -138,6 +138,24 @@ Public Class EmissionsRunTests
     End Sub
 
     <Fact>
+    Public Sub AnO2DiluentTurbineWithABypassStackTakesTheBypassReadingsInItsHours()
+        O2DiluentTurbine.Write(mPlant)
+        ' The unit exhausts through the bypass stack from 12:00 to 23:00 on the first day (the
+        ' daily calibrations, at 08:00, find the main stack online).
+        O2DiluentTurbine.AddBypassStack(mPlant, Function(h) h >= 12 AndAlso h < 24)
+        Dim doc As XDocument = RunQuarter()
+
+        Dim bypass As XElement = Hour(doc, PlantFixture.Quarter.AddHours(15))
+        Assert.Equal("210", Value(bypass, "DerivedHourlyValueData", "NOXR", "MonitoringSystemID"))
+        Assert.Equal(0.074D, Dec(Value(bypass, "DerivedHourlyValueData", "NOXR", "AdjustedHourlyValue")))   ' F-5: 1.194E-7 * 20 * 8710 * 20.9 / (20.9 - 15)
+        Assert.Equal(875.1D, Dec(Value(bypass, "DerivedHourlyValueData", "HI", "AdjustedHourlyValue")))     ' F-18: 3.0E7 * 90 / (100 * 8710) * (20.9 - 15) / 20.9
+        Assert.Equal(64.8D, Dec(Value(bypass, "DerivedHourlyValueData", "NOX", "AdjustedHourlyValue")))     ' F-24A: 0.074 * 875.1
+        Dim main As XElement = Hour(doc, PlantFixture.Quarter.AddHours(30))
+        Assert.Equal("200", Value(main, "DerivedHourlyValueData", "NOXR", "MonitoringSystemID"))
+        Assert.Equal(0.057D, Dec(Value(main, "DerivedHourlyValueData", "NOXR", "AdjustedHourlyValue")))
+    End Sub
+
+    <Fact>
     Public Sub MissingFlowTakesTheLoadRangeAverageIntoTheDerivedValues()
         ' Flow rises by 1.0E5 scfh an hour; hours 40 and 41 are down. Load alternates between two
         ' load ranges (100 MW even hours, 150 MW odd hours).

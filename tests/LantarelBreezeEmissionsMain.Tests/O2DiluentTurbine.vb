@@ -74,4 +74,28 @@ Friend Module O2DiluentTurbine
         plant.WriteTable("dailyqa", tests.ToArray())
     End Sub
 
+    ''' <summary>
+    ''' Adds a monitored bypass stack: the primary bypass NOx system 210 (NOx A12, dry O2 A15) and
+    ''' its readings, 20.0 ppm NOx and 15.0 % O2, in the hours the unit exhausts through it, while
+    ''' the main stack's analyzers read process down (and the other way round).
+    ''' </summary>
+    Public Sub AddBypassStack(ByVal plant As PlantFixture, ByVal bypass As Func(Of Integer, Boolean))
+        Dim planFile As String = Path.Combine(plant.Root, "plan.xml")
+        File.WriteAllText(planFile, File.ReadAllText(planFile).Replace("</UnitData>",
+            Component("A12", "NOX", "D") & Component("A15", "O2", "D") &
+            Tag("MonitoringSystemData", Field("MonitoringSystemID", "210"), Field("SystemTypeCode", "NOX"), Field("SystemDesignationCode", "PB"), Field("FuelCode", "NFS"),
+                Tag("MonitoringSystemComponentData", Field("ComponentID", "A12")), Tag("MonitoringSystemComponentData", Field("ComponentID", "A15"))) & "</UnitData>"))
+        Const PidBypassNOx As Integer = 130620001, PidBypassO2 As Integer = 130720001
+        File.AppendAllLines(Path.Combine(plant.DataFolder(1), "params.txt"), {PidBypassNOx, PidBypassO2}.Select(Function(p) "PID=" & p & vbTab & "Name=P" & p & vbTab & "IntervalType=h"))
+        Dim config As String()() = {({"NOXPPM_PB.VMC", "1-306-2-00-01"}), ({"NOXPPM_SYS2.CID", "A12"}), ({"NOXRATE_PB.MID", "210"}), ({"NOXRATE_PB.BIAS", "1.000"}),
+                                    ({"O2DRY_PB.VMC", "1-307-2-00-01"}), ({"O2DRY_PB.CID", "A15"})}
+        File.AppendAllLines(Path.Combine(plant.DataFolder(1), "breezeecmps.txt"), config.Select(Function(c, i) "ID=" & (100 + i) & vbTab & "ItemName=001234.1." & c(0) & vbTab & "DataSource=" & c(1)))
+        Dim stack = Sub(pid As Integer, value As Decimal, onBypass As Boolean) plant.WriteValues(pid, PlantFixture.OpHours,
+            Function(h) If(bypass(h) = onBypass, value, CType(Nothing, Decimal?)), Function(h) If(bypass(h) = onBypass, 0, MCFunctions.MCEnum.MC_ProcessDown))
+        stack(PlantFixture.PidNOx, 18D, False)
+        stack(PidO2, 14D, False)
+        stack(PidBypassNOx, 20D, True)
+        stack(PidBypassO2, 15D, True)
+    End Sub
+
 End Module

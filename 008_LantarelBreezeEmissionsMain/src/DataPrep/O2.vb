@@ -36,7 +36,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 				' If the unit has a primary bypass stack, repeat for that stack
 				RaiseMessage(SeverityLevel.Progress, "BEM-1184", String.Format("Checking for '{0}' Primary Bypass O2 concentration...", usp.ID_))
 				' Second pass for the primary bypass stack. PrepareData1_OneUSP returns success at
-				' once when no bypass AFM system is found.
+				' once when no bypass NOX system is found.
 				retVal = retVal And PrepareData1_OneUSP(mp, usp, firstDateInQuarter, rawHourlyData, reportHourlyData, True)
 			Next
 
@@ -55,8 +55,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
 			' A bypass system counts only if it is found at the first or the last hour of the
 			' quarter.
-			If usePBData AndAlso usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.AFM, firstDateInQuarter) Is Nothing AndAlso _
-			   usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.AFM, lastDateInQuarter) Is Nothing Then
+			If usePBData AndAlso usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstDateInQuarter) Is Nothing AndAlso _
+			   usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastDateInQuarter) Is Nothing Then
 				RaiseMessage(SeverityLevel.Progress, "BEM-1185", "Primary Bypass NOX rate system not defined.")
 				Return retVal
 			End If
@@ -285,7 +285,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 					Dim rawVMCMC As MCFunctions.MCEnum = dpaRawVMC.GetMC(i)
 					' The bypass system is looked up per hour, so the bypass rule applies only to
 					' hours inside that system's active period.
-					If usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.AFM, tstamp) IsNot Nothing Then
+					If usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, tstamp) IsNot Nothing Then
 						If dpaRawVMCOtherStack Is Nothing Then
 							' Could not find the other stack raw data, so we cant check for the other stack being down.
 							RaiseMessage(SeverityLevel.Error, "BEM-1186", "NOx Primary Bypass monitoring system is defined, but raw data for 'other stack' is not available.", _
