@@ -114,8 +114,6 @@ Public Enum MonMethodCategory
     MODC09
     MODC11
     Moisture_Manual
-    NOx_PBA
-    NOx_UMB
     NOxConcAndEquationsOr_NOxFlowAndFuelFlow
     PercentMonitorAvailability
     SO2ConcOnly
@@ -219,6 +217,8 @@ Public Enum MonMethodCategory
     FuelFlowDefaultGasOil = AnyAD
     FuelFlowMeasGas = AnyAD
     FuelFlowMeasOil = AnyAD
+    NOx_UMB = NOxBypassData_MPC
+    NOx_PBA = NOxBypassData_MPCFuelSpecific
 End Enum
 
 '''<remarks/>
