@@ -103,7 +103,6 @@ Public Enum MonMethodCategory
     MATS_RequiresMW
     LME
     ' Further caller spellings; the queries treat them as matching nothing.
-    Calc_CO2
     Est_sorbent
     FuelFlowFCM
     GasHeatInput
@@ -169,6 +168,7 @@ Public Enum MonMethodCategory
     MoistureCalc_Wet_Dry_Basis_Method = Moisture_WetDryO2
     CEMMoisture_MeasuredValue = Moisture_Default
     CEMCO2 = CO2_CEM
+    Calc_CO2 = CO2_CEM
     NOX_RATE = NOxRate_CEM
     SO2ppm_AND_CO2percent_AND_Flow_F1 = SO2_CEM
     SO2ppm_AND_CO2percent_AND_Flow_MeasF2 = SO2_CEM

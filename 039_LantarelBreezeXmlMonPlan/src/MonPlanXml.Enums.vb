@@ -759,8 +759,6 @@ Public Enum SystemDesignationCodeType
     RB
     RM
     ' Caller spellings with no code of their own above.
-    BackupNonRedundant
-    BypassApproach
     BYP
     DefaultHiGas
     FSAV
@@ -773,7 +771,9 @@ Public Enum SystemDesignationCodeType
     Unknown = novalue
     Primary = P
     PRIMARYBYPASS = PB
-    PrimaryBackup = PB
+    BypassApproach = PB
+    PrimaryBackup = B
+    BackupNonRedundant = DB
     RedundantBackup = RB
     PRM = P
     BAK = B
