@@ -103,12 +103,8 @@ Public Enum MonMethodCategory
     MATS_RequiresMW
     LME
     ' Further caller spellings; the queries treat them as matching nothing.
-    Calc_CO2
     Est_sorbent
-    FuelFlowDefaultGasOil
     FuelFlowFCM
-    FuelFlowMeasGas
-    FuelFlowMeasOil
     GasHeatInput
     GasOilAdjust
     HourlyHeatInputRate_HIT
@@ -117,8 +113,6 @@ Public Enum MonMethodCategory
     MODC09
     MODC11
     Moisture_Manual
-    NOx_PBA
-    NOx_UMB
     NOxConcAndEquationsOr_NOxFlowAndFuelFlow
     PercentMonitorAvailability
     SO2ConcOnly
@@ -174,6 +168,7 @@ Public Enum MonMethodCategory
     MoistureCalc_Wet_Dry_Basis_Method = Moisture_WetDryO2
     CEMMoisture_MeasuredValue = Moisture_Default
     CEMCO2 = CO2_CEM
+    Calc_CO2 = CO2_CEM
     NOX_RATE = NOxRate_CEM
     SO2ppm_AND_CO2percent_AND_Flow_F1 = SO2_CEM
     SO2ppm_AND_CO2percent_AND_Flow_MeasF2 = SO2_CEM
@@ -219,6 +214,11 @@ Public Enum MonMethodCategory
     SO2_F_Equation = SO2_F23
     SO2_Rate = SO2_CEMF23
     FuelFlowLTFF = LME
+    FuelFlowDefaultGasOil = AnyAD
+    FuelFlowMeasGas = AnyAD
+    FuelFlowMeasOil = AnyAD
+    NOx_UMB = NOxBypassData_MPC
+    NOx_PBA = NOxBypassData_MPCFuelSpecific
 End Enum
 
 '''<remarks/>

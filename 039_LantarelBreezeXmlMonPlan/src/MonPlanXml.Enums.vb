@@ -98,19 +98,14 @@ Public Enum ComponentTypeCodeType
     CO
     NH3
     SO3
-    ACAS
     DARS
-    F
-    FF
     GC
     HGKS
     LOADLEVEL
     NonStandard
-    OtherFlowMonitor
     REC
     REC_OUT
     SO2_OUT
-    FuelFlow
 End Enum
 
 '''<remarks/>
@@ -147,12 +142,12 @@ Public Enum DefaultParameterCodeType
     O2X
     SO2X
     ' Caller spellings with no code of their own above.
-    GFF
     HIF
-    OILM
     SO2
     StackFlow
     ' Caller spellings of the members above.
+    GFF = BFF
+    OILM = BOF
     NOxConcentration = NOCX
     NOxRate = NORX
     MER = NORX
@@ -264,8 +259,8 @@ Public Enum EquationCodeType
     PM2
     PM3
     EmissionRateDefaultNaturalGasSO2
-    HeatInputFlow
     ' Caller spellings of the members above.
+    HeatInputFlow = F20
     Null = Blank
     F1996_19_6 = Item196
     F1996_19_7 = Item197
@@ -354,8 +349,9 @@ Public Enum IndicatorCodeType
     ' Caller spellings with no code of their own above.
     HighMass
     LowMass
-    OperatedSeparately_1
     Units_13a2iMonitoringMethodNotPlanned
+    ' Caller spellings of the members above.
+    OperatedSeparately_1 = E
 End Enum
 
 '''<remarks/>
@@ -392,12 +388,9 @@ Public Enum LevelCodeType
     H
     L
     M
-    ' Caller spellings with no code of their own above.
-    ZERO
-    Normal
-    NormalLoad
     ' Caller spellings of the members above.
     None = novalue
+    ZERO = novalue
     NotDefined = novalue
     NotApplicable = novalue
     HIGH = H
@@ -408,6 +401,8 @@ Public Enum LevelCodeType
     LowLevel = L
     Medium = M
     Mid = M
+    Normal = M
+    NormalLoad = M
 End Enum
 
 '''<remarks/>
@@ -477,8 +472,8 @@ Public Enum MethodCodeType
     NOx
     AD4
     PMS
-    Read_Directly_0
     ' Caller spellings of the members above.
+    Read_Directly_0 = AD
     DAHPF = CEM
     F61 = CEM
     CPMS = CEM
@@ -513,7 +508,6 @@ Public Enum MethodParameterCodeType
     EP
     INLHT2OA
     INLSPDA
-    Load_Flow_9
     PM
     PMC
     PMR
@@ -524,6 +518,7 @@ Public Enum MethodParameterCodeType
     ' Caller spellings of the members above.
     MOIS = H2O
     NOXS = HI
+    Load_Flow_9 = HI
     NOXC = NOX
 End Enum
 
@@ -598,8 +593,6 @@ Public Enum QualTypeCodeType
     Equivalency
     Frequent_Ops
     HgSorbentFiring
-    LMEDesign
-    LMEOperating
     LMEQA
     LMETEST
     ParameterWindBack
@@ -766,8 +759,6 @@ Public Enum SystemDesignationCodeType
     RB
     RM
     ' Caller spellings with no code of their own above.
-    BackupNonRedundant
-    BypassApproach
     BYP
     DefaultHiGas
     FSAV
@@ -780,7 +771,9 @@ Public Enum SystemDesignationCodeType
     Unknown = novalue
     Primary = P
     PRIMARYBYPASS = PB
-    PrimaryBackup = PB
+    BypassApproach = PB
+    PrimaryBackup = B
+    BackupNonRedundant = DB
     RedundantBackup = RB
     PRM = P
     BAK = B
@@ -867,28 +860,18 @@ Public Enum SystemTypeCodeType
     ST
     ' Caller spellings with no code of their own above.
     _36
-    AFM
     ASCII
     BFL
-    CEM
     CH4
     DP
-    FD
     FFM_Thermal
-    FG
     GAD
     GFM_UncertifiedGCV_ParametricMonitoring
-    HI
     MS
     NA
     NH3
-    OPC
     P
-    Primary_Pilot_Fuel_Flow_16
-    RATA
-    Secondary_Backup_Fuel_Flow_17
     SO2AndNOX
-    SO2R
     THG
 End Enum
 
