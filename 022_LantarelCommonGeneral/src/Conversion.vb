@@ -31,9 +31,14 @@ Namespace Lantarel.Common.General
         ''' share its value, and ToString may return one of them.
         ''' </summary>
         Public Function FirstEnumName(ByVal value As [Enum]) As String
-            Dim field = value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static).FirstOrDefault(Function(f) value.Equals(f.GetValue(Nothing)))
-            Return If(field IsNot Nothing, field.Name, value.ToString())
+            Dim names = mFirstEnumNames.GetOrAdd(value.GetType(), Function(t) t.GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static) _
+                .GroupBy(Function(f) f.GetValue(Nothing)).ToDictionary(Function(g) g.Key, Function(g) g.First().Name))
+            Dim name As String = Nothing
+            Return If(names.TryGetValue(value, name), name, value.ToString())
         End Function
+
+        ''' <summary>The first declared name of each value, per enum type, read once.</summary>
+        Private ReadOnly mFirstEnumNames As New Concurrent.ConcurrentDictionary(Of Type, Dictionary(Of Object, String))
 
     End Module
 End Namespace

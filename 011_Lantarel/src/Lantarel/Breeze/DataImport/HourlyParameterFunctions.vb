@@ -73,7 +73,7 @@ Namespace Lantarel.Breeze.DataImport
             '   fuelType    Fuel type code (e.g. PL, NG, LSD, PRB, etc)
             '-------------------------------------------------------------------
             Dim itemName As New StringBuilder
-            Dim uspParamSubparam As String = ParamName(param).ToUpper
+            Dim uspParamSubparam As String = FirstEnumName(param).ToUpper
             ' LastIndexOf rather than IndexOf, so names with more than one underscore keep the
             ' inner ones in the parameter segment.
             Dim posUsp As Integer = uspParamSubparam.LastIndexOf("_"c)
@@ -113,19 +113,6 @@ Namespace Lantarel.Breeze.DataImport
             itemName.Append(uspParamSubparam.Substring(posUsp + 1))
 
             Return itemName.ToString
-        End Function
-
-        ''' <summary>
-        ''' The first name of each parameter value. The caller spellings at the enum's end share
-        ''' their member's value, and ToString may return one of them.
-        ''' </summary>
-        Private Shared ReadOnly ParamNames As Dictionary(Of BreezeHourlyParameterEnum, String) =
-            GetType(BreezeHourlyParameterEnum).GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static) _
-            .GroupBy(Function(f) CType(f.GetValue(Nothing), BreezeHourlyParameterEnum)).ToDictionary(Function(g) g.Key, Function(g) g.First().Name)
-
-        Private Shared Function ParamName(ByVal param As BreezeHourlyParameterEnum) As String
-            Dim name As String = Nothing
-            Return If(ParamNames.TryGetValue(param, name), name, param.ToString)
         End Function
 
         ''' <summary>
