@@ -523,14 +523,15 @@ Friend Class UnitStackPipeSharedMethods
                         End If
 
                     Case FormulaCategory.CO2MassUsingF2
-                        ' F2, F11 and F14B count here only when no parameter code is set. F14B
-                        ' under CO2C is matched by the CO2Conc categories instead.
-                        If f.ParameterCode = FormulaParameterCodeType.none Then
+                        ' F2 and F11 count here with parameter CO2 (as a plan carries them) or
+                        ' none; F14B only when no parameter code is set. F14B under CO2C is
+                        ' matched by the CO2Conc categories instead.
+                        If f.ParameterCode = FormulaParameterCodeType.none OrElse f.ParameterCode = FormulaParameterCodeType.CO2 Then
                             If f.FormulaCode = EquationCodeType.F2 Then Return True
                         End If
 
                     Case FormulaCategory.CO2MassUsingF11
-                        If f.ParameterCode = FormulaParameterCodeType.none Then
+                        If f.ParameterCode = FormulaParameterCodeType.none OrElse f.ParameterCode = FormulaParameterCodeType.CO2 Then
                             If f.FormulaCode = EquationCodeType.F11 Then Return True
                         End If
 

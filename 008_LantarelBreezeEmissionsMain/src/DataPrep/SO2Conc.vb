@@ -56,7 +56,7 @@ Public Class SO2Conc
         Public Function Setup(ByVal mp As MonitoringPlan, ByVal usp As IUnitStackPipe, ByVal firstDateInQuarter As Date, ByVal rawHourlyData As DPADictionary) As Boolean
             Dim isOK As Boolean = True
             Dim lastDateInQuarter As Date = GetLastDateTimeInQuarter(firstDateInQuarter)
-            Dim bypassFlagNeeded As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.SO2ppm_AND_CO2percent_AND_Flow_MeasF2, firstDateInQuarter, lastDateInQuarter) OrElse usp.IsMonMethodDefined_(MonMethodCategory.SO2ppm_AND_CO2percent_AND_Flow_F1, firstDateInQuarter, lastDateInQuarter) OrElse usp.IsMonMethodDefined_(MonMethodCategory.LMEImplicitReporting_SO2ppm_Flow, firstDateInQuarter, lastDateInQuarter)
+            Dim bypassFlagNeeded As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.SO2_MANUAL_Methods, firstDateInQuarter, lastDateInQuarter) OrElse usp.IsMonMethodDefined_(MonMethodCategory.SO2_SORBTRAP_Methods, firstDateInQuarter, lastDateInQuarter) OrElse usp.IsMonMethodDefined_(MonMethodCategory.LMEImplicitReporting_SO2ppm_Flow, firstDateInQuarter, lastDateInQuarter)
             Dim f23NeededForCalcs As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.SO2PmassRateMEC, firstDateInQuarter, lastDateInQuarter)
             Dim f23NeededForCalcs_annual As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.SO2PmassRateMEC_Annual, firstDateInQuarter, lastDateInQuarter)
 
