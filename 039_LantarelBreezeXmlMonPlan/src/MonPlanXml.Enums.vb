@@ -469,7 +469,6 @@ Public Enum MethodCodeType
     ' Caller spellings with no code of their own above.
     CALC_NOXR
     HG_SORBENT_MONITOR
-    NOx
     AD4
     PMS
     ' Caller spellings of the members above.

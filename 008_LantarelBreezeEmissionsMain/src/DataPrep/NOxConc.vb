@@ -627,7 +627,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
         ' A method qualifies if it overlaps the span from firstMissingTime to quarter end, and the
         ' first match in enumeration order is used. With no missing hour, any method starting by
         ' quarter end qualifies, and extra matches do not count as failure.
-        If (mm.ParameterCode = MethodParameterCodeType.NOxM) AndAlso (mm.MonitoringMethodCode = MethodCodeType.NOx) AndAlso (mm.BeginDateHour_ <= quarterEndDT) AndAlso (mm.EndDateHour_ >= firstMissingTime) Then
+        If (mm.ParameterCode = MethodParameterCodeType.NOX) AndAlso (mm.MonitoringMethodCode = MethodCodeType.CEM) AndAlso (mm.BeginDateHour_ <= quarterEndDT) AndAlso (mm.EndDateHour_ >= firstMissingTime) Then
           If (extrapMethod Is Nothing) Then
             ' Save it as if all is correct.
             extrapMethod = mm

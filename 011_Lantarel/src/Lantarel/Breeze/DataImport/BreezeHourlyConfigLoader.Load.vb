@@ -72,6 +72,9 @@ Namespace Lantarel.Breeze.DataImport
                 ok = CheckRecords_NOxRate_OneUSP(records, mp, firstTStamp, lastTStamp, usp, isNOxRateMonitoredWithCEM) And ok
                 ok = CheckRecords_NOxRate_PB_OneUSP(records, mp, firstTStamp, lastTStamp, usp, isNOxRateMonitoredWithCEM) And ok
                 ok = CheckRecords_NOxRateAE_OneUSP(usp.IsMonMethodDefined_(MonMethodCategory.NOxRate_AE, firstTStamp, lastTStamp), records, mp, firstTStamp, lastTStamp, usp) And ok
+                ' NOXPPM.MDPSTART: the NOx concentration missing data start of a unit whose NOx mass is NOx ppm times flow.
+                Dim noxppmStart As BreezeHourlyConfigRecord = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.NOxppm_MDPStart, Nothing)
+                If noxppmStart IsNot Nothing AndAlso usp.IsMonMethodDefined_(MonMethodCategory.NOxMassRATO, firstTStamp, lastTStamp) Then usp.MDPStartDates_.NOxConc.Add(noxppmStart.DataSourceDate)
             Next
             ok = CheckRecords_SO2(records, mp, firstTStamp, lastTStamp) And ok
             ok = CheckRecords_PM(records, mp, firstTStamp, lastTStamp) And ok

@@ -36,6 +36,7 @@ Namespace Lantarel.Breeze.DataImport
 
         ' NOxppm
         NOxppm_Bias = 101
+        NOxppm_MDPStart = 102
         NOxppm_CID = 103
         NOxppm_MID = 104
         NOxppm_PB_VMC = 105
