@@ -263,7 +263,7 @@ Module MIDandCIDCheck
                           (ms.SystemTypeCode = SystemTypeCodeType.H2OM) OrElse _
                           (ms.SystemTypeCode = SystemTypeCodeType.H2OT))
             Case BreezeHourlyParameterEnum.NOxppm_MID
-                retval = (ms.SystemTypeCode = SystemTypeCodeType.NOX)
+                retval = ((ms.SystemTypeCode = SystemTypeCodeType.NOX) OrElse (ms.SystemTypeCode = SystemTypeCodeType.NOXC))
             Case BreezeHourlyParameterEnum.NOxRate_MID
                 retval = ((ms.SystemTypeCode = SystemTypeCodeType.NOX) AndAlso (ms.SystemDesignationCode <> SystemDesignationCodeType.PB))
             Case BreezeHourlyParameterEnum.NOxRate_PB_MID

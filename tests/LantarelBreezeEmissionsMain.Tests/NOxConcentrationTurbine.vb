@@ -6,7 +6,7 @@ Partial Public Class EmissionsRunTests
 
     ''' <summary>
     ''' The O2-diluent turbine with NOx mass by F-26A (NOx ppm times flow): NOx by CEM from the NOx
-    ''' system 200, no NOx rate; heat input stays F-18 (dry O2, default moisture).
+    ''' concentration system 200, no NOx rate; heat input stays F-18 (dry O2, default moisture).
     ''' NOx reads 15.0 ppm rising 0.1 an hour; hour 20 is down.
     ''' </summary>
     <Fact>
@@ -16,7 +16,7 @@ Partial Public Class EmissionsRunTests
         Dim plan As String = File.ReadAllText(planFile).Replace("<ParameterCode>NOXR</ParameterCode><MonitoringMethodCode>CEM", "<ParameterCode>NOX</ParameterCode><MonitoringMethodCode>CEM")
         ' The NOx mass by NOx rate method and the NOx rate formula go.
         plan = Regex.Replace(plan, "<(MonitoringMethodData|MonitoringFormulaData)>((?!</\1>).)*NOXR((?!</\1>).)*</\1>", "")
-        File.WriteAllText(planFile, plan.Replace("F-24A", "F-26A"))
+        File.WriteAllText(planFile, plan.Replace("F-24A", "F-26A").Replace(">200</MonitoringSystemID><SystemTypeCode>NOX<", ">200</MonitoringSystemID><SystemTypeCode>NOXC<"))
         Dim config As String()() = {({"UNIT.TIME", "1-405-2-00-01"}), ({"UNIT.LOAD", "1-406-2-00-01"}), ({"UNIT.FDFACTOR", "8710"}),
             ({"NOXPPM.VMC", "1-302-2-00-01"}), ({"NOXPPM.CID", "A02"}), ({"NOXPPM.MID", "200"}), ({"NOXPPM.BIAS", "1.000"}), ({"NOXPPM.MDPSTART", "2020-01-01"}),
             ({"O2DRY.VMC", "1-305-2-00-01"}), ({"O2DRY.CID", "A05"}), ({"O2DRY.MID", "500"}), ({"O2.MDPSTART", "2020-01-01"}),
