@@ -140,9 +140,9 @@ Public Enum DefaultParameterCodeType
     NOXR
     O2N
     O2X
+    SO2R
     SO2X
     ' Caller spellings with no code of their own above.
-    HIF
     SO2
     StackFlow
     ' Caller spellings of the members above.
@@ -162,6 +162,7 @@ Public Enum DefaultParameterCodeType
     MOIST_ANNFS = H2O
     MNH2O = H2ON
     MXH2O = H2OX
+    HIF = SO2R
 End Enum
 
 '''<remarks/>
@@ -194,12 +195,25 @@ End Enum
 <System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
 Public Enum DefaultSourceCodeType
     <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    DATA
+    DEF
+    TEST
 End Enum
 
 '''<remarks/>
 <System.SerializableAttribute(), System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038")>
 Public Enum DefaultUnitsOfMeasureCodeType
     <System.Xml.Serialization.XmlEnumAttribute("")> novalue
+    BBLHR
+    GALHR
+    HSCF
+    LBHR
+    LBMMBTU
+    M3HR
+    MMBTUHR
+    PCT
+    PPM
+    SCFH
 End Enum
 
 '''<remarks/>
@@ -290,6 +304,7 @@ Public Enum FormulaParameterCodeType
     HI
     NOX
     NOXR
+    OILM
     PMRE
     PMRH
     SO2
