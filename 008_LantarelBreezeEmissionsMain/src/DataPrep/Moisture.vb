@@ -342,11 +342,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     Dim formulaID As String = ""
                     Dim substituteBecauseInvalid As Boolean = False
 
-                    ' F16 is preferred; F19 is only looked up when no F16 formula is active for
-                    ' the hour.
-                    formula = usp.FindFormula_(EquationCodeType.F16, reportKD.dpaUnitTime.TimestampForIndex(i))
+                    ' The moisture formula of the wet/dry O2 method (MoistureUsingWetDryO2): F-31 is
+                    ' preferred; M-1K is only looked up when no F-31 formula is active for the hour.
+                    formula = usp.FindFormula_(EquationCodeType.F31, FormulaParameterCodeType.H2O, reportKD.dpaUnitTime.TimestampForIndex(i))
                     If formula Is Nothing Then
-                        formula = usp.FindFormula_(EquationCodeType.F19, reportKD.dpaUnitTime.TimestampForIndex(i))
+                        formula = usp.FindFormula_(EquationCodeType.M1K, FormulaParameterCodeType.H2O, reportKD.dpaUnitTime.TimestampForIndex(i))
                     End If
                     ' Without a formula the hour is not calculated and its formula ID stays empty.
                     ' The O2 checks still run, so their counts include this hour.
@@ -722,14 +722,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 dpaMID = rawHourlyData.ItemOrNothing(keyMID)
 
 
-                ' VMC and CID are required when either O2-related moisture method is defined; MID
-                ' is always required.
+                ' VMC is required when either O2-related moisture method is defined, CID only for
+                ' the moisture sensor (the only method whose CID is copied); MID is always required.
                 If (isO2Rate OrElse isFlow) AndAlso dpaVMC Is Nothing Then
                     RaiseMessage(SeverityLevel.Error, "BEM-0755", "Moisture VMC data does not exist.", "Key=" & keyVMC)
                     success = False
                 End If
 
-                If (isO2Rate OrElse isFlow) AndAlso dpaCID Is Nothing Then
+                If isO2Rate AndAlso dpaCID Is Nothing Then
                     RaiseMessage(SeverityLevel.Error, "BEM-0756", "Moisture CID data does not exist.", "Key=" & keyCID)
                     success = False
                 End If
