@@ -72,11 +72,15 @@ Public Class AppendixDERunTests
         Return Path.Combine(mPlant.Options().BreezeUnitFolder, "Official Data")
     End Function
 
-    ''' <summary>Runs the quarter step by step as the emissions generator does; reads the file written.</summary>
     Private Function RunQuarter() As XDocument
+        Return RunQuarter(mPlant, OfficialData())
+    End Function
+
+    ''' <summary>Runs the plant's quarter step by step as the emissions generator does; reads the file written.</summary>
+    Friend Shared Function RunQuarter(ByVal plant As PlantFixture, ByVal officialData As String) As XDocument
         Using em As New Main()
-            em.InputOptions = mPlant.Options()
-            em.InputOptions.BreezeOfficialDataFolder = OfficialData()
+            em.InputOptions = plant.Options()
+            em.InputOptions.BreezeOfficialDataFolder = officialData
             Dim steps As New List(Of Func(Of Boolean)) From {
                 AddressOf em.Step01_LoadCedarDI, AddressOf em.Step02_LoadMonPlan, AddressOf em.Step03_VerifyInputOptions, AddressOf em.Step04_CopyInputOptions,
                 AddressOf em.Step05_LoadBreezeHourlyConfig, AddressOf em.Step06_ImportRawHourlyData, AddressOf em.Step07_InsertLKComponentIDsForHourlyData,
@@ -92,13 +96,13 @@ Public Class AppendixDERunTests
             For i As Integer = 0 To steps.Count - 1
                 If Not steps(i)() Then failed.Add(i)
             Next
-            Dim problems As String = String.Join(Environment.NewLine, mPlant.Messages.Where(Function(m) m.Severity <= Lantarel.Common.General.SeverityLevel.Warning).Select(Function(m) m.SourceLocation & " " & m.BasicText & " " & m.DetailText))
+            Dim problems As String = String.Join(Environment.NewLine, plant.Messages.Where(Function(m) m.Severity <= Lantarel.Common.General.SeverityLevel.Warning).Select(Function(m) m.SourceLocation & " " & m.BasicText & " " & m.DetailText))
             Assert.True(failed.Count = 0, "steps " & String.Join(",", failed) & " failed:" & Environment.NewLine & problems)
             Return XDocument.Load(em.InputOptions.EmissionsFile)
         End Using
     End Function
 
-    Private Shared Function Hour(ByVal doc As XDocument, ByVal h As Integer) As XElement
+    Friend Shared Function Hour(ByVal doc As XDocument, ByVal h As Integer) As XElement
         Dim tstamp As Date = PlantFixture.Quarter.AddHours(h)
         Return doc.Root.Elements("HourlyOperatingData").Single(Function(e) e.Element("Date").Value = tstamp.ToString("yyyy-MM-dd") AndAlso e.Element("Hour").Value = CStr(tstamp.Hour))
     End Function
@@ -107,7 +111,7 @@ Public Class AppendixDERunTests
         Return hod.Element("HourlyFuelFlowData").Elements("HourlyParameterFuelFlowData").Single(Function(p) p.Element("ParameterCode").Value = parameter)
     End Function
 
-    Private Shared Function Dec(ByVal e As XElement, ByVal name As String) As Decimal
+    Friend Shared Function Dec(ByVal e As XElement, ByVal name As String) As Decimal
         Return Decimal.Parse(e.Element(name).Value, CultureInfo.InvariantCulture)
     End Function
 

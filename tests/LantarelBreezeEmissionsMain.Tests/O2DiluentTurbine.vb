@@ -12,20 +12,20 @@ Friend Module O2DiluentTurbine
 
     Private Const B As String = "<BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour>"
 
-    Private Function Tag(ByVal name As String, ByVal ParamArray fields As String()) As String
+    Friend Function Tag(ByVal name As String, ByVal ParamArray fields As String()) As String
         Return "<" & name & ">" & String.Concat(fields) & B & "</" & name & ">"
     End Function
 
-    Private Function Field(ByVal name As String, ByVal value As String) As String
+    Friend Function Field(ByVal name As String, ByVal value As String) As String
         Return "<" & name & ">" & value & "</" & name & ">"
     End Function
 
-    Private Function MonSystem(ByVal mid As String, ByVal type As String, ByVal ParamArray cids As String()) As String
+    Friend Function MonSystem(ByVal mid As String, ByVal type As String, ByVal ParamArray cids As String()) As String
         Return Tag("MonitoringSystemData", Field("MonitoringSystemID", mid), Field("SystemTypeCode", type), Field("SystemDesignationCode", "P"), Field("FuelCode", "NFS"),
                    String.Concat(cids.Select(Function(c) Tag("MonitoringSystemComponentData", Field("ComponentID", c)))))
     End Function
 
-    Private Function Component(ByVal cid As String, ByVal type As String, ByVal basis As String) As String
+    Friend Function Component(ByVal cid As String, ByVal type As String, ByVal basis As String) As String
         Return "<ComponentData>" & Field("ComponentID", cid) & Field("ComponentTypeCode", type) & Field("SampleAcquisitionMethodCode", "DAHS") & Field("BasisCode", basis) & "</ComponentData>"
     End Function
 
