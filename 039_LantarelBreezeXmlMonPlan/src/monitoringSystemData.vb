@@ -243,7 +243,7 @@ Public Class MonitoringSystemData
 	Public Function IsCEMSystem_() As Boolean
 		' Only these type codes count. GAS, OILM, OILV and all other codes return False.
 		Select Case Me.SystemTypeCode
-			Case SystemTypeCodeType.NOX, SystemTypeCodeType.NOXC, SystemTypeCodeType.SO2, SystemTypeCodeType.NA, SystemTypeCodeType.O2, SystemTypeCodeType.H2O, SystemTypeCodeType.FLOW
+			Case SystemTypeCodeType.CO2, SystemTypeCodeType.NOX, SystemTypeCodeType.NOXC, SystemTypeCodeType.SO2, SystemTypeCodeType.NA, SystemTypeCodeType.O2, SystemTypeCodeType.H2O, SystemTypeCodeType.FLOW
 				Return True
 			Case Else
 				Return False

@@ -5,7 +5,7 @@ Imports O2DiluentTurbine
 
 ''' <summary>
 ''' The emissions run of two units on the fixture's host folder, each with a plan and host data of
-''' its own (a day of operation, flow 4.0E7 scfh): a gas unit whose SO2 is the plan's default
+''' its own (two days of operation, flow 4.0E7 scfh): a gas unit whose SO2 is the plan's default
 ''' rate times the hourly heat input (F-23), and a unit whose moisture comes from its wet and dry
 ''' O2 analyzers (method MWD, F-31) and whose heat input F-16 takes that moisture.
 ''' </summary>
@@ -14,11 +14,8 @@ Public Class DefaultRateAndWetDryMoistureRunTests
     Implements IDisposable
 
     Private ReadOnly mPlant As New PlantFixture()
-    ''' <summary>
-    ''' One day: 039's CEM system types leave out CO2, so a CO2 analyzer outside a NOx system gets no
-    ''' daily calibration and is out of control from the second day.
-    ''' </summary>
-    Private Const OpHours As Integer = 24
+    ''' <summary>Two days: the CO2 analyzer of a CO2 system is calibrated each day.</summary>
+    Private Const OpHours As Integer = 48
     Private Const PidCO2 As Integer = PlantFixture.PidCO2, PidO2Wet As Integer = 130620001, PidF23Time As Integer = 160120001
     ''' <summary>The hour whose wet O2 analyzer was down.</summary>
     Private Const MissingWetO2Hour As Integer = 20
