@@ -151,7 +151,7 @@ Namespace Lantarel.Breeze.QACertMain
 
                         ' Non-FFTL entries only get an informational message; they neither fail
                         ' the check nor reach errors.
-                        RaiseMessage(MessageType.Info, "BQAM-0152", String.Format("Ignoring test type '{0}' of test '{1}' for Fuel Flow-to-Load Test checking.", tsdTest.TestTypeCode.ToString, tsdTest.TestNumber))
+                        RaiseMessage(MessageType.Info, "BQAM-0152", String.Format("Ignoring test type '{0}' of test '{1}' for Fuel Flow-to-Load Test checking.", FirstEnumName(tsdTest.TestTypeCode), tsdTest.TestNumber))
 
                     End If
 
@@ -393,7 +393,7 @@ Namespace Lantarel.Breeze.QACertMain
                 If errors IsNot Nothing Then errors.Add(New FFTLConflicts(FFTLConflicts.FFTLConflictSeverityEnum.Warning, tsdAnalysis.USPID, tsdAnalysis.MonitoringSystemID, FFTLConflicts.FFTLConflictUserDisplayEnum.Yes, strMsg))
 
             ElseIf tsdAnalysis.TestReasonCode = TestReasonCodeType.MEE Or tsdAnalysis.TestReasonCode = TestReasonCodeType.NewBaseline Then   ' testreasoncode must be valid
-                strMsg = String.Format("Test Reason '{0}' is not a valid reason for the Fuel Flow-to-Load check test '{1}' system '{2}'.", tsdAnalysis.TestReasonCode.ToString, tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID)
+                strMsg = String.Format("Test Reason '{0}' is not a valid reason for the Fuel Flow-to-Load check test '{1}' system '{2}'.", FirstEnumName(tsdAnalysis.TestReasonCode), tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID)
                 RaiseMessage(MessageType.Warnings, "BQAM-0164", strMsg)
 
                 If errors IsNot Nothing Then errors.Add(New FFTLConflicts(FFTLConflicts.FFTLConflictSeverityEnum.Warning, tsdAnalysis.USPID, tsdAnalysis.MonitoringSystemID, FFTLConflicts.FFTLConflictUserDisplayEnum.Yes, strMsg))
@@ -434,7 +434,7 @@ Namespace Lantarel.Breeze.QACertMain
                 Select Case tsdAnalysis.TestResultCode
                     Case TestSummaryTestResultCodeType.Ignored, TestSummaryTestResultCodeType.PassedbywaiverofRATACorBAAS
                         ' not valid for a Fuel Flow-to-Load test
-                        strMsg = String.Format("Test reason '{0}' is not a valid Fuel Flow-to-Load entry for test '{1}' system '{2}'.", tsdAnalysis.TestReasonCode.ToString, tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID)
+                        strMsg = String.Format("Test reason '{0}' is not a valid Fuel Flow-to-Load entry for test '{1}' system '{2}'.", FirstEnumName(tsdAnalysis.TestReasonCode), tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID)
                         RaiseMessage(MessageType.Warnings, "BQAM-0169", strMsg)
 
                         If errors IsNot Nothing Then errors.Add(New FFTLConflicts(FFTLConflicts.FFTLConflictSeverityEnum.Warning, tsdAnalysis.USPID, tsdAnalysis.MonitoringSystemID, FFTLConflicts.FFTLConflictUserDisplayEnum.Yes, strMsg))
@@ -769,7 +769,7 @@ Namespace Lantarel.Breeze.QACertMain
                     Else
 
                         ' Non-FFTLB entries are only noted and never fail the check.
-                        RaiseMessage(MessageType.Info, "BQAM-0342", String.Format("Ignoring test type '{0}' of test '{1}' for Fuel Flow-to-Load baseline checking.", tsdTest.TestTypeCode.ToString, tsdTest.TestNumber))
+                        RaiseMessage(MessageType.Info, "BQAM-0342", String.Format("Ignoring test type '{0}' of test '{1}' for Fuel Flow-to-Load baseline checking.", FirstEnumName(tsdTest.TestTypeCode), tsdTest.TestNumber))
 
                     End If
 

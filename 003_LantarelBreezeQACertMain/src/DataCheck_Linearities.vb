@@ -91,7 +91,7 @@ Namespace Lantarel.Breeze.QACertMain
                             blnResult = False
                         End If
                     Else
-                        MessageRaising.RaiseMessage(SeverityLevel.Information, "BQAM-0005", String.Format("Ignoring test type '{0}' of test '{1}' for Linearity checking.", tsd.TestTypeCode.ToString(), tsd.TestNumber))
+                        MessageRaising.RaiseMessage(SeverityLevel.Information, "BQAM-0005", String.Format("Ignoring test type '{0}' of test '{1}' for Linearity checking.", FirstEnumName(tsd.TestTypeCode), tsd.TestNumber))
                     End If
                 Next
             End If
@@ -321,8 +321,8 @@ Namespace Lantarel.Breeze.QACertMain
                                        tsd.TestNumber, tsd.ComponentID,
                                        tsd.BeginDateTime_.GetValueOrDefault(), summary.MinimumTime.GetValueOrDefault(),
                                        tsd.EndDateTime_.GetValueOrDefault(), summary.MaximumTime.GetValueOrDefault(),
-                                       tsd.SpanScaleCode.ToString(), codeSpan.ToString(),
-                                       tsd.TestResultCode.ToString(), summary.Result.ToString())
+                                       FirstEnumName(tsd.SpanScaleCode), codeSpan.ToString(),
+                                       FirstEnumName(tsd.TestResultCode), summary.Result.ToString())
                 MessageRaising.RaiseMessage(SeverityLevel.Minor, "BQAM-0016", strMsg)
                 If errors IsNot Nothing Then
                     errors.Add(New LinearityConflicts(LinearityConflicts.LinConflictSeverityEnum.Warning, tsd.USPID, tsd.ComponentID, LinearityConflicts.LinConflictUserDisplayLevelEnum.Yes, strMsg))
@@ -454,7 +454,7 @@ Namespace Lantarel.Breeze.QACertMain
                                        lsd.MeanMeasuredValue, strMeasMean,
                                        lsd.MeanReferenceValue, strRefMean,
                                        lsd.PercentError, strError,
-                                       lsd.APSIndicator.ToString(), apsInd.ToString())
+                                       FirstEnumName(lsd.APSIndicator), apsInd.ToString())
                 MessageRaising.RaiseMessage(SeverityLevel.Minor, "BQAM-0023", strMsg)
                 If errors IsNot Nothing Then
                     errors.Add(New LinearityConflicts(LinearityConflicts.LinConflictSeverityEnum.Warning, tsd.USPID, tsd.ComponentID, LinearityConflicts.LinConflictUserDisplayLevelEnum.Yes, strMsg))

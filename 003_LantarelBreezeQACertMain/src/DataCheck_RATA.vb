@@ -34,7 +34,7 @@ Public Module DataCheck_RATA
          For Each tsdTest As TestSummaryData In tsdRATATests
             ' Other test types are skipped without affecting the result.
             If tsdTest.TestTypeCode <> TestTypeCodeType.RATA Then
-               RaiseMessage(SeverityLevel.Information, "BQAM-0430", String.Format("Ignoring test type '{0}' of test '{1}' for RATA checking.", tsdTest.TestTypeCode.ToString, tsdTest.TestNumber))
+               RaiseMessage(SeverityLevel.Information, "BQAM-0430", String.Format("Ignoring test type '{0}' of test '{1}' for RATA checking.", FirstEnumName(tsdTest.TestTypeCode), tsdTest.TestNumber))
                Continue For
             End If
 
@@ -331,7 +331,7 @@ Public Module DataCheck_RATA
 
          'Verify that there is a Relative Accuracy and BAF corresponding to this test
          If tsd.TestResultCode = TestSummaryTestResultCodeType.ABORTED AndAlso rd.RelativeAccuracy_.HasValue Then
-            sErr = String.Format("Relative Accuracy for test '{0}' must be blank for a test result of {1}.", tsd.TestNumber, tsd.TestResultCode.ToString)
+            sErr = String.Format("Relative Accuracy for test '{0}' must be blank for a test result of {1}.", tsd.TestNumber, FirstEnumName(tsd.TestResultCode))
             RaiseMessage(SeverityLevel.Warning, "BQAM-0441", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Warning, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -346,7 +346,7 @@ Public Module DataCheck_RATA
          ' FAILED must leave the overall BAF blank. Otherwise it must equal the highest BAF among
          ' the normal-counting levels gathered above.
          If tsd.TestResultCode = TestSummaryTestResultCodeType.FAILED AndAlso rd.OverallBiasAdjustmentFactor_.HasValue Then
-            sErr = String.Format("BAF for test '{0}' must be blank for a test result of {1}.", tsd.TestNumber, tsd.TestResultCode.ToString)
+            sErr = String.Format("BAF for test '{0}' must be blank for a test result of {1}.", tsd.TestNumber, FirstEnumName(tsd.TestResultCode))
             RaiseMessage(SeverityLevel.Warning, "BQAM-0443", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Warning, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -678,7 +678,7 @@ Public Module DataCheck_RATA
          Select Case tsd.TestResultCode
             ' Result codes not listed here pass this check; a blank result does not.
             Case XmlQACert.TestSummaryTestResultCodeType.INCOMPLETE, XmlQACert.TestSummaryTestResultCodeType.Discontinued, XmlQACert.TestSummaryTestResultCodeType.NOLONGERAPPLICABLE
-               sErr = String.Format("Test result '{0}' is not a valid RATA entry for test '{1}' system '{2}'.", tsd.TestResultCode.ToString, tsd.TestNumber, tsd.MonitoringSystemID)
+               sErr = String.Format("Test result '{0}' is not a valid RATA entry for test '{1}' system '{2}'.", FirstEnumName(tsd.TestResultCode), tsd.TestNumber, tsd.MonitoringSystemID)
                RaiseMessage(SeverityLevel.Warning, "BQAM-0477", sErr)
                If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Info, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                Passed = False
@@ -779,14 +779,14 @@ Public Module DataCheck_RATA
             If Not rrd.BeginDateTime_.HasValue OrElse Not rrd.EndDateTime_.HasValue _
                OrElse Not rrd.CemValue_.HasValue OrElse Not rrd.RATAReferenceValue_.HasValue _
                OrElse Not rrd.GrossUnitLoad_.HasValue OrElse rrd.RunStatusCode = XmlQACert.RunStatusCodeType.Blank Then
-               sErr = String.Format("RATA run data for test '{0}' load '{1}' run {2} cannot have any blank entries.", tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+               sErr = String.Format("RATA run data for test '{0}' load '{1}' run {2} cannot have any blank entries.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
                RaiseMessage(SeverityLevel.Error, "BQAM-0481", sErr)
                If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                Passed = False
             Else
                If rrd.RunStatusCode = XmlQACert.RunStatusCodeType.USED Then
                   If rrd.RunDuration.Value.TotalMinutes < tRATADur Then
-                     sErr = String.Format("RATA run {0} for test '{1}' load '{2}' is not {3} minutes long.", rrd.RunNumber, tsd.TestNumber, rsd.OperatingLevelCode.ToString, tRATADur)
+                     sErr = String.Format("RATA run {0} for test '{1}' load '{2}' is not {3} minutes long.", rrd.RunNumber, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), tRATADur)
                      RaiseMessage(SeverityLevel.Error, "BQAM-0482", sErr)
                      If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                      Passed = False
@@ -800,7 +800,7 @@ Public Module DataCheck_RATA
             If Not dicRuns.ContainsKey(Convert.ToInt32(rrd.RunNumber)) Then
                dicRuns.Add(Convert.ToInt32(rrd.RunNumber), rrd)
             Else
-               sErr = String.Format("Duplicate run number {0} found for RATA test '{1}' load '{2}'.", rrd.RunNumber, tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+               sErr = String.Format("Duplicate run number {0} found for RATA test '{1}' load '{2}'.", rrd.RunNumber, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
                RaiseMessage(SeverityLevel.Error, "BQAM-0483", sErr)
                If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                Passed = False
@@ -815,14 +815,14 @@ Public Module DataCheck_RATA
                   Passed = Passed And CheckFlowRun(mp, tsd, rsd, rrd, bUsesWAF, frrd, usp, sys, errors)
                   ' Missing values read as 0 on both sides, so two blanks match.
                   If frrd IsNot Nothing AndAlso rrd.RATAReferenceValue_.GetValueOrDefault <> frrd.AverageStackFlowRate_.GetValueOrDefault Then
-                     sErr = String.Format("Reference value for RATA test '{0}' load '{1}' run {2} is inconsistent with Flow run results.", tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+                     sErr = String.Format("Reference value for RATA test '{0}' load '{1}' run {2} is inconsistent with Flow run results.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
                      RaiseMessage(SeverityLevel.Error, "BQAM-0531", sErr)
                      If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                      Passed = False
                   End If
                Else
                   If Not frrd Is Nothing Then
-                     sErr = String.Format("Flow run data for RATA test '{0}' load '{1}' run {2} should not be reported for unused runs.", tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+                     sErr = String.Format("Flow run data for RATA test '{0}' load '{1}' run {2} should not be reported for unused runs.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
                      RaiseMessage(SeverityLevel.Error, "BQAM-0486", sErr)
                      If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                      Passed = False
@@ -837,7 +837,7 @@ Public Module DataCheck_RATA
          Dim nStop As Integer = nStart + 1
          If Not dicRuns.ContainsKey(nStop) Then
             bGapInSequence = True
-            sErr = String.Format("Run numbers for RATA test '{0}' load '{1}' are not sequential.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Run numbers for RATA test '{0}' load '{1}' are not sequential.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             ' Only the first problem found in the loop is kept. The loop stops here, so later runs
             ' are not examined.
             Exit For
@@ -845,14 +845,14 @@ Public Module DataCheck_RATA
             Dim rrd As RATARunData = dicRuns(nStop)
             If rrd.BeginDateTime_.HasValue AndAlso rrd.EndDateTime_.HasValue AndAlso rrd.BeginDateTime_.Value > rrd.EndDateTime_.Value Then
                bGapInSequence = True
-               sErr = String.Format("Run times for RATA test '{0}' load '{1}' run {2} are inconsistent.", tsd.TestNumber, rsd.OperatingLevelCode.ToString, nStop)
+               sErr = String.Format("Run times for RATA test '{0}' load '{1}' run {2} are inconsistent.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), nStop)
                Exit For
             End If
             If dicRuns.ContainsKey(nStop + 1) Then
                Dim rrd_strt As RATARunData = dicRuns(nStop + 1)
                If rrd.EndDateTime_.HasValue AndAlso rrd_strt.BeginDateTime_.HasValue AndAlso rrd.EndDateTime_.Value > rrd_strt.BeginDateTime_.Value Then
                   bGapInSequence = True
-                  sErr = String.Format("Run times for RATA test '{0}' load '{1}' runs {2} and {3} are inconsistent.", tsd.TestNumber, rsd.OperatingLevelCode.ToString, nStop, nStop + 1)
+                  sErr = String.Format("Run times for RATA test '{0}' load '{1}' runs {2} and {3} are inconsistent.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), nStop, nStop + 1)
                   Exit For
                End If
             End If
@@ -865,12 +865,12 @@ Public Module DataCheck_RATA
          Dim nStop As Integer = dicRuns.Count
          If Not dicRuns.ContainsKey(nStop) Then
             bGapInSequence = True
-            sErr = String.Format("Run numbers for RATA test '{0}' load '{1}' are not sequential.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Run numbers for RATA test '{0}' load '{1}' are not sequential.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
          Else
             Dim rrd As RATARunData = dicRuns(nStop)
             If rrd.BeginDateTime_.HasValue AndAlso rrd.EndDateTime_.HasValue AndAlso rrd.BeginDateTime_.Value > rrd.EndDateTime_.Value Then
                bGapInSequence = True
-               sErr = String.Format("Run times for RATA test '{0}' load '{1}' run {2} are inconsistent.", tsd.TestNumber, rsd.OperatingLevelCode.ToString, nStop)
+               sErr = String.Format("Run times for RATA test '{0}' load '{1}' run {2} are inconsistent.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), nStop)
             End If
          End If
 
@@ -934,7 +934,7 @@ Public Module DataCheck_RATA
                dOpLccalc = XmlQACert.OperatingLevelCodeType.High
             End If
             If rsd.OperatingLevelCode <> dOpLccalc Then
-               sErr = String.Format("Load operating level '{0}' for RATA test '{1}' does not match recalculated value.", rsd.OperatingLevelCode.ToString, tsd.TestNumber)
+               sErr = String.Format("Load operating level '{0}' for RATA test '{1}' does not match recalculated value.", FirstEnumName(rsd.OperatingLevelCode), tsd.TestNumber)
                RaiseMessage(SeverityLevel.Error, "BQAM-0489", sErr)
                If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                Passed = False
@@ -944,7 +944,7 @@ Public Module DataCheck_RATA
       End If
       'Same goes for reference method
       If rsd.ReferenceMethodCode = XmlQACert.RefMethodCodeType.BLANK Then
-         sErr = String.Format("Reference method for RATA test '{0}' load level '{1}' cannot be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+         sErr = String.Format("Reference method for RATA test '{0}' load level '{1}' cannot be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
          RaiseMessage(SeverityLevel.Error, "BQAM-0490", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -976,7 +976,7 @@ Public Module DataCheck_RATA
          ' confidence coefficient and T value use Round's default ties-to-even. Example: 0.1225
          ' becomes 0.122 for those two, but 0.123 for the averages.
          If rsd.AverageGrossUnitLoad_.HasValue AndAlso Round(dtstOperating.MeanLoadValue.Value, 0, MidpointRounding.AwayFromZero) <> rsd.AverageGrossUnitLoad_.Value Then
-            sErr = String.Format("Average load for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Average load for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0492", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -985,7 +985,7 @@ Public Module DataCheck_RATA
       ' The blank checks are separate from the recalculation. A blank value is reported even when
       ' no run qualified for the statistics.
       If Not rsd.AverageGrossUnitLoad_.HasValue Then
-         sErr = String.Format("Average load for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+         sErr = String.Format("Average load for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
          RaiseMessage(SeverityLevel.Error, "BQAM-0493", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -993,14 +993,14 @@ Public Module DataCheck_RATA
 
       If dtstOperating.MeanCEMValue.HasValue Then
          If rsd.MeanCEMValue_.HasValue AndAlso Round(dtstOperating.MeanCEMValue.Value, 3, MidpointRounding.AwayFromZero) <> rsd.MeanCEMValue_.Value Then
-            sErr = String.Format("Average CEM response for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Average CEM response for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0494", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          End If
       End If
       If Not rsd.MeanCEMValue_.HasValue Then
-         sErr = String.Format("Average CEM response for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+         sErr = String.Format("Average CEM response for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
          RaiseMessage(SeverityLevel.Error, "BQAM-0495", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -1008,14 +1008,14 @@ Public Module DataCheck_RATA
 
       If dtstOperating.MeanRefValue.HasValue Then
          If rsd.MeanRATAReferenceValue_.HasValue AndAlso Round(dtstOperating.MeanRefValue.Value, 3, MidpointRounding.AwayFromZero) <> rsd.MeanRATAReferenceValue_.Value Then
-            sErr = String.Format("Average refererence value for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Average refererence value for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0496", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          End If
       End If
       If Not rsd.MeanRATAReferenceValue_.HasValue Then
-         sErr = String.Format("Average refererence value for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+         sErr = String.Format("Average refererence value for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
          RaiseMessage(SeverityLevel.Error, "BQAM-0497", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -1023,14 +1023,14 @@ Public Module DataCheck_RATA
 
       If dtstOperating.MeanDifference.HasValue Then
          If rsd.MeanDifference_.HasValue AndAlso Round(dtstOperating.MeanDifference.Value, 3, MidpointRounding.AwayFromZero) <> rsd.MeanDifference_.Value Then
-            sErr = String.Format("Average difference for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Average difference for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0498", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          End If
       End If
       If Not rsd.MeanDifference_.HasValue Then
-         sErr = String.Format("Average difference for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+         sErr = String.Format("Average difference for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
          RaiseMessage(SeverityLevel.Error, "BQAM-0499", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -1038,14 +1038,14 @@ Public Module DataCheck_RATA
 
       If dtstOperating.StandardDeviation.HasValue Then
          If rsd.StandardDeviationDifference_.HasValue AndAlso Round(dtstOperating.StandardDeviation.Value, 3, MidpointRounding.AwayFromZero) <> rsd.StandardDeviationDifference_.Value Then
-            sErr = String.Format("Standard deviation for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Standard deviation for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0500", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          End If
       End If
       If Not rsd.StandardDeviationDifference_.HasValue Then
-         sErr = String.Format("Standard deviation for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+         sErr = String.Format("Standard deviation for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
          RaiseMessage(SeverityLevel.Error, "BQAM-0501", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -1053,14 +1053,14 @@ Public Module DataCheck_RATA
 
       If dtstOperating.ConfidenceCoefficient.HasValue Then
          If rsd.ConfidenceCoefficient_.HasValue AndAlso Round(dtstOperating.ConfidenceCoefficient.Value, 3) <> rsd.ConfidenceCoefficient_.Value Then
-            sErr = String.Format("The confidence coefficient for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("The confidence coefficient for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0502", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          End If
       End If
       If Not rsd.ConfidenceCoefficient_.HasValue Then
-         sErr = String.Format("The confidence coefficient for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+         sErr = String.Format("The confidence coefficient for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
          RaiseMessage(SeverityLevel.Error, "BQAM-0503", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -1068,14 +1068,14 @@ Public Module DataCheck_RATA
 
       If dtstOperating.TValue.HasValue Then
          If rsd.TValue_.HasValue AndAlso Round(dtstOperating.TValue.Value, 3) <> rsd.TValue_.Value Then
-            sErr = String.Format("The T value for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("The T value for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0504", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          End If
       End If
       If Not rsd.TValue_.HasValue Then
-         sErr = String.Format("The T value for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+         sErr = String.Format("The T value for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
          RaiseMessage(SeverityLevel.Error, "BQAM-0505", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -1090,7 +1090,7 @@ Public Module DataCheck_RATA
          If rsd.RelativeAccuracy_.HasValue Then
             ' Relative accuracy is compared at two places with ties-to-even rounding.
             If Round(dRelAcc.Value, 2) <> rsd.RelativeAccuracy_.Value Then
-               sErr = String.Format("The Relative Accuracy for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+               sErr = String.Format("The Relative Accuracy for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
                RaiseMessage(SeverityLevel.Error, "BQAM-0506", sErr)
                If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                Passed = False
@@ -1098,7 +1098,7 @@ Public Module DataCheck_RATA
          End If
       End If
       If Not rsd.RelativeAccuracy_.HasValue Then
-         sErr = String.Format("The Relative Accuracy for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+         sErr = String.Format("The Relative Accuracy for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
          RaiseMessage(SeverityLevel.Error, "BQAM-0507", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -1167,20 +1167,20 @@ Public Module DataCheck_RATA
          Case XmlQACert.IndicatorType.N
             If (Not dAPSPass AndAlso dMeanDiffAPSPass) _
             OrElse (Not dAPSInitPass AndAlso dMeanDiffAPSInitPass) Then
-               sErr = String.Format("RATA test '{0}' load '{1}' should indicate passing according to an Alternate Performance Specification.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+               sErr = String.Format("RATA test '{0}' load '{1}' should indicate passing according to an Alternate Performance Specification.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
                RaiseMessage(SeverityLevel.Error, "BQAM-0508", sErr)
                If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                Passed = False
             End If
          Case XmlQACert.IndicatorType.Y
             If dAPSPass AndAlso dAPSInitPass Then
-               sErr = String.Format("RATA test '{0}' load '{1}' should not indicate passing according to an Alternate Performance Specification.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+               sErr = String.Format("RATA test '{0}' load '{1}' should not indicate passing according to an Alternate Performance Specification.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
                RaiseMessage(SeverityLevel.Error, "BQAM-0509", sErr)
                If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                Passed = False
             End If
          Case XmlQACert.IndicatorType.Blank
-            sErr = String.Format("APS indicator for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("APS indicator for RATA test '{0}' load '{1}' cannot be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0510", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -1228,12 +1228,12 @@ Public Module DataCheck_RATA
       ' must leave the factor blank. A level that passes either must report one. Below 9 used runs
       ' both flags are False, so the factor must be blank.
       If Not dAPSPass AndAlso Not dMeanDiffAPSPass AndAlso rsd.BiasAdjustmentFactor_.HasValue Then
-         sErr = String.Format("Bias adjustment for RATA test '{0}' load '{1}' must be blank for a failed test.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+         sErr = String.Format("Bias adjustment for RATA test '{0}' load '{1}' must be blank for a failed test.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
          RaiseMessage(SeverityLevel.Error, "BQAM-0511", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
       ElseIf (dAPSPass OrElse dMeanDiffAPSPass) AndAlso Not rsd.BiasAdjustmentFactor_.HasValue Then
-         sErr = String.Format("Bias adjustment for RATA test '{0}' load '{1}' must not be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+         sErr = String.Format("Bias adjustment for RATA test '{0}' load '{1}' must not be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
          RaiseMessage(SeverityLevel.Error, "BQAM-0512", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -1245,7 +1245,7 @@ Public Module DataCheck_RATA
          ' recalculated 1.050 accepts only 1.050.
          If dSpecialBAF.HasValue AndAlso dBAF.Value > dSpecialBAF.Value Then bAPSBAFPass = bAPSBAFPass OrElse Round(dSpecialBAF.Value, 3) = rsd.BiasAdjustmentFactor_.Value
          If Not bAPSBAFPass Then
-            sErr = String.Format("Bias adjustment for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Bias adjustment for RATA test '{0}' load '{1}' does not match recalculated value.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0513", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -1255,19 +1255,19 @@ Public Module DataCheck_RATA
       'Check the reference method code, diluent reference methods, and stack info
       If Not bDiluentMethod Then 'If the test is not for O2 or CO2, these cannot be reported
          If rsd.CO2OrO2ReferenceMethodCode <> XmlQACert.CO2OrO2ReferenceMethodType.Blank Then
-            sErr = String.Format("Diluent reference method for RATA test '{0}' load '{1}' must be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Diluent reference method for RATA test '{0}' load '{1}' must be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0514", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          End If
          If Not String.IsNullOrEmpty(rsd.StackArea) Then
-            sErr = String.Format("Stack area for RATA test '{0}' load '{1}' must be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Stack area for RATA test '{0}' load '{1}' must be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0515", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          End If
          If Not String.IsNullOrEmpty(rsd.StackDiameter) Then
-            sErr = String.Format("Stack diameter for RATA test '{0}' load '{1}' must be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Stack diameter for RATA test '{0}' load '{1}' must be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0516", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -1275,19 +1275,19 @@ Public Module DataCheck_RATA
 
       Else
          If rsd.CO2OrO2ReferenceMethodCode = XmlQACert.CO2OrO2ReferenceMethodType.Blank Then
-            sErr = String.Format("Diluent reference method for RATA test '{0}' load '{1}' must not be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Diluent reference method for RATA test '{0}' load '{1}' must not be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0517", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          End If
          If Not rsd.StackArea_.HasValue Then
-            sErr = String.Format("Stack area for RATA test '{0}' load '{1}' must not be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Stack area for RATA test '{0}' load '{1}' must not be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0518", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          End If
          If Not rsd.StackDiameter_.HasValue Then
-            sErr = String.Format("Stack diameter for RATA test '{0}' load '{1}' must not be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Stack diameter for RATA test '{0}' load '{1}' must not be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0519", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -1325,14 +1325,14 @@ Public Module DataCheck_RATA
          ' The count must always be reported. It is only compared when a covering WAF record with
          ' a parsable count was found.
          If Not rsd.NumberOfTraversePoints_.HasValue OrElse (iWafTraversePoints.HasValue AndAlso rsd.NumberOfTraversePoints_.Value <> iWafTraversePoints.Value) Then
-            sErr = String.Format("Traverse point count for RATA test '{0}' load '{1}' does not match monitoring plan.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Traverse point count for RATA test '{0}' load '{1}' does not match monitoring plan.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0520", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          End If
       Else
          If Not String.IsNullOrEmpty(rsd.NumberOfTraversePoints) Then
-            sErr = String.Format("Traverse point count for RATA test '{0}' load '{1}' must be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Traverse point count for RATA test '{0}' load '{1}' must be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0521", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -1342,25 +1342,25 @@ Public Module DataCheck_RATA
       'Check the wall effects fields
       If Not bUsesWAF Then
          If Not String.IsNullOrEmpty(rsd.CalculatedWAF) OrElse Not String.IsNullOrEmpty(rsd.DefaultWAF) Then
-            sErr = String.Format("Wall Effect values for RATA test '{0}' load '{1}' must be blank.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Wall Effect values for RATA test '{0}' load '{1}' must be blank.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0522", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Warning, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          End If
       Else
          If Not String.IsNullOrEmpty(rsd.CalculatedWAF) AndAlso Not String.IsNullOrEmpty(rsd.DefaultWAF) Then
-            sErr = String.Format("Both a default and calculated Wall Effect value for RATA test '{0}' load '{1}' cannot be reported.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+            sErr = String.Format("Both a default and calculated Wall Effect value for RATA test '{0}' load '{1}' cannot be reported.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
             RaiseMessage(SeverityLevel.Error, "BQAM-0523", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Warning, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
          Else
             If rsd.ReferenceMethodCode = XmlQACert.RefMethodCodeType.D2H AndAlso Not rsd.DefaultWAF_.HasValue Then
-               sErr = String.Format("The default Wall Effect value for RATA test '{0}' load '{1}' must be reported.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+               sErr = String.Format("The default Wall Effect value for RATA test '{0}' load '{1}' must be reported.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
                RaiseMessage(SeverityLevel.Error, "BQAM-0524", sErr)
                If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Warning, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                Passed = False
             ElseIf Not rsd.CalculatedWAF_.HasValue Then
-               sErr = String.Format("The calculated Wall Effect value for RATA test '{0}' load '{1}' must be reported.", tsd.TestNumber, rsd.OperatingLevelCode.ToString)
+               sErr = String.Format("The calculated Wall Effect value for RATA test '{0}' load '{1}' must be reported.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode))
                RaiseMessage(SeverityLevel.Error, "BQAM-0525", sErr)
                If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Warning, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                Passed = False
@@ -1393,7 +1393,7 @@ Public Module DataCheck_RATA
          OrElse Not frrd.StaticStackPressure_.HasValue OrElse Not frrd.PercentCO2_.HasValue OrElse Not frrd.PercentO2_.HasValue _
          OrElse Not frrd.PercentMoisture_.HasValue OrElse Not frrd.DryMolecularWeight_.HasValue OrElse Not frrd.WetMolecularWeight_.HasValue _
          OrElse Not frrd.AvgVelocityWithoutWallEffects_.HasValue OrElse Not frrd.AverageStackFlowRate_.HasValue Then
-         sErr = String.Format("RATA run flow data for test '{0}' load '{1}' run {2} cannot have any blank entries.", tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+         sErr = String.Format("RATA run flow data for test '{0}' load '{1}' run {2} cannot have any blank entries.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
          RaiseMessage(SeverityLevel.Error, "BQAM-0484", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Return False
@@ -1402,7 +1402,7 @@ Public Module DataCheck_RATA
       'Verify the WAF values if necessary
       If Not usesWAF Then
          If Not String.IsNullOrEmpty(frrd.AverageVelocityWithWallEffects) OrElse Not String.IsNullOrEmpty(frrd.CalculatedWAF) Then
-            sErr = String.Format("Reference method for RATA test '{0}' load '{1}' run {2} required blank WAF entries.", tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+            sErr = String.Format("Reference method for RATA test '{0}' load '{1}' run {2} required blank WAF entries.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
             RaiseMessage(SeverityLevel.Error, "BQAM-0485", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -1414,7 +1414,7 @@ Public Module DataCheck_RATA
       dStackMoleWght = DryMolecularWeight(frrd.PercentCO2_.GetValueOrDefault, frrd.PercentO2_.GetValueOrDefault)
       If Round(dStackMoleWght, 2) <> frrd.DryMolecularWeight_.GetValueOrDefault Then
          sErr = String.Format("Dry Molecular Weight {0} for RATA test '{1}' load '{2}' run {3} is inconsistent with recalculated result {4}.", _
-               frrd.DryMolecularWeight_.GetValueOrDefault, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber, dStackMoleWght)
+               frrd.DryMolecularWeight_.GetValueOrDefault, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber, dStackMoleWght)
          RaiseMessage(SeverityLevel.Error, "BQAM-0532", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -1425,7 +1425,7 @@ Public Module DataCheck_RATA
       dWetMoleWght = WetMolecularWeight(dStackMoleWght, frrd.PercentMoisture_.GetValueOrDefault)
       If Round(dWetMoleWght, 2) <> frrd.WetMolecularWeight_.GetValueOrDefault Then
          sErr = String.Format("Wet Molecular Weight {0} for RATA test '{1}' load '{2}' run {3} is inconsistent with recalculated result {4}.", _
-               frrd.WetMolecularWeight_.GetValueOrDefault, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber, dWetMoleWght)
+               frrd.WetMolecularWeight_.GetValueOrDefault, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber, dWetMoleWght)
          RaiseMessage(SeverityLevel.Error, "BQAM-0533", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -1444,7 +1444,7 @@ Public Module DataCheck_RATA
          ' be 0 or blank.
          If frrd.NumberOfTraversePoints_.GetValueOrDefault <> frrd.RATATraverseData.Count Then
             sErr = String.Format("Traverse data count {0} for RATA test '{1}' load '{2}' run {3} is inconsistent with recalculated result {4}.", _
-                  frrd.NumberOfTraversePoints_.GetValueOrDefault, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber, frrd.RATATraverseData.Count)
+                  frrd.NumberOfTraversePoints_.GetValueOrDefault, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber, frrd.RATATraverseData.Count)
             RaiseMessage(SeverityLevel.Error, "BQAM-0534", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -1452,7 +1452,7 @@ Public Module DataCheck_RATA
       Else
          If frrd.NumberOfTraversePoints_.GetValueOrDefault <> 0 Then
             sErr = String.Format("Traverse data count {0} for RATA test '{1}' load '{2}' run {3} is inconsistent with recalculated result {4}.", _
-                  frrd.NumberOfTraversePoints_.GetValueOrDefault, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber, 0)
+                  frrd.NumberOfTraversePoints_.GetValueOrDefault, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber, 0)
             RaiseMessage(SeverityLevel.Error, "BQAM-0535", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -1467,7 +1467,7 @@ Public Module DataCheck_RATA
          dMeanCalcvel = Round(dStatSummary.MeanCalculatedVelocity.GetValueOrDefault, 2)
          If frrd.AvgVelocityWithoutWallEffects_.GetValueOrDefault <> dMeanCalcvel.Value Then
             sErr = String.Format("Stack velocity {0} for RATA test '{1}' load '{2}' run {3} is inconsistent with recalculated result {4}.", _
-                  frrd.AvgVelocityWithoutWallEffects_.GetValueOrDefault, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber, dMeanCalcvel.Value)
+                  frrd.AvgVelocityWithoutWallEffects_.GetValueOrDefault, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber, dMeanCalcvel.Value)
             RaiseMessage(SeverityLevel.Error, "BQAM-0536", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -1497,7 +1497,7 @@ Public Module DataCheck_RATA
       If dWetflow.HasValue Then
          If dWetflow.GetValueOrDefault <> frrd.AverageStackFlowRate_.GetValueOrDefault Then
             sErr = String.Format("Stack Flow Rate {0} for RATA test '{1}' load '{2}' run {3} is inconsistent with recalculated result {4}.", _
-                  frrd.AverageStackFlowRate_.GetValueOrDefault, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber, dWetflow.GetValueOrDefault)
+                  frrd.AverageStackFlowRate_.GetValueOrDefault, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber, dWetflow.GetValueOrDefault)
             RaiseMessage(SeverityLevel.Error, "BQAM-0537", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -1543,7 +1543,7 @@ Public Module DataCheck_RATA
          OrElse Not rtd.VelocityCalibrationCoefficient_.HasValue OrElse Not rtd.LastProbeDate_.HasValue _
          OrElse (Not rtd.AvgSquareVelDiffPressure_.HasValue AndAlso Not rtd.AvgVelDiffPressure_.HasValue) _
          OrElse Not rtd.TStackTemperature_.HasValue OrElse Not rtd.CalculatedVelocity_.HasValue Then
-         sErr = String.Format("RATA traverse data for test '{0}' load '{1}' run {2} is missing required entries.", tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+         sErr = String.Format("RATA traverse data for test '{0}' load '{1}' run {2} is missing required entries.", tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
          RaiseMessage(SeverityLevel.Error, "BQAM-0538", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Return False
@@ -1551,7 +1551,7 @@ Public Module DataCheck_RATA
 
       If rtd.AvgVelDiffPressure_.HasValue Then
          If rtd.AvgSquareVelDiffPressure_.HasValue Then
-            sErr = String.Format("RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} cannot report both a Delta Pressure and Delta Pressure square root.", rtd.MethodTraversePointID, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+            sErr = String.Format("RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} cannot report both a Delta Pressure and Delta Pressure square root.", rtd.MethodTraversePointID, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
             RaiseMessage(SeverityLevel.Error, "BQAM-0539", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -1560,20 +1560,20 @@ Public Module DataCheck_RATA
 
       ' The ID is known to be non-empty at this point, so Length can be read directly.
       If rtd.MethodTraversePointID.Length <> 3 Then
-         sErr = String.Format("RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} must be three characters.", rtd.MethodTraversePointID, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+         sErr = String.Format("RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} must be three characters.", rtd.MethodTraversePointID, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
          RaiseMessage(SeverityLevel.Error, "BQAM-0540", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
       End If
 
       If (bUsesYaw AndAlso Not rtd.YawAngle_.HasValue) OrElse (Not rtd.YawAngle_.HasValue) Then
-         sErr = String.Format("Yaw angle on RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} is inconsistent with reference method.", rtd.MethodTraversePointID, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+         sErr = String.Format("Yaw angle on RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} is inconsistent with reference method.", rtd.MethodTraversePointID, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
          RaiseMessage(SeverityLevel.Error, "BQAM-0541", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
       End If
       If (bUsesPitch AndAlso Not rtd.PitchAngle_.HasValue) OrElse (Not rtd.PitchAngle_.HasValue) Then
-         sErr = String.Format("Pitch angle on RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} is inconsistent with reference method.", rtd.MethodTraversePointID, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+         sErr = String.Format("Pitch angle on RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} is inconsistent with reference method.", rtd.MethodTraversePointID, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
          RaiseMessage(SeverityLevel.Error, "BQAM-0542", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
@@ -1596,7 +1596,7 @@ Public Module DataCheck_RATA
       If sRecCalc.HasValue Then
          If sRecCalc.GetValueOrDefault <> rtd.CalculatedVelocity_.GetValueOrDefault Then
             sErr = String.Format("Calculated velocity {0} for RATA traverse data ID '{1}' for test '{2}' load '{3}' run {4} does not match recalculated value {5}.", _
-                  rtd.CalculatedVelocity_.GetValueOrDefault, rtd.MethodTraversePointID, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber, sRecCalc.GetValueOrDefault)
+                  rtd.CalculatedVelocity_.GetValueOrDefault, rtd.MethodTraversePointID, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber, sRecCalc.GetValueOrDefault)
             RaiseMessage(SeverityLevel.Error, "BQAM-0543", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
             Passed = False
@@ -1605,27 +1605,27 @@ Public Module DataCheck_RATA
 
       'Check the Point Used
       If Not bPointUsed AndAlso rtd.PointUsedIndicator <> XmlQACert.IndicatorType.Blank Then
-         sErr = String.Format("Point used for RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} must be blank.", rtd.MethodTraversePointID, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+         sErr = String.Format("Point used for RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} must be blank.", rtd.MethodTraversePointID, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
          RaiseMessage(SeverityLevel.Error, "BQAM-0544", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
       Else
          Select Case rtd.PointUsedIndicator
             Case XmlQACert.IndicatorType.N
-               sErr = String.Format("Point used for RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} must be blank or 1.", rtd.MethodTraversePointID, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+               sErr = String.Format("Point used for RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} must be blank or 1.", rtd.MethodTraversePointID, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
                RaiseMessage(SeverityLevel.Error, "BQAM-0545", sErr)
                If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                Passed = False
             Case XmlQACert.IndicatorType.Blank
                If rtd.ReplacementVelocity_.HasValue OrElse rtd.NumberWallEffectsPoints_.HasValue Then
-                  sErr = String.Format("Number of WAF points and replacement velocity must be blank for RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3}.", rtd.MethodTraversePointID, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+                  sErr = String.Format("Number of WAF points and replacement velocity must be blank for RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3}.", rtd.MethodTraversePointID, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
                   RaiseMessage(SeverityLevel.Error, "BQAM-0546", sErr)
                   If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                   Passed = False
                End If
             Case XmlQACert.IndicatorType.Y
                If Not rtd.ReplacementVelocity_.HasValue OrElse Not rtd.NumberWallEffectsPoints_.HasValue Then
-                  sErr = String.Format("Number of WAF points and replacement velocity must not be blank for RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3}.", rtd.MethodTraversePointID, tsd.TestNumber, rsd.OperatingLevelCode.ToString, rrd.RunNumber)
+                  sErr = String.Format("Number of WAF points and replacement velocity must not be blank for RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3}.", rtd.MethodTraversePointID, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
                   RaiseMessage(SeverityLevel.Error, "BQAM-0547", sErr)
                   If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
                   Passed = False

@@ -63,7 +63,7 @@ Namespace Lantarel.Breeze.QACertMain
                             bSuccess = False
                         End If
                     Else
-                        MessageRaising.RaiseMessage(SeverityLevel.Informational, "BQAM-0044", String.Format("Ignoring test type '{0}' of test '{1}' for Stack Flow-to-Load Reference checking.", tsd.TestTypeCode.ToString(), tsd.TestNumber))
+                        MessageRaising.RaiseMessage(SeverityLevel.Informational, "BQAM-0044", String.Format("Ignoring test type '{0}' of test '{1}' for Stack Flow-to-Load Reference checking.", FirstEnumName(tsd.TestTypeCode), tsd.TestNumber))
                     End If
                 Next
             End If
@@ -147,7 +147,7 @@ Namespace Lantarel.Breeze.QACertMain
                             bSuccess = False
                         End If
                     Else
-                        MessageRaising.RaiseMessage(SeverityLevel.Informational, "BQAM-0050", String.Format("Ignoring test type '{0}' of test '{1}' for Stack Flow-to-Load Analysis checking.", tsd.TestTypeCode.ToString(), tsd.TestNumber))
+                        MessageRaising.RaiseMessage(SeverityLevel.Informational, "BQAM-0050", String.Format("Ignoring test type '{0}' of test '{1}' for Stack Flow-to-Load Analysis checking.", FirstEnumName(tsd.TestTypeCode), tsd.TestNumber))
                     End If
                 Next
             End If
@@ -329,13 +329,13 @@ Namespace Lantarel.Breeze.QACertMain
                                     bSecondaryPresent = True
                                 End If
                                 Continue For
-                            ElseIf nllldOperatingLevel1.HasValue AndAlso (flc.OperatingLevelCode.ToString = nllldOperatingLevel1.GetValueOrDefault.ToString) Then
+                            ElseIf nllldOperatingLevel1.HasValue AndAlso (FirstEnumName(flc.OperatingLevelCode) = FirstEnumName(nllldOperatingLevel1.GetValueOrDefault)) Then
                                 bStackNeedsSFTL = True
                                 If bSecondaryNeedsSFTL AndAlso ((tsdCheck.TestResultCode = TestSummaryTestResultCodeType.C02_CHECK_NA) OrElse (tsdCheck.TestResultCode = TestSummaryTestResultCodeType.C04_RECALC_FS)) Then
                                     bSecondaryPresent = True
                                 End If
                                 Continue For
-                            ElseIf nllldOperatingLevel2.HasValue AndAlso (flc.OperatingLevelCode.ToString = nllldOperatingLevel2.GetValueOrDefault.ToString) Then
+                            ElseIf nllldOperatingLevel2.HasValue AndAlso (FirstEnumName(flc.OperatingLevelCode) = FirstEnumName(nllldOperatingLevel2.GetValueOrDefault)) Then
                                 bPrimaryPresent = True
                             End If
                         End If
@@ -770,12 +770,12 @@ Namespace Lantarel.Breeze.QACertMain
                         ' limit 15 expects CHECK_NA_3_RUN. Anything above the limit expects
                         ' FAILED.
                         If (knRatio.Value <= knLimit.Value) AndAlso (tsdAnalysis.TestResultCode <> TestSummaryTestResultCodeType.C07_CHECK_NA_3_RUN) Then
-                            strTemp = String.Format("Recalculated Stack Flow-to-Load result '{0}' for test '{1}' system '{2}' does not match test result '{3}'.", TestSummaryTestResultCodeType.C07_CHECK_NA_3_RUN.ToString(), tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID, tsdAnalysis.TestResultCode.ToString)
+                            strTemp = String.Format("Recalculated Stack Flow-to-Load result '{0}' for test '{1}' system '{2}' does not match test result '{3}'.", FirstEnumName(TestSummaryTestResultCodeType.C07_CHECK_NA_3_RUN), tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID, FirstEnumName(tsdAnalysis.TestResultCode))
                             MessageRaising.RaiseMessage(SeverityLevel.Warning, "BQAM-0077", strTemp)
                             If errors IsNot Nothing Then errors.Add(New SFTLConflicts(SFTLConflicts.SFTLConflictSeverityEnum.Serious, tsdAnalysis.USPID, tsdAnalysis.MonitoringSystemID, SFTLConflicts.SFTLConflictUserDisplayLevelEnum.Yes, strTemp))
                             bSuccess = False
                         ElseIf (knRatio.Value > knLimit.Value) AndAlso tsdAnalysis.TestResultCode <> TestSummaryTestResultCodeType.C03_FAILED Then
-                            strTemp = String.Format("Recalculated Stack Flow-to-Load result '{0}' for test '{1}' system '{2}' does not match test result '{3}'.", TestSummaryTestResultCodeType.C03_FAILED.ToString(), tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID, tsdAnalysis.TestResultCode.ToString)
+                            strTemp = String.Format("Recalculated Stack Flow-to-Load result '{0}' for test '{1}' system '{2}' does not match test result '{3}'.", FirstEnumName(TestSummaryTestResultCodeType.C03_FAILED), tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID, FirstEnumName(tsdAnalysis.TestResultCode))
                             MessageRaising.RaiseMessage(SeverityLevel.Warning, "BQAM-0078", strTemp)
                             If errors IsNot Nothing Then errors.Add(New SFTLConflicts(SFTLConflicts.SFTLConflictSeverityEnum.Serious, tsdAnalysis.USPID, tsdAnalysis.MonitoringSystemID, SFTLConflicts.SFTLConflictUserDisplayLevelEnum.Yes, strTemp))
                             bSuccess = False
@@ -787,8 +787,8 @@ Namespace Lantarel.Breeze.QACertMain
                 End If
 
                 'Analyze that basis for analysis is consistent with the reference summary
-                If flcd.OperatingLevelCode.ToString <> flrd.OperatingLevelCode.ToString Then
-                    strTemp = String.Format("Stack Flow-to-Load analysis and reference data operating level codes do not match, reference test '{0}' level '{1}', analysis test '{2}' level '{3}'.", tsdReference.TestNumber, flrd.OperatingLevelCode.ToString, tsdAnalysis.TestNumber, flcd.OperatingLevelCode.ToString)
+                If FirstEnumName(flcd.OperatingLevelCode) <> FirstEnumName(flrd.OperatingLevelCode) Then
+                    strTemp = String.Format("Stack Flow-to-Load analysis and reference data operating level codes do not match, reference test '{0}' level '{1}', analysis test '{2}' level '{3}'.", tsdReference.TestNumber, FirstEnumName(flrd.OperatingLevelCode), tsdAnalysis.TestNumber, FirstEnumName(flcd.OperatingLevelCode))
                     MessageRaising.RaiseMessage(SeverityLevel.Failed, "BQAM-0080", strTemp)
                     If errors IsNot Nothing Then errors.Add(New SFTLConflicts(SFTLConflicts.SFTLConflictSeverityEnum.Serious, tsdAnalysis.USPID, tsdAnalysis.MonitoringSystemID, SFTLConflicts.SFTLConflictUserDisplayLevelEnum.Yes, strTemp))
                     bSuccess = False
@@ -834,7 +834,7 @@ Namespace Lantarel.Breeze.QACertMain
                 If errors IsNot Nothing Then errors.Add(New SFTLConflicts(SFTLConflicts.SFTLConflictSeverityEnum.Warning, tsdAnalysis.USPID, tsdAnalysis.MonitoringSystemID, SFTLConflicts.SFTLConflictUserDisplayLevelEnum.Yes, strTemp))
                 'bSuccess ignored
             ElseIf tsdAnalysis.TestReasonCode = TestReasonCodeType.C4_RECERTIFICATION OrElse tsdAnalysis.TestReasonCode = TestReasonCodeType.C6_RULE_MODIFICATION Then
-                strTemp = String.Format("Test Reason '{0}' is not a valid reason for the Stack Flow-to-Load analysis test '{1}' system '{2}'.", tsdAnalysis.TestReasonCode.ToString(), tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID)
+                strTemp = String.Format("Test Reason '{0}' is not a valid reason for the Stack Flow-to-Load analysis test '{1}' system '{2}'.", FirstEnumName(tsdAnalysis.TestReasonCode), tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID)
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BQAM-0085", strTemp)
                 If errors IsNot Nothing Then errors.Add(New SFTLConflicts(SFTLConflicts.SFTLConflictSeverityEnum.Warning, tsdAnalysis.USPID, tsdAnalysis.MonitoringSystemID, SFTLConflicts.SFTLConflictUserDisplayLevelEnum.Yes, strTemp))
                 'bSuccess ignored
@@ -872,7 +872,7 @@ Namespace Lantarel.Breeze.QACertMain
                     If errors IsNot Nothing Then errors.Add(New SFTLConflicts(SFTLConflicts.SFTLConflictSeverityEnum.Warning, tsdAnalysis.USPID, tsdAnalysis.MonitoringSystemID, SFTLConflicts.SFTLConflictUserDisplayLevelEnum.Yes, strTemp))
                     bSuccess = False
                 Case TestSummaryTestResultCodeType.Calibration, TestSummaryTestResultCodeType.Diagnostic, TestSummaryTestResultCodeType.Aborted
-                    strTemp = String.Format("Test reason '{0}' is not a valid Stack Flow-to-Load entry for test '{1}' system '{2}'.", tsdAnalysis.TestResultCode.ToString, tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID)
+                    strTemp = String.Format("Test reason '{0}' is not a valid Stack Flow-to-Load entry for test '{1}' system '{2}'.", FirstEnumName(tsdAnalysis.TestResultCode), tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID)
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, "BQAM-0090", strTemp)
                     If errors IsNot Nothing Then errors.Add(New SFTLConflicts(SFTLConflicts.SFTLConflictSeverityEnum.Warning, tsdAnalysis.USPID, tsdAnalysis.MonitoringSystemID, SFTLConflicts.SFTLConflictUserDisplayLevelEnum.Yes, strTemp))
                     bSuccess = False
@@ -1023,7 +1023,7 @@ Namespace Lantarel.Breeze.QACertMain
                     If tsdAnalysis.Items.Count > 0 Then sftlAnalysis = TryCast(tsdAnalysis.Items(0), FlowToLoadCheckData)
                     If rataTest.Items.Count > 0 Then sftlRef = TryCast(rataTest.Items(0), FlowToLoadReferenceData)
                     If (sftlAnalysis IsNot Nothing) AndAlso (sftlRef IsNot Nothing) Then
-                        If sftlAnalysis.OperatingLevelCode.ToString = sftlRef.OperatingLevelCode.ToString Then
+                        If FirstEnumName(sftlAnalysis.OperatingLevelCode) = FirstEnumName(sftlRef.OperatingLevelCode) Then
                             If tsdBestFit IsNot Nothing Then
                                 ' Only strictly earlier references are skipped, so when end times
                                 ' are equal the later entry in the list wins.

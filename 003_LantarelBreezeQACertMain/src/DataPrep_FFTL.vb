@@ -161,7 +161,7 @@ Namespace Lantarel.Breeze.QACertMain
                 RaiseMessage(SeverityLevel.Severe, "BQAM-0195", "Unable to evaluate Fuel Flow-to-Load data without baseline data.")
                 Return Nothing
             ElseIf baseSummary.TestTypeCode <> TestTypeCodeType.FuelFlowmeterBaseline Then
-                RaiseMessage(SeverityLevel.Severe, "BQAM-0196", "Attempting to evaluate Fuel Flow-to-Load data with non-baseline '" & baseSummary.TestTypeCode.ToString & "' test.")
+                RaiseMessage(SeverityLevel.Severe, "BQAM-0196", "Attempting to evaluate Fuel Flow-to-Load data with non-baseline '" & FirstEnumName(baseSummary.TestTypeCode) & "' test.")
                 Return Nothing
             ElseIf baseSummary.MonitoringSystemID <> msFuelSystem.MonitoringSystemID Then
                 RaiseMessage(SeverityLevel.Severe, "BQAM-0197", "Attempting to evaluate Fuel Flow-to-Load data for monitoring system '" & _
@@ -397,7 +397,7 @@ Namespace Lantarel.Breeze.QACertMain
                 Return Nothing
             End If
             If baseSummary.TestTypeCode <> TestTypeCodeType.FuelFlowmeterBaseline Then
-                RaiseMessage(SeverityLevel.Severe, "BQAM-0210", "Attempting to evaluate Fuel Flow-to-Load data with non-baseline '" & baseSummary.TestTypeCode.ToString & "' test.")
+                RaiseMessage(SeverityLevel.Severe, "BQAM-0210", "Attempting to evaluate Fuel Flow-to-Load data with non-baseline '" & FirstEnumName(baseSummary.TestTypeCode) & "' test.")
                 Return Nothing
             End If
             If baseSummary.MonitoringSystemID <> msFuelSystem.MonitoringSystemID Then
@@ -815,7 +815,7 @@ Namespace Lantarel.Breeze.QACertMain
                 RaiseMessage(SeverityLevel.Severe, "BQAM-0306", "Unable to evaluate Fuel Flow-to-Load data without flow meter QA data.")
                 Return Nothing
             ElseIf latestAccuracyTest.TestTypeCode <> TestTypeCodeType.FuelFlowmeterAccuracy And latestAccuracyTest.TestTypeCode <> TestTypeCodeType.FuelFlowmeteronCenterlinePEIAccuracy Then
-                RaiseMessage(SeverityLevel.Severe, "BQAM-0307", "Attempting to evaluate Fuel Flow-to-Load data with a non-flowmeter '" & latestAccuracyTest.TestTypeCode.ToString & "' QA test.")
+                RaiseMessage(SeverityLevel.Severe, "BQAM-0307", "Attempting to evaluate Fuel Flow-to-Load data with a non-flowmeter '" & FirstEnumName(latestAccuracyTest.TestTypeCode) & "' QA test.")
                 Return Nothing
             End If
 
@@ -876,7 +876,7 @@ Namespace Lantarel.Breeze.QACertMain
                     RaiseMessage(SeverityLevel.Severe, "BQAM-0315", "Unable to evaluate Fuel Flow-to-Load data without PEI QA data.")
                     Return Nothing
                 ElseIf latestPEITest.TestTypeCode <> TestTypeCodeType.PeiMatsTest Then
-                    RaiseMessage(SeverityLevel.Severe, "BQAM-0316", "Attempting to evaluate Fuel Flow-to-Load data with a non PEI '" & latestPEITest.TestTypeCode.ToString & "' test.")
+                    RaiseMessage(SeverityLevel.Severe, "BQAM-0316", "Attempting to evaluate Fuel Flow-to-Load data with a non PEI '" & FirstEnumName(latestPEITest.TestTypeCode) & "' test.")
                     Return Nothing
                 Else
                     Dim blnPeiFoundInMS As Boolean = False

@@ -62,7 +62,7 @@ Namespace Lantarel.Breeze.QACertMain
 
             If refSummary.TestTypeCode <> TestTypeCodeType.FT Then
                 ' Error - Incorrect test.
-                MessageRaising.RaiseMessage(SeverityLevel.ProgrammingError, "BQAM-0116", String.Format("Attempting to evaluate Stack Flow-to-Load data with a non-reference '{0}' test.", refSummary.TestTypeCode.ToString))
+                MessageRaising.RaiseMessage(SeverityLevel.ProgrammingError, "BQAM-0116", String.Format("Attempting to evaluate Stack Flow-to-Load data with a non-reference '{0}' test.", FirstEnumName(refSummary.TestTypeCode)))
                 dpadSFTLData = Nothing
                 Return Nothing
             End If
@@ -150,7 +150,7 @@ Namespace Lantarel.Breeze.QACertMain
             ' number are read from the record after this assignment.
             tsdReportData.FirstDateInQuarter_ = dpaReportData.FirstItem.BeginDate
             ' Produces "<system>-SFL<level><year>Q<quarter>".
-            tsdReportData.TestNumber = String.Format("{0}-SFL{1}{2}Q{3}", msFlowSystem.MonitoringSystemID, frtlRefData.OperatingLevelCode.ToString, tsdReportData.Year, tsdReportData.Quarter)
+            tsdReportData.TestNumber = String.Format("{0}-SFL{1}{2}Q{3}", msFlowSystem.MonitoringSystemID, FirstEnumName(frtlRefData.OperatingLevelCode), tsdReportData.Year, tsdReportData.Quarter)
 
             ' PassingSummaryData returns Nothing when the reference load is missing, the units are
             ' NA or NONE, or no combination qualifies. The result is then NA and the default
@@ -345,7 +345,7 @@ Namespace Lantarel.Breeze.QACertMain
                 MessageRaising.RaiseMessage(SeverityLevel.DebugInfo, "BQAM-0593", _
                                             String.Format("Cannot determine SFTL data. Reference SFTL ratio is zero. Division by zero is not possible. RATA reference test '{0}' level '{1}'.", _
                                                           frtlRefData.RATATestNumber, _
-                                                          frtlRefData.OperatingLevelCode.ToString))
+                                                          FirstEnumName(frtlRefData.OperatingLevelCode)))
                 Return Nothing
             End If
 

@@ -648,7 +648,7 @@ Namespace Lantarel.Breeze.QACertMain
                 Case QualTypeCodeType.SeasonalPeaking
                     Return PeakingEndDate(qualData)
                 Case Else
-                    MessageRaising.RaiseMessage(SeverityLevel.Severe, "BQAM-0374", String.Format("Software is not prepared to calculate End Date of MonitorQualificationData for qualification type '{0}'.", qualData.QualificationTypeCode.ToString))
+                    MessageRaising.RaiseMessage(SeverityLevel.Severe, "BQAM-0374", String.Format("Software is not prepared to calculate End Date of MonitorQualificationData for qualification type '{0}'.", FirstEnumName(qualData.QualificationTypeCode)))
                     Return Nothing
             End Select
         End Function
@@ -776,7 +776,7 @@ Namespace Lantarel.Breeze.QACertMain
                     Next
                     If mqdTarget Is Nothing Then
                         MessageRaising.RaiseMessage(SeverityLevel.CriticalError, "BQAM-0379", "Error in retriving existing monitoring qualification data to update.", _
-                                                    String.Format("Qualification type: '{0}'", mqdUpdate.QualificationTypeCode.ToString), _
+                                                    String.Format("Qualification type: '{0}'", FirstEnumName(mqdUpdate.QualificationTypeCode)), _
                                                     String.Format("Begin Date: {0}", mqdUpdate.BeginDate.ToString))
                         ret = False
                         Continue For

@@ -14,7 +14,7 @@ Namespace Lantarel.Breeze.QACertMain
     Public Module QACertMainCommon
 
         Public Function UserFriendlyEnumText(ByVal refMethod As CO2OrO2ReferenceMethodType) As String
-            Dim result As String = refMethod.ToString()
+            Dim result As String = Lantarel.Common.General.FirstEnumName(refMethod)
             ' Enum names for codes that begin with a digit carry an "Item" prefix, because
             ' identifiers can't start with a digit. Dropping it gives the code as users see it.
             If (result.ToUpper.StartsWith("ITEM")) Then
@@ -25,7 +25,7 @@ Namespace Lantarel.Breeze.QACertMain
         End Function
 
         Public Function UserFriendlyEnumText(ByVal refMethod As RefMethodCodeType) As String
-            Dim result As String = refMethod.ToString()
+            Dim result As String = Lantarel.Common.General.FirstEnumName(refMethod)
 
             If (result.ToUpper.StartsWith("ITEM")) Then
                 result = result.Remove(0, 4)
@@ -39,6 +39,7 @@ Namespace Lantarel.Breeze.QACertMain
                 ' The first matching suffix wins. If one diluent name ends with another, the order
                 ' GetNames returns decides which one is split off.
                 For Each gasType As String In lstGasTypeNames
+                    If Lantarel.Common.General.FirstEnumName(DirectCast(System.Enum.Parse(GetType(CO2OrO2ReferenceMethodType), gasType), System.Enum)) <> gasType Then Continue For
                     If (gasType.ToUpper().StartsWith("ITEM")) Then
                         gasType = gasType.Remove(0, 4)
                     End If

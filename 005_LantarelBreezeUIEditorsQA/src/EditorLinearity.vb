@@ -417,7 +417,7 @@ Public Class EditorLinearity
 
                 'Add the test result if we have one
                 If testELC.TestResultCode <> TestSummaryTestResultCodeType.PASSED Then
-                    mgdrRowToLoad.Cells(MCONST_XGCFIELD_TESTRESULT).Value = testELC.TestResultCode.ToString
+                    mgdrRowToLoad.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(testELC.TestResultCode)
                 Else
                     mgdrRowToLoad.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                 End If
@@ -447,7 +447,7 @@ Public Class EditorLinearity
 
                 'Add the test result if we have one
                 If testELC.TestResultCode <> TestSummaryTestResultCodeType.PASSED Then
-                    mgdrRowToLoad.Cells(MCONST_XGCFIELD_TESTRESULT).Value = testELC.TestResultCode.ToString
+                    mgdrRowToLoad.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(testELC.TestResultCode)
                 Else
                     mgdrRowToLoad.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                 End If
@@ -477,7 +477,7 @@ Public Class EditorLinearity
 
                 'Add the test result if we have one
                 If testELC.TestResultCode <> TestSummaryTestResultCodeType.PASSED Then
-                    mgdrRowToLoad.Cells(MCONST_XGCFIELD_TESTRESULT).Value = testELC.TestResultCode.ToString
+                    mgdrRowToLoad.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(testELC.TestResultCode)
                 Else
                     mgdrRowToLoad.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                 End If
@@ -1049,7 +1049,7 @@ Public Class EditorLinearity
                     mgdrRow.Cells(MCONST_XGCFIELD_CID).Value = mtsdTestData.ComponentID
                     'Add the test result if we have one
                     If mtsdTestData.TestResultCode <> TestSummaryTestResultCodeType.PASSED Then
-                        mgdrRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = mtsdTestData.TestResultCode.ToString
+                        mgdrRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(mtsdTestData.TestResultCode)
                     Else
                         mgdrRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If

@@ -256,7 +256,7 @@ Partial Public Class EditorRATA
                     xgcRow.Cells(MCONST_XGCFIELD_MID).Value = rtdRetrieved.TestSummary.MonitoringSystemID
                     ' A result of None is shown as an empty cell rather than the text "None".
                     If rtdRetrieved.TestSummary.TestResultCode <> TestSummaryTestResultCodeType.None Then
-                        xgcRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = rtdRetrieved.TestSummary.TestResultCode.ToString()
+                        xgcRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(rtdRetrieved.TestSummary.TestResultCode)
                     Else
                         xgcRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If
@@ -274,7 +274,7 @@ Partial Public Class EditorRATA
                     xgcRow.Cells(MCONST_XGCFIELD_TESTID).Value = rtdImported.TestSummary.TestNumber
                     xgcRow.Cells(MCONST_XGCFIELD_MID).Value = rtdImported.TestSummary.MonitoringSystemID
                     If rtdImported.TestSummary.TestResultCode <> TestSummaryTestResultCodeType.None Then
-                        xgcRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = rtdImported.TestSummary.TestResultCode.ToString()
+                        xgcRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(rtdImported.TestSummary.TestResultCode)
                     Else
                         xgcRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If
@@ -292,7 +292,7 @@ Partial Public Class EditorRATA
                     xgcRow.Cells(MCONST_XGCFIELD_TESTID).Value = rtdCreated.TestSummary.TestNumber
                     xgcRow.Cells(MCONST_XGCFIELD_MID).Value = rtdCreated.TestSummary.MonitoringSystemID
                     If rtdCreated.TestSummary.TestResultCode <> TestSummaryTestResultCodeType.None Then
-                        xgcRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = rtdCreated.TestSummary.TestResultCode.ToString()
+                        xgcRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(rtdCreated.TestSummary.TestResultCode)
                     Else
                         xgcRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If

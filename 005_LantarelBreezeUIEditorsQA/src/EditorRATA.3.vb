@@ -489,7 +489,7 @@ Partial Public Class EditorRATA
                         If rdTagData.TestSummary.TestResultCode = TestSummaryTestResultCodeType.__ Then
                             dr.Cells(EditorRATA.MCONST_XGCFIELD_TESTRESULT).Value = ""
                         Else
-                            dr.Cells(EditorRATA.MCONST_XGCFIELD_TESTRESULT).Value = rdTagData.TestSummary.TestResultCode.ToString()
+                            dr.Cells(EditorRATA.MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(rdTagData.TestSummary.TestResultCode)
                         End If
                         dr.EndEdit()
                     End If

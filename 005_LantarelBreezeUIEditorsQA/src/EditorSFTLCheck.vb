@@ -577,7 +577,7 @@ Public Class EditorSFTLCheck
                     drNewRow.Cells(MCONST_XGCFIELD_TESTID).Value = rowtag.CheckSummary.TestNumber
                     drNewRow.Cells(MCONST_XGCFIELD_MID).Value = rowtag.CheckSummary.MonitoringSystemID
                     If (Not (rowtag.CheckSummary.TestResultCode = Nothing)) Then
-                        drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = rowtag.CheckSummary.TestResultCode.ToString
+                        drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(rowtag.CheckSummary.TestResultCode)
                     Else
                         drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If
@@ -602,7 +602,7 @@ Public Class EditorSFTLCheck
                     drNewRow.Cells(MCONST_XGCFIELD_TESTID).Value = rowtag.CheckSummary.TestNumber
                     drNewRow.Cells(MCONST_XGCFIELD_MID).Value = rowtag.CheckSummary.MonitoringSystemID
                     If (Not (rowtag.CheckSummary.TestResultCode = Nothing)) Then
-                        drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = rowtag.CheckSummary.TestResultCode.ToString
+                        drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(rowtag.CheckSummary.TestResultCode)
                     Else
                         drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If
@@ -627,7 +627,7 @@ Public Class EditorSFTLCheck
                     drNewRow.Cells(MCONST_XGCFIELD_TESTID).Value = rowtag.CheckSummary.TestNumber
                     drNewRow.Cells(MCONST_XGCFIELD_MID).Value = rowtag.CheckSummary.MonitoringSystemID
                     If (Not (rowtag.CheckSummary.TestResultCode = Nothing)) Then
-                        drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = rowtag.CheckSummary.TestResultCode.ToString
+                        drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(rowtag.CheckSummary.TestResultCode)
                     Else
                         drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If
@@ -1698,7 +1698,7 @@ Public Class EditorSFTLCheck
                         dr.Cells(MCONST_XGCFIELD_TESTID).Value = df.TestNumber
                         dr.Cells(MCONST_XGCFIELD_MID).Value = df.MonitoringSystemID
                         If (Not (df.TestResultCode = Nothing)) Then
-                            dr.Cells(MCONST_XGCFIELD_TESTRESULT).Value = df.TestResultCode.ToString
+                            dr.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(df.TestResultCode)
                         Else
                             dr.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                         End If

@@ -635,7 +635,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                         monloadData = creatingSFTLArgs.UnitStack.FindMonitorLoad_(tsRataToUse.EndDateTime_.GetValueOrDefault)
                         If monloadData Is Nothing Then
                             'no monitory load data! - can we use a high, low or full arbirtay?
-                            MessageRaising.RaiseMessage(SeverityLevel.Error, UserDisplayLevel.Simple, "BUIQA-0146", String.Format("Unable to monitor load data for system '{0}', only RATA summary data designated at '{1}' will be used for references.", creatingSFTLArgs.MonitorID, XmlQACert.OperatingLevelCodeType.N.ToString))
+                            MessageRaising.RaiseMessage(SeverityLevel.Error, UserDisplayLevel.Simple, "BUIQA-0146", String.Format("Unable to monitor load data for system '{0}', only RATA summary data designated at '{1}' will be used for references.", creatingSFTLArgs.MonitorID, FirstEnumName(XmlQACert.OperatingLevelCodeType.N)))
                         End If
 
                         Dim canUse As Boolean
@@ -677,7 +677,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                 ' built from the RATA end date, so all references from one RATA
                                 ' share year and quarter and only the level name tells them apart.
                                 ' A RATA with no end date gives year 1.
-                                newSFTLReference.TestNumber = String.Format("{0}-SFREF{1}{2}Q{3}", tsRataToUse.MonitoringSystemID, rataSum.OperatingLevelCode.ToString, tsRataToUse.EndDateTime_.GetValueOrDefault.Year, CalendarRoutines.GetQuarterNumber(tsRataToUse.EndDateTime_.GetValueOrDefault))
+                                newSFTLReference.TestNumber = String.Format("{0}-SFREF{1}{2}Q{3}", tsRataToUse.MonitoringSystemID, FirstEnumName(rataSum.OperatingLevelCode), tsRataToUse.EndDateTime_.GetValueOrDefault.Year, CalendarRoutines.GetQuarterNumber(tsRataToUse.EndDateTime_.GetValueOrDefault))
                                 newSFTLReference.TestReasonCode = XmlQACert.TestReasonCodeType.Blank
                                 newSFTLReference.TestDescription = ""
                                 newSFTLReference.TestResultCode = XmlQACert.TestSummaryTestResultCodeType.Blank

@@ -180,7 +180,7 @@ Partial Public Class EvaluatorRange
                     CType(xrwrowMain, Xceed.Grid.CellRow).Cells(MCONST_XCGFIELD_USPID).Value = evaldtagData.USP.ID_()
                     span_string = evaldtagData.ExistingMonitorSpanData.ComponentTypeCode.ToString()
                     If Not evaldtagData.ExistingMonitorSpanData.SpanScaleCode = Lantarel.Breeze.XmlQACert.SpanScaleCodeType._NONE Then
-                        span_string &= "/" & evaldtagData.ExistingMonitorSpanData.SpanScaleCode.ToString
+                        span_string &= "/" & FirstEnumName(evaldtagData.ExistingMonitorSpanData.SpanScaleCode)
                     End If
                     If evaldtagData.MoistureBasisIsWet.HasValue Then
                         If evaldtagData.MoistureBasisIsWet.Value Then
@@ -730,7 +730,7 @@ Partial Public Class EvaluatorRange
                 If rowTag.ExistingMonitorSpanData.ComponentTypeCode = Lantarel.Breeze.XmlMonPlan.SpanComponentTypeCodeType.FLOW Then
                     outstring &= " " & Lantarel.Breeze.XmlMonPlan.SpanUnitsOfMeasureCodeType.SCFH.ToString
                 Else
-                    outstring &= " " & rowTag.ExistingMonitorSpanData.SpanUnitsOfMeasureCode.ToString
+                    outstring &= " " & FirstEnumName(rowTag.ExistingMonitorSpanData.SpanUnitsOfMeasureCode)
                 End If
             End If
             outstring = outstring.PadRight(58).PadRight(60, "*")
@@ -741,7 +741,7 @@ Partial Public Class EvaluatorRange
             txtStream.WriteLine(outstring)
 
             If rowTag.ExistingMonitorSpanData.SpanScaleCode <> XmlQACert.SpanScaleCodeType._NONE Then
-                outstring = "".PadLeft(2, "*") & String.Format(" Scale:  {0}", rowTag.ExistingMonitorSpanData.SpanScaleCode.ToString)
+                outstring = "".PadLeft(2, "*") & String.Format(" Scale:  {0}", FirstEnumName(rowTag.ExistingMonitorSpanData.SpanScaleCode))
                 outstring = outstring.PadRight(58).PadRight(60, "*")
                 txtStream.WriteLine(outstring)
             End If
@@ -978,7 +978,7 @@ Partial Public Class EvaluatorRange
                 If rowTag.ExistingMonitorSpanData.ComponentTypeCode = Lantarel.Breeze.XmlMonPlan.SpanComponentTypeCodeType.FLOW Then
                     strSubLine &= " " & Lantarel.Breeze.XmlMonPlan.SpanUnitsOfMeasureCodeType.SCFH.ToString
                 Else
-                    strSubLine &= " " & rowTag.ExistingMonitorSpanData.SpanUnitsOfMeasureCode.ToString
+                    strSubLine &= " " & FirstEnumName(rowTag.ExistingMonitorSpanData.SpanUnitsOfMeasureCode)
                 End If
             End If
             cptextTitle = New Common.PDFEngine.CPMarkingObjects.CPText(strSubLine, Common.PDFEngine.PDFCommon.PDFType1Fonts.Helvetica, 10)

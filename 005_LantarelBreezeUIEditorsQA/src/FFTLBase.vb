@@ -210,6 +210,7 @@ Public Class FFTLBase
         For Each strHeatRateUOMCode As String In strHeatRateUOMCodes
             Dim HRUOMCode As GHRUnitsOfMeasureCodeType = _
                 CType([Enum].Parse(GetType(GHRUnitsOfMeasureCodeType), strHeatRateUOMCode), GHRUnitsOfMeasureCodeType)
+            If Lantarel.Common.General.FirstEnumName(HRUOMCode) <> strHeatRateUOMCode Then Continue For
             ' Only these two heat-rate codes are offered. Items are the enum names themselves and
             ' are matched back by name in cmbHeatRateUOM_Validated.
             If HRUOMCode = Global.Lantarel.Breeze.XmlQACert.GHRUnitsOfMeasureCodeType.BTUKWH OrElse _
@@ -287,7 +288,7 @@ Public Class FFTLBase
                 If ffData.GHRUnitsOfMeasureCode <> GHRUnitsOfMeasureCodeType.None Then
                     ' The enum name is the combo text, so any stored code shows here, even one
                     ' outside the two offered in InitializeComboBoxes.
-                    cmbHeatRateUOM.Text = ffData.GHRUnitsOfMeasureCode.ToString
+                    cmbHeatRateUOM.Text = Lantarel.Common.General.FirstEnumName(ffData.GHRUnitsOfMeasureCode)
                 Else
                     cmbHeatRateUOM.Text = ""
                 End If

@@ -62,7 +62,7 @@ Public Class FFTLCheck
             ' A test of another type is reported as an error and not kept, so the control shows
             ' blank fields and its frame is disabled. Nothing is bound to the wrong record.
             If (Value IsNot Nothing) AndAlso (Value.TestTypeCode <> TestTypeCodeType.FuelFlowToLoad) Then
-                Common.General.MessageRaising.RaiseMessage(Common.General.SeverityLevel.Error, "BUIQA-0037", String.Format("Attempting to use a Fuel Flow-to-Load Check control for a non-FFTL check type test, " & "test type '{0}'.", Value.TestTypeCode))
+                Common.General.MessageRaising.RaiseMessage(Common.General.SeverityLevel.Error, "BUIQA-0037", String.Format("Attempting to use a Fuel Flow-to-Load Check control for a non-FFTL check type test, " & "test type '{0}'.", Common.General.FirstEnumName(Value.TestTypeCode)))
                 mtsdTestData = Nothing
             Else
                 mtsdTestData = Value
@@ -118,7 +118,7 @@ Public Class FFTLCheck
         ' replaced by Nothing. The edited flag is cleared after the display for the same reason.
         If (tsdTestSummaryData IsNot Nothing) AndAlso _
                 (tsdTestSummaryData.TestTypeCode <> TestTypeCodeType.FuelFlowToLoad) Then
-            Common.General.MessageRaising.RaiseMessage(Common.General.SeverityLevel.Error, "BUIQA-0038", String.Format("Attaempting to use a Fuel Flow-to-Load check control for a " & "non FFTL check, test type '{0}'.", tsdTestSummaryData.TestTypeCode))
+            Common.General.MessageRaising.RaiseMessage(Common.General.SeverityLevel.Error, "BUIQA-0038", String.Format("Attaempting to use a Fuel Flow-to-Load check control for a " & "non FFTL check, test type '{0}'.", Common.General.FirstEnumName(tsdTestSummaryData.TestTypeCode)))
             mtsdTestData = Nothing
         Else
             mtsdTestData = tsdTestSummaryData
@@ -140,11 +140,12 @@ Public Class FFTLCheck
     ''' <remarks></remarks>
     Private Sub InitializeComboBoxes()
         cmbTestReason.Items.Clear()
-        ' Items are enum member names in declaration order. The Validating and Validated handlers
-        ' parse the text back by the same names, so the displayed text must stay the plain member
-        ' name.
+        ' Items are enum member names in declaration order, each value once under its first
+        ' declared (schema) name. The Validating and Validated handlers parse the text back by the
+        ' same names, so the displayed text must stay the plain member name.
         For Each strItem As String In System.Enum.GetNames(GetType(TestReasonCodeType))
             Dim trtReasonCode As TestReasonCodeType = CType(System.Enum.Parse(GetType(TestReasonCodeType), strItem), TestReasonCodeType)
+            If Common.General.FirstEnumName(trtReasonCode) <> strItem Then Continue For
             Select Case trtReasonCode
                 ' Only these three reasons are offered in the list. Any other reason code already
                 ' stored on a record is still displayed as text.
@@ -160,6 +161,7 @@ Public Class FFTLCheck
         cmbTestResult.Items.Clear()
         For Each strItem As String In System.Enum.GetNames(GetType(TestSummaryTestResultCodeType))
             Dim ttrcResultCode As TestSummaryTestResultCodeType = CType(System.Enum.Parse(GetType(TestSummaryTestResultCodeType), strItem), TestSummaryTestResultCodeType)
+            If Common.General.FirstEnumName(ttrcResultCode) <> strItem Then Continue For
             Select Case ttrcResultCode
                 Case TestSummaryTestResultCodeType.Passed, _
                     TestSummaryTestResultCodeType.Failed, _
@@ -175,6 +177,7 @@ Public Class FFTLCheck
         cmbBasis.Items.Clear()
         For Each strItem As String In System.Enum.GetNames(GetType(TestBasisCodeType))
             Dim tbcBasis As TestBasisCodeType = CType(System.Enum.Parse(GetType(TestBasisCodeType), strItem), TestBasisCodeType)
+            If Common.General.FirstEnumName(tbcBasis) <> strItem Then Continue For
             ' None is left out of the list because a blank box stands for None.
             If tbcBasis = TestBasisCodeType.None Then Continue For
             cmbBasis.Items.Add(strItem)
@@ -194,7 +197,7 @@ Public Class FFTLCheck
             ' A None code is shown as blank text rather than as its name, so a blank box
             ' round-trips back to None in the Validated handlers.
             If mtsdTestData.TestReasonCode <> TestReasonCodeType.None Then
-                cmbTestReason.Text = System.Enum.GetName(GetType(TestReasonCodeType), mtsdTestData.TestReasonCode)
+                cmbTestReason.Text = Common.General.FirstEnumName(mtsdTestData.TestReasonCode)
             Else
                 cmbTestReason.Text = ""
             End If
@@ -217,7 +220,7 @@ Public Class FFTLCheck
             If ffttdData IsNot Nothing Then
                 txtError.Text = ffttdData.AverageDifference
                 If ffttdData.TestBasisCode <> TestBasisCodeType.None Then
-                    cmbBasis.Text = ffttdData.TestBasisCode.ToString
+                    cmbBasis.Text = Common.General.FirstEnumName(ffttdData.TestBasisCode)
                 Else
                     cmbBasis.Text = ""
                 End If

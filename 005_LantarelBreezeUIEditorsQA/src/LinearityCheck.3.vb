@@ -124,18 +124,18 @@ Partial Public Class LinearityCheck
             If mtsdTestData.SpanScaleCode = SpanScaleCodeType.Unknown Then
                 txtSpanCode.Text = ""
             Else
-                txtSpanCode.Text = [Enum].GetName(GetType(SpanScaleCodeType), mtsdTestData.SpanScaleCode)
+                txtSpanCode.Text = Lantarel.Common.General.FirstEnumName(mtsdTestData.SpanScaleCode)
             End If
             txtTestNumber.Text = mtsdTestData.TestNumber
             If mtsdTestData.TestReasonCode = TestReasonCodeType.Unknown Then
                 cboTestReason.Text = ""
             Else
-                cboTestReason.Text = [Enum].GetName(GetType(TestReasonCodeType), mtsdTestData.TestReasonCode)
+                cboTestReason.Text = Lantarel.Common.General.FirstEnumName(mtsdTestData.TestReasonCode)
             End If
             If mtsdTestData.TestResultCode = TestSummaryTestResultCodeType.Unknown Then
                 txtTestResult.Text = ""
             Else
-                txtTestResult.Text = [Enum].GetName(GetType(TestSummaryTestResultCodeType), mtsdTestData.TestResultCode)
+                txtTestResult.Text = Lantarel.Common.General.FirstEnumName(mtsdTestData.TestResultCode)
             End If
             ' Only IndicatorType.Yes checks the box; every other value leaves it unchecked. The
             ' APS boxes follow the same rule.

@@ -61,7 +61,7 @@ Partial Public Class RATA
                         ' With a single load level the fixed text is used as is, without
                         ' String.Format, so any placeholder in that string would show literally.
                         If numLevels > 1 Then
-                            tsbLoadSummary.Text = String.Format(MCONST_LOADSUMM_FORMAT, rateSumm.OperatingLevelCode.ToString)
+                            tsbLoadSummary.Text = String.Format(MCONST_LOADSUMM_FORMAT, Lantarel.Common.General.FirstEnumName(rateSumm.OperatingLevelCode))
                             tsbLoadSummary.ToolTipText = tsbLoadSummary.Text
                         Else
                             tsbLoadSummary.Text = MCONST_RUNSUMM_FORMAT
@@ -78,7 +78,7 @@ Partial Public Class RATA
 
                         tsbLoadData = New ToolStripButton
                         If numLevels > 1 Then
-                            tsbLoadData.Text = String.Format(MCONST_LOADDATA_FORMAT, rateSumm.OperatingLevelCode.ToString)
+                            tsbLoadData.Text = String.Format(MCONST_LOADDATA_FORMAT, Lantarel.Common.General.FirstEnumName(rateSumm.OperatingLevelCode))
                             tsbLoadData.ToolTipText = tsbLoadData.Text
                         Else
                             tsbLoadData.Text = MCONST_RUNDATA_FORMAT
@@ -165,14 +165,14 @@ Partial Public Class RATA
             If mtsdTestData.TestReasonCode = 0 Then
                 cmbTestReason.Text = ""
             Else
-                cmbTestReason.Text = mtsdTestData.TestReasonCode.ToString
+                cmbTestReason.Text = Lantarel.Common.General.FirstEnumName(mtsdTestData.TestReasonCode)
             End If
 
             'Handle an empty enum case
             If mtsdTestData.TestResultCode = 0 Then
                 txtTestResult.Text = ""
             Else
-                txtTestResult.Text = mtsdTestData.TestResultCode.ToString
+                txtTestResult.Text = Lantarel.Common.General.FirstEnumName(mtsdTestData.TestResultCode)
             End If
 
 
@@ -205,10 +205,10 @@ Partial Public Class RATA
                 Else
                     ' The match ignores case. Remove(0, 4) drops the first four characters, so a
                     ' member named "Item4" is shown as "4".
-                    If rataData.RATAFrequencyCode.ToString.ToUpper.StartsWith("ITEM") Then
-                        cmbFrequency.Text = rataData.RATAFrequencyCode.ToString.Remove(0, 4)
+                    If Lantarel.Common.General.FirstEnumName(rataData.RATAFrequencyCode).ToUpper.StartsWith("ITEM") Then
+                        cmbFrequency.Text = Lantarel.Common.General.FirstEnumName(rataData.RATAFrequencyCode).Remove(0, 4)
                     Else
-                        cmbFrequency.Text = rataData.RATAFrequencyCode.ToString
+                        cmbFrequency.Text = Lantarel.Common.General.FirstEnumName(rataData.RATAFrequencyCode)
                     End If
                 End If
 
@@ -250,7 +250,7 @@ Partial Public Class RATA
 
         If rataSummary IsNot Nothing Then
 
-            cmbLoadOpLevel.Text = rataSummary.OperatingLevelCode.ToString
+            cmbLoadOpLevel.Text = Lantarel.Common.General.FirstEnumName(rataSummary.OperatingLevelCode)
 
             txtLoadAvgLoad.Text = rataSummary.AverageGrossUnitLoad
 

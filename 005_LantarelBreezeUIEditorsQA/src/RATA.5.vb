@@ -337,7 +337,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 ' Unknown shows as an empty cell rather than as the word "Unknown". Every other
                 ' code shows its enum member name.
                 If travdata.PressureMeasureCode <> PressureMeasureCodeType.Unknown Then
-                    dr.Cells(colindex).Value = travdata.PressureMeasureCode.ToString
+                    dr.Cells(colindex).Value = FirstEnumName(travdata.PressureMeasureCode)
                 Else
                     dr.Cells(colindex).Value = ""
                 End If
@@ -612,7 +612,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
             ' five text boxes are cleared. Their ReadOnly flags are not changed in this branch, so
             ' they keep the state left by the previous call.
             If qualification Is Nothing Then
-                cmbClaim.Text = TestClaimCodeType.SLC.ToString
+                cmbClaim.Text = FirstEnumName(TestClaimCodeType.SLC)
                 errErrorProvider.SetError(cmbClaim, InfoProviderText(TestClaimCodeType.SLC))
                 txtBeginHistoryDate.Text = ""
                 txtEndHistoryDate.Text = ""
@@ -622,7 +622,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
             Else
                 ' The claim appears as its enum member name. The error provider then shows the
                 ' text from InfoProviderText for that same claim beside the combo.
-                cmbClaim.Text = qualification.TestClaimCode.ToString
+                cmbClaim.Text = FirstEnumName(qualification.TestClaimCode)
                 errErrorProvider.SetError(cmbClaim, InfoProviderText(qualification.TestClaimCode))
                 txtBeginHistoryDate.Text = qualification.BeginDate
                 txtEndHistoryDate.Text = qualification.EndDate

@@ -94,7 +94,7 @@ Partial Public Class RATA
                 If rsdData.OperatingLevelCode <> mctOpLevelType Then
                     'BZ827 - change the text of the node in the treeview to correctly update base on the 
                     'operating level:  RB, or op level, or RB (1) (user defines RB, high, then adds RB duplicate and changes op level to normal)
-                    If tsbSelectedLoad.Text = String.Format(MCONST_LOADSUMM_FORMAT, rsdData.OperatingLevelCode.ToString) Then
+                    If tsbSelectedLoad.Text = String.Format(MCONST_LOADSUMM_FORMAT, FirstEnumName(rsdData.OperatingLevelCode)) Then
                         'We are changing the text of both the load node and its child node
                         'We only need to change the text if the text is exactly the same as the
                         '   base text.  This is important for situations where we have two RBs.

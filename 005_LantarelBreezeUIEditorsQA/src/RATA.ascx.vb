@@ -403,6 +403,7 @@ Partial Public Class RATA
     Private Sub InitializeComboBoxes()
         Me.cmbTestReason.Items.Clear()
         For Each enumNext As String In System.Enum.GetNames(GetType(TestReasonCodeType))
+            If FirstEnumName(System.Enum.Parse(GetType(TestReasonCodeType), enumNext)) <> enumNext Then Continue For
             ' Enum members whose value is 0 are left out of the list.
             If CType(System.Enum.Parse(GetType(TestReasonCodeType), enumNext), TestReasonCodeType) <> 0 Then
                 Me.cmbTestReason.Items.Add(enumNext)
@@ -411,6 +412,7 @@ Partial Public Class RATA
 
         Me.cmbFrequency.Items.Clear()
         For Each enumNext As String In System.Enum.GetNames(GetType(RATAFrequencyCodeType))
+            If FirstEnumName(System.Enum.Parse(GetType(RATAFrequencyCodeType), enumNext)) <> enumNext Then Continue For
             If CType(System.Enum.Parse(GetType(RATAFrequencyCodeType), enumNext), RATAFrequencyCodeType) <> 0 Then
                 ' The check ignores case. A name such as "Item12" is shown as "12" after its first
                 ' four characters are removed.
@@ -427,13 +429,14 @@ Partial Public Class RATA
         ' Unlike the other lists, every operating level name is listed, including the 0 member.
         For Each enumNext As String In System.Enum.GetNames(GetType(OperatingLevelCodeType))
             Dim tmpval As OperatingLevelCodeType = CType(System.Enum.Parse(GetType(OperatingLevelCodeType), enumNext), OperatingLevelCodeType)
+            If FirstEnumName(tmpval) <> enumNext Then Continue For
             Me.cmbLoadOpLevel.Items.Add(enumNext)
         Next
 
         Me.cmbLoadCO2O2Ref.Items.Clear()
         For Each enumNext As String In System.Enum.GetNames(GetType(CO2OrO2ReferenceMethodType))
             Dim enumVal As CO2OrO2ReferenceMethodType = CType(System.Enum.Parse(GetType(CO2OrO2ReferenceMethodType), enumNext), CO2OrO2ReferenceMethodType)
-            If enumVal <> 0 Then
+            If enumVal <> 0 AndAlso FirstEnumName(enumVal) = enumNext Then
                 ' The list shows UserFriendlyEnumText rather than the enum name, so the combo text
                 ' can differ from the name.
                 Me.cmbLoadCO2O2Ref.Items.Add(QACertMain.QACertMainCommon.UserFriendlyEnumText(enumVal))
@@ -443,7 +446,7 @@ Partial Public Class RATA
         Me.cmbLoadRefMethod.Items.Clear()
         For Each enumNext As String In System.Enum.GetNames(GetType(RefMethodCodeType))
             Dim enumVal As RefMethodCodeType = CType(System.Enum.Parse(GetType(RefMethodCodeType), enumNext), RefMethodCodeType)
-            If enumVal <> 0 Then
+            If enumVal <> 0 AndAlso FirstEnumName(enumVal) = enumNext Then
                 Me.cmbLoadRefMethod.Items.Add(QACertMain.QACertMainCommon.UserFriendlyEnumText(enumVal))
             End If
         Next
@@ -451,6 +454,7 @@ Partial Public Class RATA
         Me.cmbClaim.Items.Clear()
         ' Every claim code name is listed, including the 0 member.
         For Each enumNext As String In System.Enum.GetNames(GetType(TestClaimCodeType))
+            If FirstEnumName(System.Enum.Parse(GetType(TestClaimCodeType), enumNext)) <> enumNext Then Continue For
             Me.cmbClaim.Items.Add(enumNext)
         Next
     End Sub
@@ -489,7 +493,7 @@ Partial Public Class RATA
             Case Else
                 For Each enumNext As String In System.Enum.GetNames(GetType(RefMethodCodeType))
                     Dim enumVal As RefMethodCodeType = CType(System.Enum.Parse(GetType(RefMethodCodeType), enumNext), RefMethodCodeType)
-                    If enumVal <> 0 Then
+                    If enumVal <> 0 AndAlso FirstEnumName(enumVal) = enumNext Then
                         Me.cmbLoadRefMethod.Items.Add(QACertMain.QACertMainCommon.UserFriendlyEnumText(enumVal))
                     End If
                 Next
@@ -499,7 +503,7 @@ Partial Public Class RATA
         ' add appropriate method codes
         For Each enumNext As String In System.Enum.GetNames(GetType(RefMethodCodeType))
             Dim enumVal As RefMethodCodeType = CType(System.Enum.Parse(GetType(RefMethodCodeType), enumNext), RefMethodCodeType)
-            If QACertMain.DataPrep_RATA.IsRefCodeForSystem(enumVal, sysTypeMain) Then
+            If QACertMain.DataPrep_RATA.IsRefCodeForSystem(enumVal, sysTypeMain) AndAlso FirstEnumName(enumVal) = enumNext Then
                 ' include item
                 If sysTypeMain <> QACertMain.DataPrep_RATA.SystemTypeCodeEnum.FLOW OrElse Not QACertMain.DataPrep_RATA.IsWAFRefCode(enumVal) OrElse _
                                enumVal = RefMethodCodeType.M2H Then

@@ -73,7 +73,7 @@ Public Class SFTLCheck
                     'The user control can only accept testsummarydata for the correct type of test
                     'raise a message and set mTestData to nothing
                     Lantarel.Common.General.MessageRaising.RaiseMessage(SeverityLevel.Warning, "BUIQA-0028", String.Format("Attempting to use a Stack Flow-to-Load Check control for a non-SFTL check type test, " _
-                                                        & "test type '{0}'.", value.TestTypeCode))
+                                                        & "test type '{0}'.", FirstEnumName(value.TestTypeCode)))
                     ' a test of another type is dropped after the warning, so the control shows
                     ' blank fields rather than data it cannot edit.
                     mtsdTestData = Nothing
@@ -147,7 +147,7 @@ Public Class SFTLCheck
                 'the user contorl can only accept a testsummaryTypeData for a SFT check
                 'raise a message and set mtestdata to nothing
                 Lantarel.Common.General.MessageRaising.RaiseMessage(SeverityLevel.Warning, "BUIQA-0029", "Attaempting to use a Stack Flow-to-Load check control for a non SFTL check, " _
-                                                    & "test type '" & tsdTestSummaryData.TestTypeCode.ToString & "'.")
+                                                    & "test type '" & FirstEnumName(tsdTestSummaryData.TestTypeCode) & "'.")
                 ' same type rule as the QATestSummaryData setter, with a different message code.
                 mtsdTestData = Nothing
             Else
@@ -182,9 +182,11 @@ Public Class SFTLCheck
         'sets the items in the combo boxes
         Me.cmbTestReason.Items.Clear()
         ' GetNames returns names in order of underlying value, so the drop-down follows the enum's
-        ' order. Only CG and AA are offered as reasons.
+        ' order; each value is offered once, under its first declared (schema) name. Only CG and
+        ' AA are offered as reasons.
         For Each strReason As String In System.Enum.GetNames(GetType(TestReasonCodeType))
             Dim trctReason As TestReasonCodeType = CType(System.Enum.Parse(GetType(TestReasonCodeType), strReason), TestReasonCodeType)
+            If FirstEnumName(trctReason) <> strReason Then Continue For
             If (trctReason = TestReasonCodeType.DIAG OrElse _
                 trctReason = TestReasonCodeType.QA) Then
                 'just add annual and change of analyzer test reasons
@@ -195,6 +197,7 @@ Public Class SFTLCheck
         Me.cmbTestResult.Items.Clear()
         For Each strReason As String In System.Enum.GetNames(GetType(TestSummaryTestResultCodeType))
             Dim tstrcReason As TestSummaryTestResultCodeType = CType(System.Enum.Parse(GetType(TestSummaryTestResultCodeType), strReason), TestSummaryTestResultCodeType)
+            If FirstEnumName(tstrcReason) <> strReason Then Continue For
             ' only these four results are offered. Validating still accepts any other defined
             ' result name typed by hand.
             If (tstrcReason = TestSummaryTestResultCodeType.ABORTED OrElse _
@@ -208,6 +211,7 @@ Public Class SFTLCheck
 
         Me.cmbBasis.Items.Clear()
         For Each strReason As String In System.Enum.GetNames(GetType(TestBasisCodeType))
+            If FirstEnumName(System.Enum.Parse(GetType(TestBasisCodeType), strReason)) <> strReason Then Continue For
             ' every basis except UNKNOWN is offered.
             If (CType(System.Enum.Parse(GetType(TestBasisCodeType), strReason), TestBasisCodeType) <> TestBasisCodeType.UNKNOWN) Then
                 'just add basis except for unknown
@@ -217,6 +221,7 @@ Public Class SFTLCheck
 
         Me.cmbOpLevel.Items.Clear()
         For Each strReason As String In System.Enum.GetNames(GetType(FlowToLoadCheckOperatingLevelCodeType))
+            If FirstEnumName(System.Enum.Parse(GetType(FlowToLoadCheckOperatingLevelCodeType), strReason)) <> strReason Then Continue For
             If (CType(System.Enum.Parse(GetType(FlowToLoadCheckOperatingLevelCodeType), strReason), FlowToLoadCheckOperatingLevelCodeType) <> FlowToLoadCheckOperatingLevelCodeType.UNKNOWN) Then
                 'just dont add unknown
                 Me.cmbOpLevel.Items.Add(strReason)
@@ -243,13 +248,13 @@ Public Class SFTLCheck
             ' therefore treated as unset and shown as an empty box. Result, basis and operating
             ' level below follow the same rule.
             If (mtsdTestData.TestReasonCode <> Nothing) Then
-                Me.cmbTestReason.Text = System.Enum.GetName(GetType(TestReasonCodeType), mtsdTestData.TestReasonCode())
+                Me.cmbTestReason.Text = FirstEnumName(mtsdTestData.TestReasonCode())
             Else
                 Me.cmbTestReason.Text = ""
             End If
 
             If (mtsdTestData.TestResultCode <> Nothing) Then
-                Me.cmbTestResult.Text = System.Enum.GetName(GetType(TestSummaryTestResultCodeType), mtsdTestData.TestResultCode())
+                Me.cmbTestResult.Text = FirstEnumName(mtsdTestData.TestResultCode())
             Else
                 Me.cmbTestResult.Text = ""
             End If
@@ -272,7 +277,7 @@ Public Class SFTLCheck
                 Me.txtError.Text = fltlcdData.AvgAbsolutePercentDiff()
 
                 If (fltlcdData.TestBasisCode <> Nothing) Then
-                    Me.cmbBasis.Text = fltlcdData.TestBasisCode.ToString
+                    Me.cmbBasis.Text = FirstEnumName(fltlcdData.TestBasisCode)
                 Else
                     Me.cmbBasis.Text = ""
                 End If
@@ -285,7 +290,7 @@ Public Class SFTLCheck
                 End If
 
                 If (fltlcdData.OperatingLevelCode <> Nothing) Then
-                    Me.cmbOpLevel.Text = fltlcdData.OperatingLevelCode.ToString
+                    Me.cmbOpLevel.Text = FirstEnumName(fltlcdData.OperatingLevelCode)
                 Else
                     Me.cmbOpLevel.Text = ""
                 End If

@@ -226,9 +226,11 @@ Public Class SFTLReference
         Dim strLevels() As String
         cmbLoadLevel.Items.Clear()
         ' The items are the enum member names, which is what IsDefined and Parse in the validating
-        ' handlers expect. A display name or other label here would fail both.
+        ' handlers expect. A display name or other label here would fail both. Each level is
+        ' listed once, under its first declared (schema) name.
         strLevels = System.Enum.GetNames(GetType(OperatingLevelCodeType))
         For Each strLevel In strLevels
+            If FirstEnumName([Enum].Parse(GetType(OperatingLevelCodeType), strLevel)) <> strLevel Then Continue For
             cmbLoadLevel.Items.Add(strLevel)
         Next
     End Sub
@@ -273,7 +275,7 @@ Public Class SFTLReference
                 ' When the text matches a list item, the combo selects it and
                 ' cmbLoadLevel_SelectedIndexChanged runs. The stored level already equals the
                 ' parsed text, so nothing is flagged.
-                cmbLoadLevel.Text = ifltrReferenceData.OperatingLevelCode.ToString
+                cmbLoadLevel.Text = FirstEnumName(ifltrReferenceData.OperatingLevelCode)
                 ' Populate Reference Data Fields
                 txtFlow.Text = ifltrReferenceData.AverageReferenceMethodFlow
                 txtRefFTLRatio.Text = ifltrReferenceData.ReferenceFlowLoadRatio

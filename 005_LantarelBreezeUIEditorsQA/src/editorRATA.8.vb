@@ -255,7 +255,7 @@ Partial Public Class EditorRATA
                     ' its enum name.
                     Dim strTestResult As String = ""
                     If (rtd.TestSummary.TestResultCode <> 0) Then
-                        strTestResult = CType(rtd.TestSummary.TestResultCode, TestSummaryTestResultCodeType).ToString
+                        strTestResult = FirstEnumName(rtd.TestSummary.TestResultCode)
                     End If
 
                     Dim xsTestSerializer As New XmlSerializer(GetType(TestSummaryData))
@@ -290,7 +290,7 @@ Partial Public Class EditorRATA
                     di.QAStartTime = rtd.TestSummary.BeginDateTime_
                     di.QAEndTime = rtd.TestSummary.EndDateTime_
                     ' Unlike the create path, a zero code is not turned into an empty string here.
-                    di.Result = rtd.TestSummary.TestResultCode.ToString
+                    di.Result = FirstEnumName(rtd.TestSummary.TestResultCode)
                     di.TestInfo = strTestSummaryXml
                     If (bgwaSavePOCInfoArgs.DIWrapper.SaveQATest(di) = False) Then
                         MessageRaising.RaiseMessage(SeverityLevel.ProcessStop, "BUIQA-0152", String.Format("Unable to save RATA test {0}.", rtd.TestSummary.TestNumber))

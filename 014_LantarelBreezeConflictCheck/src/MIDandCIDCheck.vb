@@ -363,7 +363,7 @@ Module MIDandCIDCheck
                     ' with NA.
                     If component.BasisCode <> BasisCodeType.NA Then
                         conflicts.Add("BCC-0137", _
-                            String.Format(cComponentMoistureBasisNotAppropriate, cid, component.BasisCode.ToString, breezeRecordCID.UserFriendlyItemName), _
+                            String.Format(cComponentMoistureBasisNotAppropriate, cid, FirstEnumName(component.BasisCode), breezeRecordCID.UserFriendlyItemName), _
                             ConflictSeverity.Serious, tstamp, itemNames)
                         foundConflict = True
                     Else

@@ -464,7 +464,7 @@ Public Class Main
       txt.Location = New Drawing.PointF(x, y)
 
 
-      txt = pg.Texts.AddNew(String.Format("30-Day Average: {0} {1}", uspID, pc.ToString), PDFCommon.PDFType1Fonts.Helvetica, 14)
+      txt = pg.Texts.AddNew(String.Format("30-Day Average: {0} {1}", uspID, FirstEnumName(pc)), PDFCommon.PDFType1Fonts.Helvetica, 14)
       y -= txt.LineHeight
       txt.Location = New Drawing.PointF(x, y)
 

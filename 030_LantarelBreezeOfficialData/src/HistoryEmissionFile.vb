@@ -1006,7 +1006,7 @@ Namespace Lantarel.Breeze.OfficialData
                             If hourlyOperatingDatum.MATSStartupShutdownFlag = MATSStartupShutdownFlagType.Item Then
                                 targetDPA.SetValue(hourlyOperatingDatum.DateHour_, "")
                             Else
-                                targetDPA.SetValue(hourlyOperatingDatum.DateHour_, hourlyOperatingDatum.MATSStartupShutdownFlag.ToString)
+                                targetDPA.SetValue(hourlyOperatingDatum.DateHour_, FirstEnumName(hourlyOperatingDatum.MATSStartupShutdownFlag))
                             End If
                         Case HistoryLoadableHourlyParameter.SO2lbhr_FormulaID
                             ' Only the first SO2 derived record of an hour is used. Exit Select

@@ -886,12 +886,12 @@ Namespace Lantarel.Breeze.OfficialData
                     End If
 
                 Case Else
-                    RaiseMessage(SeverityLevel.Feedback, UserDisplayLevel.Developer, "BOD-0069", "Software is not prepared to parse time for test type '" & test.TestTypeCode.ToString & "'.")
+                    RaiseMessage(SeverityLevel.Feedback, UserDisplayLevel.Developer, "BOD-0069", "Software is not prepared to parse time for test type '" & FirstEnumName(test.TestTypeCode) & "'.")
                     timeError = True
             End Select
 
             If timeError = True Then
-                RaiseMessage(SeverityLevel.Error, UserDisplayLevel.Developer, "BOD-0070", "Test type '" & test.TestTypeCode.ToString & "' required time field not found for test number '" & test.TestNumber & "'.")
+                RaiseMessage(SeverityLevel.Error, UserDisplayLevel.Developer, "BOD-0070", "Test type '" & FirstEnumName(test.TestTypeCode) & "' required time field not found for test number '" & test.TestNumber & "'.")
             End If
         End Sub
 

@@ -187,13 +187,13 @@ Public Class QAGeneratorUI
                         End If
                 End Select
 
-                row.Cells(MCONST_XGCFIELD_TESTTYPE).Value = singleTest.TestTypeCode.ToString
+                row.Cells(MCONST_XGCFIELD_TESTTYPE).Value = FirstEnumName(singleTest.TestTypeCode)
                 row.Cells(MCONST_XGCFIELD_TESTID).Value = singleTest.TestNumber
                 ' A result code of NONE is shown as a blank cell rather than the word NONE.
                 If singleTest.TestResultCode = TestSummaryTestResultCodeType.NONE Then
                     row.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                 Else
-                    row.Cells(MCONST_XGCFIELD_TESTRESULT).Value = singleTest.TestResultCode.ToString
+                    row.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(singleTest.TestResultCode)
                 End If
                 row.Cells(MCONST_XGCFIELD_EXEMPTIONCODE).Value = ""
 

@@ -568,7 +568,7 @@ Public Class AppendixDCommon
         End If
         amMissingDataForNoBinAndApprovedBins = True
       Case Else
-        RaiseMessage(SeverityLevel.Error, "BEM-0144", String.Format("Can't substitute missing {0} fuel flow rate data because the specified missing data procedure for Appendix D heat input is unexpected.", fuelCode), "SubstituteDataCode=" & mlb.SubstituteDataCode.ToString)
+        RaiseMessage(SeverityLevel.Error, "BEM-0144", String.Format("Can't substitute missing {0} fuel flow rate data because the specified missing data procedure for Appendix D heat input is unexpected.", fuelCode), "SubstituteDataCode=" & FirstEnumName(mlb.SubstituteDataCode))
         Return False
     End Select
 
@@ -580,15 +580,15 @@ Public Class AppendixDCommon
                mp, usp, fuelCode, history, tstampOfFirstMissingData, mdpStart)
 
     ElseIf amMissingDataForNoBinAndOzoneSeason Then
-      RaiseMessage(SeverityLevel.Critical, "BEM-0145", "Unfinished Appendix D heat input missing data substitution routine.", "Fuel=" & fuelCode, "SubstituteDataCode=" & mlb.SubstituteDataCode.ToString)
+      RaiseMessage(SeverityLevel.Critical, "BEM-0145", "Unfinished Appendix D heat input missing data substitution routine.", "Fuel=" & fuelCode, "SubstituteDataCode=" & FirstEnumName(mlb.SubstituteDataCode))
       allTests = False
 
     ElseIf amMissingDataForNoBinNoAlt Then
-      RaiseMessage(SeverityLevel.Critical, "BEM-0146", "Unfinished Appendix D heat input missing data substitution routine.", "Fuel=" & fuelCode, "SubstituteDataCode=" & mlb.SubstituteDataCode.ToString)
+      RaiseMessage(SeverityLevel.Critical, "BEM-0146", "Unfinished Appendix D heat input missing data substitution routine.", "Fuel=" & fuelCode, "SubstituteDataCode=" & FirstEnumName(mlb.SubstituteDataCode))
       allTests = False
 
     ElseIf amMissingDataForNoBinAndApprovedBins Then
-      RaiseMessage(SeverityLevel.Critical, "BEM-0147", "Unfinished Appendix D heat input missing data substitution routine.", "Fuel=" & fuelCode, "SubstituteDataCode=" & mlb.SubstituteDataCode.ToString)
+      RaiseMessage(SeverityLevel.Critical, "BEM-0147", "Unfinished Appendix D heat input missing data substitution routine.", "Fuel=" & fuelCode, "SubstituteDataCode=" & FirstEnumName(mlb.SubstituteDataCode))
       allTests = False
 
     End If

@@ -142,7 +142,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                             formulaData.FormulaCode = XmlMonPlan.EquationCodeType.F1996_19_7 Then
                             'it's one of the two we support
                         Else
-                            RaiseMessage(SeverityLevel.Error, "BEM-1034", "Software is not prepared to determine MATS PM lb/mmBtu from formula identified in Monitoring Plan.", "Formula Code=" & formulaData.FormulaCode.ToString)
+                            RaiseMessage(SeverityLevel.Error, "BEM-1034", "Software is not prepared to determine MATS PM lb/mmBtu from formula identified in Monitoring Plan.", "Formula Code=" & FirstEnumName(formulaData.FormulaCode))
                             RaiseMessage(SeverityLevel.Info, "BEM-1035", "Supported formulas:  19-6 & 19-7")
                             ' Cleared so CheckFormula does not jump back into a calculation with
                             ' the rejected formula.
@@ -177,7 +177,7 @@ NextFormula:
                     Case EquationCodeType.PM2
                         success = success And CalculateDPAValues_PM2(reportDPAs, startIndex, endIndex, formulaData.FormulaID)
                     Case Else
-                        RaiseMessage(SeverityLevel.Warning, "BEM-1036", "Unsupported formula used to calculate MATS PM emission rate.", "Formula Code=" & formulaData.FormulaCode.ToString)
+                        RaiseMessage(SeverityLevel.Warning, "BEM-1036", "Unsupported formula used to calculate MATS PM emission rate.", "Formula Code=" & FirstEnumName(formulaData.FormulaCode))
                         startIndex = reportDPAs.dpaValue.Count
                         success = False
                 End Select
@@ -211,7 +211,7 @@ NextFormula:
                                 formulaData.FormulaCode = XmlMonPlan.EquationCodeType.F1996_19_7 Then
                                 'it's one of the two we support
                             Else
-                                RaiseMessage(SeverityLevel.Error, "BEM-1040", "Software is not prepared to determine MATS PM lb/mmBtu from formula identified in Monitoring Plan.", "Formula Code=" & formulaData.FormulaCode.ToString)
+                                RaiseMessage(SeverityLevel.Error, "BEM-1040", "Software is not prepared to determine MATS PM lb/mmBtu from formula identified in Monitoring Plan.", "Formula Code=" & FirstEnumName(formulaData.FormulaCode))
                                 RaiseMessage(SeverityLevel.Info, "BEM-1041", "Supported formulas:  19-6 & 19-7")
                                 success = False
                                 GoTo CheckFormula

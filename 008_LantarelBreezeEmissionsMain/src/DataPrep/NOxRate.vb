@@ -1546,7 +1546,7 @@ CheckHourFailed:
                     Case Else
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0374" _
                             , "Can't substitute missing NOx emission rate data because the specified missing data procedure is not implemented or recognized." _
-                            , New String() {"SubstituteDataCode=" & mmd.SubstituteDataCode.ToString, "Key=" & reportKD.dpaNOxRateValueAdj.Key})
+                            , New String() {"SubstituteDataCode=" & FirstEnumName(mmd.SubstituteDataCode), "Key=" & reportKD.dpaNOxRateValueAdj.Key})
                         retVal = False
                         Return retVal
                 End Select

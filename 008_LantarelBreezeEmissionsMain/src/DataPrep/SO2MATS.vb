@@ -573,7 +573,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                 RaiseMessage(SeverityLevel.Critical, "BEM-1072", _
                                         "Software is not prepared to determine MATS SO2" & _
                                         " lb/mmBtu from formula identified in Monitoring Plan.", _
-                                        "Formula Code=" & firstSO2Formula.FormulaCode.ToString())
+                                        "Formula Code=" & FirstEnumName(firstSO2Formula.FormulaCode))
                                 RaiseMessage(SeverityLevel.Info, "BEM-1073", _
                                     "Supported formulas:  19-6 & 19-7")
                                 ' Clearing the formula keeps the Do loop below from running for
@@ -633,7 +633,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                 'We should never get here
                                 RaiseMessage(SeverityLevel.Alert, "BEM-1074", _
                                      "Unsupported formula used to calculate MATS SO2 emission rate.", _
-                                     "Formula Code=" & firstSO2Formula.FormulaCode.ToString())
+                                     "Formula Code=" & FirstEnumName(firstSO2Formula.FormulaCode))
                                 cyclingBegin = reportKDAs.dpaValue.Count
                                 successful = False
                         End Select
@@ -679,7 +679,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                                      "BEM-1079", "Software is not prepared to determine" & _
                                                      " MATS SO2 lb/mmBtu from formula identified in" & _
                                                      " Monitoring Plan.", "Formula Code=" & _
-                                                     firstSO2Formula.FormulaCode.ToString())
+                                                     FirstEnumName(firstSO2Formula.FormulaCode))
                                         RaiseMessage(SeverityLevel.Info, "BEM-1080", _
                                             "Supported formulas:  19-6 & 19-7")
                                         successful = False

@@ -170,7 +170,7 @@ Partial Public Class CalData
         ' and negative spans. It also keeps every later division by the span from dividing by
         ' zero.
         If _calSpan.GetValueOrDefault <= 0 Then
-            RaiseMessage(SeverityLevel.Warning, "BDI-0271", "Instrument span must be greater than zero; could not determine calibration check results. Software cannot report this daily cal.", New String() {"CID=" & comp.CID_, "ComponentType=" & comp.ComponentTypeCode.ToString, "Span=" & dailyCalTest.SpanScaleCode.ToString, "TStamp=" & cedarCalRecord.TStamp.ToString, "CalRecordID=" & CStr(cedarCalRecord.RecordID)})
+            RaiseMessage(SeverityLevel.Warning, "BDI-0271", "Instrument span must be greater than zero; could not determine calibration check results. Software cannot report this daily cal.", New String() {"CID=" & comp.CID_, "ComponentType=" & comp.ComponentTypeCode.ToString, "Span=" & FirstEnumName(dailyCalTest.SpanScaleCode), "TStamp=" & cedarCalRecord.TStamp.ToString, "CalRecordID=" & CStr(cedarCalRecord.RecordID)})
             Return False
         End If
 

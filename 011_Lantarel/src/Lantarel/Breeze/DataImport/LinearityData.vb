@@ -886,7 +886,7 @@ Namespace Lantarel.Breeze.DataImport
                 MessageRaising.RaiseMessage(SeverityLevel.WarningMajor, "BDI-0308", "Cannot save Linearity test, no linearity supplied")
                 bRetVal = False
             ElseIf (linearity.TestTypeCode <> TestTypeCodeType.LINE) Then
-                MessageRaising.RaiseMessage(SeverityLevel.WarningMajor, "BDI-0309", String.Format("Cannot save Linearity data for test of type '{0}'.", linearity.TestTypeCode.ToString))
+                MessageRaising.RaiseMessage(SeverityLevel.WarningMajor, "BDI-0309", String.Format("Cannot save Linearity data for test of type '{0}'.", FirstEnumName(linearity.TestTypeCode)))
                 bRetVal = False
             ElseIf Not (IsNumeric(linearity.Tag) AndAlso CInt(linearity.Tag) > 0) Then
                 MessageRaising.RaiseMessage(SeverityLevel.WarningMinor, "BDI-0310", String.Format("Cannot find CGA/Lin record ID for test '{0}'.", linearity.TestNumber))
@@ -953,7 +953,7 @@ Namespace Lantarel.Breeze.DataImport
                 MessageRaising.RaiseMessage(SeverityLevel.WarningMajor, "BDI-0498", "Cannot save Linearity test, no linearity supplied")
                 bRetVal = False
             ElseIf (linearity.TestTypeCode <> TestTypeCodeType.LINE) Then
-                MessageRaising.RaiseMessage(SeverityLevel.WarningMajor, "BDI-0499", String.Format("Cannot save Linearity data for test of type '{0}'.", linearity.TestTypeCode.ToString))
+                MessageRaising.RaiseMessage(SeverityLevel.WarningMajor, "BDI-0499", String.Format("Cannot save Linearity data for test of type '{0}'.", FirstEnumName(linearity.TestTypeCode)))
                 bRetVal = False
             Else
                 Dim cgalin As CGALinRecordWrapper = TryCast(linearity.Tag, CGALinRecordWrapper)
