@@ -222,7 +222,7 @@ Namespace Lantarel.Breeze.QACertMain
                     End If
                 Next
                 If Not blnFound Then
-                    Dim strMsg As String = String.Format("Required Linearity test for component '{0}' range '{1}' not found.", req.CID, req.Range.ToString())
+                    Dim strMsg As String = String.Format("Required Linearity test for component '{0}' range '{1}' not found.", req.CID, FirstEnumName(req.Range))
                     MessageRaising.RaiseMessage(SeverityLevel.Critical, UserDisplayLevel.Yes, "BQAM-0010", strMsg)
                     If errors IsNot Nothing Then
                         errors.Add(New LinearityConflicts(LinearityConflicts.LinConflictSeverityEnum.Serious, req.USPID, req.CID, LinearityConflicts.LinConflictUserDisplayLevelEnum.Yes, strMsg))
@@ -321,7 +321,7 @@ Namespace Lantarel.Breeze.QACertMain
                                        tsd.TestNumber, tsd.ComponentID,
                                        tsd.BeginDateTime_.GetValueOrDefault(), summary.MinimumTime.GetValueOrDefault(),
                                        tsd.EndDateTime_.GetValueOrDefault(), summary.MaximumTime.GetValueOrDefault(),
-                                       FirstEnumName(tsd.SpanScaleCode), codeSpan.ToString(),
+                                       FirstEnumName(tsd.SpanScaleCode), FirstEnumName(codeSpan),
                                        FirstEnumName(tsd.TestResultCode), summary.Result.ToString())
                 MessageRaising.RaiseMessage(SeverityLevel.Minor, "BQAM-0016", strMsg)
                 If errors IsNot Nothing Then
@@ -454,7 +454,7 @@ Namespace Lantarel.Breeze.QACertMain
                                        lsd.MeanMeasuredValue, strMeasMean,
                                        lsd.MeanReferenceValue, strRefMean,
                                        lsd.PercentError, strError,
-                                       FirstEnumName(lsd.APSIndicator), apsInd.ToString())
+                                       FirstEnumName(lsd.APSIndicator), FirstEnumName(apsInd))
                 MessageRaising.RaiseMessage(SeverityLevel.Minor, "BQAM-0023", strMsg)
                 If errors IsNot Nothing Then
                     errors.Add(New LinearityConflicts(LinearityConflicts.LinConflictSeverityEnum.Warning, tsd.USPID, tsd.ComponentID, LinearityConflicts.LinConflictUserDisplayLevelEnum.Yes, strMsg))

@@ -442,13 +442,13 @@ Namespace Lantarel.Breeze.QACertMain
             ' Nothing with a message. GetQualificationEvaluations then treats that as fatal.
             Select Case qualType
                 Case QualTypeCodeType.Complex, QualTypeCodeType.ParameterWindBack, QualTypeCodeType.Equivalency
-                    MessageRaising.RaiseMessage(SeverityLevel.Severe, "BQAM-0392", String.Format("Qualification type '{0}' is by petition and is not evaluated.", qualType.ToString))
+                    MessageRaising.RaiseMessage(SeverityLevel.Severe, "BQAM-0392", String.Format("Qualification type '{0}' is by petition and is not evaluated.", FirstEnumName(qualType)))
                     Return Nothing
                 Case QualTypeCodeType.HgSorbentFiring
-                    MessageRaising.RaiseMessage(SeverityLevel.Severe, "BQAM-0393", String.Format("Software is not prepared to prepare qualifications for type '{0}'.", qualType.ToString))
+                    MessageRaising.RaiseMessage(SeverityLevel.Severe, "BQAM-0393", String.Format("Software is not prepared to prepare qualifications for type '{0}'.", FirstEnumName(qualType)))
                     Return Nothing
                 Case QualTypeCodeType.LMEA, QualTypeCodeType.LMES
-                    MessageRaising.RaiseMessage(SeverityLevel.Severe, "BQAM-0394", String.Format("Software is not prepared to handle LME data for qualification evaluation of type '{0}'.", qualType.ToString))
+                    MessageRaising.RaiseMessage(SeverityLevel.Severe, "BQAM-0394", String.Format("Software is not prepared to handle LME data for qualification evaluation of type '{0}'.", FirstEnumName(qualType)))
                     Return Nothing
                 Case QualTypeCodeType.Peaking, QualTypeCodeType.SeasonalPeaking
                     ' these two qualification types share the ability to determine total unit capacity for the year

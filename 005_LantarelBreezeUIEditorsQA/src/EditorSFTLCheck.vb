@@ -980,7 +980,7 @@ Public Class EditorSFTLCheck
                     Dim tsdHighSFTLRefSrc As TestSummaryData = FindSFTLReferenceToUse(bgwArg.MonitoringPlan, bgwArg.UnitStack, bgwArg.MonitorID, bgwArg.EmissionMainOptions, ofHistory, olHigh.GetValueOrDefault, bgwArg.References)
                     If (tsdHighSFTLRefSrc Is Nothing) Then
                         MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Intermediate, "BUIQA-0015", _
-                                        String.Format("Unable to find any Stack Flow-to-Load Reference data for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, olHigh.GetValueOrDefault.ToString))
+                                        String.Format("Unable to find any Stack Flow-to-Load Reference data for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olHigh.GetValueOrDefault)))
                     End If
 
                     Dim dpaTmpData As New DPADictionary()
@@ -991,7 +991,7 @@ Public Class EditorSFTLCheck
                         tsdHighEval.TestReasonCode = TestReasonCodeType.QA
                     Else
                         MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Advanced, "BUIQA-0016", _
-                                        String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, olHigh.GetValueOrDefault.ToString))
+                                        String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olHigh.GetValueOrDefault)))
                     End If
 
                     ' high sftl has been created
@@ -1033,7 +1033,7 @@ Public Class EditorSFTLCheck
                             Dim tsdLowSFTLRefSrc As TestSummaryData = FindSFTLReferenceToUse(bgwArg.MonitoringPlan, bgwArg.UnitStack, bgwArg.MonitorID, bgwArg.EmissionMainOptions, ofHistory, olHigh.GetValueOrDefault, bgwArg.References)
                             If tsdLowSFTLRefSrc Is Nothing Then
                                 MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Intermediate, "BUIQA-0018", _
-                                                String.Format("Unable to find any Stack Flow-to-Load Reference data for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, olHigh.GetValueOrDefault.ToString))
+                                                String.Format("Unable to find any Stack Flow-to-Load Reference data for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olHigh.GetValueOrDefault)))
                             End If
 
                             Dim dpaTmpData As New DPADictionary()
@@ -1044,7 +1044,7 @@ Public Class EditorSFTLCheck
                                 tsdLowEval.TestReasonCode = TestReasonCodeType.QA
                             Else
                                 MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Advanced, "BUIQA-0019", _
-                                                String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, olHigh.GetValueOrDefault.ToString))
+                                                String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olHigh.GetValueOrDefault)))
                             End If
 
                             ' low sftl has been created

@@ -271,8 +271,8 @@ Partial Public Class LinearityCheck
         ' be chosen, and items are enum names as text.
         cboTestReason.Items.Clear()
         For Each trcReason As Lantarel.Breeze.XmlQACert.TestReasonCodeType In [Enum].GetValues(GetType(Lantarel.Breeze.XmlQACert.TestReasonCodeType))
-            If trcReason <> Lantarel.Breeze.XmlQACert.TestReasonCodeType.NONE Then
-                cboTestReason.Items.Add(trcReason.ToString())
+            If trcReason <> Lantarel.Breeze.XmlQACert.TestReasonCodeType.NONE AndAlso Not cboTestReason.Items.Contains(FirstEnumName(trcReason)) Then
+                cboTestReason.Items.Add(FirstEnumName(trcReason))
             End If
         Next
     End Sub
@@ -288,7 +288,7 @@ Partial Public Class LinearityCheck
         Dim ctlGasLevel As System.Windows.Forms.Control
         ' Every enum value is listed here, whereas the test reason list skips NONE.
         For Each glcLevel As Lantarel.Breeze.XmlQACert.GasLevelCodeType In [Enum].GetValues(GetType(Lantarel.Breeze.XmlQACert.GasLevelCodeType))
-            cboGasLevel.Items.Add(glcLevel.ToString())
+            If Not cboGasLevel.Items.Contains(FirstEnumName(glcLevel)) Then cboGasLevel.Items.Add(FirstEnumName(glcLevel))
         Next
         ctlGasLevel = cboGasLevel
         ' The combo box built above is used only by this editor manager and is not kept elsewhere.

@@ -96,7 +96,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                     If ePressureCode = 0 Then
                         drRunRow.Cells(Me.MCONST_TRAVRUNCOL_PRESSCODE).Value = ""
                     Else
-                        drRunRow.Cells(Me.MCONST_TRAVRUNCOL_PRESSCODE).Value = ePressureCode.ToString()
+                        drRunRow.Cells(Me.MCONST_TRAVRUNCOL_PRESSCODE).Value = FirstEnumName(ePressureCode)
                     End If
 
                     qataRun.PressureMeasureCode = ePressureCode

@@ -98,14 +98,14 @@ Partial Public Class RATA
                         'We are changing the text of both the load node and its child node
                         'We only need to change the text if the text is exactly the same as the
                         '   base text.  This is important for situations where we have two RBs.
-                        tsbSelectedLoad.Text = String.Format(MCONST_LOADSUMM_FORMAT, mctOpLevelType.ToString)
+                        tsbSelectedLoad.Text = String.Format(MCONST_LOADSUMM_FORMAT, FirstEnumName(mctOpLevelType))
 
                         ' The run data button is matched by reference to rsdData.RATARunData, and
                         ' only the first match is renamed.
                         For Each objChild As Object In tsNodeNavigation.Items
                             Dim tsNode As ToolStripButton = TryCast(objChild, ToolStripButton)
                             If tsNode IsNot Nothing AndAlso tsNode.Tag Is rsdData.RATARunData Then
-                                tsNode.Text = String.Format(MCONST_LOADDATA_FORMAT, mctOpLevelType.ToString)
+                                tsNode.Text = String.Format(MCONST_LOADDATA_FORMAT, FirstEnumName(mctOpLevelType))
                                 Exit For
                             End If
                         Next

@@ -524,9 +524,10 @@ Partial Public Class RATA
         ' probe type
         Dim cbProbe As New ComboBox()
         ' Probe types are shown with UserFriendlyEnumText, while pressure measures use the raw
-        ' enum name.
+        ' enum name: GetValues gives a value once for each of its names, each is listed once
+        ' (under its first declared name).
         For Each probeTypeNext As ProbeTypeCodeType In System.Enum.GetValues(GetType(ProbeTypeCodeType))
-            If probeTypeNext <> 0 Then
+            If probeTypeNext <> 0 AndAlso Not cbProbe.Items.Contains(QACertMain.QACertMainCommon.UserFriendlyEnumText(probeTypeNext)) Then
                 cbProbe.Items.Add(QACertMain.QACertMainCommon.UserFriendlyEnumText(probeTypeNext))
             End If
         Next
@@ -535,8 +536,8 @@ Partial Public Class RATA
         ' pressure measure
         Dim cbPressure As New ComboBox()
         For Each measureNext As PressureMeasureCodeType In System.Enum.GetValues(GetType(PressureMeasureCodeType))
-            If measureNext <> 0 Then
-                cbPressure.Items.Add(measureNext.ToString())
+            If measureNext <> 0 AndAlso Not cbPressure.Items.Contains(FirstEnumName(measureNext)) Then
+                cbPressure.Items.Add(FirstEnumName(measureNext))
             End If
         Next
         mpressMeasEditor = New Xceed.Grid.Editors.CellEditorManager(cbPressure, "Text", True, True)
@@ -549,7 +550,7 @@ Partial Public Class RATA
         Dim cbGasLevel As New ComboBox()
         ' Every gas level is listed, including the 0 member.
         For Each levelNext As GasLevelCodeType In System.Enum.GetValues(GetType(GasLevelCodeType))
-            cbGasLevel.Items.Add(levelNext.ToString())
+            If Not cbGasLevel.Items.Contains(FirstEnumName(levelNext)) Then cbGasLevel.Items.Add(FirstEnumName(levelNext))
         Next
         mGasLevelEditor = New Xceed.Grid.Editors.CellEditorManager(cbGasLevel, "Text", True, True)
     End Sub

@@ -401,7 +401,7 @@ Friend Module CalOOCCheck
 			MessageRaising.RaiseMessage(SeverityLevel.Error, UserDisplayLevel.ErrorMsgBox, "BCC-0233", "Can't find span in monitor plan.", _
 			  "USPID=" & uspID, _
 			  "CompType=" & componentType.ToString(), _
-			  "Scale=" & spanScale.ToString(), _
+			  "Scale=" & FirstEnumName(spanScale), _
 			  "TStamp=" & tstamp, _
 			  ex.Message)
 			Return Nothing

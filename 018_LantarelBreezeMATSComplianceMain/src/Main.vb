@@ -302,12 +302,12 @@ Public Class Main
           dailySums = MATSDailySummaries.MATSSummariesFromReportDPAs(dataDPA, statusDPA, ref1DPA, ref2DPA)
           If dailySums Is Nothing Then
             Call MessageRaising.RaiseMessage(SeverityLevel.ErrorMessage, "MATSCOMP-0006", _
-                                             String.Format("Unable to summarizing report DPAS for MATS compliance report.", "USPID=" & uspID, "Param=" & mpc.ToString))
+                                             String.Format("Unable to summarizing report DPAS for MATS compliance report.", "USPID=" & uspID, "Param=" & FirstEnumName(mpc)))
             Step03_CalculateComplianceData = False
           End If
         Else
           Call MessageRaising.RaiseMessage(SeverityLevel.ErrorMessage, "MATSCOMP-0007", _
-                                           String.Format("Unable to retrieve report DPAS for MATS compliance report.", "USPID=" & uspID, "Param=" & mpc.ToString))
+                                           String.Format("Unable to retrieve report DPAS for MATS compliance report.", "USPID=" & uspID, "Param=" & FirstEnumName(mpc)))
           Step03_CalculateComplianceData = False
         End If
 
@@ -318,15 +318,15 @@ Public Class Main
         End If
         If q Is Nothing Then
           Call MessageRaising.RaiseMessage(SeverityLevel.ErrorMessage, "MATSCOMP-0008", _
-                                           String.Format("Unable to find MATS historical operating data .", "USPID=" & uspID, "Param=" & mpc.ToString))
+                                           String.Format("Unable to find MATS historical operating data .", "USPID=" & uspID, "Param=" & FirstEnumName(mpc)))
           Step03_CalculateComplianceData = False
         End If
 
         Dim baseDate As Date = mFirstDateInQuarter.Date
         ' One slot per day of the quarter. For example, 2208 hours divided by 24 gives 92 days.
         Dim numDays As Integer = CalendarRoutines.GetHoursInQuarter(baseDate) \ 24
-        Dim dailyData As New DPA(Of String)(String.Concat(uspID, ":", mpc.ToString), baseDate, numDays, _
-                                            New TimeInterval(1, DateInterval.Day), String.Concat(uspID, ":", mpc.ToString))
+        Dim dailyData As New DPA(Of String)(String.Concat(uspID, ":", FirstEnumName(mpc)), baseDate, numDays, _
+                                            New TimeInterval(1, DateInterval.Day), String.Concat(uspID, ":", FirstEnumName(mpc)))
         ' Every day starts as "NOT QA" and keeps it unless a daily summary sets another value.
         dailyData.SetValues(baseDate, baseDate.AddDays(numDays - 1), "NOT QA", False)
 
@@ -384,7 +384,7 @@ Public Class Main
         Else
           Call MessageRaising.RaiseMessage(SeverityLevel.ErrorMessage, "MATSCOMP-0010", _
                                            "Duplicate keys found for report data.", New String() {"USPID=" & uspID, _
-                                                                                                  "Param=" & mpc.ToString})
+                                                                                                  "Param=" & FirstEnumName(mpc)})
           Step03_CalculateComplianceData = False
         End If
       Next

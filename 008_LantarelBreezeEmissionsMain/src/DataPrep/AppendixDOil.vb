@@ -1240,7 +1240,7 @@ Public Class AppendixDOil
                     Case Else
                         MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-0215",
                          String.Format("Can't determine {0} density UOM for {1}, because oil flow UOM={2}.", _
-                         fuelCode, timestamp.ToString, volFlowUOM.ToString),
+                         fuelCode, timestamp.ToString, FirstEnumName(volFlowUOM)),
                          "Key=" & reportKD.dpaOilDensityUOMCode.Key)
                         success = False
                 End Select

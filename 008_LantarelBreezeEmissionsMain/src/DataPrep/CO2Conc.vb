@@ -799,7 +799,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                         subCode = hiSubCode
                     Else
                         'BEM-0606
-                        MessageRaising.RaiseMessage(SeverityLevel.Info, "BEM-0606", String.Format("The CO2 monitoring method uses '{0}' substitute data code, but the HI monitoring method uses '{1}'. Software will use '{0}' to substitute missing CO2 concentration data.", subCode.ToString, hiSubCode.ToString))
+                        MessageRaising.RaiseMessage(SeverityLevel.Info, "BEM-0606", String.Format("The CO2 monitoring method uses '{0}' substitute data code, but the HI monitoring method uses '{1}'. Software will use '{0}' to substitute missing CO2 concentration data.", FirstEnumName(subCode), FirstEnumName(hiSubCode)))
                     End If
                 End If
 
@@ -811,7 +811,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 Else
                     'We won't set all CO2 data to MODC 46 for F14A and F14B result
                     'BEM-0523
-                    MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0523", "Can't substitute missing CO2 concentration data because the specified missing data procedure is not implemented or recognized.", New String() {"SubstituteDataCode=" & subCode.ToString, "Key=" & reportKD.dpaValue.Key})
+                    MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0523", "Can't substitute missing CO2 concentration data because the specified missing data procedure is not implemented or recognized.", New String() {"SubstituteDataCode=" & FirstEnumName(subCode), "Key=" & reportKD.dpaValue.Key})
                     ok = False
                 End If
             End If

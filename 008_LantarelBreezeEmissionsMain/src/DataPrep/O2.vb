@@ -689,7 +689,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 					  mdpStart, anyMODC99)
 				Else
 					RaiseMessage(SeverityLevel.Error, "BEM-0865", "Can't substitute missing O2 concentration data because the specified missing data procedure is not implemented or recognized.", _
-					  "SubstituteDataCode=" & substPrc.ToString, _
+					  "SubstituteDataCode=" & FirstEnumName(substPrc), _
 					  "Key=" & o2Value.Key)
 					retVal = False
 				End If

@@ -473,7 +473,7 @@ Public Class StackFlow
               reportKD.dpaUnitTime, reportKD.dpaPMA, reportKD.dpaValueAdj, reportKD.dpaMODC, Nothing, history, _
               HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC, mdpStartDate, hasMissingData)
         Else
-            MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0604", "Can't substitute missing stack flow data because the specified missing data procedure is not implemented or recognized.", "SubstituteDataCode=" & mdsAlgorithm.ToString)
+            MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0604", "Can't substitute missing stack flow data because the specified missing data procedure is not implemented or recognized.", "SubstituteDataCode=" & FirstEnumName(mdsAlgorithm))
             Return False
         End If
 

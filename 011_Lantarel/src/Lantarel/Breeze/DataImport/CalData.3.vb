@@ -97,7 +97,7 @@ Partial Public Class CalData
 
                             ' This warning is raised whether or not the low span matched, so a
                             ' dual-range record against a plan with both ranges always warns.
-                            RaiseMessage(SeverityLevel.Warning, "BDI-0266", String.Format("Analyzer scale '{0}' in cal record is not consistent with monitor plan. Mon plan defines BOTH high and low ranges. Software will report span scale '{1}'.", cedarCalRecord.AnalyzerScale.ToString, spanScale.ToString), New String() {"CID=" & comp.CID_, "ComponentType=" & comp.ComponentTypeCode.ToString, "TStamp=" & cedarCalRecord.TStamp.ToString, "CalRecordID=" & CStr(cedarCalRecord.RecordID)})
+                            RaiseMessage(SeverityLevel.Warning, "BDI-0266", String.Format("Analyzer scale '{0}' in cal record is not consistent with monitor plan. Mon plan defines BOTH high and low ranges. Software will report span scale '{1}'.", cedarCalRecord.AnalyzerScale.ToString, FirstEnumName(spanScale)), New String() {"CID=" & comp.CID_, "ComponentType=" & comp.ComponentTypeCode.ToString, "TStamp=" & cedarCalRecord.TStamp.ToString, "CalRecordID=" & CStr(cedarCalRecord.RecordID)})
                         End If
 
                     ElseIf isLowRangeDefined = True Then
@@ -113,7 +113,7 @@ Partial Public Class CalData
                     ElseIf isHighRangeDefined Then
                         spanScale = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.HIGH
 
-                        RaiseMessage(SeverityLevel.Warning, "BDI-0267", String.Format("Analyzer scale '{0}' in cal record is not consistent with monitor plan. Mon plan defines a high range but no low range. Software will report span scale '{1}'.", cedarCalRecord.AnalyzerScale.ToString, spanScale.ToString), New String() {"CID=" & comp.CID_, "ComponentType=" & comp.ComponentTypeCode.ToString, "TStamp=" & cedarCalRecord.TStamp.ToString, "CalRecordID=" & CStr(cedarCalRecord.RecordID)})
+                        RaiseMessage(SeverityLevel.Warning, "BDI-0267", String.Format("Analyzer scale '{0}' in cal record is not consistent with monitor plan. Mon plan defines a high range but no low range. Software will report span scale '{1}'.", cedarCalRecord.AnalyzerScale.ToString, FirstEnumName(spanScale)), New String() {"CID=" & comp.CID_, "ComponentType=" & comp.ComponentTypeCode.ToString, "TStamp=" & cedarCalRecord.TStamp.ToString, "CalRecordID=" & CStr(cedarCalRecord.RecordID)})
                     End If
 
                 Case CalAnalyzerScale.Low
@@ -128,7 +128,7 @@ Partial Public Class CalData
                         If instSpanL.HasValue AndAlso cedarCalRecord.InstrumentSpan.HasValue AndAlso CInt(instSpanL.Value) = CInt(cedarCalRecord.InstrumentSpan.Value) Then
                             spanScale = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.LOW
 
-                            RaiseMessage(SeverityLevel.Warning, "BDI-0268", String.Format("Analyzer scale '{0}' in cal record is not consistent with monitor plan. Mon plan defines a default high range and a low range. Software will report span scale '{1}'.", cedarCalRecord.AnalyzerScale.ToString, spanScale.ToString), New String() {"CID=" & comp.CID_, "ComponentType=" & comp.ComponentTypeCode.ToString, "CalRecordID=" & CStr(cedarCalRecord.RecordID)})
+                            RaiseMessage(SeverityLevel.Warning, "BDI-0268", String.Format("Analyzer scale '{0}' in cal record is not consistent with monitor plan. Mon plan defines a default high range and a low range. Software will report span scale '{1}'.", cedarCalRecord.AnalyzerScale.ToString, FirstEnumName(spanScale)), New String() {"CID=" & comp.CID_, "ComponentType=" & comp.ComponentTypeCode.ToString, "CalRecordID=" & CStr(cedarCalRecord.RecordID)})
                         Else
                             RaiseMessage(SeverityLevel.Warning, "BDI-0269", String.Format("Analyzer scale '{0}' in cal record is not consistent with monitor plan. Mon plan defines a default high range and a low range. Software cannot report this daily cal.", cedarCalRecord.AnalyzerScale.ToString), New String() {"CID=" & comp.CID_, "ComponentType=" & comp.ComponentTypeCode.ToString, "TStamp=" & cedarCalRecord.TStamp.ToString, "CalRecordID=" & CStr(cedarCalRecord.RecordID)})
                             Return False
