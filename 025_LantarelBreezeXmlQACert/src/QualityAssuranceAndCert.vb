@@ -180,7 +180,7 @@ Public Class FuelFlowToLoadTestData
             ' Nothing.
             MessageRaising.RaiseMessage(Common.General.SeverityLevel.Error, _
                                         "BXQA-0026", _
-                                        String.Format("FuelFlowToLoad TestBasisCode has illegal value '{0}.", Me.TestBasisCode), _
+                                        String.Format("FuelFlowToLoad TestBasisCode has illegal value '{0}.", FirstEnumName(Me.TestBasisCode)), _
                                         New String() {Me.GetType.Name, errorDesc})
             ' The check does not stop here, so later checks still report their own codes.
             isOK = False
@@ -421,7 +421,7 @@ Public Class LinearitySummaryData
         If Not [Enum].IsDefined(GetType(IndicatorType), Me.APSIndicator) Then
             MessageRaising.RaiseMessage(Common.General.SeverityLevel.Error, _
                                         "BXQA-0032", _
-                                        String.Format("APSIndicator has illegal value '{0}.", Me.APSIndicator), _
+                                        String.Format("APSIndicator has illegal value '{0}.", FirstEnumName(Me.APSIndicator)), _
                                         New String() {Me.GetType.Name, errorDesc})
             isOK = False
         End If

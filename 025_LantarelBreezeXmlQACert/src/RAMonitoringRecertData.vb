@@ -200,7 +200,7 @@ Namespace Lantarel.Breeze.XmlQACert
 			' IsDefined rejects any number that the enum type does not name.
 			If (Not System.Enum.IsDefined(GetType(RunStatusCodeType), Me.RunStatusCode)) Then
 				MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0096", _
-				  String.Format("RunStatusCode has illegal value '{0}'.", Me.RunStatusCode), MyClass.GetType.Name, errorDesc)
+				  String.Format("RunStatusCode has illegal value '{0}'.", FirstEnumName(Me.RunStatusCode)), MyClass.GetType.Name, errorDesc)
 				result = False
 			End If
 			' Zero counts as blank and has its own check. If zero is also undefined, one field
@@ -945,17 +945,17 @@ Namespace Lantarel.Breeze.XmlQACert
 
 			If (Not System.Enum.IsDefined(GetType(ProbeTypeCodeType), Me.ProbeTypeCode)) Then
 				MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0118", _
-				  String.Format("ProbleTypeCode has illegal value '{0}'.", Me.ProbeTypeCode), MyClass.GetType.Name, errorDesc)
+				  String.Format("ProbleTypeCode has illegal value '{0}'.", FirstEnumName(Me.ProbeTypeCode)), MyClass.GetType.Name, errorDesc)
 				result = False
 			End If
 			If (Not System.Enum.IsDefined(GetType(PressureMeasureCodeType), Me.PressureMeasureCode)) Then
 				MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0119", _
-				  String.Format("PressureMeasureCode has illegal value '{0}'.", Me.PressureMeasureCode), MyClass.GetType.Name, errorDesc)
+				  String.Format("PressureMeasureCode has illegal value '{0}'.", FirstEnumName(Me.PressureMeasureCode)), MyClass.GetType.Name, errorDesc)
 				result = False
 			End If
 			If (Not System.Enum.IsDefined(GetType(IndicatorType), Me.PointUsedIndicator)) Then
 				MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0120", _
-				  String.Format("IndicatorType has illegal value '{0}'.", Me.PointUsedIndicator), MyClass.GetType.Name, errorDesc)
+				  String.Format("IndicatorType has illegal value '{0}'.", FirstEnumName(Me.PointUsedIndicator)), MyClass.GetType.Name, errorDesc)
 				result = False
 			End If
 			' Only the probe type and pressure measure codes are checked for blank. A zero

@@ -22,7 +22,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Overloads Function AreEnumValuesOK_(Optional ByVal errorDesc As String = Nothing) As Boolean
             Dim IsOk As Boolean = True
             If Not [Enum].IsDefined(GetType(TestClaimCodeType), Me.TestClaimCode) Then
-                RaiseMessage(SeverityLevel.Err, "BXQA-0132", String.Format("TestClaimCode has illegal value '{0}'.", Me.TestClaimCode), New String() {Me.GetType.Name, errorDesc})
+                RaiseMessage(SeverityLevel.Err, "BXQA-0132", String.Format("TestClaimCode has illegal value '{0}'.", FirstEnumName(Me.TestClaimCode)), New String() {Me.GetType.Name, errorDesc})
                 IsOk = False
             End If
 

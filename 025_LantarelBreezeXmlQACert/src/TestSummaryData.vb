@@ -598,7 +598,7 @@ Public Class TestSummaryData
       If (Me.TestTypeCode <> TestTypeCodeType.LINE) Then
          MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                      "BXQA-0069", _
-                                     String.Format("Attempting to find a Linearity Summary for a non-Linearity '{0}' test.", Me.TestTypeCode) _
+                                     String.Format("Attempting to find a Linearity Summary for a non-Linearity '{0}' test.", FirstEnumName(Me.TestTypeCode)) _
                                     )
          Return _rtn
       End If
@@ -623,7 +623,7 @@ Public Class TestSummaryData
       If (Me.TestTypeCode <> TestTypeCodeType.APPE) Then
          MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                      "BXQA-0078", _
-                                     String.Format("Attempting to find a Appendix E data for a non-AppE '{0}' test.", Me.TestTypeCode) _
+                                     String.Format("Attempting to find a Appendix E data for a non-AppE '{0}' test.", FirstEnumName(Me.TestTypeCode)) _
                                     )
          Return Nothing
       End If
@@ -639,7 +639,7 @@ Public Class TestSummaryData
       If (Me.TestTypeCode <> TestTypeCodeType.LINE) Then
          MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                      "BXQA-0070", _
-                                     String.Format("Attempting to add a Linearity Summary to a non-Linearity '{0}' test.", Me.TestTypeCode) _
+                                     String.Format("Attempting to add a Linearity Summary to a non-Linearity '{0}' test.", FirstEnumName(Me.TestTypeCode)) _
                                     )
       End If
 
@@ -653,7 +653,7 @@ Public Class TestSummaryData
       If (Me.TestTypeCode <> TestTypeCodeType.F2LREF) Then
          MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                      "BXQA-0071", _
-                                     String.Format("Attempting to add a Flow-to-Load Reference Summary to a non-Flow-to-Load '{0}' test.", Me.TestTypeCode) _
+                                     String.Format("Attempting to add a Flow-to-Load Reference Summary to a non-Flow-to-Load '{0}' test.", FirstEnumName(Me.TestTypeCode)) _
                                     )
       End If
 
@@ -667,7 +667,7 @@ Public Class TestSummaryData
       If (Me.TestTypeCode <> TestTypeCodeType.F2LCHK) Then
          MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                      "BXQA-0072", _
-                                     String.Format("Attempting to add a Flow-to-Load Check Summary to a non-Flow-to-Load '{0}' test.", Me.TestTypeCode) _
+                                     String.Format("Attempting to add a Flow-to-Load Check Summary to a non-Flow-to-Load '{0}' test.", FirstEnumName(Me.TestTypeCode)) _
                                     )
       End If
 
@@ -688,7 +688,7 @@ Public Class TestSummaryData
       If ([Enum].IsDefined(GetType(TestTypeCodeType), Me.TestTypeCode) = False) Then
          MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                      "BXQA-0033", _
-                                     String.Format("TestTypeCode has illegal value '{0}.", Me.TestTypeCode), _
+                                     String.Format("TestTypeCode has illegal value '{0}.", FirstEnumName(Me.TestTypeCode)), _
                                      Me.GetType.Name, errorDesc _
                                     )
          _rtn = False
@@ -697,7 +697,7 @@ Public Class TestSummaryData
       If ([Enum].IsDefined(GetType(SpanScaleCodeType), Me.SpanScaleCode) = False) Then
          MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                      "BXQA-0034", _
-                                     String.Format("SpanScaleCode has illegal value '{0}.", Me.SpanScaleCode), _
+                                     String.Format("SpanScaleCode has illegal value '{0}.", FirstEnumName(Me.SpanScaleCode)), _
                                      Me.GetType.Name, errorDesc _
                                     )
          _rtn = False
@@ -706,7 +706,7 @@ Public Class TestSummaryData
       If ([Enum].IsDefined(GetType(TestReasonCodeType), Me.TestReasonCode) = False) Then
          MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                      "BXQA-0035", _
-                                     String.Format("TestReasonCode has illegal value '{0}'.", Me.TestReasonCode), _
+                                     String.Format("TestReasonCode has illegal value '{0}'.", FirstEnumName(Me.TestReasonCode)), _
                                      Me.GetType.Name, errorDesc _
                                     )
          _rtn = False
@@ -715,7 +715,7 @@ Public Class TestSummaryData
       If ([Enum].IsDefined(GetType(TestSummaryTestResultCodeType), Me.TestResultCode) = False) Then
          MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                      "BXQA-0036", _
-                                     String.Format("TestResultCode has illegal value '{0}'.", Me.TestResultCode), _
+                                     String.Format("TestResultCode has illegal value '{0}'.", FirstEnumName(Me.TestResultCode)), _
                                      Me.GetType.Name, errorDesc _
                                     )
          _rtn = False
@@ -724,7 +724,7 @@ Public Class TestSummaryData
       If ([Enum].IsDefined(GetType(IndicatorType), Me.GracePeriodIndicator) = False) Then
          MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                      "BXQA-0037", _
-                                     String.Format("GracePeriodIndicator has illegal value '{0}'.", Me.GracePeriodIndicator), _
+                                     String.Format("GracePeriodIndicator has illegal value '{0}'.", FirstEnumName(Me.GracePeriodIndicator)), _
                                      Me.GetType.Name, errorDesc _
                                     )
          _rtn = False
@@ -750,7 +750,7 @@ Public Class TestSummaryData
                Case TestReasonCodeType.Blank, TestReasonCodeType.INITIAL, TestReasonCodeType.RECERT
                   MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                               "BXQA-0039", _
-                                              String.Format("Illegal TestReasonCode of '{0}' used for a Stack Flow-to-Load Check.", Me.TestReasonCode), _
+                                              String.Format("Illegal TestReasonCode of '{0}' used for a Stack Flow-to-Load Check.", FirstEnumName(Me.TestReasonCode)), _
                                               Me.GetType.Name, errorDesc _
                                              )
                   _rtn = False
@@ -760,7 +760,7 @@ Public Class TestSummaryData
                Case TestSummaryTestResultCodeType.Blank, TestSummaryTestResultCodeType.ABORTED, TestSummaryTestResultCodeType.IGNORED, TestSummaryTestResultCodeType.INC
                   MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                               "BXQA-0040", _
-                                              String.Format("Illegal TestResultCode of '{0}' used for a Stack Flow-to-Load Check.", Me.TestResultCode), _
+                                              String.Format("Illegal TestResultCode of '{0}' used for a Stack Flow-to-Load Check.", FirstEnumName(Me.TestResultCode)), _
                                               Me.GetType.Name, errorDesc _
                                              )
                   _rtn = False
@@ -915,7 +915,7 @@ Public Class TestSummaryData
                Case TestReasonCodeType.Blank, TestReasonCodeType.INITIAL
                   MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                               "BXQA-0054", _
-                                              String.Format("Illegal TestReasonCode '{0}' used for a Fuel Flow-to-Load Test.", Me.TestReasonCode), _
+                                              String.Format("Illegal TestReasonCode '{0}' used for a Fuel Flow-to-Load Test.", FirstEnumName(Me.TestReasonCode)), _
                                               Me.GetType.Name, errorDesc _
                                              )
                   _rtn = False
@@ -925,7 +925,7 @@ Public Class TestSummaryData
                Case TestSummaryTestResultCodeType.Blank, TestSummaryTestResultCodeType.ABORTED, TestSummaryTestResultCodeType.PASSAPS
                   MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                               "BXQA-0055", _
-                                              String.Format("Illegal TestResultCode '{0}' used for a Fuel Flow-to-Load Test.", Me.TestResultCode), _
+                                              String.Format("Illegal TestResultCode '{0}' used for a Fuel Flow-to-Load Test.", FirstEnumName(Me.TestResultCode)), _
                                               Me.GetType.Name, errorDesc _
                                              )
                   _rtn = False
@@ -981,7 +981,7 @@ Public Class TestSummaryData
                Case TestSummaryTestResultCodeType.Blank, TestSummaryTestResultCodeType.EXC168H, TestSummaryTestResultCodeType.FEW168H, TestSummaryTestResultCodeType.INPROG
                   MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                               "BXQA-0060", _
-                                              String.Format("Illegal TestResultCode of '{0}' used for a Linearity.", Me.TestResultCode), _
+                                              String.Format("Illegal TestResultCode of '{0}' used for a Linearity.", FirstEnumName(Me.TestResultCode)), _
                                               Me.GetType.Name, errorDesc _
                                              )
                   _rtn = False
@@ -1027,7 +1027,7 @@ Public Class TestSummaryData
                Case TestReasonCodeType.Blank, TestReasonCodeType.DIAG
                   MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                               "BXQA-0064", _
-                                              String.Format("Illegal TestReasonCode '{0}' used for an Appendix E Test.", Me.TestReasonCode), _
+                                              String.Format("Illegal TestReasonCode '{0}' used for an Appendix E Test.", FirstEnumName(Me.TestReasonCode)), _
                                               Me.GetType.Name, errorDesc _
                                              )
                   _rtn = False
@@ -1036,7 +1036,7 @@ Public Class TestSummaryData
             If (Me.TestResultCode <> TestSummaryTestResultCodeType.Blank) Then
                MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                            "BXQA-0065", _
-                                           String.Format("Illegal TestResultCode '{0}' used for an Appendix E Test.", Me.TestResultCode), _
+                                           String.Format("Illegal TestResultCode '{0}' used for an Appendix E Test.", FirstEnumName(Me.TestResultCode)), _
                                            Me.GetType.Name, errorDesc _
                                           )
                _rtn = False
@@ -1090,7 +1090,7 @@ Public Class TestSummaryData
                Case TestSummaryTestResultCodeType.Blank, TestSummaryTestResultCodeType.EXC168H, TestSummaryTestResultCodeType.FEW168H, TestSummaryTestResultCodeType.INPROG
                   MessageRaising.RaiseMessage(SeverityLevel.Error, _
                                               "BXQA-0135", _
-                                              String.Format("Illegegal TestResultCode of '{0}' used for RATA.", Me.TestResultCode), _
+                                              String.Format("Illegegal TestResultCode of '{0}' used for RATA.", FirstEnumName(Me.TestResultCode)), _
                                               Me.GetType.Name, errorDesc _
                                              )
                   _rtn = False

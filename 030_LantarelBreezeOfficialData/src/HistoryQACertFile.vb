@@ -286,7 +286,7 @@ Namespace Lantarel.Breeze.OfficialData
                         Case Else
                             ' Unhandled test types still contribute their ID, just no dates. The
                             ' message is hidden from users (UserDisplayLevel.None).
-                            RaiseMessage(SeverityLevel.MinorFeature, UserDisplayLevel.None, "BOD-0086", String.Format("Software is not prepared to parse time for test type '{0}'.", sum.TestTypeCode))
+                            RaiseMessage(SeverityLevel.MinorFeature, UserDisplayLevel.None, "BOD-0086", String.Format("Software is not prepared to parse time for test type '{0}'.", FirstEnumName(sum.TestTypeCode)))
 
                     End Select
                 Next
