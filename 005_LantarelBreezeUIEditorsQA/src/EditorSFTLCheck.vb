@@ -577,7 +577,7 @@ Public Class EditorSFTLCheck
                     drNewRow.Cells(MCONST_XGCFIELD_TESTID).Value = rowtag.CheckSummary.TestNumber
                     drNewRow.Cells(MCONST_XGCFIELD_MID).Value = rowtag.CheckSummary.MonitoringSystemID
                     If (Not (rowtag.CheckSummary.TestResultCode = Nothing)) Then
-                        drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = rowtag.CheckSummary.TestResultCode.ToString
+                        drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(rowtag.CheckSummary.TestResultCode)
                     Else
                         drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If
@@ -602,7 +602,7 @@ Public Class EditorSFTLCheck
                     drNewRow.Cells(MCONST_XGCFIELD_TESTID).Value = rowtag.CheckSummary.TestNumber
                     drNewRow.Cells(MCONST_XGCFIELD_MID).Value = rowtag.CheckSummary.MonitoringSystemID
                     If (Not (rowtag.CheckSummary.TestResultCode = Nothing)) Then
-                        drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = rowtag.CheckSummary.TestResultCode.ToString
+                        drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(rowtag.CheckSummary.TestResultCode)
                     Else
                         drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If
@@ -627,7 +627,7 @@ Public Class EditorSFTLCheck
                     drNewRow.Cells(MCONST_XGCFIELD_TESTID).Value = rowtag.CheckSummary.TestNumber
                     drNewRow.Cells(MCONST_XGCFIELD_MID).Value = rowtag.CheckSummary.MonitoringSystemID
                     If (Not (rowtag.CheckSummary.TestResultCode = Nothing)) Then
-                        drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = rowtag.CheckSummary.TestResultCode.ToString
+                        drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(rowtag.CheckSummary.TestResultCode)
                     Else
                         drNewRow.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                     End If
@@ -980,7 +980,7 @@ Public Class EditorSFTLCheck
                     Dim tsdHighSFTLRefSrc As TestSummaryData = FindSFTLReferenceToUse(bgwArg.MonitoringPlan, bgwArg.UnitStack, bgwArg.MonitorID, bgwArg.EmissionMainOptions, ofHistory, olHigh.GetValueOrDefault, bgwArg.References)
                     If (tsdHighSFTLRefSrc Is Nothing) Then
                         MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Intermediate, "BUIQA-0015", _
-                                        String.Format("Unable to find any Stack Flow-to-Load Reference data for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, olHigh.GetValueOrDefault.ToString))
+                                        String.Format("Unable to find any Stack Flow-to-Load Reference data for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olHigh.GetValueOrDefault)))
                     End If
 
                     Dim dpaTmpData As New DPADictionary()
@@ -991,7 +991,7 @@ Public Class EditorSFTLCheck
                         tsdHighEval.TestReasonCode = TestReasonCodeType.QA
                     Else
                         MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Advanced, "BUIQA-0016", _
-                                        String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, olHigh.GetValueOrDefault.ToString))
+                                        String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olHigh.GetValueOrDefault)))
                     End If
 
                     ' high sftl has been created
@@ -1033,7 +1033,7 @@ Public Class EditorSFTLCheck
                             Dim tsdLowSFTLRefSrc As TestSummaryData = FindSFTLReferenceToUse(bgwArg.MonitoringPlan, bgwArg.UnitStack, bgwArg.MonitorID, bgwArg.EmissionMainOptions, ofHistory, olHigh.GetValueOrDefault, bgwArg.References)
                             If tsdLowSFTLRefSrc Is Nothing Then
                                 MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Intermediate, "BUIQA-0018", _
-                                                String.Format("Unable to find any Stack Flow-to-Load Reference data for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, olHigh.GetValueOrDefault.ToString))
+                                                String.Format("Unable to find any Stack Flow-to-Load Reference data for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olHigh.GetValueOrDefault)))
                             End If
 
                             Dim dpaTmpData As New DPADictionary()
@@ -1044,7 +1044,7 @@ Public Class EditorSFTLCheck
                                 tsdLowEval.TestReasonCode = TestReasonCodeType.QA
                             Else
                                 MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Advanced, "BUIQA-0019", _
-                                                String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, olHigh.GetValueOrDefault.ToString))
+                                                String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olHigh.GetValueOrDefault)))
                             End If
 
                             ' low sftl has been created
@@ -1698,7 +1698,7 @@ Public Class EditorSFTLCheck
                         dr.Cells(MCONST_XGCFIELD_TESTID).Value = df.TestNumber
                         dr.Cells(MCONST_XGCFIELD_MID).Value = df.MonitoringSystemID
                         If (Not (df.TestResultCode = Nothing)) Then
-                            dr.Cells(MCONST_XGCFIELD_TESTRESULT).Value = df.TestResultCode.ToString
+                            dr.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(df.TestResultCode)
                         Else
                             dr.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                         End If

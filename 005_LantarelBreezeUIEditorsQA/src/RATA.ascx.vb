@@ -403,6 +403,7 @@ Partial Public Class RATA
     Private Sub InitializeComboBoxes()
         Me.cmbTestReason.Items.Clear()
         For Each enumNext As String In System.Enum.GetNames(GetType(TestReasonCodeType))
+            If FirstEnumName(System.Enum.Parse(GetType(TestReasonCodeType), enumNext)) <> enumNext Then Continue For
             ' Enum members whose value is 0 are left out of the list.
             If CType(System.Enum.Parse(GetType(TestReasonCodeType), enumNext), TestReasonCodeType) <> 0 Then
                 Me.cmbTestReason.Items.Add(enumNext)
@@ -411,6 +412,7 @@ Partial Public Class RATA
 
         Me.cmbFrequency.Items.Clear()
         For Each enumNext As String In System.Enum.GetNames(GetType(RATAFrequencyCodeType))
+            If FirstEnumName(System.Enum.Parse(GetType(RATAFrequencyCodeType), enumNext)) <> enumNext Then Continue For
             If CType(System.Enum.Parse(GetType(RATAFrequencyCodeType), enumNext), RATAFrequencyCodeType) <> 0 Then
                 ' The check ignores case. A name such as "Item12" is shown as "12" after its first
                 ' four characters are removed.
@@ -427,13 +429,14 @@ Partial Public Class RATA
         ' Unlike the other lists, every operating level name is listed, including the 0 member.
         For Each enumNext As String In System.Enum.GetNames(GetType(OperatingLevelCodeType))
             Dim tmpval As OperatingLevelCodeType = CType(System.Enum.Parse(GetType(OperatingLevelCodeType), enumNext), OperatingLevelCodeType)
+            If FirstEnumName(tmpval) <> enumNext Then Continue For
             Me.cmbLoadOpLevel.Items.Add(enumNext)
         Next
 
         Me.cmbLoadCO2O2Ref.Items.Clear()
         For Each enumNext As String In System.Enum.GetNames(GetType(CO2OrO2ReferenceMethodType))
             Dim enumVal As CO2OrO2ReferenceMethodType = CType(System.Enum.Parse(GetType(CO2OrO2ReferenceMethodType), enumNext), CO2OrO2ReferenceMethodType)
-            If enumVal <> 0 Then
+            If enumVal <> 0 AndAlso FirstEnumName(enumVal) = enumNext Then
                 ' The list shows UserFriendlyEnumText rather than the enum name, so the combo text
                 ' can differ from the name.
                 Me.cmbLoadCO2O2Ref.Items.Add(QACertMain.QACertMainCommon.UserFriendlyEnumText(enumVal))
@@ -443,7 +446,7 @@ Partial Public Class RATA
         Me.cmbLoadRefMethod.Items.Clear()
         For Each enumNext As String In System.Enum.GetNames(GetType(RefMethodCodeType))
             Dim enumVal As RefMethodCodeType = CType(System.Enum.Parse(GetType(RefMethodCodeType), enumNext), RefMethodCodeType)
-            If enumVal <> 0 Then
+            If enumVal <> 0 AndAlso FirstEnumName(enumVal) = enumNext Then
                 Me.cmbLoadRefMethod.Items.Add(QACertMain.QACertMainCommon.UserFriendlyEnumText(enumVal))
             End If
         Next
@@ -451,6 +454,7 @@ Partial Public Class RATA
         Me.cmbClaim.Items.Clear()
         ' Every claim code name is listed, including the 0 member.
         For Each enumNext As String In System.Enum.GetNames(GetType(TestClaimCodeType))
+            If FirstEnumName(System.Enum.Parse(GetType(TestClaimCodeType), enumNext)) <> enumNext Then Continue For
             Me.cmbClaim.Items.Add(enumNext)
         Next
     End Sub
@@ -489,7 +493,7 @@ Partial Public Class RATA
             Case Else
                 For Each enumNext As String In System.Enum.GetNames(GetType(RefMethodCodeType))
                     Dim enumVal As RefMethodCodeType = CType(System.Enum.Parse(GetType(RefMethodCodeType), enumNext), RefMethodCodeType)
-                    If enumVal <> 0 Then
+                    If enumVal <> 0 AndAlso FirstEnumName(enumVal) = enumNext Then
                         Me.cmbLoadRefMethod.Items.Add(QACertMain.QACertMainCommon.UserFriendlyEnumText(enumVal))
                     End If
                 Next
@@ -499,7 +503,7 @@ Partial Public Class RATA
         ' add appropriate method codes
         For Each enumNext As String In System.Enum.GetNames(GetType(RefMethodCodeType))
             Dim enumVal As RefMethodCodeType = CType(System.Enum.Parse(GetType(RefMethodCodeType), enumNext), RefMethodCodeType)
-            If QACertMain.DataPrep_RATA.IsRefCodeForSystem(enumVal, sysTypeMain) Then
+            If QACertMain.DataPrep_RATA.IsRefCodeForSystem(enumVal, sysTypeMain) AndAlso FirstEnumName(enumVal) = enumNext Then
                 ' include item
                 If sysTypeMain <> QACertMain.DataPrep_RATA.SystemTypeCodeEnum.FLOW OrElse Not QACertMain.DataPrep_RATA.IsWAFRefCode(enumVal) OrElse _
                                enumVal = RefMethodCodeType.M2H Then
@@ -520,9 +524,10 @@ Partial Public Class RATA
         ' probe type
         Dim cbProbe As New ComboBox()
         ' Probe types are shown with UserFriendlyEnumText, while pressure measures use the raw
-        ' enum name.
+        ' enum name: GetValues gives a value once for each of its names, each is listed once
+        ' (under its first declared name).
         For Each probeTypeNext As ProbeTypeCodeType In System.Enum.GetValues(GetType(ProbeTypeCodeType))
-            If probeTypeNext <> 0 Then
+            If probeTypeNext <> 0 AndAlso Not cbProbe.Items.Contains(QACertMain.QACertMainCommon.UserFriendlyEnumText(probeTypeNext)) Then
                 cbProbe.Items.Add(QACertMain.QACertMainCommon.UserFriendlyEnumText(probeTypeNext))
             End If
         Next
@@ -531,8 +536,8 @@ Partial Public Class RATA
         ' pressure measure
         Dim cbPressure As New ComboBox()
         For Each measureNext As PressureMeasureCodeType In System.Enum.GetValues(GetType(PressureMeasureCodeType))
-            If measureNext <> 0 Then
-                cbPressure.Items.Add(measureNext.ToString())
+            If measureNext <> 0 AndAlso Not cbPressure.Items.Contains(FirstEnumName(measureNext)) Then
+                cbPressure.Items.Add(FirstEnumName(measureNext))
             End If
         Next
         mpressMeasEditor = New Xceed.Grid.Editors.CellEditorManager(cbPressure, "Text", True, True)
@@ -545,7 +550,7 @@ Partial Public Class RATA
         Dim cbGasLevel As New ComboBox()
         ' Every gas level is listed, including the 0 member.
         For Each levelNext As GasLevelCodeType In System.Enum.GetValues(GetType(GasLevelCodeType))
-            cbGasLevel.Items.Add(levelNext.ToString())
+            If Not cbGasLevel.Items.Contains(FirstEnumName(levelNext)) Then cbGasLevel.Items.Add(FirstEnumName(levelNext))
         Next
         mGasLevelEditor = New Xceed.Grid.Editors.CellEditorManager(cbGasLevel, "Text", True, True)
     End Sub
