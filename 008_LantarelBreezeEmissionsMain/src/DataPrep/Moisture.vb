@@ -670,7 +670,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     RaiseMessage( _
                         SeverityLevel.Warning, "BEM-0792", _
                         "Can't substitute missine moisture data because the specified missing data procedure is not implemented or recognized.", _
-                        "SubstituteDataCode=" & substituteProcedure.ToString, _
+                        "SubstituteDataCode=" & FirstEnumName(substituteProcedure), _
                         "Key=" & reportKD.dpaValue.Key _
                     )
                     success = False

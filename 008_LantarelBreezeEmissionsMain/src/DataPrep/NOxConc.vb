@@ -666,7 +666,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
           ' Receives the PMA, adjusted value and MODC DPAs to fill in for the missing hours.
           success = success And DataSubst.PreparePMAAndSubstituteData_NOxFlow_Standard75(mp, usp, reportKD.dpaUnitTime, reportKD.dpaNOxppmPMA, reportKD.dpaNOxppmValueAdj, reportKD.dpaNOxppmMODC, dpaDCB, history, HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC, mdp_BeginDT, firstMissingHour)
         Else
-          MessageRaising.RaiseMessage(SeverityLevel.SoftwareException, "BEM-0324", "Can't substitute missing NOx concentration data because the specified missing data procedure is not implemented or recognized.", New String() {"SubstituteDataCode=" & extrapMethod_SubstDataCode.ToString, "Key=" & reportKD.dpaNOxppmValueAdj.Key})
+          MessageRaising.RaiseMessage(SeverityLevel.SoftwareException, "BEM-0324", "Can't substitute missing NOx concentration data because the specified missing data procedure is not implemented or recognized.", New String() {"SubstituteDataCode=" & FirstEnumName(extrapMethod_SubstDataCode), "Key=" & reportKD.dpaNOxppmValueAdj.Key})
           success = False
           Return success
         End If

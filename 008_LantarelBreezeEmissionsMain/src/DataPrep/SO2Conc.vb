@@ -943,7 +943,7 @@ Public Class SO2Conc
             isOK = isOK And DataSubst.PreparePMAAndSubstituteData_SO2_Standard75(mp, usp, reportKD.dpaUnitTime, reportKD.dpaPMA, reportKD.dpaValueAdj, reportKD.dpaMODC, rawKD.dpaSO2AddonControlStatus, rawKD.dpaSO2RateCEMTime, rawKD.dpasSO2RateF23Time, history, HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC, earliestDate, substMODCsExist)
         Else
             ' Standard 75 is the only routine handled; any other code fails the unit.
-            MessageRaising.RaiseMessage(SeverityLevel.Critical, "BEM-0574", "Can't substitute missing SO2 concentration data because the specified missing data procedure is not implemented or recognized.", "SubstituteDataCode=" & substRoutine.ToString, "Key=" & reportKD.dpaValueAdj.Key)
+            MessageRaising.RaiseMessage(SeverityLevel.Critical, "BEM-0574", "Can't substitute missing SO2 concentration data because the specified missing data procedure is not implemented or recognized.", "SubstituteDataCode=" & FirstEnumName(substRoutine), "Key=" & reportKD.dpaValueAdj.Key)
             isOK = False
         End If
 
