@@ -42,7 +42,7 @@ Public Class AppendixDERunTests
         Return "<MonitoringMethodData><ParameterCode>" & parameter & "</ParameterCode><MonitoringMethodCode>" & code & "</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringMethodData>"
     End Function
 
-    Private Shared Function Formula(ByVal id As String, ByVal parameter As String, ByVal code As String) As String
+    Friend Shared Function Formula(ByVal id As String, ByVal parameter As String, ByVal code As String) As String
         Return "<MonitoringFormulaData><FormulaID>" & id & "</FormulaID><ParameterCode>" & parameter & "</ParameterCode><FormulaCode>" & code & "</FormulaCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringFormulaData>"
     End Function
 

@@ -42,10 +42,6 @@ Public Class DefaultRateAndWetDryMoistureRunTests
         Return Tag("MonitoringMethodData", Field("ParameterCode", parameter), Field("MonitoringMethodCode", code), If(code = "CEM" OrElse code = "MWD", Field("SubstituteDataCode", "SPTS"), ""))
     End Function
 
-    Private Shared Function Formula(ByVal id As String, ByVal parameter As String, ByVal code As String) As String
-        Return Tag("MonitoringFormulaData", Field("FormulaID", id), Field("ParameterCode", parameter), Field("FormulaCode", code))
-    End Function
-
     ''' <summary>A plan default with its units and source, as the plan format carries them.</summary>
     Private Shared Function PlanDefault(ByVal parameter As String, ByVal value As String, ByVal units As String, ByVal purpose As String, ByVal fuel As String) As String
         Return Tag("MonitoringDefaultData", Field("ParameterCode", parameter), Field("DefaultValue", value), Field("DefaultUnitsOfMeasureCode", units),
@@ -92,7 +88,7 @@ Public Class DefaultRateAndWetDryMoistureRunTests
         ' source given); heat input by F-15 from wet CO2 (9 to 12 %) and flow, Fc 1040.
         WritePlant(Plan("<UnitFuelData><FuelCode>PNG</FuelCode><IndicatorCode>P</IndicatorCode><BeginDate>2019-01-01</BeginDate></UnitFuelData>",
                         Method("SO2", "F23"), Method("CO2", "CEM"), Method("HI", "CEM"),
-                        Formula("F01", "SO2", "F-23"), Formula("F04", "", "F-11"), Formula("F05", "HI", "F-15"),
+                        AppendixDERunTests.Formula("F01", "SO2", "F-23"), AppendixDERunTests.Formula("F04", "", "F-11"), AppendixDERunTests.Formula("F05", "HI", "F-15"),
                         PlanDefault("SO2R", "0.0006", "LBMMBTU", "F23", "PNG"), Component("A03", "CO2", "W")),
                    Function(h) 9D + h Mod 4, {PidF23Time}, ({"UNIT.FCFACTOR", "1040"}), ({"SO2RATEF23(PNG).TIME", "1-601-2-00-01"}))
         mPlant.WriteValues(PidF23Time, OpHours, Function(h) 1D, Function(h) 0)
@@ -118,7 +114,7 @@ Public Class DefaultRateAndWetDryMoistureRunTests
         ' Dry O2 6.0 %, wet O2 5.4, 5.3 and 5.2 % in turn; the wet analyzer is down at 20:00.
         ' Heat input by F-16 from dry CO2 (10 %), flow and the moisture, Fc 1800.
         WritePlant(Plan(Method("CO2", "CEM"), Method("HI", "CEM"), Method("H2O", "MWD"),
-                        Formula("F04", "", "F-11"), Formula("F05", "HI", "F-16"), Formula("F06", "H2O", "F-31"),
+                        AppendixDERunTests.Formula("F04", "", "F-11"), AppendixDERunTests.Formula("F05", "HI", "F-16"), AppendixDERunTests.Formula("F06", "H2O", "F-31"),
                         PlanDefault("H2OX", "15.0", "PCT", "MD", "NFS"), Component("A03", "CO2", "D"), Component("A05", "O2", "D"), Component("A06", "O2", "W"),
                         MonSystem("600", "H2O", "A05", "A06"), Tag("MonitoringSpanData", Field("ComponentTypeCode", "O2"), Field("SpanScaleCode", "H"), Field("MPCValue", "25"),
                                                                     Field("SpanValue", "25"), Field("FullScaleRange", "25"), Field("SpanUnitsOfMeasureCode", "PCT"))),
