@@ -143,7 +143,6 @@ Public Enum DefaultParameterCodeType
     SO2R
     SO2X
     ' Caller spellings with no code of their own above.
-    SO2
     StackFlow
     ' Caller spellings of the members above.
     GFF = BFF
@@ -163,6 +162,7 @@ Public Enum DefaultParameterCodeType
     MNH2O = H2ON
     MXH2O = H2OX
     HIF = SO2R
+    SO2 = SO2R
 End Enum
 
 '''<remarks/>

@@ -100,10 +100,9 @@ Public Class SO2Conc
             dpaSO2RateCEMTime = rawHourlyData.ItemOrNothing(keySO2RateCEMTime)
             dpaSO2AddonControlStatus = rawHourlyData.ItemOrNothing(keySO2AddonControlStatus)
 
-            ' The bypass flag is required under these method categories and whenever F-23 is in
-            ' use. Otherwise a missing flag is allowed, and Prepare1SO2ppm_UnmonitoredBypassHours
-            ' then does nothing.
-            If bypassFlagNeeded OrElse f23NeededForCalcs Then
+            ' The bypass flag is required under these method categories. Otherwise a missing flag
+            ' is allowed, and Prepare1SO2ppm_UnmonitoredBypassHours then does nothing.
+            If bypassFlagNeeded Then
                 If dpaSO2Bypass Is Nothing Then
                     MessageRaising.RaiseMessage(SeverityLevel.Critical, "BEM-0535", "SO2 bypass flag data does not exist. Can't prepare SO2 concentration data.", "Key=" & keySO2Bypass)
                     isOK = False
