@@ -444,10 +444,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             With reportKD
                 .dpaFormulaID = New DPA(Of String)("BEM-0958", .dpaUnitTime.BeginDate, .keyFormulaID)
                 For ndx As Integer = 0 To .dpaUnitTime.Count - 1
-                    If .IsOpHour(ndx) AndAlso Convert.ToBoolean(.dpaIsFromO2.GetValue_Decimal(ndx)) Then
+                    If .IsOpHour(ndx) AndAlso Convert.ToBoolean(.dpaIsFromO2.GetValue_Decimal(ndx).Value) Then
                         Dim tstamp As Date = .dpaUnitTime.TimestampForIndex(ndx)
                         Dim value As TermiteDecimal = TermiteDecimal.Null
-                        Dim modc As MODCFunctions.MODCEnum = MODCFunctions.MODCEnum.Null
+                        Dim modc As MODCFunctions.MODCEnum = MODCFunctions.MODCEnum.Invalid99
                         Dim handled As Boolean = False
                         ' F14A is looked up before F14B, so when both exist for an hour, F14A
                         ' wins.
@@ -455,7 +455,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                         If f Is Nothing Then
                             f = usp.FindFormula_(EquationCodeType.F14B, tstamp)
                         End If
-                        ' With no formula, the hour keeps a Null value and MODC and gets no
+                        ' With no formula, the hour keeps a Null value and MODC 99 and gets no
                         ' formula ID. A warning is raised for each such hour.
                         If f Is Nothing OrElse f.FormulaCode = EquationCodeType.Null Then
                             'BEM-0959
@@ -470,7 +470,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                 Dim o2DryMODC As MODCFunctions.MODCEnum = Convert.ToInt32(.dpaO2DryMODC.GetValue_Decimal(ndx).Value)
                                 Dim fFactor As TermiteDecimal = .dpaFFactor.GetValue_Decimal(ndx).Value
                                 Dim fcFactor As TermiteDecimal = .dpaFcFactor.GetValue_Decimal(ndx).Value
-                                ' Value and MODC stay Null unless the O2 MODC is available and
+                                ' Value stays Null and MODC 99 unless the O2 MODC is available and
                                 ' both factors are non-zero. That leaves the hour for substitution
                                 ' and counts it under BEM-0960.
                                 If MODCFunctions.IsMODCAvailable(o2DryMODC) AndAlso Not fFactor.IsNullOrZero AndAlso Not fcFactor.IsNullOrZero Then
@@ -523,7 +523,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                         .dpaValue.SetValue(ndx, value)
                         'modc
                         .dpaMODC.SetValue(ndx, modc)
-                        If modc = MODCFunctions.MODCEnum.Null Then
+                        If modc = MODCFunctions.MODCEnum.Invalid99 Then
                             unchangedHourCounter += 1
                         End If
                     End If

@@ -74,8 +74,9 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                         Dim co2Conc As New CO2ConcUsage(usp, timestamp)
 
                         ' A monitor value is added only when CO2 concentration feeds CO2 mass,
-                        ' heat input, NOx rate or SO2 rate at this hour.
-                        Dim addValue As Boolean = co2Conc.IsUsedForCO2Mass OrElse co2Conc.IsUsedForHeatInput OrElse co2Conc.IsUsedForNOxRate OrElse co2Conc.IsUsedForSO2Rate
+                        ' heat input, NOx rate or SO2 rate at this hour and is not worked out
+                        ' from O2 (DHVCO2Conc reports that CO2 as a derived value).
+                        Dim addValue As Boolean = (co2Conc.IsUsedForCO2Mass OrElse co2Conc.IsUsedForHeatInput OrElse co2Conc.IsUsedForNOxRate OrElse co2Conc.IsUsedForSO2Rate) AndAlso Not co2Conc.IsCO2ConcFromO2Conc
 
                         If usePBData And addValue Then
                             Dim tmpValue As TermiteDecimal
