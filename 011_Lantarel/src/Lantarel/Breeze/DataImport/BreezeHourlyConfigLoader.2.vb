@@ -300,7 +300,7 @@ Namespace Lantarel.Breeze.DataImport
             Dim co2MIDNeeded As Boolean = co2Useage.IsUsedForCO2Mass OrElse (Not co2Useage.IsUsedForNOxRate AndAlso co2Useage.IsUsedForHeatInput)
             ' CID is needed for every CO2 use except CO2 mass computed from O2 for the entire
             ' period. Example: CO2 mass only, with IsCO2ConcFromO2ConcEntirePeriod True, gives
-            ' co2CIDNeeded False while co2Used stays True, so the VMC record is still required.
+            ' co2CIDNeeded False: there is no CO2 analyzer, so no VMC record either.
             Dim co2CIDNeeded As Boolean = (co2Useage.IsUsedForCO2Mass AndAlso Not co2Useage.IsCO2ConcFromO2ConcEntirePeriod) OrElse _
                                           (co2Useage.IsUsedForHeatInput OrElse co2Useage.IsUsedForNOxRate OrElse co2Useage.IsUsedForSO2Rate)
             ' NOx rate alone does not require a CO2 MDPSTART record; CO2 mass, heat input or SO2
@@ -311,7 +311,7 @@ Namespace Lantarel.Breeze.DataImport
             Dim found As Boolean = False
             Dim rec As BreezeHourlyConfigRecord = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.CO2_VMC)
             found = rec IsNot Nothing
-            If Not found And co2Used Then
+            If Not found And co2CIDNeeded Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0098", _
                     "The monitor plan indicates that CO2 is monitored, but Breeze CO2.VMC record is missing.", _
                     "ORIS=" & mp.ORISCode_, _
