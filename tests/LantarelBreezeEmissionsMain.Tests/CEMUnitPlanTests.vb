@@ -3,7 +3,8 @@ Imports System.Xml.Linq
 
 ''' <summary>
 ''' The fixture's coal unit in two plans a user writes: SO2 by CEM with no bypass stack (no bypass
-''' approach code, no UNIT.SO2BYPASS record), and CO2 mass by F-2 under its parameter CO2.
+''' approach code, no UNIT.SO2BYPASS record), and CO2 mass by F-2 under its parameter CO2; and its
+''' hour with the CO2 analyzer down.
 ''' </summary>
 Partial Public Class EmissionsRunTests
 
@@ -47,5 +48,20 @@ Partial Public Class EmissionsRunTests
         Assert.Equal(51.3D, Dec(Value(first, "DerivedHourlyValueData", "CO2", "AdjustedHourlyValue")))   ' F-2: 5.7E-7 * 10 * 1.0E7 * (100 - 10) / 100
         Assert.Equal("F04", Value(first, "DerivedHourlyValueData", "CO2", "FormulaIdentifier"))
         Assert.Equal(3693.6D, Summary(doc, "CO2M"))   ' 72 hours
+    End Sub
+
+    <Fact>
+    Public Sub AMissingCO2HourIsSubstitutedAndGivesHeatInputAndCO2Mass()
+        Const missingHour As Integer = 40
+        mPlant.WriteValues(PlantFixture.PidCO2, PlantFixture.OpHours, Function(h) If(h = missingHour, CType(Nothing, Decimal?), 11D),
+                           Function(h) If(h = missingHour, MCFunctions.MCEnum.MC_PrimaryMalf, 0))
+        Dim doc As XDocument = RunQuarter()
+
+        ' The initial procedure (MODC 07): the average of the hours before and after, 11 %.
+        Dim missing As XElement = Hour(doc, PlantFixture.Quarter.AddHours(missingHour))
+        Assert.Equal("07", Value(missing, "MonitorHourlyValueData", "CO2C", "MODCCode"))
+        Assert.Equal(11D, Dec(Value(missing, "MonitorHourlyValueData", "CO2C", "UnadjustedHourlyValue")))
+        Assert.Equal(611.1D, Dec(Value(missing, "DerivedHourlyValueData", "HI", "AdjustedHourlyValue")))   ' F-15: 1.0E7 * 11 / 100 / 1800
+        Assert.Equal(62.7D, Dec(Value(missing, "DerivedHourlyValueData", "CO2", "AdjustedHourlyValue")))   ' F-11: 5.7E-7 * 11 * 1.0E7
     End Sub
 End Class

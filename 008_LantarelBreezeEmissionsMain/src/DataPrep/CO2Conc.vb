@@ -149,8 +149,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 If reportKD.IsOpHour(ndx) Then
                     Dim tstamp As Date = reportKD.dpaUnitTime.TimestampForIndex(ndx)
                     ' MODC stays Null for down, missing-code, unknown-MID, unknown-system and
-                    ' null-value hours. Later steps treat a Null MODC as an hour that needs
-                    ' substituting, for example by setting MODC 46.
+                    ' null-value hours, and is stored as 99: later steps treat such an hour as
+                    ' one that needs substituting, for example by setting MODC 46.
                     Dim modc As MODCFunctions.MODCEnum = MODCFunctions.MODCEnum.Null
                     Dim mc As MCFunctions.MCEnum = dpaRawVMC.GetMC(ndx)
                     ' Primary bypass is decided hour by hour. When this stack's monitor is down
@@ -280,7 +280,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     End If
 
                     'Set MODC
-                    dpaMODC.SetValue(ndx, modc)
+                    dpaMODC.SetValue(ndx, If(modc = MODCFunctions.MODCEnum.Null, MODCFunctions.MODCEnum.Invalid99, modc))
                 End If
             Next
 
@@ -831,8 +831,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             For ndx As Integer = 0 To reportKD.dpaUnitTime.Count - 1
                 If reportKD.IsOpHour(ndx) Then
                     Dim modcCO2 As MODCFunctions.MODCEnum
-                    ' A Null MODC left by step 1 becomes 46 with a Null value.
-                    If Convert.ToInt32(dpaCO2MODC.GetValue_Decimal(ndx).GetValueOrDefault) = MODCFunctions.MODCEnum.Null Then
+                    ' A MODC 99 left by step 1 becomes 46 with a Null value.
+                    If Convert.ToInt32(dpaCO2MODC.GetValue_Decimal(ndx).GetValueOrDefault) = MODCFunctions.MODCEnum.Invalid99 Then
                         dpaCO2MODC.SetValue(ndx, 46)
                         co2ForDow += 1
                         dpaCO2Value.SetValue(ndx, TermiteDecimal.Null)
@@ -915,7 +915,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 If t.dpaUnitTime.IsAnyValueNonZero = False Then
                     Return ok
                 End If
-                ' The pass repeats here. Hours set to 46 in step 2B are no longer Null, so they go
+                ' The pass repeats here. Hours set to 46 in step 2B are no longer 99, so they go
                 ' through the NOx ppm test, and changes are made in place because step 3 saves
                 ' nothing.
                 If Not isUsedForMassOrHeatInput AndAlso t.dpaMODC IsNot Nothing Then
