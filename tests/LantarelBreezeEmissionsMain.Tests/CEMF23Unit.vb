@@ -1,5 +1,5 @@
-Imports System.IO
 Imports System.Xml.Linq
+Imports O2DiluentTurbine
 
 ''' <summary>
 ''' The fixture's coal unit burning pipeline gas in six hours: SO2 method CEMF23 without a bypass
@@ -12,18 +12,16 @@ Partial Public Class EmissionsRunTests
     Public Sub ACEMF23UnitTakesF23InItsGasOnlyHoursAndTheSO2CEMOtherwise()
         EditPlan("<MonitoringMethodCode>CEM</MonitoringMethodCode><SubstituteDataCode>SPTS</SubstituteDataCode><BypassApproachCode>BYMAX</BypassApproachCode>",
                  "<MonitoringMethodCode>CEMF23</MonitoringMethodCode><SubstituteDataCode>SPTS</SubstituteDataCode>")
-        EditPlan("<MonitoringLoadData>",
-                 O2DiluentTurbine.Tag("MonitoringFormulaData", O2DiluentTurbine.Field("FormulaID", "F06"), O2DiluentTurbine.Field("ParameterCode", "SO2"), O2DiluentTurbine.Field("FormulaCode", "F-23")) &
-                 O2DiluentTurbine.Tag("MonitoringDefaultData", O2DiluentTurbine.Field("ParameterCode", "SO2R"), O2DiluentTurbine.Field("DefaultValue", "0.0006"), O2DiluentTurbine.Field("DefaultUnitsOfMeasureCode", "LBMMBTU"),
-                                      O2DiluentTurbine.Field("DefaultPurposeCode", "F23"), O2DiluentTurbine.Field("FuelCode", "PNG"), O2DiluentTurbine.Field("OperatingConditionCode", "A")) & "<MonitoringLoadData>")
+        EditPlan("<MonitoringLoadData>", AppendixDERunTests.Formula("F06", "SO2", "F-23") &
+                 Tag("MonitoringDefaultData", Field("ParameterCode", "SO2R"), Field("DefaultValue", "0.0006"), Field("DefaultUnitsOfMeasureCode", "LBMMBTU"),
+                     Field("DefaultPurposeCode", "F23"), Field("FuelCode", "PNG"), Field("OperatingConditionCode", "A")) & "<MonitoringLoadData>")
         Const PidCEMTime As Integer = 130820001, PidF23Time As Integer = 130920001
         Dim gasOnly As Func(Of Integer, Boolean) = Function(h) h >= 12 AndAlso h <= 17
-        File.AppendAllLines(Path.Combine(mPlant.DataFolder(1), "params.txt"), {PidCEMTime, PidF23Time}.Select(Function(p) "PID=" & p & vbTab & "Name=P" & p & vbTab & "IntervalType=h"))
-        File.AppendAllLines(Path.Combine(mPlant.DataFolder(1), "breezeecmps.txt"), {"ID=100" & vbTab & "ItemName=001234.1.SO2RATECEM.TIME" & vbTab & "DataSource=1-308-2-00-01",
-                                                                                   "ID=101" & vbTab & "ItemName=001234.1.SO2RATEF23(PNG).TIME" & vbTab & "DataSource=1-309-2-00-01"})
+        mPlant.AddParams(PidCEMTime, PidF23Time)
+        mPlant.AddConfig({"SO2RATECEM.TIME", "1-308-2-00-01"}, {"SO2RATEF23(PNG).TIME", "1-309-2-00-01"})
         mPlant.WriteValues(PidCEMTime, PlantFixture.OpHours, Function(h) If(gasOnly(h), 0D, 1D), Function(h) 0)
         mPlant.WriteValues(PidF23Time, PlantFixture.OpHours, Function(h) If(gasOnly(h), 1D, 0D), Function(h) 0)
-        Dim doc As XDocument = AppendixDERunTests.RunQuarter(mPlant, mPlant.Options().BreezeOfficialDataFolder)
+        Dim doc As XDocument = RunQuarter()
 
         Dim first As XElement = Hour(doc, PlantFixture.Quarter)
         Assert.Equal(315.4D, Dec(Value(first, "DerivedHourlyValueData", "SO2", "AdjustedHourlyValue")))   ' F-1: 1.66E-7 * 190 * 1.0E7

@@ -15,12 +15,10 @@ Partial Public Class EmissionsRunTests
         Dim planFile As String = Path.Combine(mPlant.Root, "plan.xml")
         File.WriteAllText(planFile, File.ReadAllText(planFile).Replace("</UnitData>",
             Tag("MonitoringMethodData", Field("ParameterCode", "CO2"), Field("MonitoringMethodCode", "CEM"), Field("SubstituteDataCode", "SPTS")) &
-            Tag("MonitoringFormulaData", Field("FormulaID", "C51"), Field("ParameterCode", "CO2C"), Field("FormulaCode", "F-14A")) &
-            Tag("MonitoringFormulaData", Field("FormulaID", "C52"), Field("ParameterCode", "CO2"), Field("FormulaCode", "F-2")) &
+            AppendixDERunTests.Formula("C51", "CO2C", "F-14A") & AppendixDERunTests.Formula("C52", "CO2", "F-2") &
             Tag("MonitoringDefaultData", Field("ParameterCode", "H2O"), Field("DefaultValue", "10.0"), Field("DefaultPurposeCode", "MO"), Field("FuelCode", "NFS"), Field("OperatingConditionCode", "A")) &
             MonSystem("300", "CO2", "A05") & "</UnitData>"))
-        Dim config As String()() = {({"UNIT.FCFACTOR", "1040"}), ({"CO2.MID", "300"}), ({"CO2.MDPSTART", "2020-01-01"})}
-        File.AppendAllLines(Path.Combine(mPlant.DataFolder(1), "breezeecmps.txt"), config.Select(Function(c, i) "ID=" & (100 + i) & vbTab & "ItemName=001234.1." & c(0) & vbTab & "DataSource=" & c(1)))
+        mPlant.AddConfig({"UNIT.FCFACTOR", "1040"}, {"CO2.MID", "300"}, {"CO2.MDPSTART", "2020-01-01"})
         Const missingHour As Integer = 20
         mPlant.WriteValues(PidO2, PlantFixture.OpHours, Function(h) If(h = missingHour, CType(Nothing, Decimal?), If(h = 19 OrElse h = 21, 14.5D, 14D)),
                            Function(h) If(h = missingHour, MCFunctions.MCEnum.MC_PrimaryMalf, 0))

@@ -232,8 +232,8 @@ Public Class EmissionsRunTests
             "<MonitoringMethodData><ParameterCode>SO2RH</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringMethodData>" &
             "<MonitoringFormulaData><FormulaID>F09</FormulaID><ParameterCode>SO2RH</ParameterCode><FormulaCode>19-6</FormulaCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringFormulaData><MonitoringFormulaData><FormulaID>F01<"))
         Const pidCode As Integer = 140720001
-        File.AppendAllLines(Path.Combine(mPlant.DataFolder(1), "params.txt"), {"PID=" & pidCode & vbTab & "Name=P" & pidCode & vbTab & "IntervalType=h"})
-        File.AppendAllLines(Path.Combine(mPlant.DataFolder(1), "breezeecmps.txt"), {"ID=99" & vbTab & "ItemName=001234.1.UNIT.MATSSUSDFLAG" & vbTab & "DataSource=1-407-2-00-01"})
+        mPlant.AddParams(pidCode)
+        mPlant.AddConfig({"UNIT.MATSSUSDFLAG", "1-407-2-00-01"})
         mPlant.WriteValues(pidCode, PlantFixture.OpHours, Function(h) If(h = 0, 3D, If(h = 71, 4D, 1D)), Function(h) 0)
         Dim doc As XDocument = RunQuarter()
         Assert.Equal("U", Hour(doc, PlantFixture.Quarter).Element("MATSStartupShutdownFlag").Value)

@@ -86,10 +86,9 @@ Friend Module O2DiluentTurbine
             Tag("MonitoringSystemData", Field("MonitoringSystemID", "210"), Field("SystemTypeCode", "NOX"), Field("SystemDesignationCode", "PB"), Field("FuelCode", "NFS"),
                 Tag("MonitoringSystemComponentData", Field("ComponentID", "A12")), Tag("MonitoringSystemComponentData", Field("ComponentID", "A15"))) & "</UnitData>"))
         Const PidBypassNOx As Integer = 130620001, PidBypassO2 As Integer = 130720001
-        File.AppendAllLines(Path.Combine(plant.DataFolder(1), "params.txt"), {PidBypassNOx, PidBypassO2}.Select(Function(p) "PID=" & p & vbTab & "Name=P" & p & vbTab & "IntervalType=h"))
-        Dim config As String()() = {({"NOXPPM_PB.VMC", "1-306-2-00-01"}), ({"NOXPPM_SYS2.CID", "A12"}), ({"NOXRATE_PB.MID", "210"}), ({"NOXRATE_PB.BIAS", "1.000"}),
-                                    ({"O2DRY_PB.VMC", "1-307-2-00-01"}), ({"O2DRY_PB.CID", "A15"})}
-        File.AppendAllLines(Path.Combine(plant.DataFolder(1), "breezeecmps.txt"), config.Select(Function(c, i) "ID=" & (100 + i) & vbTab & "ItemName=001234.1." & c(0) & vbTab & "DataSource=" & c(1)))
+        plant.AddParams(PidBypassNOx, PidBypassO2)
+        plant.AddConfig({"NOXPPM_PB.VMC", "1-306-2-00-01"}, {"NOXPPM_SYS2.CID", "A12"}, {"NOXRATE_PB.MID", "210"}, {"NOXRATE_PB.BIAS", "1.000"},
+                        {"O2DRY_PB.VMC", "1-307-2-00-01"}, {"O2DRY_PB.CID", "A15"})
         Dim stack = Sub(pid As Integer, value As Decimal, onBypass As Boolean) plant.WriteValues(pid, PlantFixture.OpHours,
             Function(h) If(bypass(h) = onBypass, value, CType(Nothing, Decimal?)), Function(h) If(bypass(h) = onBypass, 0, MCFunctions.MCEnum.MC_ProcessDown))
         stack(PlantFixture.PidNOx, 18D, False)

@@ -98,6 +98,16 @@ Public Class PlantFixture
         WriteTable("dailyqa", tests.ToArray())
     End Sub
 
+    ''' <summary>Adds hourly host PIDs to the data folder's parameter list.</summary>
+    Public Sub AddParams(ByVal ParamArray pids As Integer())
+        File.AppendAllLines(Path.Combine(DataFolder(1), "params.txt"), pids.Select(Function(p) "PID=" & p & vbTab & "Name=P" & p & vbTab & "IntervalType=h"))
+    End Sub
+
+    ''' <summary>Adds Breeze configuration records ({item, data source}) of unit 1, numbered from 100.</summary>
+    Public Sub AddConfig(ByVal ParamArray items As String()())
+        File.AppendAllLines(Path.Combine(DataFolder(1), "breezeecmps.txt"), items.Select(Function(c, i) "ID=" & (100 + i) & vbTab & "ItemName=001234.1." & c(0) & vbTab & "DataSource=" & c(1)))
+    End Sub
+
     ''' <summary>A host table: one row a line, tab-separated Name=Value fields.</summary>
     Public Sub WriteTable(ByVal table As String, ByVal ParamArray rows As String())
         File.WriteAllLines(Path.Combine(DataFolder(1), table & ".txt"), rows)
