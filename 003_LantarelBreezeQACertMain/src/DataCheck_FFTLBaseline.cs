@@ -290,7 +290,7 @@ namespace Lantarel.Breeze.QACertMain
                     if (tsdAccuracy.FuelFlowmeterAccuracyData.Count != 1)
                     {
                         // A wrong number of results is only reported. The flowmeter branch below
-                        // still reads entry [0], which needs at least one result.
+                        // still reads entry [0] when there is at least one result.
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BQAM-0349", (string.Format("Accuracy/Transmitter Summary tests require one test result, test '{0}' has '{1}' results.", tsdAccuracy.TestNumber, tsdAccuracy.FuelFlowmeterAccuracyData.Count)));
                     }
 
@@ -334,8 +334,11 @@ namespace Lantarel.Breeze.QACertMain
                         ///
                         if (tsdAccuracy.TestTypeCode == TestTypeCodeType.FFTLAccuracy)
                         {
-                            FuelFlowmeterAccuracy ffaData;
-                            ffaData = tsdAccuracy.FuelFlowmeterAccuracyData[0];
+                            FuelFlowmeterAccuracy ffaData = null;
+                            if (tsdAccuracy.FuelFlowmeterAccuracyData.Count > 0)
+                            {
+                                ffaData = tsdAccuracy.FuelFlowmeterAccuracyData[0];
+                            }
 
                             if (ffaData == null)
                             {
@@ -376,11 +379,20 @@ namespace Lantarel.Breeze.QACertMain
                 if ((dteTemporaryDate <= mscdTemp.EndDateHour_) && (dteTemporaryDate >= mscdTemp.BeginDateHour_))
                 {
                     // The component must be found in the unit. A component listed on the system
-                    // but missing from the unit would fail here.
+                    // but missing from the unit is reported as a conflict.
                     ComponentData cdTest = uspUSP.FindComponent_(mscdTemp.ComponentId);
+                    if (cdTest == null)
+                    {
+                        pstrMessage = string.Format("Component '{0}' of system '{1}' for test '{2}' is not defined for Unit/Pipe '{3}'.", mscdTemp.ComponentId, tsdBaseline.MonitoringSystemId, tsdBaseline.TestNumber, tsdBaseline.UnitId);
+                        if (errors != null)
+                        {
+                            errors.Add(new DataCheck_FFTLCommon.FFTLConflicts(DataCheck_FFTLCommon.FFTLConflicts.FFTLConflictSeverityEnum.Serious, tsdBaseline.UnitId, tsdBaseline.MonitoringSystemId, DataCheck_FFTLCommon.FFTLConflicts.FFTLConflictUserDisplayEnum.Yes, pstrMessage));
+                        }
+                        pblnReturnCode = false;
+                    }
                     // A PEI test is required only when an active component on the baseline's begin
                     // date uses one of these three acquisition methods.
-                    if ((cdTest.SampleAcquisitionMethodCode == AcquisitionMethodCodeType.MSPROPOSED)
+                    else if ((cdTest.SampleAcquisitionMethodCode == AcquisitionMethodCodeType.MSPROPOSED)
                         || (cdTest.SampleAcquisitionMethodCode == AcquisitionMethodCodeType.MSPSTACK)
                         || (cdTest.SampleAcquisitionMethodCode == AcquisitionMethodCodeType.MSPPIPE)
                        )
