@@ -213,7 +213,7 @@ namespace Lantarel.Breeze.QACertMain
 
                 IsSuccessful = false;
             }
-            else if (tsdAnalysis.FuelFlowToLoadTestData.Count != 1)
+            else if (tsdAnalysis.TestResultCode != TestSummaryTestResultCodeType.Baseline && tsdAnalysis.FuelFlowToLoadTestData.Count != 1)
             {                                
                 strMsg = string.Format("Fuel Flow-to-Load Summary tests require one Flow-to-Load Analysis, test '{0}' has {1} checks.", tsdAnalysis.TestNumber, tsdAnalysis.FuelFlowToLoadTestData.Count);
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BQAM-0156", strMsg);
@@ -733,7 +733,7 @@ namespace Lantarel.Breeze.QACertMain
 
             dtThreshold = CalendarRoutines.GetLastDateTimeInQuarter(tsdAnalysis.FirstDateInQuarter_.Value);
 
-            foreach (TestSummary tsdIndv in tsdBaselines)
+            foreach (TestSummary tsdIndv in tsdBaselines ?? new List<TestSummary>())
             {
                 // Matching is by monitoring system ID only, with null and empty treated as equal.
                 // The unit ID is not compared.
