@@ -219,11 +219,11 @@ namespace Lantarel.Breeze.QACertMain
 
             // Test numbers are joined with a separator and the joined string is searched for each
             // one. Every occurrence after the first is reported, regardless of component.
-            string strIDs = "";
+            string strIDs = "|@|";
             foreach (TestSummary tsdTest in colTests.Keys)
             {
                 string strTestID = tsdTest.TestNumber + "|@|";
-                if (strIDs.Contains(strTestID))
+                if (strIDs.Contains("|@|" + strTestID))
                 {
                     strChkMsg = string.Format("Duplicate Linearity Test ID '{0}' found for component '{1}'.", tsdTest.TestNumber, tsdTest.ComponentId);
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, "BQAM-0006", strChkMsg);
