@@ -148,8 +148,8 @@ namespace Lantarel.Breeze.QACertMain {
 
 
                 // Systems at every location in the plan are scanned, not only usp. Co-firing can
-                // then be found at linked pipes or units. Dictionary.Add throws if two active
-                // systems produce the same history key.
+                // then be found at linked pipes or units. Two active systems that produce the same
+                // history key share one series.
                 foreach(IUnitStackPipe testUSP in mp.UnitsStacksPipes_()) {
                     foreach (IMonitoringSystem monSys in testUSP.Systems_) {
 
@@ -184,7 +184,7 @@ namespace Lantarel.Breeze.QACertMain {
                                 // missing rather than zero.
                                 sameFuelRateParamDPA.SetAllValues(null, false);
 
-                                FuelRateDPAs.Add(testKey, sameFuelRateParamDPA);
+                                FuelRateDPAs[testKey] = sameFuelRateParamDPA;
                                 sameFuelRateMap.Add(monSys, testKey);
 
                                 // The series is stored under its history key, but the reported
@@ -216,7 +216,7 @@ namespace Lantarel.Breeze.QACertMain {
                                                                         testKey);
                                 sameFuelModcDPA.SetAllValues(null, false);
 
-                                FuelMODCDPAs.Add(testKey, sameFuelModcDPA);
+                                FuelMODCDPAs[testKey] = sameFuelModcDPA;
                                 sameFuelRateMODCMap.Add(monSys, testKey);
 
                                 if (lookAhead) {
@@ -245,7 +245,7 @@ namespace Lantarel.Breeze.QACertMain {
                                                                         testKey);
                                 sameHeatRateParamDPA.SetAllValues(null, false);
 
-                                HeatRateDPAs.Add(testKey, sameHeatRateParamDPA);
+                                HeatRateDPAs[testKey] = sameHeatRateParamDPA;
                                 sameHeatRateMap.Add(monSys, testKey);
 
                                 if (lookAhead) {
@@ -279,7 +279,7 @@ namespace Lantarel.Breeze.QACertMain {
                             // therefore reads as no fuel burned.
                             sameFuelTimeDPA.SetAllValues(0, false);
 
-                            FuelUsageTimeDPAs.Add(testKey, sameFuelTimeDPA);
+                            FuelUsageTimeDPAs[testKey] = sameFuelTimeDPA;
                             sameFuelTimeMap.Add(monSys, testKey);
 
                             if (lookAhead) {
@@ -316,7 +316,7 @@ namespace Lantarel.Breeze.QACertMain {
                                                                             testKey);
                                     sameFuelRateParamDPA.SetAllValues(null, false);
 
-                                    FuelRateDPAs.Add(testKey, sameFuelRateParamDPA);
+                                    FuelRateDPAs[testKey] = sameFuelRateParamDPA;
                                     sameFuelRateMap.Add(monSys, testKey);
 
                                     if (lookAhead) {
@@ -345,7 +345,7 @@ namespace Lantarel.Breeze.QACertMain {
                                                                             testKey);
                                     sameFuelModcDPA.SetAllValues(null, false);
 
-                                    FuelMODCDPAs.Add(testKey, sameFuelModcDPA);
+                                    FuelMODCDPAs[testKey] = sameFuelModcDPA;
                                     sameFuelRateMODCMap.Add(monSys, testKey);
 
                                     if (lookAhead) {
@@ -380,7 +380,7 @@ namespace Lantarel.Breeze.QACertMain {
                                                                             testKey);
                                     sameFuelRateParamDPA.SetAllValues(null, false);
 
-                                    FuelRateDPAs.Add(testKey, sameFuelRateParamDPA);
+                                    FuelRateDPAs[testKey] = sameFuelRateParamDPA;
                                     sameFuelRateMap.Add(monSys, testKey);
 
                                     if (lookAhead) {
@@ -417,7 +417,7 @@ namespace Lantarel.Breeze.QACertMain {
                                                                             testKey);
                                     sameFuelModcDPA.SetAllValues(null, false);
 
-                                    FuelMODCDPAs.Add(testKey, sameFuelModcDPA);
+                                    FuelMODCDPAs[testKey] = sameFuelModcDPA;
                                     sameFuelRateMODCMap.Add(monSys, testKey);
 
                                     if (lookAhead) {
@@ -447,7 +447,7 @@ namespace Lantarel.Breeze.QACertMain {
                                                                         testKey);
                                 sameHeatRateParamDPA.SetAllValues(null, false);
 
-                                HeatRateDPAs.Add(testKey, sameHeatRateParamDPA);
+                                HeatRateDPAs[testKey] = sameHeatRateParamDPA;
                                 sameHeatRateMap.Add(monSys, testKey);
 
                                 if (lookAhead) {
@@ -478,7 +478,7 @@ namespace Lantarel.Breeze.QACertMain {
                                                                     testKey);
                             sameFuelTimeDPA.SetAllValues(0, false);
 
-                            FuelUsageTimeDPAs.Add(testKey, sameFuelTimeDPA);
+                            FuelUsageTimeDPAs[testKey] = sameFuelTimeDPA;
                             sameFuelTimeMap.Add(monSys, testKey);
 
                             if (lookAhead) {
@@ -533,11 +533,11 @@ namespace Lantarel.Breeze.QACertMain {
                                                     TimeInterval.OneHour, 
                                                     "BQAM-0291 Monitor Load Data");
                 // The monitoring-load record is looked up again only when none is held yet, or
-                // when the held one ends after the hour being tested. Otherwise the same record is
+                // when the held one ends before the hour being tested. Otherwise the same record is
                 // reused for each hour.
                 for (int idx = 0; idx <= MonitorLoadData.Count-1; ++idx) {
                     DateTime testTime = MonitorLoadData.TimestampForIndex(idx);
-                    if ((MLReference == null) || (MLReference.EndDateHour_>testTime) ) {
+                    if ((MLReference == null) || (MLReference.EndDateHour_<testTime) ) {
                         MLReference = usp.FindMonitorLoad_(testTime);
                     }
                     MonitorLoadData.SetValue(idx, MLReference);
