@@ -1060,8 +1060,8 @@ namespace Lantarel.Breeze.UI.Editors.QA
                 tsbBaselinesCancel.Visible = false;
                 tsbDelete.Enabled = xgcFFTLBases.DataRows.Count > 0;
                 tsbCreate.Enabled = true;
-                tsbData.Enabled = true;
-                tsbEvaluate.Enabled = true;
+                tsbData.Enabled = xgcFFTLBases.DataRows.Count > 0;
+                tsbEvaluate.Enabled = xgcFFTLBases.DataRows.Count > 0;
                 tsbNext.Enabled = true;
                 tsbPrevious.Enabled = true;
                 Cursor = Cursors.Default;
