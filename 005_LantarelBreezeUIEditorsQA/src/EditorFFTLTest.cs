@@ -1360,7 +1360,7 @@ namespace Lantarel.Breeze.UI.Editors.QA
 			// row has no data.
 			tsbData.Enabled = xgcFFTLChecks.DataRows.Count > 0;
 			tsbBaseline.Enabled = tsbData.Enabled;
-			tsbEvaluate.Enabled = true;
+			tsbEvaluate.Enabled = tsbData.Enabled;
 			tsbNext.Enabled = true;
 			tsbPrevious.Enabled = true;
 			Cursor = Cursors.Default;
@@ -1872,7 +1872,7 @@ namespace Lantarel.Breeze.UI.Editors.QA
 					if (resFFTL.Value.HoursUsed < 168)
 					{
 						//incomplete, return incomplete or expired depending on inputoptions
-						if (fftlData.BaselineSummary.EndDateHour_ is null)
+						if (fftlData.BaselineSummary?.EndDateHour_ is null)
 						{
 							fftlData.CheckSummary.TestResultCode = TestSummaryTestResultCodeType.Expired;
 						}
@@ -2305,7 +2305,7 @@ namespace Lantarel.Breeze.UI.Editors.QA
 						// The error value is only written when present; an absent error gives NOT
 						// QA.
 						refValue1 = (TermiteDecimal)refValue2.GetValueOrDefault();
-						if (refValue1.HasValue)
+						if (refValue2.HasValue)
 						{
 							OSB.Append(refValue2.GetValueOrDefault());
 						}
