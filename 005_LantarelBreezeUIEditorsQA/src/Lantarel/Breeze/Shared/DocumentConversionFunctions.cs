@@ -180,7 +180,7 @@ namespace Lantarel.Breeze.Shared
             }
             jsonQATest.ComponentId = xmlQATest.ComponentID;
             jsonQATest.GracePeriodIndicator = ConvertTristateIndicator(xmlQATest.GracePeriodIndicator);
-            jsonQATest.InjectionProtocolCode = ConvertCodeUsingEnumMember<JsonQA.InjectionProtocolCodeType>(docIdOrName, "InjectionProtocolCode", jsonQATest.InjectionProtocolCode, ref ok);
+            jsonQATest.InjectionProtocolCode = ConvertCodeUsingEnumMember<JsonQA.InjectionProtocolCodeType>(docIdOrName, "InjectionProtocolCode", xmlQATest.InjectionProtocolCode, ref ok);
             jsonQATest.MonitoringSystemId = xmlQATest.MonitoringSystemID;
             jsonQATest.SpanScaleCode = ConvertCodeUsingEnumMember<JsonQA.SpanScaleCodeType>(docIdOrName, "SpanScaleCode", xmlQATest.SpanScaleCode, ref ok);
             // USPID is a choice element that holds either a stack/pipe ID or a unit ID. The choice
