@@ -508,7 +508,7 @@ namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     // MHHI is an hourly rate, so it is scaled by the fraction of the hour
                     // operated. Example: MHHI 250 with op time 0.5 gives 125.
                     decimal newHR = reportKD.dpaFuelMHHIFromMP.GetValue_Decimal(index).GetValueOrDefault() * opTime;
-                    decimal existingHR = reportKD.dpaUnitHI.GetValue_Decimal(index).GetValueOrDefault() * opTime;
+                    decimal existingHR = reportKD.dpaUnitHI.GetValue_Decimal(index).GetValueOrDefault();
                     if (newHR > existingHR)
                     {
                         reportKD.dpaUnitHI.SetValue(index, newHR);
