@@ -140,6 +140,10 @@ namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
             // Load monthly data from BREEZE database
             result &= LoadHistoryMonthlyDataFromDb(mp, usp, (DateTime)startDateOfOldestOpMonth, lastDateTimeInPrevPeriod, historyData, out MonthlyDictionary<NSPS4TMonthlyDataRecord> historyMonthlyData_FromDb);
+            if (!result)
+            {
+                return false;
+            }
 
             // Compare monthly data
             result &= CompareHistoryMonthlyDataCalcVsDb(usp, (DateTime)startDateOfOldestOpMonth, lastDateTimeInPrevPeriod, historyMonthlyData_Calc, historyMonthlyData_FromDb, out IList<NSPS4TMonthlyDataRecord> monthlyRecordsToUpdateInDb);
@@ -176,9 +180,8 @@ namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 // monthToCheck is no longer later than the start date.
                 if (monthToCheck < startDateTTTT)                     // Prevent checking data that's too far back in history
                 {
-                    // Once clamped, monthToCheck may fall mid-month, so AddMonths(oneMonth) in the
-                    // loop below yields dates on that same day of later months rather than on the
-                    // first of each month.
+                    // Once clamped, monthToCheck may fall mid-month or mid-quarter, so the loop
+                    // below walks the calendar months of the quarter and starts at monthToCheck.
                     monthToCheck = startDateTTTT;
                 }
 
@@ -190,14 +193,19 @@ namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 // Walk thru months in the quarter
                 for (int oneMonth = 2; oneMonth >= 0; oneMonth--)
                 {
-                    DateTime firstDateInMonth = monthToCheck.AddMonths(oneMonth);
+                    DateTime monthStart = new DateTime(lastHourOfQuarter.Year, lastHourOfQuarter.Month, 1).AddMonths(oneMonth - 2);
+                    if (monthStart.AddMonths(1) <= monthToCheck)
+                    {
+                        continue;
+                    }
+                    DateTime firstDateInMonth = monthStart < monthToCheck ? monthToCheck : monthStart;
 
                     // Searching the GL data by index must be faster than converting datetimes and searching by date
                     int indexOfFirstGL = dpaGrossLoad.IndexForTimestamp(firstDateInMonth);
                     // The last hour of the month is inclusive, so one hour is taken off the first
                     // hour of the next month. For May that gives 31 May 23:00, which is 744 hours
                     // after 1 May 00:00 and so 743 index steps later.
-                    int indexOfLastGL = dpaGrossLoad.IndexForTimestamp(firstDateInMonth.AddMonths(1).AddHours(-1));   // AddHours() because lastHour is inclusive
+                    int indexOfLastGL = dpaGrossLoad.IndexForTimestamp(monthStart.AddMonths(1).AddHours(-1));   // AddHours() because lastHour is inclusive
                     for (int oneIndex = indexOfFirstGL; oneIndex <= indexOfLastGL; oneIndex++)
                     {
                         TermiteDecimal gl = dpaGrossLoad.GetValue_Decimal(oneIndex);
