@@ -18,14 +18,15 @@ namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             foreach (var usp in mp.UnitsStacksPipes_())
             {
                 recoOK &= CreateRecords_OneUSP(mp, usp, firstDateInQuarter, reportLTFFData, ltffRecords);
+                break;
             }
 
             return recoOK;
         }
         /// <summary>
-        /// Iterates the whole dictionary and never filters by usp. CreateRecords calls this once
-        /// per unit/stack/pipe, so each qualifying entry is added once for every unit/stack/pipe in
-        /// the plan. The result is always true.
+        /// Iterates the whole dictionary and never filters by usp. CreateRecords calls this only
+        /// for the first unit/stack/pipe, so each qualifying entry is added once. The result is
+        /// always true.
         /// </summary>
         private static bool CreateRecords_OneUSP(MonitoringPlan mp, IUnitStackPipe usp, DateTime firstDateInQuarter, Dictionary<string, ReportedLTFFData> reportLTFFData, IList<LongTermFuelFlow> ltffRecords)
         {
