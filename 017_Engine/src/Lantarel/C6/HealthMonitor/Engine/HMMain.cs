@@ -1734,10 +1734,10 @@ namespace Lantarel.C6.HealthMonitor.Engine
 
       if ( timeDiffMsec != null)
       {
-        if ( state.DasRole == ZZIniFileWrapper.RedundantDasRoleOptions.Primary )
+        if ( state.DasRole == ZZIniFileWrapper.RedundantDasRoleOptions.Secondary )
         {
           // The delta is always expressed as secondary minus primary. When the remote DAS is the
-          // primary, the local computer is the secondary, so the sign of local minus remote is
+          // secondary, the local computer is the primary, so the sign of local minus remote is
           // flipped.
           secondaryClockDiff = -timeDiffMsec;
         }
