@@ -299,14 +299,16 @@ internal class ZZLogFile : IDisposable {
 	}
 
 	public void Flush() {
-		if (!(IsActive))
-			return;
+		lock (mWriteLockObject) {
+			if (!(IsActive))
+				return;
 
-		try {
-			mSW.Flush();
-		} catch (Exception ex) {
-			// A failed flush is recorded in LogError and leaves the log open.
-			mErrorMsg = string.Format("[ZZ-0161] {0}", ex.Message);
+			try {
+				mSW.Flush();
+			} catch (Exception ex) {
+				// A failed flush is recorded in LogError and leaves the log open.
+				mErrorMsg = string.Format("[ZZ-0161] {0}", ex.Message);
+			}
 		}
 	}
 
