@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using Lantarel.Breeze.JsonEmissions;
 using Lantarel.Common.General;
 using Microsoft.VisualBasic;
@@ -1502,8 +1503,8 @@ namespace Lantarel.Breeze.OfficialData
 				if ((ts.UnitStackPipeId_ ?? "") == (uspID ?? ""))
 				{
 					// The first matching summary record wins, and only its first fourth-quarter
-					// entry is returned. The entry list must not be empty.
-					return ts.Nsps4TFourthQuarterData[0];
+					// entry is returned. An empty entry list gives null.
+					return ts.Nsps4TFourthQuarterData.FirstOrDefault();
 				}
 			}
 
