@@ -489,10 +489,9 @@ namespace Lantarel.Breeze.OfficialData
             }
 
             thisTimestmap = ret.EndDate;
-            // The outer loop requires the test to end at or before the quarter start. A newest
-            // test that completes inside the quarter ends the loop at once, leaving every hour
-            // unset. The fuel-based overload below uses the quarter of the end date instead.
-            while (theTest != null && (theTest.EndDateHourMinute_ ?? new DateTime()) <= ret.BeginDate)
+            // The outer loop only requires the test to complete in this quarter or an earlier one.
+            // Tests completed inside the quarter still cover the hours from their end time onward.
+            while (theTest != null && CalendarRoutines.GetFirstDateInQuarter(theTest.EndDateHourMinute_.GetValueOrDefault()) <= ret.BeginDate)
             {
                 // Hours are filled from the quarter end backwards while they are at or after this
                 // test's end time. Each hour gets the most recent test completed by that hour.
