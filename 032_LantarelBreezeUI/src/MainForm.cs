@@ -1029,8 +1029,10 @@ namespace Lantarel.Breeze.UI
             }
             catch (Exception ex)
             {
-                // An exception leaves the task-panel buttons as they were before the call.
+                // An exception leaves only QFU selection available, as on any other failure.
+                ok = false;
                 Interaction.MsgBox("Can't load required data. [BUI-0020] " + ex.Message, MsgBoxStyle.Critical, "breez75");
+                BreezeTaskPanel1.EnableOnlyQFUGroup(mSelectedQFU != null ? true : false);
             }
             finally
             {
