@@ -185,14 +185,14 @@ Namespace Lantarel.Breeze.QACertMain
 
 
             ' check for duplicate tests
-            Dim uidLog As String = ""
+            Dim uidLog As String = "|@|"
             For Each keyTestAnalysis In dicFFTLTests.Keys
 
                 ' Duplicates are found by TestNumber alone, across all systems and units. The
                 ' first occurrence is logged and each later one is reported: for numbers T1, T2,
                 ' T1, only the third raises a conflict.
                 Dim strUID As String = keyTestAnalysis.TestNumber & "|@|"
-                If uidLog.Contains(strUID) Then
+                If uidLog.Contains("|@|" & strUID) Then
 
                     strMsg = String.Format("Duplicate Fuel Flow-to-Load Test ID '{0}' found for system '{1}'.", keyTestAnalysis.TestNumber, keyTestAnalysis.MonitoringSystemID)
 
@@ -275,7 +275,7 @@ Namespace Lantarel.Breeze.QACertMain
                 End If
                 bRetVal = False
 
-            ElseIf tsdAnalysis.Items.Count <> 1 Then
+            ElseIf tsdAnalysis.TestResultCode <> TestSummaryTestResultCodeType.BaselineInProgress AndAlso tsdAnalysis.Items.Count <> 1 Then
                 strMsg = String.Format("Fuel Flow-to-Load Summary tests require one Flow-to-Load Analysis, test '{0}' has {1} checks.", tsdAnalysis.TestNumber, tsdAnalysis.Items.Count)
                 RaiseMessage(MessageType.Failed, "BQAM-0156", strMsg)
 
@@ -844,12 +844,12 @@ Namespace Lantarel.Breeze.QACertMain
 
 
             ' check for duplicate tests
-            Dim uidLog As String = ""
+            Dim uidLog As String = "|@|"
             For Each keyTestAnalysis In dicFTLBases.Keys
 
                 ' Same rule as for analyses: TestNumber alone decides, whatever the system.
                 Dim strUID As String = keyTestAnalysis.TestNumber & "|@|"
-                If uidLog.Contains(strUID) Then
+                If uidLog.Contains("|@|" & strUID) Then
 
                     strMsg = String.Format("Duplicate Fuel Flow-to-Load Baseline ID '{0}' found for system '{1}'.", keyTestAnalysis.TestNumber, keyTestAnalysis.MonitoringSystemID)
 
@@ -996,7 +996,8 @@ Namespace Lantarel.Breeze.QACertMain
                         If tsdComponentQA.TestTypeCode = TestTypeCodeType.AA Then
 
                             ' the allowable monitoring methodology for after an accuracy test is one of these
-                            Dim accuracyData As FuelFlowmeterAccuracyData = TryCast(tsdComponentQA.Items.Item(0), FuelFlowmeterAccuracyData)
+                            Dim accuracyData As FuelFlowmeterAccuracyData = Nothing
+                            If tsdComponentQA.Items.Count > 0 Then accuracyData = TryCast(tsdComponentQA.Items.Item(0), FuelFlowmeterAccuracyData)
                             If accuracyData Is Nothing Then
                                 RaiseMessage(MessageType.Failed, "BQAM-0351", "Accuracy Summary test data is unreadable for test '{0}' component '{1}'.", tsdComponentQA.TestNumber, tsdComponentQA.ComponentID)
                             Else
@@ -1043,8 +1044,12 @@ Namespace Lantarel.Breeze.QACertMain
                     ' get the component
                     Dim compData As ComponentData = unitData.FindComponent_(mscdTime.ComponentID)
 
+                    If compData Is Nothing Then
+                        strMsg = String.Format("Component '{0}' of system '{1}' for test '{2}' is not defined for Unit/Pipe '{3}'.", mscdTime.ComponentID, tsdBaseline.MonitoringSystemID, tsdBaseline.TestNumber, tsdBaseline.USPID)
+                        If errors IsNot Nothing Then errors.Add(New FFTLConflicts(FFTLConflicts.FFTLConflictSeverityEnum.Serious, tsdBaseline.USPID, tsdBaseline.MonitoringSystemID, FFTLConflicts.FFTLConflictUserDisplayEnum.Yes, strMsg))
+                        bRetVal = False
                     ' PEI test required for these acquisition methods
-                    If compData.SampleAcquisitionMethodCode = AcquisitionMethodCodeType.PT OrElse _
+                    ElseIf compData.SampleAcquisitionMethodCode = AcquisitionMethodCodeType.PT OrElse _
                         compData.SampleAcquisitionMethodCode = AcquisitionMethodCodeType.CF OrElse _
                         compData.SampleAcquisitionMethodCode = AcquisitionMethodCodeType.GF Then
 
@@ -1376,8 +1381,7 @@ Namespace Lantarel.Breeze.QACertMain
         ''' (the unit/pipe ID is not compared), type FFTLB, an end hour that is absent or earlier
         ''' than the end of the analysis quarter, and readable first items on both the analysis and
         ''' the baseline. Among the candidates, the latest begin hour wins. Returns Nothing if there
-        ''' is no candidate, if the analysis is not FFTL, or if it has no first quarter date. The
-        ''' list must not be Nothing once an analysis with a quarter date gets this far.
+        ''' is no candidate, if the analysis is not FFTL, or if it has no first quarter date.
         ''' </summary>
         Private Function FindBaselineTestSummaryForAnalysis(ByVal tsdAnalysis As TestSummaryData, _
                                                             ByVal tsdBaselines As List(Of TestSummaryData)) As TestSummaryData
@@ -1392,7 +1396,7 @@ Namespace Lantarel.Breeze.QACertMain
                 Return Nothing ' not an analysis to check
             End If
 
-            For Each tsdBase In tsdBaselines
+            For Each tsdBase In If(tsdBaselines, New List(Of TestSummaryData))
 
                 ' make sure same system and try to find most recent
                 If tsdAnalysis.MonitoringSystemID = tsdBase.MonitoringSystemID AndAlso _
