@@ -92,12 +92,12 @@ Public Module DataCheck_RATA
       End Try
 
       'Finally, check for duplicate RATA test IDs and any tests that are ungradeable
-      sTestIDs = ""
+      sTestIDs = "|@|"
       ' This runs over the collected tests only, so tests dropped above take no part in duplicate
       ' detection.
       For Each tsd As TestSummaryData In tUnitSystemPairs.Keys
          Dim sTestID As String = tsd.TestNumber & "|@|"  'The character combo should never turn up in a test number by accident. Does not seem possible considering formatting.
-         If sTestIDs.Contains(sTestID) Then
+         If sTestIDs.Contains("|@|" & sTestID) Then
             sErr = String.Format("Duplicate RATA Test ID '{0}' found for system '{1}'.", tsd.TestNumber, tsd.MonitoringSystemID)
             RaiseMessage(SeverityLevel.Error, "BQAM-0431", sErr)
             If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
