@@ -86,13 +86,13 @@ Namespace Lantarel.Breeze.QACertMain
             Next
 
             'Ensure no repeated flow-to-load IDs
-            Dim strAllTestNumbers As String = ""
+            Dim strAllTestNumbers As String = "|@|"
             For Each tsd In dictTestsWithRATA.Keys
                 ' The accumulated string has no system in it, so the same test number on two
                 ' different systems is also reported as a duplicate. The second and later
                 ' occurrences are reported.
                 Dim strCurrTestNumber As String = tsd.TestNumber & "|@|"
-                If strAllTestNumbers.Contains(strCurrTestNumber) Then
+                If strAllTestNumbers.Contains("|@|" & strCurrTestNumber) Then
                     strTemp = String.Format("Duplicate Stack Flow-to-Low Reference ID '{0}' found for system '{1}'.", tsd.TestNumber, tsd.MonitoringSystemID)
                     MessageRaising.RaiseMessage(SeverityLevel.Failed, "BQAM-0045", strTemp)
                     If errors IsNot Nothing Then errors.Add(New SFTLConflicts(SFTLConflicts.SFTLConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, SFTLConflicts.SFTLConflictUserDisplayLevelEnum.Yes, strTemp))
@@ -165,10 +165,10 @@ Namespace Lantarel.Breeze.QACertMain
             Next
 
             'Ensure no repeated flow-to-load IDs
-            Dim strAllTestNumbers As String = ""
+            Dim strAllTestNumbers As String = "|@|"
             For Each tsd In dictTestsWithReference.Keys
                 Dim strCurrTestNumber As String = tsd.TestNumber & "|@|"
-                If strAllTestNumbers.Contains(strCurrTestNumber) Then
+                If strAllTestNumbers.Contains("|@|" & strCurrTestNumber) Then
                     strTemp = String.Format("Duplicate Stack Flow-to-Low Reference ID '{0}' found for system '{1}'.", tsd.TestNumber, tsd.MonitoringSystemID)
                     MessageRaising.RaiseMessage(SeverityLevel.Failed, "BQAM-0051", strTemp)
                     If errors IsNot Nothing Then errors.Add(New SFTLConflicts(SFTLConflicts.SFTLConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, SFTLConflicts.SFTLConflictUserDisplayLevelEnum.Yes, strTemp))
