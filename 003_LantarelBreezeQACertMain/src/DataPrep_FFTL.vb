@@ -2118,9 +2118,9 @@ Namespace Lantarel.Breeze.QACertMain
                                     strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Gas_FlowRate, msData.FuelCode_)
                                     dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0279 Fuel Flow Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                     dpaCurDPA.SetAllValues(Nothing, False)
-                                    ' Dictionary.Add raises ArgumentException if a second system
-                                    ' yields the same key.
-                                    FuelRateDPAs.Add(strCurKey, dpaCurDPA)
+                                    ' A second system on the same fuel at this location yields the
+                                    ' same key and shares the series.
+                                    FuelRateDPAs(strCurKey) = dpaCurDPA
                                     diFuelRateMS.Add(msData, strCurKey)
                                     ' Report values are copied only when the report begins or ends
                                     ' inside the baseline window.
@@ -2134,7 +2134,7 @@ Namespace Lantarel.Breeze.QACertMain
                                     strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Gas_FlowRateCode, msData.FuelCode_)
                                     dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0280 Fuel Source Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                     dpaCurDPA.SetAllValues(Nothing, False)
-                                    FuelMODCDPAs.Add(strCurKey, dpaCurDPA)
+                                    FuelMODCDPAs(strCurKey) = dpaCurDPA
                                     diFuelMODCMS.Add(msData, strCurKey)
                                     If blnLoadQACertHistory Then
                                         'Get the actual fuel flow rate codes when available
@@ -2147,7 +2147,7 @@ Namespace Lantarel.Breeze.QACertMain
                                     strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Gas_HIRate, msData.FuelCode_)
                                     dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0281 Heat Rate Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                     dpaCurDPA.SetAllValues(Nothing, False)
-                                    HeatRateDPAs.Add(strCurKey, dpaCurDPA)
+                                    HeatRateDPAs(strCurKey) = dpaCurDPA
                                     diHeatRateMS.Add(msData, strCurKey)
                                     If blnLoadQACertHistory Then
                                         'Get the actual fuel flow rate codes when available
@@ -2166,7 +2166,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 ' Usage time starts at 0, not empty, so hours without any record
                                 ' read as no usage and not as co-fire.
                                 dpaCurDPA.SetAllValues(0, False)
-                                FuelUsageTimeDPAs.Add(strCurKey, dpaCurDPA)
+                                FuelUsageTimeDPAs(strCurKey) = dpaCurDPA
                                 diFuelTimeMS.Add(msData, strCurKey)
                                 If blnLoadQACertHistory Then
                                     'Get the actual fuel hours when available
@@ -2184,7 +2184,7 @@ Namespace Lantarel.Breeze.QACertMain
                                         strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_MassFlowRate, Nothing)
                                         dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0283 Fuel Flow Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                         dpaCurDPA.SetAllValues(Nothing, False)
-                                        FuelRateDPAs.Add(strCurKey, dpaCurDPA)
+                                        FuelRateDPAs(strCurKey) = dpaCurDPA
                                         diFuelRateMS.Add(msData, strCurKey)
                                         If blnLoadQACertHistory Then
                                             'Get the actual fuel flow rate codes when available
@@ -2197,7 +2197,7 @@ Namespace Lantarel.Breeze.QACertMain
                                         strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_MassFlowRateCode, msData.FuelCode_)
                                         dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0284 Fuel Source Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                         dpaCurDPA.SetAllValues(Nothing, False)
-                                        FuelMODCDPAs.Add(strCurKey, dpaCurDPA)
+                                        FuelMODCDPAs(strCurKey) = dpaCurDPA
                                         diFuelMODCMS.Add(msData, strCurKey)
                                         If blnLoadQACertHistory Then
                                             'Get the actual fuel flow rate codes when available
@@ -2216,7 +2216,7 @@ Namespace Lantarel.Breeze.QACertMain
 
                                         dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0285 Fuel Flow Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                         dpaCurDPA.SetAllValues(Nothing, False)
-                                        FuelRateDPAs.Add(strCurKey, dpaCurDPA)
+                                        FuelRateDPAs(strCurKey) = dpaCurDPA
                                         diFuelRateMS.Add(msData, strCurKey)
                                         If blnLoadQACertHistory Then
                                             'Get the actual fuel flow rate codes when available
@@ -2233,7 +2233,7 @@ Namespace Lantarel.Breeze.QACertMain
                                         strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_MassFlowRateCode, msData.FuelCode_)
                                         dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0286 Fuel Souce Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                         dpaCurDPA.SetAllValues(Nothing, False)
-                                        FuelMODCDPAs.Add(strCurKey, dpaCurDPA)
+                                        FuelMODCDPAs(strCurKey) = dpaCurDPA
                                         diFuelMODCMS.Add(msData, strCurKey)
                                         If blnLoadQACertHistory Then
                                             'Get the actual fuel flow rate codes when available
@@ -2247,7 +2247,7 @@ Namespace Lantarel.Breeze.QACertMain
                                     strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_HIRate, msData.FuelCode_)
                                     dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0287 Heat Rate Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                     dpaCurDPA.SetAllValues(Nothing, False)
-                                    HeatRateDPAs.Add(strCurKey, dpaCurDPA)
+                                    HeatRateDPAs(strCurKey) = dpaCurDPA
                                     diHeatRateMS.Add(msData, strCurKey)
                                     If blnLoadQACertHistory Then
                                         'Get the actual fuel flow rate codes when available
@@ -2261,7 +2261,7 @@ Namespace Lantarel.Breeze.QACertMain
                                 strCurKey = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, uspTarget.ID_, HistoryLoadableHourlyParameter.Oil_Time, msData.FuelCode_)
                                 dpaCurDPA = New DPANumeric(Of TermiteDecimal)("BQAM-0288 Fuel Time Data", baselinestartDate, intHourCount, TimeInterval.OneHour, strCurKey)
                                 dpaCurDPA.SetAllValues(0, False)
-                                FuelUsageTimeDPAs.Add(strCurKey, dpaCurDPA)
+                                FuelUsageTimeDPAs(strCurKey) = dpaCurDPA
                                 diFuelTimeMS.Add(msData, strCurKey)
                                 If blnLoadQACertHistory Then
                                     'Get the actual fuel hours when available
@@ -2294,7 +2294,7 @@ Namespace Lantarel.Breeze.QACertMain
                     MonitorLoadData = New DPA(Of MonitoringLoadData)("BQAM-0290 Monitor Load Data", baselinestartDate, intHourCount, TimeInterval.OneHour, "BQAM-0291 Monitor Load Data")
                     For intIndex As Integer = 0 To MonitorLoadData.Count - 1
                         datCurrentTime = MonitorLoadData.TimestampForIndex(intIndex)
-                        If monLoadExample Is Nothing OrElse monLoadExample.EndDateHour_ > datCurrentTime Then monLoadExample = usp.FindMonitorLoad_(datCurrentTime)
+                        If monLoadExample Is Nothing OrElse monLoadExample.EndDateHour_ < datCurrentTime Then monLoadExample = usp.FindMonitorLoad_(datCurrentTime)
                         MonitorLoadData.SetValue(intIndex, monLoadExample)
                     Next
 
