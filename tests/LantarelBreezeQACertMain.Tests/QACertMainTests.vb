@@ -219,4 +219,51 @@ Public Class QACertMainTests
         Assert.Equal(233D, result.NumberOfHoursUsed_.Value)
         Assert.Equal(0D, result.AverageDifference_.Value)
     End Sub
+
+    <Fact>
+    Public Sub ARATANumberEndingAnEarlierOnesIsNoDuplicate()
+        ' "12" is the tail of "RATA-12" but a test of its own.
+        Dim qac As Main = NewQACert(New List(Of TestSummaryData) From {RATA("RATA-12", 3D), RATA("12", 3D)})
+
+        Assert.True(qac.Step_CheckRATAs())
+        Assert.Empty(mPlant.Raised("BQAM-0431"))
+    End Sub
+
+    <Fact>
+    Public Sub AFuelFlowToLoadCheckWhoseBaselineIsInProgressNeedsNoAnalysis()
+        Dim check As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.FuelFlow2LoadCheck, .MonitoringSystemID = "300", .TestNumber = "FFTL-1",
+                                               .TestReasonCode = TestReasonCodeType.QA, .TestResultCode = TestSummaryTestResultCodeType.BaselineInProgress}
+
+        Assert.True(NewQACert(New List(Of TestSummaryData) From {check}).Step_CheckFFTLChecks())
+        Assert.Empty(mPlant.Raised("BQAM-0156"))
+    End Sub
+
+    <Fact>
+    Public Sub AFuelFlowToLoadBaselineIsFoundBesideABackupSystemOnTheSameFuel()
+        ' Backup system 301 meters the same pipeline gas at unit 1; the quarter's first 400 hours
+        ' run at 1500 hscf/h and 150 MW.
+        mPlant.Plan.FindUnitStackPipe_("1").MonitoringSystemData.Add(New Lantarel.Breeze.XmlMonPlan.MonitoringSystemData With {.MonitoringSystemID = "301",
+            .SystemTypeCode = Lantarel.Breeze.XmlMonPlan.SystemTypeCodeType.GAS, .SystemDesignationCode = Lantarel.Breeze.XmlMonPlan.SystemDesignationCodeType.B,
+            .FuelCode = Lantarel.Breeze.XmlMonPlan.SystemFuelCodeType.PNG, .BeginDate = "2019-01-01", .BeginHour = "0"})
+        Dim hours As Integer = CInt((QAPlantFixture.Quarter.AddMonths(3) - QAPlantFixture.Quarter).TotalHours)
+        Dim report As New DPADictionary
+        For Each p In {(ReportedHourlyDataParameterEnum.Unit_Load, CStr(Nothing), 150D), (ReportedHourlyDataParameterEnum.Gas_Time, "PNG", 1D),
+                       (ReportedHourlyDataParameterEnum.Gas_FlowRate, "PNG", 1500D), (ReportedHourlyDataParameterEnum.Gas_FlowRateCode, "PNG", 0D),
+                       (ReportedHourlyDataParameterEnum.Gas_HIRate, "PNG", 153D)}
+            Dim key As String = ReportedHourlyData.AssembleKey(1234, "1", p.Item1, p.Item2)
+            Dim dpa As New DPANumeric(Of TermiteDecimal)(key, QAPlantFixture.Quarter, hours, TimeInterval.OneHour, key)
+            dpa.SetAllValues(New TermiteDecimal(0D), True)
+            dpa.SetValues(QAPlantFixture.Quarter, QAPlantFixture.Quarter.AddHours(399), New TermiteDecimal(p.Item3), True)
+            report.Add(key, dpa)
+        Next
+        Dim accuracy As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.FFACC, .ComponentID = "G01", .TestNumber = "FFA-G01",
+                                                  .EndDateTime_ = QAPlantFixture.Quarter.AddHours(-1)}
+        Dim history As New Lantarel.Breeze.EmissionsMain.HistoryData(mPlant.HistoryPath)
+        Assert.True(history.Loader.Folder.ParseFiles())
+
+        Dim baseline As TestSummaryData = DataPrep_FFTL.GetFFTLBaseline(mPlant.Plan, mPlant.Plan.FindUnitStackPipe_("1"), "300", accuracy, Nothing, report, history, Nothing)
+
+        Assert.NotNull(baseline)
+        Assert.Equal(10D, DirectCast(Assert.Single(baseline.Items), FuelFlowToLoadBaselineData).BaselineFuelFlowToLoadRatio_.Value)
+    End Sub
 End Class
