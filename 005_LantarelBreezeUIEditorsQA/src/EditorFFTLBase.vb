@@ -936,8 +936,8 @@ Partial Public Class EditorFFTLBase
             tsbBaselinesCancel.Visible = False
             tsbDelete.Enabled = (xgcFFTLBases.DataRows.Count > 0)
             tsbCreate.Enabled = True
-            tsbData.Enabled = True
-            tsbEvaluate.Enabled = True
+            tsbData.Enabled = (xgcFFTLBases.DataRows.Count > 0)
+            tsbEvaluate.Enabled = (xgcFFTLBases.DataRows.Count > 0)
             tsbNext.Enabled = True
             tsbPrevious.Enabled = True
 
