@@ -1237,7 +1237,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
             tsbCreate.Enabled = True
             tsbData.Enabled = (xgcFFTLChecks.DataRows.Count > 0)
             tsbBaseline.Enabled = tsbData.Enabled
-            tsbEvaluate.Enabled = True
+            tsbEvaluate.Enabled = tsbData.Enabled
             tsbNext.Enabled = True
             tsbPrevious.Enabled = True
             Me.Cursor = Cursors.Default
