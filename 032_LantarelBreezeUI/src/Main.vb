@@ -545,6 +545,7 @@ Public Class Main
             End If
         Catch ex As Exception
             MsgBox("Can't load required data. [BUI-0020] " & ex.Message, MsgBoxStyle.Critical, My.Application.Info.ProductName)
+            BreezeTaskPanel1.EnableOnlyQFUGroup()
         Finally
             Cursor = Cursors.Default
         End Try
