@@ -1,0 +1,44 @@
+Imports System.IO
+Imports System.Reflection
+Imports Lantarel.Breeze.UI
+Imports Xceed.SmartUI
+
+''' <summary>
+''' The main window in this process, given the units and quarter as the selection dialog hands them
+''' over; a timer answers its message boxes.
+''' </summary>
+Public Class MainTests
+    Implements IClassFixture(Of PlantFixture)
+
+    Private ReadOnly mPlant As PlantFixture
+
+    Public Sub New(ByVal plant As PlantFixture)
+        mPlant = plant
+    End Sub
+
+    <Fact>
+    Public Sub AUnitThatFailsToLoadLeavesOnlyTheSelectionTasks()
+        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", mPlant.Root)
+        Dim unit1 As New UserQFU With {.FirstDateInQuarter = New Date(2020, 1, 1), .ORIS = 1234, .FacilityName = "Plant", .UnitID = "1",
+                                       .UnitFolder = mPlant.UnitFolder, .MonPlanFileFromUser = Path.Combine(mPlant.UnitFolder, "plan.xml"),
+                                       .SQLSiteID = "PLANT1", .SQLConfigConnection = "config", .SQLDataConnection = "data"}
+        ' Unit 2 of the facility list names a plan but no unit folder.
+        Dim unit2 As UserQFU = CType(unit1.Clone(), UserQFU)
+        unit2.UnitID = "2"
+        unit2.UnitFolder = Nothing
+        Dim selected As FieldInfo = GetType(Main).GetField("mSelectedQFU", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Using window As New Main, dialogs As New DialogAnswers
+            Dim qa As SmartItem = Find(Of SmartControl)(window, "SmartExplorerTaskPane1").Items.Single(Function(g) g.Text = "QA")
+            selected.SetValue(window, unit1)
+            window.UpdateQFURelatedStuff()
+            Assert.True(qa.Enabled)
+
+            dialogs.AnswerButton("OK")    ' Can't load required data.
+            selected.SetValue(window, unit2)
+            window.UpdateQFURelatedStuff()
+            Assert.Empty(dialogs.Answers)
+            Assert.Null(dialogs.Unexpected)
+            Assert.False(qa.Enabled)
+        End Using
+    End Sub
+End Class
