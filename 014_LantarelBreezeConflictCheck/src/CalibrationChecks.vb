@@ -721,15 +721,15 @@ Public Module CalibrationChecks
                         End If
                     Next
 
-                    Dim componentForZeroIsLKButMustMatchHickory As Boolean = False
+                    Dim lkCIDHasNoUsagePeriod As Boolean = False
                     ' A CID starting with "LK" must equal the LikeKindCID of an LK usage period
                     ' covering qaHour. When lks is Nothing this test is not made.
                     If Not lks Is Nothing AndAlso rawQACal.Injection_CID(IDailyQAData.InjectionLevelEnum.Zero).StartsWith("LK") Then
-                        componentForZeroIsLKButMustMatchHickory = True
-                        For Each hickoryLK As ILKAnalyzerUsagePeriod In lks
-                            If hickoryLK.LikeKindCID = rawQACal.Injection_CID(IDailyQAData.InjectionLevelEnum.Zero) _
-                            AndAlso hickoryLK.FirstDateHour <= qaHour AndAlso qaHour <= hickoryLK.LastDateHour Then
-                                componentForZeroIsLKButMustMatchHickory = False
+                        lkCIDHasNoUsagePeriod = True
+                        For Each lkPeriod As ILKAnalyzerUsagePeriod In lks
+                            If lkPeriod.LikeKindCID = rawQACal.Injection_CID(IDailyQAData.InjectionLevelEnum.Zero) _
+                            AndAlso lkPeriod.FirstDateHour <= qaHour AndAlso qaHour <= lkPeriod.LastDateHour Then
+                                lkCIDHasNoUsagePeriod = False
                                 Exit For
                             End If
                         Next
@@ -751,7 +751,7 @@ Public Module CalibrationChecks
                     ElseIf Not String.IsNullOrEmpty(LKIDForZero) Then
                         conflicts.Add("BCC-0362", String.Format("Component ID {0} for zero injection will be reported as {1}.", rawQACal.Injection_CID(IDailyQAData.InjectionLevelEnum.Zero), LKIDForZero),
                                       CalConflictSeverity.Info, rawQACal, zeroCIDEntry, Nothing)
-                    ElseIf componentForZeroIsLKButMustMatchHickory Then
+                    ElseIf lkCIDHasNoUsagePeriod Then
                         conflicts.Add("BCC-0363", String.Format("Like kind component {0} for zero injection does not match any defined LK usage time.", rawQACal.Injection_CID(IDailyQAData.InjectionLevelEnum.Zero)),
                                       CalConflictSeverity.Warning, rawQACal, zeroCIDEntry, Nothing)
                     End If
@@ -788,13 +788,13 @@ Public Module CalibrationChecks
                         End If
                     Next
 
-                    Dim componentForZeroIsLKButMustMatchHickory As Boolean = False
+                    Dim lkCIDHasNoUsagePeriod As Boolean = False
                     If Not lks Is Nothing AndAlso rawQACal.Injection_CID(IDailyQAData.InjectionLevelEnum.Upscale).StartsWith("LK") Then
-                        componentForZeroIsLKButMustMatchHickory = True
-                        For Each hickoryLK As ILKAnalyzerUsagePeriod In lks
-                            If hickoryLK.LikeKindCID = rawQACal.Injection_CID(IDailyQAData.InjectionLevelEnum.Upscale) _
-                            AndAlso hickoryLK.FirstDateHour <= qaHour AndAlso qaHour <= hickoryLK.LastDateHour Then
-                                componentForZeroIsLKButMustMatchHickory = False
+                        lkCIDHasNoUsagePeriod = True
+                        For Each lkPeriod As ILKAnalyzerUsagePeriod In lks
+                            If lkPeriod.LikeKindCID = rawQACal.Injection_CID(IDailyQAData.InjectionLevelEnum.Upscale) _
+                            AndAlso lkPeriod.FirstDateHour <= qaHour AndAlso qaHour <= lkPeriod.LastDateHour Then
+                                lkCIDHasNoUsagePeriod = False
                                 Exit For
                             End If
                         Next
@@ -813,7 +813,7 @@ Public Module CalibrationChecks
                     ElseIf Not String.IsNullOrEmpty(LKIDForUpscale) Then
                         conflicts.Add("BCC-0367", String.Format("Component ID {0} for upscale injection will be reported as {1}.", rawQACal.Injection_CID(IDailyQAData.InjectionLevelEnum.Upscale), LKIDForUpscale),
                                       CalConflictSeverity.Info, rawQACal, upscaleCIDEntry, Nothing)
-                    ElseIf componentForZeroIsLKButMustMatchHickory Then
+                    ElseIf lkCIDHasNoUsagePeriod Then
                         conflicts.Add("BCC-0368", String.Format("Like kind component {0} for upscale injection does not match any defined LK usage time.", rawQACal.Injection_CID(IDailyQAData.InjectionLevelEnum.Upscale)),
                                       CalConflictSeverity.Warning, rawQACal, upscaleCIDEntry, Nothing)
                     End If
