@@ -336,13 +336,13 @@ Module MIDandCIDCheck
                 Dim component As ComponentData = unit.FindComponent_(cid)
                 If String.IsNullOrEmpty(cid) Then
                     ' There is a special exception for flow and CID is "Blank"
-                    Dim b23003 As Boolean = (breezeRecordCID.Parameter <> BreezeHourlyParameterEnum.Flow_CID)
+                    Dim isNotFlowCID As Boolean = (breezeRecordCID.Parameter <> BreezeHourlyParameterEnum.Flow_CID)
 
                     ' A blank CID on Flow_CID is logged as OnlineWarning rather than
                     ' Serious. It still counts as a conflict, so the record stays out of the pair
                     ' checks.
                     Dim severity As ConflictSeverity = ConflictSeverity.Serious
-                    If b23003 = False Then                        
+                    If isNotFlowCID = False Then                        
                         severity = ConflictSeverity.OnlineWarning
                     End If
 
