@@ -341,8 +341,8 @@ Partial Public Class EvaluatorRange
         'For O2, usage could be (W and D), W only , D only or NONE
         mapspan2usebasis = New Dictionary(Of MonitoringSpanData, BasisCodeType)
 
-        For Each bbb As IUnitStackPipe In args.MonitoringPlan.UnitsStacksPipes_()
-            For Each csp As MonitoringSpanData In bbb.MonitoringSpanData()
+        For Each usp As IUnitStackPipe In args.MonitoringPlan.UnitsStacksPipes_()
+            For Each csp As MonitoringSpanData In usp.MonitoringSpanData()
                 'check date
                 If csp.BeginDateHour_() <= dtstart AndAlso csp.EndDateHour_() >= dtstart Then
                     'this span is effective at that date
@@ -352,10 +352,10 @@ Partial Public Class EvaluatorRange
                         actualmonspandata.Add(csp)
                         ' Both maps are keyed by the span object, so Add throws if the same span
                         ' instance is listed twice.
-                        mapspan2usp.Add(csp, bbb)
+                        mapspan2usp.Add(csp, usp)
                         Select Case csp.ComponentTypeCode
                             Case Lantarel.Breeze.XmlMonPlan.SpanComponentTypeCodeType.O2
-                                Dim o2usage As O2ConcUsage = bbb.GetO2Usage_(dtstart)
+                                Dim o2usage As O2ConcUsage = usp.GetO2Usage_(dtstart)
                                 ' Without O2 usage data, the span is treated as dry only.
                                 Dim use_dry_basis As Boolean = True
                                 Dim use_wet_basis As Boolean = False
