@@ -511,14 +511,14 @@ Public Class MainForm
                 Case BreezeGhgUnitType.Part75_SubpartCType6_MonitorCO2AndFlow
 
                     'Create new element and add to GHGWrapper
-                    Dim u95d = mGHGWrapper.AddNewSubpartCType6Unit_CEMS(dlgAddUnit.UnitName, dlgAddUnit.UnitDescription, dlgAddUnit.PlantCode)
-                    If u95d Is Nothing Then Return False
+                    Dim newUnit = mGHGWrapper.AddNewSubpartCType6Unit_CEMS(dlgAddUnit.UnitName, dlgAddUnit.UnitDescription, dlgAddUnit.PlantCode)
+                    If newUnit Is Nothing Then Return False
                     Dim td As New TierFuelDetailsDataType
-                    u95d.TierFuelDetails.Add(td)
+                    newUnit.TierFuelDetails.Add(td)
                     td.Part75FuelDetails = New Part75EmissionsDetailsNodeDataType
 
                     'Add name to TreeView, click the new node
-                    MainTaskPanel1.AddUnit_SubpartC(u95d, True)
+                    MainTaskPanel1.AddUnit_SubpartC(newUnit, True)
 
                 ' Units of this type are created without a fuel entry here.
                 Case BreezeGhgUnitType.SingleUnit_Tier2_EqC2a
