@@ -446,8 +446,8 @@ Public Class frmMain
             request.Credentials = New System.Net.NetworkCredential(username, userpassword)
             sr = New System.IO.StringReader(filedata)
             Dim buffer As Byte()
-            Dim guni8 As New System.Text.UTF8Encoding
-            buffer = guni8.GetBytes(sr.ReadToEnd())
+            Dim utf8 As New System.Text.UTF8Encoding
+            buffer = utf8.GetBytes(sr.ReadToEnd())
             sr.Close()
             request_stream = request.GetRequestStream
             request_stream.Write(buffer, 0, buffer.Length)
