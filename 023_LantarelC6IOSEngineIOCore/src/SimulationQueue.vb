@@ -71,7 +71,7 @@ Public Class SimulationQueue
                                Dim minutevalue As Integer = r10tempdate.Minute
                                ' The low 14 bits count down from &H3FFF per element, and the top
                                ' 2 bits carry the quality code.
-                               Dim vouchmask As Int16 = &H3FFF               ' leave 2 MSBs as 0
+                               Dim countdown As Int16 = &H3FFF               ' leave 2 MSBs as 0
 
                                Dim dataQualityCode As Int16 = 0
 
@@ -93,9 +93,9 @@ Public Class SimulationQueue
                                    ' Example: minute 5 gives &H3FFF Or &H4000 = &H7FFF. Codes 2
                                    ' and 3 set the sign bit, so the Int16 is negative (&HBFFF,
                                    ' &HFFFF).
-                                   uint_ary.Value(cnt, -1) = CType(vouchmask Or (dataQualityCode << 14), Int16)
+                                   uint_ary.Value(cnt, -1) = CType(countdown Or (dataQualityCode << 14), Int16)
                                    ' After 0 the count wraps back to &H3FFF.
-                                   vouchmask = (vouchmask - 1) And &H3FFF
+                                   countdown = (countdown - 1) And &H3FFF
 
                                    r10time = r10time - 1
                                    minutevalue = minutevalue - 1
