@@ -132,17 +132,17 @@ Public Class SimulationQueue
 										If mParent.ChannelsManager.Channels().TryGetValue(channelId, ch) AndAlso ch.Simulation IsNot Nothing Then
 											'Found the Channel in the Channels List and it has a simulation
 											If ch.Simulation.SimulationIsActive Then
-                                                   Dim numericologyValue As Decimal? = New Decimal?
+                                                   Dim currentValue As Decimal? = New Decimal?
                                                    Try
                                                        ' The channel's current value seeds the generator.
                                                        ' If it cannot convert to Decimal, 0 is passed
                                                        ' instead.
-                                                       numericologyValue = CDec(ch.Value.Value(0, -1))
+                                                       currentValue = CDec(ch.Value.Value(0, -1))
                                                    Catch ex As Exception
 
                                                    End Try
 
-                                                   myIOSValue.Value(valindex, -1) = ch.Simulation.GetUpdatedValue(numericologyValue.GetValueOrDefault())
+                                                   myIOSValue.Value(valindex, -1) = ch.Simulation.GetUpdatedValue(currentValue.GetValueOrDefault())
 											End If
 										Else
 											'No simulation for the channel..just do Per HWDataType	
