@@ -93,7 +93,7 @@ Public Class SimulationQueue
                                    ' Example: minute 5 gives &H3FFF Or &H4000 = &H7FFF. Codes 2
                                    ' and 3 set the sign bit, so the Int16 is negative (&HBFFF,
                                    ' &HFFFF).
-                                   uint_ary.Value(cnt, -1) = CType(countdown Or (dataQualityCode << 14), Int16)
+                                   uint_ary.Value(cnt, -1) = countdown Or (dataQualityCode << 14)
                                    ' After 0 the count wraps back to &H3FFF.
                                    countdown = (countdown - 1) And &H3FFF
 
