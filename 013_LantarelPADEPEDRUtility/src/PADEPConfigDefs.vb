@@ -33,26 +33,26 @@ Public Module PADEPConfigDefs
       End If
 
       'split the source text on semicolons
-      Dim ety0() As String
+      Dim fields() As String
       ' Fields are positional, so empty fields between semicolons keep later fields in place.
       ' Example: 'A;12;B;;;;DA' puts DA in field 6.
-      ety0 = Split(rec.SourceText,
+      fields = Split(rec.SourceText,
                    ";")
 
       'do individual parsing here
       Select Case pceRec.mRecordType
         Case PADEPConfigItem.ConfigRecordTypeEnum.E2
-          If Not ParseEntries_E2(di, ety0, pceRec) Then pceRec = Nothing
+          If Not ParseEntries_E2(di, fields, pceRec) Then pceRec = Nothing
         Case PADEPConfigItem.ConfigRecordTypeEnum.G
-          If Not ParseEntries_G(di, ety0, pceRec) Then pceRec = Nothing
+          If Not ParseEntries_G(di, fields, pceRec) Then pceRec = Nothing
         Case PADEPConfigItem.ConfigRecordTypeEnum.L
-          If Not ParseEntries_L(di, ety0, pceRec) Then pceRec = Nothing
+          If Not ParseEntries_L(di, fields, pceRec) Then pceRec = Nothing
         Case PADEPConfigItem.ConfigRecordTypeEnum.O
-          If Not ParseEntries_O(di, ety0, pceRec) Then pceRec = Nothing
+          If Not ParseEntries_O(di, fields, pceRec) Then pceRec = Nothing
         ' E records are still parsed and kept after the Info message.
         Case PADEPConfigItem.ConfigRecordTypeEnum.E 'left to legacy
           RaiseMessage(SeverityLevel.Info, "PADEP-0067", "Record Type E has been outdated.")
-          If Not ParseEntries_E(di, ety0, pceRec) Then pceRec = Nothing
+          If Not ParseEntries_E(di, fields, pceRec) Then pceRec = Nothing
         ' Catches enum members that passed the name check but have no parser.
         Case Else
           RaiseMessage(SeverityLevel.Problem,
