@@ -625,8 +625,8 @@ Public Module PADEPConfigDefs
   ''' </summary>
   Public Function GetPADEPConfiguration(di As DIWrapper, msgBoxOnError As Boolean) As CeDARPADEPConfiguration
 
-    Dim pceplex As New CeDARPADEPConfiguration
-    Dim pceplexLoaded As Boolean = True
+    Dim config As New CeDARPADEPConfiguration
+    Dim allRecordsLoaded As Boolean = True
 
     'probe di
     If di Is Nothing OrElse Not di.SetupIsOK Then
@@ -644,18 +644,18 @@ Public Module PADEPConfigDefs
       'else, convert each PADEPRecordWrapper to PADEPConfigItem using PADEPConfigItemFromWrapper()
       For Each rcd As PADEPRecordWrapper In li
         Dim pcerec As PADEPConfigItem = PADEPConfigItemFromWrapper(di, rcd)
-        ' pceplexLoaded only drives the single message box at the end. Loading continues after
+        ' allRecordsLoaded only drives the single message box at the end. Loading continues after
         ' each bad record.
         If pcerec Is Nothing Then 'skip if nothing returned ... warning will have been thrown already
-          pceplexLoaded = False
+          allRecordsLoaded = False
           RaiseMessage(SeverityLevel.Warn, "PADEP-0116", "Error in loading PADEP record.", {"RecordType=" & rcd.RecordType, "SourceText=" & rcd.SourceText})
         ElseIf pcerec.RecordType = PADEPConfigItem.ConfigRecordTypeEnum.G Then 'do PADEPFacilityDefinition
           ' The first G record becomes the facility definition; later ones are dropped.
           ' FacilityDefinition stays Nothing if no G record loads.
-          If pceplex.FacilityDefinition Is Nothing Then
-            pceplex.mFacilityConfiguration = pcerec
+          If config.FacilityDefinition Is Nothing Then
+            config.mFacilityConfiguration = pcerec
           Else
-            pceplexLoaded = False
+            allRecordsLoaded = False
             RaiseMessage(SeverityLevel.Warn, "PADEP-0117", "Ignoring duplicate of facility definition.", {"SourceText=" & rcd.SourceText})
           End If
 
@@ -667,8 +667,8 @@ Public Module PADEPConfigDefs
           Dim unum% = PIDFunctions.GetPIDPart(pid, PIDFunctions.PIDPartEnum.UnitNum)
           ' The unit name is registered before the record type and duplicates are checked. A
           ' unit therefore gets a name even if this record is then dropped.
-          If Not pceplex.mUnitNames.ContainsKey(unum) Then
-            pceplex.mUnitNames.Add(unum, di.Utils_GetUnitName(pid))
+          If Not config.mUnitNames.ContainsKey(unum) Then
+            config.mUnitNames.Add(unum, di.Utils_GetUnitName(pid))
           End If
 
           'populate the setting specific to recordtype/dep code for the unitnum
@@ -677,55 +677,55 @@ Public Module PADEPConfigDefs
           'for records with product IDs, if an ID already exists for the product in unit, then ignore
           Select Case pcerec.RecordType
             Case PADEPConfigItem.ConfigRecordTypeEnum.E2, PADEPConfigItem.ConfigRecordTypeEnum.E
-              If Not pceplex.m884Defs.ContainsKey(unum) Then
+              If Not config.m884Defs.ContainsKey(unum) Then
                 pcerecs = New List(Of PADEPConfigItem)
-                pceplex.m884Defs.Add(unum, pcerecs)
+                config.m884Defs.Add(unum, pcerecs)
               Else
-                pcerecs = pceplex.m884Defs(unum)
+                pcerecs = config.m884Defs(unum)
               End If
 
               ' Duplicates are keyed on unit plus ID. E and E2 share m884Defs, so an E and an E2
               ' with the same ID on one unit collide and the later one is dropped. An O record
               ' with the same ID lives in m892Defs and does not collide.
-              If pceplex.HourlyEmissionDefinition(unum, pcerec.EmissionResultIDCode) IsNot Nothing Then
+              If config.HourlyEmissionDefinition(unum, pcerec.EmissionResultIDCode) IsNot Nothing Then
                 ' Clearing pcerecs is what stops the add after the Select.
                 pcerecs = Nothing
-                pceplexLoaded = False
+                allRecordsLoaded = False
                 RaiseMessage(SeverityLevel.Warn, "PADEP-0118", "Ignoring duplicate of emission definition.", {"SourceText=" & rcd.SourceText})
               End If
 
             Case PADEPConfigItem.ConfigRecordTypeEnum.L
-              If Not pceplex.m888Defs.ContainsKey(unum) Then
+              If Not config.m888Defs.ContainsKey(unum) Then
                 pcerecs = New List(Of PADEPConfigItem)
-                pceplex.m888Defs.Add(unum, pcerecs)
+                config.m888Defs.Add(unum, pcerecs)
               Else
-                pcerecs = pceplex.m888Defs(unum)
+                pcerecs = config.m888Defs(unum)
               End If
 
               'only one of these record types is allowed per analyzer
-              If pceplex.LinearityDefinition(unum, pcerec.AnalyzerIDCode) IsNot Nothing Then
-                pceplexLoaded = False
+              If config.LinearityDefinition(unum, pcerec.AnalyzerIDCode) IsNot Nothing Then
+                allRecordsLoaded = False
                 pcerecs = Nothing
                 RaiseMessage(SeverityLevel.Warn, "PADEP-0119", "Ignoring duplicate of linearity definition.", {"SourceText=" & rcd.SourceText})
               End If
 
             Case PADEPConfigItem.ConfigRecordTypeEnum.O
-              If Not pceplex.m892Defs.ContainsKey(unum) Then
+              If Not config.m892Defs.ContainsKey(unum) Then
                 pcerecs = New List(Of PADEPConfigItem)
-                pceplex.m892Defs.Add(unum, pcerecs)
+                config.m892Defs.Add(unum, pcerecs)
               Else
-                pcerecs = pceplex.m892Defs(unum)
+                pcerecs = config.m892Defs(unum)
               End If
 
               'only one of these record types is allowed per analyzer
-              If pceplex.OpacityDefinition(unum, pcerec.EmissionResultIDCode) IsNot Nothing Then
-                pceplexLoaded = False
+              If config.OpacityDefinition(unum, pcerec.EmissionResultIDCode) IsNot Nothing Then
+                allRecordsLoaded = False
                 pcerecs = Nothing
                 RaiseMessage(SeverityLevel.Warn, "PADEP-0120", "Ignoring duplicate of opacity definition.", {"SourceText=" & rcd.SourceText})
               End If
 
             Case Else
-              pceplexLoaded = False
+              allRecordsLoaded = False
               pcerecs = Nothing
               RaiseMessage(SeverityLevel.Warn, "PADEP-0121", "Ignoring unhandled record type.", {"SourceText=" & rcd.SourceText})
           End Select
@@ -738,7 +738,7 @@ Public Module PADEPConfigDefs
     End If
 
     'alert the user to errors
-    If Not pceplexLoaded Then
+    If Not allRecordsLoaded Then
       ' At most one message box appears, however many records failed. With msgBoxOnError False,
       ' the RaiseMessage output is the only signal.
       If msgBoxOnError Then
@@ -749,7 +749,7 @@ Public Module PADEPConfigDefs
     End If
 
     'good to go
-    Return pceplex
+    Return config
 
   End Function
 
