@@ -58,9 +58,9 @@ Public Class AppendixDCommon
     End With
 
     Dim unitHourlyTime As Decimal
-    Dim siphonedOpTime As Decimal
+    Dim fuelUsageHours As Decimal
     Dim unitFuelHours As Integer
-    Dim siphonedHours As Integer
+    Dim ignoredFuelHours As Integer
     Dim fuelOpTime As Decimal
 
     With reportOpTimeDPA
@@ -73,21 +73,21 @@ Public Class AppendixDCommon
         ' when the unit did not run is zeroed and only counted for the warning.
         If unitHourlyTime > 0D AndAlso fuelOpTime > 0D Then
           unitFuelHours += 1
-          siphonedOpTime += fuelOpTime
+          fuelUsageHours += fuelOpTime
         ElseIf fuelOpTime > 0D AndAlso unitHourlyTime = 0D Then
           'See comments in Notes.txt.
           .SetValue(index, 0D)
-          siphonedHours += 1
+          ignoredFuelHours += 1
         End If
       Next
 
       If unitFuelHours > 0 Then
         ' Reports clock hours next to summed op time. For example, 3 hours at 0.50 each gives 3
         ' clock hours and 1.50 fuel usage hours.
-        RaiseMessage(SeverityLevel.Info, UserDisplayLevel.Detailed, "BEM-0117", String.Format("{0} combusted during {1} clock hours ({2:0.00} fuel usage hours).", fuelCode, unitFuelHours, siphonedOpTime))
+        RaiseMessage(SeverityLevel.Info, UserDisplayLevel.Detailed, "BEM-0117", String.Format("{0} combusted during {1} clock hours ({2:0.00} fuel usage hours).", fuelCode, unitFuelHours, fuelUsageHours))
       End If
-      If siphonedHours > 0 Then
-        RaiseMessage(SeverityLevel.Warning, "BEM-0118", String.Format("{0} op time is > 0.00 for {1} hours where unit op time is 0.00. {0} op time will be ignored for these hours.", fuelCode, siphonedHours))
+      If ignoredFuelHours > 0 Then
+        RaiseMessage(SeverityLevel.Warning, "BEM-0118", String.Format("{0} op time is > 0.00 for {1} hours where unit op time is 0.00. {0} op time will be ignored for these hours.", fuelCode, ignoredFuelHours))
       End If
 
       ' Depends only on hours where the unit also ran; zeroed hours do not make the fuel count as
