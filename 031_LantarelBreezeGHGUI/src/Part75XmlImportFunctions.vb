@@ -96,18 +96,18 @@ Public Module Part75XmlImportFunctions
                 Dim q1FuelCO2Recalc As New Dictionary(Of String, Decimal)
                 Dim q1CO2ReCalcTotal As Decimal = 0
 
-                For Each hourlyoverating As HourlyOperatingData In q1Data.HourlyOperatingData
-                    If hourlyoverating.UnitStackPipeID_ = uspID _
-                      AndAlso hourlyoverating.OperatingTime > 0 Then
+                For Each hourlyOperating As HourlyOperatingData In q1Data.HourlyOperatingData
+                    If hourlyOperating.UnitStackPipeID_ = uspID _
+                      AndAlso hourlyOperating.OperatingTime > 0 Then
                         Dim hasInvalidFuelFlowData As Boolean = False
                         Dim hasInvlidGCVData As Boolean = False
                         Dim fuelusagetimecount As Integer = 0
                         Dim C02Total As Decimal = 0
-                        Dim unitoperatingfuelcode As String = hourlyoverating.FuelCode_
+                        Dim unitoperatingfuelcode As String = hourlyOperating.FuelCode_
                         ' Hours with no fuel flow records start as "used" so they never raise the
                         ' conflict message below.
-                        Dim unitOperatingFuelCodeUsed As Boolean = hourlyoverating.HourlyFuelFlowData.Count = 0
-                        For Each hourlyFuelFlowData As HourlyFuelFlowData In hourlyoverating.HourlyFuelFlowData
+                        Dim unitOperatingFuelCodeUsed As Boolean = hourlyOperating.HourlyFuelFlowData.Count = 0
+                        For Each hourlyFuelFlowData As HourlyFuelFlowData In hourlyOperating.HourlyFuelFlowData
                             If hourlyFuelFlowData.FuelUsageTime_ > 0 Then
                                 fuelusagetimecount += 1
                                 Dim key As String = hourlyFuelFlowData.FuelCode.ToString
@@ -184,16 +184,16 @@ Public Module Part75XmlImportFunctions
                         ' one decimal, then scaled back by operating time, so rounding happens per
                         ' hour. Example: 2.37 over 0.75 h gives 3.16, rounded to 3.2, which adds
                         ' 2.4 to the quarter total.
-                        C02Total /= hourlyoverating.OperatingTime_
+                        C02Total /= hourlyOperating.OperatingTime_
                         C02Total = Math.Round(C02Total, mCO2Round)
 
-                        q1CO2ReCalcTotal += C02Total * hourlyoverating.OperatingTime_
+                        q1CO2ReCalcTotal += C02Total * hourlyOperating.OperatingTime_
                         If (Not String.IsNullOrEmpty(unitoperatingfuelcode)) Then
                             ' The unit-level fuel code takes the hour when there are no fuel flow
                             ' records, or when it matches none of the used fuel flow codes and is
                             ' not LowMassSO2ReleaseRate. In the second case the hour is counted
                             ' under both the fuel flow fuels and this fuel.
-                            If hourlyoverating.HourlyFuelFlowData.Count = 0 OrElse (unitoperatingfuelcode <> HourlyOperatingFuelCodeType.LowMassSO2ReleaseRate.ToString AndAlso Not unitOperatingFuelCodeUsed) Then
+                            If hourlyOperating.HourlyFuelFlowData.Count = 0 OrElse (unitoperatingfuelcode <> HourlyOperatingFuelCodeType.LowMassSO2ReleaseRate.ToString AndAlso Not unitOperatingFuelCodeUsed) Then
                                 Dim fuelData As GHGFuelSummaryDictionary.GHGFuelData = Nothing
 
                                 If (fuelSummaryDictionary.ContainsKey(unitoperatingfuelcode)) Then
@@ -207,16 +207,16 @@ Public Module Part75XmlImportFunctions
                                 End If
                                 With fuelData
                                     .OpHoursTotal += 1
-                                    .OpTimeTotal += hourlyoverating.OperatingTime_
+                                    .OpTimeTotal += hourlyOperating.OperatingTime_
                                     ' Same rule as the CEMS summary: HIA and CO2HCA are rates
                                     ' multiplied by operating time, HI and CO2 are added
                                     ' unchanged.
-                                    For Each derivedHourlyValueDatum As DerivedHourlyValueData In hourlyoverating.DerivedHourlyValueData
+                                    For Each derivedHourlyValueDatum As DerivedHourlyValueData In hourlyOperating.DerivedHourlyValueData
                                         Select Case derivedHourlyValueDatum.ParameterCode
                                             Case DerivedHourlyParameterCodeType.HIA
-                                                .HITotal += derivedHourlyValueDatum.AdjustedHourlyValue_.Value * hourlyoverating.OperatingTime_
+                                                .HITotal += derivedHourlyValueDatum.AdjustedHourlyValue_.Value * hourlyOperating.OperatingTime_
                                             Case DerivedHourlyParameterCodeType.CO2HCA
-                                                .CO2Total += derivedHourlyValueDatum.AdjustedHourlyValue_.Value * hourlyoverating.OperatingTime_
+                                                .CO2Total += derivedHourlyValueDatum.AdjustedHourlyValue_.Value * hourlyOperating.OperatingTime_
                                             Case DerivedHourlyParameterCodeType.HI
                                                 .HITotal += derivedHourlyValueDatum.AdjustedHourlyValue_.Value
                                             Case DerivedHourlyParameterCodeType.CO2
@@ -233,7 +233,7 @@ Public Module Part75XmlImportFunctions
                                 'expected conflict
                                 RaiseMessage(SeverityLevel.INFO, Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0069", _
                                   String.Format("Hour {0} for USP {1} in file {2} has conflicting unit operating fuel code data.", _
-                                  hourlyoverating.DateHour_, uspID, filename))
+                                  hourlyOperating.DateHour_, uspID, filename))
                             End If
                         End If
                         ' These counters count hours, not records: one hour with several invalid
@@ -337,16 +337,16 @@ Public Module Part75XmlImportFunctions
             If q1Data Is Nothing Then
                 RaiseMessage(SeverityLevel.DEBUG, Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0078", String.Format("Using zero emissions for file {0}.", filename))
             Else
-                For Each hourlyoverating As HourlyOperatingData In q1Data.HourlyOperatingData
-                    If hourlyoverating.UnitStackPipeID_ = uspID AndAlso hourlyoverating.OperatingTime_ > 0 Then
+                For Each hourlyOperating As HourlyOperatingData In q1Data.HourlyOperatingData
+                    If hourlyOperating.UnitStackPipeID_ = uspID AndAlso hourlyOperating.OperatingTime_ > 0 Then
                         Dim invalidCO2 As Boolean = False
                         Dim invalidH2O As Boolean = False
                         Dim invalidSF As Boolean = False
                         Dim CO2 As Decimal = 0
                         Dim HI As Decimal = 0
 
-                        Dim fuelCode = hourlyoverating.FuelCode_
-                        Dim Fc As Decimal = hourlyoverating.FcFactor_
+                        Dim fuelCode = hourlyOperating.FuelCode_
+                        Dim Fc As Decimal = hourlyOperating.FcFactor_
                         ' Only hours with a positive Fc factor, from all four quarters, enter the
                         ' average.
                         If Fc > 0 Then
@@ -354,7 +354,7 @@ Public Module Part75XmlImportFunctions
                             fcFactorCount += 1
 
                         End If
-                        For Each monitorhourly As MonitorHourlyValueData In hourlyoverating.MonitorHourlyValueData
+                        For Each monitorhourly As MonitorHourlyValueData In hourlyOperating.MonitorHourlyValueData
                             Select Case monitorhourly.ParameterCode
                                 Case MonitorHourlyParameterCodeType.CO2
                                     invalidCO2 = MODCCodeIsForMissingData(monitorhourly.MODCCode)
@@ -365,12 +365,12 @@ Public Module Part75XmlImportFunctions
                                     summary.FoundH2OData = True
                             End Select
                         Next
-                        Dim FcFactor As Nullable(Of Decimal) = hourlyoverating.FcFactor_
+                        Dim FcFactor As Nullable(Of Decimal) = hourlyOperating.FcFactor_
 
                         ' Derived records are read after monitor records and each flag is
                         ' assigned, not combined, so the last matching record in the hour decides
                         ' whether CO2 or H2O counts as invalid.
-                        For Each derivedhourly As DerivedHourlyValueData In hourlyoverating.DerivedHourlyValueData
+                        For Each derivedhourly As DerivedHourlyValueData In hourlyOperating.DerivedHourlyValueData
                             Select Case derivedhourly.ParameterCode
                                 Case DerivedHourlyParameterCodeType.CO2M
                                     invalidCO2 = MODCCodeIsForMissingData(derivedhourly.MODCCode)
@@ -381,9 +381,9 @@ Public Module Part75XmlImportFunctions
                                     ' HIA and CO2HCA are rates and are scaled by operating time,
                                     ' while HI and CO2 are used as given. If an hour holds both
                                     ' kinds, the later record wins.
-                                    HI = derivedhourly.AdjustedHourlyValue_ * hourlyoverating.OperatingTime_
+                                    HI = derivedhourly.AdjustedHourlyValue_ * hourlyOperating.OperatingTime_
                                 Case DerivedHourlyParameterCodeType.CO2HCA 'co2
-                                    CO2 = derivedhourly.AdjustedHourlyValue_ * hourlyoverating.OperatingTime_
+                                    CO2 = derivedhourly.AdjustedHourlyValue_ * hourlyOperating.OperatingTime_
                                 Case DerivedHourlyParameterCodeType.HI
                                     HI = derivedhourly.AdjustedHourlyValue_
                                 Case DerivedHourlyParameterCodeType.CO2
@@ -430,7 +430,7 @@ Public Module Part75XmlImportFunctions
                             If fuelData IsNot Nothing Then
                                 With fuelData
                                     .OpHoursTotal += 1
-                                    .OpTimeTotal += hourlyoverating.OperatingTime_
+                                    .OpTimeTotal += hourlyOperating.OperatingTime_
                                     .CO2Total += CO2
                                     .HITotal += HI
 
@@ -443,7 +443,7 @@ Public Module Part75XmlImportFunctions
                         ' the fuel totals, so the fuel totals may not add up exactly to them.
                         With summary
                             .OpHoursTotal += 1
-                            .OpTimeTotal += hourlyoverating.OperatingTime_
+                            .OpTimeTotal += hourlyOperating.OperatingTime_
                             .CO2Total += CO2
                             .HITotal += HI
 
