@@ -12,8 +12,6 @@ Partial Public Class RATA
         tsNodeNavigation.SuspendLayout()
 
         'Cleans up the events before clear or GC will occur
-        'This may fix the endless loop that is occuring in the TreeView Event
-        '  after changing a lot of tabs.  Perhaps some phantom OCP remembers the old tree
         Dim tsbButton As ToolStripButton
         ' Handlers are removed before Clear. After Clear the old buttons can no longer be reached
         ' through Items, and they would keep their delegates to this control. Separators are not
@@ -475,7 +473,7 @@ Partial Public Class RATA
                 End If
             Next
 
-            'Fixes HP 1260 - Last row of RATA data is not showing on the Data Grid
+            'Selects only the last row, so the last row of RATA data shows on the Data Grid
             For idxRow As Integer = 0 To xceedRunGrid.DataRows.Count - 2
                 xceedRunGrid.DataRows(idxRow).IsSelected = False
             Next
@@ -576,7 +574,7 @@ Partial Public Class RATA
                 grdDataRow.EndEdit()
             Next
 
-            'Fixes HP 1260 - Last row of RATA data is not showing on the Data Grid
+            'Selects only the last row, so the last row of RATA data shows on the Data Grid
             For idxRow As Integer = 0 To xgcPGVP.DataRows.Count - 2
                 xgcPGVP.DataRows(idxRow).IsSelected = False
             Next
@@ -622,7 +620,7 @@ Partial Public Class RATA
                 grdDataRow.EndEdit()
             Next
 
-            'Fixes HP 1260 - Last row of RATA data is not showing on the Data Grid
+            'Selects only the last row, so the last row of RATA data shows on the Data Grid
             For idxRow As Integer = 0 To xgcAETB.DataRows.Count - 2
                 xgcAETB.DataRows(idxRow).IsSelected = False
             Next
