@@ -561,7 +561,7 @@ Public Class ReportCreate
                                         'set the qualifiers.
                                         qualifier5 = ""
 
-                                        'Report the outage's ERC Comment as the ERC's QualifierField5 (see bug 662)
+                                        'Report the outage's ERC Comment as the ERC's QualifierField5
                                         If outagePID <> 0 AndAlso aerData.OccurrenceData.ContainsKey(outagePID) AndAlso aerData.OccurrenceData(outagePID).ContainsKey(timeStamp) Then
                                             Dim outage As Common.CedarAxBridge.OccurrenceRecordWrapper = aerData.OccurrenceData(outagePID)(timeStamp)
                                             If Not outage Is Nothing Then
@@ -725,7 +725,7 @@ Public Class ReportCreate
                                             dataQualityFlag = Nothing
                                             qualifier7 = Nothing
                                             qualifier5 = ""
-                                            'Report the Availability comment as qualifier5 (see bug 662)
+                                            'Report the Availability comment as qualifier5
                                             If aerData.DataPointData.ContainsKey(detailDefinition.PID(AERConfigDefs.AERConfigItem.ReportingTypeEnum.AvailabilityReporting)) Then
                                                 Dim aerValue As AERDataImport.DataPointBasic_AERData = CType(aerData.DataPointData(detailDefinition.PID(AERConfigDefs.AERConfigItem.ReportingTypeEnum.AvailabilityReporting)), Common.General.DPACyclicBase(Of AERDataImport.DataPointBasic_AERData)).GetValue(timeStamp)
                                                 If Not aerValue Is Nothing AndAlso (aerValue.XValueAERFlagging And AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.Comment) <> 0 Then
