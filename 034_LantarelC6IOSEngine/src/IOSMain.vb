@@ -411,7 +411,7 @@ Public Class IOSMain
           ' Either case of the prefix is stripped, so "C12" and "c12" both become 12.
           If sChannelID.StartsWith("C") OrElse sChannelID.StartsWith("c") Then sChannelID = sChannelID.Substring(1)
 
-          'NOTE: this fixes issue 39856 by getting the unit id for the channel.
+          'NOTE: this gets the unit id for the channel.
           Dim ID As Integer = 0
           If Integer.TryParse(sChannelID, ID) Then
 
@@ -689,7 +689,7 @@ Public Class IOSMain
           ' 40 sleeps of 250 ms give a 10 second pause before every attempt after the first.
           ' With instant test results that allows about 25 attempts within the 240 second limit.
           For j As Integer = 1 To 40
-            'Wait for 10 seconds between attempts so that the logs don't fill up with failure messages. Issue 39448
+            'Wait for 10 seconds between attempts so that the logs don't fill up with failure messages.
             System.Threading.Thread.Sleep(250)
           Next
         End If
