@@ -61,7 +61,7 @@ Namespace Lantarel.Common.General
                     Return "m"
                 Case Microsoft.VisualBasic.DateInterval.Second
                     Return "s"
-                Case Microsoft.VisualBasic.DateInterval.Year ' BUG 13023
+                Case Microsoft.VisualBasic.DateInterval.Year
                     Return "yyyy"
                 Case Else
                     MessageRaising.RaiseMessage(SeverityLevel.CodeError, "CGL-0009", _
