@@ -61,23 +61,23 @@ Namespace Lantarel.Common.General
             MC_SCAQMDValid10Pct = 56            ' SCAQMD Rule 2012 no CEMS data, but QA included due to monitor system down for between 5% and 10% of annual op hours
             MC_SCAQMDValidOver95Pct = 57        ' SCAQMD Rule 2012 no CEMS data, but QA included due to CEMs downtime or missing days due to lack of consecutive daily operating cycles, but greater than 95% available data
             MC_SCAQMDInvalidOver95Pct = 58      ' SCAQMD Rule 2012 annual CEMS availability is less than 95%
-            MC_Invalid_NoHDROverwrite = 59      ' SCAQMD Rule 2012 MC Bit/MC Map updated by ASM, no effect on HDR BUG 11031
+            MC_Invalid_NoHDROverwrite = 59      ' SCAQMD Rule 2012 MC Bit/MC Map updated by ASM, no effect on HDR
             MC_DownNA = 60                      ' SCAQMD Rule 2012 down and unavailable DP
             MC_DiluentCap = 61                  ' Diluent Capping Exclusion
             MC_SCAQMDUnitOfflineMaint = 62      ' SCAQMD Rule 2012 hour qualifies as either SCAQMD maintenance or calibration
             MC_TooManyPartialHours = 63         ' SCAQMD Rule 2012 more than 3 maintenance or calibration qualifiers in 24 hours
             MC_ProcessDownMaint = 64            ' Process Maintenance when used with Substitute MC#78 i.e ( = sum of 64 and 78 = 142 )
             MC_ProcessDownBackflush = 65        ' Process Backflush Maintenance, when used with Substitute MC#78 i.e (sum = 143 ) 
-            MC_SCAQMDInvalidNeeds10Pct = 66     ' Added for Bug 9458
-            MC_NoSampleAvailable = 67           ' MC Added for Bug 9013
-            MC_DownNA68 = 68                    ' MC Added for Bug 9013
-            MC_RealtimeDataUnavailable = 70     ' Bug 9457
-            MC_RealtimeDataExpired = 71         ' Bug 9457
+            MC_SCAQMDInvalidNeeds10Pct = 66
+            MC_NoSampleAvailable = 67
+            MC_DownNA68 = 68
+            MC_RealtimeDataUnavailable = 70
+            MC_RealtimeDataExpired = 71
             MC_DataDoesNotExistInDB = 72
             MC_DataDoesNotExistInDBValid = 73
             MC_OOC4xPS = 74                     ' Out of control condition
-            MC_ValidWithCalMaintQuads = 75      ' Bug 12326. Valid with calibration and/or maintenance quadrants - readiness
-            MC_NoValueForConstant = 77          ' MC Added for Bug 9685
+            MC_ValidWithCalMaintQuads = 75      ' Valid with calibration and/or maintenance quadrants - readiness
+            MC_NoValueForConstant = 77
             MC_ManualDataSubstNeeded = 78       ' Manual Data Substitution highlighting/reminder for user 
             MC_CalMaintHistData = 79            ' calibration and maintenance
             MC_Substitute_75MaxControlled = 80  ' Substitute with 90% or 95% of potential rate Appendix K - Kern
