@@ -1162,7 +1162,6 @@ Public Class IOSChannelCore
         Try
             ' Added 2016-05-03, updated 2016-05-31 to provide visibility of expected error conditions
             If Not Me.HWWriteAllowed Then
-                ' Port fix from 2017-04-20 from MPP 
                 ' Allow writes to sim PLC address even when write not allowed
                 If Me.Device Is Nothing OrElse Not Me.Device.SimulateValues Then
                     MessageRaising.RaiseMessage(C6.Messages.SeverityLevel.Error, "C6IOSCORE-0266", String.Format("Cannot write '{1}' to channel '{0}'. Channel does not allow writes.", Me.ChannelID, value))
