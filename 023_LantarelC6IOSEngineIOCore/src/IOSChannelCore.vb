@@ -417,7 +417,6 @@ Public Class IOSChannelCore
         If mValueForRequest Is Nothing Then mValueForRequest = New IOSDataClass(Me.GetDescriptionForIOSDataClass(), mHWDataType, mHWQty)
         mValueForRequest.ClearData()
 
-        ' Added 2014-07-01 while implementing IO_036
         mMostRecentReadSucceeded = Nothing
     End Sub
 
@@ -992,8 +991,6 @@ Public Class IOSChannelCore
 
 #End Region
 
-
-    ' Added 2015-01-02 in port of MPP
 
     ''' <summary>
     ''' Writes current values tied to a given channel to the CurrentIO.xml file.
