@@ -208,8 +208,8 @@ Public Class EmissionsWrapper
 
     '*****************************************************************************************************
     ' We deal with some XML files that contain unknown nodes (or require serious massaging). This is called
-    ' when a 'Foo' is encountered. We can just log it. (Trace level). We used to throw errors... but in E-
-    ' 456, we just trace them... enough to diagnose user issues.
+    ' when a 'Foo' is encountered. We can just log it. (Trace level). We used to throw errors... but now
+    ' we just trace them... enough to diagnose user issues.
     '*****************************************************************************************************
 
     Private Sub DeserializationEventHandler_UnknownNode(sender As Object, e As XmlNodeEventArgs)
