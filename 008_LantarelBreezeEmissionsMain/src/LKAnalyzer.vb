@@ -61,31 +61,31 @@ Namespace RecordCheck
                                                          ByVal emissionsData As Emissions) As Boolean
             Dim ok As Boolean = True
 
-            ' Despite its name, this holds the quarter's last date. The activity window for
-            ' IsComponentActive_ is the whole quarter, from firstDateInQuarter to this date.
-            Dim lcDateFirst As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
+            ' The activity window for IsComponentActive_ is the whole quarter, from
+            ' firstDateInQuarter to this date.
+            Dim lastDateInQuarter As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
 
             For Each usp As IUnitStackPipe In mp.UnitsStacksPipes_
 
-                If usp.IsComponentActive_(ComponentTypeCodeType.CO2, firstDateInQuarter, lcDateFirst, BasisCodeType.Unknown) Then
+                If usp.IsComponentActive_(ComponentTypeCodeType.CO2, firstDateInQuarter, lastDateInQuarter, BasisCodeType.Unknown) Then
                     ' Plain And, not AndAlso, so every active parameter is still checked and
                     ' raises its messages after an earlier one returned False.
                     ok = ok And CheckFor720HoursOfLKUsage_OneParam(mp, usp, firstDateInQuarter, "CO2", historyData, HistoryLoadableHourlyParameter.CO2_MODC, emissionsData, XmlEmissions.MonitorHourlyParameterCodeType.CO2)
                 End If
 
-                If usp.IsComponentActive_(ComponentTypeCodeType.NOx, firstDateInQuarter, lcDateFirst, BasisCodeType.Unknown) Then
+                If usp.IsComponentActive_(ComponentTypeCodeType.NOx, firstDateInQuarter, lastDateInQuarter, BasisCodeType.Unknown) Then
                     ok = ok And CheckFor720HoursOfLKUsage_OneParam(mp, usp, firstDateInQuarter, "NOx ppm", historyData, HistoryLoadableHourlyParameter.NOxppm_MODC, emissionsData, XmlEmissions.MonitorHourlyParameterCodeType.NOx)
                 End If
 
-                If usp.IsComponentActive_(ComponentTypeCodeType.SO2, firstDateInQuarter, lcDateFirst, BasisCodeType.Unknown) Then
+                If usp.IsComponentActive_(ComponentTypeCodeType.SO2, firstDateInQuarter, lastDateInQuarter, BasisCodeType.Unknown) Then
                     ok = ok And CheckFor720HoursOfLKUsage_OneParam(mp, usp, firstDateInQuarter, "SO2 ppm", historyData, HistoryLoadableHourlyParameter.SO2ppm_MODC, emissionsData, XmlEmissions.MonitorHourlyParameterCodeType.SO2)
                 End If
 
                 ' An O2 component with basis Both passes this test and the wet test below. It is
                 ' checked twice, once per moisture basis, each with its own history parameter and
                 ' hourly values.
-                If usp.IsComponentActive_(ComponentTypeCodeType.O2, firstDateInQuarter, lcDateFirst, BasisCodeType.Dry) _
-                  OrElse usp.IsComponentActive_(ComponentTypeCodeType.O2, firstDateInQuarter, lcDateFirst, BasisCodeType.Both) Then
+                If usp.IsComponentActive_(ComponentTypeCodeType.O2, firstDateInQuarter, lastDateInQuarter, BasisCodeType.Dry) _
+                  OrElse usp.IsComponentActive_(ComponentTypeCodeType.O2, firstDateInQuarter, lastDateInQuarter, BasisCodeType.Both) Then
 
                     ' Only O2 passes a moisture basis. CO2, NOx and SO2 use the default Unknown,
                     ' which matches hourly values of any basis.
@@ -94,8 +94,8 @@ Namespace RecordCheck
                                                                   XmlEmissions.MonitorHourlyParameterCodeType.O2, XmlEmissions.MoistureBasisType.Dry)
                 End If
 
-                If usp.IsComponentActive_(ComponentTypeCodeType.O2, firstDateInQuarter, lcDateFirst, BasisCodeType.Wet) _
-                  OrElse usp.IsComponentActive_(ComponentTypeCodeType.O2, firstDateInQuarter, lcDateFirst, BasisCodeType.Both) Then
+                If usp.IsComponentActive_(ComponentTypeCodeType.O2, firstDateInQuarter, lastDateInQuarter, BasisCodeType.Wet) _
+                  OrElse usp.IsComponentActive_(ComponentTypeCodeType.O2, firstDateInQuarter, lastDateInQuarter, BasisCodeType.Both) Then
 
                     ok = ok And CheckFor720HoursOfLKUsage_OneParam(mp, usp, firstDateInQuarter, _
                                                                  "Wet O2", historyData, HistoryLoadableHourlyParameter.O2Wet_MODC, emissionsData, _
