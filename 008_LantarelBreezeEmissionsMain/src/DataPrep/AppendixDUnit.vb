@@ -250,31 +250,29 @@ Public Class AppendixDUnit
                         Next
                         Dim unitIDs As List(Of String) = mp.UnitIDsForStackPipe_(commonPipeID, unitTimestamp)
 
-                        Dim UnitFuelHeatInput As New TermiteDecimal
-                        Dim UnitheatInput As New TermiteDecimal
-                        Dim UnitheatRate As New TermiteDecimal
-                        Dim PipeFuelHeatInput As New TermiteDecimal
-                        Dim unitFuelHeatInputRateSum As New TermiteDecimal
+                        Dim unitFuelFlow As New TermiteDecimal
+                        Dim unitFuelTime As New TermiteDecimal
+                        Dim thisUnitFuelFlow As New TermiteDecimal
+                        Dim thisUnitFuelTime As New TermiteDecimal
+                        Dim flowTimesTimeSum As New TermiteDecimal
 
                         For Each unitID As String In unitIDs
                             If rawFuelDPAs.ContainsUSPandFuel(unitID, fuel) Then
-                                ' Despite the names, UnitFuelHeatInput holds the raw fuel flow and
-                                ' UnitheatInput holds the raw fuel time of each unit on the pipe.
-                                UnitFuelHeatInput = rawFuelDPAs.USPFuelItem(unitID, fuel).dpaFuelFlow.GetValue_Decimal(i)
-                                UnitheatInput = rawFuelDPAs.USPFuelItem(unitID, fuel).dpaFuelTime.GetValue_Decimal(i)
+                                unitFuelFlow = rawFuelDPAs.USPFuelItem(unitID, fuel).dpaFuelFlow.GetValue_Decimal(i)
+                                unitFuelTime = rawFuelDPAs.USPFuelItem(unitID, fuel).dpaFuelTime.GetValue_Decimal(i)
                                 ' Only this unit's flow and time are kept for the numerator. The
                                 ' sum below covers every unit sharing the pipe and fuel.
                                 If unitID = usp.ID_ Then
-                                    UnitheatRate = UnitFuelHeatInput.Clone()
-                                    PipeFuelHeatInput = UnitheatInput.Clone()
+                                    thisUnitFuelFlow = unitFuelFlow.Clone()
+                                    thisUnitFuelTime = unitFuelTime.Clone()
                                     ' Deal with multiple units sharing the same common pipe and fuel.
                                 End If
-                                unitFuelHeatInputRateSum += UnitFuelHeatInput.GetValueOrDefault() * UnitheatInput.GetValueOrDefault()
+                                flowTimesTimeSum += unitFuelFlow.GetValueOrDefault() * unitFuelTime.GetValueOrDefault()
                             End If
                         Next
                         ' The fuel counts as active only when this unit's raw fuel time for the
                         ' hour is above zero.
-                        If PipeFuelHeatInput.GetValueOrDefault() > 0D Then
+                        If thisUnitFuelTime.GetValueOrDefault() > 0D Then
                             activeFuelCount += 1
                             ' F-21D apportioning of the pipe's heat input to this unit: pipe HI
                             ' rate × pipe fuel time × this unit's flow / Σ(flow × time) over all
@@ -282,11 +280,11 @@ Public Class AppendixDUnit
                             ' 1.0, unit A at flow 300 and time 1.0, and unit B at flow 100 and
                             ' time 0.5, the sum is 350 and unit A gets 400 × 1 × 300 / 350 =
                             ' 342.857…, which is then rounded to 342.9.
-                            calculatedUnitHeatInputRateH = (pipeFuelHeatRate.GetValueOrDefault() * pipeFuelTime.GetValueOrDefault() * UnitheatRate.GetValueOrDefault()) / unitFuelHeatInputRateSum.GetValueOrDefault()
+                            calculatedUnitHeatInputRateH = (pipeFuelHeatRate.GetValueOrDefault() * pipeFuelTime.GetValueOrDefault() * thisUnitFuelFlow.GetValueOrDefault()) / flowTimesTimeSum.GetValueOrDefault()
                             ' The rate is rounded before it is multiplied by time, so the unit
                             ' fuel heat input is built from the reported 1-decimal rate.
                             calculatedUnitHeatInputRateH = TermiteDecimal.Round(calculatedUnitHeatInputRateH, 1)
-                            unitFuelHI = calculatedUnitHeatInputRateH.Value * PipeFuelHeatInput.Value
+                            unitFuelHI = calculatedUnitHeatInputRateH.Value * thisUnitFuelTime.Value
                             totalUnitHIForTheHour.Value += unitFuelHI.Value
                             ' This F-21D formula ID takes priority. D-15A only fills the ID when
                             ' it is still empty.
