@@ -787,9 +787,9 @@ Public Class AppendixDUnit
                     '    Get fuel F-factor DPAs.
                     ' ----------------------------
                     Dim activeFuelCount As Integer = 0
-                    ' Despite the name, this holds either the prorated sum of F-factor shares or
-                    ' the highest F-factor seen so far.
-                    Dim maxFuelHI As New TermiteDecimal(0D)
+                    ' This holds either the prorated sum of F-factor shares or the highest
+                    ' F-factor seen so far.
+                    Dim unitFFactorValue As New TermiteDecimal(0D)
                     Dim unitHeatInput As New TermiteDecimal(0D)
 
                     If unitKD.dpaUnitHI IsNot Nothing Then
@@ -811,9 +811,9 @@ Public Class AppendixDUnit
                                     ' of 150, give 5806.67 + 3063.33 = 8870.0.
                                     Dim fuelProratingDecimalFraction As TermiteDecimal = TermiteDecimal.Round((fuelKD.dpaFuelHIRate.GetValue_Decimal(i) * fuelOpTime), 1) / unitHeatInput
                                     ' Sum the F-factor/heat rate
-                                    maxFuelHI += fuelFactor * fuelProratingDecimalFraction
-                                ElseIf fuelFactor.ValueOrZero > maxFuelHI.ValueOrZero Then
-                                    maxFuelHI = fuelFactor
+                                    unitFFactorValue += fuelFactor * fuelProratingDecimalFraction
+                                ElseIf fuelFactor.ValueOrZero > unitFFactorValue.ValueOrZero Then
+                                    unitFFactorValue = fuelFactor
                                 End If
                             End If
                         Next
@@ -855,16 +855,16 @@ Public Class AppendixDUnit
                                 End If
                             Next
 
-                            ' maxFuelHI is overwritten, not added to, using totals that keep
+                            ' unitFFactorValue is overwritten, not added to, using totals that keep
                             ' accumulating across units. After the last unit it holds the F-factor
                             ' weighted by heat input over every unit on the stack. Unit 1 gas (F
                             ' 8710, HI 100) and unit 2 oil (F 9190, HI 50) give (871000 + 459500)
                             ' / 150 = 8870.0. Any value from the unit-fuel loop above is replaced.
                             If udpaUnitFFactorByFormula AndAlso heatInputTotalA.ValueOrZero > 0D Then
                                 ' Sum the F-factor/heat rate
-                                maxFuelHI = heatInputA / heatInputTotalA
-                            ElseIf maxFuelFactorA.ValueOrZero > maxFuelHI.ValueOrZero Then
-                                maxFuelHI = maxFuelFactorA
+                                unitFFactorValue = heatInputA / heatInputTotalA
+                            ElseIf maxFuelFactorA.ValueOrZero > unitFFactorValue.ValueOrZero Then
+                                unitFFactorValue = maxFuelFactorA
                             End If
                         Next
                     End If
@@ -902,9 +902,7 @@ Public Class AppendixDUnit
 
                                 For Each pipeID In pipeIDsList
 
-                                    ' Despite the name, this is the list of unit IDs on the pipe
-                                    ' at this hour.
-                                    Dim locationsCount = mp.UnitIDsForStackPipe_(pipeID, timestamp)
+                                    Dim unitIDsOnPipe = mp.UnitIDsForStackPipe_(pipeID, timestamp)
 
                                     Dim pKey As String
                                     Dim hKey As String
@@ -952,7 +950,7 @@ Public Class AppendixDUnit
                                         Dim SumUnitFuelFlow As Decimal = 0D
                                         Dim SumUnitFuelFlowPerTime As Decimal = 0D
 
-                                        For Each unitID As String In locationsCount
+                                        For Each unitID As String In unitIDsOnPipe
                                             ' This DPA key may be different from getting pipe HI DPA to for F-21D calc.
                                             If rawFuelDPAs.ContainsUSPandFuel(unitID, fuel) Then
 
@@ -980,9 +978,9 @@ Public Class AppendixDUnit
                                             ' pipe's F-factor. With pipe HI 400, flow 300, Σ 350
                                             ' and unit time 1.0 this gives 342.9. With unit HI 500
                                             ' and F 8710 it adds 342.9 / 500 × 8710 = 5973.3.
-                                            maxFuelHI += Math.Round(Math.Round(UnitfuelHeatInputB.ValueOrZero * (unitFuelFlowB.ValueOrZero / SumUnitFuelFlowPerTime), 1) * unitFuelTimeB.ValueOrZero, 1) / unitHeatInput * fuelFFactorB.ValueOrZero
-                                        ElseIf fuelFFactorB.ValueOrZero > maxFuelHI.ValueOrZero Then
-                                            maxFuelHI = fuelFFactorB
+                                            unitFFactorValue += Math.Round(Math.Round(UnitfuelHeatInputB.ValueOrZero * (unitFuelFlowB.ValueOrZero / SumUnitFuelFlowPerTime), 1) * unitFuelTimeB.ValueOrZero, 1) / unitHeatInput * fuelFFactorB.ValueOrZero
+                                        ElseIf fuelFFactorB.ValueOrZero > unitFFactorValue.ValueOrZero Then
+                                            unitFFactorValue = fuelFFactorB
                                         End If
 
                                     End If
@@ -1007,12 +1005,12 @@ Public Class AppendixDUnit
 
                         success = False
 
-                        maxFuelHI = TermiteDecimal.Null
+                        unitFFactorValue = TermiteDecimal.Null
 
                     End If
 
                     ' Set the unit F-factor DPA value
-                    unitFFactor.SetValue(i, maxFuelHI)
+                    unitFFactor.SetValue(i, unitFFactorValue)
 
                 End If
 
