@@ -106,9 +106,9 @@ Namespace Lantarel.Breeze.DataImport
       Dim isSystemMeasuringFD As Boolean
       Dim isUnitFDFACTORdefined, isUnitFDFACTORsomeOther As Boolean
       Dim isUnitFCFACTORdefined, isUnitFCFACTORsomeOther As Boolean
-      Dim notFromFuel As FFactorFromFuelEnum = FFactorFromFuelEnum.FFactorNotDefined
-      Dim maybeFromFuel As FFactorFromFuelEnum = FFactorFromFuelEnum.FFactorNotDefined
-      Dim foundUnitFFactorRecord, foundStackFFactorRecord As BreezeHourlyConfigRecord
+      Dim fdFromFuel As FFactorFromFuelEnum = FFactorFromFuelEnum.FFactorNotDefined
+      Dim fcFromFuel As FFactorFromFuelEnum = FFactorFromFuelEnum.FFactorNotDefined
+      Dim fdFactorRecord, fcFactorRecord As BreezeHourlyConfigRecord
       Dim relatedIDs As List(Of String)
       Dim relUnitID, relStackID, pipeID As String
       Dim unit As Lantarel.Breeze.XmlMonPlan.IUnitStackPipe
@@ -189,25 +189,23 @@ Namespace Lantarel.Breeze.DataImport
         End If
 
         ' Reset for every element so a previous element's FD/FC state cannot carry over.
-        ' notFromFuel holds the FD record state and maybeFromFuel the FC state, despite the names.
-        notFromFuel = FFactorFromFuelEnum.FFactorNotDefined
-        maybeFromFuel = FFactorFromFuelEnum.FFactorNotDefined
-        ' foundUnitFFactorRecord is the FDFACTOR record; foundStackFFactorRecord below is the
-        ' FCFACTOR record. Both are keyed only by ORIS and element ID, with no fuel code.
-        foundUnitFFactorRecord = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_FdFactor, Nothing)
-        If foundUnitFFactorRecord IsNot Nothing Then
-          If foundUnitFFactorRecord.DataSourceConstant = DataSourceConstantEnum.FromFuel Then
-            notFromFuel = FFactorFromFuelEnum.FFactorIsFROMFUEL
+        fdFromFuel = FFactorFromFuelEnum.FFactorNotDefined
+        fcFromFuel = FFactorFromFuelEnum.FFactorNotDefined
+        ' The FDFACTOR and FCFACTOR records are keyed only by ORIS and element ID, with no fuel code.
+        fdFactorRecord = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_FdFactor, Nothing)
+        If fdFactorRecord IsNot Nothing Then
+          If fdFactorRecord.DataSourceConstant = DataSourceConstantEnum.FromFuel Then
+            fdFromFuel = FFactorFromFuelEnum.FFactorIsFROMFUEL
           Else
-            notFromFuel = FFactorFromFuelEnum.FFactorIsNotFROMFUEL
+            fdFromFuel = FFactorFromFuelEnum.FFactorIsNotFROMFUEL
           End If
         End If
-        foundStackFFactorRecord = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_FcFactor, Nothing)
-        If foundStackFFactorRecord IsNot Nothing Then
-          If foundStackFFactorRecord.DataSourceConstant = DataSourceConstantEnum.FromFuel Then
-            maybeFromFuel = FFactorFromFuelEnum.FFactorIsFROMFUEL
+        fcFactorRecord = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_FcFactor, Nothing)
+        If fcFactorRecord IsNot Nothing Then
+          If fcFactorRecord.DataSourceConstant = DataSourceConstantEnum.FromFuel Then
+            fcFromFuel = FFactorFromFuelEnum.FFactorIsFROMFUEL
           Else
-            maybeFromFuel = FFactorFromFuelEnum.FFactorIsNotFROMFUEL
+            fcFromFuel = FFactorFromFuelEnum.FFactorIsNotFROMFUEL
           End If
         End If
 
@@ -215,8 +213,8 @@ Namespace Lantarel.Breeze.DataImport
           ' A non-gas, non-oil fuel at either the first or last hour forbids FROMFUEL at unit
           ' level. DirectCast throws if the element is not a UnitData.
           If DirectCast(usp, UnitData).IsNonGasOilFuelDefined_(firstTStamp) OrElse DirectCast(usp, UnitData).IsNonGasOilFuelDefined_(lastTStamp) Then
-            If notFromFuel = FFactorFromFuelEnum.FFactorIsFROMFUEL Then : MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0234", "UNIT.FDFACTOR may not be FROMFUEL for a unit that burns a non-gas, non-oil fuel. FROMFUEL is only allowed for Appendix D units.", "ORIS=" & mp.ORISCode_, "Unit ID=" & usp.ID_) : retVal = False : End If
-            If maybeFromFuel = FFactorFromFuelEnum.FFactorIsFROMFUEL Then : MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0235", "UNIT.FCFACTOR may not be FROMFUEL for a unit that burns a non-gas, non-oil fuel. FROMFUEL is only allowed for Appendix D units.", "ORIS=" & mp.ORISCode_, "Unit ID=" & usp.ID_) : retVal = False : End If
+            If fdFromFuel = FFactorFromFuelEnum.FFactorIsFROMFUEL Then : MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0234", "UNIT.FDFACTOR may not be FROMFUEL for a unit that burns a non-gas, non-oil fuel. FROMFUEL is only allowed for Appendix D units.", "ORIS=" & mp.ORISCode_, "Unit ID=" & usp.ID_) : retVal = False : End If
+            If fcFromFuel = FFactorFromFuelEnum.FFactorIsFROMFUEL Then : MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0235", "UNIT.FCFACTOR may not be FROMFUEL for a unit that burns a non-gas, non-oil fuel. FROMFUEL is only allowed for Appendix D units.", "ORIS=" & mp.ORISCode_, "Unit ID=" & usp.ID_) : retVal = False : End If
           End If
         End If
 
@@ -228,11 +226,11 @@ Namespace Lantarel.Breeze.DataImport
             If mss.IsGasFlowSystem_ Then
               ' Non-short-circuit And keeps calling the checker after an earlier failure, so every
               ' FD and FC record still gets its warnings and its ignore marking.
-              retVal = retVal And CheckRecords_FFactorsFromFuels_One(records, mp, firstTStamp, lastTStamp, usp, BreezeHourlyParameterEnum.Gas_FdFactor, mss.FuelCode_, notFromFuel, isUnitFDFACTORsomeOther, "d")
-              retVal = retVal And CheckRecords_FFactorsFromFuels_One(records, mp, firstTStamp, lastTStamp, usp, BreezeHourlyParameterEnum.Gas_FcFactor, mss.FuelCode_, maybeFromFuel, isUnitFCFACTORsomeOther, "c")
+              retVal = retVal And CheckRecords_FFactorsFromFuels_One(records, mp, firstTStamp, lastTStamp, usp, BreezeHourlyParameterEnum.Gas_FdFactor, mss.FuelCode_, fdFromFuel, isUnitFDFACTORsomeOther, "d")
+              retVal = retVal And CheckRecords_FFactorsFromFuels_One(records, mp, firstTStamp, lastTStamp, usp, BreezeHourlyParameterEnum.Gas_FcFactor, mss.FuelCode_, fcFromFuel, isUnitFCFACTORsomeOther, "c")
             ElseIf mss.IsOilFlowSystem_ Then
-              retVal = retVal And CheckRecords_FFactorsFromFuels_One(records, mp, firstTStamp, lastTStamp, usp, BreezeHourlyParameterEnum.Oil_FdFactor, mss.FuelCode_, notFromFuel, isUnitFDFACTORsomeOther, "d")
-              retVal = retVal And CheckRecords_FFactorsFromFuels_One(records, mp, firstTStamp, lastTStamp, usp, BreezeHourlyParameterEnum.Oil_FcFactor, mss.FuelCode_, maybeFromFuel, isUnitFCFACTORsomeOther, "c")
+              retVal = retVal And CheckRecords_FFactorsFromFuels_One(records, mp, firstTStamp, lastTStamp, usp, BreezeHourlyParameterEnum.Oil_FdFactor, mss.FuelCode_, fdFromFuel, isUnitFDFACTORsomeOther, "d")
+              retVal = retVal And CheckRecords_FFactorsFromFuels_One(records, mp, firstTStamp, lastTStamp, usp, BreezeHourlyParameterEnum.Oil_FcFactor, mss.FuelCode_, fcFromFuel, isUnitFCFACTORsomeOther, "c")
             End If
 
           End If
