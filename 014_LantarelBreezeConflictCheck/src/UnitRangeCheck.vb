@@ -287,9 +287,9 @@ Module UnitRangeCheck
         ' so all three series must cover the same hours.
         Dim lastIndex As Integer = dpaLoad.Count - 1
         For i As Integer = 0 To lastIndex
-            ' Despite its name, offline is True when the hour's op time is above zero, so this
+            ' operating is True when the hour's op time is above zero, so this
             ' first branch handles operating hours. A null op time counts as zero.
-            Dim offline As Boolean = (dpaUnitTime.GetValue_Decimal(i).ValueOrZero > 0)
+            Dim operating As Boolean = (dpaUnitTime.GetValue_Decimal(i).ValueOrZero > 0)
             Dim load As TermiteDecimal = dpaLoad.GetValue_Decimal(i)
             Dim maxUnitLoad As MonitoringLoadData = dpaUnitMaxLoad.GetValue(i)
             Dim maxLoad As TermiteDecimal = TermiteDecimal.Null
@@ -299,7 +299,7 @@ Module UnitRangeCheck
                 maxLoadUOM = UOMCodes.MaxLoadUOMCodeToString(maxUnitLoad.MaximumLoadUnitsOfMeasureCode)
             End If
 
-            If offline Then
+            If operating Then
                 If load.IsNull Then
                     conflicts.Add("BCC-0182", String.Format(cValueIsNull, loadBreezeRec.UserFriendlyItemName), ConflictSeverity.Serious, dpaLoad.TimestampForIndex(i), customComboItems)
                 ElseIf load.Value = 0 Then
@@ -556,7 +556,7 @@ Module UnitRangeCheck
             opTimeIndexDelta = 0
         End If
         For i As Integer = 0 To dpaFormulaIDs.Count - 1
-            Dim offline As Boolean = (dpaUnitTime.GetValue_Decimal(i).ValueOrZero > 0)
+            Dim operating As Boolean = (dpaUnitTime.GetValue_Decimal(i).ValueOrZero > 0)
             Dim formulaID As String = dpaFormulaIDs.GetValue(i)
             Dim cDefTStamp As DateTime = dpaUnitTime.TimestampForIndex(i)
             Dim cUseTStamp As DateTime = cDefTStamp
@@ -565,7 +565,7 @@ Module UnitRangeCheck
             ' The first branch reports the ID as null only for operating hours. Non-operating
             ' hours pass silently.
             If StringRoutines.IsStringNZS(formulaID) Then
-                If offline Then
+                If operating Then
                     conflicts.Add("BCC-0197", String.Format(cValueIsNull, heatInputBreezeRec.UserFriendlyItemName), _
                      ConflictSeverity.Serious, cUseTStamp, comboItems)
                 End If
@@ -573,7 +573,7 @@ Module UnitRangeCheck
                 ' Problems with the formula ID are Serious in operating hours and only warnings
                 ' otherwise.
                 Dim cConflictSeverity As ConflictSeverity = ConflictSeverity.OfflineWarning
-                If offline Then
+                If operating Then
                     cConflictSeverity = ConflictSeverity.Serious
                 End If
 
@@ -626,22 +626,20 @@ Module UnitRangeCheck
         Dim maxAcceptible As Integer = 10 'magic number!
         For i As Integer = 0 To dpaBins.Count - 1
             Dim bin As TermiteDecimal = dpaBins.GetValue_Decimal(i)
-            ' offline is True when op time is above zero, which means the unit operated in this
-            ' hour.
-            Dim offline As Boolean = (dpaUnitTime.GetValue_Decimal(i).ValueOrZero > 0)
+            Dim operating As Boolean = (dpaUnitTime.GetValue_Decimal(i).ValueOrZero > 0)
             If bin.IsNull Then
-                If offline Then
+                If operating Then
                     conflicts.Add("BCC-0202", String.Format(cValueIsNull, binBreezeRec.UserFriendlyItemName), _
                      ConflictSeverity.Serious, dpaBins.TimestampForIndex(i), comboItems)
                 End If
             ElseIf bin.Value < minAcceptible OrElse bin.Value > maxAcceptible Then
                 Dim cs As ConflictSeverity = ConflictSeverity.OfflineWarning
-                If offline Then
+                If operating Then
                     cs = ConflictSeverity.Serious
                 End If
                 conflicts.Add("BCC-0203", String.Format(cBinOutsideRange, binBreezeRec.UserFriendlyItemName, bin.Value, minAcceptible, maxAcceptible), _
                  cs, dpaBins.TimestampForIndex(i), comboItems)
-            ElseIf bin.Value > 1 AndAlso Not offline Then
+            ElseIf bin.Value > 1 AndAlso Not operating Then
                 conflicts.Add("BCC-0204", String.Format(cBinNotOffline, binBreezeRec.UserFriendlyItemName, bin.Value), _
                  ConflictSeverity.OfflineWarning, dpaBins.TimestampForIndex(i), comboItems)
             End If
@@ -687,7 +685,7 @@ Module UnitRangeCheck
         ' carry DateTime.MinValue instead of an hour's timestamp.
         For i As Integer = 0 To opTimeIndexDelta1
             Dim fuelCode As String = dpaFuelType.GetValue(i)
-            Dim offline As Boolean = (dpaUnitTime.GetValue_Decimal(i).ValueOrZero > 0)
+            Dim operating As Boolean = (dpaUnitTime.GetValue_Decimal(i).ValueOrZero > 0)
             Dim cDefTStamp As DateTime = dpaUnitTime.TimestampForIndex(i)
             Dim cUseTStamp As DateTime = cDefTStamp
             ' DateTime.MinValue marks a conflict that applies to the whole period rather than to
@@ -695,7 +693,7 @@ Module UnitRangeCheck
             If opTimeIndexDelta1 = 0 Then cUseTStamp = DateTime.MinValue
 
             If StringRoutines.IsStringNZS(fuelCode) Then
-                If offline Then
+                If operating Then
                     conflicts.Add("BCC-0206", String.Format(cValueIsNull, fuelTypeBreezeRec.UserFriendlyItemName), _
                      ConflictSeverity.Serious, cUseTStamp, comboItems)
                 End If
@@ -707,7 +705,7 @@ Module UnitRangeCheck
                     fc = CType(System.Enum.Parse(GetType(XmlEmissions.HourlyFuelFlowFuelCodeType), fuelCode), XmlEmissions.HourlyFuelFlowFuelCodeType)
                 Catch ex As Exception
                     Dim cs As ConflictSeverity = ConflictSeverity.OfflineWarning
-                    If offline Then
+                    If operating Then
                         cs = ConflictSeverity.Serious
                     End If
                     conflicts.Add("BCC-0207", String.Format(cInvalidFuelCode, fuelTypeBreezeRec.UserFriendlyItemName, fuelCode), _
