@@ -181,9 +181,7 @@ Public Class ASCommQueue
                 Exit Sub
             End If
 
-            ' Despite its name, this stays True only while no item has failed. It is cleared on
-            ' the first failure.
-            Dim atLeastOneItemFailed As Boolean = True
+            Dim noItemFailed As Boolean = True
             ' With an empty items array this stays True, and the request ends as Done_IOFailed.
             Dim allItemsFailed As Boolean = True
             Dim lastErrorMessage As String = Nothing
@@ -317,8 +315,8 @@ Public Class ASCommQueue
                 End Try
                 ' Both flags are kept across all items so the request state below can tell all,
                 ' some and none apart.
-                If Not itemSuccess AndAlso atLeastOneItemFailed Then
-                    atLeastOneItemFailed = False
+                If Not itemSuccess AndAlso noItemFailed Then
+                    noItemFailed = False
                 End If
                 If itemSuccess AndAlso allItemsFailed Then
                     allItemsFailed = False
@@ -329,7 +327,7 @@ Public Class ASCommQueue
             ' Done_IOFailedPartial.
             If allItemsFailed Then
                 DirectCast(mActiveRequest, IRequestInternal).TrySetState(RequestState.Done_IOFailed)
-            ElseIf atLeastOneItemFailed Then
+            ElseIf noItemFailed Then
                 DirectCast(mActiveRequest, IRequestInternal).TrySetState(RequestState.Done_Success)
             Else
                 DirectCast(mActiveRequest, IRequestInternal).TrySetState(RequestState.Done_IOFailedPartial)
