@@ -208,7 +208,7 @@ Public Class CDSAvailabilitySummary
                              CDSDefs.CDSAvailabilityRules.Part75OzoneOnly
                             ' The target's index counts the stored intervals before it. 26280 is 3
                             ' × 8760.
-                            If lngDataHours >= 26280 Then blnHasAllHours = True
+                            If lngDataHours >= CDSDefs.CDSMaxLookBackHours Then blnHasAllHours = True
                     End Select
 
                     If blnHasAllHours Then
@@ -239,7 +239,7 @@ Public Class CDSAvailabilitySummary
                                     End Select
 
                                     'If, now that we've added a block, we have reach out 8760 hours, then we can exit.
-                                    If lngGoodHours + lngInvalidHours >= 8760 Then
+                                    If lngGoodHours + lngInvalidHours >= CDSDefs.CDSP75_NeededOpHours Then
                                         blnFoundAns = True
 
                                         'Now we need to test if we went over.  To do so, we'll calculate the difference between the end of
@@ -269,7 +269,7 @@ Public Class CDSAvailabilitySummary
                                 End While
 
                                 'Test to see if there are 8760 hours worth of hours to calculate.
-                                If lngGoodHours + lngInvalidHours >= 8760 Then blnAns = True
+                                If lngGoodHours + lngInvalidHours >= CDSDefs.CDSP75_NeededOpHours Then blnAns = True
                             Case CDSDefs.CDSAvailabilityRules.Part75OzoneOnly
                                 'Test to see if we are outside the date range necessary for ozeone availabilities
                                 'Do processing.
@@ -299,7 +299,7 @@ Public Class CDSAvailabilitySummary
                                     End If
 
                                     'If, now that we've added a block, we have reach out 3672 hours, then we can exit.
-                                    If lngGoodHours + lngInvalidHours >= 3672 Then
+                                    If lngGoodHours + lngInvalidHours >= CDSDefs.CDSOzone_NeededOpHours Then
                                         blnFoundAns = True
 
                                         'Now we need to test if we went over.  To do so, we'll calculate the difference between the end of
@@ -327,7 +327,7 @@ Public Class CDSAvailabilitySummary
                                 End While
 
                                 'Test to see if there are 3672 hours worth of hours to calculate.
-                                If lngGoodHours + lngInvalidHours >= 3672 Then blnAns = True
+                                If lngGoodHours + lngInvalidHours >= CDSDefs.CDSOzone_NeededOpHours Then blnAns = True
                         End Select
                     End If
                 End If
@@ -648,14 +648,14 @@ Public Class CDSAvailabilitySummary
 
                     'Test to see if there's more than 26280 hours of data.  This should be sufficient to 
                     '   initialize the counter for good and invalid hours.
-                    If intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex <= 26280 Then
+                    If intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex <= CDSDefs.CDSMaxLookBackHours Then
                         'Initialize GoodHours and InvalidHours but break before saving results.
                     Else
                         ' The oldest hours of block 0 are dropped only when the target lies more
                         ' than 26280 indexes past that block's start. For example, a first block
                         ' starting at 0 and a target at 26300 give a count of 20, and 21 hours
                         ' come off the totals.
-                        lngStartFillCount = intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex - 26280
+                        lngStartFillCount = intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex - CDSDefs.CDSMaxLookBackHours
                         lngStartFillDataPoint = sbaStatusBlocks(lngStartFillIndex).intStartIndex + lngStartFillCount
                         Select Case sbaStatusBlocks(lngStartFillIndex).intValidity
                             Case CDSDefs.CDSValidityTags.Good
@@ -664,11 +664,11 @@ Public Class CDSAvailabilitySummary
                                 intInvalidHours -= lngStartFillCount + 1
                         End Select
                     End If
-                ElseIf intGoodHours + intInvalidHours >= 8760 Then
+                ElseIf intGoodHours + intInvalidHours >= CDSDefs.CDSP75_NeededOpHours Then
                     blnContinue = True
 
                     'Bring it back to exactly 8760 hours worth of data.
-                    lngStartFillCount = intGoodHours + intInvalidHours - 8760
+                    lngStartFillCount = intGoodHours + intInvalidHours - CDSDefs.CDSP75_NeededOpHours
                     lngStartFillDataPoint = sbaStatusBlocks(lngStartFillIndex).intStartIndex + lngStartFillCount - 1
 
                     'Subtract the bump over from the running totals.
@@ -694,14 +694,14 @@ Public Class CDSAvailabilitySummary
 
                     'We should almost never reach this point after the first walkthrough, but we do for the first
                     '   walkthrough.
-                    If intGoodHours + intInvalidHours >= 8760 Then
+                    If intGoodHours + intInvalidHours >= CDSDefs.CDSP75_NeededOpHours Then
                         ' The surplus is dropped from the front of the block just added, which
                         ' brings the total back to exactly 8760. For example, 8790 counted hours
                         ' drop 30.
                         blnContinue = True
 
                         'Bring it back to exactly 8760 hours worth of data.
-                        lngStartFillCount = intGoodHours + intInvalidHours - 8760
+                        lngStartFillCount = intGoodHours + intInvalidHours - CDSDefs.CDSP75_NeededOpHours
                         lngStartFillDataPoint = sbaStatusBlocks(lngStartFillIndex).intStartIndex + lngStartFillCount - 1
 
                         'Subtract the bump over from the running totals.
@@ -711,14 +711,14 @@ Public Class CDSAvailabilitySummary
                             Case CDSDefs.CDSValidityTags.Invalid
                                 intInvalidHours -= lngStartFillCount
                         End Select
-                    ElseIf intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex >= 26280 Then
+                    ElseIf intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex >= CDSDefs.CDSMaxLookBackHours Then
                         'Then test to see if the end of the block is more than 
                         blnContinue = True
 
                         ' Hours more than 26280 indexes before the target are dropped from the
                         ' front of this block. For example, a block starting at 1000 and a target
                         ' at 28000 drop 720.
-                        lngStartFillCount = intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex - 26280
+                        lngStartFillCount = intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex - CDSDefs.CDSMaxLookBackHours
                         lngStartFillDataPoint = sbaStatusBlocks(lngStartFillIndex).intStartIndex + lngStartFillCount
 
                         'Now that we know the amount needed to bring the whole running total to 8760, 
@@ -772,10 +772,10 @@ Public Class CDSAvailabilitySummary
 
                     'Test to see if there's more than 26280 hours of data.  This should be sufficient to 
                     '   initialize the counter for good and invalid hours.
-                    If intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex <= 26280 Then
+                    If intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex <= CDSDefs.CDSMaxLookBackHours Then
                         'Initialize GoodHours and InvalidHours but break before saving results.
                     Else
-                        lngStartFillCount = intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex - 26280
+                        lngStartFillCount = intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex - CDSDefs.CDSMaxLookBackHours
                         lngStartFillDataPoint = sbaStatusBlocks(lngStartFillIndex).intStartIndex + lngStartFillCount
                         Select Case sbaStatusBlocks(lngStartFillIndex).intValidity
                             Case CDSDefs.CDSValidityTags.Good
@@ -784,7 +784,7 @@ Public Class CDSAvailabilitySummary
                                 intInvalidHours -= lngStartFillCount + 1
                         End Select
                     End If
-                ElseIf intGoodHours + intInvalidHours >= 3672 Then
+                ElseIf intGoodHours + intInvalidHours >= CDSDefs.CDSOzone_NeededOpHours Then
                     blnContinue = True
 
                     'Bring it back to exactly 8760 hours worth of data.
@@ -818,13 +818,13 @@ Public Class CDSAvailabilitySummary
 
                     'We should almost never reach this point after the first walkthrough, but we do for the first
                     '   walkthrough.
-                    If intGoodHours + intInvalidHours >= 3672 Then
+                    If intGoodHours + intInvalidHours >= CDSDefs.CDSOzone_NeededOpHours Then
                         ' This is the same trim as under the standard rule, with 3672 as the
                         ' limit. For example, 3700 counted hours drop 28.
                         blnContinue = True
 
                         'Bring it back to exactly 3672 hours worth of data.
-                        lngStartFillCount = intGoodHours + intInvalidHours - 3672
+                        lngStartFillCount = intGoodHours + intInvalidHours - CDSDefs.CDSOzone_NeededOpHours
                         lngStartFillDataPoint = sbaStatusBlocks(lngStartFillIndex).intStartIndex + lngStartFillCount - 1
 
                         'Subtract the bump over from the running totals.
@@ -834,11 +834,11 @@ Public Class CDSAvailabilitySummary
                             Case CDSDefs.CDSValidityTags.Invalid
                                 intInvalidHours -= lngStartFillCount
                         End Select
-                    ElseIf intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex >= 26280 Then
+                    ElseIf intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex >= CDSDefs.CDSMaxLookBackHours Then
                         'Then test to see if the end of the block is more than 
                         blnContinue = True
 
-                        lngStartFillCount = intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex - 26280
+                        lngStartFillCount = intTargetIndex - sbaStatusBlocks(lngStartFillIndex).intStartIndex - CDSDefs.CDSMaxLookBackHours
                         lngStartFillDataPoint = sbaStatusBlocks(lngStartFillIndex).intStartIndex + lngStartFillCount
 
                         'Now that we know the amount needed to bring the whole running total back, 
@@ -932,13 +932,13 @@ Public Class CDSAvailabilitySummary
                                 intGoodHours += 1
 
                                 'Test to see if we must remove back in.
-                                If lngStartDataPoint - lngStartFillDataPoint > 26280 Or _
-                                    intGoodHours + intInvalidHours > 8760 Then
+                                If lngStartDataPoint - lngStartFillDataPoint > CDSDefs.CDSMaxLookBackHours Or _
+                                    intGoodHours + intInvalidHours > CDSDefs.CDSP75_NeededOpHours Then
 
 
                                     'Added based on rare example case.
                                     If sbaStatusBlocks(lngStartFillIndex).intValidity = CDSDefs.CDSValidityTags.Down AndAlso _
-                                      intGoodHours + intInvalidHours > 8760 Then
+                                      intGoodHours + intInvalidHours > CDSDefs.CDSP75_NeededOpHours Then
                                         While lngStartFillIndex < sbaStatusBlocks.Length - 1 AndAlso _
                                             sbaStatusBlocks(lngStartFillIndex).intValidity = CDSDefs.CDSValidityTags.Down
                                             lngStartFillIndex += 1
@@ -977,13 +977,13 @@ Public Class CDSAvailabilitySummary
                                 If lngStartDataPoint > lngFullStartIndex Then
                                     intInvalidHours += 1
                                     'Test to see if we must remove in.
-                                    If lngStartDataPoint - lngStartFillDataPoint > 26280 Or _
-                                        intGoodHours + intInvalidHours > 8760 Then
+                                    If lngStartDataPoint - lngStartFillDataPoint > CDSDefs.CDSMaxLookBackHours Or _
+                                        intGoodHours + intInvalidHours > CDSDefs.CDSP75_NeededOpHours Then
 
 
                                         'Added based on rare test case
                                         If sbaStatusBlocks(lngStartFillIndex).intValidity = CDSDefs.CDSValidityTags.Down AndAlso _
-                                          intGoodHours + intInvalidHours > 8760 Then
+                                          intGoodHours + intInvalidHours > CDSDefs.CDSP75_NeededOpHours Then
                                             While lngStartFillIndex < sbaStatusBlocks.Length - 1 AndAlso _
                                                 sbaStatusBlocks(lngStartFillIndex).intValidity = CDSDefs.CDSValidityTags.Down
                                                 lngStartFillIndex += 1
@@ -1086,8 +1086,8 @@ Public Class CDSAvailabilitySummary
 
                                     'Then find how much over it goes and trim removing any small data points until
                                     '  all the good hours are under 8760.
-                                    While lngFullStartIndex - lngStartFillDataPoint > 26280 Or _
-                                        intGoodHours + intInvalidHours > 8760
+                                    While lngFullStartIndex - lngStartFillDataPoint > CDSDefs.CDSMaxLookBackHours Or _
+                                        intGoodHours + intInvalidHours > CDSDefs.CDSP75_NeededOpHours
                                         Select Case sbaStatusBlocks(lngStartFillIndex).intValidity
                                             Case CDSDefs.CDSValidityTags.Good
                                                 intGoodHours -= 1
@@ -1113,7 +1113,7 @@ Public Class CDSAvailabilitySummary
                         ' exceeded. Only the 26280 span can push the tail forward here.
                         Case CDSDefs.CDSValidityTags.Down
                             If lngStartDataPoint > lngFullStartIndex Then
-                                If lngStartDataPoint - lngStartFillDataPoint > 26280 Then
+                                If lngStartDataPoint - lngStartFillDataPoint > CDSDefs.CDSMaxLookBackHours Then
                                     Select Case sbaStatusBlocks(lngStartFillIndex).intValidity
                                         Case CDSDefs.CDSValidityTags.Good
                                             intGoodHours -= 1
@@ -1184,7 +1184,7 @@ Public Class CDSAvailabilitySummary
 
 
                                 'Test to see if we must remove back in.
-                                If lngStartDataPoint - lngStartFillDataPoint > 26280 Or _
+                                If lngStartDataPoint - lngStartFillDataPoint > CDSDefs.CDSMaxLookBackHours Or _
                                     intGoodHours + intInvalidHours > 8760 Then
 
 
@@ -1235,7 +1235,7 @@ Public Class CDSAvailabilitySummary
                                     End If
 
                                     'Test to see if we must remove in.
-                                    If lngStartDataPoint - lngStartFillDataPoint > 26280 Or _
+                                    If lngStartDataPoint - lngStartFillDataPoint > CDSDefs.CDSMaxLookBackHours Or _
                                         intGoodHours + intInvalidHours > 8760 Then
 
 
@@ -1345,7 +1345,7 @@ Public Class CDSAvailabilitySummary
 
                                     'Then find how much over it goes and trim removing any small data points until
                                     '  all the good hours are under 8760.
-                                    While lngFullStartIndex - lngStartFillDataPoint > 26280 Or _
+                                    While lngFullStartIndex - lngStartFillDataPoint > CDSDefs.CDSMaxLookBackHours Or _
                                         intGoodHours + intInvalidHours > 8760
 
                                         ' Out-of-season tail hours were never counted, so the tail
@@ -1376,7 +1376,7 @@ Public Class CDSAvailabilitySummary
                         Case CDSDefs.CDSValidityTags.Down
                             If lngStartDataPoint > lngFullStartIndex Then
                                 'Added debug version
-                                If lngStartDataPoint - lngStartFillDataPoint > 26280 Then
+                                If lngStartDataPoint - lngStartFillDataPoint > CDSDefs.CDSMaxLookBackHours Then
                                     ' A down head adds nothing here. The tail still advances when
                                     ' the 26280 span is exceeded, and it lowers a total only for
                                     ' in-season blocks.
