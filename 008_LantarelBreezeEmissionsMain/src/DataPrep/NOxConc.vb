@@ -204,11 +204,6 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
     ''' Negative values and values above the instrument ranges are also handled here.
     ''' </summary>
     Private Shared Function Prepare1NOxppm_CommonMODCs(ByVal mp As MonitoringPlan, ByVal usp As IUnitStackPipe, ByVal dpaRawVMC As IDPANumeric, ByVal dpaRawVMCOtherStack As IDPANumeric, ByVal dpaValue As IDPANumeric, ByVal dpaValueAdj As IDPANumeric, ByVal dpaMODC As IDPANumeric, ByVal dpaCID As IDPA, ByVal dpaMID As IDPA, ByVal reportKD As ReportKeysAndDPAs) As Boolean
-      Const DummyModc = 99 ' Magic number: no MODC assigned
-      Const UsedZeroFromNegative = 21 ' Magic number: used zero for negative concentration
-      Const ExceededLowRange = 19 ' Magic number: exceeded low range of instrument
-      Const ExceededFullScale = 20 ' Magic number: exceeded full scale range of instrument
-      Const NOxRateFromConc = 992 ' Magic number: main stack down during primary bypass hour
 
       Dim nInvalidVMCs As Integer
       Dim nDownMICs As Integer
@@ -232,7 +227,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
           ' operating hour at 99 as the first missing hour, and
           ' Prepare2AssignMODC46ForMissingDataHours turns 99 into 46. Every hour that fails a
           ' check below keeps 99.
-          Dim assignMODC As MODCFunctions.MODCEnum = DummyModc
+          Dim assignMODC As MODCFunctions.MODCEnum = MODCFunctions.MODCEnum.Invalid99
           Dim monMethCode As MCFunctions.MCEnum = dpaRawVMC.GetMC(i)
 
           ' Check for primary bypass during the hour - if so then we need to do the primary bypass VMC checks
@@ -246,13 +241,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 success = False
               Else
                 ' The other stack has data for this hour, so assign the bypass MODC.
-                assignMODC = NOxRateFromConc
+                assignMODC = MODCFunctions.MODCEnum.DoNotReport_StackNotInUse992
               End If
             End If
           End If
 
           ' The bypass MODC takes precedence. Otherwise apply the checks in order.
-          If assignMODC = DummyModc Then
+          If assignMODC = MODCFunctions.MODCEnum.Invalid99 Then
             ' Checks run in this order: monitor down, any other non-good code, bad MID or system
             ' designation, then Null value. The first one that fails leaves 99 and counts the hour
             ' in nInvalidVMCs.
@@ -307,7 +302,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                   nNullVMCs += 1
                   If (nNullVMCs = 1) Then dtFirstNullVMC = reportKD.dpaUnitTime.TimestampForIndex(i)
 
-                  assignMODC = DummyModc
+                  assignMODC = MODCFunctions.MODCEnum.Invalid99
                   nInvalidVMCs += 1
                   bAlreadyHandled = True
                 End If
@@ -337,7 +332,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                   If (dpaValueAdj IsNot Nothing) Then
                     dpaValueAdj.SetValue(i, 0D)
                   End If
-                  assignMODC = UsedZeroFromNegative
+                  assignMODC = MODCFunctions.MODCEnum.NegativeReplacedWithZero21
                 End If
 
                 ' If value is higher than the full scale range, report 200% of the full scale range.
@@ -366,14 +361,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 If (monMethCode = MCFunctions.MCEnum.LikeKindAnalyzers) OrElse (monMethCode = MCFunctions.MCEnum.LikeKindAnalyzersNV) Then
                   ' for LKAs, simulate high range.
                   If Not nExpectNullFullScaleRange.IsNullOrZero Then
-                    assignMODC = ExceededFullScale
+                    assignMODC = MODCFunctions.MODCEnum.FullScaleRange200Pct20
                     If (dpaValueAdj IsNot Nothing) Then
                       If dpaValueAdj.GetValue_Decimal(i).Value > (nExpectNullFullScaleRange.Value * 2) Then
                         dpaValueAdj.SetValue(i, nExpectNullFullScaleRange.Value * 2)
                       End If
                     End If
                   Else
-                    assignMODC = ExceededLowRange
+                    assignMODC = MODCFunctions.MODCEnum.MPC200Pct19
                     If (dpaValueAdj IsNot Nothing) Then
                       If (dpaValueAdj.GetValue_Decimal(i).Value > nExpectNullDefaultHighRange.Value) Then
                         dpaValueAdj.SetValue(i, nExpectNullDefaultHighRange.Value)
@@ -390,14 +385,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     If (dpaValueAdj IsNot Nothing) Then
                       dpaValueAdj.SetValue(i, nExpectNullFullScaleRange.Value * 2)
                     End If
-                    assignMODC = ExceededFullScale
+                    assignMODC = MODCFunctions.MODCEnum.FullScaleRange200Pct20
                   ElseIf (Not nExpectNullDefaultHighRange.IsNullOrZero AndAlso Not nExpectNullLowScaleRange.IsNullOrZero AndAlso betterValue.Value > nExpectNullLowScaleRange.Value) Then
                     ' Report the default high range and MODC 19.
                     dpaValue.SetValue(i, nExpectNullDefaultHighRange)
                     If (dpaValueAdj IsNot Nothing) Then
                       dpaValueAdj.SetValue(i, nExpectNullDefaultHighRange)
                     End If
-                    assignMODC = ExceededLowRange
+                    assignMODC = MODCFunctions.MODCEnum.MPC200Pct19
                   End If
                 End If
               End If
@@ -408,12 +403,12 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
           ' This assignment is now in all cases
           dpaMODC.SetValue(i, New TermiteDecimal(assignMODC))
 
-          ' Count range exceedances using the magic numbers
-          If assignMODC = 19 Then
-            ' Magic number: exceeded low range
+          ' Count range exceedances
+          If assignMODC = MODCFunctions.MODCEnum.MPC200Pct19 Then
+            ' Exceeded low range
             nLowExceed += 1
-          ElseIf assignMODC = 20 Then
-            ' Magic number: exceeded full scale range
+          ElseIf assignMODC = MODCFunctions.MODCEnum.FullScaleRange200Pct20 Then
+            ' Exceeded full scale range
             nFSExceed += 1
           End If
 
@@ -590,7 +585,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
           Dim noxppmMODC As TermiteDecimal = reportKD.dpaNOxppmMODC.GetValue_Decimal(i)
           ' This is the first operating hour still at 99. If there is none, firstMissingHour stays
           ' False and firstMissingTime keeps Date's default value.
-          If noxppmMODC.ValueOrZero = 99 Then
+          If noxppmMODC.ValueOrZero = MODCFunctions.MODCEnum.Invalid99 Then
             firstMissingHour = True
             firstMissingTime = reportKD.dpaNOxppmMODC.TimestampForIndex(i)
             Exit For
@@ -695,18 +690,18 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
       For i As Integer = 0 To reportKD.dpaUnitTime.Count - 1
         If reportKD.IsOpHour(i) Then
           ' If NOx missing data, no need to check for diluent MODC
-          If Convert.ToInt32(dpaMODC.GetValue_Decimal(i).GetValueOrDefault()) = 99 Then
+          If Convert.ToInt32(dpaMODC.GetValue_Decimal(i).GetValueOrDefault()) = MODCFunctions.MODCEnum.Invalid99 Then
             dpaMODC.SetValue(i, 46)
             nAssigned_46 += 1
           Else
 
             ' Get the diluent MODC for the hour
-            Dim moistMODC As MODCFunctions.MODCEnum = 99
+            Dim moistMODC As MODCFunctions.MODCEnum = MODCFunctions.MODCEnum.Invalid99
             ' Otherwise 46 is also assigned when the diluent MODC is not QA/200%, 47, 48 or 992,
             ' overwriting the step-1 MODC. If the lookup fails, the hour keeps its MODC.
             If Not GetDiluentMODCForHour(mp, usp, reportHourlyData, usePBData, dpaMODC.TimestampForIndex(i), moistMODC) Then
               success = False
-            ElseIf Not (MODCFunctions.IsMODCQAor200Percent(moistMODC) OrElse moistMODC = 47 OrElse moistMODC = 48 OrElse moistMODC = 992) Then
+            ElseIf Not (MODCFunctions.IsMODCQAor200Percent(moistMODC) OrElse moistMODC = MODCFunctions.MODCEnum.AvailableButNotUsed47 OrElse moistMODC = MODCFunctions.MODCEnum.MissingButNotUsed48 OrElse moistMODC = MODCFunctions.MODCEnum.DoNotReport_StackNotInUse992) Then
               dpaMODC.SetValue(i, 46)
               nAssigned_46_Moisture += 1
             End If
