@@ -697,7 +697,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' thisInvalidDate keeps Date.MinValue and findInvalidHour stays False.
                 For ndx As Integer = 0 To .Count - 1
                     If reportKD.IsOpHour(ndx) Then
-                        If .GetValue_Decimal(ndx).ValueOrZero = 99 Then
+                        If .GetValue_Decimal(ndx).ValueOrZero = MODCFunctions.MODCEnum.Invalid99 Then
                             findInvalidHour = True
                             thisInvalidDate = .TimestampForIndex(ndx)
                             Exit For
