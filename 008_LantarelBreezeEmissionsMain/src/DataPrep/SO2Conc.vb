@@ -516,7 +516,7 @@ Public Class SO2Conc
                 ' Hours that keep 99 are the ones PrepareData2 treats as needing substitution.
                 ' Down, invalid, undefined-MID, unknown-system and Null-value hours all end here
                 ' with 99.
-                Dim curModc As MODCEnum = 99   ' Unknown.
+                Dim curModc As MODCEnum = MODCEnum.Invalid99   ' Unknown.
                 Dim curMcValue As MCEnum = rawKD.dpaVMC.GetMC(i)
                 Dim curVal As TermiteDecimal
 
@@ -838,7 +838,7 @@ Public Class SO2Conc
         For i As Integer = 0 To reportKD.dpaMODC.Count - 1
             If reportKD(i) Then
                 Dim curVal As TermiteDecimal = reportKD.dpaMODC.GetValue_Decimal(i)
-                If curVal.ValueOrZero = 99 Then
+                If curVal.ValueOrZero = MODCEnum.Invalid99 Then
                     substMODCsExist = True
                     firstSubstMODCTimestamp = reportKD.dpaMODC.TimestampForIndex(i)
                     Exit For
