@@ -184,17 +184,7 @@ Public Class QACertMainTests
         ' 150 MW. The baseline takes the first 168 hours after G01's accuracy test, the check the
         ' hours from the baseline's last one on, with the baseline as the check editor finds it in
         ' a later quarter: written to a QA/Cert file kept in the official data folder.
-        Dim hours As Integer = CInt((QAPlantFixture.Quarter.AddMonths(3) - QAPlantFixture.Quarter).TotalHours)
-        Dim report As New DPADictionary
-        For Each p In {(ReportedHourlyDataParameterEnum.Unit_Load, CStr(Nothing), 150D), (ReportedHourlyDataParameterEnum.Gas_Time, "PNG", 1D),
-                       (ReportedHourlyDataParameterEnum.Gas_FlowRate, "PNG", 1500D), (ReportedHourlyDataParameterEnum.Gas_FlowRateCode, "PNG", 0D),
-                       (ReportedHourlyDataParameterEnum.Gas_HIRate, "PNG", 153D)}
-            Dim key As String = ReportedHourlyData.AssembleKey(1234, "1", p.Item1, p.Item2)
-            Dim dpa As New DPANumeric(Of TermiteDecimal)(key, QAPlantFixture.Quarter, hours, TimeInterval.OneHour, key)
-            dpa.SetAllValues(New TermiteDecimal(0D), True)
-            dpa.SetValues(QAPlantFixture.Quarter, QAPlantFixture.Quarter.AddHours(399), New TermiteDecimal(p.Item3), True)
-            report.Add(key, dpa)
-        Next
+        Dim report As DPADictionary = GasHours()
         Dim accuracy As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.FFACC, .ComponentID = "G01", .TestNumber = "FFA-G01",
                                                   .EndDateTime_ = QAPlantFixture.Quarter.AddHours(-1)}
         Dim history As New Lantarel.Breeze.EmissionsMain.HistoryData(mPlant.HistoryPath)
@@ -242,9 +232,25 @@ Public Class QACertMainTests
     Public Sub AFuelFlowToLoadBaselineIsFoundBesideABackupSystemOnTheSameFuel()
         ' Backup system 301 meters the same pipeline gas at unit 1; the quarter's first 400 hours
         ' run at 1500 hscf/h and 150 MW.
-        mPlant.Plan.FindUnitStackPipe_("1").MonitoringSystemData.Add(New Lantarel.Breeze.XmlMonPlan.MonitoringSystemData With {.MonitoringSystemID = "301",
+        Dim systems = mPlant.Plan.FindUnitStackPipe_("1").MonitoringSystemData
+        systems.Add(New Lantarel.Breeze.XmlMonPlan.MonitoringSystemData With {.MonitoringSystemID = "301",
             .SystemTypeCode = Lantarel.Breeze.XmlMonPlan.SystemTypeCodeType.GAS, .SystemDesignationCode = Lantarel.Breeze.XmlMonPlan.SystemDesignationCodeType.B,
             .FuelCode = Lantarel.Breeze.XmlMonPlan.SystemFuelCodeType.PNG, .BeginDate = "2019-01-01", .BeginHour = "0"})
+        Dim report As DPADictionary = GasHours()
+        Dim accuracy As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.FFACC, .ComponentID = "G01", .TestNumber = "FFA-G01",
+                                                  .EndDateTime_ = QAPlantFixture.Quarter.AddHours(-1)}
+        Dim history As New Lantarel.Breeze.EmissionsMain.HistoryData(mPlant.HistoryPath)
+        Assert.True(history.Loader.Folder.ParseFiles())
+
+        Dim baseline As TestSummaryData = DataPrep_FFTL.GetFFTLBaseline(mPlant.Plan, mPlant.Plan.FindUnitStackPipe_("1"), "300", accuracy, Nothing, report, history, Nothing)
+        systems.RemoveAt(systems.Count - 1)
+
+        Assert.NotNull(baseline)
+        Assert.Equal(10D, DirectCast(Assert.Single(baseline.Items), FuelFlowToLoadBaselineData).BaselineFuelFlowToLoadRatio_.Value)
+    End Sub
+
+    ''' <summary>The quarter's first 400 hours on pipeline gas at unit 1: 1500 hscf/h at 150 MW.</summary>
+    Private Shared Function GasHours() As DPADictionary
         Dim hours As Integer = CInt((QAPlantFixture.Quarter.AddMonths(3) - QAPlantFixture.Quarter).TotalHours)
         Dim report As New DPADictionary
         For Each p In {(ReportedHourlyDataParameterEnum.Unit_Load, CStr(Nothing), 150D), (ReportedHourlyDataParameterEnum.Gas_Time, "PNG", 1D),
@@ -256,14 +262,6 @@ Public Class QACertMainTests
             dpa.SetValues(QAPlantFixture.Quarter, QAPlantFixture.Quarter.AddHours(399), New TermiteDecimal(p.Item3), True)
             report.Add(key, dpa)
         Next
-        Dim accuracy As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.FFACC, .ComponentID = "G01", .TestNumber = "FFA-G01",
-                                                  .EndDateTime_ = QAPlantFixture.Quarter.AddHours(-1)}
-        Dim history As New Lantarel.Breeze.EmissionsMain.HistoryData(mPlant.HistoryPath)
-        Assert.True(history.Loader.Folder.ParseFiles())
-
-        Dim baseline As TestSummaryData = DataPrep_FFTL.GetFFTLBaseline(mPlant.Plan, mPlant.Plan.FindUnitStackPipe_("1"), "300", accuracy, Nothing, report, history, Nothing)
-
-        Assert.NotNull(baseline)
-        Assert.Equal(10D, DirectCast(Assert.Single(baseline.Items), FuelFlowToLoadBaselineData).BaselineFuelFlowToLoadRatio_.Value)
-    End Sub
+        Return report
+    End Function
 End Class
