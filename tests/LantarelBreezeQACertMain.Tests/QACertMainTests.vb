@@ -185,11 +185,7 @@ Public Class QACertMainTests
         ' hours from the baseline's last one on, with the baseline as the check editor finds it in
         ' a later quarter: written to a QA/Cert file kept in the official data folder.
         Dim report As DPADictionary = GasHours()
-        Dim accuracy As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.FFACC, .ComponentID = "G01", .TestNumber = "FFA-G01",
-                                                  .EndDateTime_ = QAPlantFixture.Quarter.AddHours(-1)}
-        Dim history As New Lantarel.Breeze.EmissionsMain.HistoryData(mPlant.HistoryPath)
-        Assert.True(history.Loader.Folder.ParseFiles())
-        Dim baseline As TestSummaryData = DataPrep_FFTL.GetFFTLBaseline(mPlant.Plan, mPlant.Plan.FindUnitStackPipe_("1"), "300", accuracy, Nothing, report, history, Nothing)
+        Dim baseline As TestSummaryData = GasBaseline(report)
 
         ' Gas against the plan's MW load: code 1, hscf/h per MW.
         Dim base As FuelFlowToLoadBaselineData = DirectCast(Assert.Single(baseline.Items), FuelFlowToLoadBaselineData)
@@ -236,13 +232,7 @@ Public Class QACertMainTests
         systems.Add(New Lantarel.Breeze.XmlMonPlan.MonitoringSystemData With {.MonitoringSystemID = "301",
             .SystemTypeCode = Lantarel.Breeze.XmlMonPlan.SystemTypeCodeType.GAS, .SystemDesignationCode = Lantarel.Breeze.XmlMonPlan.SystemDesignationCodeType.B,
             .FuelCode = Lantarel.Breeze.XmlMonPlan.SystemFuelCodeType.PNG, .BeginDate = "2019-01-01", .BeginHour = "0"})
-        Dim report As DPADictionary = GasHours()
-        Dim accuracy As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.FFACC, .ComponentID = "G01", .TestNumber = "FFA-G01",
-                                                  .EndDateTime_ = QAPlantFixture.Quarter.AddHours(-1)}
-        Dim history As New Lantarel.Breeze.EmissionsMain.HistoryData(mPlant.HistoryPath)
-        Assert.True(history.Loader.Folder.ParseFiles())
-
-        Dim baseline As TestSummaryData = DataPrep_FFTL.GetFFTLBaseline(mPlant.Plan, mPlant.Plan.FindUnitStackPipe_("1"), "300", accuracy, Nothing, report, history, Nothing)
+        Dim baseline As TestSummaryData = GasBaseline(GasHours())
         systems.RemoveAt(systems.Count - 1)
 
         Assert.NotNull(baseline)
@@ -263,5 +253,14 @@ Public Class QACertMainTests
             report.Add(key, dpa)
         Next
         Return report
+    End Function
+
+    ''' <summary>System 300's baseline over these hours, after G01's accuracy test just before the quarter.</summary>
+    Private Function GasBaseline(ByVal report As DPADictionary) As TestSummaryData
+        Dim accuracy As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.FFACC, .ComponentID = "G01", .TestNumber = "FFA-G01",
+                                                  .EndDateTime_ = QAPlantFixture.Quarter.AddHours(-1)}
+        Dim history As New Lantarel.Breeze.EmissionsMain.HistoryData(mPlant.HistoryPath)
+        Assert.True(history.Loader.Folder.ParseFiles())
+        Return DataPrep_FFTL.GetFFTLBaseline(mPlant.Plan, mPlant.Plan.FindUnitStackPipe_("1"), "300", accuracy, Nothing, report, history, Nothing)
     End Function
 End Class

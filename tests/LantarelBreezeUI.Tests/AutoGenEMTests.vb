@@ -116,11 +116,17 @@ Public Class PlantFixture
     End Sub
 End Class
 
+''' <summary>The test classes that share the one plant and its one /autoEM run.</summary>
+<CollectionDefinition("Plant")>
+Public Class PlantCollection
+    Implements ICollectionFixture(Of PlantFixture)
+End Class
+
 ''' <summary>
 ''' AutoGenEM's /autoEM job as the program runs it from the command line.
 ''' </summary>
+<Collection("Plant")>
 Public Class AutoGenEMTests
-    Implements IClassFixture(Of PlantFixture)
 
     Private ReadOnly mPlant As PlantFixture
 

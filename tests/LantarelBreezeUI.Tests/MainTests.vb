@@ -7,8 +7,8 @@ Imports Xceed.SmartUI
 ''' The main window in this process, given the units and quarter as the selection dialog hands them
 ''' over; a timer answers its message boxes.
 ''' </summary>
+<Collection("Plant")>
 Public Class MainTests
-    Implements IClassFixture(Of PlantFixture)
 
     Private ReadOnly mPlant As PlantFixture
 
