@@ -30,6 +30,7 @@ Module SYBENOFTPSettings
             success = True
         End If
 
+        frmSet.Dispose()
         frmSet = Nothing
 
         Return success
