@@ -811,9 +811,10 @@ ERR_CATCH_ALL:
 
             'Cedar filesystem paths ----------------------------
             mstrCedarDir = StripTrailingBackslash(.CedarDir)
-            ' The system folder is read again from the environment, not from the folder where the
-            ' INI was found.
+            ' The system folder is read again from the environment. When that is unset, the folder
+            ' where the INI was found is used.
             mstrCedarSystemDir = Environment.GetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER")
+            If String.IsNullOrEmpty(mstrCedarSystemDir) Then mstrCedarSystemDir = Path.GetDirectoryName(mstrActualCedarINI)
             mstrLogsDir = StripTrailingBackslash(.CedarLogsDir)
             mstrMailLogsDir = mstrLogsDir & "\MailLogs"
 
