@@ -118,7 +118,10 @@ Friend Class ZZLogFile : Implements IDisposable
          Try
             ' All prefix flags are False, so the framed block has no timestamp or thread column.
             ' Close writes out the buffered text.
-            WriteToLogCore(sw, GetTitleText(logPathAndFilename, logTitle), False, False, False, False, Nothing)
+            If WriteToLogCore(sw, GetTitleText(logPathAndFilename, logTitle), False, False, False, False, Nothing) = False Then
+               sw.Close()
+               Return False
+            End If
             sw.Close()
          Catch ex1 As Exception
             Return False
@@ -126,7 +129,10 @@ Friend Class ZZLogFile : Implements IDisposable
 
       ElseIf String.IsNullOrEmpty(strText) = False Then
          Try
-            WriteToLogCore(sw, GetTitleText(logPathAndFilename, strText), False, False, False, False, Nothing)
+            If WriteToLogCore(sw, GetTitleText(logPathAndFilename, strText), False, False, False, False, Nothing) = False Then
+               sw.Close()
+               Return False
+            End If
             sw.Close()
          Catch ex As Exception
             Return False
@@ -173,13 +179,18 @@ Friend Class ZZLogFile : Implements IDisposable
          Try
             ' The options flags are applied here, unlike the title overload, so each line gets the
             ' requested timestamp and thread prefix.
-            WriteToLogCore(sw, strText, _
+            Dim ok As Boolean = WriteToLogCore(sw, strText, _
               False, _
               ((options And LogFileOptions.ShowMilliseconds) <> 0), _
               ((options And LogFileOptions.ShowTimestamp) <> 0), _
               ((options And LogFileOptions.ShowThreadID) <> 0), _
               Nothing)
+            If ok AndAlso ex IsNot Nothing Then WriteToLog_Exception(sw, ex, _
+              ((options And LogFileOptions.ShowMilliseconds) <> 0), _
+              ((options And LogFileOptions.ShowTimestamp) <> 0), _
+              ((options And LogFileOptions.ShowThreadID) <> 0))
             sw.Close()
+            If ok = False Then Return False
          Catch ex1 As Exception
             Return False
          End Try
@@ -544,13 +555,15 @@ Friend Class ZZLogFile : Implements IDisposable
    '==================================================================================================
    Public Sub [Flush]()
       ' Errors are recorded in LogError only; the log stays open.
-      If IsActive = False Then Return
+      SyncLock mWriteLockObject
+         If IsActive = False Then Return
 
-      Try
-         mSW.Flush()
-      Catch ex As Exception
-         mErrorMsg = String.Format("[ZZ-0161] {0}", ex.Message)
-      End Try
+         Try
+            mSW.Flush()
+         Catch ex As Exception
+            mErrorMsg = String.Format("[ZZ-0161] {0}", ex.Message)
+         End Try
+      End SyncLock
    End Sub
 
    '==================================================================================================
