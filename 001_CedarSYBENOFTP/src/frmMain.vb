@@ -113,7 +113,7 @@ Public Class frmMain
         SetModulars(mDIWrapper)
 
         'list the files on the ftp site
-        BrowseFTPSite(mftpSite, mftpDir, mUserName, mUserPassword)
+        Dim blnListedOK As Boolean = BrowseFTPSite(mftpSite, mftpDir, mUserName, mUserPassword)
 
         'show the available files in listview
         LoadListView(mftpSite, mftpDir)
@@ -122,7 +122,13 @@ Public Class frmMain
         cmdCreateCSV.Text = "Create csv..." & ControlChars.NewLine & "( to file )"
 
         If Automatic_Mode Then
-            cmdSubmitFTP_Click(Me, New EventArgs)
+            If blnListedOK Then
+                cmdSubmitFTP_Click(Me, New EventArgs)
+            ElseIf mDIWrapper IsNot Nothing Then
+                mDIWrapper.WriteMessageToAlarms(Date.Now, String.Format("Did not submit SYBENO FTP data for '{0}'; could not list the FTP site", dtmPicker.Value.ToShortDateString), _
+                          "DAS", Lantarel.Common.CedarAxBridge.C5AlarmSeverityEnum.CheckLog, _
+                          "", "SYBENOFTP-0016")
+            End If
             Me.Close()
         End If
 
@@ -186,7 +192,7 @@ Public Class frmMain
         LogAndMessage("    FTP Dir       =" & mftpDir)
         LogAndMessage("    SiteName      =" & mSiteName)
         LogAndMessage("    UserName      =" & mUserName)
-        If String.IsNullOrEmpty(mUserName) Then
+        If String.IsNullOrEmpty(mUserPassword) Then
             LogAndMessage("    UserPassword  =")
         Else
             LogAndMessage("    UserPassword  =****")
@@ -344,15 +350,13 @@ Public Class frmMain
                     If dtmforsybenofile IsNot Nothing Then
                         mftpFiles.Add(linein)
                         If dtmforsybenofile.Value >= dateStartOfListing Then
-                            mftpFilesToShow.Add(dtmforsybenofile.Value, line)
+                            mftpFilesToShow(dtmforsybenofile.Value) = line
                         End If
                     End If
                 Loop
             End If
         Catch ex As Exception
-            If mMessageWindow IsNot Nothing Then
-                LogAndMessage(ex.Message + " [SYBENOFTP-0016]", Drawing.Color.Red)
-            End If
+            LogAndMessage(ex.Message + " [SYBENOFTP-0016]", Drawing.Color.Red)
             mftpFiles = New List(Of String)
             mftpFilesToShow = New SortedList(Of Date, String)
             blnOK = False
@@ -459,6 +463,9 @@ Public Class frmMain
             End If
             blnOK = False
         Finally
+            If request_stream IsNot Nothing Then
+                request_stream.Close()
+            End If
             If response IsNot Nothing Then
                 response.Close()
             End If
@@ -627,6 +634,9 @@ Public Class frmMain
         Dim defaultdahsid As Integer = 1
         Dim intDahsId As Integer = defaultdahsid
         If mSSWrapper.GetDahsIDFromUser(defaultdahsid, intDahsId) Then
+            If mDIWrapper IsNot Nothing Then
+                mDIWrapper.Dispose()
+            End If
             mDIWrapper = New Lantarel.Common.CedarAxBridge.DIWrapper(intDahsId, _
                 "SYBENO FTP", Lantarel.Common.CedarAxBridge.COMWrapperVersion.CemsLTS1)
             If mDIWrapper.SetupIsOK = False Then
@@ -796,9 +806,11 @@ Public Class frmMain
                 End If
             Else
                 Dim strmsg As String = String.Format("Did not submit SYBENO FTP data for '{0}'; did not delete existing file", reportDate.ToShortDateString)
-                mDIWrapper.WriteMessageToAlarms(Date.Now, strmsg, _
-                          "DAS", Lantarel.Common.CedarAxBridge.C5AlarmSeverityEnum.CheckLog, _
-                          "", "SYBENOFTP-0001")
+                If mDIWrapper IsNot Nothing Then
+                    mDIWrapper.WriteMessageToAlarms(Date.Now, strmsg, _
+                              "DAS", Lantarel.Common.CedarAxBridge.C5AlarmSeverityEnum.CheckLog, _
+                              "", "SYBENOFTP-0001")
+                End If
                 cmdSubmitFTP.Enabled = True
                 Me.Cursor = Windows.Forms.Cursors.Default
                 Dim strcheckmessage As String = String.Format("ALARM: DAS; {0}; {1} [{2}]", _
@@ -813,7 +825,7 @@ Public Class frmMain
 
         sybenoFileContents = GetSYBENOFileContents(mSiteName, reportDate, mDIWrapper, mSYBENOPIDs)
         If CreateFTPFile(mftpSite, mftpDir, sybenoFilename, sybenoFileContents, mUserName, mUserPassword) Then
-            If mSuppressMsgBox Then
+            If mSuppressMsgBox AndAlso mDIWrapper IsNot Nothing Then
                 mDIWrapper.WriteMessageToAlarms(Date.Now, String.Format("Successfully submitted SYBENO FTP data for '{0}'", reportDate.ToShortDateString), _
                           "DAS", Lantarel.Common.CedarAxBridge.C5AlarmSeverityEnum.Notice, _
                           "", "SYBENOFTP-0002")
@@ -825,9 +837,11 @@ Public Class frmMain
                 MsgBox(String.Format("Error creating file '{0}'. [SYBENOFTP-0028]", sybenoFilename))
             Else
                 Dim strmsg As String = String.Format("Error submitting SYBENO FTP data for '{0}'", reportDate.ToShortDateString)
-                mDIWrapper.WriteMessageToAlarms(Date.Now, strmsg, _
-                          "DAS", Lantarel.Common.CedarAxBridge.C5AlarmSeverityEnum.CheckLog, _
-                          "", "SYBENOFTP-0003")
+                If mDIWrapper IsNot Nothing Then
+                    mDIWrapper.WriteMessageToAlarms(Date.Now, strmsg, _
+                              "DAS", Lantarel.Common.CedarAxBridge.C5AlarmSeverityEnum.CheckLog, _
+                              "", "SYBENOFTP-0003")
+                End If
                 Dim strcheckmessage As String = String.Format("ALARM: DAS; {0}; {1} [{2}]", _
                                            Lantarel.Common.CedarAxBridge.C5AlarmSeverityEnum.CheckLog.ToString, _
                                            strmsg, "SYBENOFTP-0003")
