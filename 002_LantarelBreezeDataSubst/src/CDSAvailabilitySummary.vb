@@ -1208,19 +1208,19 @@ Public Class CDSAvailabilitySummary
                                                 intInvalidHours -= 1
                                         End Select
                                     End If
-                                End If
 
-                                lngStartFillCount += 1                                       'Added for rare example.
+                                    lngStartFillCount += 1                                       'Added for rare example.
 
-                                If lngStartFillCount >= sbaStatusBlocks(lngStartFillIndex).intBlockSize Then
-                                    If lngStartFillIndex < sbaStatusBlocks.Length - 1 Then
-                                        lngStartFillCount = 0
-                                        lngStartFillIndex += 1
-                                    Else
-                                        lngStartFillCount -= 1
+                                    If lngStartFillCount >= sbaStatusBlocks(lngStartFillIndex).intBlockSize Then
+                                        If lngStartFillIndex < sbaStatusBlocks.Length - 1 Then
+                                            lngStartFillCount = 0
+                                            lngStartFillIndex += 1
+                                        Else
+                                            lngStartFillCount -= 1
+                                        End If
                                     End If
+                                    lngStartFillDataPoint = sbaStatusBlocks(lngStartFillIndex).intStartIndex + lngStartFillCount
                                 End If
-                                lngStartFillDataPoint = sbaStatusBlocks(lngStartFillIndex).intStartIndex + lngStartFillCount
                             End If
                         Case CDSDefs.CDSValidityTags.Invalid
                             If blnUseHourlyAvail Then
@@ -1259,19 +1259,19 @@ Public Class CDSAvailabilitySummary
                                                     intInvalidHours -= 1
                                             End Select
                                         End If
-                                    End If
 
-                                    lngStartFillCount += 1                                       'Added for rare example.
+                                        lngStartFillCount += 1                                       'Added for rare example.
 
-                                    If lngStartFillCount >= sbaStatusBlocks(lngStartFillIndex).intBlockSize Then
-                                        If lngStartFillIndex < sbaStatusBlocks.Length - 1 Then
-                                            lngStartFillCount = 0
-                                            lngStartFillIndex += 1
-                                        Else
-                                            lngStartFillCount -= 1
+                                        If lngStartFillCount >= sbaStatusBlocks(lngStartFillIndex).intBlockSize Then
+                                            If lngStartFillIndex < sbaStatusBlocks.Length - 1 Then
+                                                lngStartFillCount = 0
+                                                lngStartFillIndex += 1
+                                            Else
+                                                lngStartFillCount -= 1
+                                            End If
                                         End If
+                                        lngStartFillDataPoint = sbaStatusBlocks(lngStartFillIndex).intStartIndex + lngStartFillCount
                                     End If
-                                    lngStartFillDataPoint = sbaStatusBlocks(lngStartFillIndex).intStartIndex + lngStartFillCount
                                 End If
                             Else
                                 If lngStartDataPoint > lngFullStartIndex Then
