@@ -182,6 +182,7 @@ Partial Public Class CDSSubtitutionSummary
                                     intBlockIndex = FindFirstInvalidBlockBefore(intBlockIndex)
                                     intNewStartIndex = _sbaStatusBlocks(intBlockIndex).intStartIndex
                                 Case Is = CDSDefs.CDSValidityTags.Down
+                                    done = False
                                     intNewStartIndex = _sbaStatusBlocks(intBlockIndex).intStartIndex
                                     newDate = _mdaaFuelData(0).IndexToDate(intNewStartIndex)
                                     ' A Down block that starts at hour 0 on day 1 of January,
@@ -368,8 +369,8 @@ Partial Public Class CDSSubtitutionSummary
                                     tempint4 += _sbaStatusBlocks(intNewStartIndex).intBlockSize
                                 End If
                         End Select
-                        ' The block index does not advance while either count is at or over
-                        ' 720. The exit checks below decide whether the loop ends.
+                        ' The block index advances after every block. The exit checks below
+                        ' decide whether the loop ends.
                         If tempint3 >= 720 Then
                             intTotalNeededCounter = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 - tempint2
                             If intTotalNeededCounter > 0 Then
@@ -386,9 +387,8 @@ Partial Public Class CDSSubtitutionSummary
                                         tempint4 -= intTotalNeededCounter
                                 End Select
                             End If
-                        Else
-                            intNewStartIndex += 1
                         End If
+                        intNewStartIndex += 1
                         ' The loop ends in three cases: only the ozone count is needed and it
                         ' is met, only the non-ozone count is needed and it is met, or both
                         ' are met.
@@ -523,9 +523,8 @@ Partial Public Class CDSSubtitutionSummary
                                         tempint4 -= intTotalNeededCounter
                                 End Select
                             End If
-                        Else
-                            intNewStartIndex += 1
                         End If
+                        intNewStartIndex += 1
                         If intNewStartIndex >= _sbaStatusBlocks.Length Then
                             done = True
                         ElseIf (Not blnCountNonCoFireHours) AndAlso tempint3 >= 2160 Then
