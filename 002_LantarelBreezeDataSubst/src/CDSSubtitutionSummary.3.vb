@@ -156,7 +156,7 @@ Partial Public Class CDSSubtitutionSummary
         Dim intLast As Integer
 
         Select Case _intSubRule
-            Case CDSDefs.CDSSubstitutionRules.StandardNOx, CDSDefs.CDSSubstitutionRules.StandardSO2, CDSDefs.CDSSubstitutionRules.StandardO2, CDSDefs.CDSSubstitutionRules.CoFireNOx, CDSDefs.CDSSubstitutionRules.NonCoFireNOx, CDSDefs.CDSSubstitutionRules.OzoneOnlyNOx, CDSDefs.CDSSubstitutionRules.OzoneNonOzoneNOx, CDSDefs.CDSSubstitutionRules.CoFireSO2, CDSDefs.CDSSubstitutionRules.NonCoFireSO2, CDSDefs.CDSSubstitutionRules.OzoneOnlySO2, CDSDefs.CDSSubstitutionRules.OzoneNonOzoneSO2, CDSDefs.CDSSubstitutionRules.OpBinNOx, CDSDefs.CDSSubstitutionRules.NonOpBinNOx, CDSDefs.CDSSubstitutionRules.OzoneOnlyO2, CDSDefs.CDSSubstitutionRules.OzoneNonOzoneO2, CDSDefs.CDSSubstitutionRules.StandardHg
+            Case CDSDefs.CDSSubstitutionRules.StandardNOx, CDSDefs.CDSSubstitutionRules.StandardSO2, CDSDefs.CDSSubstitutionRules.StandardO2, CDSDefs.CDSSubstitutionRules.CoFireNOx, CDSDefs.CDSSubstitutionRules.NonCoFireNOx, CDSDefs.CDSSubstitutionRules.OzoneOnlyNOx, CDSDefs.CDSSubstitutionRules.OzoneNonOzoneNOx, CDSDefs.CDSSubstitutionRules.CoFireSO2, CDSDefs.CDSSubstitutionRules.NonCoFireSO2, CDSDefs.CDSSubstitutionRules.OzoneOnlySO2, CDSDefs.CDSSubstitutionRules.OzoneNonOzoneSO2, CDSDefs.CDSSubstitutionRules.OpBinNOx, CDSDefs.CDSSubstitutionRules.NonOpBinNOx, CDSDefs.CDSSubstitutionRules.COFireO2, CDSDefs.CDSSubstitutionRules.NonCoFireO2, CDSDefs.CDSSubstitutionRules.OzoneOnlyO2, CDSDefs.CDSSubstitutionRules.OzoneNonOzoneO2, CDSDefs.CDSSubstitutionRules.StandardHg
 
                 ' Unlike LastBlockIsIncomplete, this always checks for an empty block list
                 ' first. No blocks means later data is needed.
@@ -461,19 +461,19 @@ Partial Public Class CDSSubtitutionSummary
                         ReDim _mdaaFuelMaxes(0)
                         _mdaaFuelMaxes(0) = New CDSMonitorDataArray(mdaMPCs.StartTime, mdaMPCs.SecondsInterval, mdaMPCs.DataCount, "")
                         _mdaLoadData = New CDSMonitorDataArray(mdaLoad.StartTime, mdaLoad.SecondsInterval, mdaLoad.DataCount, "")
+                    End If
 
-                        If blnUseMaxControlled Then
+                    If blnUseMaxControlled Then
 
-                            ' These arrays are created only inside the first-call block. If
-                            ' max-controlled data first arrives on a later call, these stored
-                            ' arrays have not been created.
-                            If _mdaMaxControlledValues Is Nothing Then
-                                _mdaMaxControlledValues = New CDSMonitorDataArray(mdaMaxControlledValues.StartTime, mdaMaxControlledValues.SecondsInterval, mdaMaxControlledValues.DataCount, "")
-                            End If
+                        ' These arrays are created on the first call that supplies
+                        ' max-controlled data, which may come after the first accepted call.
+                        ' They take the stored raw data's span, so their indexes match it.
+                        If _mdaMaxControlledValues Is Nothing Then
+                            _mdaMaxControlledValues = New CDSMonitorDataArray(_mdaRawData.StartTime, _mdaRawData.SecondsInterval, _mdaRawData.DataCount, "")
+                        End If
 
-                            If _mdaAddOnControlsStatus Is Nothing Then
-                                _mdaAddOnControlsStatus = New CDSMonitorDataArray(mdaAddOnControlsStatus.StartTime, mdaAddOnControlsStatus.SecondsInterval, mdaAddOnControlsStatus.DataCount, "")
-                            End If
+                        If _mdaAddOnControlsStatus Is Nothing Then
+                            _mdaAddOnControlsStatus = New CDSMonitorDataArray(_mdaRawData.StartTime, _mdaRawData.SecondsInterval, _mdaRawData.DataCount, "")
                         End If
                     End If
 
