@@ -418,10 +418,14 @@ DoneProcedureError:
 
         If booFailure Then
             ' This is the same fuel count AddRawLoadFuelData uses, so calls to either method on
-            ' one summary are checked against it. An empty fuel array sets the count to 0 here
-            ' without an error, leaving it unfixed.
+            ' one summary are checked against it. An empty fuel array leaves the count at 0,
+            ' so a later call can still set it, and is rejected.
             If _intDefinedFuelCount = 0 Then
                 _intDefinedFuelCount = intFuelCount + 1
+                If _intDefinedFuelCount = 0 Then
+                    booFailure = False
+                    RaiseCDSMessage(CDSMessageTypes.Error, "SubSummary: AddFuelLoadData", "CDS-S020", "Fuel data not specified for fuel specific substitution enumeration type.  ")
+                End If
             Else
                 If _intDefinedFuelCount <> intFuelCount + 1 Then
                     booFailure = False
