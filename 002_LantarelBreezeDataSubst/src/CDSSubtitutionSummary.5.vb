@@ -153,7 +153,7 @@ Partial Public Class CDSSubtitutionSummary
                         strError = "Data merge not successful. Data Start: " & mdaData.StartTime & " Count: " & mdaData.DataCount & ".  "
                         For intCurIndex = 0 To intMaxIndex
                             strError = strError & "Fuel(" & intCurIndex & ") Start: " & mdaaFuel(intCurIndex).StartTime & " Count: " & mdaaFuel(intCurIndex).DataCount & ".  "
-                            strError = strError & "MPC(" & intCurIndex & ") Start: " & mdaaMPCs(intCurIndex).StartTime & " Count: " & mdaaMPCs(intCurIndex).DataCount & ".  "
+                            If intCurIndex < mdaaMPCs.Length Then strError = strError & "MPC(" & intCurIndex & ") Start: " & mdaaMPCs(intCurIndex).StartTime & " Count: " & mdaaMPCs(intCurIndex).DataCount & ".  "
                         Next
                         CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Error, "SubSumamry: AddRawFuelData", "CDS-S037", strError)
 
@@ -231,7 +231,7 @@ Partial Public Class CDSSubtitutionSummary
 
                 Next
 
-                If blnValidInput Then
+                If blnValidInput AndAlso mdaaFuel.Length > 0 Then
 
                     For intCurIndex = 0 To mdaaMPCs.Length - 1
 
@@ -278,7 +278,8 @@ Partial Public Class CDSSubtitutionSummary
                 If blnValidInput Then
 
                     ' Storage is sized here only when no fuel arrays exist yet. Arrays built
-                    ' by an earlier call are merged into as they stand.
+                    ' by an earlier call are merged into; a missing maximum rate array is added with
+                    ' its fuel array's span, so their indexes match.
                     If _mdaaFuelData Is Nothing Then
                         'This is the first call to this function and 
                         'we know that we're dealing with fuel specific
@@ -290,6 +291,13 @@ Partial Public Class CDSSubtitutionSummary
                         For intCurIndex = 0 To intMaxIndex
                             _mdaaFuelData(intCurIndex) = New CDSMonitorDataArray(mdaaFuel(intCurIndex).StartTime, mdaaFuel(intCurIndex).SecondsInterval, mdaaFuel(intCurIndex).DataCount, "")
                             _mdaaFuelMaxes(intCurIndex) = New CDSMonitorDataArray(mdaaMPCs(intCurIndex).StartTime, mdaaMPCs(intCurIndex).SecondsInterval, mdaaMPCs(intCurIndex).DataCount, "")
+                        Next
+
+                    ElseIf _mdaaFuelMaxes.Length <= intMaxIndex Then
+
+                        ReDim Preserve _mdaaFuelMaxes(intMaxIndex)
+                        For intCurIndex = 0 To intMaxIndex
+                            If _mdaaFuelMaxes(intCurIndex) Is Nothing Then _mdaaFuelMaxes(intCurIndex) = New CDSMonitorDataArray(_mdaaFuelData(intCurIndex).StartTime, _mdaaFuelData(intCurIndex).SecondsInterval, _mdaaFuelData(intCurIndex).DataCount, "")
                         Next
 
                     End If
