@@ -262,8 +262,7 @@ Partial Public Class CDSSubtitutionSummary
                         ' This is the block-level availability. In hourly mode it is read at the
                         ' first hour of the run. A date before the hourly array clamps to element
                         ' 0, and a date before the summary's earliest date clamps to that earliest
-                        ' date. The summary branch queries the current block's start rather than
-                        ' the run's start.
+                        ' date. The summary branch also queries the run's start.
                         If _blnUseHourlyAvail = True Then
                             If blHaveAvailability = True Then
                                 intAvailIndex = _mdaAvail.DateToIndex( _
@@ -281,7 +280,7 @@ Partial Public Class CDSSubtitutionSummary
                                      _avsAvailSummary.EarliestDataDate, 1).RetrieveByIndex(0)
                                 Else
                                     mdPrevAvail = _avsAvailSummary.GetAvailabilities( _
-                                     _mdaRawData.IndexToDate(_sbaStatusBlocks(intCurrBlockIndex).intStartIndex), _
+                                     _mdaRawData.IndexToDate(_sbaStatusBlocks(intStartInvalidBlock).intStartIndex), _
                                      1).RetrieveByIndex(0)
                                 End If
                             End If
@@ -1364,8 +1363,9 @@ Partial Public Class CDSSubtitutionSummary
                                                     ' Only a lookback-max result from the inner pass is
                                                     ' used; any other outcome leaves the maximum in
                                                     ' place.
-                                                    If hapProcessedDataPoint.ReplacedData.ReplaceMethod = CDSReplaceTags.LookBackMax OrElse _
-                                                    hapProcessedDataPoint.ReplacedData.ReplaceMethod = CDSReplaceTags.LookBackMaxControlled_ImplementedAsLookbackMax Then
+                                                    If hapProcessedDataPoint IsNot Nothing AndAlso _
+                                                    (hapProcessedDataPoint.ReplacedData.ReplaceMethod = CDSReplaceTags.LookBackMax OrElse _
+                                                    hapProcessedDataPoint.ReplacedData.ReplaceMethod = CDSReplaceTags.LookBackMaxControlled_ImplementedAsLookbackMax) Then
                                                         If IsNumeric(hapProcessedDataPoint.ReplacedData.Value) AndAlso IsNumeric(mdPrevHour.Value) Then
                                                             Dim dblMaxNotControlledValue As Double = CDbl(mdPrevHour.Value)
                                                             ' Example: an inner lookback maximum of 200 gives
