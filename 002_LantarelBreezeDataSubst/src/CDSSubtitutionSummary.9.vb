@@ -21,7 +21,7 @@ Partial Public Class CDSSubtitutionSummary
         Dim d, e, i As Integer
         Dim intGroupMax As Integer
         Dim dblSum As Double
-        Dim dblMaxValue As Double
+        Dim dblMaxValue As Double = dblFuelSpecMax
         Dim enuTag As CDSReplaceTags
 
         Select Case _intSubRule
@@ -478,7 +478,7 @@ Partial Public Class CDSSubtitutionSummary
                                     ' When the top bin is empty, the empty bins below it, up to
                                     ' the first bin with data, receive dblMaxValue.
                                     dblSum = dblMaxValue
-                                    i = DPCInterface.OpTagValues.Reale
+                                    i = CDSReplaceTags.MaxValue
                                 End If
                                 ' Walks from the bin just below the top down to 0, and the top bin
                                 ' keeps its first-pass value. For example, with bins 0 to 3 and
