@@ -121,8 +121,8 @@ Namespace Lantarel.Breeze.QACertMain
                         MessageRaising.RaiseMessage(SeverityLevel.Moderate, "BQAM-0413", strMsg)
                         If errors IsNot Nothing Then
                             errors.Add(New LinearityConflicts(LinearityConflicts.LinConflictSeverityEnum.Warning, tsd.USPID, tsd.ComponentID, LinearityConflicts.LinConflictUserDisplayLevelEnum.Yes, strMsg))
-                            blnResult = False
                         End If
+                        blnResult = False
                     End If
                 Next
             End If
@@ -701,6 +701,7 @@ Namespace Lantarel.Breeze.QACertMain
                     If errors IsNot Nothing Then
                         errors.Add(New LinearityConflicts(LinearityConflicts.LinConflictSeverityEnum.Warning, tsd.USPID, tsd.ComponentID, LinearityConflicts.LinConflictUserDisplayLevelEnum.Yes, strMsg))
                     End If
+                    blnResult = False
                 End If
             End If
 
@@ -859,12 +860,12 @@ Namespace Lantarel.Breeze.QACertMain
                     If mld.USPID = tsd.USPID Then
                         For Each ud As UnitData In mld.UnitData
                             For Each msd As MonitoringSpanData In ud.MonitoringSpanData
-                                ' A span row matches only when the test's begin hour lies strictly
-                                ' between the row's begin and end hours, so a test starting
-                                ' exactly on a row's begin hour does not use that row;
+                                ' A span row matches when the test's begin hour is at or after
+                                ' the row's begin hour and before its end hour, so a test starting
+                                ' exactly on a row's begin hour uses that row;
                                 ' FindSpanData uses inclusive bounds. Only UnitData spans are
                                 ' searched here, not StackPipeData.
-                                If msd.BeginDateHour_() < dtmTest AndAlso msd.EndDateHour_() > dtmTest AndAlso msd.ComponentTypeCode = spanCompType Then
+                                If msd.BeginDateHour_() <= dtmTest AndAlso msd.EndDateHour_() > dtmTest AndAlso msd.ComponentTypeCode = spanCompType Then
                                     If msd.SpanScaleCode = mpScale OrElse mpScale = XmlQACert.SpanScaleCodeType.Item Then
                                         decSpan = msd.SpanValue_()
                                         ' codeSpan takes the scale of the row actually found. A
@@ -892,7 +893,7 @@ Namespace Lantarel.Breeze.QACertMain
                         ' that fits wins.
                         For Each ud As UnitData In mld.UnitData
                             For Each msd As MonitoringSpanData In ud.MonitoringSpanData
-                                If msd.BeginDateHour_() < dtmTest AndAlso msd.EndDateHour_() > dtmTest Then
+                                If msd.BeginDateHour_() <= dtmTest AndAlso msd.EndDateHour_() > dtmTest Then
                                     If msd.SpanScaleCode = mpScale OrElse mpScale = XmlQACert.SpanScaleCodeType.Item Then
                                         decSpan = msd.SpanValue_()
                                         Select Case msd.SpanScaleCode
