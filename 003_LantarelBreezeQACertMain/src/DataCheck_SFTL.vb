@@ -123,7 +123,7 @@ Namespace Lantarel.Breeze.QACertMain
             End If
 
             'Ensure that systems have appropriate analyses
-            If tsdReferenceTests IsNot Nothing Then
+            If tsdAnalysisTests IsNot Nothing Then
                 For Each tsd In tsdAnalysisTests
                     If tsd.TestTypeCode = TestTypeCodeType.C06_STACK_FLOW_TO_LOAD_CHECK Then
                         Dim ms = FindSystem(mpMonPlan, tsd.USPID, tsd.MonitoringSystemID)
@@ -156,7 +156,7 @@ Namespace Lantarel.Breeze.QACertMain
             Dim lstRefTests(dictTestsWithReference.Keys.Count - 1) As TestSummaryData
             dictTestsWithReference.Keys.CopyTo(lstRefTests, 0)
             For Each tsd In lstRefTests
-                dictTestsWithReference(tsd) = FindReferenceTestSummaryForAnalysis(tsd, tsdReferenceTests)
+                If tsdReferenceTests IsNot Nothing Then dictTestsWithReference(tsd) = FindReferenceTestSummaryForAnalysis(tsd, tsdReferenceTests)
             Next
 
             'Check individual summaries/data
