@@ -1022,12 +1022,12 @@ Public Module DataPrep_RATA
                     'Low flow rules in fps when the Relative Accuracy does not pass
                     If Not cEMvR Then
                         If .MeanRefValue.HasValue AndAlso .MeanDifference.HasValue AndAlso rsd.StackArea_.HasValue Then
-                            ' The reference and difference are multiplied by 3600 and divided by
-                            ' the stack area before being compared with the fps limits. A missing
+                            ' The reference and difference are divided by 3600 times the stack
+                            ' area before being compared with the fps limits. A missing
                             ' StackArea_ leaves apsV and dIFFV False, and a zero StackArea_ throws
                             ' DivideByZeroException.
-                            Dim refFps As Decimal = (.MeanRefValue.Value * 3600D) / rsd.StackArea_.Value
-                            Dim diffFps As Decimal = (.MeanDifference.Value * 3600D) / rsd.StackArea_.Value
+                            Dim refFps As Decimal = .MeanRefValue.Value / (3600D * rsd.StackArea_.Value)
+                            Dim diffFps As Decimal = .MeanDifference.Value / (3600D * rsd.StackArea_.Value)
                             If refFps <= CONST_LowEmitter_fps Then
                                 apsV = Math.Abs(diffFps) <= CONST_PassLimit_APS_Flow
                                 dIFFV = Math.Abs(diffFps) <= CONST_FreqLimit_APS_Flow
@@ -1252,8 +1252,8 @@ Public Module DataPrep_RATA
                 Case SystemTypeCodeType.Flow
                     'FPS rule if the Reference value is under the low flow threshold
                     If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanDifference_.HasValue AndAlso rsd.StackArea_.HasValue Then
-                        Dim refFps As Decimal = (rsd.MeanRATAReferenceValue_.Value * 3600D) / rsd.StackArea_.Value
-                        Dim diffFps As Decimal = (rsd.MeanDifference_.Value * 3600D) / rsd.StackArea_.Value
+                        Dim refFps As Decimal = rsd.MeanRATAReferenceValue_.Value / (3600D * rsd.StackArea_.Value)
+                        Dim diffFps As Decimal = rsd.MeanDifference_.Value / (3600D * rsd.StackArea_.Value)
 
                         ' The low-flow threshold is strict here, so a level at exactly 10 fps is
                         ' left out of the alternate frequency check.
@@ -1420,7 +1420,7 @@ Public Module DataPrep_RATA
         'Using decimals to get more precision in the averages form the more precise data
         Dim vCF As DPANumericFromPID(Of TermiteDecimalMC)
         Try
-            vCF = di.Param_GetDPA_TermiteDecimalMC(pid, startTime, count, freqBy, "")
+            vCF = di.Param_GetDPA_TermiteDecimalMC(pid, st, count, freqBy, "")
         Catch ex As Exception
             ' Any retrieval exception becomes a warning and Nothing, so callers cannot tell a
             ' failed read from a period with no valid data.
