@@ -447,25 +447,25 @@ Namespace Lantarel.Breeze.QACertMain
                             End If
 
                         End If
-                        ' take the averages:
-                        If intValues <> 0 Then
-                            If Not blnUseUnadjustedFlows Then
-                                decFlowSum.Value = decFlowSum.Value / intValues
-                                decUnadjustedFlowSum.Value = decUnadjustedFlowSum.Value / intValues
-                                ' Round values to integers.
-                                If Not blnUseHeatRate Then
-                                    decFlowSum.Value = Math.Round(decFlowSum.Value, 0)
-                                    decUnadjustedFlowSum.Value = Math.Round(decUnadjustedFlowSum.Value, 0)
-                                Else
-                                    decFlowSum.Value = Math.Round(decFlowSum.Value, 1)
-                                    decUnadjustedFlowSum.Value = Math.Round(decUnadjustedFlowSum.Value, 1)
-                                End If
-                            End If
-                        Else
-                            decFlowSum.Value = 0
-                            decUnadjustedFlowSum.Value = 0
-                        End If
                     Next inxStack
+                    ' take the averages:
+                    If intValues <> 0 Then
+                        If Not blnUseUnadjustedFlows Then
+                            decFlowSum.Value = decFlowSum.Value / intValues
+                            decUnadjustedFlowSum.Value = decUnadjustedFlowSum.Value / intValues
+                            ' Round values to integers.
+                            If Not blnUseHeatRate Then
+                                decFlowSum.Value = Math.Round(decFlowSum.Value, 0)
+                                decUnadjustedFlowSum.Value = Math.Round(decUnadjustedFlowSum.Value, 0)
+                            Else
+                                decFlowSum.Value = Math.Round(decFlowSum.Value, 1)
+                                decUnadjustedFlowSum.Value = Math.Round(decUnadjustedFlowSum.Value, 1)
+                            End If
+                        End If
+                    Else
+                        decFlowSum.Value = 0
+                        decUnadjustedFlowSum.Value = 0
+                    End If
                     dpiMODC.SetValue(inxElement, decUsedMODC)
 
                     ' Values are kept only when the combined MODC is available. Otherwise both
