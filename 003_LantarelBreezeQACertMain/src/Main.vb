@@ -876,6 +876,7 @@ Namespace Lantarel.Breeze.QACertMain
             lastDate = CalendarRoutines.GetLastDateTimeInQuarter(firstDate)
 
             'look at each test for missing or extraneous DateTimes
+            If mTestSummaryData Is Nothing Then Return success
             For Each test In mTestSummaryData
 
                 'reset
@@ -966,6 +967,7 @@ Namespace Lantarel.Breeze.QACertMain
         ''' <remarks></remarks>
         Public Function Step_CheckEnumeratedValues() As Boolean
             Dim success As Boolean = True
+            If mTestSummaryData Is Nothing Then Return success
             For Each test In mTestSummaryData
                 ' AndAlso stops calling AreEnumValuesOK_ after the first failing test, so later
                 ' tests are not checked and raise no messages of their own. The other steps use
