@@ -100,7 +100,7 @@ Namespace Lantarel.Breeze.QACertMain
 
             For Each msp As IUnitStackPipe In mp.UnitsStacksPipes_()
                 ' if we need to, add this location to the new monitoring plan
-                If uspids.Contains(msp.ID_()) AndAlso msp.MonitoringQualificationData().Count = 0 Then
+                If uspids.Contains(msp.ID_()) Then
                     Dim found As IUnitStackPipe = Nothing
                     found = mpNew.FindUnitStackPipe_(msp.ID_())
                     If found Is Nothing Then
@@ -472,7 +472,7 @@ Namespace Lantarel.Breeze.QACertMain
                     ' Example: a constant capacity of 100 over a 365-day year sums to 876,000,
                     ' because the loop covers 8760 hours.
                     Do While capSearchDate <= dteEndCalc
-                        If cap Is Nothing OrElse cap.EndDateHour_ > capSearchDate Then
+                        If cap Is Nothing OrElse cap.EndDateHour_ < capSearchDate Then
                             cap = uspUnit.GetUnitCapacity_(capSearchDate)
                         End If
                         If Not cap Is Nothing Then
