@@ -71,9 +71,9 @@ Friend Class CalibrationEditor
         Dim lCIDs As New List(Of String)
         ' Distinct values collected per field. Each list stops growing at 6. That is one more than
         ' the five a conflict message shows, which is enough to know "..." is needed.
-        Dim lZeroRefs As New List(Of Single)
-        Dim lSpanReferences As New List(Of Single)
-        Dim lInstrumentSpans As New List(Of Single)
+        Dim lZeroRefs As New List(Of Decimal)
+        Dim lSpanReferences As New List(Of Decimal)
+        Dim lInstrumentSpans As New List(Of Decimal)
 
         Dim lVendors As New List(Of String)
         Dim lIDs As New List(Of String)
@@ -152,7 +152,7 @@ Friend Class CalibrationEditor
                         If bHasEdits AndAlso unsavedEdits.ContainsEdit(cal, CalEditField.Zero_ReferenceValue) Then
                             '//Use the edited value
                             Dim oVal As Object = unsavedEdits.Item(cal, CalEditField.Zero_ReferenceValue).NewValue
-                            If oVal.GetType Is GetType(Nullable(Of Decimal)) Then
+                            If TypeOf oVal Is Decimal Then
                                 lZero = CType(oVal, Nullable(Of Decimal))
                             End If
                             bEditedZero = True
@@ -172,7 +172,7 @@ Friend Class CalibrationEditor
                         If bHasEdits AndAlso unsavedEdits.ContainsEdit(cal, CalEditField.InstrumentSpan) Then
                             '//Use the edited value
                             Dim oVal As Object = unsavedEdits.Item(cal, CalEditField.InstrumentSpan).NewValue
-                            If oVal.GetType Is GetType(Nullable(Of Decimal)) Then
+                            If TypeOf oVal Is Decimal Then
                                 lSpan = CType(oVal, Nullable(Of Decimal))
                             End If
                             bEditedInstrumentSpan = True
@@ -250,7 +250,7 @@ Friend Class CalibrationEditor
                         If bHasEdits AndAlso unsavedEdits.ContainsEdit(cal, CalEditField.Upscale_ReferenceValue) Then
                             '//Use the edited value
                             Dim oVal As Object = unsavedEdits.Item(cal, CalEditField.Upscale_ReferenceValue).NewValue
-                            If oVal.GetType Is GetType(Nullable(Of Decimal)) Then
+                            If TypeOf oVal Is Decimal Then
                                 lSpan = CType(oVal, Nullable(Of Decimal))
                             End If
                             bEditedSpan = True
@@ -268,7 +268,7 @@ Friend Class CalibrationEditor
                         If bHasEdits AndAlso unsavedEdits.ContainsEdit(cal, CalEditField.InstrumentSpan) Then
                             '//Use the edited value
                             Dim oVal As Object = unsavedEdits.Item(cal, CalEditField.InstrumentSpan).NewValue
-                            If oVal.GetType Is GetType(Nullable(Of Decimal)) Then
+                            If TypeOf oVal Is Decimal Then
                                 lSpan = CType(oVal, Nullable(Of Decimal))
                             End If
                             bEditedInstrumentSpan = True
@@ -341,7 +341,7 @@ Friend Class CalibrationEditor
                         If bHasEdits AndAlso unsavedEdits.ContainsEdit(cal, CalEditField.CylinderExpiration) Then
                             '//Use the edited value
                             Dim oVal As Object = unsavedEdits.Item(cal, CalEditField.CylinderExpiration).NewValue
-                            If oVal.GetType Is GetType(Nullable(Of Date)) Then
+                            If TypeOf oVal Is Date Then
                                 lDate = CType(oVal, Nullable(Of Date))
                             End If
                             bEditedExpiration = True
@@ -942,7 +942,7 @@ Friend Class CalibrationEditor
     'CYLINDER EXPIRATION DATE VALIDATION
     '
     Private Sub txtExpiration_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtExpiration.Validating
-        If Not String.IsNullOrEmpty(Me.txtVendor.Text) Then
+        If Not String.IsNullOrEmpty(Me.txtExpiration.Text) Then
             If Not IsDate(Me.txtExpiration.Text) Then
                 MsgBox("Expirations must be a date.")
                 e.Cancel = True
@@ -970,6 +970,7 @@ Friend Class CalibrationEditor
             Me.txtGasCode.Text = ed.GasCode
             txtGasCode_Validated(Me.cmdGasCode, New System.EventArgs)
         End If
+        ed.Dispose()
         ed = Nothing
     End Sub
 
