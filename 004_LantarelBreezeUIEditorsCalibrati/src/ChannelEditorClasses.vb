@@ -74,7 +74,9 @@ Public Class CustomTimeViewer
             grad_rect.Width = 40
             Dim draw_rect As Rectangle = grad_rect
             If e.DisplayRectangle.Width < draw_rect.Width Then draw_rect.Width = e.DisplayRectangle.Width
-            e.Graphics.FillRectangle(GetGradientBrush(grad_rect, groupBackColor.Value, Color.Transparent), draw_rect)
+            Using gradBrush As System.Drawing.Brush = GetGradientBrush(grad_rect, groupBackColor.Value, Color.Transparent)
+                e.Graphics.FillRectangle(gradBrush, draw_rect)
+            End Using
         End If
 
         ' With both flags, a 2 px serious line sits at the bottom with a 4 px warning band above
@@ -82,20 +84,24 @@ Public Class CustomTimeViewer
         If isSerious AndAlso isWarning Then
             ' X - 1 and Width + 1 start the gradient one pixel to the left, matching the shift in
             ' GetGradientBrush.
-            Dim fullSeriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 2, e.DisplayRectangle.Width + 1, 2)
+            Dim fullSeriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Bottom - 2, e.DisplayRectangle.Width + 1, 2)
             Dim brush As New Drawing2D.LinearGradientBrush(fullSeriousRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Horizontal)
             e.Graphics.FillRectangle(brush, fullSeriousRect)
-            Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 6, e.DisplayRectangle.Width + 1, 4)
+            brush.Dispose()
+            Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Bottom - 6, e.DisplayRectangle.Width + 1, 4)
             Dim warnBrush As New Drawing2D.LinearGradientBrush(warningRect, Color.Transparent, mWarningColor, Drawing2D.LinearGradientMode.Horizontal)
             e.Graphics.FillRectangle(warnBrush, warningRect)
+            warnBrush.Dispose()
         ElseIf isSerious Then
-            Dim fullSeriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 2, e.DisplayRectangle.Width + 1, 2)
+            Dim fullSeriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Bottom - 2, e.DisplayRectangle.Width + 1, 2)
             Dim brush As New Drawing2D.LinearGradientBrush(fullSeriousRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Horizontal)
             e.Graphics.FillRectangle(brush, fullSeriousRect)
+            brush.Dispose()
         ElseIf isWarning Then
-            Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 5, e.DisplayRectangle.Width + 1, 5)
+            Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Bottom - 5, e.DisplayRectangle.Width + 1, 5)
             Dim warnBrush As New Drawing2D.LinearGradientBrush(warningRect, Color.Transparent, mWarningColor, Drawing2D.LinearGradientMode.Horizontal)
             e.Graphics.FillRectangle(warnBrush, warningRect)
+            warnBrush.Dispose()
         End If
 
         ' A serious cell also gets a 2 px right-edge stripe, which stops 2 px short of the bottom
@@ -104,6 +110,7 @@ Public Class CustomTimeViewer
             Dim seriousRect As New Rectangle(e.DisplayRectangle.Right - 2, e.DisplayRectangle.Top, 2, e.DisplayRectangle.Height - 2)
             Dim brush As New Drawing2D.LinearGradientBrush(seriousRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Vertical)
             e.Graphics.FillRectangle(brush, seriousRect)
+            brush.Dispose()
         End If
 
         ' The hatch marks a cell that does not apply. It is drawn whenever shouldShow is True,
@@ -112,6 +119,7 @@ Public Class CustomTimeViewer
         If shouldShow Then
             Dim brush As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.DiagonalCross, Color.FromArgb(95, Color.Black), Color.Transparent)
             e.Graphics.FillRectangle(brush, e.DisplayRectangle)
+            brush.Dispose()
         End If
 
         ' The highlight tint goes on last so it covers the stripes and hatch. It is skipped on the
@@ -119,6 +127,7 @@ Public Class CustomTimeViewer
         If cell.ParentRow.IsSelected AndAlso Not cell.IsCurrent Then
             Dim rowSelBrush As New SolidBrush(Color.FromArgb(100, SystemColors.Highlight))
             e.Graphics.FillRectangle(rowSelBrush, e.DisplayRectangle)
+            rowSelBrush.Dispose()
 
         End If
 
@@ -231,6 +240,7 @@ Public Class XceedGasCodeEditor
             If dialogGasCodeEditor.DialogResult = System.Windows.Forms.DialogResult.OK Then
                 pTexBox.TextBoxArea.Text = dialogGasCodeEditor.GasCode
             End If
+            dialogGasCodeEditor.Dispose()
             dialogGasCodeEditor = Nothing
         End If
 
