@@ -64,45 +64,54 @@ Public Class CustomCheckBoxViewer
 			If e.DisplayRectangle.Width < smallerRect.Width Then
 				smallerRect.Width = e.DisplayRectangle.Width
 			End If
-			e.Graphics.FillRectangle(GetGradientBrush(featureRect, CType(fixedParamColor, Color), Color.Transparent), smallerRect)
+			Using featureBrush As Brush = GetGradientBrush(featureRect, CType(fixedParamColor, Color), Color.Transparent)
+				e.Graphics.FillRectangle(featureBrush, smallerRect)
+			End Using
 		End If
 
 		If showSerious AndAlso showWarning Then
 			Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 2, e.DisplayRectangle.Width + 1, 2)
-			Dim warningBrush As New Drawing2D.LinearGradientBrush(warningRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Horizontal)
-			e.Graphics.FillRectangle(warningBrush, warningRect)
+			Using warningBrush As New Drawing2D.LinearGradientBrush(warningRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Horizontal)
+				e.Graphics.FillRectangle(warningBrush, warningRect)
+			End Using
 
 			' When both markers are set, this bar, 4 px high, uses mWarningColor. The 2 px bar
 			' below it uses mSeriousColor.
 			Dim seriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 6, e.DisplayRectangle.Width + 1, 4)
-			Dim seriousBrush As New Drawing2D.LinearGradientBrush(seriousRect, Color.Transparent, mWarningColor, Drawing2D.LinearGradientMode.Horizontal)
-			e.Graphics.FillRectangle(seriousBrush, seriousRect)
+			Using seriousBrush As New Drawing2D.LinearGradientBrush(seriousRect, Color.Transparent, mWarningColor, Drawing2D.LinearGradientMode.Horizontal)
+				e.Graphics.FillRectangle(seriousBrush, seriousRect)
+			End Using
 		ElseIf showSerious Then
 			Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 2, e.DisplayRectangle.Width + 1, 2)
-			Dim warningBrush As New Drawing2D.LinearGradientBrush(warningRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Horizontal)
-			e.Graphics.FillRectangle(warningBrush, warningRect)
+			Using warningBrush As New Drawing2D.LinearGradientBrush(warningRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Horizontal)
+				e.Graphics.FillRectangle(warningBrush, warningRect)
+			End Using
 		ElseIf showWarning Then
 			Dim seriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 5, e.DisplayRectangle.Width + 1, 5)
-			Dim seriousBrush As New Drawing2D.LinearGradientBrush(seriousRect, Color.Transparent, mWarningColor, Drawing2D.LinearGradientMode.Horizontal)
-			e.Graphics.FillRectangle(seriousBrush, seriousRect)
+			Using seriousBrush As New Drawing2D.LinearGradientBrush(seriousRect, Color.Transparent, mWarningColor, Drawing2D.LinearGradientMode.Horizontal)
+				e.Graphics.FillRectangle(seriousBrush, seriousRect)
+			End Using
 		End If
 
 		If showSerious Then
 			Dim lineRect As New Rectangle(e.DisplayRectangle.Right - 2, e.DisplayRectangle.Top, 2, e.DisplayRectangle.Height - 2)
-			Dim lineBrush As New Drawing2D.LinearGradientBrush(lineRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Vertical)
-			e.Graphics.FillRectangle(lineBrush, lineRect)
+			Using lineBrush As New Drawing2D.LinearGradientBrush(lineRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Vertical)
+				e.Graphics.FillRectangle(lineBrush, lineRect)
+			End Using
 		End If
 
 		' The same translucent black cross hatch as in the other viewers: alpha 95 over a
 		' transparent background.
 		If unEditable Then
-			Dim uneditableBrush As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.DiagonalCross, Color.FromArgb(95, Color.Black), Color.Transparent)
-			e.Graphics.FillRectangle(uneditableBrush, e.DisplayRectangle)
+			Using uneditableBrush As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.DiagonalCross, Color.FromArgb(95, Color.Black), Color.Transparent)
+				e.Graphics.FillRectangle(uneditableBrush, e.DisplayRectangle)
+			End Using
 		End If
 
 		If cell.ParentRow.IsSelected AndAlso cell.IsCurrent = False Then
-			Dim selRowBrush As New SolidBrush(Color.FromArgb(100, SystemColors.Highlight))
-			e.Graphics.FillRectangle(selRowBrush, e.DisplayRectangle)
+			Using selRowBrush As New SolidBrush(Color.FromArgb(100, SystemColors.Highlight))
+				e.Graphics.FillRectangle(selRowBrush, e.DisplayRectangle)
+			End Using
 		End If
 
 		' Without this, the grid would also paint its default background over these layers.
