@@ -84,25 +84,31 @@ Public Class CustomNumericViewer
 			If e.DisplayRectangle.Width < smallerRect.Width Then
 				smallerRect.Width = e.DisplayRectangle.Width
 			End If
-			e.Graphics.FillRectangle(GetGradientBrush(featureRect, CType(fixedParamColor, Color), Color.Transparent), smallerRect)
+			Using featureBrush As Brush = GetGradientBrush(featureRect, CType(fixedParamColor, Color), Color.Transparent)
+				e.Graphics.FillRectangle(featureBrush, smallerRect)
+			End Using
 		End If
 
 		If showSerious AndAlso showWarning Then
 			Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 2, e.DisplayRectangle.Width + 1, 2)
 			Dim warningBrush As New Drawing2D.LinearGradientBrush(warningRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Horizontal)
 			e.Graphics.FillRectangle(warningBrush, warningRect)
+			warningBrush.Dispose()
 
 			Dim seriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 6, e.DisplayRectangle.Width + 1, 4)
 			Dim seriousBrush As New Drawing2D.LinearGradientBrush(seriousRect, Color.Transparent, mWarningColor, Drawing2D.LinearGradientMode.Horizontal)
 			e.Graphics.FillRectangle(seriousBrush, seriousRect)
+			seriousBrush.Dispose()
 		ElseIf showSerious Then
 			Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 2, e.DisplayRectangle.Width + 1, 2)
 			Dim warningBrush As New Drawing2D.LinearGradientBrush(warningRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Horizontal)
 			e.Graphics.FillRectangle(warningBrush, warningRect)
+			warningBrush.Dispose()
 		ElseIf showWarning Then
 			Dim seriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 5, e.DisplayRectangle.Width + 1, 5)
 			Dim seriousBrush As New Drawing2D.LinearGradientBrush(seriousRect, Color.Transparent, mWarningColor, Drawing2D.LinearGradientMode.Horizontal)
 			e.Graphics.FillRectangle(seriousBrush, seriousRect)
+			seriousBrush.Dispose()
 		End If
 
 		' A vertical 2 px gradient on the right edge, drawn only for serious markers.
@@ -110,18 +116,21 @@ Public Class CustomNumericViewer
 			Dim lineRect As New Rectangle(e.DisplayRectangle.Right - 2, e.DisplayRectangle.Top, 2, e.DisplayRectangle.Height - 2)
 			Dim lineBrush As New Drawing2D.LinearGradientBrush(lineRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Vertical)
 			e.Graphics.FillRectangle(lineBrush, lineRect)
+			lineBrush.Dispose()
 		End If
 
 		' Hatched whenever showEditable is True, including every column not named above.
 		If showEditable Then
 			Dim uneditableBrush As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.DiagonalCross, Color.FromArgb(95, Color.Black), Color.Transparent)
 			e.Graphics.FillRectangle(uneditableBrush, e.DisplayRectangle)
+			uneditableBrush.Dispose()
 		End If
 
 		' The current cell skips the highlight tint.
 		If cell.ParentRow.IsSelected AndAlso cell.IsCurrent = False Then
 			Dim selRowBrush As New SolidBrush(Color.FromArgb(100, SystemColors.Highlight))
 			e.Graphics.FillRectangle(selRowBrush, e.DisplayRectangle)
+			selRowBrush.Dispose()
 		End If
 
 		handled = True
