@@ -85,7 +85,9 @@ Public Class CustomTextViewer
 			If e.DisplayRectangle.Width < smallerRect.Width Then
 				smallerRect.Width = e.DisplayRectangle.Width
 			End If
-			e.Graphics.FillRectangle(GetGradientBrush(featureRect, CType(fixedParamColor, Color), Color.Transparent), smallerRect)
+			Using featureBrush As Brush = GetGradientBrush(featureRect, CType(fixedParamColor, Color), Color.Transparent)
+				e.Graphics.FillRectangle(featureBrush, smallerRect)
+			End Using
 		End If
 
 		' With both markers set, a 2 px bar in mSeriousColor is drawn at the bottom, with a 4 px
@@ -94,19 +96,23 @@ Public Class CustomTextViewer
 			Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 2, e.DisplayRectangle.Width + 1, 2)
 			Dim warningBrush As New Drawing2D.LinearGradientBrush(warningRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Horizontal)
 			e.Graphics.FillRectangle(warningBrush, warningRect)
+			warningBrush.Dispose()
 
 			Dim seriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 6, e.DisplayRectangle.Width + 1, 4)
 			Dim seriousBrush As New Drawing2D.LinearGradientBrush(seriousRect, Color.Transparent, mWarningColor, Drawing2D.LinearGradientMode.Horizontal)
 			e.Graphics.FillRectangle(seriousBrush, seriousRect)
+			seriousBrush.Dispose()
 		ElseIf showSerious Then
 			Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 2, e.DisplayRectangle.Width + 1, 2)
 			Dim warningBrush As New Drawing2D.LinearGradientBrush(warningRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Horizontal)
 			e.Graphics.FillRectangle(warningBrush, warningRect)
+			warningBrush.Dispose()
 		ElseIf showWarning Then
 			' With a warning alone, a single 5 px bar in mWarningColor is drawn.
 			Dim seriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 5, e.DisplayRectangle.Width + 1, 5)
 			Dim seriousBrush As New Drawing2D.LinearGradientBrush(seriousRect, Color.Transparent, mWarningColor, Drawing2D.LinearGradientMode.Horizontal)
 			e.Graphics.FillRectangle(seriousBrush, seriousRect)
+			seriousBrush.Dispose()
 		End If
 
 		If showSerious Then
@@ -114,6 +120,7 @@ Public Class CustomTextViewer
 			Dim lineRect As New Rectangle(e.DisplayRectangle.Right - 2, e.DisplayRectangle.Top, 2, e.DisplayRectangle.Height - 2)
 			Dim lineBrush As New Drawing2D.LinearGradientBrush(lineRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Vertical)
 			e.Graphics.FillRectangle(lineBrush, lineRect)
+			lineBrush.Dispose()
 		End If
 
 		' The hatch is drawn whenever showEditable is True, which is the default for columns not
@@ -121,12 +128,14 @@ Public Class CustomTextViewer
 		If showEditable Then
 			Dim uneditableBrush As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.DiagonalCross, Color.FromArgb(95, Color.Black), Color.Transparent)
 			e.Graphics.FillRectangle(uneditableBrush, e.DisplayRectangle)
+			uneditableBrush.Dispose()
 		End If
 
 		' The current cell is left untinted, so it stands out within the selected row.
 		If cell.ParentRow.IsSelected AndAlso cell.IsCurrent = False Then
 			Dim selRowBrush As New SolidBrush(Color.FromArgb(100, SystemColors.Highlight))
 			e.Graphics.FillRectangle(selRowBrush, e.DisplayRectangle)
+			selRowBrush.Dispose()
 		End If
 
 		' Tells the grid that the background is fully painted here.
