@@ -12,7 +12,7 @@ Partial Friend Class EditorData : Inherits UserControl
 	' Assumes control validation was done prior to this method
 	Private Function SaveCalEdits_AccessDB() As Boolean
 		Dim result As Boolean = True
-		Dim conn As IDbConnection
+		Dim conn As IDbConnection = Nothing
 		Dim query As String
 		Dim progress As ProgressWindow = Nothing
 
@@ -31,6 +31,7 @@ Partial Friend Class EditorData : Inherits UserControl
 			progress = ProgressWindow.ShowNewProgressWindow(Me.ParentForm, mUnsavedEdits.Count, "Updating calibrations...")
 		End If
 
+		Try
 		' Open the connection to the Access DB
 		conn = MSJetDB.OpenDB(mDI.SelectedDahs_DataDBName)
 		If conn Is Nothing Then
@@ -127,14 +128,14 @@ Partial Friend Class EditorData : Inherits UserControl
 				queryText = String.Format(query, assignmentList, qaTest.Injection_RecordID(IDailyQAData.InjectionLevelEnum.Zero))
 				' The non-short-circuit And still runs every query after an earlier failure, and
 				' result stays False once any step fails.
-				result = result And MSJetDB.ExecuteNonQuerySQL(conn, queryText)
+				If Not String.IsNullOrEmpty(assignmentList) Then result = result And MSJetDB.ExecuteNonQuerySQL(conn, queryText)
 			End If
 
 			' Apply the changes to the upscale edits
 			If upscaleValues.Count > 0 Then
 				assignmentList = GetSQLUpdateEditsSubstring(upscaleValues)
 				queryText = String.Format(query, assignmentList, qaTest.Injection_RecordID(IDailyQAData.InjectionLevelEnum.Upscale))
-				result = result And MSJetDB.ExecuteNonQuerySQL(conn, queryText)
+				If Not String.IsNullOrEmpty(assignmentList) Then result = result And MSJetDB.ExecuteNonQuerySQL(conn, queryText)
 			End If
 
 			' Update the qaTest object itself
@@ -203,9 +204,11 @@ Partial Friend Class EditorData : Inherits UserControl
 			mUnsavedEdits.Clear()
 		End If
 
-		If progress IsNot Nothing Then ProgressWindow.HideProgressWindow(progress)
-		conn.Close()
-		conn = Nothing
+		Finally
+			If progress IsNot Nothing Then ProgressWindow.HideProgressWindow(progress)
+			If conn IsNot Nothing Then conn.Close()
+			conn = Nothing
+		End Try
 
 		Return result
 	End Function
@@ -336,13 +339,13 @@ Partial Friend Class EditorData : Inherits UserControl
 
 		For Each edit As CalEdit In edits
 			' The separator goes before every assignment after the first.
-			If Not String.IsNullOrEmpty(updateSubString) Then updateSubString += ", "
+			If Not String.IsNullOrEmpty(updateSubString) AndAlso Not updateSubString.EndsWith(", ") Then updateSubString += ", "
 
 			Select Case edit.EditField
 				Case CalEditField.CID
 					' Only String values produce an assignment, and an empty string sets the
 					' column to NULL.
-					If edit.NewValue.GetType Is GetType(String) Then
+					If TypeOf edit.NewValue Is String Then
 						If Not String.IsNullOrEmpty(edit.NewValue) Then
 							' Single quotes are doubled so the value stays one SQL string literal.
 							' For example, A'B is written as 'A''B'.
@@ -374,10 +377,10 @@ Partial Friend Class EditorData : Inherits UserControl
 
 				Case CalEditField.Zero_InjectionTime, CalEditField.Upscale_InjectionTime
 					' The # delimiters form a Jet/Access date literal.
-					If IsDate(edit.NewValue) Then updateSubString &= "InjectionEndTStamp" & " = #" & edit.NewValue.ToString & "#"
+					If IsDate(edit.NewValue) Then updateSubString &= "InjectionEndTStamp" & " = #" & CDate(edit.NewValue).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
 				Case CalEditField.CylinderVendor
-					If edit.NewValue.GetType Is GetType(String) Then
+					If TypeOf edit.NewValue Is String Then
 						If Not String.IsNullOrEmpty(edit.NewValue) Then
 							updateSubString &= "CylinderVendorID" & " = '" & edit.NewValue.ToString.Replace("'", "''") & "'"
 						Else
@@ -386,7 +389,7 @@ Partial Friend Class EditorData : Inherits UserControl
 					End If
 
 				Case CalEditField.CylinderID
-					If edit.NewValue.GetType Is GetType(String) Then
+					If TypeOf edit.NewValue Is String Then
 						If Not String.IsNullOrEmpty(edit.NewValue) Then
 							updateSubString &= "CylinderID" & " = '" & edit.NewValue.ToString.Replace("'", "''") & "'"
 						Else
@@ -400,11 +403,11 @@ Partial Friend Class EditorData : Inherits UserControl
 					If edit.NewValue Is Nothing Then
 						updateSubString &= "CylinderExpDate" & " = NULL"
 					ElseIf IsDate(edit.NewValue) Then
-						updateSubString &= "CylinderExpDate" & " = #" & edit.NewValue.ToString & "#"
+						updateSubString &= "CylinderExpDate" & " = #" & CDate(edit.NewValue).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
 					End If
 
 				Case CalEditField.CylinderGasTypeCode
-					If edit.NewValue.GetType Is GetType(String) Then
+					If TypeOf edit.NewValue Is String Then
 						If Not String.IsNullOrEmpty(edit.NewValue) Then
 							updateSubString &= "GasTypeCode" & " = '" & edit.NewValue.ToString.Replace("'", "''") & "'"
 						Else
@@ -414,6 +417,7 @@ Partial Friend Class EditorData : Inherits UserControl
 			End Select
 		Next
 
+		If updateSubString.EndsWith(", ") Then updateSubString = updateSubString.Substring(0, updateSubString.Length - 2)
 		Return updateSubString
 	End Function
 
