@@ -316,7 +316,7 @@ Partial Class EditorData
                     End If
 
                     If indr IsNot Nothing Then
-                        hasMatch = Not CBool(indr.Cells(MCONST_CALCOLUMN_ZERODUP).Value)
+                        hasMatch = hasMatch OrElse Not CBool(indr.Cells(MCONST_CALCOLUMN_ZERODUP).Value)
                     End If
 
                     ' if all failed, let us set the last one to be pass
@@ -372,7 +372,7 @@ Partial Class EditorData
                     End If
 
                     If indr IsNot Nothing Then
-                        hasMatch = Not CBool(indr.Cells(MCONST_CALCOLUMN_SPANDUP).Value)
+                        hasMatch = hasMatch OrElse Not CBool(indr.Cells(MCONST_CALCOLUMN_SPANDUP).Value)
                     End If
 
                     ' if all failed, let us set the last one to be pass
@@ -596,6 +596,8 @@ Partial Class EditorData
             ElseIf spanB.SpanScaleCode = SpanScaleCodeType.High Then
                 xInstrumentValueSpan = spanB
                 xLowSpan = spanA
+            Else
+                Return SpanScaleCodeType.Unknown
             End If
         End If
 
