@@ -242,9 +242,11 @@ Partial Class EditorData
                 End If
 
                 ' Highlight the cell that was changed by bolding it and changing the color.
-                Dim editFont As New Font(c.Font, FontStyle.Bold)
                 c.ForeColor = mEditedColor
-                c.Font = editFont
+                If Not c.Font.Bold Then
+                    Dim editFont As New Font(c.Font, FontStyle.Bold)
+                    c.Font = editFont
+                End If
             End If
         End If
     End Sub
