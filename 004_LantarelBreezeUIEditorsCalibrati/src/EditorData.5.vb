@@ -99,6 +99,7 @@ Partial Friend Class EditorData
         Select Case editorDlg.DialogResult
             Case System.Windows.Forms.DialogResult.Cancel
                 'No changes requested, exit form
+                editorDlg.Dispose()
                 Exit Sub
             Case Else
                 'Changes were to be saved, continue on
@@ -106,6 +107,7 @@ Partial Friend Class EditorData
 
         'Get changes
         Dim editFields As CalibrationEditor.CalibrationFieldEdits = editorDlg.GetChanges()
+        editorDlg.Dispose()
         ' With no changed fields, the grid and the unsaved edit queue are left untouched.
         If editFields Is Nothing OrElse editFields.Count = 0 Then
             editorDlg = Nothing
