@@ -218,7 +218,7 @@ Partial Friend Class EditorData
             If Not String.IsNullOrEmpty(sReturn) Then
                 sReturn = sReturn & ", "
             End If
-            sReturn = sReturn & "AllowableDrift = " & failLimit.Value.ToString
+            sReturn = sReturn & "AllowableDrift = " & failLimit.Value.ToString(System.Globalization.CultureInfo.InvariantCulture)
         End If
 
 
@@ -320,6 +320,7 @@ Partial Friend Class EditorData
         Dim cn As IDbConnection = MSJetDB.OpenDB(mDI.SelectedDahs_DataDBName)
 
         If (cn Is Nothing) Then
+            If prog IsNot Nothing Then ProgressWindow.HideProgressWindow(prog)
             MessageRaising.RaiseMessage(SeverityLevel.Error, "BUICAL-0017", "Connection to database failed.")
             Return False
         End If
