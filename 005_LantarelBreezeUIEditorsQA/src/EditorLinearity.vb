@@ -267,6 +267,7 @@ Public Class EditorLinearity
             Me.Enabled = False
             Exit Sub
         End If
+        Me.Enabled = True
 
         'Now we can setup our LK Usage Period data
         Me.mLKUsagePeriods = New List(Of Breeze.General.ILKAnalyzerUsagePeriod)
@@ -320,10 +321,12 @@ Public Class EditorLinearity
             Me.LinearityCheckDisplay.QATestSummaryData = Nothing
             Me.Enabled = False
         Else
-            ' A reload happens only when the unit, the quarter, or one of the three database names
-            ' changes. Otherwise loaded tests and unsaved cylinder edits stay in the grid, while
-            ' cached hourly data and LK periods are still rebuilt.
-            If Me.memmInputs.ORIS <> emmInputs.ORIS OrElse
+            ' A reload happens only when no inputs are stored yet, or when the unit, the quarter,
+            ' or one of the three database names changes. Otherwise loaded tests and unsaved
+            ' cylinder edits stay in the grid, while cached hourly data and LK periods are still
+            ' rebuilt.
+            If Me.memmInputs Is Nothing OrElse
+               Me.memmInputs.ORIS <> emmInputs.ORIS OrElse
                Me.memmInputs.UnitID <> emmInputs.UnitID OrElse
                Me.memmInputs.FirstDateInQuarter <> emmInputs.FirstDateInQuarter OrElse
                Me.memmInputs.CedarDataDB <> emmInputs.CedarDataDB OrElse
@@ -799,7 +802,7 @@ Public Class EditorLinearity
         Me.mtsdRetrievedLinearities.Clear()
 
         'Check to see if the load was cancelled or errored
-        If Not e.Cancelled Then
+        If Not e.Cancelled AndAlso e.Error Is Nothing Then
 
             'Cast the results into the result set
             mbgwLoadLinResult = TryCast(e.Result, BGWLoadLinearityResults)
@@ -942,7 +945,7 @@ Public Class EditorLinearity
                                      ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
 
         'Check for cancellation of the worker
-        If e.Cancelled Then
+        If e.Cancelled OrElse e.Error IsNot Nothing OrElse Me.tsbEvaluate.CheckState <> System.Windows.Forms.CheckState.Checked Then
             Me.mdpadRawData = Nothing
         Else
             ' A failed load leaves Nothing here, so the conflict check runs without raw data.
@@ -968,12 +971,14 @@ Public Class EditorLinearity
 
             'Reset the interface
             Me.LoadConflictGrid()
-            Me.xgcLinearities.Enabled = True
-            Me.tspbTestSummary.Visible = False
-            Me.tsbSummaryCancel.Visible = False
             Me.tsbEvaluate.Enabled = True
-            Me.Cursor = System.Windows.Forms.Cursors.Default
+        Else
+            Me.tsbEvaluate.Enabled = (Me.LinearityCheckDisplay.QATestSummaryData IsNot Nothing)
         End If
+        Me.xgcLinearities.Enabled = True
+        Me.tspbTestSummary.Visible = False
+        Me.tsbSummaryCancel.Visible = False
+        Me.Cursor = System.Windows.Forms.Cursors.Default
 
     End Sub
 
@@ -1028,7 +1033,7 @@ Public Class EditorLinearity
 
         ' If DoWork never set a Result (no arguments), CBool(Nothing) is False and the failure
         ' message is shown.
-        If Not CBool(e.Result) Then
+        If e.Error IsNot Nothing OrElse Not CBool(e.Result) Then
             MsgBox("Unable to save Linearity test.", MsgBoxStyle.Exclamation, My.Application.Info.ProductName)
         End If
         Me.tsbSaveEdits.Enabled = True
