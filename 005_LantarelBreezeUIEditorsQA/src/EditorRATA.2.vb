@@ -164,6 +164,8 @@ Partial Public Class EditorRATA
             Exit Sub
         End If
 
+        Me.Enabled = True
+
         ' CeDAR4 reads site configuration from the config database named in the inputs. CeDAR5
         ' reads it through the DI wrapper.
         Select Case mdiDIWrapper.COMVersion
