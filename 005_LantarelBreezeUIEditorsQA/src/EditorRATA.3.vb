@@ -208,7 +208,7 @@ Partial Public Class EditorRATA
 
         Dim tsdRATATest As New TestSummaryData
 
-        Dim dateEndQuarter As DateTime = memmInputs.LastDateTimeInQuarter
+        Dim dateEndQuarter As DateTime = If(memmInputs Is Nothing, CalendarRoutines.GetLastDateTimeInQuarter(DateTime.Today), memmInputs.LastDateTimeInQuarter)
 
         Dim rtdTestToReturn As QAUI_RATA_RowTagData = Nothing
 
@@ -273,7 +273,7 @@ Partial Public Class EditorRATA
             ' Low L, Normal M and NotApplicable N. A code not listed leaves the summary's
             ' default. With neither a current qualification nor a monitor load, N is used.
             If bAssumeNormalLevel OrElse Not mldLevel Is Nothing Then
-                Select Case mldLevel.NormalLevelCode
+                Select Case If(mldLevel Is Nothing, LevelCodeType.Normal, mldLevel.NormalLevelCode)
                     Case LevelCodeType.High
                         ratrsdOperating.OperatingLevelCode = OperatingLevelCodeType.H
                     Case LevelCodeType.Normal
