@@ -407,7 +407,8 @@ Partial Public Class EditorRATA
 
                 ' The test is remembered before the grid switches to conflicts, so it can be
                 ' reselected when evaluation is turned off.
-                Dim qtrtd As QAUI_RATA_RowTagData = TryCast(CType(xgcRATAs.SelectedRows(0), GridElement).Tag, QAUI_RATA_RowTagData)
+                Dim qtrtd As QAUI_RATA_RowTagData = Nothing
+                If xgcRATAs.SelectedRows.Count > 0 Then qtrtd = TryCast(CType(xgcRATAs.SelectedRows(0), GridElement).Tag, QAUI_RATA_RowTagData)
                 If qtrtd IsNot Nothing Then
                     mtsdTestToCheck = qtrtd.TestSummary
                 Else
