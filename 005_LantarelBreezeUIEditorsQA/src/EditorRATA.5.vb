@@ -301,7 +301,7 @@ Partial Public Class EditorRATA
                     lobjCurrentRATAData.RATASummaryData.Add(lobjSummaryData)
 
                     'Recalculate all RATAData items, including the new one
-                    DataPrep_RATA.RecalculateRATAData(lobjCurrentMonitorSystem, lobjCurrentLoadData, lobjCurrentRATAData, Not mmpMonPlan.ReportsOzoneSeasonOnly_, False)
+                    DataPrep_RATA.RecalculateRATAData(lobjCurrentMonitorSystem, lobjCurrentLoadData, lobjCurrentRATAData, mmpMonPlan.ReportsOzoneSeasonOnly_, False)
 
                     'Recalc the test summary rata
                     DataPrep_RATA.RecalulateTestSummaryForRATA(lobjRATATestSummary)
@@ -525,7 +525,7 @@ Partial Public Class EditorRATA
                     lobjCurrentLoadData = lobjUnitStackPipe.FindMonitorLoad_(lobjLastDateTimeOfTest.Value)
 
                     'Recalculate
-                    DataPrep_RATA.RecalculateRATAData(lobjCurrentMonitorSystem, lobjCurrentLoadData, lobjRataData, Not mmpMonPlan.ReportsOzoneSeasonOnly_, lblnContainsRepublishedData)
+                    DataPrep_RATA.RecalculateRATAData(lobjCurrentMonitorSystem, lobjCurrentLoadData, lobjRataData, mmpMonPlan.ReportsOzoneSeasonOnly_, lblnContainsRepublishedData)
                     DataPrep_RATA.RecalulateTestSummaryForRATA(lobjRATATestSummary)
                     Rata1.QATestSummaryData = lobjRATATestSummary
 
