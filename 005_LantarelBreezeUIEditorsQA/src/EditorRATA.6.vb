@@ -467,7 +467,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 tsbSave.Enabled = mUsesCeDAR5
                 tsbPrevious.Enabled = True
                 tsbNext.Enabled = True
-                tsbCalcNode.Enabled = False
+                tsbCalcNode.Enabled = True
 
                 Me.UseWaitCursor = False
             End Try
