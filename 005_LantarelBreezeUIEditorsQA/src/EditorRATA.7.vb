@@ -344,14 +344,19 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                     Exit Sub
                 End If
 
-                ' The current-quarter count starts at the first hour of the loaded data, not at
-                ' beginDateTime. It stops at the earlier of endDate and the last loaded hour.
+                ' The current-quarter count starts at the later of beginDateTime and the first hour
+                ' of the loaded data. It stops at the earlier of endDate and the last loaded hour.
                 monLoad = args.UnitStackPipe.FindMonitorLoad_(cedUnitData.BeginDate)
                 ParseLoadData(monLoad, lowerOpBoundary, upperOpBoundary, nodeExpirationDate, lowCutOff, midCutOff)
                 ' Counting cannot go past the last hour of the imported data.
                 If endDate > cedUnitData.EndDate Then endDate = cedUnitData.EndDate
                 If bgw.CancellationPending = False Then
                     Dim hourDateTime As Date = cedUnitData.BeginDate
+                    If hourDateTime < beginDateTime Then
+                        hourDateTime = beginDateTime
+                        monLoad = args.UnitStackPipe.FindMonitorLoad_(hourDateTime)
+                        ParseLoadData(monLoad, lowerOpBoundary, upperOpBoundary, nodeExpirationDate, lowCutOff, midCutOff)
+                    End If
                     Do While hourDateTime <= endDate
                         ' Only hours with a positive gross load count as operating hours. Each one
                         ' is placed in a band by its steam (thermal output) value, and a missing
@@ -362,7 +367,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                 upperLoad += 1
                             ElseIf steamLoadHere > lowCutOff Then
                                 midLoad += 1
-                            ElseIf steamLoadHere > lowerOpBoundary Then
+                            ElseIf steamLoadHere >= lowerOpBoundary Then
                                 lowerLoad += 1
                             End If
                         End If
@@ -442,7 +447,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                     Dim hourDateTime As Date = beginDateTime
                     monLoad = args.UnitStackPipe.FindMonitorLoad_(beginDateTime)
                     ParseLoadData(monLoad, lowerOpBoundary, upperOpBoundary, nodeExpirationDate, lowCutOff, midCutOff)
-                    Do While hourDateTime <= lastHistoryDateTime
+                    Do While hourDateTime <= lastHistoryDateTime AndAlso hourDateTime <= endDate
                         If cedUnitData.GetValue(hourDateTime).GetValueOrDefault > 0 Then
                             Dim steamLoadHere As Decimal = cedSteamData.GetValue(hourDateTime).GetValueOrDefault
                             If steamLoadHere > midCutOff Then
@@ -537,7 +542,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
             Dim results As BGW_CalculateLoadUsagePercentResults = Nothing
             ' A cancelled run's result is ignored, so partial counts never reach the test
             ' qualification.
-            If e.Cancelled = False Then results = TryCast(e.Result, BGW_CalculateLoadUsagePercentResults)
+            If e.Cancelled = False AndAlso e.Error Is Nothing Then results = TryCast(e.Result, BGW_CalculateLoadUsagePercentResults)
 
             If bgw IsNot Nothing Then
                 RemoveHandler bgw.DoWork, AddressOf BGW_CalculateLoadUsagePercentMain
