@@ -49,7 +49,8 @@ Namespace Lantarel.Breeze.UI.Editors.QA
         ''' A worker in this list is one whose completion should still be applied to the editor.
         ''' </summary>
         Private mBackGroundWorkers As New List(Of System.ComponentModel.BackgroundWorker)
-        Private mProgressPassing As ProgressReportingDelegate
+        ' Each worker thread holds its own value, so concurrent loads do not share it.
+        <ThreadStatic()> Private Shared mProgressPassing As ProgressReportingDelegate
 
         ''' <summary>
         ''' Same signature as BackgroundWorker.ReportProgress(Integer), so that method can be held
@@ -174,7 +175,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                     End With
                     mBackGroundWorkers.Remove(mBackGroundWorkers(0))
                 End While
-                tspbReferences.Visible = True
+                tspbReferences.Visible = False
                 tsbDelete.Enabled = True
                 tsbCreate.Enabled = True
                 tsbRATA.Enabled = True
@@ -254,7 +255,8 @@ Namespace Lantarel.Breeze.UI.Editors.QA
             Else
                 'if the emission inputs are different than last time
                 'we need to do a reload
-                If memmInputs.ORIS <> emmInputs.ORIS OrElse
+                If memmInputs Is Nothing OrElse
+                    memmInputs.ORIS <> emmInputs.ORIS OrElse
                     memmInputs.UnitID <> emmInputs.UnitID OrElse
                     memmInputs.FirstDateInQuarter <> emmInputs.FirstDateInQuarter OrElse
                     memmInputs.CedarDataDB <> emmInputs.CedarDataDB OrElse
@@ -764,7 +766,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
 
 
         Private Sub BGW_CreateSFTLRefComplete(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
-            Dim createRefResults As BGW_CreateSFTLRefResults = TryCast(e.Result, BGW_CreateSFTLRefResults)
+            Dim createRefResults As BGW_CreateSFTLRefResults = If(e.Error Is Nothing, TryCast(e.Result, BGW_CreateSFTLRefResults), Nothing)
             Dim bgwWorker As System.ComponentModel.BackgroundWorker = TryCast(sender, System.ComponentModel.BackgroundWorker)
 
             ' Only workers still in the list are applied; a worker dropped by Setup is ignored
@@ -808,10 +810,6 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                     MessageRaising.RaiseMessage(SeverityLevel.Critical, "BUIQA-0147", "Lost reference to background worker, this should not happen!")
                 End If
 
-                'we reload the data
-                Me.xgcReferences.DataRows.Clear()
-                LoadTestGrid()
-
                 Me.tspbReferences.Visible = False
                 tsbDelete.Enabled = True
                 tsbCreate.Enabled = True
@@ -819,6 +817,10 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 tsbEvaluate.Enabled = True
                 tsbPrevious.Enabled = True
                 tsbNext.Enabled = True
+
+                'we reload the data
+                Me.xgcReferences.DataRows.Clear()
+                LoadTestGrid()
 
                 Me.Cursor = Cursors.Default
             End If
