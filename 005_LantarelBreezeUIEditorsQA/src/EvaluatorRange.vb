@@ -17,7 +17,8 @@ Partial Public Class EvaluatorRange
     Private mHistoryFolder As String
     Private mevaldRanges As New System.Collections.Generic.List(Of Range_Eval_RowTagData)
     Private mBackGroundWorkers As New System.Collections.Generic.List(Of System.ComponentModel.BackgroundWorker)
-    Private mProgressPassing As ProgressReportingDelegate
+    ' Each worker thread holds its own value, so concurrent loads do not share it.
+    <ThreadStatic()> Private Shared mProgressPassing As ProgressReportingDelegate
 
     ''' <summary>
     ''' Docking is set here, so the grid and the chart frame fill their panels whatever positions
@@ -146,6 +147,7 @@ Partial Public Class EvaluatorRange
             Me.Enabled = False
             Exit Sub
         End If
+        Me.Enabled = True
 
         Me.mevaldRanges.Clear()
         Me.RangeEvaluation1.RangeEvaluationData = Nothing
