@@ -141,8 +141,8 @@ Public Class FFTLBase
     Public Sub Setup(ByVal tsdTestSummaryData As TestSummaryData, _
                          ByVal mpMonitoringPlan As XmlMonPlan.MonitoringPlan) _
                          Implements IQATestDataView.Setup
-        ' Same type check as the QATestSummaryData setter, with its own message code. Unlike the
-        ' setter, this leaves fraFFTL.Enabled as it was.
+        ' Same type check as the QATestSummaryData setter, with its own message code. Like the
+        ' setter, this enables fraFFTL only when a test is held.
         If Not tsdTestSummaryData Is Nothing AndAlso tsdTestSummaryData.TestTypeCode <> TestTypeCodeType.FFTLBaseline Then
             Lantarel.Common.General.MessageRaising.RaiseMessage(Lantarel.Common.General.SeverityLevel.ERR, _
                "BUIQA-0051", _
@@ -152,6 +152,7 @@ Public Class FFTLBase
         Else
             mtsdTestData = tsdTestSummaryData
         End If
+        fraFFTL.Enabled = Not mtsdTestData Is Nothing
         mmpMonPlan = mpMonitoringPlan
         DisplayTestData()
         ' Reset last, for the same reason as in the QATestSummaryData setter.
