@@ -124,6 +124,7 @@ Public Class FFTLCheck
             mtsdTestData = tsdTestSummaryData
         End If
         mmpMonPlan = mpMonitoringPlan
+        fraFFTL.Enabled = (mtsdTestData IsNot Nothing)
         Me.DisplayTestData()
         mblnEdited = False
     End Sub
