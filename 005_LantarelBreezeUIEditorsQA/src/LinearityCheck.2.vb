@@ -159,6 +159,7 @@ Partial Public Class LinearityCheck
             mtsdTestData = tsdTestSummaryData
 
         End If
+        tbcLinearity.Enabled = Not mtsdTestData Is Nothing
         ' Assigned before SetComponentData and the display calls so they see this plan rather than
         ' the previous one.
         Me.mmpMonPlan = mpMonitoringPlan
