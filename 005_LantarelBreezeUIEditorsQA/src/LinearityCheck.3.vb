@@ -638,6 +638,18 @@ Partial Public Class LinearityCheck
                         tbLE.Text = ""
                     End If
 
+                Else
+                    Select Case sdGasLvl
+                        Case Lantarel.Breeze.XmlQACert.GasLevelCodeType.Low
+                            txtLowMeanError.Text = ""
+                            txtLowLE.Text = ""
+                        Case Lantarel.Breeze.XmlQACert.GasLevelCodeType.Mid
+                            txtMidMeanError.Text = ""
+                            txtMidLE.Text = ""
+                        Case Lantarel.Breeze.XmlQACert.GasLevelCodeType.High
+                            txtHighMeanError.Text = ""
+                            txtHighLE.Text = ""
+                    End Select
                 End If
             Next
         Else
