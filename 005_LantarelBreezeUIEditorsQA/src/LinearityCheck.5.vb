@@ -56,7 +56,7 @@ Partial Public Class LinearityCheck
                             pgvp.ExpirationDate = ""
                             mblnEdited = True
                             RaiseEvent DataEdited(Me, New EventArgs)
-                        Else
+                        ElseIf xgcCurrentCell.Value IsNot Nothing Then
                             Dim curdate As DateTime
                             Dim newdate As DateTime = CDate(xgcCurrentCell.Value)
 
