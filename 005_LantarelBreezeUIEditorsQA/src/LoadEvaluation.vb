@@ -65,7 +65,7 @@ Public Class LoadEvaluation
                 Me.UpperBoundaryValue = loadcount.UpperBound.ToString
 
                 If Not String.IsNullOrEmpty(uom) Then
-                    Me.LowerBoundaryValue &= " " & uom
+                    Me.UpperBoundaryValue &= " " & uom
                 End If
 
                 Me.IntervalCounts = loadcount.DetailedIntervalCounts
