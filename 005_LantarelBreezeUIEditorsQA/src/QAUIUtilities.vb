@@ -83,9 +83,9 @@ Module QAUIUtilities
             frmItem.AddComboItems(listItemsForSelection)
             If frmItem.ShowDialog() = DialogResult.OK Then
                 monsysusp = TryCast(frmItem.GetSelectionObject, MonSysUSP_Selection)
-            Else : Return Nothing
+            Else : monsysusp = Nothing
             End If
-            frmItem.Close() : frmItem = Nothing
+            frmItem.Close() : frmItem.Dispose() : frmItem = Nothing
         End If
         Return monsysusp
     End Function
@@ -126,9 +126,9 @@ Module QAUIUtilities
             frmItem.AddComboItems(listItemsForSelection)
             If frmItem.ShowDialog() = DialogResult.OK Then
                 monsysusp = TryCast(frmItem.GetSelectionObject, MonSysUSP_Selection)
-            Else : Return Nothing
+            Else : monsysusp = Nothing
             End If
-            frmItem.Close() : frmItem = Nothing
+            frmItem.Close() : frmItem.Dispose() : frmItem = Nothing
         End If
         Return monsysusp
     End Function
@@ -256,7 +256,7 @@ Module QAUIUtilities
                 If singleitemselect.DialogResult = DialogResult.OK Then
                     dataentrybox.TextBoxArea.Text = singleitemselect.GasCode
                 End If
-                singleitemselect = Nothing
+                singleitemselect.Dispose() : singleitemselect = Nothing
             End If
         End Sub
     End Class
