@@ -106,8 +106,8 @@ Partial Public Class RATA
                         rdtRunData.EndDate = Nothing
                     Else
                         dtmDate = CDate(drtRow.Cells(MCONST_RATARUNCOL_ENDDATE).Value)
-                        blnEdited = blnEdited OrElse (Not (rdtRunData.EndDate.HasValue AndAlso dtmDate = rdtRunData.EndDate))
-                        blnEndDateEdited = blnEdited
+                        blnEndDateEdited = (Not (rdtRunData.EndDate.HasValue AndAlso dtmDate = rdtRunData.EndDate))
+                        blnEdited = blnEdited OrElse blnEndDateEdited
                         rdtRunData.EndDate = dtmDate
                     End If
 
