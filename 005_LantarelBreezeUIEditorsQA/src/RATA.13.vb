@@ -154,6 +154,7 @@ Partial Public Class RATA
                                    MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                         End If
                     Catch eExp As Exception
+                        e.Cancel = True
                         MsgBox("Error in validating traverse row:  " & _
                                 eExp.Message, MsgBoxStyle.Critical)
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BUIQA-0189", eExp.Message)
