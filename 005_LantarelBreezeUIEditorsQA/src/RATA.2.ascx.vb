@@ -51,9 +51,9 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                     qataRun.ProbeID = ""
                 Else
                     strTemp = CType(drRunRow.Cells(Me.MCONST_TRAVRUNCOL_PROBEID).Value, String)
-                    ' When the stored ID is empty, any non-null cell value counts as an edit, even
-                    ' an empty string.
-                    blnEdited = blnEdited OrElse String.IsNullOrEmpty(qataRun.ProbeID) OrElse strTemp <> qataRun.ProbeID
+                    ' An empty cell string matches an empty stored ID and does not count as an
+                    ' edit.
+                    blnEdited = blnEdited OrElse strTemp <> qataRun.ProbeID
                     drRunRow.Cells(Me.MCONST_TRAVRUNCOL_PROBEID).Value = strTemp
                     qataRun.ProbeID = strTemp
                 End If
