@@ -373,7 +373,9 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                             If mLoadedRATAList.Count = 0 Then
                                 'Add the textrow for NO Run Data...bugcheck to be sure
                                 'it's not already in our collection
-                                xceedRunGrid.HeaderRows.Add(mNoRunDataRow)
+                                If Not xceedRunGrid.HeaderRows.Contains(mNoRunDataRow) Then
+                                    xceedRunGrid.HeaderRows.Add(mNoRunDataRow)
+                                End If
 
                             ElseIf rowFocus IsNot Nothing Then
                                 ' Each pass deselects the first selected row. The loop relies on
