@@ -269,7 +269,7 @@ Partial Public Class RATA
                         ' entry, passes.
                         If dr.Cells(MCONST_RATARUNCOL_CEMVALUE).Value IsNot Nothing AndAlso IsNumeric(dr.Cells(MCONST_RATARUNCOL_CEMVALUE).Value) Then
                             ' The Object-to-Decimal conversion can throw. An exception is reported
-                            ' in the Catch but does not by itself set e.Cancel.
+                            ' in the Catch, which also sets e.Cancel.
                             Dim dec As Decimal = dr.Cells(MCONST_RATARUNCOL_CEMVALUE).Value
                             ' Accepts magnitudes up to 9999999999.999, which is ten integer digits
                             ' and three decimals. Earlier failures are kept by the OrElse.
@@ -291,6 +291,7 @@ Partial Public Class RATA
                         End If
 
                     Catch ex As System.Exception
+                        e.Cancel = True
                         MsgBox("Error in validating rata row:  " & ex.Message, MsgBoxStyle.Critical)
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BUIQA-0185", ex.Message)
                     End Try
