@@ -673,7 +673,7 @@ Partial Class RATA
         '
         'cmbClaim
         '
-        Me.errErrorProvider.SetError(Me.cmbClaim, """""")
+        Me.errErrorProvider.SetError(Me.cmbClaim, "")
         Me.cmbClaim.FormattingEnabled = True
         Me.cmbClaim.Location = New System.Drawing.Point(74, 24)
         Me.cmbClaim.Name = "cmbClaim"
