@@ -124,7 +124,7 @@ Partial Public Class RATA
 
             If tstpNodeChoice Is Nothing OrElse TypeOf tstpNodeChoice.Tag Is RATAData Then
                 ' display test summary
-                DisplayTestSummary(TryCast(tstpNodeChoice.Tag, RATAData))
+                DisplayTestSummary(If(tstpNodeChoice Is Nothing, Nothing, TryCast(tstpNodeChoice.Tag, RATAData)))
             ElseIf TypeOf tstpNodeChoice.Tag Is RATASummaryData Then
                 ' display test summary data
                 DisplayRATASummary(TryCast(tstpNodeChoice.Tag, RATASummaryData))
@@ -273,7 +273,7 @@ Partial Public Class RATA
 
         If tstpNodeChoice Is Nothing OrElse TypeOf tstpNodeChoice.Tag Is RATAData Then
             ' display test summary
-            DisplayTestSummary(TryCast(tstpNodeChoice.Tag, RATAData))
+            DisplayTestSummary(If(tstpNodeChoice Is Nothing, Nothing, TryCast(tstpNodeChoice.Tag, RATAData)))
         ElseIf TypeOf tstpNodeChoice.Tag Is RATASummaryData Then
             ' display test summary data
             DisplayRATASummary(TryCast(tstpNodeChoice.Tag, RATASummaryData))
