@@ -81,7 +81,7 @@ Public Class SFTLReference
         Set(ByVal value As Lantarel.Breeze.XmlMonPlan.MonitoringPlan)
             mmpMonPlan = value
             ' Unlike the QATestSummaryData setter, the edited flag is left as the display leaves
-            ' it, so a Yes or No indicator can report an edit here.
+            ' it.
             DisplayTestData()
         End Set
     End Property
@@ -126,8 +126,8 @@ Public Class SFTLReference
             ' display test data will flag it as changed if not first set
             ' the value back to false.
             DisplayTestData()
-            ' DisplayTestData can raise DataEdited and set the flag through the checkbox handler
-            ' when the record holds Yes or No. Clearing the flag afterwards makes freshly loaded
+            ' DisplayTestData runs the checkbox handler, which flags only an indicator that
+            ' differs from the stored one. Clearing the flag afterwards makes freshly loaded
             ' data read as unedited.
             mblnEdited = False
         End Set
@@ -198,7 +198,7 @@ Public Class SFTLReference
         mmpMonPlan = mpMonitoringPlan
         DisplayTestData()
         ' Cleared after display for the same reason as in the QATestSummaryData setter: setting
-        ' the checkbox state during display flags an edit.
+        ' the checkbox state during display runs the checkbox handler.
         mblnEdited = False
     End Sub
 #End Region
@@ -281,6 +281,7 @@ Public Class SFTLReference
                 txtRefFTLRatio.Text = ifltrReferenceData.ReferenceFlowLoadRatio
                 txtHeatRate.Text = ifltrReferenceData.AverageHourlyHeatInputRate
                 txtRefGHR.Text = ifltrReferenceData.ReferenceGrossHeatRate
+                chkMSSeperate.Enabled = Not mblnReadOnly
                 Select Case ifltrReferenceData.CalcSeparateReferenceIndicator
                     ' A 0 indicator means no value is stored, so the checkbox shows Indeterminate.
                     ' The handler then sees 0 against 0 and records no edit.
@@ -351,10 +352,9 @@ Public Class SFTLReference
                     Case CheckState.Indeterminate
                         inSeperate = 0
                 End Select
-                ' Any Checked or Unchecked state writes the indicator and raises DataEdited, even
-                ' when the stored value already matches. Only Indeterminate over a stored 0 is
-                ' skipped. So every display of a Yes or No record marks the view as edited.
-                If ifltrReferenceData.CalcSeparateReferenceIndicator <> inSeperate OrElse inSeperate <> 0 Then
+                ' The indicator is written and DataEdited raised only when the state differs
+                ' from the stored value, so displaying a record marks nothing as edited.
+                If ifltrReferenceData.CalcSeparateReferenceIndicator <> inSeperate Then
                     ifltrReferenceData.CalcSeparateReferenceIndicator = inSeperate
                     mblnEdited = True
                     RaiseEvent DataEdited(Me, New EventArgs)
