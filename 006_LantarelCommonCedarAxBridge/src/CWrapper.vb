@@ -68,8 +68,11 @@ Public Class StringServerWrapper
     End Property
 
     Private Sub Cleanup()
-        ' Dropping the reference leaves release of the COM object to garbage collection of its
+        ' The COM object is released here rather than left to garbage collection of its
         ' runtime callable wrapper. After this, SetupIsOK reads False.
+        If mSSWrapperCOM IsNot Nothing AndAlso Marshal.IsComObject(mSSWrapperCOM) Then
+            Marshal.FinalReleaseComObject(mSSWrapperCOM)
+        End If
         mSSWrapperCOM = Nothing
     End Sub
 
