@@ -316,14 +316,14 @@ Public Class CalData
         ' DateTime.MaxValue means no upper bound.
         If startTime <> Nothing Then
             If endTime <> Nothing AndAlso endTime <> DateTime.MaxValue Then
-                ' The "g" format carries minutes but no seconds, while TStamp is compared with its
-                ' seconds, so an end of 10:15 leaves out a TStamp of 10:15:30.
-                sb.AppendFormat("([TStamp] Between #{0}# And #{1}#) ", startTime.ToString("g"), endTime.ToString("g"))
+                ' The bounds carry seconds and are written month-first, the order the engine
+                ' reads date literals in, whatever the machine culture.
+                sb.AppendFormat("([TStamp] Between #{0}# And #{1}#) ", ToJetDateLiteral(startTime), ToJetDateLiteral(endTime))
             Else
-                sb.AppendFormat("([TStamp] >= #{0}#) ", startTime.ToString("g"))
+                sb.AppendFormat("([TStamp] >= #{0}#) ", ToJetDateLiteral(startTime))
             End If
         ElseIf endTime <> Nothing AndAlso endTime <> DateTime.MaxValue Then
-            sb.AppendFormat("([TStamp] <= #{0}#) ", endTime.ToString("g"))
+            sb.AppendFormat("([TStamp] <= #{0}#) ", ToJetDateLiteral(endTime))
         End If
 
         ' Rows with no CID are kept alongside the listed ones. Single quotes in each value are
@@ -396,6 +396,10 @@ Public Class CalData
         )
 
         Return ret.ToString()
+    End Function
+
+    Private Shared Function ToJetDateLiteral(ByVal value As DateTime) As String
+        Return value.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
 End Class
