@@ -222,7 +222,11 @@ Public Class DIWrapper
         If Not setupSucceeded Then
             ' A failed setup is torn down at once. Afterwards mDIWrapperCOM is Nothing, and every
             ' COM-backed member returns its failure value.
-            mDIWrapperCOM.Teardown()
+            Try
+                mDIWrapperCOM.Teardown()
+            Catch ex As Exception
+                MessageRaising.RaiseMessage(SeverityLevel.FatalError, "CCAXB-0008", "Can't teardown DI.", ex.Message)
+            End Try
             mDIWrapperCOM = Nothing
             mWrapperVersion = COMWrapperVersion.Unknown
             MessageRaising.RaiseMessage(SeverityLevel.FatalError, "CCAXB-0004", "Can't setup DI.")
@@ -1003,6 +1007,7 @@ Public Class DIWrapper
             ' Late binding passes the two string variables by reference, so the COM call can fill
             ' them. They are then parsed below as ";"-separated PID lists.
             Dim bolRes As Boolean = CType(mDIWrapperCOM.Param_FindPIDsUsedByPID(pid, strEditablePIDs, strConstantPIDs), Boolean)
+            If Not bolRes Then Return False
 
             editablePIDs = TranslateStringListIntoIntegerArray(strEditablePIDs)
             constantPIDs = TranslateStringListIntoIntegerArray(strConstantPIDs)
@@ -1891,7 +1896,9 @@ Public Class DIWrapper
                 ' With flag None only the separator above is written, which leaves an empty field
                 ' at this position.
                 If writeFlags = DIWrapper.WriteFlagsEnum.Both OrElse writeFlags = DIWrapper.WriteFlagsEnum.ValueOnly Then
-                    strArray.Append(data.ToString)
+                    If data IsNot Nothing Then
+                        strArray.Append(data.ToString)
+                    End If
                 End If
 
                 If writeFlags = DIWrapper.WriteFlagsEnum.Both OrElse writeFlags = DIWrapper.WriteFlagsEnum.MCOnly Then
@@ -2077,6 +2084,7 @@ Public Class DIWrapper
     ''' <returns>The list of names.</returns>
     ''' <remarks></remarks>
     Public Function Utils_GetListOfLongMCNames() As String()
+        If mLongMCNames Is Nothing Then Return New String() {}
         ' Clone hands out a copy, so callers cannot change the cached names.
         Return CType(mLongMCNames.Clone, String())
     End Function
