@@ -635,7 +635,11 @@ Public Class RG2OccRptDataWrapper
                             Case "ValueLimit"
                                 ValueLimit = reader.ReadString
                             Case Else
-                                reader.Skip()
+                                If Not reader.IsEmptyElement Then
+                                    Dim skipDepth As Integer = reader.Depth
+                                    Do While reader.Read() AndAlso Not (reader.NodeType = XmlNodeType.EndElement AndAlso reader.Depth = skipDepth)
+                                    Loop
+                                End If
                         End Select
                     Case XmlNodeType.EndElement
                         'See if end of occurrence element
