@@ -263,7 +263,7 @@ Public Module AERReportDefs
         Select Case code
             Case AERTable2VMVEnum.SO2_kg, AERTable2VMVEnum.NO2_kg, AERTable2VMVEnum.CO_kg : Return AERTable4Enum.kg
             Case AERTable2VMVEnum.SO2_ppm, AERTable2VMVEnum.NO2_ppm, AERTable2VMVEnum.CO_ppm : Return AERTable4Enum.ppm
-            Case AERTable2VMVEnum.SO2_t, AERTable2VMVEnum.NO2_t : Return AERTable4Enum.t
+            Case AERTable2VMVEnum.SO2_t, AERTable2VMVEnum.NO2_t, AERTable2VMVEnum.SO2_t_flare : Return AERTable4Enum.t
             Case AERTable2VMVEnum.CO_mgm3 : Return AERTable4Enum.mgm3
             Case AERTable2VMVEnum.CO_ppmvd : Return AERTable4Enum.ppmdv
             Case AERTable2VMVEnum.O2_percent : Return AERTable4Enum.percent
@@ -746,7 +746,7 @@ Public Module AERReportDefs
                 Return mComment
             End Get
             Set(ByVal Value As String)
-                If String.IsNullOrEmpty(Value) OrElse Value.Length <= 255 Then
+                If String.IsNullOrEmpty(Value) OrElse (Value.Length <= 255 AndAlso Not Value.Contains("|") AndAlso Not Value.Contains(vbCrLf)) Then
                     mComment = Value
                 Else
                     Throw New ArgumentException()
@@ -961,7 +961,7 @@ Public Module AERReportDefs
                 Return mSampleValueDecimalPlaces
             End Get
             Set(ByVal value As Integer?)
-                If mSampleValueDecimalPlaces.GetValueOrDefault >= 0 AndAlso mSampleValueDecimalPlaces.GetValueOrDefault <= 5 Then
+                If value.GetValueOrDefault >= 0 AndAlso value.GetValueOrDefault <= 5 Then
                     mSampleValueDecimalPlaces = value
                 Else
                     Throw New ArgumentException()
