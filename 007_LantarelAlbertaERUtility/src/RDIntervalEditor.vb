@@ -680,8 +680,11 @@ Public Class RDIntervalEditor
                     End Select
                 Next
                 newRow.EndEdit()
-                ' The minute count was fixed once before the loop, so every row advances by the
-                ' same amount.
+                ' Monthly and quarterly minute counts are taken again for the period that starts
+                ' at each row, so every row advances by its own period's length.
+                If reportInterval = AERReportDefs.AERTable3Enum.MON_1 OrElse reportInterval = AERReportDefs.AERTable3Enum.QTR_1 Then
+                    intervalMinutes = AERReportDefs.Table3EnumMinuteInterval(reportInterval, False, currentTime)
+                End If
                 currentTime = currentTime.AddMinutes(intervalMinutes.Value)
             Loop
 
@@ -1038,9 +1041,9 @@ Public Class RDIntervalEditor
                 ' And, not AndAlso, so every update is attempted even after one fails.
                 complete = complete And mDI.UpdateDataPointXValue(key.DataPointBasic, pid, tag.Configuration.CedarIntervalDefinition(tag.ConfigSource), tableselector)
             Next
-            ' The list is cleared once the loop finishes, whether or not each update reported
-            ' success. An exception skips the clear, so the pending edits remain.
-            mUnsavedEdits.Clear()
+            ' The list is cleared only when every update reported success. Otherwise, or when an
+            ' exception skips the clear, the pending edits remain.
+            If complete Then mUnsavedEdits.Clear()
         Catch ex As Exception
             ' The exception text is raised under message code AER-0067, and the user sees only the
             ' generic warning below.
