@@ -67,6 +67,8 @@ Public Class ReportCreate
         ' holds this approval, since the record build indexes the configuration by approval ID.
         If mDI Is Nothing OrElse Not mDI.SetupIsOK OrElse config Is Nothing OrElse Not config.ContainsKey(mApprovalID) Then
             cmdCreate.Enabled = False
+        Else
+            cmdCreate.Enabled = True
         End If
     End Sub
 
@@ -289,6 +291,7 @@ Public Class ReportCreate
             Return False
         End Try
         If aerData Is Nothing Then
+            report = Nothing
             Return False
         Else
             Try
@@ -383,6 +386,7 @@ Public Class ReportCreate
                 Next
             Catch ex As Exception
                 Common.General.MessageRaising.RaiseMessage(Common.General.SeverityLevel.Critical, "AER-0019", ex.Message)
+                report = Nothing
                 Return False
             End Try
 
