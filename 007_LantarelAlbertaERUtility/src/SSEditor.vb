@@ -71,6 +71,7 @@ Public Class SSEditor
 
     Public Sub SetData(ByVal di As Lantarel.Common.CedarAxBridge.DIWrapper, ByVal config As AERConfigDefs.AERApprovalConfigurationDictionary, ByVal data As AERDataImport.AERData)
         mDI = di
+        mUnsavedEdits.Clear()
         Me.GridControl1.DataRows.Clear()
         For Each pConfig As AERConfigDefs.AERStationConfiguration In config.Stations
             If pConfig.StationStatusDefinition Is Nothing Then
