@@ -752,6 +752,9 @@ Public Class AppendixDCommon
 
                                     ' and load the history data into local variables.
                                     Dim sourceTDA As CDSMonitorDataArray = history.MDAHistoryHourlyData.ItemOrNothing(keyForDataWeWantFF)
+                                    If sourceTDA Is Nothing Then
+                                        Continue For
+                                    End If
                                     ' store data into a separate array for processing 
                                     Dim syncTestData As New CDSMonitorDataArray(sourceTDA.StartTime, 3600, sourceTDA.DataCount, sourceTDA.Key)
                                     ' Assign value by Value from the original Array into our working Array.
@@ -930,6 +933,7 @@ Public Class AppendixDCommon
                 If replaceData = 9999D Then
                     RaiseMessage(SeverityLevel.Critical, "BEM-0637", String.Format("{0} fuel flow missing data substitution failed. Value was not substituted.", fuelCode), "Value=" & replaceData, "TStamp=" & sdv.TimeStamp, "Key=" & dpaFuelFlowRate.Key)
                     allTests = False
+                    Continue For
                 End If
                 ' Round the Value to be stored at the same DPA Numeric precision
                 If dpaFuelFlowRate.RoundingDigits.HasValue Then
