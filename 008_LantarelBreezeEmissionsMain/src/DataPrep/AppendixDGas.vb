@@ -382,6 +382,11 @@ Public Class AppendixDGas
         'Step 2 - Setup of report key data
         thereIsNoProblem = thereIsNoProblem And reportKD.Setup(mp, usp, fuelCode, firstDateInQuarter, reportHourlyData, KDStep.Step3_AppendixDSO2)
 
+        ' If either setup failed, nothing is prepared or saved for SO2 for this fuel.
+        If Not thereIsNoProblem Then
+            Return False
+        End If 'Not thereIsNoProblem
+
 
         'See if there is any data in the raw data for Op Time
         Dim fuelIsUsedInThisQuarter As Boolean = reportKD.dpaTime.IsAnyValueNonZero
