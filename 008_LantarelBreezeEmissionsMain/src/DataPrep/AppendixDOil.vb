@@ -1858,6 +1858,9 @@ Public Class AppendixDOil
         success = success And reportKD.Setup( _
          mp, usp, fuelCode, isFlowMeasuredInVol, isFlowReportedInMass, firstDateInQuarter, _
          reportHourlyData, KDStep.Step3_AppendixDSO2)
+        If Not success Then
+            Return success
+        End If
 
         '--- Set flags ---
         Dim isFuelUsedInThisQuarter As Boolean = _
