@@ -2047,6 +2047,8 @@ Finished:
 
             dpaFuelTime = TryCast(reportHourlyData.ItemOrNothing(keyFuelTime), IDPANumeric)
             dpaFuelHeatRate = TryCast(reportHourlyData.ItemOrNothing(keyFuelHeatRate), IDPANumeric)
+            dpaFuelFlowVolSODC = TryCast(reportHourlyData.ItemOrNothing(keyFlowVolSODC), IDPANumeric)
+            If keyFuelFlowMassSODC IsNot Nothing Then dpaFuelFlowMassSODC = TryCast(reportHourlyData.ItemOrNothing(keyFuelFlowMassSODC), IDPANumeric)
 
             If dpaFuelTime Is Nothing Then
 
