@@ -73,8 +73,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     If co2Usage.IsCO2ConcFromO2Conc Then
                         ok = ok And Prepare1_InitializeValueAndMODCFromO2(mp, usp, r, t, co2Usage.IsCO2ConcFromO2ConcEntirePeriod)
                     End If
+                    t.SaveNewReportDPAs()
                 End If
-                t.SaveNewReportDPAs()
             End If
             Return ok
         End Function
@@ -375,6 +375,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                         End If
                     Next
                 End With
+            End If
+
+            'Ensure that a MID DPA exists (the bypass pass may have no raw MID)
+            If reportKD.dpaMID Is Nothing AndAlso rawKD.dpaCO2MID IsNot Nothing Then
+                reportKD.dpaMID = rawKD.dpaCO2MID.Clone(reportKD.keyMID)
             End If
 
             'Ensure that a MODC DPA exists
