@@ -55,7 +55,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
         Dim fuelKDs As IList(Of AppendixDUnit.FuelKeysAndDPAs) = Nothing
 
-        If g4ID Then
+        If g4ID AndAlso rkd.dpaUnitTime IsNot Nothing Then
 
           ' Need to read in the fuel flow and HI rate for each fuel, for each hour.
           allOK = allOK And AppendixDUnit.FuelKeysAndDPAs.GetKDsForAllFuels(mp, usp, rkd.dpaUnitTime.BeginDate, breezeHourlyConfigRecords, reportHourlyData, _
@@ -261,6 +261,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
         ' If only one fuel was burned, then the fuel-specific CO2 mass rate is the same as the unit's CO2 mass rate.
         co2MassTon_Hour = co2MassRateTonPerHour_Hour
+
+        reportKD.dpaFormulaID.SetValue(hourIndex, formulaCodeForHour)
 
       ElseIf formulaCodeOneFuel IsNot Nothing AndAlso fuelCountForHour >= 1 Then
 
@@ -634,10 +636,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 "Key=" & keyCO2Conc)
               AllOK = False
             End If
-            ' This applies only when F-2 is defined and no measured moisture DPA exists. A
-            ' moisture-monitoring method then makes it an error. A default-moisture method loads
-            ' the default values instead.
-            If F2 AndAlso dpaMoisture Is Nothing Then
+            ' This applies only when F-2 is defined and either no measured moisture DPA exists or
+            ' a default-moisture method is defined. A moisture-monitoring method with no measured
+            ' DPA makes it an error. A default-moisture method loads the default values.
+            If F2 AndAlso (dpaMoisture Is Nothing OrElse G5) Then
               If G7 AndAlso dpaMoisture Is Nothing Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, _
                   "BEM-0332", _
