@@ -537,8 +537,8 @@ Public Class UnitLoad
             If reportUnitOpTimeDPA.GetValue_Decimal(i).IsNullOrZero = False Then
                 Dim maxLoadValue As TermiteDecimal = TermiteDecimal.Null
                 Dim mld As MonitoringLoadData = maxLoad.GetValue(i)
-                If mld IsNot Nothing Then
-                    maxLoadValue = mld.MaximumLoadValue_.GetValueOrDefault()
+                If mld IsNot Nothing AndAlso mld.MaximumLoadValue_.HasValue Then
+                    maxLoadValue = mld.MaximumLoadValue_.Value
                 End If
 
                 ' Hours without a maximum load value are skipped entirely, including the
