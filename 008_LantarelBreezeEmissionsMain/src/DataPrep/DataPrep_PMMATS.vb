@@ -213,6 +213,7 @@ NextFormula:
                             Else
                                 RaiseMessage(SeverityLevel.Error, "BEM-1040", "Software is not prepared to determine MATS PM lb/mmBtu from formula identified in Monitoring Plan.", "Formula Code=" & FirstEnumName(formulaData.FormulaCode))
                                 RaiseMessage(SeverityLevel.Info, "BEM-1041", "Supported formulas:  19-6 & 19-7")
+                                formulaData = Nothing
                                 success = False
                                 GoTo CheckFormula
                             End If
@@ -222,12 +223,12 @@ NextFormula:
                 End If
 
 
-' Jumps back to NextFormula for another range only while hours remain and the current formula ends
-' no later than the method. A Nothing formula ends this method's pass, so each method runs as a
+' Jumps back to NextFormula for another range only while hours remain and the next hour is still
+' within the method. A Nothing formula ends this method's pass, so each method runs as a
 ' chain of formula ranges in time order.
 CheckFormula:
                 If startIndex < reportDPAs.dpaValue.Count Then
-                    If formulaData IsNot Nothing AndAlso formulaData.EndDateHour_ <= methData.EndDateHour_ Then
+                    If formulaData IsNot Nothing AndAlso startTime <= methData.EndDateHour_ Then
                         GoTo NextFormula
                     End If
                 End If
@@ -359,7 +360,7 @@ CheckFormula:
 
                 ' Code 39 for zero load, 38 when any input failed its checks, 36 when the rate was
                 ' computed.
-                If loadWork = 0 Then
+                If validSample AndAlso loadWork = 0 Then
                     reportDPAs.dpaMODC.SetValue(Index, CType(39, Decimal))
                 ElseIf validSample = False Then
                     reportDPAs.dpaMODC.SetValue(Index, CType(38, Decimal))
@@ -990,7 +991,7 @@ CheckFormula:
             Public dpaFcFactor As IDPANumeric
 
             'current moisture default, not specific fuel type
-            Public dicMoistureDefaultRates As Dictionary(Of String, DPA(Of MonitoringDefaultData))
+            Public dicMoistureDefaultRates As New Dictionary(Of String, DPA(Of MonitoringDefaultData))
             ''' <summary>
             ''' CO2 cap default by hour. It is Nothing outside step 1, or when neither 19-6 nor 19-7
             ''' is defined.
@@ -1033,7 +1034,7 @@ CheckFormula:
                 ' Moisture arrays are looked up only for PM2. Measured moisture is required only
                 ' when a CO2 CEM or calculated CO2 method is also defined.
                 needMoistureAll = usp.IsFormulaDefined_(EquationCodeType.PM2, firstDateInQuarter, LastDateInQuarter)
-                needMoistureNoMeasured95 = needMoistureAll AndAlso usp.IsMonMethodDefined_(XmlMonPlan.MonMethodCategory.CEMMoisture_MeasuredValue, firstDateInQuarter, LastDateInQuarter)
+                needMoistureNoMeasured95 = needMoistureAll AndAlso Not usp.IsMonMethodDefined_(XmlMonPlan.MonMethodCategory.CEMMoisture_MeasuredValue, firstDateInQuarter, LastDateInQuarter)
                 needCO2percent = needMoistureAll AndAlso (usp.IsMonMethodDefined_(XmlMonPlan.MonMethodCategory.CEMCO2, firstDateInQuarter, LastDateInQuarter) OrElse _
                                                             usp.IsMonMethodDefined_(XmlMonPlan.MonMethodCategory.Calc_CO2, firstDateInQuarter, LastDateInQuarter))
 
