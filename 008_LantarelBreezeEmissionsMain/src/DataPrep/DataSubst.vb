@@ -77,7 +77,7 @@ Friend Class DataSubst
         End If
 
         ' Determine PMA
-        success = GetPMA(emissionDesc, firstDateWeCareAbout, hoursWeCareAbout, dpaUnitTime, mds, dpaPMA, "BEM-0420")
+        success = success And GetPMA(emissionDesc, firstDateWeCareAbout, hoursWeCareAbout, dpaUnitTime, mds, dpaPMA, "BEM-0420")
 
         ' now perform data substitution
         If Not isDataMissing Then
@@ -592,7 +592,7 @@ Friend Class DataSubst
         End If
 
         ' Determine PMA
-        success = GetPMA(emissionDesc, firstDateWeCareAbout, hoursWeCareAbout, dpaUnitTime, mds, dpaPMA, "BEM-0527")
+        success = success And GetPMA(emissionDesc, firstDateWeCareAbout, hoursWeCareAbout, dpaUnitTime, mds, dpaPMA, "BEM-0527")
 
         ' now perform data substitution
         If Not isDataMissing Then
@@ -750,7 +750,7 @@ Friend Class DataSubst
         End If
 
         ' Determine PMA
-        success = GetPMA(emissionDesc, firstDateWeCareAbout, hoursWeCareAbout, dpaUnitTime, mds, dpaPMA, "BEM-0748")
+        success = success And GetPMA(emissionDesc, firstDateWeCareAbout, hoursWeCareAbout, dpaUnitTime, mds, dpaPMA, "BEM-0748")
 
         ' now perform data substitution
         If Not isDataMissing Then
@@ -890,7 +890,7 @@ Friend Class DataSubst
         End If
 
         ' Determine PMA
-        success = GetPMA(emissionDesc, firstDateWeCareAbout, hoursWeCareAbout, dpaUnitTime, mds, dpaPMA, "BEM-0829")
+        success = success And GetPMA(emissionDesc, firstDateWeCareAbout, hoursWeCareAbout, dpaUnitTime, mds, dpaPMA, "BEM-0829")
 
         ' now perform data substitution
         If Not isDataMissing Then
@@ -1123,7 +1123,10 @@ Friend Class DataSubst
                 Else
                     ' RetrieveByIndex uses the same index as the second-fuel array, so the fuel's
                     ' MER MDA must share its start and interval.
-                    mda_param_data_mer_second_fuel_pool.StoreByIndex(index, New CDSMonitorData(mda_param_data_mer_fueltype.RetrieveByIndex(index).Value, CDSValidityTags.None))
+                    Dim merData As CDSMonitorData = mda_param_data_mer_fueltype.RetrieveByIndex(index)
+                    If merData IsNot Nothing Then
+                        mda_param_data_mer_second_fuel_pool.StoreByIndex(index, New CDSMonitorData(merData.Value, CDSValidityTags.None))
+                    End If
                 End If
             End If
 
@@ -1180,7 +1183,7 @@ Friend Class DataSubst
         ' CInt rounds the hour count to the nearest hour. For whole-hour timestamps this gives the
         ' same count as DateDiff. For example, 00:00 to 23:00 gives 23 + 1 = 24.
         Dim hoursWeCareAbout As Integer = CInt(lastUnitTime.Subtract(firstDateWeCareAbout).TotalHours) + 1
-        LoadHistoryDataIntoAvailabilityObject(emissionDesc, mp, usp, _
+        Dim success As Boolean = LoadHistoryDataIntoAvailabilityObject(emissionDesc, mp, usp, _
                                                history, historyParam, av, _
                                                firstUnitTime)
         ' Too little history only warns, and the PMA is still computed.
@@ -1190,7 +1193,7 @@ Friend Class DataSubst
         End If
 
         ' Determine PMA
-        Return GetPMA(emissionDesc, firstDateWeCareAbout, hoursWeCareAbout, dpaUnitTime, av, dpaPMA, "BEM-0990")
+        Return success And GetPMA(emissionDesc, firstDateWeCareAbout, hoursWeCareAbout, dpaUnitTime, av, dpaPMA, "BEM-0990")
 
     End Function
 
@@ -1215,8 +1218,8 @@ Friend Class DataSubst
             Return False
         End If
 
-        ' AddData's result replaces success directly. The caller of this method ignores its return
-        ' value.
+        ' AddData's result replaces success directly. The caller of this method combines its
+        ' return value with the PMA result.
         success = av.AddData(mda_param)
 
         If Not success Then
@@ -1532,12 +1535,12 @@ Friend Class DataSubst
                     If CInt(dpaMODC.GetValue_Decimal(i).ValueOrZero) = 10 Then
 
                         ' Calling a simple private function to display the message to the user
-                        If stacktype = "MAIN" And mainstackdata_subst.Availability >= 90 Then
+                        If stacktype = "MAIN" AndAlso mainstackdata_subst.Availability >= 90 Then
                             ' The comparison is exact, so a stack type carrying a suffix or a
                             ' "(MODC n)" tag gets no message here. The message is also skipped
                             ' when the pool's availability is below 90.
                             DisplayMODC10MessageToUser(mainstackdata_subst.Load, tstamp, stacktype)
-                        ElseIf stacktype = "PRIBYP" And pribypstackdata_subst.Availability >= 90 Then
+                        ElseIf stacktype = "PRIBYP" AndAlso pribypstackdata_subst.Availability >= 90 Then
                             DisplayMODC10MessageToUser(pribypstackdata_subst.Load, tstamp, stacktype)
                         End If
                     End If
