@@ -1344,17 +1344,17 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
           ElseIf (String.CompareOrdinal(stackDesignation, "MAIN/PRIBYP?") = 0) Then
 
-            ' "MAIN/PRIBYP?" and "PRIBYP/MAIN?" both give the rate to the main stack and mark the
-            ' bypass Invalid.
+            ' "MAIN/PRIBYP?" gives the rate to the main stack and marks the bypass Invalid;
+            ' "PRIBYP/MAIN?" does the reverse.
             mdaNOxRateMainStack.StoreByIndex(i, d)
 
             mdaNOxRatePrimaryBypass.StoreByIndex(i, tmpCDSMD1)
 
           ElseIf (String.CompareOrdinal(stackDesignation, "PRIBYP/MAIN?") = 0) Then
 
-            mdaNOxRateMainStack.StoreByIndex(i, d)
+            mdaNOxRateMainStack.StoreByIndex(i, tmpCDSMD1)
 
-            mdaNOxRatePrimaryBypass.StoreByIndex(i, tmpCDSMD1)
+            mdaNOxRatePrimaryBypass.StoreByIndex(i, d)
 
           ElseIf (String.CompareOrdinal(stackDesignation, "MAIN") = 0) Then
             ' A plain designation gives the measured rate to that stack and tags the other stack
