@@ -787,6 +787,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                             End If
                         End If
 
+                    Else
+                        rateOK = False
                     End If
 
                     ' Values, bias-adjusted values and bias are written only for a successful
@@ -888,8 +890,8 @@ CheckHourFailed:
         ''' <summary>
         ''' Looks up an MER for an hour where a bypass is in use. A fuel-specific MER for the hour's
         ''' fuel code is tried whenever unit fuel data exists. The unit MER is read when the unit
-        ''' MER method applies or the fuel-specific path failed. Whichever is read last is what
-        ''' comes back in noxRate. A null or zero MER never counts as success. On success the MODC
+        ''' MER method applies or the fuel-specific path failed. A usable unit MER replaces any
+        ''' fuel-specific value in noxRate. A null or zero MER never counts as success. On success the MODC
         ''' is the expected code passed in, X23 or X25.
         ''' </summary>
         Private Shared Function Prepare1NOxRate_OneHour_GetMER(ByVal usp As IUnitStackPipe _
@@ -978,8 +980,8 @@ CheckHourFailed:
                 If usesNOxMERMethod OrElse failed Then
                     'Use the unit MER value, most likely for hours when no fuel-specific MER value is available.
                     Dim unitMER As TermiteDecimal = .GetMER(index)
-                    noxRate = unitMER
-                    If Not noxRate.IsNullOrZero Then
+                    If Not unitMER.IsNullOrZero Then
+                        noxRate = unitMER
                         noxRateMODC = expectedNOxRateMODC 'either MODC 23 or MODC 25 at this point
                         retVal = True
                     End If
@@ -1877,6 +1879,7 @@ CheckHourFailed:
                             SwapStacksNOxConcAndDiluentData(index, reportKDNOxConcMain, reportKDNOxConcPB, isDiluentO2Dry, reportKDO2Main, reportKDO2PB, isDiluentCO2, reportKDCO2Main, reportKDCO2PB)
                             Dim stackTypeCleaned As String = stackType.Replace("*SWAPNOXCONC*", "")
                             reportKDNOxRateMain.dpaNOxRateStackType.SetValue(index, stackTypeCleaned)
+                            stackSwapCount1 += 1
                         End If
 
                         ' This is read after the possible swap, so it is the MODC of the stack
