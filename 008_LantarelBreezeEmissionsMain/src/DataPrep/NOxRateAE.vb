@@ -660,9 +660,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             reportKDUnit.InitNOxRateSummaryDVAs()
 
             ' NOx rate is an emission factor.  We normally want to round emission factor to three digits.
+            ' A fuel burned this quarter without its correlation curve can't be evaluated hour by
+            ' hour, so the unit stops here; missing MERs only fail the result.
+            Dim isCurveMissing As Boolean = False
             For Each kdFuel As KeysAndDPAsForOneFuel In kdFuels.Values
-                kdFuel.InitNOxRateDPAs(mp, unit, history)
+                isOK = isOK And kdFuel.InitNOxRateDPAs(mp, unit, history)
+                If kdFuel.dpaFuelAETestCurve Is Nothing AndAlso Not kdFuel.dpaFuelTime.AreAllValuesNullOrZero Then isCurveMissing = True
             Next
+            If isCurveMissing Then Return False
 
             Dim analyzer As MonitoringFormulaData = Nothing
             Dim traceID As String = ""
@@ -670,6 +675,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             For hourIndex As Integer = 0 To reportKDUnit.dpaUnitTime.Count - 1
                 If reportKDUnit.IsOpHour(hourIndex) Then
                     Dim currentFuelRate As Decimal? = Nothing
+                    Dim countedFuelRate As Decimal? = Nothing
                     Dim currentFuelHIVol As Decimal = 0
                     Dim currentFuelHIRateProduct As Decimal = 0
                     Dim currentFuelHISum As Decimal = 0
@@ -685,13 +691,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                             ' The heat input volume is the HI rate times the fuel op time, rounded
                             ' to one decimal. For example, 100.25 × 0.5 = 50.125, which becomes
-                            ' 50.1. Both values must be present for every fuel usage hour. .Value
-                            ' throws otherwise.
-                            currentFuelHIVol = (kdFuel.dpaFuelHIRate.GetValue_Decimal(hourIndex).Value * kdFuel.dpaFuelTime.GetValue_Decimal(hourIndex).Value)
+                            ' 50.1. A missing HI rate counts as zero, as it does in the per-hour
+                            ' logic.
+                            currentFuelHIVol = (kdFuel.dpaFuelHIRate.GetValue_Decimal(hourIndex).GetValueOrDefault * kdFuel.dpaFuelTime.GetValue_Decimal(hourIndex).Value)
                             currentFuelHIVol = Math.Round(currentFuelHIVol, cPrecision_HIRate)
                             currentFuelRate = kdFuel.dpaNOxRate.GetValue_Decimal(hourIndex)
                             If currentFuelRate.HasValue Then
                                 currentFuelRate = Math.Round(currentFuelRate.Value, cPrecision_NOxRate)
+                                countedFuelRate = currentFuelRate
                                 ' currentFuelHISum accumulates rate × HIVol and
                                 ' currentFuelHIRateProduct accumulates HIVol. A fuel whose rate
                                 ' came back Nothing adds to neither sum nor to the counts.
@@ -711,7 +718,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     ' weighting, and no E-2 formula ID is attached.
                     If cntAllFuels = 1 Then
                         'For single fuel, NOxRate.
-                        summaryNOxRate = currentFuelRate
+                        summaryNOxRate = countedFuelRate
                         traceID = ""
                     ElseIf cntAllFuels > 1 Then
                         'For multiple fuel, sum(NOXRate * HIVol) / sum(HIVol), Eq. E-2 in 75.0
