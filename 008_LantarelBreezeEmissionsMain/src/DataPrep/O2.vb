@@ -156,7 +156,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 		End Function
 
 		''' <summary>
-		''' rawKD.dpaDryVMC must be present here, since it is cloned without a check.
+		''' When rawKD.dpaDryVMC is not present, no dry values or MODCs are prepared.
 		''' </summary>
 		Private Shared Function Prepare1_O2DryValueAndMODC(ByVal mp As MonitoringPlan, ByVal usp As IUnitStackPipe, _
 			ByVal rawKD As RawKeysAndDPAs, ByVal reportKD As ReportKeysAndDPAs) As Boolean
@@ -170,6 +170,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 			'--------------
 
 			' Clone the raw data to report data
+			If rawKD.dpaDryVMC Is Nothing Then Return retVal
 			reportKD.dpaDryValue = CType(rawKD.dpaDryVMC.Clone(reportKD.keyDryValue), IDPANumeric)
 			' Report values keep one decimal; for example, a raw 20.87 becomes 20.9.
 			reportKD.dpaDryValue.RoundingDigits = 1
