@@ -73,9 +73,11 @@ Public Class SO2Conc
                     ' per fuel code.
                     If mdata.ParameterCode = DefaultParameterCodeType.SO2 AndAlso mdata.DefaultPurposeCode = DefaultPurposeCodeType.MEC AndAlso mdata.EndDateHour_ >= firstDateInQuarter AndAlso mdata.BeginDateHour_ <= lastDateInQuarter Then
                         Dim key As String = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2RateF23_Time, mdata.FuelCode.ToString)
-                        ' Dictionary.Add throws if two SO2 MEC defaults for the same fuel code
-                        ' overlap the quarter.
-                        keysSO2RateF23Time.Add(mdata.FuelCode.ToString, key)
+                        ' Two SO2 MEC defaults for the same fuel code that overlap the quarter
+                        ' share one key.
+                        If Not keysSO2RateF23Time.ContainsKey(mdata.FuelCode.ToString) Then
+                            keysSO2RateF23Time.Add(mdata.FuelCode.ToString, key)
+                        End If
                     End If
                 Next
                 ' Both the F-23 category and the annual category need the CEM usage-time key. Only
@@ -592,11 +594,12 @@ Public Class SO2Conc
                     If Not haveMODC Then
                         curVal = reportKD.dpaValue.GetValue_Decimal(i)
                         ' dpaValue was rounded to one decimal, so a raw -0.04 that became 0.0 is
-                        ' not treated as negative. On a negative hour the raw VMC and the adjusted
-                        ' value are set to 0, but dpaValue is not changed.
+                        ' not treated as negative. On a negative hour the raw VMC, dpaValue and the
+                        ' adjusted value are set to 0.
                         If curVal.Value < 0 Then
                             countVMCLt0 += 1
                             rawKD.dpaVMC.SetValue(i, 0)
+                            reportKD.dpaValue.SetValue(i, 0)
                             reportKD.dpaValueAdj.SetValue(i, 0)
                             curModc = MODCEnum.NegativeValue
                         End If
