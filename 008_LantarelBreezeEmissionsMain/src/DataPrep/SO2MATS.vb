@@ -156,6 +156,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' CO2, CO2 MODC and Fc are required only when 19-6 or 19-7 is defined for
                 ' parameter F26.
                 Dim usesF9 As Boolean
+                Dim loadForDates As IDPANumeric
 
                 readyToProcess = True
                 lastDateInQuarter = GetLastDateTimeInQuarter(firstDateInQuarter)
@@ -220,6 +221,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 keyMATSLoad = reportedHourlyData.AssembleKey(mp.ORISCode_(), usp.ID_(), _
                                 ReportedHourlyDataParameterEnum.Unit_MATSLoad, Nothing)
                 dpaMATSLoad = TryCast(reportHourlyData.ItemOrNothing(keyMATSLoad), IDPANumeric)
+                loadForDates = If(dpaUnitLoad IsNot Nothing, dpaUnitLoad, dpaMATSLoad)
 
                 ' Setup fails only when both load DPAs are absent. Either one is enough, because
                 ' the calculation prefers MATS load and falls back to unit load per hour.
@@ -368,10 +370,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                  "BEM-1060", "Unit/stack MATS SO2 rate data has already been" & _
                                  " prepared.", "Key=" & keyValue)
                     readyToProcess = False
-                ElseIf dpaValue Is Nothing Then
-                    ' The new DPA starts at the unit load DPA's begin date so its hour indexes
-                    ' line up with the other report hourly DPAs.
-                    dpaValue = New DPANumeric(Of TermiteDecimal)("BEM-1061", dpaUnitLoad.BeginDate, keyValue)
+                ElseIf dpaValue Is Nothing AndAlso loadForDates IsNot Nothing Then
+                    ' The new DPA starts at the unit load DPA's begin date (or the MATS load DPA's
+                    ' when there is no unit load) so its hour indexes line up with the other
+                    ' report hourly DPAs.
+                    dpaValue = New DPANumeric(Of TermiteDecimal)("BEM-1061", loadForDates.BeginDate, keyValue)
                     reportHourlyData.Add(keyValue, dpaValue)
                 End If
 
@@ -388,8 +391,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                  "BEM-1063", "Unit/stack MATS SO2 rate MODC data has already" & _
                                  " been prepared.", "Key=" & keyMODC)
                     readyToProcess = False
-                ElseIf dpaMODC Is Nothing Then
-                    dpaMODC = New DPANumeric(Of TermiteDecimal)("BEM-1064", dpaUnitLoad.BeginDate, keyMODC)
+                ElseIf dpaMODC Is Nothing AndAlso loadForDates IsNot Nothing Then
+                    dpaMODC = New DPANumeric(Of TermiteDecimal)("BEM-1064", loadForDates.BeginDate, keyMODC)
                     reportHourlyData.Add(keyMODC, dpaMODC)
                 End If
 
@@ -407,8 +410,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                  "BEM-1066", "Unit/stack MATS SO2 rate formula data has already" & _
                                  " been prepared.", "Key=" & keyFormulaID)
                     readyToProcess = False
-                ElseIf dpaFormulaID Is Nothing Then
-                    dpaFormulaID = New DPA(Of String)("BEM-1067", dpaUnitLoad.BeginDate, keyFormulaID)
+                ElseIf dpaFormulaID Is Nothing AndAlso loadForDates IsNot Nothing Then
+                    dpaFormulaID = New DPA(Of String)("BEM-1067", loadForDates.BeginDate, keyFormulaID)
                     reportHourlyData.Add(keyFormulaID, dpaFormulaID)
                 End If
 
@@ -585,13 +588,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                     'Cycle through the formulas defined for this method
                     Do While cyclingBegin < reportKDAs.dpaValue.Count AndAlso _
-                        (firstSO2Formula IsNot Nothing AndAlso firstSO2Formula.EndDateHour_ <= mmData.EndDateHour_)
+                        (firstSO2Formula IsNot Nothing AndAlso cyclingDPATStamp <= mmData.EndDateHour_)
                         'Get the timestamp that will be used to terminate the cycling through report hourly DPA
                         'The cycling end is the earlier of the formula/method EndDateHour or timestamp of the last DPA index
                         cyclingEnd = reportKDAs.dpaValue.Count - 1
-                        ' The loop only runs while a formula exists and ends no later than the
-                        ' method. A formula that runs past the method end stops the loop, so that
-                        ' method's hours are not filled. Each pass starts cyclingEnd at the last
+                        ' The loop only runs while a formula exists and the current hour is within
+                        ' the method. A formula that runs past the method end is cut off at the
+                        ' method end below. Each pass starts cyclingEnd at the last
                         ' hour of the quarter and pulls it back below.
                         cyclingDPATStamp = reportKDAs.dpaValue.TimestampForIndex(cyclingEnd)
                         'If cyclingEnd is later than the formula EndDateHour, then use the formula
@@ -682,6 +685,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                                      FirstEnumName(firstSO2Formula.FormulaCode))
                                         RaiseMessage(SeverityLevel.Info, "BEM-1080", _
                                             "Supported formulas:  19-6 & 19-7")
+                                        firstSO2Formula = Nothing
                                         successful = False
                                     End If
                             End Select
@@ -786,7 +790,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     tempValue = reportDPAs.dpaUnitLoad.GetValue_Decimal(i)
                 Else
                     tempValue = reportDPAs.dpaMATSLoad.GetValue_Decimal(i)
-                    If tempValue.IsNull Then
+                    If tempValue.IsNull AndAlso reportDPAs.dpaUnitLoad IsNot Nothing Then
                         ' A null MATS load for the hour falls back to the EPA unit load.
                         tempValue = reportDPAs.dpaUnitLoad.GetValue_Decimal(i)
                     End If
@@ -830,8 +834,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 '''''' 'Process the value
                 ' '' '' '' '' '' '' '' '' '' '' ''
                 'Do we exit the routine?
-                If Load = 0 Then
-                    ' Load zero is tested before dataOK. A zero-load operating hour gets MODC 39
+                If dataOK AndAlso Load = 0 Then
+                    ' Load zero is tested first, for an hour whose load was read. A zero-load operating hour gets MODC 39
                     ' and no value, even though no other inputs were read for it.
                     reportDPAs.dpaMODC.SetValue(i, CType(39D, TermiteDecimal))
                 ElseIf Not dataOK Then
@@ -908,7 +912,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     tempValue = reportDPAs.dpaUnitLoad.GetValue_Decimal(i)
                 Else
                     tempValue = reportDPAs.dpaMATSLoad.GetValue_Decimal(i)
-                    If tempValue.IsNull Then
+                    If tempValue.IsNull AndAlso reportDPAs.dpaUnitLoad IsNot Nothing Then
                         ' Same MATS-load-first fallback as in S-2.
                         tempValue = reportDPAs.dpaUnitLoad.GetValue_Decimal(i)
                     End If
@@ -982,7 +986,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 '''''' 'Process the value
                 ' '' '' '' '' '' '' '' '' '' '' ''
                 'Do we exit the routine?
-                If Load = 0 Then
+                If dataOK AndAlso Load = 0 Then
                     reportDPAs.dpaMODC.SetValue(i, CType(39D, TermiteDecimal))
                 ElseIf Not dataOK Then
                     'No, we don't.  Does data allow us to calc a value?
