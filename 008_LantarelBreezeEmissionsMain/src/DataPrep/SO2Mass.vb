@@ -576,9 +576,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                           defaultData.BeginDateHour_ <= quarterLastDate Then
                             Dim key_SO2RateF23 As String = HourlyParameterFunctions.AssembleItemName( _
                               mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.SO2RateF23_Time, (defaultData.FuelCode.ToString))
-                            ' Dictionary.Add throws ArgumentException on a duplicate key. At most
-                            ' one HIF/F23 default record per fuel code may overlap the quarter.
-                            keysSO2RateF23Time.Add(defaultData.FuelCode.ToString, key_SO2RateF23)
+                            ' Dictionary.Add throws ArgumentException on a duplicate key, so only
+                            ' the first HIF/F23 default record per fuel code adds a key.
+                            If Not keysSO2RateF23Time.ContainsKey(defaultData.FuelCode.ToString) Then
+                                keysSO2RateF23Time.Add(defaultData.FuelCode.ToString, key_SO2RateF23)
+                            End If
                         End If
                     Next defaultData
                     '
