@@ -253,7 +253,7 @@ Public Class StackFlow
                         ' at 2 x FSR; the reported value is left unchanged.
                         If mc = MCFunctions.MCEnum.CalibrationError OrElse mc = MCFunctions.MCEnum.MaintenanceOrRepair Then
                             modc = MODCFunctions.MODCEnum.SubstitutedGreaterThanOrEqualSpanDefault
-                            If dpaValueAdj.GetValue_Decimal(hourIndex).Value > flowSpan.Value * 2 Then
+                            If Not flowSpan.IsNullOrZero AndAlso dpaValueAdj.GetValue_Decimal(hourIndex).Value > flowSpan.Value * 2 Then
                                 dpaValueAdj.SetValue(hourIndex, flowSpan.Value * 2)
                             End If
                         ElseIf Not flowSpan.IsNullOrZero AndAlso rawFlowRate.Value > flowSpan.Value Then
