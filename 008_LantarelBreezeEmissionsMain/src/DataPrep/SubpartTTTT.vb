@@ -186,7 +186,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     Dim unitLoadMW As TermiteDecimal = tttt.dpaUnitLoadMW.GetValue_Decimal(i)
                     Dim tttt_MWh As TermiteDecimal = TermiteDecimal.Null
                     ' Example: 200 MW at 0.5 op time gives 100 MWh. The MWh array is not rounded.
-                    tttt_MWh.Value = unitLoadMW.GetValueOrDefault * unitTime.GetValueOrDefault
+                    If unitLoadMW.HasValue Then
+                        tttt_MWh.Value = unitLoadMW.GetValueOrDefault * unitTime.GetValueOrDefault
+                    End If
                     tttt.dpaTTTTMWh.SetValue(i, tttt_MWh)
                 End If
             Next
@@ -431,7 +433,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             Dim msd As LantarelNSPS4TMonthlyData = Nothing
 
             For Each msd_CurrentQtr In customMonthlyTTTTData_CurrentQtr.Values
-                If msd_CurrentQtr.FirstDateOfMonth_.HasValue Then
+                If msd_CurrentQtr.USPID = usp.ID_ AndAlso msd_CurrentQtr.FirstDateOfMonth_.HasValue Then
                     If msd_CurrentQtr.FirstDateOfMonth_.Value >= usp_TTTT_Date Then
                         ' A nonzero OpHours value converts to True here.
                         If msd_CurrentQtr.OpHours.HasValue AndAlso msd_CurrentQtr.OpHours.Value Then
@@ -750,7 +752,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 End If
 
                 lookbackFirstDateInMonth = lookbackFirstDateInMonth.AddMonths(-1)
-            Loop While (monthsInCount < 12) AndAlso (lookbackFirstDateInMonth >= ttttComplianceStartDate)
+            Loop While (monthsInCount < 12) AndAlso (lookbackFirstDateInMonth >= New Date(ttttComplianceStartDate.Year, ttttComplianceStartDate.Month, 1))
             MessageRaising.RaiseMessage(SeverityLevel.Info, "BEM-1132", String.Format("  {0,-7} {1,5} {2,8} {3,12:0.00} {4,15}", "TOTAL", totalOpHours, totalValidOpHours, totalMWh, totalCO2Kg))
             MessageRaising.RaiseMessage(SeverityLevel.Info, "BEM-1133", "================================================================================")
 
@@ -1016,6 +1018,22 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             ' the placeholder.
             If summaryData.ElectricalLoadCode = NSPS4TElectricalLoadCodeType.N Then
                 ' Calculate the value
+                Dim existingMonth As LantarelNSPS4TMonthlyData = Nothing
+                Dim dateQ As Date = New Date(firstDateInQuarter.Year, 1, 1)
+                Do While dateQ < firstDateInQuarter
+                    If Not customMonthlyTTTTData_History.TryGetValue(usp.ID_, dateQ, existingMonth) Then
+                        Dim historyMonthlyData As IList(Of LantarelNSPS4TMonthlyData) = history.Loader.LoadTTTTMonthlyData(mp.ORISCode_, usp.ID_, dateQ)
+                        If Not historyMonthlyData Is Nothing Then
+                            For Each msd In historyMonthlyData
+                                If msd.FirstDateOfMonth_.HasValue AndAlso Not customMonthlyTTTTData_History.TryGetValue(msd.USPID, msd.FirstDateOfMonth_.Value, existingMonth) Then
+                                    customMonthlyTTTTData_History.Add(msd.USPID, msd.FirstDateOfMonth_.Value, msd)
+                                End If
+                            Next
+                        End If
+                    End If
+                    dateQ = dateQ.AddMonths(3)
+                Loop
+
                 Dim grossAnnualElectricOutput As Decimal? = Nothing
                 ' The sum covers all 12 months of the quarter's year that are present in the
                 ' history dictionary. January to September count only if they were loaded.
