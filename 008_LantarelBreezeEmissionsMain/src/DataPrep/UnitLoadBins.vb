@@ -196,6 +196,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     success = False
                 End If
 
+            ElseIf reportUnitOpTimeDPA Is Nothing Then
+                ' Missing operating time data was already reported above, so the LME check cannot run.
+
                 ' If LM, make sure that raw unit op bin data DOES exist and report unit load data does not
             ElseIf (usp.IsMonMethodDefined_(MonMethodCategory.LME, CType(reportUnitOpTimeDPA, IDPA).BeginDate)) _
                   OrElse (usp.IsMonMethodDefined_(MonMethodCategory.LME, CType(reportUnitOpTimeDPA, IDPA).EndDate)) Then
