@@ -123,6 +123,7 @@ Public Class InputOptions
         ' A wrapper whose setup failed is not kept. CedarDI then returns Nothing and
         ' CedarSetupIsOK returns False.
         If Not mCedarDI.SetupIsOK Then
+            mCedarDI.Dispose()
             mCedarDI = Nothing
             Return False
         Else
