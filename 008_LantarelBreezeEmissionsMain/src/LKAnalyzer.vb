@@ -137,8 +137,8 @@ Namespace RecordCheck
                 ' find the number of hrs in prior quarters, excluding this quarter
                 Dim lcDateFirst As Date = New Date(firstDateInQuarter.Year, 1, 1)
                 ' The window starts 1 January of the quarter's year and ends at the date
-                ' GetLastDateTimeInQuarter returns for this quarter.
-                Dim lcDateLast As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
+                ' GetLastDateTimeInQuarter returns for the previous quarter.
+                Dim lcDateLast As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter.AddMonths(-3))
                 ' get cumul cnt of lk hours in history;  don't put in db (nothing to put in!)
                 Dim dbaLKPriorQuarters As IDPA = GetHistoryMODCs(mp, usp, lcDateFirst, lcDateLast, historyData, historyParam)
                 For i As Integer = 0 To dbaLKPriorQuarters.Count - 1
