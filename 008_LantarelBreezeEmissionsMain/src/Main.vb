@@ -1230,7 +1230,7 @@ Public Class Main
     End Function
 
     ''' <summary>
-    ''' Each of the first six files is optional: an empty or Nothing name skips it. An existing file
+    ''' Each file is optional: an empty or Nothing name skips it. An existing file
     ''' raises an error and sets the result to False, but the remaining files are still written. The
     ''' "online only" variants write just the keys selected by the two helpers below.
     ''' </summary>
@@ -1296,12 +1296,12 @@ Public Class Main
                 End If
             End If
 
-            ' The TTTT file has no empty-name check. It is written only when Step33 created the
+            ' An empty or Nothing TTTT file name skips it. It is written only when Step33 created the
             ' TTTT history dictionary.
-            If System.IO.File.Exists(csvFilename_TTTTMonthlyData) Then
+            If (Not String.IsNullOrEmpty(csvFilename_TTTTMonthlyData)) AndAlso System.IO.File.Exists(csvFilename_TTTTMonthlyData) Then
                 RaiseMessage(SeverityLevel.Error_, "BEM-1210", String.Format("Can't write TTTT data to file. ""{0}"" already exists.", csvFilename_TTTTMonthlyData))
                 allOK = False
-            ElseIf (mCustomMonthlyTTTTData_History IsNot Nothing) Then
+            ElseIf (Not String.IsNullOrEmpty(csvFilename_TTTTMonthlyData)) AndAlso (mCustomMonthlyTTTTData_History IsNot Nothing) Then
                 allOK = allOK And WriteTTTTDataToCSV(csvFilename_TTTTMonthlyData)
             End If
 
