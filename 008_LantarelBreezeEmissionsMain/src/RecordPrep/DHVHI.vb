@@ -85,7 +85,8 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                             Dim modcValue As MODCFunctions.MODCEnum = CType(Convert.ToInt32(rptKeyDatas.dpaUnitHIRateMODC.GetValue_Decimal(i).ValueOrZero), MODCFunctions.MODCEnum)
                             derivedData.MODCCode = modcValue
                         ElseIf Not applicableUnitKeysAndDPAs.dpaUnitHIRateMODC.GetValue_Decimal(i).IsNullOrZero Then
-                            Dim modcValue As Integer = Convert.ToInt32(applicableUnitKeysAndDPAs.dpaUnitHIRateMODC.GetValue_Decimal(i).ValueOrZero)
+                            Dim modcValue As MODCFunctions.MODCEnum = CType(Convert.ToInt32(applicableUnitKeysAndDPAs.dpaUnitHIRateMODC.GetValue_Decimal(i).ValueOrZero), MODCFunctions.MODCEnum)
+                            derivedData.MODCCode = modcValue
                         Else
                             ' When neither source holds a nonzero code, the code is set to Item0.
                             derivedData.MODCCode = MODCCodeType.Item0
