@@ -47,8 +47,8 @@ Public Class DHVNOxRate
       lastDateInQuarter = Common.General.CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
       Dim keysAndDPAs As New ReportKeysAndDPAs
       returnGood = returnGood And keysAndDPAs.Setup(mp, usp, firstDateInQuarter, reportHourlyData)
-      If (keysAndDPAs.dpaUnitTime.IsAnyValueNonZero = False) Then
-         Return returnGood ' This unit/stack/pipe was not active during this quarter.
+      If (keysAndDPAs.dpaUnitTime Is Nothing) OrElse (keysAndDPAs.dpaUnitTime.IsAnyValueNonZero = False) Then
+         Return returnGood ' Op time data is missing, or this unit/stack/pipe was not active during this quarter.
       End If
 
       ' Create a HodRecord for each operating hour.
@@ -80,6 +80,12 @@ Public Class DHVNOxRate
          ' When both TotalNOx and TotalNOx_AE are defined for an hour, only this branch runs. As a
          ' result, each hour gets at most one NOXR record.
          If (isNOxRateMODCDefined = True) Then ' NOx rate without APPE-E
+            If (keysAndDPAs.dpaNOxRateMODC Is Nothing) OrElse (keysAndDPAs.dpaNOxRateValue Is Nothing) OrElse _
+               (keysAndDPAs.dpaNOxRateMID Is Nothing) OrElse (keysAndDPAs.dpaNOxRateFormulaID Is Nothing) OrElse _
+               (keysAndDPAs.dpaNOxRateValueAdj Is Nothing) OrElse (keysAndDPAs.dpaNOxRatePMA Is Nothing) Then
+               returnGood = False
+               Continue For
+            End If
             Dim modc As Breeze.General.MODCFunctions.MODCEnum
             Dim tdModc As Common.General.TermiteDecimal
             tdModc = keysAndDPAs.dpaNOxRateMODC.GetValue_Decimal(i)
@@ -109,6 +115,10 @@ Public Class DHVNOxRate
          ElseIf (isNOxRateAEDefined = True) Then ' NOx rate for US Territories 
             ' This branch reads no MODC and no unadjusted value. The adjusted value comes from the
             ' Appendix E summary DPA.
+            If (keysAndDPAs.dpaNOxRateAESummaryValue Is Nothing) OrElse (keysAndDPAs.dpaNOxRateFormulaID Is Nothing) Then
+               returnGood = False
+               Continue For
+            End If
             Dim drv As New Breeze.XmlEmissions.DerivedHourlyValueData()
             drv.ParameterCode = Breeze.XmlEmissions.DerivedHourlyParameterCodeType.NOXR
             drv.AdjustedHourlyValue_ = keysAndDPAs.dpaNOxRateAESummaryValue.GetValue_Decimal(i)
