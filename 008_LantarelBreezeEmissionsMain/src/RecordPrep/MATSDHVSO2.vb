@@ -62,10 +62,10 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             If mmdlist.Count = 0 Then Return result
 
             Dim rkd As New ReportKeysAndDPAs
-            result = rkd.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDShortStep.Step2_RecordPrep)
+            Dim setupResult As Boolean = rkd.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDShortStep.Step2_RecordPrep)
 
-            If Not result OrElse Not rkd.dpaUnitTime.IsAnyValueNonZero Then
-                Return result
+            If Not setupResult OrElse Not rkd.dpaUnitTime.IsAnyValueNonZero Then
+                Return result And setupResult
             End If
 
             Dim index As Integer = 0
