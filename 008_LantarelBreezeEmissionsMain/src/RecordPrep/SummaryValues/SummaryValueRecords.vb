@@ -257,10 +257,10 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep.SummaryValues
             svd.CurrentReportingPeriodTotal = Decimal.Round(quarterRate, 3).ToString()
             If mp.ReportsAnnualSummaryValues_ AndAlso yearCount > 0 Then
                 svd.YearToDateTotal = Decimal.Round(yearSum / yearCount, 3).ToString()
-            Else
+            ElseIf mp.ReportsAnnualSummaryValues_ Then
                 svd.YearToDateTotal = Decimal.Round(yearSum, 3).ToString()
             End If
-            If mp.ReportsOzoneSeasonOnly_ Then
+            If mp.ReportsOzoneSeasonSummaryValues_ Then
                 If ozoneCount > 0 Then
                     svd.OzoneSeasonToDateTotal = Decimal.Round(ozoneSum / ozoneCount, 3).ToString()
                 Else
