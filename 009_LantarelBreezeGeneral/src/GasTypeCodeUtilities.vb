@@ -257,8 +257,8 @@ Public Function NormalizeGasTypeCodeList(gasList As String) As String
 End Function
 
 ''' <summary>
-''' This is a case-sensitive substring test on the whole list, so the list should be normalised
-''' first. AIR counts as containing O2.
+''' This is a case-sensitive substring test on the whole list, with O2 matched only as a whole
+''' entry, so the list should be normalised first. AIR counts as containing O2.
 ''' </summary>
 Public Function GasCodeContainsO2(gc As String) As Boolean
     If String.IsNullOrEmpty(gc) Then
@@ -266,7 +266,7 @@ Public Function GasCodeContainsO2(gc As String) As Boolean
     End If
 
     If gc.Contains(CylinderGasComponentsEnum.AIR.ToString()) OrElse _
-            gc.Contains(CylinderGasComponentsEnum.O2.ToString()) Then
+            ("," & gc & ",").Contains("," & CylinderGasComponentsEnum.O2.ToString() & ",") Then
         Return True
     End If
 
