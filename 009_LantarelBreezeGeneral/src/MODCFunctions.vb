@@ -239,6 +239,8 @@ Public Class MODCFunctions
                     mc = MCFunctions.MCEnum.MATSInvalid
                 Case MODCEnum.OtherSubstituteData55
                     mc = MCFunctions.MCEnum.OtherSubstitute
+                Case MODCEnum.MATS_ZeroLoadInvalid39
+                    mc = MCFunctions.MCEnum.ZeroLoadInvalid
                 Case Else
                     mc = MCFunctions.MCEnum.MaximumValue
             End Select
