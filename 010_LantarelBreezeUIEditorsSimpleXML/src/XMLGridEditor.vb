@@ -344,6 +344,7 @@ Public Class XMLGridEditor
 				End If
 
 				If Not newRelation Is Nothing Then
+					newRelation.Nested = oldRelation.Nested
 					new_ds.Relations.Add(newRelation)
 				End If
 			Next
@@ -395,6 +396,7 @@ Public Class XMLGridEditor
 
 		Catch ex As Exception
 			MsgBox("Can't select DataTable '" & masterTableName & "'. " & ex.Message, MsgBoxStyle.Exclamation, My.Application.Info.ProductName)
+			GridControl1.EndInit()
 			Return
 		End Try
 
@@ -407,6 +409,7 @@ Public Class XMLGridEditor
 		Catch ex As Exception
 			MsgBox("Can't setup detail grids. " & ex.Message, MsgBoxStyle.Exclamation, My.Application.Info.ProductName)
 
+			GridControl1.EndInit()
 			Return
 		End Try
 
@@ -564,7 +567,14 @@ Public Class XMLGridEditor
 			sheet.InsertionRow.BackColor = InsertionRowBackcolors(treeDepth)
 		End If
 
+		Dim fixedHeaderBackColor As Color = sheet.FixedHeader.BackColor
+		Dim gridHeaderBackColor As Color = sheet.GridHeader.BackColor
+		Dim insertionRowBackColor As Color = sheet.InsertionRow.BackColor
+
 		For Each detailGrid As Xceed.Grid.DetailGrid In grids
+			sheet.FixedHeader.BackColor = fixedHeaderBackColor
+			sheet.GridHeader.BackColor = gridHeaderBackColor
+			sheet.InsertionRow.BackColor = insertionRowBackColor
 			detailGrid.ApplyStyleSheet(sheet)
 
 			'When this detailgrid contains detailgrids, invoke this method recursively
