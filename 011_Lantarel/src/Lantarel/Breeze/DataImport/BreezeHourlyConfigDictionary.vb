@@ -105,9 +105,13 @@ Namespace Lantarel.Breeze.DataImport
       End Sub
 
       Public Function Clone() As Object Implements System.ICloneable.Clone
-         ' This is a shallow copy. The clone shares the list's internal storage and the record
+         ' This is a shallow copy. The clone has its own list storage but shares the record
          ' objects with this instance.
-         Return Me.MemberwiseClone()
+         Dim copy As New BreezeHourlyConfigDictionary()
+         For Each kvp As KeyValuePair(Of String, BreezeHourlyConfigRecord) In Me
+            copy.Add(kvp.Key, kvp.Value)
+         Next
+         Return copy
       End Function
 
    End Class
