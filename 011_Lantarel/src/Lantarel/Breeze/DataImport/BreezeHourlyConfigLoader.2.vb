@@ -233,7 +233,7 @@ Namespace Lantarel.Breeze.DataImport
             End If
 
             'Check for stack flow monitoring system:
-            If found Or isNeeded Then
+            If isNeeded Then
                 ' A system active at the first timestamp, or failing that at the last timestamp,
                 ' satisfies the check. Only these two instants are tested, not the hours between
                 ' them.
