@@ -507,7 +507,7 @@ Partial Public Class BreezeHourlyConfigLoader
 					 "ItemName=" & record.ItemName)
 			record.SetParameterToUnknown()
 		ElseIf (Not found And reportingNeedsFw) Then
-			MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0216", "The monitor plan indicates that the unit uses an Fw-factor in calculations, but UNIT.FWFACTOR is missing from the Breeze hourly config records.", _
+			MessageRaising.RaiseMessage(SeverityLevel.Error, "BDI-0216", "The monitor plan indicates that the unit uses an Fw-factor in calculations, but UNIT.FWFACTOR is missing from the Breeze hourly config records.", _
 					 String.Concat("ORIS=", mp.ORISCode_), String.Concat("Unit ID=", usp.ID_))
 			success = False
 		End If
@@ -572,6 +572,7 @@ Partial Public Class BreezeHourlyConfigLoader
 			ElseIf (recTTTTStart.DataSourceDate.Day <> 1) Then
 				MessageRaising.RaiseMessage(SeverityLevel.Error, "BDI-0543", "UNIT.TTTTSTART record must specify the first day of a month.", _
 				 "ItemName=" & recTTTTStart.ItemName)
+				success = False
 			End If
 		End If
 
