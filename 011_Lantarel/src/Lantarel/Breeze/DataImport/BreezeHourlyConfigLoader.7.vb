@@ -148,9 +148,9 @@ Namespace Lantarel.Breeze.DataImport
           'then a stack FD or FC can be controlled by the FDs or FCs of its units.
 
         ElseIf IsCommonStackID(usp.ID_) Then
-          ' For a common stack, a defined FD formula alone makes the fuel-specific FD needed, with
-          ' no fuel-flow method required. The FC rule still needs one.
-          isUnitFDFACTORsomeOther = isUnitFDFACTORdefined
+          ' For a common stack, a defined FD or FC formula makes the fuel-specific record needed
+          ' only together with a fuel-flow method.
+          isUnitFDFACTORsomeOther = isUnitFDFACTORdefined AndAlso isSystemMeasuringFD
           isUnitFCFACTORsomeOther = isUnitFCFACTORdefined AndAlso isSystemMeasuringFD
           'See if this stack gets controlled by its units.
           relatedIDs = mp.UnitIDsForStackPipe_(usp.ID_)
