@@ -520,8 +520,8 @@ Namespace Lantarel.Breeze.DataImport
          End If
 
          ' At this point foundRecord refers to the SUBSTITUTION record, so a substitution record
-         ' alone also triggers the SO2 system check.
-         If foundRecord OrElse isCEMNeeded Then
+         ' that is kept also triggers the SO2 system check.
+         If (foundRecord AndAlso isSubstRecordRecommended) OrElse isCEMNeeded Then
             Dim ms_first As MonitoringSystemData
             ms_first = usp.FindPrimaryMonSystem_(SystemTypeCodeType.SO2, firstTStamp)
             Dim ms_last As MonitoringSystemData
