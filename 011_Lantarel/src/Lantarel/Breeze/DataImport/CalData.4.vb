@@ -228,6 +228,9 @@ Namespace Lantarel.Breeze.DataImport
                   End If
                Else
                   previousECalStatus = -1
+                  If previousHourFinalOnlineCal IsNot Nothing AndAlso previousHourFinalOnlineCal.Value Then
+                     previousECalStatus = 1
+                  End If
                End If
             ElseIf previousHourFinalOnlineCal IsNot Nothing Then
                If previousHourFinalOnlineCal.Value Then
