@@ -105,9 +105,10 @@ Partial Public Class CalData
     'Find effective latest end time between corresponding cals for both ranges
     For Each ACalFromOtherRange As OneCalResult In calsInHourForOtherRange
       ' A cal from the other range counts when its start or its end lies within oneCal's start and
-      ' end, bounds included.
+      ' end, bounds included, or when it spans all of oneCal.
       If (DateTime.Compare(ACalFromOtherRange.CalStartTime, oneCal.CalStartTime) >= 0 AndAlso DateTime.Compare(ACalFromOtherRange.CalStartTime, oneCal.CalEndTime) <= 0) OrElse _
-         (DateTime.Compare(ACalFromOtherRange.CalEndTime, oneCal.CalStartTime) >= 0 AndAlso DateTime.Compare(ACalFromOtherRange.CalEndTime, oneCal.CalEndTime) <= 0) Then
+         (DateTime.Compare(ACalFromOtherRange.CalEndTime, oneCal.CalStartTime) >= 0 AndAlso DateTime.Compare(ACalFromOtherRange.CalEndTime, oneCal.CalEndTime) <= 0) OrElse _
+         (DateTime.Compare(ACalFromOtherRange.CalStartTime, oneCal.CalStartTime) <= 0 AndAlso DateTime.Compare(ACalFromOtherRange.CalEndTime, oneCal.CalEndTime) >= 0) Then
         ' This only ever extends the end time, so the result is never earlier than oneCal's own
         ' end.
         If DateTime.Compare(ACalFromOtherRange.CalEndTime, calibrationDoneTime) > 0 Then
