@@ -263,7 +263,8 @@ Partial Public Class CalData
                            .TStamp.Hour = thisRecord.TStamp.Hour AndAlso .TStamp.Minute = thisRecord.TStamp.Minute AndAlso
                            .AffectedPID = thisRecord.AffectedPID AndAlso .AnalyzerScale = thisRecord.AnalyzerScale AndAlso
                            ((Not .InstrumentSpan.HasValue AndAlso Not thisRecord.InstrumentSpan.HasValue) OrElse
-                            .InstrumentSpan.Value = thisRecord.InstrumentSpan.Value) AndAlso
+                            (.InstrumentSpan.HasValue AndAlso thisRecord.InstrumentSpan.HasValue AndAlso
+                             .InstrumentSpan.Value = thisRecord.InstrumentSpan.Value)) AndAlso
                            .OnlineStatus = thisRecord.OnlineStatus Then
                             If Not String.IsNullOrEmpty(.CID) OrElse Not String.IsNullOrEmpty(thisRecord.CID) Then
                                 isContinuation = (.CID = thisRecord.CID)
@@ -356,12 +357,17 @@ Partial Public Class CalData
                 Dim zeroRecord As CalRecord = Nothing
                 Dim highRecord As CalRecord = Nothing
                 ' A record still held after the loop never found a partner. It is written alone,
-                ' with its slot chosen by gas level only.
-                Select Case previousRecord.GasLevel
-                    Case CalGasLevel.Zero
+                ' with its slot chosen as in the loop.
+                Select Case previousRecord.AnalyzerScale
+                    Case CalAnalyzerScale.MULTI
                         zeroRecord = previousRecord
-                    Case CalGasLevel.Low, CalGasLevel.Upscale
-                        highRecord = previousRecord
+                    Case Else
+                        Select Case previousRecord.GasLevel
+                            Case CalGasLevel.Zero
+                                zeroRecord = previousRecord
+                            Case CalGasLevel.Low, CalGasLevel.Upscale
+                                highRecord = previousRecord
+                        End Select
                 End Select
                 Dim qaData As New RawAccessDBDailyQAData(previousUnitID, previousParamName, zeroRecord,
                                                          previousComponentTypeCode, highRecord)
