@@ -302,7 +302,9 @@ Partial Public Class CalData
          ' isUnitOfflineAtTestTime stays Nothing and the test keeps its own online/offline flag.
          If uo IsNot Nothing AndAlso rawTest.RecordTime >= uo.BeginDate AndAlso rawTest.RecordTime <= uo.EndDate Then
             Dim thisValue As Common.General.TermiteDecimal = uo.GetValue_Decimal(rawTest.RecordTime)
-            isUnitOfflineAtTestTime = thisValue.GetValueOrDefault
+            If thisValue.HasValue Then
+               isUnitOfflineAtTestTime = thisValue.GetValueOrDefault
+            End If
          End If
 
          Dim reportTheCal As Boolean = True
