@@ -434,7 +434,7 @@ Namespace Lantarel.Breeze.DataImport
                 Case BreezeHourlyParameterEnum.Unit_Load   ',"Unit_Load"
                     Return "0"
                 Case BreezeHourlyParameterEnum.Unit_HIRate   ',"Unit_HIRate"
-                    Return "0"
+                    Return "0.0"
                 Case BreezeHourlyParameterEnum.Unit_FdFactor   ',"Unit_FdFactor"
                     Return "0.0"
                 Case BreezeHourlyParameterEnum.Unit_FcFactor   ',"Unit_FcFactor"
