@@ -52,7 +52,9 @@ Namespace Lantarel.Breeze.DataImport
             End If
 
             Dim cn As System.Data.IDbConnection = MSJetDB.OpenDB(di.SelectedDahs_DataDBName)
-            Dim dr As System.Data.IDataReader = MSJetDB.GetDataReader(cn, sSQL)
+            Dim dr As System.Data.IDataReader = Nothing
+            Try
+            dr = MSJetDB.GetDataReader(cn, sSQL)
             ' Rows arrive sorted by CGALin.RecordID and then GasLevel, as set by the ORDER BY in
             ' AssembleRetrieveSQL. A new test is opened only when the record ID changes, so all
             ' injections of one CGALin record must come one after another. Without that sort, one
@@ -99,7 +101,7 @@ Namespace Lantarel.Breeze.DataImport
                         If (sUSPID <> "") Then
                             tsdLin.USPID = sUSPID
                         Else
-                            MessageRaising.RaiseMessage(SeverityLevel.WarningMinor, "BDI-0300", String.Format("Cannot find associated Unit/Stack for CID '{0}' in the specified Monitoring Plan, CGA/Lin Record ID '{1}'.", tsdLin.ComponentID, tsdLin.Tag))
+                            MessageRaising.RaiseMessage(SeverityLevel.WarningMinor, "BDI-0300", String.Format("Cannot find associated Unit/Stack for CID '{0}' in the specified Monitoring Plan, CGA/Lin Record ID '{1}'.", qrd.CompID, tsdLin.Tag))
                         End If
 
                         tsdLin.ComponentID = qrd.CompID
@@ -319,8 +321,12 @@ Namespace Lantarel.Breeze.DataImport
                     iLastLvl = iThisLvl
                 End If
             Loop
-            dr.Close()
-            cn.Close()
+            Finally
+                If (dr IsNot Nothing) Then
+                    dr.Close()
+                End If
+                cn.Close()
+            End Try
 
             ' Second pass, run after the reader is closed. The unit is looked up again from USPID.
             ' A test whose unit or component was not found keeps TestResultCode PS and gets no
@@ -337,6 +343,7 @@ Namespace Lantarel.Breeze.DataImport
                 If (cdThis IsNot Nothing) Then
                     For Each gtLevel As GasLevelCodeType In System.Enum.GetValues(GetType(GasLevelCodeType))
                         tsdLinSumItem = tsdLin.GetLinearityGasSummary_(gtLevel)
+                        If (tsdLinSumItem Is Nothing) Then Continue For
                         liSummaryResult = LinearityFunctions.CalculateInjectionSummary(tsdLinSumItem.LinearityInjectionData)
                         liErrorResult = LinearityFunctions.CalculateInjectionErrors(cdThis.ComponentTypeCode, liSummaryResult.ReferenceMean, liSummaryResult.MeasuredMean)
                         tsdLinSumItem.MeanMeasuredValue_ = liSummaryResult.MeasuredMean
@@ -652,6 +659,7 @@ Namespace Lantarel.Breeze.DataImport
                     If (cgallincomp IsNot Nothing) Then
                         For Each gtLevel As GasLevelCodeType In System.Enum.GetValues(GetType(GasLevelCodeType))
                             tsdLinSumItem = tsdLin.GetLinearityGasSummary_(gtLevel)
+                            If (tsdLinSumItem Is Nothing) Then Continue For
                             liSummaryResult = LinearityFunctions.CalculateInjectionSummary(tsdLinSumItem.LinearityInjectionData)
                             liErrorResult = LinearityFunctions.CalculateInjectionErrors(cgallincomp.ComponentTypeCode, liSummaryResult.ReferenceMean, liSummaryResult.MeasuredMean)
                             tsdLinSumItem.MeanMeasuredValue_ = liSummaryResult.MeasuredMean
@@ -1111,8 +1119,9 @@ Namespace Lantarel.Breeze.DataImport
 
 
             Dim iPIDsToSend() As Integer = di.GetListOf75LinearityPIDs
-            ' Returns Nothing when there is no PID list or the plan has no SO2, NOX, CO2 or O2
-            ' component; the caller then returns an empty list without opening the database. The
+            ' Returns Nothing when there is no PID list, no listed PID matches the plan, or the plan
+            ' has no SO2, NOX, CO2 or O2 component; the caller then returns an empty list without
+            ' opening the database. The
             ' commented query above is the template for the string built at the end.
             If (iPIDsToSend Is Nothing) Then
                 Return Nothing
@@ -1166,6 +1175,9 @@ Namespace Lantarel.Breeze.DataImport
                     bFoundCheckedValue = True
                 End If
             Next
+            If Not (bFoundCheckedValue) Then
+                Return Nothing
+            End If
 
             ' Between is inclusive: from midnight of the quarter's first day to its last
             ' date-time, to the minute. Records whose Reasons is "AL" or "OF" are excluded. The
@@ -1344,7 +1356,7 @@ Namespace Lantarel.Breeze.DataImport
             strSQL &= """" & strReasons & """, "
             strSQL &= "[CGALin].[TStamp] = "
             If (tLinStartTime.HasValue) Then
-                strSQL &= "#" & tLinStartTime.Value.ToString & "#, "
+                strSQL &= "#" & tLinStartTime.Value.ToString("yyyy\/MM\/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#, "
             Else
                 strSQL &= "NULL, "
             End If
@@ -1438,7 +1450,7 @@ Namespace Lantarel.Breeze.DataImport
                         strSQL &= "[CGALin].[CylHighExpDate] = "
                 End Select
                 If (dtmBacking.HasValue) Then
-                    strSQL &= "#" & dtmBacking.Value.ToString & "#, "
+                    strSQL &= "#" & dtmBacking.Value.ToString("yyyy\/MM\/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#, "
                 Else
                     strSQL &= "NULL, "
                 End If
@@ -1484,20 +1496,20 @@ Namespace Lantarel.Breeze.DataImport
             strSQL = "UPDATE CGALinGasInj SET "
             strSQL &= "[CGALinGasInj].[TStamp] = "
             If dtmInjTime.HasValue Then
-                strSQL &= "#" & dtmInjTime.ToString & "#, "
+                strSQL &= "#" & dtmInjTime.Value.ToString("yyyy\/MM\/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#, "
             Else
                 strSQL &= "NULL, "
             End If
             strSQL &= "[CGALinGasInj].[CEMSResponse] = "
             If dblInjResponse.HasValue Then
-                strSQL &= dblInjResponse.ToString & ", "
+                strSQL &= dblInjResponse.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", "
             Else
                 strSQL &= "NULL, "
             End If
             strSQL &= "[CGALinGasInj].[RefVal] = "
             If dblInjReference.HasValue Then
                 ' RefVal is the last column, so it is followed by a space rather than a comma.
-                strSQL &= dblInjReference.ToString & " "
+                strSQL &= dblInjReference.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) & " "
             Else
                 strSQL &= "NULL "
             End If
