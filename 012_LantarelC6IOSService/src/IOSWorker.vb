@@ -12,31 +12,31 @@ Public Class IOSWorker
 
   Public Shared Sub CreateEventLogSource()
 
-    If Not EventLog.SourceExists(EventLogSource) Then
-      Try
+    Try
+      If Not EventLog.SourceExists(EventLogSource) Then
         EventLog.CreateEventSource(EventLogSource, EventLogName)
-      Catch ex As Exception
-        ' The message box is shown only when run interactively, because a service has no desktop
-        ' to show it on.
-        If Environment.UserInteractive Then
-          MsgBox("Can't create event log source. [C6IOSVC-0001] " & GetExceptionMessages(ex), MsgBoxStyle.Exclamation, My.Application.Info.Title)
-        End If
-      End Try
-    End If
+      End If
+    Catch ex As Exception
+      ' The message box is shown only when run interactively, because a service has no desktop
+      ' to show it on.
+      If Environment.UserInteractive Then
+        MsgBox("Can't create event log source. [C6IOSVC-0001] " & GetExceptionMessages(ex), MsgBoxStyle.Exclamation, My.Application.Info.Title)
+      End If
+    End Try
 
   End Sub
 
   Public Shared Sub DeleteEventLogSource()
 
-    If EventLog.SourceExists(EventLogSource) Then
-      Try
+    Try
+      If EventLog.SourceExists(EventLogSource) Then
         EventLog.DeleteEventSource(EventLogSource)
-      Catch ex As Exception
-        If Environment.UserInteractive Then
-          MsgBox("Can't delete event log source. [C6IOSVC-0002] " & GetExceptionMessages(ex), MsgBoxStyle.Exclamation, My.Application.Info.Title)
-        End If
-      End Try
-    End If
+      End If
+    Catch ex As Exception
+      If Environment.UserInteractive Then
+        MsgBox("Can't delete event log source. [C6IOSVC-0002] " & GetExceptionMessages(ex), MsgBoxStyle.Exclamation, My.Application.Info.Title)
+      End If
+    End Try
 
   End Sub
 
