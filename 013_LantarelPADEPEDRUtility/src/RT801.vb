@@ -277,9 +277,10 @@ Public Class RT801 : Implements IComparable(Of IRT), IRT
         End If
 
       Case 4 ' EDR Version
-        ' The version text must match the string form of the constant. A file's version is never
+        ' The version text must parse to the value of the constant. A file's version is never
         ' taken from the data.
-        If value = CStr(cEDRVersion) Then
+        Dim ver As Decimal
+        If Decimal.TryParse(value, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, ver) AndAlso ver = cEDRVersion Then
           Return True
         Else
           MessageRaising.RaiseMessage(SeverityLevel.Error, "PADEP-0132", "Version must be changed in code")
@@ -414,9 +415,9 @@ Public Class RT801 : Implements IComparable(Of IRT), IRT
     Dim valueStr As String : Dim result As Boolean = True
     For Each def In mFieldDefs
       If def.StartColumn > 0 And def.DataType <> RTFieldDataTypeEnum.Reserved Then
-        ' The record must be at least 244 characters long. If it is shorter, Substring throws
-        ' ArgumentOutOfRangeException for the first field that runs past the end.
-        valueStr = record.Substring(def.StartColumn - 1, def.FieldWidth)
+        ' A record shorter than 244 characters is padded with blanks, since trailing blanks of
+        ' empty last fields may have been trimmed.
+        valueStr = record.PadRight(cRTLength).Substring(def.StartColumn - 1, def.FieldWidth)
         ' Non-short-circuit And still calls SetFieldValue for every field after a failure. This
         ' lets each bad field raise its own message.
         result = result And SetFieldValue(def.StartColumn, valueStr)
