@@ -338,7 +338,8 @@ Public Class RT802
                 End If
             Case 4
                 'Dont allow breaking of the code by allowing someone to set the EDR Version
-                If valueIn = CStr(cEDRVersion) Then
+                Dim tempDec As Decimal
+                If Decimal.TryParse(valueIn, tempDec) AndAlso tempDec = cEDRVersion Then
                     Return True
                 Else
                     RaiseMessage(SeverityLevel.Error, "PADEP-0147", "Version must be changed in code")
@@ -409,7 +410,7 @@ Public Class RT802
                     mFaxNumber = "0000000000"
                     ' A missing fax number is allowed. It is stored as ten zeros and counts as
                     ' success.
-                    If String.IsNullOrEmpty(valueIn) Then
+                    If String.IsNullOrEmpty(Trim(valueIn)) Then
                         Return True
                     Else
                         RaiseMessage(SeverityLevel.Error, "PADEP-0151", "Field '" & fieldID & "' must be a number.", cRTCString, "Value=""" & valueIn & """")
@@ -455,7 +456,7 @@ Public Class RT802
     Private mLockdownKey As String = Nothing
     Public Property IsKeyLocked() As Boolean Implements RecordsBase.IRT.IsKeyLocked
         Get
-            Return mLockdownKey Is Nothing
+            Return mLockdownKey IsNot Nothing
         End Get
         Set(ByVal LockOrUnlock As Boolean)
             If LockOrUnlock Then
