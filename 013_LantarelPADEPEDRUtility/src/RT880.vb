@@ -129,7 +129,7 @@ Public Class RT880
             
                     Return mEmissionResultID
                 Case mFieldDefs.DateFieldID
-                    Return Integer.Parse(mTStamp.Date.ToString(FieldDefs(fieldID).MeasUnits))
+                    Return Integer.Parse(mTStamp.Date.ToString("yyyyMMdd"))
 
                 Case Else
                     RaiseMessage(SeverityLevel.FatalError, "PADEP-0158", "Field '" & fieldID & "' is not an integer field.", cRTCString, "Src=" & mSourceFilename)
@@ -204,7 +204,7 @@ Public Class RT880
                     ' to the eight-character field, leaving yyyyMMdd.
                     val = mTStamp.ToString("yyyyMMddHH")
                 Case mFieldDefs.NameofPDFFieldID
-                    val = mNameofPDF
+                    val = If(mNameofPDF, "")
 
                 Case Else
                     RaiseMessage(SeverityLevel.FatalError, "PADEP-0164", "Field '" & fieldID & "' does not exist.", cRTCString)
