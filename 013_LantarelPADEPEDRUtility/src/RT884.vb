@@ -1,5 +1,6 @@
 Imports Lantarel.Common.General
 Imports System.Text
+Imports System.Globalization
 
 ''' <summary>
 ''' One RT884 line carries one hour's value for an emission result, along with its PC, MC and MODC
@@ -162,7 +163,7 @@ Public Class RT884
 
                     Return mEmissionResultID
                 Case mFieldDefs.DateFieldID
-                    Return Integer.Parse(mTStamp.Date.ToString(FieldDefs(fieldID).MeasUnits))
+                    Return Integer.Parse(mTStamp.Date.ToString("yyyyMMdd", CultureInfo.InvariantCulture))
 
                 Case mFieldDefs.HourFieldID
                     Return mTStamp.Hour
@@ -193,6 +194,23 @@ Public Class RT884
 
                 mEmissionResultID = value.Value
                 Return True
+
+            Case mFieldDefs.DateFieldID
+                Dim d As Date
+                If value.HasValue AndAlso Date.TryParseExact(value.Value.ToString("00000000"), "yyyyMMdd", CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then
+                    mTStamp = d.AddHours(mTStamp.Hour)
+                    Return True
+                End If
+                RaiseMessage(SeverityLevel.FatalError, "PADEP-0176", "Value is not valid for the date field.", cRTCString, "Src=" & mSourceFilename)
+                Return False
+
+            Case mFieldDefs.HourFieldID
+                If value.HasValue AndAlso value.Value >= 0 AndAlso value.Value < 24 Then
+                    mTStamp = mTStamp.Date.AddHours(value.Value)
+                    Return True
+                End If
+                RaiseMessage(SeverityLevel.FatalError, "PADEP-0176", "Value is not valid for the hour field.", cRTCString, "Src=" & mSourceFilename)
+                Return False
 
             Case Else
                 RaiseMessage(SeverityLevel.FatalError, "PADEP-0176", "Field '" & fieldID & "' is not an integer field.", cRTCString, "Src=" & mSourceFilename)
@@ -247,6 +265,7 @@ Public Class RT884
 
                 Case -1000
                     val = mTStamp
+                    Return val
 
                 Case mFieldDefs.EmissionResultIDFieldID
                     val = (EmissionResultID).ToString
@@ -271,10 +290,10 @@ Public Class RT884
 
                 Case Else
                     RaiseMessage(SeverityLevel.FatalError, "PADEP-0179", "Field '" & fieldID & "' does not exist.", cRTCString)
-                    val = ""
+                    Return ""
             End Select
             ' Because these fields happen to start on a byte boundary, we can truncate the input right here rather than doing it in all sort of different places
-            If val.Length > FieldDefs(fieldID).FieldWidth Then val = val.Substring(0, FieldDefs(fieldID).FieldWidth)
+            If val IsNot Nothing AndAlso val.Length > FieldDefs(fieldID).FieldWidth Then val = val.Substring(0, FieldDefs(fieldID).FieldWidth)
             Return val
         End Get
     End Property
@@ -297,7 +316,8 @@ Public Class RT884
                 ' We are now generating records only in the current accepted EDR format version.
                 ' All income records must therefore be in the same version so throw an error
                 ' if this conditions is not met.
-                If value = CStr(mEDRVersion) Then Return True
+                Dim versionValue As Decimal
+                If Decimal.TryParse(value, versionValue) AndAlso versionValue = mEDRVersion Then Return True
 
                 RaiseMessage(SeverityLevel.FatalError, "PADEP-0181", "Version must be changed in code")
                 Return False
@@ -319,6 +339,8 @@ Public Class RT884
                 If Date.TryParse(value, d) Then Return SetFieldValue(fieldID, d)
                 d = Date.MinValue
                 SetFieldValue(fieldID, d)
+                RaiseMessage(SeverityLevel.FatalError, "PADEP-0182", """" & value & """ is not valid for field " & fieldID & " (timestamp).", cRTCString, "Src=" & mSourceFilename)
+                Return False
 
             Case mFieldDefs.HourValueFieldID
                 Dim decimalValue As Decimal = 0
@@ -425,7 +447,7 @@ Public Class RT884
         With sb
             ' MODC is trimmed so that a code padded to the three-character field still matches
             ' "NV". For those hours the value is written as null, whatever mHourValue holds.
-            If MODC.Trim <> "NV" Then
+            If MODC Is Nothing OrElse MODC.Trim <> "NV" Then
                 hourValue = mHourValue
             End If
 
