@@ -267,8 +267,12 @@ Public Class RT888
     Public ReadOnly Property FieldValueInt(ByVal fieldID As Integer) As Nullable(Of Integer) Implements RecordsBase.IRT.FieldValueInt
         Get
             Select Case fieldID
+                Case 8
+                    If mAnalyzerID <= Integer.MaxValue Then Return CInt(mAnalyzerID)
+                    Return Nothing
+
                 Case 21
-                    Return CInt(mTStamp.Date.ToString(FieldDefs(fieldID).MeasUnits))
+                    Return CInt(mTStamp.Date.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture))
 
                 Case 29
                     Return Me.TestID
@@ -307,6 +311,17 @@ Public Class RT888
                     Return True
                 End If
 
+            Case 21
+                Dim dval As DateTime
+                If value.HasValue AndAlso DateTime.TryParseExact(value.Value.ToString("00000000"), "yyyyMMdd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, dval) Then
+                    mTStamp = dval
+                    Return True
+                Else
+                    RaiseMessage(SeverityLevel.Error, "PADEP-0192", "Field '" & fieldID & "' is not a valid date.", _
+                        cRTCString, "Src=" & mSourceFilename)
+                    Return False
+                End If
+
             Case 29
                 If Not value.HasValue Then
                     'This cant be null
@@ -342,6 +357,9 @@ Public Class RT888
 
                 Case 4
                     Return Me.EDRVersion
+
+                Case 8
+                    Return AnalyzerID
 
                 Case 30
                     Return LowResultPercentage
@@ -471,7 +489,7 @@ Public Class RT888
                     result = AnalyzerID.ToString
 
                 Case 21
-                    result = TStamp.Date.ToString()
+                    result = TStamp.Date.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture)
 
                 Case 29
                     result = TestID.ToString
@@ -493,6 +511,9 @@ Public Class RT888
 
                 Case 71
                     result = HighResultUnits.ToString
+
+                Case 84
+                    result = If(Comments, "")
 
                 Case Else
                     RaiseMessage(SeverityLevel.Error, "PADEP-0203", "Field '" & fieldID & "' does not exist.", _
@@ -539,11 +560,18 @@ Public Class RT888
                     Return False
                 End If
 
-            Case 8, 21, 29
+            Case 8
+                ' Text that is not an integer becomes 0, which the decimal setter accepts.
+                Dim dval As Decimal = 0
+                If Not Decimal.TryParse(value, Globalization.NumberStyles.Integer, Globalization.CultureInfo.CurrentCulture, dval) Then dval = 0
+
+                Return Me.SetFieldValue(fieldID, CType(dval, Nullable(Of Decimal)))
+
+            Case 21, 29
                 'Force any Integer, or Date fields to be populated
                 Dim ival As Integer = 0
                 ' Text that is not an integer becomes 0, and the integer setter judges that: 0 is
-                ' accepted for field 8 and rejected by the 1 to 9 range for field 29.
+                ' rejected as a date for field 21 and by the 1 to 9 range for field 29.
                 If Not Integer.TryParse(value, ival) Then ival = 0
 
                 Return Me.SetFieldValue(fieldID, CType(ival, Nullable(Of Integer)))
