@@ -236,7 +236,7 @@ Public Class RT896
 
     Public Property IsKeyLocked() As Boolean Implements IRT.IsKeyLocked
         Get
-            Return mLockdownKey Is Nothing
+            Return mLockdownKey IsNot Nothing
         End Get
         Set(ByVal Value As Boolean)
             ' Locking snapshots the current key, which is empty unless a snapshot already exists.
