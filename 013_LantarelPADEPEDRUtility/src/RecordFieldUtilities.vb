@@ -351,6 +351,7 @@ Public Module RecordFieldUtilities
                 If (s.Length = fieldWidth) Then Return s
                 If (s.Length < fieldWidth) Then
                     If leftFillWithZeros Then
+                        If number < 0 Then Return "-" & s.Substring(1).PadLeft(fieldWidth - 1, "0"c)
                         Return s.PadLeft(fieldWidth, "0"c)
                     Else
                         Return s.PadLeft(fieldWidth)
