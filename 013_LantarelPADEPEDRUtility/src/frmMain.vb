@@ -336,7 +336,9 @@ Public Class frmMain
             For Each id As Integer In ids
                 Dim configItem As PADEPConfigDefs.PADEPConfigItem
                 configItem = mPADEPConfig.HourlyEmissionDefinition(reportedUnit, id)
-                descList.Add(configItem.Description)
+                If configItem IsNot Nothing Then
+                    descList.Add(configItem.Description)
+                End If
             Next
         End If
         ids = mPADEPConfig.OpacityEmissionCodeIDs(reportedUnit)
@@ -344,7 +346,9 @@ Public Class frmMain
             For Each id As Integer In ids
                 Dim configItem As PADEPConfigDefs.PADEPConfigItem
                 configItem = mPADEPConfig.OpacityDefinition(reportedUnit, id)
-                descList.Add(configItem.Description)
+                If configItem IsNot Nothing Then
+                    descList.Add(configItem.Description)
+                End If
             Next
         End If
         ' frmSignaturePDFs is not opened when the unit has no hourly or opacity emissions.
@@ -409,7 +413,7 @@ Public Class frmMain
         Dim unitName As String = Me.cmbUnit.Text
         Dim invalidChars() As Char = IO.Path.GetInvalidFileNameChars()
         For Each charSymbol As Char In invalidChars
-            unitName = unitName.Replace(charSymbol, "*"c)
+            unitName = unitName.Replace(charSymbol, "_"c)
         Next
         ' Example: Q3 of year Y for unit "Unit 1" gives "PADEPYQ3 Unit 1 gen<yyyyMMdd>
         ' <HH.mm>.txt". Hours and minutes are joined by a dot because a colon cannot appear in a
@@ -640,7 +644,7 @@ Public Class frmMain
         ' message, and the record is written with the bad or empty value.
         Dim rt801 As New RT801()
         'Facility ID is 100 to 99999 (some where the remaining number in the facility ID number.
-        If (paConfig.FacilityDefinition() IsNot Nothing) AndAlso _
+        If (paConfig.FacilityDefinition() Is Nothing) OrElse _
            ((paConfig.FacilityDefinition.DEPFacilityIDCode < 0) OrElse _
             (paConfig.FacilityDefinition.DEPFacilityIDCode > 99999)) Then
             success = False
@@ -963,7 +967,7 @@ Public Class frmMain
 
         prog.UpdateProgress(100, 100)
 
-        pids.Clear()
+        If pids IsNot Nothing Then pids.Clear()
         pids = Nothing
         configItems.Clear()
         configItems = Nothing
@@ -1229,7 +1233,7 @@ Public Class frmMain
 
         prog.UpdateProgress(100, 100)
 
-        pids.Clear()
+        If pids IsNot Nothing Then pids.Clear()
         pids = Nothing
         configItems.Clear()
         configItems = Nothing
@@ -1334,7 +1338,7 @@ Public Class frmMain
                             MessageRaising.RaiseMessage(SeverityLevel.Warning, "PADEP-0058", _
                                                         String.Format("Invalid reference data for pid {0} on {1}.", PIDFunctions.PIDToStr(pid), testDate))
                             Continue For
-                        ElseIf (testIndex > 8) Then
+                        ElseIf (testIndex > 7) Then
                             'Number of tests exceeds PADEP report allowance of 8 tests, instead of blowing up simply ignore these tests.
                             success = False
                             MessageRaising.RaiseMessage(SeverityLevel.Warning, "PADEP-0059", _
@@ -1411,7 +1415,7 @@ Public Class frmMain
 
         prog.UpdateProgress(100, 100)
 
-        pids.Clear()
+        If pids IsNot Nothing Then pids.Clear()
         pids = Nothing
         configItems.Clear()
         configItems = Nothing
@@ -1501,7 +1505,7 @@ Public Class frmMain
 
         prog.UpdateProgress(100, 100)
 
-        pids.Clear()
+        If pids IsNot Nothing Then pids.Clear()
         pids = Nothing
         configItems.Clear()
         configItems = Nothing
