@@ -29,7 +29,7 @@ Public Class ConflictList
             Dim count As Integer = 0
 
             For Each conf As OneConflict In Me.ToArray()
-                If conf.Severity = ConflictSeverity.Warning_Serious Then count += 1
+                If conf.Severity = ConflictSeverity.OnlineWarning Then count += 1
             Next
 
             Return count
@@ -41,7 +41,7 @@ Public Class ConflictList
             Dim count As Integer = 0
 
             For Each conf As OneConflict In Me.ToArray()
-                If conf.Severity = ConflictSeverity.Warning_OfflineOK Then count += 1
+                If conf.Severity = ConflictSeverity.OfflineWarning Then count += 1
             Next
 
             Return count
@@ -53,7 +53,7 @@ Public Class ConflictList
             Dim count As Integer = 0
 
             For Each conf As OneConflict In Me.ToArray()
-                If conf.Severity = ConflictSeverity.Information Then count += 1
+                If conf.Severity = ConflictSeverity.Info Then count += 1
             Next
 
             Return count
