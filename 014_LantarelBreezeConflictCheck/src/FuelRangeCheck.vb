@@ -40,7 +40,7 @@ Module FuelRangeCheck
     Private Const cGasChromatographExists_1 As String = "{0} ({1}) indicates monthly sampling, but a gas chromatograph is defined for monitoring system {2} in the monitoring plan."
     Private Const cGasChromatographExists_2 As String = "{0} ({1}) does not indicate continuous sampling, but a gas chromatograph is defined for monitoring system {2} in the monitoring plan."
     Private Const cGasChromatographDoesNotExist As String = "{0} ({1}) indicates continuous sampling, but no gas chromatograph is defined for monitoring system {2} in the monitoring plan."
-    Private Const cAEParamStatusIsBad As String = "{0} {1} is not one of the allowed codes (Z,Y,N,X,W,U,E)."
+    Private Const cAEParamStatusIsBad As String = "{0} {1} is not one of the allowed codes (Z,Y,N,X,W,U,E,M)."
     Private Const cAENoCurveInEffect As String = "No Appendix E NOx curve is in effect for {0}. Will report MER."
     Private Const cAEParamStatusZIsInconsistent As String = "{0} Z is inconsistent with fuel heat input rate ({1} mmbtu/hr) and lowest point on the curve ({2} mmbtu/hr)."
     Private Const cAEParamStatusWIsInconsistent As String = "{0} W is inconsistent with fuel heat input rate ({1} mmbtu/hr) and highest point on the curve ({2} mmbtu/hr)."
@@ -126,8 +126,8 @@ Module FuelRangeCheck
                         MessageRaising.RaiseMessage(SeverityLevel.ProgErr, "BCC-0007",
                                                     "Can't run fuel range check because fuel MID BreezeHourly record is missing.",
                                                     New String() {"Key=" & breezeMIDRecordKey})
-                        ' Only success is cleared. itemPass stays true, so the checks below still
-                        ' run with dpaFuelMID left Nothing.
+                        ' itemPass is cleared, so the checks below are skipped for this record.
+                        itemPass = False
                         success = False
                     Else
                         dpaFuelMID = TryCast(rawHourlyData.ItemOrNothing(breezeMIDRecord.ItemName), DPA(Of String))
@@ -136,10 +136,10 @@ Module FuelRangeCheck
                                 MessageRaising.RaiseMessage(SeverityLevel.ProgErr, "BCC-0008",
                                                             "Can't run fuel range check because fuel MID DPA is missing.",
                                                             New String() {"Key=" & breezeMIDRecordKey})
-                                ' Returning here stops the whole run. Op-time records later in
-                                ' breezeRecords are not checked, and conflicts already added stay
-                                ' in the collection.
-                                Return False
+                                ' itemPass is cleared, so this record is skipped and the loop goes
+                                ' on to the next record.
+                                itemPass = False
+                                success = False
                             End If
                         End If
                     End If
@@ -430,22 +430,25 @@ Module FuelRangeCheck
         dpaDefaults = USP.GetMonitoringDefaultDPAForQuarter_(firstDateInQuarter, defaultCode, flowBreezeRec.FuelType, DefaultPurposeCodeType.DFF, Nothing)
 
         ' get min value (they report min value as default and/or substitute parameter)
-        If dpaDefaultMinFuelFlow Is Nothing Then
+        If dpaDefaults Is Nothing Then
             ' if there is no default
             Return True
         Else
+            ' create dpa for min
+            dpaDefaultMinFuelFlow = New DPANumeric(Of TermiteDecimal)("[BCC-0024]", firstDateInQuarter, Nothing)
+
+            ' put min values in DPA
+            For i As Integer = 0 To dpaDefaults.Count - 1
+                Dim monDefault As MonitoringDefaultData = dpaDefaults.GetValue(i)
+                If Not monDefault Is Nothing Then
+                    dpaDefaultMinFuelFlow.SetValue(i, monDefault.DefaultValue)
+                End If
+            Next
+
             If dpaDefaultMinFuelFlow.AreAllValuesNullOrZero Then
                 dpaDefaultMinFuelFlow = Nothing
                 Return True
             Else
-                ' create dpa for min
-                dpaDefaultMinFuelFlow = New DPANumeric(Of TermiteDecimal)("[BCC-0024]", firstDateInQuarter, Nothing)
-
-                ' put min values in DPA
-                For i As Integer = 0 To dpaDefaults.Count - 1
-                    dpaDefaultMinFuelFlow.SetValue(i, dpaDefaults.GetValue(i).DefaultValue)
-                Next
-
                 ' set in effect
                 isDefaultMinFuelFlowDefined = True
 
