@@ -128,9 +128,10 @@ Public Class LKAnalyzerCheck
             If searchEnd > dpaCID.EndDate Then searchEnd = dpaCID.EndDate
             Dim hour As DateTime = searchStart
             Do While hour <= searchEnd
-                ' One Info conflict is added for each hour whose CID equals the period's
-                ' original CID.
-                If CStr(dpaCID.GetValue(hour)) = usagePeriod.OriginalCID Then
+                ' One Info conflict is added for each operating hour whose CID equals the
+                ' period's original CID.
+                If (dpaOpTime Is Nothing OrElse dpaOpTime.GetValue_Decimal(hour).ValueOrZero > 0D) AndAlso _
+                   CStr(dpaCID.GetValue(hour)) = usagePeriod.OriginalCID Then
                     conflicts.Add( _
                            "BCC-0304", _
                            String.Format(cLKCIDWillBeReportedInsteadOfThisCID, usagePeriod.LikeKindCID, usagePeriod.OriginalCID), _
