@@ -119,8 +119,8 @@ Module MCAndOutOfRangeCheck
                         If isGoodToGo Then
                             ' Only NOx, dry O2 and wet O2 have a pitot-backup counterpart.
                             ' breezeRecordPB stays Nothing when the backup record is absent from
-                            ' breezeRecords, and the unit status check then judges the main
-                            ' monitor alone.
+                            ' breezeRecords or its DPA from rawHourlyData, and the unit status
+                            ' check then judges the main monitor alone.
                             If breezeRecordMain.Parameter = BreezeHourlyParameterEnum.NOxppm_VMC _
                             OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.O2Dry_VMC _
                             OrElse breezeRecordMain.Parameter = BreezeHourlyParameterEnum.O2Wet_VMC Then
@@ -137,6 +137,7 @@ Module MCAndOutOfRangeCheck
                                 breezeRecordPB = breezeRecords.ItemOrNothing(HourlyParameterFunctions.AssembleItemName(breezeRecordMain.ORIS, breezeRecordMain.UnitStackPipeID, pitotBackupParameter, Nothing))
                                 If breezeRecordPB IsNot Nothing Then
                                     dpaValuesPB = CType(rawHourlyData.ItemOrNothing(breezeRecordPB.ItemName), IDPANumeric)
+                                    If dpaValuesPB Is Nothing Then breezeRecordPB = Nothing
                                 End If
                             End If
                         End If
@@ -690,7 +691,7 @@ Module MCAndOutOfRangeCheck
                                   String.Format(cUnitOfflineMCOnlinePB, opTime.Value, breezeRecordMain.UserFriendlyItemName, breezeRecordPB.UserFriendlyItemName), _
                                   ConflictSeverity.Serious, _
                                   dpaOpTime.TimestampForIndex(index), _
-                                  mainItemArray)
+                                  bothItemArray)
                 Else
                     ' Missing-data notes go out per monitor, and only for online hours that have
                     ' no pair conflict.
