@@ -111,6 +111,7 @@ Friend Module MCPrimaryBypassCheck
         Dim dpaList(dpaListOneStack.Count - 1) As IDPANumeric
 
         dpaListOneStack.CopyTo(dpaList, 0)
+        If dpaList.Length = 0 Then Return result
 
         'Loop through all hours.
         For tIndex As Integer = 0 To dpaOpTime.Count - 1
