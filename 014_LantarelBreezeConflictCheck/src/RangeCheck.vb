@@ -154,11 +154,10 @@ Friend Class RangeCheck
 
                 ' Op time above zero means online, and a Null op time counts as offline
                 ' through ValueOrZero. In the collapsed case the single check is treated as
-                ' online whatever the op time, so its one report is never downgraded or
-                ' suppressed as offline.
+                ' online when any hour has a nonzero op time.
                 Dim isSystemOnLine As Boolean = _
                     dpaOpTime.GetValue_Decimal(iHour).ValueOrZero > 0D _
-                    OrElse iLastIndexToCheck = 0
+                    OrElse (iLastIndexToCheck = 0 AndAlso Not dpaOpTime.AreAllValuesNullOrZero())
                 ' Null and zero values are reported only for online hours. Out-of-range values
                 ' are reported offline too, at OfflineWarning.
                 If hourValue.IsNull Then
@@ -297,7 +296,7 @@ Friend Class RangeCheck
                 reportingTime = Date.MinValue
             End If
 
-            ' As in CheckValue, the collapsed case counts as online. Only Null is flagged; any
+            ' The collapsed case counts as online. Only Null is flagged; any
             ' non-null value passes, not just 0 or 1.
             Dim isSystemOnLine As Boolean = _
                     dpaOpTime.GetValue_Decimal(iHour).ValueOrZero > 0D _
