@@ -69,7 +69,13 @@ Friend Class UnmonitoredBypassStackCheck
           If requirementOK Then
             ' if we make it to here then we have a Unit-Op-Time DPA and a UnmonitoredBypassStackStatus 
             ' DPA to compare.
-            breezeRecsBypassVmc = breezeRecords.Item(keyVmcPpm)
+            breezeRecsBypassVmc = breezeRecords.ItemOrNothing(keyVmcPpm)
+            If breezeRecsBypassVmc Is Nothing Then
+              MessageRaising.RaiseMessage(SeverityLevel.Warning, "BCC-0483", "Can't check unmonitored bypass stack status because span record is missing.",
+                                          {"Key=" & record.ItemName, "SpanKey=" & keyVmcPpm})
+              requirementOK = False
+              allGood = False
+            End If
           End If
 
           If requirementOK Then
