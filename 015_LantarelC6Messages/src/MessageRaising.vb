@@ -121,7 +121,15 @@ Public Module MessageRaising
         RaiseMessage(severity, sourceLocation, basicText, detailTexts)
 
         ''  Unwind the exception
-        RaiseMessage(severity, sourceLocation, basicText, ex)
+        Try  ''  Try to add the calling assembly's name to the source location because it is very helpful
+            sourceLocation = String.Format("{0}: {1}", _
+                        System.Reflection.Assembly.GetCallingAssembly.GetName.Name, _
+                        sourceLocation)
+        Catch
+            'Just display the basic text without the assembly name
+            sourceLocation &= " [C6MSG-0001]"
+        End Try
+        UnwindException(severity, sourceLocation, basicText, ex)
 
     End Sub
 
@@ -147,6 +155,13 @@ Public Module MessageRaising
             'Just display the basic text without the assembly name
             sourceLocation &= " [C6MSG-0001]"
         End Try
+        UnwindException(severity, sourceLocation, basicText, ex)
+    End Sub
+
+    Private Sub UnwindException(ByVal severity As SeverityLevel, _
+                            ByVal sourceLocation As String, _
+                            ByVal basicText As String, _
+                            ByVal ex As Exception)
         ' One message per exception level, with that level's Message as DetailText. ex must
         ' not be Nothing.
         RaiseEvent LantarelMessage(Nothing, _
@@ -155,7 +170,7 @@ Public Module MessageRaising
         ''  Then, unwind exception
         If ex.InnerException IsNot Nothing Then
             ''  We're unwinding the exception (i.e., this is the same exception, displayed at deeper level                                
-            RaiseMessage(severity, sourceLocation, basicText, ex.InnerException)
+            UnwindException(severity, sourceLocation, basicText, ex.InnerException)
 
         Else ''  This is the innermost exception -- display its stacktrace
             ' Only the innermost exception's trace is dumped. A SimpleMessageException or an
