@@ -153,4 +153,18 @@ Public Class SubstitutionTests
         AssertHour(subst, start.AddHours(833), 250, CDSReplaceTags.LookBack90th)
     End Sub
 
+    <Fact>
+    Public Sub OzoneOnlyAvailabilityCountsMissingHoursAfterTheWindowIsFull()
+        ' Three ozone seasons of good hours, except 100 missing hours from 1 September 2021.
+        Dim start As New Date(2019, 5, 1)
+        Dim n As Integer = CInt((New Date(2021, 10, 1) - start).TotalHours)
+        Dim gap As Integer = CInt((New Date(2021, 9, 1) - start).TotalHours)
+        Dim avs As New CDSAvailabilitySummary(CDSAvailabilityRules.Part75OzoneOnly, start, True, "0.0")
+        Assert.True(avs.AddData(Series(start, n, Function(i) 50D, Function(i) i >= gap AndAlso i < gap + 100)))
+
+        Dim pma = avs.GetAvailabilities(start, n)
+        ' The last 8760 ozone-season hours hold the 100 missing ones: 8660 / 8760 = 98.86%.
+        Assert.Equal(98.9, CDbl(pma.RetrieveByIndex(n - 1).Value))
+    End Sub
+
 End Class
