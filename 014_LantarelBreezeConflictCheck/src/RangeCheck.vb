@@ -296,11 +296,11 @@ Friend Class RangeCheck
                 reportingTime = Date.MinValue
             End If
 
-            ' The collapsed case counts as online. Only Null is flagged; any
-            ' non-null value passes, not just 0 or 1.
+            ' As in CheckValue, the collapsed case counts as online when any hour has a nonzero
+            ' op time. Only Null is flagged; any non-null value passes, not just 0 or 1.
             Dim isSystemOnLine As Boolean = _
                     dpaOpTime.GetValue_Decimal(iHour).ValueOrZero > 0D _
-                    OrElse iLastIndexToCheck = 0
+                    OrElse (iLastIndexToCheck = 0 AndAlso Not dpaOpTime.AreAllValuesNullOrZero())
             If value.IsNull Then
                 If isSystemOnLine Then
                     conflicts.Add("BCC-0156, " & secondSourceCodeLocation, _
