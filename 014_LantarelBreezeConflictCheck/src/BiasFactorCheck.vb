@@ -77,7 +77,7 @@ Module BiasFactorCheck
 
         For index As Integer = 0 To lastIndex
             ' For normal case, skip the conflict check if unit had no op-time.
-            If dpaOpTime.GetValue_Decimal(index).ValueOrZero > 0 OrElse lastIndex = 0 Then
+            If dpaOpTime.GetValue_Decimal(index).ValueOrZero > 0 OrElse (lastIndex = 0 AndAlso Not dpaOpTime.AreAllValuesNullOrZero) Then
                 Dim timestamp As DateTime = dpaBias.TimestampForIndex(index)
                 ' A single check stands for every hour, so the default DateTime is used
                 ' instead of the first hour's timestamp.
