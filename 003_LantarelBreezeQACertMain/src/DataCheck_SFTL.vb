@@ -72,9 +72,9 @@ Namespace Lantarel.Breeze.QACertMain
             Dim lstRefTests(dictTestsWithRATA.Keys.Count - 1) As TestSummaryData
             dictTestsWithRATA.Keys.CopyTo(lstRefTests, 0)
             For Each tsd In lstRefTests
-                ' tsdRATATests must not be Nothing once any reference has qualified, because For
-                ' Each over Nothing throws.
-                dictTestsWithRATA(tsd) = FindRATATestSummaryForReference(tsd, tsdRATATests)
+                ' Without RATA tests each reference keeps Nothing and is reported as having no
+                ' readable RATA summary.
+                If tsdRATATests IsNot Nothing Then dictTestsWithRATA(tsd) = FindRATATestSummaryForReference(tsd, tsdRATATests)
             Next
 
             'Check individual summaries/data
