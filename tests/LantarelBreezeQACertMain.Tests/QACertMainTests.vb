@@ -146,6 +146,20 @@ Public Class QACertMainTests
     End Sub
 
     <Fact>
+    Public Sub ALinearityUsesTheSpanBeginningInItsFirstHour()
+        ' The span rows begin on 8 May at 10:00, the hour the linearity begins.
+        For Each span In mPlant.Plan.FindUnit_("1").MonitoringSpanData
+            span.BeginDate = New Date(2024, 5, 8)
+            span.BeginHour = "10"
+        Next
+        Dim qac As Main = NewQACert(New List(Of TestSummaryData) From {
+            Linearity("LIN-1", "A02", "NO,BALN", 276D, 0.4D, TestSummaryTestResultCodeType.PASSED)})
+
+        Assert.True(qac.Step_CheckLinearities())
+        Assert.Empty(mPlant.Raised("BQAM-0331"))
+    End Sub
+
+    <Fact>
     Public Sub QualificationPercentagesComeFromTheYearsHistory()
         ' The 2023 history: 100 hours at 0.5 h x 87.6 mmBtu/hr (4380 mmBtu) against a capacity of
         ' 10 mmBtu/hr over the year (87600): peaking 5%. Pipeline gas gave a quarter of each hour
