@@ -247,6 +247,59 @@ Public Class ConflictCheckTests
         Assert.Equal({mQuarter.AddHours(5), mQuarter.AddHours(6)}, conflicts.Where(Function(c) c.SourceLocation = "BCC-0304").Select(Function(c) c.TStamp).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub LikeKindAnalyzerHoursWhileTheUnitIsOfflineAreNotReported()
+        Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Unit_Time, "1").SetValue(mQuarter.AddHours(6), New TermiteDecimal(0D))
+        AddRecord(records, raw, BreezeHourlyParameterEnum.SO2ppm_CID, "A01")
+        Dim period As New Lantarel.Breeze.General.BreezeConfigFacilityUnitLKAnalyzerUsagePeriod With {
+            .OriginalCID = "A01", .LikeKindCID = "A09", .UnitStackID = "1", .FirstDateHour = mQuarter.AddHours(5), .LastDateHour = mQuarter.AddHours(6)}
+
+        Dim conflicts As ConflictCollection = FindHourlyConflicts(records, raw, Nothing, {period})
+
+        Assert.Equal({mQuarter.AddHours(5)}, conflicts.Where(Function(c) c.SourceLocation = "BCC-0304").Select(Function(c) c.TStamp).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub SteadyValuesOfAQuarterTheUnitDidNotRunRaiseNoConflict()
+        ' Unit 1 is offline all quarter; its heat input rate reads 0, its SO2 bypass flag and SO2
+        ' bias factor are blank.
+        Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Unit_Time, "0")
+        For Each item In {(BreezeHourlyParameterEnum.Unit_HIRate, "0"), (BreezeHourlyParameterEnum.Unit_SO2Bypass, ""), (BreezeHourlyParameterEnum.SO2ppm_Bias, "")}
+            AddRecord(records, raw, item.Item1, item.Item2)
+        Next
+
+        Assert.Empty(FindHourlyConflicts(records, raw).Select(Function(c) c.SourceLocation & " " & c.Desc))
+    End Sub
+
+    <Fact>
+    Public Sub MissingCompanionDataDoesNotAbortTheHourlyCheck()
+        ' Diesel of unit 1 is metered by system 200, but no MID is configured; the NOx backup and
+        ' the unmonitored bypass stack status have records but no hourly data or span record.
+        Dim unit As UnitData = mPlant.Plan.FindUnit_("1")
+        unit.MonitoringMethodData.Add(New MonitoringMethodData With {.ParameterCode = MethodParameterCodeType.HI, .MonitoringMethodCode = MethodCodeType.AD, .BeginDate = New Date(2019, 1, 1), .BeginHour = "0"})
+        unit.MonitoringSystemData.Add(New MonitoringSystemData With {.MonitoringSystemID = "200", .SystemTypeCode = SystemTypeCodeType.OILV, .SystemDesignationCode = SystemDesignationCodeType.P,
+                                                                     .FuelCode = SystemFuelCodeType.DSL, .BeginDate = "2019-01-01", .BeginHour = "0"})
+        Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Unit_Time, "1")
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Oil_Time, "1", "DSL")
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Oil_GCV, "19000", "DSL")
+        For Each rec As BreezeHourlyConfigRecord In {New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.NOxppm_VMC), "1-405-2-00-02"),
+                                                    New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.NOxppm_PB_VMC), "1-405-2-00-04"),
+                                                    New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.PercentLoad_BypassStackStatus), "0")}
+            records.Add(rec.ItemName, rec)
+        Next
+        raw.Add(Key(BreezeHourlyParameterEnum.NOxppm_VMC), New DPANumeric(Of TermiteDecimalMC)("test", mQuarter, Key(BreezeHourlyParameterEnum.NOxppm_VMC)))
+        raw.Add(Key(BreezeHourlyParameterEnum.PercentLoad_BypassStackStatus), New DPANumeric(Of TermiteDecimal)("test", mQuarter, Key(BreezeHourlyParameterEnum.PercentLoad_BypassStackStatus)))
+
+        Dim conflicts As ConflictCollection = FindHourlyConflicts(records, raw)
+
+        Assert.NotNull(conflicts)
+        Assert.True(mPlant.HasMessage("BCC-0007", ""))
+        Assert.True(mPlant.HasMessage("BCC-0483", ""))
+    End Sub
+
     ''' <summary>
     ''' One daily cal of SO2 analyzer A01 in the host's data on the given day of February: online,
     ''' zero then upscale injection (reference 400, measured as given), with its upscale cylinder.
