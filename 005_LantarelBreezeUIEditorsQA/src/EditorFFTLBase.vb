@@ -894,7 +894,7 @@ Partial Public Class EditorFFTLBase
             ' RunWorkerCompletedEventArgs.Result throws when the run was cancelled, so the
             ' cancelled branch never reads it. A cancel also clears both caches, so the next
             ' create reloads everything.
-            If e.Cancelled Then
+            If e.Cancelled OrElse e.Error IsNot Nothing Then
                 mReportData = Nothing
                 mHistory = Nothing
             Else

@@ -1185,7 +1185,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
             ' Reading e.Result after a cancelled run throws, so it is read only when the run was
             ' not cancelled. A cancel also drops the cached report data, so the next create
             ' rebuilds it.
-            If e.Cancelled Then
+            If e.Cancelled OrElse e.Error IsNot Nothing Then
                 mdpaReportData = Nothing
             Else
                 bgwResults = TryCast(e.Result, BGW_CreateFFTLResults)

@@ -35,7 +35,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
 
             Dim results As BGW_PopulateRunLoadResults = Nothing
             ' A cancelled run's result is ignored.
-            If e.Cancelled = False Then results = TryCast(e.Result, BGW_PopulateRunLoadResults)
+            If e.Cancelled = False AndAlso e.Error Is Nothing Then results = TryCast(e.Result, BGW_PopulateRunLoadResults)
 
             If bgw IsNot Nothing Then
                 RemoveHandler bgw.DoWork, AddressOf BGW_PopulateRunLoadsMain

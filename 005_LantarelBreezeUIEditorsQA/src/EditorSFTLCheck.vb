@@ -1086,7 +1086,7 @@ Public Class EditorSFTLCheck
             ' On a cancelled run, BackgroundWorker throws if Result is read, so Result is only
             ' read when Cancelled is False. Clearing mdpaReportData makes the next creation run
             ' Emissions Main again instead of reusing partial data.
-            If e.Cancelled Then
+            If e.Cancelled OrElse e.Error IsNot Nothing Then
                 mdpaReportData = Nothing ' signal the report data needs to be updated
             Else
                 bgwResults = TryCast(e.Result, BGW_CreateSFTLResults)

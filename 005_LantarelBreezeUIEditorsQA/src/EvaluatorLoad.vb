@@ -512,7 +512,7 @@ Public Class EvaluatorLoad
     ''' </summary>
     Private Sub BGW_CreateLoadEvaluationComplete(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
 
-        Dim results As BGW_CreateLoadEvaluationResults = TryCast(e.Result, BGW_CreateLoadEvaluationResults)
+        Dim results As BGW_CreateLoadEvaluationResults = If(e.Error Is Nothing, TryCast(e.Result, BGW_CreateLoadEvaluationResults), Nothing)
         Dim bgWorker As BackgroundWorker = TryCast(sender, BackgroundWorker)
 
         ' Results are merged only if the worker is still tracked. Setup detaches and drops running
@@ -911,7 +911,7 @@ Public Class EvaluatorLoad
     ''' </summary>
     Private Sub BGW_SaveMPLoadEvaluationComplete(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
 
-        Dim results As BGW_SaveMPLoadEvaluationResults = TryCast(e.Result, BGW_SaveMPLoadEvaluationResults)
+        Dim results As BGW_SaveMPLoadEvaluationResults = If(e.Error Is Nothing, TryCast(e.Result, BGW_SaveMPLoadEvaluationResults), Nothing)
         Dim bgWorker As BackgroundWorker = TryCast(sender, BackgroundWorker)
 
         If mBackGroundWorkers.Contains(bgWorker) Then
@@ -1055,7 +1055,7 @@ Public Class EvaluatorLoad
     ''' open the PDF when it exists.
     ''' </summary>
     Private Sub BGW_ExportEvalToPDFComplete(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
-        Dim results As BGW_ExportEvalResults = TryCast(e.Result, BGW_ExportEvalResults)
+        Dim results As BGW_ExportEvalResults = If(e.Error Is Nothing, TryCast(e.Result, BGW_ExportEvalResults), Nothing)
         Dim bgWorker As BackgroundWorker = TryCast(sender, BackgroundWorker)
 
         If mBackGroundWorkers.Contains(bgWorker) Then

@@ -542,7 +542,7 @@ Partial Public Class EvaluatorRange
     End Sub
 
     Private Sub BGW_CreateRangeEvaluationComplete(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
-        Dim results As BGW_CreateRangeEvaluationResults = TryCast(e.Result, BGW_CreateRangeEvaluationResults)
+        Dim results As BGW_CreateRangeEvaluationResults = If(e.Error Is Nothing, TryCast(e.Result, BGW_CreateRangeEvaluationResults), Nothing)
         Dim bgw As System.ComponentModel.BackgroundWorker = TryCast(sender, System.ComponentModel.BackgroundWorker)
         Dim successful As Boolean
 
@@ -654,7 +654,7 @@ Partial Public Class EvaluatorRange
     End Sub
 
     Private Sub BGW_WriteEvaluationComplete(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
-        Dim results As BGW_SaveEvaluationResults = TryCast(e.Result, BGW_SaveEvaluationResults)
+        Dim results As BGW_SaveEvaluationResults = If(e.Error Is Nothing, TryCast(e.Result, BGW_SaveEvaluationResults), Nothing)
         Dim bgw As System.ComponentModel.BackgroundWorker = TryCast(sender, System.ComponentModel.BackgroundWorker)
 
         If mBackGroundWorkers.Contains(bgw) Then

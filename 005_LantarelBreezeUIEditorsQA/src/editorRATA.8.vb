@@ -311,7 +311,7 @@ Partial Public Class EditorRATA
         ' buttons stay disabled.
         If (Me.mBackGroundWorkers.Contains(bgw) = True) Then
 
-            Dim bolResults As Boolean = CType(e.Result, Boolean)
+            Dim bolResults As Boolean = e.Error Is Nothing AndAlso CType(e.Result, Boolean)
 
             If (bgw IsNot Nothing) Then
                 RemoveHandler bgw.DoWork, AddressOf BGW_SaveRATAsMain
@@ -516,7 +516,7 @@ Partial Public Class EditorRATA
         Dim bgwrResults As BGW_LoadRATAsResults = Nothing
         ' The list is cleared first, so a cancelled or empty load leaves no retrieved tests.
         Me.mrtdRetrievedRATAs.Clear()
-        If (e.Cancelled = False) Then
+        If (e.Cancelled = False AndAlso e.Error Is Nothing) Then
             bgwrResults = TryCast(e.Result, BGW_LoadRATAsResults)
             If ((bgwrResults IsNot Nothing) AndAlso (bgwrResults.RATATags IsNot Nothing)) Then
                 ' The worker has finished, so its list is handed over to the UI as is.
