@@ -268,6 +268,7 @@ Partial Public Class EditorFFTLBase
             Me.Enabled = False
             Exit Sub
         End If
+        Me.Enabled = True
 
         mfbadImportedFFTLBases.Clear()
         mfbadReportFFTLBases.Clear()

@@ -184,6 +184,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
             FftlCheck.QATestSummaryData = Nothing
             Me.Enabled = False
         Else
+            Me.Enabled = True
             ' Set up new data
             mfqadImportedFFTLChecks.Clear()
             ' All three check lists are emptied; no check carries over to the new plan.

@@ -438,6 +438,7 @@ Public Class EditorSFTLCheck
 
             Exit Sub
         End If
+        Me.Enabled = True
 
         ' Remove all previous non-report items
         msqadImportedSFTLChecks.Clear()

@@ -215,6 +215,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 Me.Enabled = False
                 Exit Sub
             End If
+            Me.Enabled = True
 
 
             msradImportedRefs.Clear()

@@ -239,6 +239,7 @@ Public Class EvaluatorLoad
             Me.Enabled = False
             Exit Sub
         End If
+        Me.Enabled = True
 
         'clear out old evaluations and display
         mevaldLoads.Clear()
