@@ -303,7 +303,7 @@ Partial Public Class EditorFFTLBase
             Me.FftlBase.QATestSummaryData = Nothing
             Me.Enabled = False
         Else
-            If memmInputs.ORIS <> emmInputs.ORIS OrElse
+            If memmInputs Is Nothing OrElse memmInputs.ORIS <> emmInputs.ORIS OrElse
                memmInputs.UnitID <> emmInputs.UnitID OrElse
                memmInputs.FirstDateInQuarter <> emmInputs.FirstDateInQuarter OrElse
                memmInputs.CedarDataDB <> emmInputs.CedarDataDB OrElse

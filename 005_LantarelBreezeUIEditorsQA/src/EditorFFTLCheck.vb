@@ -221,7 +221,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
             Me.Enabled = False
         Else
             ' Only change the data if the keys are changed, test data won't change without key change, only update monitoring plan.
-            If memmInputs.ORIS <> emmInputs.ORIS OrElse _
+            If memmInputs Is Nothing OrElse memmInputs.ORIS <> emmInputs.ORIS OrElse _
              memmInputs.UnitID <> emmInputs.UnitID OrElse _
              memmInputs.FirstDateInQuarter <> emmInputs.FirstDateInQuarter OrElse _
              memmInputs.CedarDataDB <> emmInputs.CedarDataDB OrElse _

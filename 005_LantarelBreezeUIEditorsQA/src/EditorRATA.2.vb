@@ -212,7 +212,7 @@ Partial Public Class EditorRATA
         Else
             ' Only these six fields force a reload. Any other change to the inputs is stored
             ' without refreshing the grid.
-            If memmInputs.ORIS <> emmInputs.ORIS OrElse memmInputs.UnitID <> emmInputs.UnitID OrElse memmInputs.FirstDateInQuarter <> emmInputs.FirstDateInQuarter OrElse memmInputs.CedarDataDB <> emmInputs.CedarDataDB OrElse memmInputs.CedarConfigDB <> emmInputs.CedarConfigDB OrElse memmInputs.CedarUserDB <> emmInputs.CedarUserDB Then
+            If memmInputs Is Nothing OrElse memmInputs.ORIS <> emmInputs.ORIS OrElse memmInputs.UnitID <> emmInputs.UnitID OrElse memmInputs.FirstDateInQuarter <> emmInputs.FirstDateInQuarter OrElse memmInputs.CedarDataDB <> emmInputs.CedarDataDB OrElse memmInputs.CedarConfigDB <> emmInputs.CedarConfigDB OrElse memmInputs.CedarUserDB <> emmInputs.CedarUserDB Then
                 blnInputsChanged = True
             Else
                 blnInputsChanged = False

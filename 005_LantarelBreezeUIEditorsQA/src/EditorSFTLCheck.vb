@@ -487,7 +487,7 @@ Public Class EditorSFTLCheck
         Else
             ' Only these six fields count as a change of inputs. A change to any other field keeps
             ' the current checks.
-            If memmInputs.ORIS <> emmInputs.ORIS OrElse _
+            If memmInputs Is Nothing OrElse memmInputs.ORIS <> emmInputs.ORIS OrElse _
                memmInputs.UnitID <> emmInputs.UnitID OrElse _
                memmInputs.FirstDateInQuarter <> emmInputs.FirstDateInQuarter OrElse _
                memmInputs.CedarDataDB <> emmInputs.CedarDataDB OrElse _
