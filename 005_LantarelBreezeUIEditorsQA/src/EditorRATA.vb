@@ -72,7 +72,8 @@ Namespace Lantarel.Breeze.UI.Editors.QA
         Private mbcngBreezeConfig As BreezeHourlyConfigDictionary
         Private memmInputs As InputOptions
         Private mtsdTestToCheck As TestSummaryData
-        Private mProgressPassing As ProgressReportingDelegate
+        ' Each worker thread holds its own value, so concurrent loads do not share it.
+        <ThreadStatic()> Private Shared mProgressPassing As ProgressReportingDelegate
 
 #End Region
 

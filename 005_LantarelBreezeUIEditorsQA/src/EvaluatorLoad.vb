@@ -41,7 +41,8 @@ Public Class EvaluatorLoad
     Private mBackGroundWorkers As New List(Of BackgroundWorker)
 
     'a transit way to pass progress from the history parsing to the background workers
-    Private mProgressPassing As ProgressReportingDelegate
+    ' Each worker thread holds its own value, so concurrent loads do not share it.
+    <ThreadStatic()> Private Shared mProgressPassing As ProgressReportingDelegate
 
     'inner class used to hold load levels, and related current monitoring load evaluation data
     Friend Class Load_Eval_RowTagData
