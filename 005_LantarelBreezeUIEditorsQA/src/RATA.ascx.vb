@@ -234,8 +234,7 @@ Partial Public Class RATA
     Public Sub Setup(ByVal tsdTestSummaryData As TestSummaryData, _
                                 ByVal mpMonitoringPlan As MonitoringPlan) Implements IQATestDataView.Setup
 
-        ' Same type check as the QATestSummaryData setter, under its own message code. Unlike that
-        ' setter, Setup leaves Me.Enabled unchanged.
+        ' Same type check as the QATestSummaryData setter, under its own message code.
         If tsdTestSummaryData IsNot Nothing AndAlso tsdTestSummaryData.TestTypeCode <> TestTypeCodeType.RATA Then
             MessageRaising.RaiseMessage(SeverityLevel.Error, "BUIQA-0077", _
                                 String.Format("Attempting to use a RATA control for a non-RATA type test, " & _
@@ -254,6 +253,7 @@ Partial Public Class RATA
         ' MODIFY the following method if other screen
         '  controls must be set with system data
         InitializeReferenceMethodComboBox()
+        Me.Enabled = mtsdTestData IsNot Nothing
         If mtsdTestData IsNot Nothing Then
             LoadPGVPData(mtsdTestData.ProtocolGasData)
             LoadAETBData(mtsdTestData.AirEmissionTestingData)

@@ -158,6 +158,7 @@ Public Class SFTLCheck
         End If
 
         mmpMonPlan = mpMonitoringPlan
+        Me.fraSFLT.Enabled = Not (IsNothing(mtsdTestData))
 
         'set the test data into the ui
         Me.DisplayTestData()

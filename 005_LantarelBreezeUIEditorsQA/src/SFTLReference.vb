@@ -186,11 +186,12 @@ Public Class SFTLReference
             String.Format( _
                    "Attempting to use a Flow-to-Load Reference control for a non SFTL reference test type '{0}'.", tsdTestSummaryData.TestTypeCode) _
                    )
-            ' Unlike the QATestSummaryData setter, Setup leaves fraSFTL.Enabled unchanged.
             mtsdTestData = Nothing
         Else
             mtsdTestData = tsdTestSummaryData
         End If
+        ' As in the QATestSummaryData setter, no field can be edited without a summary.
+        fraSFTL.Enabled = (mtsdTestData IsNot Nothing)
 
 
         ' The field is assigned directly rather than through MonitorPlan, because that setter
