@@ -141,8 +141,9 @@ Partial Class RATA
 					If e.Cancel = True Then _
 					 MsgBox("Invalid RATA Flow Run entry found.", MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
 				Catch exExcep As Exception
-					' A thrown check leaves e.Cancel as earlier checks set it, and the error is
-					' shown and also raised as BUIQA-0187.
+					' A thrown check refuses the row; the error is shown and also raised as
+					' BUIQA-0187.
+					e.Cancel = True
 					MsgBox("Error in validating flow row:  " & exExcep.Message, _
 					 MsgBoxStyle.Critical)
 					Lantarel.Common.General.MessageRaising.RaiseMessage( _
