@@ -215,13 +215,12 @@ Public Class QAEditorTests
         Assert.Equal("2020-04-01", loads(1).LoadAnalysisDate)
     End Sub
 
-    <Fact>
-    Public Sub CalcOpLevelUsageCountsTheUnitsLoadsOfTheChosenDates()
+    ''' <summary>Creates a RATA of flow system 400 and calculates its single-load claim's usage of the given dates.</summary>
+    Private Function CalcOpLevelUsage(ByVal beginDate As String, ByVal endDate As String) As TestQualificationData
         Dim editor As New EditorRATA
         Show(editor)
         Using di As DIWrapper = OpenDI()
             editor.SetUp(di, mPlan, mPlant.Options())
-            ' A RATA of flow system 400, whose single-load claim covers 1 and 2 January.
             mDialogs.Answers.Enqueue(Sub(d)
                                          Dim systems As ComboBox = AllControls(d).OfType(Of ComboBox)().Single()
                                          systems.SelectedIndex = systems.Items.Count - 1
@@ -230,17 +229,32 @@ Public Class QAEditorTests
             Item(editor, "tsbCreate").PerformClick()
             Item(editor, "tsbAddTestQual").PerformClick()
             AllControls(editor).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).Single(Function(i) i.Text = "Qualification").PerformClick()
-            Find(Of TextBox)(editor, "txtBeginHistoryDate").Text = "2020-01-01"
-            Find(Of TextBox)(editor, "txtEndHistoryDate").Text = "2020-01-02"
+            Find(Of TextBox)(editor, "txtBeginHistoryDate").Text = beginDate
+            Find(Of TextBox)(editor, "txtEndHistoryDate").Text = endDate
             Item(editor, "tsbCalcLoadPercentages").PerformClick()
             WaitFor(Function() Item(editor, "tsbCalcLoadPercentages").Enabled)
         End Using
         Assert.Null(mDialogs.Unexpected)
+        Return Assert.Single(Assert.Single(editor.QATests).TestQualificationData)
+    End Function
+
+    <Fact>
+    Public Sub CalcOpLevelUsageCountsTheUnitsLoadsOfTheChosenDates()
+        ' A single-load claim covering 1 and 2 January.
+        Dim qual As TestQualificationData = CalcOpLevelUsage("2020-01-01", "2020-01-02")
 
         ' The unit ran those 48 hours at 100 MW (mid) and 150 MW (high) in turn, between
         ' boundaries of 20 and 200.
-        Dim qual As TestQualificationData = Assert.Single(Assert.Single(editor.QATests).TestQualificationData)
         Assert.Equal({50D, 50D, 0D}, {qual.HighLoadPercentage_.Value, qual.MidLoadPercentage_.Value, qual.LowLoadPercentage_.Value})
+    End Sub
+
+    <Fact>
+    Public Sub CalcOpLevelUsageLeavesOutTheHoursBeforeTheBeginDate()
+        ' 1 January at 100 MW (mid), 2 and 3 January at 150 MW (high); the claim starts on 2 January.
+        mPlant.WriteValues(PlantFixture.PidLoad, PlantFixture.OpHours, Function(h) If(h < 24, 100D, 150D), Function(h) 0)
+        Dim qual As TestQualificationData = CalcOpLevelUsage("2020-01-02", "2020-01-03")
+
+        Assert.Equal({100D, 0D, 0D}, {qual.HighLoadPercentage_.Value, qual.MidLoadPercentage_.Value, qual.LowLoadPercentage_.Value})
     End Sub
 
     <Fact>
