@@ -216,6 +216,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 			'--------------
 
 			' Clone the raw data to report data
+			If rawKD.dpaWetVMC Is Nothing Then Return retVal
 			reportKD.dpaWetValue = CType(rawKD.dpaWetVMC.Clone(reportKD.keyWetValue), IDPANumeric)
 			reportKD.dpaWetValue.RoundingDigits = 1
 			reportKD.dpaWetValue.RoundAllValues()
