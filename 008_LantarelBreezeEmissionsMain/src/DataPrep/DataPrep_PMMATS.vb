@@ -507,7 +507,7 @@ CheckFormula:
                     End If
                 End If
 
-                If loadWork = 0 Then
+                If validSample AndAlso loadWork = 0 Then
                     reportDPAs.dpaMODC.SetValue(Index, CType(39, Decimal))
                 ElseIf validSample = False Then
                     reportDPAs.dpaMODC.SetValue(Index, CType(38, Decimal))
