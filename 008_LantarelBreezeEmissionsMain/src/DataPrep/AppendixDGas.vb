@@ -196,6 +196,9 @@ Public Class AppendixDGas
 
         'Step 1 - Setup of report key data
         thereIsNoProblem = thereIsNoProblem And reportKD.Setup(mp, usp, fuelCode, firstDateInQuarter, reportHourlyData, KDStep.Step2_MDS)
+        If Not thereIsNoProblem Then
+            Return False
+        End If 'Not thereIsNoProblem
 
         'See if there is any data in the raw data for Op Time
         Dim fuelIsUsedInThisQuarter As Boolean

@@ -1495,11 +1495,14 @@ Public Class AppendixDOil
         End If
         Dim isFlowReportedInMass As Boolean = _
          usp.IsOilMassFlowReported_(fuelCode, firstDateInQuarter, lastDateTimeInQuarter)
-        ' Step 2 continues whatever Setup returns. reportKD.dpaTime comes from the report data, so
-        ' step 1 must have saved op time for this fuel.
+        ' reportKD.dpaTime comes from the report data, so step 1 must have saved op time for this
+        ' fuel; a failed Setup stops step 2.
         success = success And reportKD.Setup( _
          mp, usp, fuelCode, isFlowMeasuredInVol, isFlowReportedInMass, firstDateInQuarter, _
          reportHourlyData, KDStep.Step2_MDS)
+        If Not success Then
+            Return success
+        End If
 
         '--- Deal with quarters in which fuel is not used at all ---
         If Not reportKD.dpaTime.IsAnyValueNonZero Then
