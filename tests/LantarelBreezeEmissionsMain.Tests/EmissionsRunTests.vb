@@ -178,6 +178,18 @@ Public Class EmissionsRunTests
     End Sub
 
     <Fact>
+    Public Sub ANegativeSO2ReadingIsReportedAsZero()
+        ' The SO2 monitor reads -5 ppm at 03:00.
+        mPlant.WriteValues(PlantFixture.PidSO2, PlantFixture.OpHours, Function(h) If(h = 3, -5D, 190D + h), Function(h) 0)
+        Dim doc As XDocument = RunQuarter()
+
+        Dim negative As XElement = Hour(doc, PlantFixture.Quarter.AddHours(3))
+        Assert.Equal("21", Value(negative, "MonitorHourlyValueData", "SO2C", "MODCCode"))
+        Assert.Equal(0D, Dec(Value(negative, "MonitorHourlyValueData", "SO2C", "UnadjustedHourlyValue")))
+        Assert.Equal(0D, Dec(Value(negative, "MonitorHourlyValueData", "SO2C", "AdjustedHourlyValue")))
+    End Sub
+
+    <Fact>
     Public Sub SummariesAddTheHourlyValuesWeightedByOperatingTime()
         ' Hour 5 is a half hour of operation.
         mPlant.WriteValues(PlantFixture.PidOpTime, PlantFixture.QuarterHours, Function(h) If(h = 5, 0.5D, If(h < PlantFixture.OpHours, 1D, 0D)), Function(h) 0)
