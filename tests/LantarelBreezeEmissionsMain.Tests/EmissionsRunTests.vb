@@ -259,6 +259,25 @@ Public Class EmissionsRunTests
     End Sub
 
     <Fact>
+    Public Sub AMATSMethodEndingBeforeItsFormulaStillGetsItsHours()
+        ' The MATS SO2 method (SO2RH by CEM) ends at 23:00 on the second day; its formula 19-6 is
+        ' open-ended.
+        Dim planFile As String = Path.Combine(mPlant.Root, "plan.xml")
+        File.WriteAllText(planFile, File.ReadAllText(planFile).Replace("<MonitoringFormulaData><FormulaID>F01<",
+            "<MonitoringMethodData><ParameterCode>SO2RH</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour><EndDate>2020-01-02</EndDate><EndHour>23</EndHour></MonitoringMethodData>" &
+            "<MonitoringFormulaData><FormulaID>F09</FormulaID><ParameterCode>SO2RH</ParameterCode><FormulaCode>19-6</FormulaCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringFormulaData><MonitoringFormulaData><FormulaID>F01<"))
+        Const pidCode As Integer = 140720001
+        mPlant.AddParams(pidCode)
+        mPlant.AddConfig({"UNIT.MATSSUSDFLAG", "1-407-2-00-01"})
+        mPlant.WriteValues(pidCode, PlantFixture.OpHours, Function(h) 1D, Function(h) 0)
+        Dim doc As XDocument = RunQuarter()
+        ' 19-6: 1.66E-7 * 191 ppm * 1800 * 100 / 10 % CO2 = 0.571 lb/mmBtu.
+        Dim mats As XElement = Hour(doc, PlantFixture.Quarter.AddHours(1)).Element("MATSDerivedHourlyValueData")
+        Assert.Equal(0.571D, Decimal.Parse(mats.Element("UnadjustedHourlyValue").Value, NumberStyles.Float, CultureInfo.InvariantCulture))
+        Assert.Equal("36", mats.Element("MODCCode").Value)
+    End Sub
+
+    <Fact>
     Public Sub StepsStopWhenTheirInputIsMissingOrTheFileExists()
         Using em As New Main()
             em.InputOptions = mPlant.Options()
