@@ -207,9 +207,9 @@ Public Class SSEditor
     Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
         Me.Cursor = Cursors.WaitCursor
         Dim success As Boolean = True
-        ' Each tag is removed after its update is attempted, whether or not it succeeded. The
-        ' queue is always empty afterwards, and failed updates are reported only by the message
-        ' below.
+        ' Each tag is removed after its update is attempted. Tags whose update failed are queued
+        ' again afterwards, so they can be saved once more and still count as unsaved.
+        Dim failed As New List(Of RowTag)
         While mUnsavedEdits.Count > 0
             Dim r As RowTag = mUnsavedEdits(0)
             Dim dbpointtable As Lantarel.Common.CedarAxBridge.DIWrapper.DataPointTableEnum = Lantarel.Common.CedarAxBridge.DIWrapper.DataPointTableEnum.DataPointInMIN
@@ -217,11 +217,14 @@ Public Class SSEditor
             If Not r.Configuration.UseShortTermData Then
                 dbpointtable = Lantarel.Common.CedarAxBridge.DIWrapper.DataPointTableEnum.DataPointInLTA
             End If
-            ' Uses And, not AndAlso, so every queued update is still attempted after an earlier
-            ' one fails.
-            success = success And mDI.UpdateDataPointXValue(r.DataPointBasic.DataPointBasic, r.Configuration.PID(AERConfigDefs.AERConfigItem.ReportingTypeEnum.IntervalReporting), r.Configuration.CedarIntervalDefinition(AERConfigDefs.AERConfigItem.ReportingTypeEnum.IntervalReporting), dbpointtable)
+            ' Every queued update is still attempted after an earlier one fails.
+            If Not mDI.UpdateDataPointXValue(r.DataPointBasic.DataPointBasic, r.Configuration.PID(AERConfigDefs.AERConfigItem.ReportingTypeEnum.IntervalReporting), r.Configuration.CedarIntervalDefinition(AERConfigDefs.AERConfigItem.ReportingTypeEnum.IntervalReporting), dbpointtable) Then
+                success = False
+                failed.Add(r)
+            End If
             mUnsavedEdits.RemoveAt(0)
         End While
+        mUnsavedEdits.AddRange(failed)
         Me.Cursor = Cursors.Default
         If Not success Then
             MsgBox("Not all edits were saved.", MsgBoxStyle.Exclamation, Application.ProductName)
