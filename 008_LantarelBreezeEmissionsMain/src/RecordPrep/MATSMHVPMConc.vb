@@ -69,9 +69,9 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             If mmdlist.Count = 0 Then Return result
 
             Dim rkd As New DataPrep.DataPrep_PMMATS.ReportKeysAndDPAs
-            result = rkd.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDShortStep.Step2_RecordPrep)
+            If Not rkd.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDShortStep.Step2_RecordPrep) Then Return False
 
-            If Not result OrElse Not rkd.dpaUnitTime.IsAnyValueNonZero Then
+            If Not rkd.dpaUnitTime.IsAnyValueNonZero Then
                 Return result
             End If
 
