@@ -42,7 +42,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             ' primary bypass pass is made here.
             result = rkd.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step4_RecordPrep, False)
 
-            If Not rkd.dpaUnitTime.IsAnyValueNonZero Then
+            If rkd.dpaUnitTime Is Nothing OrElse Not rkd.dpaUnitTime.IsAnyValueNonZero Then
                 Return result
             End If
 

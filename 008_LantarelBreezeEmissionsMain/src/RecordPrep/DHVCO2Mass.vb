@@ -41,7 +41,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             result = rkd.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDShortStep.Step2_RecordPrep)
 
             ' A quarter with no operating time produces no records.
-            If Not rkd.dpaUnitTime.IsAnyValueNonZero Then
+            If rkd.dpaUnitTime Is Nothing OrElse Not rkd.dpaUnitTime.IsAnyValueNonZero Then
                 Return result
             End If
 

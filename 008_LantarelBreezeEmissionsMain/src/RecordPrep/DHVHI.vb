@@ -48,7 +48,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             success = success And rptKeyDatas.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDShortStep.Step2_RecordPrep)
             ' If the unit never operated in the quarter, no records are created and only the setup
             ' result is returned.
-            If rptKeyDatas.dpaUnitTime.IsAnyValueNonZero = False Then Return success
+            If rptKeyDatas.dpaUnitTime Is Nothing OrElse rptKeyDatas.dpaUnitTime.IsAnyValueNonZero = False Then Return success
 
             For i As Integer = 0 To rptKeyDatas.dpaUnitTime.Count - 1
                 Dim currentHour As Date = rptKeyDatas.dpaUnitTime.TimestampForIndex(i)

@@ -60,7 +60,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
 
       ' Setup uses KDShortStep.Step2_RecordPrep, unlike the Step4 used for moisture and NOx
       ' concentration. With no non-zero unit time, nothing is added.
-      If kad.dpaUnitTime.IsAnyValueNonZero = False Then
+      If (kad.dpaUnitTime Is Nothing) OrElse (kad.dpaUnitTime.IsAnyValueNonZero = False) Then
         ' At least one hour with non-zero unit time must exist; else no monitoring - do not report.
         Return success
       End If

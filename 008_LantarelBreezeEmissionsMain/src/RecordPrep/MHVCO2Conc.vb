@@ -57,7 +57,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             ' A failed Setup is kept in result, but the hours are still processed.
             result = result And rkd.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step4_RecordPrep, usePBData)
 
-            If Not rkd.dpaUnitTime.IsAnyValueNonZero Then
+            If rkd.dpaUnitTime Is Nothing OrElse Not rkd.dpaUnitTime.IsAnyValueNonZero Then
                 Return result
             End If
 

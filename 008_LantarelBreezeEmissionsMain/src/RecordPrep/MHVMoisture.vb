@@ -64,7 +64,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
 
       ' A failed Setup does not stop processing. The loop runs on whatever data was found, and
       ' False is returned at the end. With no non-zero unit time, no values are added.
-      If kad.dpaUnitTime.IsAnyValueNonZero = False Then
+      If (kad.dpaUnitTime Is Nothing) OrElse (kad.dpaUnitTime.IsAnyValueNonZero = False) Then
         ' At least one hour with non-zero unit time must exist; else no monitoring - do not report.
         Return success
       End If

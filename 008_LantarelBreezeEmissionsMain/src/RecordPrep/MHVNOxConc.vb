@@ -84,7 +84,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
       success = success And kad.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step4_RecordPrep, pbNOxMonSys, usePBData)
 
       ' A failed Setup still lets the loop run. With no non-zero unit time, nothing is added.
-      If kad.dpaUnitTime.IsAnyValueNonZero = False Then
+      If (kad.dpaUnitTime Is Nothing) OrElse (kad.dpaUnitTime.IsAnyValueNonZero = False) Then
         ' At least one hour with non-zero unit time must exist; else no monitoring - do not report.
         Return success
       End If

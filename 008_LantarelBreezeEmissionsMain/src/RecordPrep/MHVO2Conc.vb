@@ -59,7 +59,7 @@ Public Class MHVO2Conc
       Dim keysAndDPAs As DataPrep.O2.ReportKeysAndDPAs
       keysAndDPAs = New DataPrep.O2.ReportKeysAndDPAs
       returnGood = returnGood And keysAndDPAs.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step4_RecordPrep, usePBData)
-      If (keysAndDPAs.dpaUnitTime.IsAnyValueNonZero = False) Then
+      If (keysAndDPAs.dpaUnitTime Is Nothing) OrElse (keysAndDPAs.dpaUnitTime.IsAnyValueNonZero = False) Then
          Return returnGood ' This unit/stack/pipe was not active during this quarter.
       End If
 

@@ -42,7 +42,7 @@ Public Class MHVSO2Conc
       lastDateInQuarter = Common.General.CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
       Dim keysAndDPAs As New DataPrep.SO2Conc.ReportKeysAndDPAs
       returnGood = returnGood And keysAndDPAs.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step4_RecordPrep)
-      If (keysAndDPAs.dpaUnitTime.IsAnyValueNonZero = False) Then
+      If (keysAndDPAs.dpaUnitTime Is Nothing) OrElse (keysAndDPAs.dpaUnitTime.IsAnyValueNonZero = False) Then
          Return returnGood ' This unit/stack/pipe was not active during this quarter.
       End If
 

@@ -43,7 +43,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             success = success And reportKeysAndDPAs.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step4_RecordPrep)
 
             'if unit timestamp is null for every hour, return
-            If Not reportKeysAndDPAs.dpaUnitTime.IsAnyValueNonZero Then Return success
+            If reportKeysAndDPAs.dpaUnitTime Is Nothing OrElse Not reportKeysAndDPAs.dpaUnitTime.IsAnyValueNonZero Then Return success
 
             'create an MHV items with a value for data parameters for each hour
             For n As Integer = 0 To reportKeysAndDPAs.dpaUnitTime.Count - 1
@@ -130,7 +130,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             success = success And reportKeysAndDPAs.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDShortStep.Step2_RecordPrep)
 
             'if unit timestamp is null for every hour, return
-            If Not reportKeysAndDPAs.dpaUnitTime.IsAnyValueNonZero Then Return success
+            If reportKeysAndDPAs.dpaUnitTime Is Nothing OrElse Not reportKeysAndDPAs.dpaUnitTime.IsAnyValueNonZero Then Return success
 
             'create a DHV item for each hour
             For n As Integer = 0 To reportKeysAndDPAs.dpaUnitTime.Count - 1
