@@ -144,6 +144,21 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub AFlareStationsSO2IsReportedInTonnes()
+        ' Flare SO2 (VMV 107195) on the same station, from its own PID.
+        Const FlarePID As Integer = 100000103
+        Dim data As String = Path.Combine(mDir, "data")
+        File.AppendAllLines(Path.Combine(data, "params.txt"), {"PID=" & FlarePID & vbTab & "Name=Flare SO2" & vbTab & "DBDataIO=True" & vbTab & "Fmt=0.00"})
+        File.AppendAllLines(Path.Combine(data, "aer2.txt"), {String.Join(vbTab, "ID=3", "ApprovalID=1001", "StationID=1234", "RecordType=RD", "ReportPID=" & FlarePID, "ReportVMVCode=107195")})
+        File.WriteAllLines(Path.Combine(data, "values", FlarePID & ".txt"), {Row(Month.AddHours(1), "V=0.25", "MC=0")})
+        Using form As frmMain = OpenForm()
+            Ctl(Of Button)(form, "cmdCreate").PerformClick()
+        End Using
+
+        Assert.Contains(ReportLines(), Function(l) l.StartsWith("RD|I|1234|2616|1|1HR|t|"))
+    End Sub
+
+    <Fact>
     Public Sub PreviewOpensTheCreatedFile()
         ' The desktop's opener, found first on the PATH, notes the file it is given.
         Dim bin As String = Path.Combine(mDir, "bin")
