@@ -236,6 +236,32 @@ Public Class EmissionsRunTests
     End Sub
 
     <Fact>
+    Public Sub ARerunQuarterDoesNotCountItsOwnOfficialFileAsAPriorQuarter()
+        ' Official files of the first quarter (5 like-kind hours) and of the quarter run again (3).
+        Dim options As InputOptions = mPlant.Options()
+        Directory.CreateDirectory(options.BreezeOfficialDataFolder)
+        For Each q As Integer In {1, 2}
+            Dim official As New Emissions With {.ORISCode = "1234", .Year = "2020", .Quarter = If(q = 1, QuarterType.Quarter1, QuarterType.Quarter2), .Version_ = Emissions.EmissionsSchemaVersionType_.V18}
+            For h As Integer = 0 To If(q = 1, 4, 2)
+                Dim hod As New HourlyOperatingData With {.UnitStackPipeID_ = "1", .DateHour_ = New Date(2020, q * 3 - 2, 1).AddHours(h), .OperatingTime_ = 1D}
+                hod.MonitorHourlyValueData.Add(New MonitorHourlyValueData With {
+                    .ParameterCode = MonitorHourlyParameterCodeType.SO2C, .MODCCode = MODCCodeType.Item17})
+                official.HourlyOperatingData.Add(hod)
+            Next
+            official.SummaryValueData.Add(New SummaryValueData With {.UnitStackPipeID_ = "1", .ParameterCode = SummaryValueParameterCodeType.OPTIME})
+            Assert.True(New EmissionsWrapper(official).WriteToFile(Path.Combine(options.BreezeOfficialDataFolder, "2020Q" & q & ".xml")))
+        Next
+
+        options.FirstDateInQuarter = New Date(2020, 4, 1)
+        Using em As New Main()
+            em.InputOptions = options
+            Assert.True(em.Step01_LoadCedarDI() And em.Step02_LoadMonPlan() And em.Step03_VerifyInputOptions())
+            Assert.True(em.Step35_CheckCumulativeAnnualLKHours())
+        End Using
+        Assert.Contains("for 5 hours in 2020 (0 hours in Q2)", mPlant.Messages.Single(Function(m) m.SourceLocation = "BEM-0924").BasicText)
+    End Sub
+
+    <Fact>
     Public Sub AUnitReportingMATSGetsItsSO2RateAndStartupAndShutdownHours()
         ' The unit also reports its MATS SO2 rate (SO2RH by CEM, formula 19-6); its MATS operating
         ' code reads start-up in hour 0 and shutdown in hour 71.
