@@ -410,9 +410,9 @@ Partial Public Class CalData
             ' unchanged.
             If dpaNumeric IsNot Nothing AndAlso dpaNumeric.Key = dpaKey AndAlso testSumData.TestTypeCode = TestTypeCodeType.Item0 Then
                 Dim unitTime As TermiteDecimal = dpaNumeric.GetValue_Decimal(testSumData.DateHourMinute_)
-                ' Only exact values of 0 and 1 get special handling. A fractional op-time falls to
-                ' Case Else and the cal's own flag is trusted.
-                Select Case unitTime.GetValueOrDefault
+                ' Only exact values of 0 and 1 get special handling. A fractional or missing op-time
+                ' falls to Case Else and the cal's own flag is trusted.
+                Select Case If(unitTime.HasValue, unitTime.GetValueOrDefault, Decimal.MinusOne)
                     Case 0D
                         ' The unit wasn't running during this hour.
                         If Not mp.ReportsOfflineCals_ Then
