@@ -1185,7 +1185,7 @@ Namespace Lantarel.Breeze.DataImport
             Return String.Format("SELECT * FROM CGALin INNER JOIN CGALinGasInj ON CGALin.RecordID = CGALinGasInj.CGALinRecID WHERE " & _
              "(CGALin.TStamp Between #{0}# And #{1}#) AND (CGALin.CompID IN ({2})) AND (CGALin.CGALinPID IN ({3})) AND ((CGALin.Reasons IS NULL) OR (NOT CGALin.Reasons IN (""AL"",""OF""))) " & _
              "ORDER BY CGALin.RecordID, CGALinGasInj.GasLevel, CGALin.TStamp, CGALinGasInj.TStamp;", _
-             CalendarRoutines.GetFirstDateInQuarter(anyDateInQtr).ToString("yyyy/MM/dd"), CalendarRoutines.GetLastDateTimeInQuarter(anyDateInQtr).ToString("yyyy/MM/dd HH:mm"), strCIDs.ToString, strPIDs.ToString)
+             CalendarRoutines.GetFirstDateInQuarter(anyDateInQtr).ToString("yyyy/MM/dd", System.Globalization.CultureInfo.InvariantCulture), CalendarRoutines.GetLastDateTimeInQuarter(anyDateInQtr).ToString("yyyy/MM/dd HH:mm", System.Globalization.CultureInfo.InvariantCulture), strCIDs.ToString, strPIDs.ToString)
         End Function
 
         ''' <summary>
