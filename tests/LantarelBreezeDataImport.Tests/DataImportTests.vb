@@ -155,6 +155,14 @@ Public Class DataImportTests
         Dim mid As LinearitySummaryData = test.GetLinearityGasSummary_(GasLevelCodeType.CAL_M)
         Assert.Equal(IndicatorType.N, mid.APSIndicator)
         Assert.Equal(0.8D, mid.PercentError_.Value)
+
+        ' A test without its high level is still read, with the summaries of the levels it has.
+        mPlant.WriteTable("cgalin", LinearityRow(cSO2, 2))
+        Using di As DIWrapper = mPlant.OpenDI()
+            test = Assert.Single(LinearityData.GetLinearitiesForQuarter(mPlant.Plan, di, New Date(2020, 2, 1)))
+        End Using
+        Assert.Equal(53D, test.GetLinearityGasSummary_(GasLevelCodeType.CAL_L).MeanMeasuredValue_.Value)
+        Assert.Null(test.GetLinearityGasSummary_(GasLevelCodeType.CAL_H))
     End Sub
 
 End Class

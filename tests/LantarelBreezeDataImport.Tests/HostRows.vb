@@ -32,11 +32,12 @@ Friend Module HostRows
 
     ''' <summary>
     ''' A cgalin row: a linearity of analyzer A01 on 15 Feb 2020, three injections at each of the low
-    ''' (reference 50, measured 53), mid (250/252) and high (400/402) levels.
+    ''' (reference 50, measured 53), mid (250/252) and high (400/402) levels, or at the first
+    ''' levelCount of them.
     ''' </summary>
-    Function LinearityRow(ByVal pid As Integer) As String
+    Function LinearityRow(ByVal pid As Integer, Optional ByVal levelCount As Integer = 3) As String
         Dim injections As New List(Of String)
-        For Each level In {Tuple.Create("LOW", "50", "53"), Tuple.Create("MID", "250", "252"), Tuple.Create("HIGH", "400", "402")}
+        For Each level In {Tuple.Create("LOW", "50", "53"), Tuple.Create("MID", "250", "252"), Tuple.Create("HIGH", "400", "402")}.Take(levelCount)
             For run As Integer = 0 To 2
                 Dim idx As Integer = injections.Count
                 injections.Add(Row("Inj" & idx & "=1", "Inj" & idx & ".GasLevel=" & level.Item1,
