@@ -165,4 +165,21 @@ Public Class DataImportTests
         Assert.Null(test.GetLinearityGasSummary_(GasLevelCodeType.CAL_H))
     End Sub
 
+    <Fact>
+    Public Sub ACalInAnHourWithoutOpTimeKeepsItsOnlineFlag()
+        mPlant.WriteTable("params", Row("PID=" & cSO2, "Name=SO2 Cal", "Lists=75Cal"))
+        mPlant.WriteTable("dailyqa", DailyCal(1, New Date(2020, 2, 10, 8, 0, 0), cSO2, "A01", "HIGH", "500", {"0", "2"}, {"400", "405"}, Nothing))
+        Dim raw As DPADictionary = OpTimes()
+        DirectCast(raw.Values.Single(), IDPANumeric).SetValue(New Date(2020, 2, 10, 8, 0, 0), TermiteDecimal.Null)
+        Dim cals As New List(Of DailyTestSummaryData)
+
+        Using di As DIWrapper = mPlant.OpenDI()
+            Assert.True(CalData.GetCalsForQuarterC5(cals, mPlant.Plan, di, New BreezeHourlyConfigDictionary, New Date(2020, 2, 1), raw))
+        End Using
+
+        ' The plan reports no offline cals: an online cal flagged offline would be left out.
+        Dim cal As DailyTestSummaryData = Assert.Single(cals)
+        Assert.True(cal.DailyCalibrationData_.IsOnlineCal_)
+    End Sub
+
 End Class
