@@ -182,4 +182,25 @@ Public Class DataImportTests
         Assert.True(cal.DailyCalibrationData_.IsOnlineCal_)
     End Sub
 
+    <Fact>
+    Public Sub RecordsTheChecksIgnoreFailNoCheckAndABadTTTTStartIsDropped()
+        Dim records As New BreezeHourlyConfigDictionary
+        For Each rec In {New BreezeHourlyConfigRecord("001234.CS001.FLOW.MDPSTART", "2019-01-01"),
+                         New BreezeHourlyConfigRecord("001234.CS001.SO2PPM.SUBSTITUTION", "FROMMONPLAN"),
+                         New BreezeHourlyConfigRecord("001234.1.UNIT.TTTTLIMIT", "CTOUT"),
+                         New BreezeHourlyConfigRecord("001234.1.UNIT.TTTTSTART", "2020-01-15")}
+            records.Add(rec.ItemName, rec)
+        Next
+        BreezeHourlyConfigLoader.CheckRecords(records, mPlant.Plan, mQuarter, mQuarterEnd, False)
+
+        ' The plan's stack monitors neither flow nor SO2.
+        Assert.True(mPlant.HasMessage("BDI-0096", "001234.CS001.FLOW.MDPSTART"))
+        Assert.False(mPlant.HasMessage("BDI-0097", "Unit/stack ID=CS001"))
+        Assert.True(mPlant.HasMessage("BDI-0511", "001234.CS001.SO2PPM.SUBSTITUTION"))
+        Assert.False(mPlant.HasMessage("BDI-0086", "Unit/stack ID=CS001"))
+        ' A Subpart TTTT start that is not the first of a month leaves the unit without TTTT records.
+        Assert.True(mPlant.HasMessage("BDI-0543", "001234.1.UNIT.TTTTSTART"))
+        Assert.Empty(records)
+    End Sub
+
 End Class
