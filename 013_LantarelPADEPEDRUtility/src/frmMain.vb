@@ -169,7 +169,10 @@ Public Class frmMain
 
             Me.Cursor = Cursors.WaitCursor
 
-            ' The previous mDI and mLU are replaced, so all later reads use the newly chosen DAHS.
+            ' The previous mDI and mLU are released and replaced, so all later reads use the newly
+            ' chosen DAHS.
+            If mDI IsNot Nothing Then mDI.Dispose()
+            If mLU IsNot Nothing Then mLU.Dispose()
             mDI = New DIWrapper(newDahsID, "PADEP", COMWrapperVersion.VB6COM)
             init = init And mDI.SetupIsOK
             mLU = New LTSMainWrapper(COMWrapperVersion.VB6COM)
