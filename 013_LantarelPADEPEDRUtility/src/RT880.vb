@@ -237,7 +237,8 @@ Public Class RT880
                 ' We are now generating records only in the current accepted EDR format version.
                 ' All income records must therefore be in the same version so throw an error
                 ' if this conditions is not met.
-                If value = CStr(mEDRVersion) Then Return True
+                Dim versionValue As Decimal
+                If Decimal.TryParse(value, versionValue) AndAlso versionValue = mEDRVersion Then Return True
 
                 RaiseMessage(SeverityLevel.FatalError, "PADEP-0166", "Version must be changed in code")
                 Return False

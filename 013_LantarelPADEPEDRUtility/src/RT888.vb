@@ -551,9 +551,10 @@ Public Class RT888
                 End If
 
             Case 4
-                ' CStr(2D) is "2", so only that exact text passes. The version can be changed only
-                ' by editing mEDRVersion.
-                If value = CStr(RT888.mEDRVersion) Then
+                ' The text must parse to the value of mEDRVersion ("2.00" passes). The version can
+                ' be changed only by editing mEDRVersion.
+                Dim versionValue As Decimal
+                If Decimal.TryParse(value, versionValue) AndAlso versionValue = RT888.mEDRVersion Then
                     Return True
                 Else
                     RaiseMessage(SeverityLevel.Error, "PADEP-0205", "Version must be changed in code")

@@ -393,8 +393,9 @@ Public Class RT892
             End If
 
         Case 4
-            ' Version text is only compared, never stored.
-            If value = CStr(mEDRVersion) Then
+            ' Version text is only compared by value, never stored.
+            Dim versionValue As Decimal
+            If Decimal.TryParse(value, versionValue) AndAlso versionValue = mEDRVersion Then
                 Return True
             Else
                 RaiseMessage(SeverityLevel.levError, "PADEP-0229", "Version must be changed in code")
