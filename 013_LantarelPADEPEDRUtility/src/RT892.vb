@@ -198,9 +198,8 @@ Public Class RT892
             Case 29
                 Return mNumIncidentsAbove2
             Case 17
-                ' The date is rendered with the definition's MeasUnits and then converted with
-                ' CInt. That pattern must produce digits only, or CInt throws.
-                Return CInt(mTStamp.Date.ToString(FieldDefs(fieldID).MeasUnits))
+                ' The date is rendered as yyyyMMdd and then converted with CInt.
+                Return CInt(mTStamp.Date.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture))
             Case 25
                 ' Hour of TStamp, always 0 to 23, which fits the two-character column.
                 Return mTStamp.Hour
