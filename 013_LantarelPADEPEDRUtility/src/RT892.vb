@@ -496,7 +496,7 @@ Public Class RT892
 
     Public Property IsKeyLocked() As Boolean Implements IRT.IsKeyLocked
         Get
-            Return mLockdownKey Is Nothing
+            Return mLockdownKey IsNot Nothing
         End Get
         Set(ByVal Value As Boolean)
             ' True snapshots the current key. False drops it, so Key is rebuilt from the fields on
