@@ -822,9 +822,10 @@ EarlyExit:
         mstrReportsURL = objDahs.ReportsURL
 
         mstrCedarDir = StripTrailingBackslash(objDahs.CedarDir)
-        ' Read from the environment again, not from the INI, so it is the same for every DAHS. It
-        ' is Nothing when the variable is not set.
+        ' Read from the environment again, not from the INI, so it is the same for every DAHS.
+        ' When the variable is not set, the folder where the INI was found is used.
         mstrCedarSystemDir = System.Environment.GetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER")
+        If String.IsNullOrEmpty(mstrCedarSystemDir) Then mstrCedarSystemDir = Path.GetDirectoryName(mstrActualCedarINI)
         mstrLogsDir = StripTrailingBackslash(objDahs.CedarLogsDir)
         mstrMailLogsDir = mstrLogsDir & "\MailLogs"
         mstrPrimaryBackupDir = StripTrailingBackslash(objDahs.PrimaryBackupDir)
