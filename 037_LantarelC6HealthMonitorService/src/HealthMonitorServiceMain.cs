@@ -146,36 +146,36 @@ namespace Lantarel.C6.HealthMonitor.Service
         /// </summary>
         public static void CreateEventLogSource()
         {
-            if (!EventLog.SourceExists(EventLogSource))
+            try
             {
-                try
+                if (!EventLog.SourceExists(EventLogSource))
                 {
                     EventLog.CreateEventSource(EventLogSource, EventLogName);
                 }
-                catch (Exception ex)
+            }
+            catch (Exception ex)
+            {
+                if (Environment.UserInteractive)
                 {
-                    if (Environment.UserInteractive)
-                    {
-                        System.Windows.Forms.MessageBox.Show("Can't create event log source. [C6HMSVC-0007] " + GetExceptionMessages(ex), ZZAppInfo.ApplicationName(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
-                    }
+                    System.Windows.Forms.MessageBox.Show("Can't create event log source. [C6HMSVC-0007] " + GetExceptionMessages(ex), ZZAppInfo.ApplicationName(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
             }
         }
 
         public static void DeleteEventLogSource()
         {
-            if (EventLog.SourceExists(EventLogSource))
+            try
             {
-                try
+                if (EventLog.SourceExists(EventLogSource))
                 {
                     EventLog.DeleteEventSource(EventLogSource);
                 }
-                catch (Exception ex)
+            }
+            catch (Exception ex)
+            {
+                if (Environment.UserInteractive)
                 {
-                    if (Environment.UserInteractive)
-                    {
-                        System.Windows.Forms.MessageBox.Show("Can't delete event log source. [C6HMSVC-0008] " + GetExceptionMessages(ex), ZZAppInfo.ApplicationName(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
-                    }
+                    System.Windows.Forms.MessageBox.Show("Can't delete event log source. [C6HMSVC-0008] " + GetExceptionMessages(ex), ZZAppInfo.ApplicationName(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
             }
         }
