@@ -58,10 +58,10 @@ Friend Class ZZLogFile : Implements IDisposable
 
     If Not String.IsNullOrEmpty(logTitle) Then
       Try
-        WriteToLogCore(swLog, GetTitleText(logPathAndFilename, logTitle), False, False, False, False, errMsg)
+        Dim ok As Boolean = WriteToLogCore(swLog, GetTitleText(logPathAndFilename, logTitle), False, False, False, False, errMsg)
         swLog.Close()
 
-        Return True
+        Return ok
       Catch ex As Exception
         Return False
       End Try
@@ -69,10 +69,10 @@ Friend Class ZZLogFile : Implements IDisposable
 
       If Not String.IsNullOrEmpty(strText) Then
         Try
-          WriteToLogCore(swLog, GetTitleText(logPathAndFilename, strText), False, False, False, False, errMsg)
+          Dim ok As Boolean = WriteToLogCore(swLog, GetTitleText(logPathAndFilename, strText), False, False, False, False, errMsg)
           swLog.Close()
 
-          Return True
+          Return ok
         Catch ex As Exception
           Return False
         End Try
@@ -90,8 +90,7 @@ Friend Class ZZLogFile : Implements IDisposable
   End Function
 
   ''' <summary>
-  ''' Writes strText as one formatted line. The exception's messages are written only when strText
-  ''' is empty.
+  ''' Writes strText as one formatted line, followed by the exception's messages when ex is given.
   ''' </summary>
   Public Shared Function WriteToLog(ByVal logPathAndFilename As String, ByVal strText As String, ByVal ex As Exception, _
                                     Optional ByVal options As LogFileOptions = LogFileOptions.ShowTimestamp, _
@@ -105,13 +104,19 @@ Friend Class ZZLogFile : Implements IDisposable
     ElseIf Not String.IsNullOrEmpty(strText) Then
 
       Try
-        WriteToLogCore(swLog, strText, False, _
+        Dim ok As Boolean = WriteToLogCore(swLog, strText, False, _
                        CBool(options And LogFileOptions.ShowMilliseconds), _
                        CBool(options And LogFileOptions.ShowTimestamp), _
                        CBool(options And LogFileOptions.ShowThreadID), _
                        errMsg)
+        If ok AndAlso ex IsNot Nothing Then
+          WriteToLog_Exception(swLog, ex, _
+                       CBool(options And LogFileOptions.ShowMilliseconds), _
+                       CBool(options And LogFileOptions.ShowTimestamp), _
+                       CBool(options And LogFileOptions.ShowThreadID))
+        End If
         swLog.Close()
-        Return True
+        Return ok
       Catch ex2 As Exception
         Return False
       End Try
@@ -397,12 +402,14 @@ Friend Class ZZLogFile : Implements IDisposable
   ''' A failure is recorded in LogError and the log stays open.
   ''' </summary>
   Public Sub Flush()
-    If Not Me.IsActive Then Return
-    Try
-      mSW.Flush()
-    Catch ex As Exception
-      mErrorMsg = String.Format("[ZZ-0161] {0}", ex.Message)
-    End Try
+    SyncLock mWriteLockObject
+      If Not Me.IsActive Then Return
+      Try
+        mSW.Flush()
+      Catch ex As Exception
+        mErrorMsg = String.Format("[ZZ-0161] {0}", ex.Message)
+      End Try
+    End SyncLock
   End Sub
 
   Private disposedValue As Boolean = False        ' To detect redundant calls

@@ -74,9 +74,9 @@ Friend Class ZZLogFile : Implements IDisposable
             Try
                 ' A title takes precedence: when logTitle is given, strText is not written. Close
                 ' flushes the writer, so no forced flush is requested.
-                WriteToLogCore(s, GetTitleText(logPathAndFilename, logTitle), False, False, False, False, Nothing)
+                Dim ok As Boolean = WriteToLogCore(s, GetTitleText(logPathAndFilename, logTitle), False, False, False, False, Nothing)
                 s.Close()
-                Return True
+                Return ok
 
             Catch ex As Exception
                 '
@@ -93,9 +93,9 @@ Friend Class ZZLogFile : Implements IDisposable
             Try
                 ' The text is written as a framed block from GetTitleText, not as a timestamped
                 ' line.
-                WriteToLogCore(s, GetTitleText(logPathAndFilename, strText), False, False, False, False, Nothing)
+                Dim ok As Boolean = WriteToLogCore(s, GetTitleText(logPathAndFilename, strText), False, False, False, False, Nothing)
                 s.Close()
-                Return True
+                Return ok
 
             Catch ex As Exception
                 '
@@ -146,9 +146,12 @@ Friend Class ZZLogFile : Implements IDisposable
             ' Call the Write routine
             '
             Try
-                WriteToLogCore(s, strText, False, (options And LogFileOptions.ShowMilliseconds) <> LogFileOptions.None, (options And LogFileOptions.ShowTimestamp) <> LogFileOptions.None, (options And LogFileOptions.ShowThreadID) <> LogFileOptions.None, Nothing)
+                Dim ok As Boolean = WriteToLogCore(s, strText, False, (options And LogFileOptions.ShowMilliseconds) <> LogFileOptions.None, (options And LogFileOptions.ShowTimestamp) <> LogFileOptions.None, (options And LogFileOptions.ShowThreadID) <> LogFileOptions.None, Nothing)
+                If ok AndAlso ex IsNot Nothing Then
+                    WriteToLog_Exception(s, ex, (options And LogFileOptions.ShowMilliseconds) <> LogFileOptions.None, (options And LogFileOptions.ShowTimestamp) <> LogFileOptions.None, (options And LogFileOptions.ShowThreadID) <> LogFileOptions.None)
+                End If
                 s.Close()
-                Return True
+                Return ok
 
             Catch ex2 As Exception
                 '
@@ -535,21 +538,23 @@ Friend Class ZZLogFile : Implements IDisposable
         '
         ' Ensure the current log buffer is flushed to disk
         '
-        If Not IsActive Then
-            '
-            ' No log file
-            '
-            Exit Sub
-        End If
+        SyncLock mWriteLockObject
+            If Not IsActive Then
+                '
+                ' No log file
+                '
+                Exit Sub
+            End If
 
-        ' A failed flush is only recorded in LogError; the writer stays open and the log stays
-        ' active.
-        Try
-            mSW.Flush()
+            ' A failed flush is only recorded in LogError; the writer stays open and the log stays
+            ' active.
+            Try
+                mSW.Flush()
 
-        Catch ex As Exception
-            mErrorMsg = String.Format("[ZZ-0161] {0}", ex.Message)
-        End Try
+            Catch ex As Exception
+                mErrorMsg = String.Format("[ZZ-0161] {0}", ex.Message)
+            End Try
+        End SyncLock
     End Sub
 
 #End Region
