@@ -104,4 +104,18 @@ Public Class XMLGridEditorTests
         Assert.False(methodsOf(g.DataRows(1)).Columns("MonitoringLocationData_Id").Visible)
     End Sub
 
+    <Fact>
+    Public Sub SavedMonitoringPlanKeepsRowsNestedUnderTheirLocation()
+        LoadXml("<MonitoringPlan>" &
+            "<MonitoringLocationData><UnitData><UnitID>1</UnitID>" &
+            "<MonitoringMethodData><ParameterCode>SO2</ParameterCode></MonitoringMethodData></UnitData></MonitoringLocationData>" &
+            "<MonitoringLocationData><StackPipeData><StackPipeID>CS1</StackPipeID>" &
+            "<MonitoringMethodData><ParameterCode>NOX</ParameterCode></MonitoringMethodData></StackPipeData></MonitoringLocationData>" &
+            "</MonitoringPlan>")
+
+        Dim plan = Saved()
+        Assert.Empty(plan.Elements("MonitoringMethodData"))
+        Assert.Equal({"SO2", "NOX"}, plan.Elements("MonitoringLocationData").Select(Function(l) l.Descendants("ParameterCode").Single().Value))
+    End Sub
+
 End Class
