@@ -97,6 +97,11 @@ Public Class MODCTests
     End Sub
 
     <Fact>
+    Public Sub MATSZeroLoadCodeConvertsToZeroLoadInvalid()
+        Assert.Equal(MCFunctions.MCEnum.ZeroLoadInvalid, MODCFunctions.ConvertMODCToMC(MODCFunctions.MODCEnum.MATS_ZeroLoadInvalid39))
+    End Sub
+
+    <Fact>
     Public Sub MODCClassesFollowTheirCodeLists()
         Assert.True(MODCFunctions.IsMODCQA(40))
         Assert.False(MODCFunctions.IsMODCQA(19))
