@@ -19,6 +19,21 @@ Public Class MessageRaisingTests
     End Sub
 
     <Fact>
+    Public Sub ExceptionMessagesNameTheCallersAssemblyOnce()
+        Dim received As New List(Of MessageEventArgs)
+        Dim handler As MessageRaising.LantarelMessageEventHandler = Sub(s, e) received.Add(e)
+        AddHandler MessageRaising.LantarelMessage, handler
+        Try
+            MessageRaising.RaiseMessage(SeverityLevel.Error, "C6-2", "Failed", New InvalidOperationException("outer", New Exception("inner")))
+        Finally
+            RemoveHandler MessageRaising.LantarelMessage, handler
+        End Try
+        Dim own As String = GetType(MessageRaisingTests).Assembly.GetName().Name
+        Assert.Equal({"outer", "inner"}, received.Take(2).Select(Function(m) m.DetailText))
+        Assert.All(received.Take(2), Sub(m) Assert.Equal(own & ": C6-2", m.SourceLocation))
+    End Sub
+
+    <Fact>
     Public Sub ErrorRangesFollowSeverityOrder()
         Dim serious As New MessageEventArgs(SeverityLevel.SeriousError, UserDisplayLevel.No, "x", "t", "")
         Dim plain As New MessageEventArgs(SeverityLevel.Error, UserDisplayLevel.No, "x", "t", "")
