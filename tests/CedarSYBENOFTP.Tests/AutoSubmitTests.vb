@@ -93,6 +93,18 @@ Public Class AutoSubmitTests
         Assert.Equal({"Source=SYBENOFTP-0001 Message=Did not submit SYBENO FTP data for '" & mDay.ToShortDateString() & "'; did not delete existing file"}, Alarms())
     End Sub
 
+    <Fact>
+    Public Sub AutoDoesNotUploadWhenTheSiteCannotBeListed()
+        Dim existing As String = Path.Combine(mRoot, "ftp", "incoming", mFileName)
+        File.WriteAllText(existing, "SITE=earlier")
+        mServer.RefuseListing = True
+
+        RunAuto()
+
+        Assert.Equal("SITE=earlier", File.ReadAllText(existing))
+        Assert.Equal({"Source=SYBENOFTP-0016 Message=Did not submit SYBENO FTP data for '" & mDay.ToShortDateString() & "'; could not list the FTP site"}, Alarms())
+    End Sub
+
     Private Function OpenWindow() As frmMain
         Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", mRoot)
         Dim form As New frmMain

@@ -11,6 +11,8 @@ Public Class LocalFtpServer
     Implements IDisposable
 
     Public ReadOnly Root As String
+    ''' <summary>When set, NLST is answered "550", as by a server whose listing fails.</summary>
+    Public RefuseListing As Boolean
     Private ReadOnly mUser As String
     Private ReadOnly mPassword As String
     Private ReadOnly mListener As New TcpListener(IPAddress.Loopback, 0)
@@ -96,7 +98,7 @@ Public Class LocalFtpServer
                         writer.WriteLine(String.Format("227 Entering Passive Mode (127,0,0,1,{0},{1})", port \ 256, port Mod 256))
                     Case "NLST", "RETR", "STOR"
                         Dim target As String = Resolve(cwd, arg)
-                        If passive Is Nothing OrElse (verb = "RETR" AndAlso Not File.Exists(target)) OrElse (verb = "NLST" AndAlso Not Directory.Exists(target)) Then
+                        If passive Is Nothing OrElse (verb = "RETR" AndAlso Not File.Exists(target)) OrElse (verb = "NLST" AndAlso (RefuseListing OrElse Not Directory.Exists(target))) Then
                             writer.WriteLine("550 not available")
                             Continue Do
                         End If
