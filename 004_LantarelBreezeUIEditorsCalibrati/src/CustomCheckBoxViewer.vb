@@ -70,24 +70,24 @@ Public Class CustomCheckBoxViewer
 		End If
 
 		If showSerious AndAlso showWarning Then
-			Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 2, e.DisplayRectangle.Width + 1, 2)
+			Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Bottom - 2, e.DisplayRectangle.Width + 1, 2)
 			Using warningBrush As New Drawing2D.LinearGradientBrush(warningRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Horizontal)
 				e.Graphics.FillRectangle(warningBrush, warningRect)
 			End Using
 
 			' When both markers are set, this bar, 4 px high, uses mWarningColor. The 2 px bar
 			' below it uses mSeriousColor.
-			Dim seriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 6, e.DisplayRectangle.Width + 1, 4)
+			Dim seriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Bottom - 6, e.DisplayRectangle.Width + 1, 4)
 			Using seriousBrush As New Drawing2D.LinearGradientBrush(seriousRect, Color.Transparent, mWarningColor, Drawing2D.LinearGradientMode.Horizontal)
 				e.Graphics.FillRectangle(seriousBrush, seriousRect)
 			End Using
 		ElseIf showSerious Then
-			Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 2, e.DisplayRectangle.Width + 1, 2)
+			Dim warningRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Bottom - 2, e.DisplayRectangle.Width + 1, 2)
 			Using warningBrush As New Drawing2D.LinearGradientBrush(warningRect, Color.Transparent, mSeriousColor, Drawing2D.LinearGradientMode.Horizontal)
 				e.Graphics.FillRectangle(warningBrush, warningRect)
 			End Using
 		ElseIf showWarning Then
-			Dim seriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Height - 5, e.DisplayRectangle.Width + 1, 5)
+			Dim seriousRect As New Rectangle(e.DisplayRectangle.X - 1, e.DisplayRectangle.Bottom - 5, e.DisplayRectangle.Width + 1, 5)
 			Using seriousBrush As New Drawing2D.LinearGradientBrush(seriousRect, Color.Transparent, mWarningColor, Drawing2D.LinearGradientMode.Horizontal)
 				e.Graphics.FillRectangle(seriousBrush, seriousRect)
 			End Using
