@@ -65,22 +65,22 @@ Public Class CustomTextViewer
         If hasSeriousConflicts AndAlso hasWarningConflicts Then
             ' Fill in the bottom border with serious & warning colors.
             Dim bSerious As SolidBrush = New SolidBrush(SeriousColor)
-            Dim rSerious As Rectangle = New Rectangle(e.DisplayRectangle.X, e.DisplayRectangle.Height - 2, e.DisplayRectangle.Width, 2)
+            Dim rSerious As Rectangle = New Rectangle(e.DisplayRectangle.X, e.DisplayRectangle.Bottom - 2, e.DisplayRectangle.Width, 2)
             e.Graphics.FillRectangle(bSerious, rSerious)
 
             Dim bWarning As SolidBrush = New SolidBrush(WarningColor)
-            Dim rWarning As Rectangle = New Rectangle(e.DisplayRectangle.X, e.DisplayRectangle.Height - 6, e.DisplayRectangle.Width, 4)
+            Dim rWarning As Rectangle = New Rectangle(e.DisplayRectangle.X, e.DisplayRectangle.Bottom - 6, e.DisplayRectangle.Width, 4)
             e.Graphics.FillRectangle(bWarning, rWarning)
         ElseIf hasSeriousConflicts Then
             ' Fill in the bottom border with serious color.
             Dim bSerious As SolidBrush = New SolidBrush(SeriousColor)
-            Dim rSerious As Rectangle = New Rectangle(e.DisplayRectangle.X, e.DisplayRectangle.Height - 2, e.DisplayRectangle.Width, 2)
+            Dim rSerious As Rectangle = New Rectangle(e.DisplayRectangle.X, e.DisplayRectangle.Bottom - 2, e.DisplayRectangle.Width, 2)
             e.Graphics.FillRectangle(bSerious, rSerious)
         ElseIf hasWarningConflicts Then
             ' Fill in the bottom border with warning color.
             Dim bWarning As SolidBrush = New SolidBrush(WarningColor)
             ' A warning-only band is 5 px tall, one more than in the combined case.
-            Dim rWarning As Rectangle = New Rectangle(e.DisplayRectangle.X, e.DisplayRectangle.Height - 5, e.DisplayRectangle.Width, 5)
+            Dim rWarning As Rectangle = New Rectangle(e.DisplayRectangle.X, e.DisplayRectangle.Bottom - 5, e.DisplayRectangle.Width, 5)
             e.Graphics.FillRectangle(bWarning, rWarning)
         End If
 
