@@ -133,7 +133,7 @@ Friend Class CalibrationEditor
                             Dim oVal As Object = unsavedEdits.Item(cal, CalEditField.CID).NewValue
                             ' Only a String edit is used. Any other value leaves sCID Nothing,
                             ' which the check below drops, while the field still counts as edited.
-                            If oVal.GetType Is GetType(String) Then
+                            If TypeOf oVal Is String Then
                                 sCID = CType(oVal, String)
                             End If
                             bEditedCID = True
@@ -233,7 +233,7 @@ Friend Class CalibrationEditor
                         If bHasEdits AndAlso unsavedEdits.ContainsEdit(cal, CalEditField.CID) Then
                             '//Use the edited value
                             Dim oVal As Object = unsavedEdits.Item(cal, CalEditField.CID).NewValue
-                            If oVal.GetType Is GetType(String) Then
+                            If TypeOf oVal Is String Then
                                 sCID = CType(oVal, String)
                             End If
                             bEditedCID = True
@@ -288,7 +288,7 @@ Friend Class CalibrationEditor
                         If bHasEdits AndAlso unsavedEdits.ContainsEdit(cal, CalEditField.CylinderVendor) Then
                             '//Use the edited value
                             Dim oVal As Object = unsavedEdits.Item(cal, CalEditField.CylinderVendor).NewValue
-                            If oVal.GetType Is GetType(String) Then
+                            If TypeOf oVal Is String Then
                                 sVendor = CType(oVal, String)
                             End If
                             bEditedVendor = True
@@ -305,7 +305,7 @@ Friend Class CalibrationEditor
                         If bHasEdits AndAlso unsavedEdits.ContainsEdit(cal, CalEditField.CylinderID) Then
                             '//Use the edited value
                             Dim oVal As Object = unsavedEdits.Item(cal, CalEditField.CylinderID).NewValue
-                            If oVal.GetType Is GetType(String) Then
+                            If TypeOf oVal Is String Then
                                 sID = CType(oVal, String)
                             End If
                             bEditedID = True
@@ -322,7 +322,7 @@ Friend Class CalibrationEditor
                         If bHasEdits AndAlso unsavedEdits.ContainsEdit(cal, CalEditField.CylinderGasTypeCode) Then
                             '//Use the edited value
                             Dim oVal As Object = unsavedEdits.Item(cal, CalEditField.CylinderGasTypeCode).NewValue
-                            If oVal.GetType Is GetType(String) Then
+                            If TypeOf oVal Is String Then
                                 sGascode = CType(oVal, String)
                             End If
                             bEditedGascode = True
