@@ -222,7 +222,7 @@ Partial Friend Class EditorData
                 ' a non-numeric original that is not Nothing, drops the edit without a
                 ' message.
                 If Decimal.TryParse(newValueString, newDecimal) AndAlso _
-                   (IsNumeric(origOrdinalValue) AndAlso Not newDecimal = CSng(origOrdinalValue) OrElse origOrdinalValue Is Nothing) Then
+                   (IsNumeric(origOrdinalValue) AndAlso Not newDecimal = CDec(origOrdinalValue) OrElse origOrdinalValue Is Nothing) Then
 
                     cell.Value = newDecimal
 
@@ -317,7 +317,7 @@ Partial Friend Class EditorData
 
                 Dim newDecimal As Decimal
                 If Decimal.TryParse(newValueString, newDecimal) AndAlso _
-                   (IsNumeric(origOrdinalValue) AndAlso Not newDecimal = CSng(origOrdinalValue) OrElse origOrdinalValue Is Nothing) Then
+                   (IsNumeric(origOrdinalValue) AndAlso Not newDecimal = CDec(origOrdinalValue) OrElse origOrdinalValue Is Nothing) Then
 
                     cell.Value = newDecimal
 
@@ -356,7 +356,7 @@ Partial Friend Class EditorData
 
                 Dim newDecimal As Decimal
                 If Decimal.TryParse(newValueString, newDecimal) AndAlso _
-                   (IsNumeric(origOrdinalValue) AndAlso Not newDecimal = CSng(origOrdinalValue) OrElse origOrdinalValue Is Nothing) Then
+                   (IsNumeric(origOrdinalValue) AndAlso Not newDecimal = CDec(origOrdinalValue) OrElse origOrdinalValue Is Nothing) Then
 
                     cell.Value = newDecimal
 
