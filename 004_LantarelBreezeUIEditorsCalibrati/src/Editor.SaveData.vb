@@ -358,7 +358,7 @@ Partial Friend Class EditorData : Inherits UserControl
 				Case CalEditField.Zero_ReferenceValue, CalEditField.Upscale_ReferenceValue
 					' Both reference-value edits map to the same RefValue column. The row that
 					' receives the assignment is chosen by the caller's list.
-					If IsNumeric(edit.NewValue) Then updateSubString &= "RefValue" & " = " & edit.NewValue.ToString
+					If IsNumeric(edit.NewValue) Then updateSubString &= "RefValue" & " = " & CDec(edit.NewValue).ToString(System.Globalization.CultureInfo.InvariantCulture)
 
 				Case CalEditField.Online
 					If IsNumeric(edit.NewValue) Then
@@ -373,7 +373,7 @@ Partial Friend Class EditorData : Inherits UserControl
 					End If
 
 				Case CalEditField.InstrumentSpan
-					If IsNumeric(edit.NewValue) Then updateSubString &= "InstrumentSpan" & " = " & edit.NewValue.ToString
+					If IsNumeric(edit.NewValue) Then updateSubString &= "InstrumentSpan" & " = " & CDec(edit.NewValue).ToString(System.Globalization.CultureInfo.InvariantCulture)
 
 				Case CalEditField.Zero_InjectionTime, CalEditField.Upscale_InjectionTime
 					' The # delimiters form a Jet/Access date literal.
