@@ -63,6 +63,9 @@ Public Class LTSMainWrapper : Implements IDisposable
          ' *** Process any last messages before closing up
          Call ProcessNewDIMessages()
 
+         If System.Runtime.InteropServices.Marshal.IsComObject(mLTSMainWrapperCOM) Then
+            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(mLTSMainWrapperCOM)
+         End If
          mLTSMainWrapperCOM = Nothing
       End If
    End Sub
