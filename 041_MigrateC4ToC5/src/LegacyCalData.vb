@@ -206,13 +206,13 @@ Public Class LegacyCalData
       If ((endTime <> Date.MinValue) AndAlso (endTime <> Date.MaxValue)) Then
         ' Between is inclusive at both ends. For example, 1 Jan 00:00 to 2 Jan 00:00 matches rows
         ' stamped exactly 2 Jan 00:00.
-        strTStamp.AppendFormat("([TStamp] Between #{0}# And #{1}#) ", startTime.ToString("g"), endTime.ToString("g"))
+        strTStamp.AppendFormat("([TStamp] Between #{0}# And #{1}#) ", startTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), endTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
       Else
-        strTStamp.AppendFormat("([TStamp] >= #{0}#) ", startTime.ToString("g"))
+        strTStamp.AppendFormat("([TStamp] >= #{0}#) ", startTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
       End If
     Else
       If ((endTime <> Date.MinValue) AndAlso (endTime <> Date.MaxValue)) Then
-        strTStamp.AppendFormat("([TStamp] <= #{0}#) ", endTime.ToString("g"))
+        strTStamp.AppendFormat("([TStamp] <= #{0}#) ", endTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
       End If
     End If
     ' analyzer scales are numeric codes; only whole numbers go into the query

@@ -272,17 +272,15 @@ Public Class LegacyLinearityData
         Dim sWhere As New StringBuilder()
         If startTime <> Date.MinValue Then
             If (endTime <> Date.MinValue) AndAlso (endTime <> Date.MaxValue) Then
-                ' "g" writes the current culture's short date and short time, without seconds.
-                ' Under en-US an end time of 14:07:45 is written as 2:07 PM, so rows later in that
-                ' minute fall outside the range. The formatted text must be a date Jet can parse
-                ' between # delimiters.
-                sWhere.AppendFormat("([CGALin.TStamp] Between #{0}# And #{1}#) ", startTime.ToString("g"), endTime.ToString("g"))
+                ' The bounds carry seconds and are written month-first, the order Jet reads date
+                ' literals between # delimiters in, whatever the machine culture.
+                sWhere.AppendFormat("([CGALin.TStamp] Between #{0}# And #{1}#) ", startTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), endTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
             Else
-                sWhere.AppendFormat("([CGALin.TStamp] >= #{0}#) ", startTime.ToString("g"))
+                sWhere.AppendFormat("([CGALin.TStamp] >= #{0}#) ", startTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
             End If
         Else
             If (endTime <> Date.MinValue) AndAlso (endTime <> Date.MaxValue) Then
-                sWhere.AppendFormat("([CGALin.TStamp] <= #{0}#) ", endTime.ToString("g"))
+                sWhere.AppendFormat("([CGALin.TStamp] <= #{0}#) ", endTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
             End If
         End If
 

@@ -154,16 +154,15 @@ Public Class LegacyOccurrenceData
         Dim sWhere As New StringBuilder()
         If startTime <> Date.MinValue Then
             If (endTime <> Date.MinValue) AndAlso (endTime <> Date.MaxValue) Then
-                ' Dates are written with "g", which drops seconds, and Between includes both ends.
-                ' The date text follows the current culture and must be parseable by Jet between #
-                ' delimiters.
-                sWhere.AppendFormat("([TStamp] Between #{0}# And #{1}#) ", startTime.ToString("g"), endTime.ToString("g"))
+                ' Between includes both ends. The bounds carry seconds and are written month-first,
+                ' the order Jet reads date literals between # delimiters in, whatever the culture.
+                sWhere.AppendFormat("([TStamp] Between #{0}# And #{1}#) ", startTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), endTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
             Else
-                sWhere.AppendFormat("([TStamp] >= #{0}#) ", startTime.ToString("g"))
+                sWhere.AppendFormat("([TStamp] >= #{0}#) ", startTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
             End If
         Else
             If (endTime <> Date.MinValue) AndAlso (endTime <> Date.MaxValue) Then
-                sWhere.AppendFormat("([TStamp] <= #{0}#) ", endTime.ToString("g"))
+                sWhere.AppendFormat("([TStamp] <= #{0}#) ", endTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
             End If
         End If
 
