@@ -172,9 +172,11 @@ Partial Friend Class EditorData
 
                     ' Bold text plus mEditedColor is the only visual sign of an unsaved
                     ' change.
-                    newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
                     cell.ForeColor = mEditedColor
-                    cell.Font = newFont
+                    If Not cell.Font.Bold Then
+                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
+                        cell.Font = newFont
+                    End If
 
                     ' The queued edit is keyed by calibration and field, not by record type.
                     ' When both injection records exist, the second block finds the entry
@@ -226,9 +228,11 @@ Partial Friend Class EditorData
 
                     cell.Value = newDecimal
 
-                    newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
                     cell.ForeColor = mEditedColor
-                    cell.Font = newFont
+                    If Not cell.Font.Bold Then
+                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
+                        cell.Font = newFont
+                    End If
 
                     If calData.HasZeroInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.InstrumentSpan) Then
@@ -275,9 +279,11 @@ Partial Friend Class EditorData
 
                     cell.Value = newBoolean
 
-                    newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
                     cell.ForeColor = mEditedColor
-                    cell.Font = newFont
+                    If Not cell.Font.Bold Then
+                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
+                        cell.Font = newFont
+                    End If
 
                     If calData.HasZeroInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.Online) Then
@@ -321,9 +327,11 @@ Partial Friend Class EditorData
 
                     cell.Value = newDecimal
 
-                    newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
                     cell.ForeColor = mEditedColor
-                    cell.Font = newFont
+                    If Not cell.Font.Bold Then
+                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
+                        cell.Font = newFont
+                    End If
 
                     ' The zero reference is queued only for a zero injection record. The
                     ' upscale reference and the cylinder fields below are queued only for an
@@ -360,9 +368,11 @@ Partial Friend Class EditorData
 
                     cell.Value = newDecimal
 
-                    newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
                     cell.ForeColor = mEditedColor
-                    cell.Font = newFont
+                    If Not cell.Font.Bold Then
+                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
+                        cell.Font = newFont
+                    End If
 
                     If calData.HasUpscaleInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.Upscale_ReferenceValue) Then
@@ -395,9 +405,11 @@ Partial Friend Class EditorData
 
                     cell.Value = newValueString
 
-                    newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
                     cell.ForeColor = mEditedColor
-                    cell.Font = newFont
+                    If Not cell.Font.Bold Then
+                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
+                        cell.Font = newFont
+                    End If
 
                     If calData.HasUpscaleInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.CylinderVendor) Then
@@ -430,9 +442,11 @@ Partial Friend Class EditorData
 
                     cell.Value = newValueString
 
-                    newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
                     cell.ForeColor = mEditedColor
-                    cell.Font = newFont
+                    If Not cell.Font.Bold Then
+                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
+                        cell.Font = newFont
+                    End If
 
                     If calData.HasUpscaleInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.CylinderID) Then
@@ -465,9 +479,11 @@ Partial Friend Class EditorData
 
                     cell.Value = newValueString
 
-                    newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
                     cell.ForeColor = mEditedColor
-                    cell.Font = newFont
+                    If Not cell.Font.Bold Then
+                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
+                        cell.Font = newFont
+                    End If
 
                     If calData.HasUpscaleInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.CylinderGasTypeCode) Then
@@ -510,9 +526,11 @@ Partial Friend Class EditorData
                         cell.Value = newDateTime
                     End If
 
-                    newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
                     cell.ForeColor = mEditedColor
-                    cell.Font = newFont
+                    If Not cell.Font.Bold Then
+                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
+                        cell.Font = newFont
+                    End If
 
                     If calData.HasUpscaleInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.CylinderExpiration) Then
