@@ -107,6 +107,16 @@ Public Class HostJobsTests
     End Sub
 
     <Fact>
+    Public Sub AnEmptyHourAmongFlaggedValuesIsWrittenAsAnEmptyField()
+        Using di As DIWrapper = OpenBreezeDI()
+            Dim text As New DPA(Of String)("text", mStart, 2, TimeInterval.OneHour, "t")
+            text.SetValue(1, "9")
+            Assert.True(di.Param_WriteValues(cSO2, text, Flags(DIWrapper.WriteFlagsEnum.ValueEdit, DIWrapper.WriteFlagsEnum.ValueEdit)))
+            Assert.Equal("9", di.Param_GetDPA_StringMC(cSO2, mStart, 2, TimeInterval.OneHour).GetValue(1).Value)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub UnknownSiteLeavesNoDIAndTellsWhy()
         Using di As DIWrapper = OpenBreezeDI("NOSUCH")
             Assert.False(di.SetupIsOK)
