@@ -195,4 +195,19 @@ Public Class HostJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnUnknownOccurrenceFieldIsPassedOver()
+        Dim report As String = "<OccInfoList><OccInfo><AffectedPID>308820507</AffectedPID><Note><b>x</b></Note><ReasonText>Startup</ReasonText></OccInfo>" &
+            "<OccInfo><Note/><ReasonText>Later</ReasonText></OccInfo></OccInfoList>"
+        Using reader As New Xml.XmlTextReader(New StringReader(report)) With {.WhitespaceHandling = Xml.WhitespaceHandling.None}
+            reader.MoveToContent()
+            reader.Read()
+            Dim first As New RG2OccRptDataWrapper.OccInfo(reader)
+            Assert.Equal(308820507, first.AffectedPID)
+            Assert.Equal("Startup", first.ReasonText)
+            reader.Read()
+            Assert.Equal("Later", New RG2OccRptDataWrapper.OccInfo(reader).ReasonText)
+        End Using
+    End Sub
+
 End Class
