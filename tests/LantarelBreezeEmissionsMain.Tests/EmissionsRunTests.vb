@@ -261,17 +261,24 @@ Public Class EmissionsRunTests
         Assert.Contains("for 5 hours in 2020 (0 hours in Q2)", mPlant.Messages.Single(Function(m) m.SourceLocation = "BEM-0924").BasicText)
     End Sub
 
-    <Fact>
-    Public Sub AUnitReportingMATSGetsItsSO2RateAndStartupAndShutdownHours()
-        ' The unit also reports its MATS SO2 rate (SO2RH by CEM, formula 19-6); its MATS operating
-        ' code reads start-up in hour 0 and shutdown in hour 71.
+    ' Adds the MATS SO2 rate method (SO2RH by CEM, with the given end) and its open-ended
+    ' formula 19-6 to the plan, and the MATS operating code's parameter; returns that parameter.
+    Private Function AddMATSSO2RateMethod(methodEnd As String) As Integer
         Dim planFile As String = Path.Combine(mPlant.Root, "plan.xml")
         File.WriteAllText(planFile, File.ReadAllText(planFile).Replace("<MonitoringFormulaData><FormulaID>F01<",
-            "<MonitoringMethodData><ParameterCode>SO2RH</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringMethodData>" &
+            "<MonitoringMethodData><ParameterCode>SO2RH</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour>" & methodEnd & "</MonitoringMethodData>" &
             "<MonitoringFormulaData><FormulaID>F09</FormulaID><ParameterCode>SO2RH</ParameterCode><FormulaCode>19-6</FormulaCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringFormulaData><MonitoringFormulaData><FormulaID>F01<"))
         Const pidCode As Integer = 140720001
         mPlant.AddParams(pidCode)
         mPlant.AddConfig({"UNIT.MATSSUSDFLAG", "1-407-2-00-01"})
+        Return pidCode
+    End Function
+
+    <Fact>
+    Public Sub AUnitReportingMATSGetsItsSO2RateAndStartupAndShutdownHours()
+        ' The unit also reports its MATS SO2 rate (SO2RH by CEM, formula 19-6); its MATS operating
+        ' code reads start-up in hour 0 and shutdown in hour 71.
+        Dim pidCode As Integer = AddMATSSO2RateMethod("")
         mPlant.WriteValues(pidCode, PlantFixture.OpHours, Function(h) If(h = 0, 3D, If(h = 71, 4D, 1D)), Function(h) 0)
         Dim doc As XDocument = RunQuarter()
         Assert.Equal("U", Hour(doc, PlantFixture.Quarter).Element("MATSStartupShutdownFlag").Value)
@@ -288,13 +295,7 @@ Public Class EmissionsRunTests
     Public Sub AMATSMethodEndingBeforeItsFormulaStillGetsItsHours()
         ' The MATS SO2 method (SO2RH by CEM) ends at 23:00 on the second day; its formula 19-6 is
         ' open-ended.
-        Dim planFile As String = Path.Combine(mPlant.Root, "plan.xml")
-        File.WriteAllText(planFile, File.ReadAllText(planFile).Replace("<MonitoringFormulaData><FormulaID>F01<",
-            "<MonitoringMethodData><ParameterCode>SO2RH</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour><EndDate>2020-01-02</EndDate><EndHour>23</EndHour></MonitoringMethodData>" &
-            "<MonitoringFormulaData><FormulaID>F09</FormulaID><ParameterCode>SO2RH</ParameterCode><FormulaCode>19-6</FormulaCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringFormulaData><MonitoringFormulaData><FormulaID>F01<"))
-        Const pidCode As Integer = 140720001
-        mPlant.AddParams(pidCode)
-        mPlant.AddConfig({"UNIT.MATSSUSDFLAG", "1-407-2-00-01"})
+        Dim pidCode As Integer = AddMATSSO2RateMethod("<EndDate>2020-01-02</EndDate><EndHour>23</EndHour>")
         mPlant.WriteValues(pidCode, PlantFixture.OpHours, Function(h) 1D, Function(h) 0)
         Dim doc As XDocument = RunQuarter()
         ' 19-6: 1.66E-7 * 191 ppm * 1800 * 100 / 10 % CO2 = 0.571 lb/mmBtu.

@@ -102,17 +102,7 @@ Public Class XMLGridEditorTests
         Assert.Equal({"SO2"}, methodsOf(g.DataRows(0)).DataRows.Select(Function(r) CStr(r.Cells("ParameterCode").Value)))
         Assert.Equal({"NOX"}, methodsOf(g.DataRows(1)).DataRows.Select(Function(r) CStr(r.Cells("ParameterCode").Value)))
         Assert.False(methodsOf(g.DataRows(1)).Columns("MonitoringLocationData_Id").Visible)
-    End Sub
-
-    <Fact>
-    Public Sub SavedMonitoringPlanKeepsRowsNestedUnderTheirLocation()
-        LoadXml("<MonitoringPlan>" &
-            "<MonitoringLocationData><UnitData><UnitID>1</UnitID>" &
-            "<MonitoringMethodData><ParameterCode>SO2</ParameterCode></MonitoringMethodData></UnitData></MonitoringLocationData>" &
-            "<MonitoringLocationData><StackPipeData><StackPipeID>CS1</StackPipeID>" &
-            "<MonitoringMethodData><ParameterCode>NOX</ParameterCode></MonitoringMethodData></StackPipeData></MonitoringLocationData>" &
-            "</MonitoringPlan>")
-
+        ' Saved, each location keeps its own rows.
         Dim plan = Saved()
         Assert.Empty(plan.Elements("MonitoringMethodData"))
         Assert.Equal({"SO2", "NOX"}, plan.Elements("MonitoringLocationData").Select(Function(l) l.Descendants("ParameterCode").Single().Value))

@@ -4,14 +4,7 @@ Public Class MessageRaisingTests
 
     <Fact>
     Public Sub RaiseMessageReachesHandlerWithJoinedDetails()
-        Dim received As New List(Of MessageEventArgs)
-        Dim handler As MessageRaising.LantarelMessageEventHandler = Sub(s, e) received.Add(e)
-        AddHandler MessageRaising.LantarelMessage, handler
-        Try
-            MessageRaising.RaiseMessage(SeverityLevel.ConfigError, "C6-1", "Bad setting", "a", "b")
-        Finally
-            RemoveHandler MessageRaising.LantarelMessage, handler
-        End Try
+        Dim received As List(Of MessageEventArgs) = Raised(Sub() MessageRaising.RaiseMessage(SeverityLevel.ConfigError, "C6-1", "Bad setting", "a", "b"))
         Assert.Single(received)
         Assert.Equal("Bad setting", received(0).BasicText)
         Assert.Equal("a; b", received(0).DetailText)
@@ -20,14 +13,7 @@ Public Class MessageRaisingTests
 
     <Fact>
     Public Sub ExceptionMessagesNameTheCallersAssemblyOnce()
-        Dim received As New List(Of MessageEventArgs)
-        Dim handler As MessageRaising.LantarelMessageEventHandler = Sub(s, e) received.Add(e)
-        AddHandler MessageRaising.LantarelMessage, handler
-        Try
-            MessageRaising.RaiseMessage(SeverityLevel.Error, "C6-2", "Failed", New InvalidOperationException("outer", New Exception("inner")))
-        Finally
-            RemoveHandler MessageRaising.LantarelMessage, handler
-        End Try
+        Dim received As List(Of MessageEventArgs) = Raised(Sub() MessageRaising.RaiseMessage(SeverityLevel.Error, "C6-2", "Failed", New InvalidOperationException("outer", New Exception("inner"))))
         Dim own As String = GetType(MessageRaisingTests).Assembly.GetName().Name
         Assert.Equal({"outer", "inner"}, received.Take(2).Select(Function(m) m.DetailText))
         Assert.All(received.Take(2), Sub(m) Assert.Equal(own & ": C6-2", m.SourceLocation))
@@ -43,5 +29,18 @@ Public Class MessageRaisingTests
         Assert.True(plain.IsError)
         Assert.False(warning.IsError)
     End Sub
+
+    ' The messages raised while raise runs.
+    Private Shared Function Raised(raise As Action) As List(Of MessageEventArgs)
+        Dim received As New List(Of MessageEventArgs)
+        Dim handler As MessageRaising.LantarelMessageEventHandler = Sub(s, e) received.Add(e)
+        AddHandler MessageRaising.LantarelMessage, handler
+        Try
+            raise()
+        Finally
+            RemoveHandler MessageRaising.LantarelMessage, handler
+        End Try
+        Return received
+    End Function
 
 End Class
