@@ -242,11 +242,7 @@ Partial Class EditorData
                 End If
 
                 ' Highlight the cell that was changed by bolding it and changing the color.
-                c.ForeColor = mEditedColor
-                If Not c.Font.Bold Then
-                    Dim editFont As New Font(c.Font, FontStyle.Bold)
-                    c.Font = editFont
-                End If
+                MarkCellEdited(c)
             End If
         End If
     End Sub

@@ -117,7 +117,6 @@ Partial Friend Class EditorData
 
         Dim cell As Xceed.Grid.Cell = Nothing
         Dim rw As Xceed.Grid.DataRow = Nothing
-        Dim newFont As Drawing.Font = Nothing
 
         Dim newValueString As String = Nothing
         Dim origOrdinalValue As Object = Nothing
@@ -172,11 +171,7 @@ Partial Friend Class EditorData
 
                     ' Bold text plus mEditedColor is the only visual sign of an unsaved
                     ' change.
-                    cell.ForeColor = mEditedColor
-                    If Not cell.Font.Bold Then
-                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
-                        cell.Font = newFont
-                    End If
+                    MarkCellEdited(cell)
 
                     ' The queued edit is keyed by calibration and field, not by record type.
                     ' When both injection records exist, the second block finds the entry
@@ -228,11 +223,7 @@ Partial Friend Class EditorData
 
                     cell.Value = newDecimal
 
-                    cell.ForeColor = mEditedColor
-                    If Not cell.Font.Bold Then
-                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
-                        cell.Font = newFont
-                    End If
+                    MarkCellEdited(cell)
 
                     If calData.HasZeroInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.InstrumentSpan) Then
@@ -279,11 +270,7 @@ Partial Friend Class EditorData
 
                     cell.Value = newBoolean
 
-                    cell.ForeColor = mEditedColor
-                    If Not cell.Font.Bold Then
-                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
-                        cell.Font = newFont
-                    End If
+                    MarkCellEdited(cell)
 
                     If calData.HasZeroInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.Online) Then
@@ -327,11 +314,7 @@ Partial Friend Class EditorData
 
                     cell.Value = newDecimal
 
-                    cell.ForeColor = mEditedColor
-                    If Not cell.Font.Bold Then
-                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
-                        cell.Font = newFont
-                    End If
+                    MarkCellEdited(cell)
 
                     ' The zero reference is queued only for a zero injection record. The
                     ' upscale reference and the cylinder fields below are queued only for an
@@ -368,11 +351,7 @@ Partial Friend Class EditorData
 
                     cell.Value = newDecimal
 
-                    cell.ForeColor = mEditedColor
-                    If Not cell.Font.Bold Then
-                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
-                        cell.Font = newFont
-                    End If
+                    MarkCellEdited(cell)
 
                     If calData.HasUpscaleInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.Upscale_ReferenceValue) Then
@@ -405,11 +384,7 @@ Partial Friend Class EditorData
 
                     cell.Value = newValueString
 
-                    cell.ForeColor = mEditedColor
-                    If Not cell.Font.Bold Then
-                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
-                        cell.Font = newFont
-                    End If
+                    MarkCellEdited(cell)
 
                     If calData.HasUpscaleInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.CylinderVendor) Then
@@ -442,11 +417,7 @@ Partial Friend Class EditorData
 
                     cell.Value = newValueString
 
-                    cell.ForeColor = mEditedColor
-                    If Not cell.Font.Bold Then
-                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
-                        cell.Font = newFont
-                    End If
+                    MarkCellEdited(cell)
 
                     If calData.HasUpscaleInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.CylinderID) Then
@@ -479,11 +450,7 @@ Partial Friend Class EditorData
 
                     cell.Value = newValueString
 
-                    cell.ForeColor = mEditedColor
-                    If Not cell.Font.Bold Then
-                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
-                        cell.Font = newFont
-                    End If
+                    MarkCellEdited(cell)
 
                     If calData.HasUpscaleInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.CylinderGasTypeCode) Then
@@ -526,11 +493,7 @@ Partial Friend Class EditorData
                         cell.Value = newDateTime
                     End If
 
-                    cell.ForeColor = mEditedColor
-                    If Not cell.Font.Bold Then
-                        newFont = New Drawing.Font(cell.Font, FontStyle.Bold)
-                        cell.Font = newFont
-                    End If
+                    MarkCellEdited(cell)
 
                     If calData.HasUpscaleInjectionRecord Then
                         If mUnsavedEdits.ContainsEdit(calData, CalEditField.CylinderExpiration) Then
@@ -766,6 +729,15 @@ Partial Friend Class EditorData
             End If
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Shows an unsaved change in a cell: bold text in mEditedColor. A cell already bold keeps
+    ''' its font.
+    ''' </summary>
+    Private Sub MarkCellEdited(ByVal cell As Xceed.Grid.Cell)
+        cell.ForeColor = mEditedColor
+        If Not cell.Font.Bold Then cell.Font = New Drawing.Font(cell.Font, FontStyle.Bold)
     End Sub
 
     ''' <summary>
