@@ -324,6 +324,15 @@ Public Class Tier4DetailsDataTypeAnnualBiogenicCO2Emissions
             Me.massUOMField = value
         End Set
     End Property
+    
+    <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+    Public Property massUOMSpecified() As Boolean
+        Get
+            Return Not (Me.massUOMField = massUOM.blank)
+        End Get
+        Set
+        End Set
+    End Property
 End Class
 
 ''' <summary>
