@@ -62,7 +62,7 @@ Public Class GHGWrapper
         Dim x As XmlSerializer = Nothing
         Try
             ' Read XML as raw text data so that we can fix storage of comment nodes.
-            s = File.ReadAllText(filename, System.Text.Encoding.Default)
+            s = File.ReadAllText(filename, System.Text.Encoding.UTF8)
             ' When the file uses "ghg:" prefixes, the default namespace declaration is rewritten
             ' as a "ghg" prefix declaration so that the prefixed element names are bound to the
             ' schema namespace. Files without the prefix are left unchanged.
