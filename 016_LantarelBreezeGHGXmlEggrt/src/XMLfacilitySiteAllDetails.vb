@@ -18,15 +18,16 @@ Public Class FacilitySiteAllDetailsTotalNonBiogenicCO2eFacilitySubpartsCtoJJ
         Get
             ' Text that is not numeric reads as Nothing. In VB, adding to a Nothing value gives
             ' Nothing, so a total must hold a number before anything is summed into it.
-            If IsNumeric(Me.valueField) Then
-                Return CDec(valueField)
+            Dim parsed As Decimal
+            If Decimal.TryParse(Me.valueField, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, parsed) Then
+                Return parsed
             Else
                 Return New Nullable(Of Decimal)
             End If
         End Get
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                valueField = CStr(value.Value)
+                valueField = value.Value.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Else
                 ' Nothing empties the element text rather than writing "0".
                 valueField = Nothing
