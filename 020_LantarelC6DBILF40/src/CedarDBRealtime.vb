@@ -482,6 +482,7 @@ Public Class CedarDBRealtime
                 cmd.ExecuteNonQuery()
             Catch ex As Exception
                 MessageRaising.RaiseMessage(SeverityLevel.Err, "C6DBIL-0068", "Cannot delete CurrentIO records; Cannot execute stored procedure", ex)
+                Return False
             Finally
                 cn.Close()
             End Try
@@ -601,6 +602,7 @@ Public Class CedarDBRealtime
 
             If Not LoadCurrentIORecordsIntoList(siteID, cn, cmd, records) Then
                 MessageRaising.RaiseMessage(SeverityLevel.Err, "C6DBIL-0128", "Cannot load CurrentIO records.")
+                Return Nothing
             End If
 
             Return records
@@ -1087,6 +1089,7 @@ Public Class CedarDBRealtime
 
             If Not LoadMessageRecordsIntoList(siteID, cn, cmd, expectedMsgClass, records) Then
                 MessageRaising.RaiseMessage(SeverityLevel.Err, "C6DBIL-0121", "Cannot load Message records.")
+                Return Nothing
             End If
 
             Return records
@@ -1174,7 +1177,7 @@ Public Class CedarDBRealtime
             ' This comparison ignores case, so "c6iocommand" matches "C6IOCOMMAND" here.
             If String.Compare(expectedMsgClass, msgClass, True) <> 0 Then
                 ' If the msg class to expect is a comma-delimited list of types...
-                If expectedMsgClass.Contains(msgClass) = False Then
+                If Not Array.Exists(expectedMsgClass.Split(","c), Function(s) String.Compare(s.Trim(), msgClass, True) = 0) Then
                     ' The record does not match the class expected in this routine. -- An error
                     MessageRaising.RaiseMessage(SeverityLevel.Err, "C6DBIL-0124", String.Format("Cannot load Message record; message type '{0}' is not an expected value ('{1}').", msgClass, expectedMsgClass), "GUID=" & recordGuid.ToString)
                     ' A mismatched row is logged and skipped, not treated as fatal. The loop adds
