@@ -380,6 +380,8 @@ Public Class ConfigLookupCache
         Else
             'Save dirty lookup items to Config DB
             retVal = retVal And mobjConfigDB.SaveUserConfigLookupItemsCore(siteID, lngTable, configClass, objLowLevelDict.LookupItems.Values, False)
+            ' If the save failed, the dirty entry is kept so the changes can be saved later.
+            If Not retVal Then Return False
 
             'Remove dirty dictionary from the top level dictionary
             mTopLevelDictionary.Remove(objLowLevelDict.Key)
