@@ -228,7 +228,7 @@ Friend Class ZZDatabaseMethods
         Return Nothing
       End If
     End Try
-    If cn Is Nothing Then Return False
+    If cn Is Nothing Then Return Nothing
 
     Try
       cmd.Connection = cn
