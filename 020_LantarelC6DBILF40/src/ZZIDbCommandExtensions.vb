@@ -45,7 +45,9 @@ Module ZZIDbCommandExtensions
                 Else
                     .Value = paramValue
                 End If
-            ElseIf 0 <> (replaceOptions And ZeroValueReplacementOption.ReplaceZeroWithNull) Then
+            ElseIf 0 <> (replaceOptions And ZeroValueReplacementOption.ReplaceZeroWithNull) AndAlso
+                 (paramDataType = DbType.Byte OrElse paramDataType = DbType.Int16 OrElse paramDataType = DbType.Int32 OrElse paramDataType = DbType.Int64 OrElse
+                  paramDataType = DbType.SByte OrElse paramDataType = DbType.UInt16 OrElse paramDataType = DbType.UInt32 OrElse paramDataType = DbType.UInt64) Then
                 '   Need to handle default integer value, ala .net, so that the value defaults in the database
                 Select Case paramDataType
                     Case DbType.Byte
