@@ -297,7 +297,9 @@ Friend Class ZZStringMethods
         While index >= 0
 
             ' Find comment closing character "-->".
-            Dim endIndex = xmlText.IndexOf("-->", index) + 3
+            Dim closeIndex = xmlText.IndexOf("-->", index)
+            If closeIndex < 0 Then Exit While
+            Dim endIndex = closeIndex + 3
 
             ' Determine whether a new line character exists after the comment.
             Dim newLineCharsExist = xmlText.Substring(endIndex).StartsWith(vbCrLf)
