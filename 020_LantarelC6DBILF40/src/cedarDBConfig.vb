@@ -882,12 +882,13 @@ Public Class CedarDBConfig
 
                 Catch ex As Exception
                     MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0087", String.Format("Cannot save '{0}' records; Cannot execute stored procedure", strConfigClass), ex)
+                    Return False
                 Finally
                     cn.Close()
                 End Try
 
                 'Return value - OK
-                Return True
+                Return blnOk
 
             Catch ex As Exception
 
@@ -900,6 +901,8 @@ Public Class CedarDBConfig
                 If (cn Is Nothing = False) Then cn.Close()
             End Try
         End If
+
+        Return blnOk
 
     End Function
 
