@@ -74,16 +74,14 @@ Namespace Lantarel.Common.General
       Dim newDPA As New DPA(Of T)(mDescription, mBeginDate, mCount, mInterval, newKey)
 
       If mDataPoints IsNot Nothing Then
-        ' The first point decides how the whole array is copied. If it is ICloneable, every point
-        ' is cast and cloned, so all points must then be cloneable. If the first point is Nothing,
-        ' the Array.Copy path runs, and that copies references when T is a reference type.
-        If TypeOf mDataPoints(0) Is ICloneable Then
-          For i As Int32 = 0 To mCount - 1
+        ' All points are copied first; then each point that is ICloneable is replaced by its own
+        ' clone. Points that are Nothing or not cloneable keep the copied value.
+        Array.Copy(Me.mDataPoints, newDPA.mDataPoints, mCount)
+        For i As Int32 = 0 To mCount - 1
+          If TypeOf Me.mDataPoints(i) Is ICloneable Then
             newDPA.mDataPoints(i) = DirectCast(Me.mDataPoints(i), ICloneable).Clone()
-          Next
-        Else
-          Array.Copy(Me.mDataPoints, newDPA.mDataPoints, mCount)
-        End If
+          End If
+        Next
       End If
 
       Return newDPA
