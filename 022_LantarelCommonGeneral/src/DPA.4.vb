@@ -76,7 +76,11 @@ Public Class DPA(Of T)
             ' by reference.
             If TypeOf (mDataPoints(0)) Is ICloneable Then
                 For i As Integer = 0 To mCount - 1
-                    newDPA.mDataPoints(i) = CType(DirectCast(mDataPoints(i), ICloneable).Clone, T) 'Note: Cloning happens here
+                    If TypeOf (mDataPoints(i)) Is ICloneable Then
+                        newDPA.mDataPoints(i) = CType(DirectCast(mDataPoints(i), ICloneable).Clone, T) 'Note: Cloning happens here
+                    Else
+                        newDPA.mDataPoints(i) = mDataPoints(i)
+                    End If
                 Next
             Else
                 Array.Copy(mDataPoints, newDPA.mDataPoints, mCount)
