@@ -79,13 +79,15 @@ Namespace Lantarel.Common.General
         Public Overloads Function Clone(ByVal newKey As String) As DPA(Of T)
             Dim NewDPA As New DPA(Of T)(mDescription, mBeginDate, mCount, mInterval, newKey)
             If mDataPoints IsNot Nothing Then
-                ' Deep or shallow copy is chosen once, from element 0 only. All elements are
-                ' assumed to share that element's cloneability.
-                If TypeOf mDataPoints(0) Is System.ICloneable Then
+                ' Deep or shallow copy is chosen from element 0, unless element 0 is Nothing, in
+                ' which case each element's own cloneability decides.
+                If TypeOf mDataPoints(0) Is System.ICloneable OrElse mDataPoints(0) Is Nothing Then
                     For I As Integer = 0 To mCount - 1
-                        ' Nothing elements are skipped and stay at the new array's default.
-                        If mDataPoints(I) IsNot Nothing Then
+                        ' Cloneable elements are cloned; other elements, including Nothing, are copied as is.
+                        If TypeOf mDataPoints(I) Is System.ICloneable Then
                             NewDPA.mDataPoints(I) = CType(CType(mDataPoints(I), System.ICloneable).Clone(), T)
+                        Else
+                            NewDPA.mDataPoints(I) = mDataPoints(I)
                         End If
                     Next I
                 Else
