@@ -248,16 +248,18 @@ Public Class StringRoutines
 
 		' xmlText must not be Nothing, or IndexOf on it throws.
 		commentStartPoint = xmlText.IndexOf("<!--")
-		'If the first comment starts at point 0 then we are done there is no XML on the front end to save.
-		'	Or if we do not find any comments (indexOf("<!--")=-1) then we are done. Just return the string.
-		If commentStartPoint <= 0 Then Return xmlText
+		'A comment starting at point 0 is removed like any other.
+		'	If we do not find any comments (indexOf("<!--")=-1) then we are done. Just return the string.
+		If commentStartPoint < 0 Then Return xmlText
 
 		' commentStartPoint is also the resume point. Text after a removed comment shifts left
 		' onto it, so the next search starts there rather than at the beginning.
-		While commentStartPoint > 0
+		While commentStartPoint >= 0
 
 			'Move the comment end point to the end of the comment terminator too.
-			Dim commentEndPoint As Integer = xmlText.IndexOf("-->", commentStartPoint) + 3
+			Dim commentEndPoint As Integer = xmlText.IndexOf("-->", commentStartPoint)
+			If commentEndPoint < 0 Then Exit While
+			commentEndPoint += 3
 
 			'	Compensate for any next new line characters. If we add comments, then we don't remove the newline
 			'	character as it is all we add to seperate the comment. And remember, we don't want to remove the
