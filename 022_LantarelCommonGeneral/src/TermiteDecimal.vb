@@ -259,10 +259,10 @@ Public Structure TermiteDecimal
 	''' <param name="x">The first number to compare.</param>
 	''' <param name="y">The second number to compare.</param>
 	''' <returns>True if x.mValue, is not equal to y.Value; False otherwise.</returns>
-	''' <remarks>If x is Null, True is returned if y is not Null; if only y is Null, False is returned.</remarks>
+	''' <remarks>If x is Null, True is returned if y is not Null; if only y is Null, True is returned.</remarks>
 	Public Shared Operator <>(ByVal x As TermiteDecimal, ByVal y As TermiteDecimal) As Boolean
 		If x.IsNull Then Return Not y.IsNull
-		If y.IsNull Then Return False
+		If y.IsNull Then Return True
 		Return Decimal.Compare(x.Value, y.Value) <> 0
 	End Operator
 #End Region
@@ -479,16 +479,15 @@ Public Structure TermiteDecimal
 	''' Instsance comparison to determine if two values are equal to one another. 
 	''' </summary>
 	''' <param name="v">v the TermiteDecimal object to test against</param>
-	''' <param name="digits">round parameter, set it to zero.  If I'm checking to
-	''' see if two TermiteDecimals are exactly equal then what's the point in using
-	''' IsEqual().  I just use the overriden comparison operators instead. I suppose
-	''' that could be worked into this...</param>
+	''' <param name="digits">round parameter: both values are rounded to this many digits before they are compared; zero compares them exactly.</param>
 	''' <returns>True if the same.  False if not the same.</returns>
 	''' <remarks>If either object has a NULL then both must be null to be the same.</remarks>
 	Public Function IsEqual(ByVal v As TermiteDecimal, ByVal digits As Integer) As Boolean
 		' If either side is Null, the result is True only when both are.
 		If Me.mValue.HasValue = False OrElse v.mValue.HasValue = False Then
 			Return Me.mValue.HasValue = v.mValue.HasValue
+		ElseIf digits > 0 AndAlso digits <= 28 Then
+			Return Math.Round(Me.mValue.Value, digits, MidpointRounding.AwayFromZero) = Math.Round(v.mValue.Value, digits, MidpointRounding.AwayFromZero)
 		Else
 			Return Me.mValue.Value = v.mValue.Value
 		End If
