@@ -359,16 +359,16 @@ Public Structure TermiteDecimalMC
 	''' Instsance comparison to determine if two values are equal to one another. 
 	''' </summary>
 	''' <param name="v">v the TermiteDecimal object to test against</param>
-	''' <param name="digits">round parameter, set it to zero.  If I'm checking to
-	''' see if two TermiteDecimals are exactly equal then what's the point in using
-	''' IsEqual().  I just use the overriden comparison operators instead. I suppose
-	''' that could be worked into this...</param>
+	''' <param name="digits">round parameter: both values are rounded to this many digits before they are compared; zero compares them exactly.</param>
 	''' <returns>True if the same.  False if not the same.</returns>
 	''' <remarks>If either object has a NULL then both must be null to be the same.</remarks>
 	Public Function IsEqual(ByVal v As TermiteDecimalMC, ByVal digits As Integer) As Boolean
 		' Unlike Equals and CompareToOfT, this ignores the monitor code.
 		If Me.mValue.HasValue = False OrElse v.mValue.HasValue = False Then
 			Return Me.mValue.HasValue = v.mValue.HasValue
+		ElseIf digits > 0 AndAlso digits <= 28 Then
+			Return Math.Round(Me.mValue.Value, digits, MidpointRounding.AwayFromZero) = _
+				Math.Round(v.mValue.Value, digits, MidpointRounding.AwayFromZero)
 		Else
 			Return Me.mValue.Value = v.mValue.Value
 		End If
