@@ -151,6 +151,8 @@ Public Class ASCommManager
                         Dim newDevice As Win.Comm.GE.Device
                         Try
                             newDevice = New Win.Comm.GE.Device(iosdevice.DeviceRoutePath, Win.Comm.GE.Model.GE_Series90, iosdevice.DeviceTimeoutConnect, iosdevice.DeviceTimeoutTransaction)
+                            DirectCast(newDevice, Win.Comm.Device).Label = iosdevice.DeviceLabel
+                            DirectCast(newDevice, Win.Comm.Device).Description = iosdevice.DeviceDescription
                             DirectCast(newDevice, Win.Comm.Device).Tag = iosdevice.IOSDevice
                             asCommDevice = newDevice
                             asCommChannel.Devices.Add(asCommDevice)
@@ -433,6 +435,7 @@ Public Class ASCommManager
                 asCommDevice.BeginRead(items, newResults, AddressOf ASCommAsyncReadCompleteCallback, args)
             Catch ex As Exception
                 RaiseMessage(SeverityLevel.Error, "C6IOSCORE-0152", String.Format("Device.BeginRead failed for device '{0}'.", request.DeviceID), ex)
+                Return False
             End Try
 
             Return True
@@ -573,6 +576,7 @@ Public Class ASCommManager
                 asCommDevice.BeginWrite(items, valuesToWrite, newResults, AddressOf ASCommAsyncWriteCompleteCallback, args)
             Catch ex As Exception
                 RaiseMessage(SeverityLevel.Error, "C6IOSCORE-0167", String.Format("Device.BeginWrite failed for device '{0}'.", request.DeviceID), ex)
+                Return False
             End Try
 
             Return True
@@ -892,7 +896,7 @@ Public Class ASCommManager
         ' Only the first call disposes the ASComm component, and later calls do nothing.
         If Not disposedValue Then
             If disposing Then
-                mASComm.Dispose()
+                If mASComm IsNot Nothing Then mASComm.Dispose()
             End If
         End If
         Me.disposedValue = True
