@@ -169,6 +169,7 @@ Public Class AddressMethodsAIMN
         End If
 
         ' ...followed by either a '[' or a '.'.
+        If singleElementHWAddress.Length <= blockBaseName.Length Then Return False
         Dim s As String = singleElementHWAddress.Substring(blockBaseName.Length, 1)
         Debug.Assert(String.IsNullOrEmpty(s) = False, _
                      "[C6IOSCORE-0006]")
@@ -176,10 +177,11 @@ Public Class AddressMethodsAIMN
 
         periodIndex = -1
         Dim elementBaseArrayMin As Integer
-        ' A period directly after the name means a member of the first element. The block's own
-        ' array minimum is not checked on this path.
+        ' A period directly after the name means a member of the first element. A block starting
+        ' above the first element cannot hold it.
         If s = "." Then
             ' No array spec or [n] specified on this address.
+            If blockBaseArrayMin > 0 Then Return False
             arrayIndex = 0
             periodIndex = blockBaseName.Length
 
@@ -188,6 +190,7 @@ Public Class AddressMethodsAIMN
             ' Extract the min.
             s = ZZStringMethods.ExtractEnclosedString(singleElementHWAddress, "[", "]", blockBaseName.Length, -1, True)
             If Integer.TryParse(s, elementBaseArrayMin) = False Then Return False
+            If blockBaseArrayMin = -1 Then blockBaseArrayMin = 0
 
             ' Now check whether the min and min+qty-1 are also referenced.
             If (elementBaseArrayMin < blockBaseArrayMin) OrElse (elementBaseArrayMin > blockBaseArrayMin + blockHWQty - 1) Then Return False
