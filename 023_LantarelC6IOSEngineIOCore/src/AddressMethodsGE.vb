@@ -16,7 +16,7 @@ Public Class AddressMethodsGE
     ''' Returns Nothing for empty input or any other prefix.
     ''' </summary>
     Public Shared Function GetRegisterType(ByVal hwAddress As String) As String
-        If String.IsNullOrEmpty(hwAddress) Then Return Nothing
+        If String.IsNullOrEmpty(hwAddress) OrElse hwAddress.Length < 2 Then Return Nothing
 
         hwAddress = hwAddress.Substring(0, 2).ToUpper
 
@@ -40,7 +40,7 @@ Public Class AddressMethodsGE
     ''' </summary>
     Public Shared Function GetRegisterNumber(ByVal hwAddress As String) As Integer
         Dim n As Integer = -1
-        If String.IsNullOrEmpty(hwAddress) = False Then
+        If String.IsNullOrEmpty(hwAddress) = False AndAlso hwAddress.Length >= 2 Then
             Integer.TryParse(hwAddress.Substring(2).Trim, n)
         End If
         Return n
