@@ -208,6 +208,7 @@ Public Class ChannelListRefreshRequestCore
 
         Catch ex As Exception
             RaiseMessage(SeverityLevel.Error, "C6IOSCORE-0122", String.Format("Channel list refresh request failed. List='{0}'", Me.mChannelList), ex)
+            OK = False
         End Try
 
         Return OK
