@@ -250,7 +250,7 @@ Public Class IOSChannelCore
         ' Determine the Unit ID
         If unitId.HasValue Then
             mUnitId = unitId.GetValueOrDefault()
-        Else
+        ElseIf channelID > 0 Then
             ' Without an explicit unit, the first digit of the channel ID is used. Example:
             ' 12345 gives unit 1 and 234567 gives unit 2. Units 10 to 99 therefore need an
             ' explicit value.
@@ -361,7 +361,7 @@ Public Class IOSChannelCore
                 Throw New SimpleMessageException(String.Format("Bit {0} is not allowed for data type '{1}'. Cannot load channel {2} ""{3}"".", mHWBitNumber.ToString(), hwDataTypeText, mChannelID, mChannelName))
 
 
-            Else
+            ElseIf mDASDataType <> HardwareDataTypeID.SINT AndAlso mDASDataType <> HardwareDataTypeID.INT AndAlso mDASDataType <> HardwareDataTypeID.DINT Then
                 MessageRaising.RaiseMessage(SeverityLevel.Informational, "C6IOSCORE-0106", String.Format("Bit '{0}' is not allowed for data type '{1}'; bit will be ignored. Channel {2} ""{3}"".", mHWBitNumber, hwDataTypeText, mChannelID, mChannelName))
                 mHWBitNumber = Nothing
             End If
