@@ -254,7 +254,7 @@ Public Class IOSChannelGroup
         End If
         ' The same request object is reused for every read. It is reset and queued only when
         ' idle, so a tick during a pending read is dropped.
-        If Not mReadRequest.IsInProgress Then
+        If mReadRequest IsNot Nothing AndAlso Not mReadRequest.IsInProgress Then
             mReadRequest.Reset()
             mMain.QueuesManager.AddRequest(mReadRequest)
         End If
