@@ -224,7 +224,7 @@ Public MustInherit Class IOSChannelsManagerBase
                 ' changed-data mode with the flag set.
                 If channelSelection = ChannelsToIncludeInCurrentIOXml.AllChannels OrElse _
                     channelSelection = ChannelsToIncludeInCurrentIOXml.OnlyChannelsWithChangedData AndAlso _
-                    channel.Value.DataChangedFlag Then
+                    channel.Value IsNot Nothing AndAlso channel.Value.DataChangedFlag Then
                     Try
                         channel.WriteXmlForUpdatingCurrentIORecord(xmlwriter)
                         ' The flag is cleared only after a successful write. A channel whose
