@@ -563,8 +563,8 @@ Public Class IOSDeviceClock
             End If
 
             ' Device setting also needs the devices manager to allow it, the 25-tick wait to be
-            ' done and a fresh device reading.
-            If (Me.mCanWriteClock = True) And (Me.mMain.DevicesManager.IsClockSetAllowed = True) AndAlso (m24HourCounter > 24) AndAlso (DeviceClockIsFrozen = False) Then
+            ' done and, when the clock can be read, a fresh device reading.
+            If (Me.mCanWriteClock = True) And (Me.mMain.DevicesManager.IsClockSetAllowed = True) AndAlso (m24HourCounter > 24) AndAlso ((Me.mCanReadClock = False) OrElse (DeviceClockIsFrozen = False)) Then
                 If Me.mCanReadClock = True Then Me.CompareAndSetDeviceClock()
 
                 ' After a duel, automatic setting falls back to once a day at
