@@ -495,10 +495,10 @@ Partial Public Class IOSDeviceCore
                         End If
                         '
                         If 0 <> String.Compare(wcinfo.PreviousValueText, theChannelValueText) Then
-                            ' A change to "0" is not recorded, so neither the previous text nor
-                            ' the timestamp moves. A later return to the earlier value therefore
-                            ' does not count as a change either.
-                            If (theChannelValueText <> "0") Then
+                            ' A first change from the empty start to "0" is not recorded, so
+                            ' neither the previous text nor the timestamp moves. Any later change,
+                            ' including one back to "0", counts as a change.
+                            If (theChannelValueText <> "0") OrElse (wcinfo.PreviousValueText <> String.Empty) Then
                                 watchdogChannelAreUnchanged = False
                                 wcinfo.TStampOfLastChange = nowTime
                                 wcinfo.PreviousValueText = theChannelValueText
