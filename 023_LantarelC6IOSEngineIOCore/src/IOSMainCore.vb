@@ -245,7 +245,7 @@ Public Class IOSMainCore
                 End If
             Next
             ' When only some items got an ASComm item, the request carries just those.
-            If finalItemsList.Count < items.Count AndAlso finalItemsList.Count <> 0 Then
+            If finalItemsList.Count < items.Count Then
                 RaiseMessage(SeverityLevel.INFO_TRACE_GENERAL, "C6IOSCORE-0032", String.Format("Some items could not be setup for request '{0}'.", requestor))
                 finalItems = finalItemsList
             End If
@@ -284,6 +284,9 @@ Public Class IOSMainCore
         If iosDeviceCore.UsesASComm Then
             For Each i As IRequestItem In items
                 Dim asCommItem As AutomatedSolutions.Win.Comm.Item = mASCommManager.CreateASCommItem(iosDeviceCore, i)
+                If asCommItem Is Nothing Then
+                    Return Nothing
+                End If
                 asCommItem.Tag = i
                 i.CommVendorTag = asCommItem
             Next
