@@ -643,6 +643,7 @@ Public MustInherit Class QueueBase
 
         '--- Initiate request
         mActiveRequest = mQueue.Dequeue()
+        mLastRequestQHoldOffTime_AsTickCount = currentTickCount
 
         ' A marker needs no I/O. It is moved through WaitingForIOResponse to Done_Success
         ' right away, so it completes in order behind every request queued before it.
