@@ -318,7 +318,9 @@ Friend Module ZZStringMethods
 
         Do While startIndex > 0
             'Look for end of comment ("-->"). Skip terminating "-->" and carriage returns/line feed if any
-            Dim endIndex As Integer = xmlText.IndexOf("-->", startIndex) + 3
+            Dim endIndex As Integer = xmlText.IndexOf("-->", startIndex)
+            If endIndex = -1 Then Exit Do
+            endIndex += 3
             ' Only a CRLF pair directly after the comment is removed; a lone LF stays. For
             ' example, "<a/><!--x-->" + CRLF + "<b/>" gives "<a/><b/>".
             If xmlText.Substring(endIndex).StartsWith(vbCrLf) Then
