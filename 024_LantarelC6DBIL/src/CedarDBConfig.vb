@@ -88,6 +88,7 @@ Public Class CedarDBConfig
 
                 Try
 
+                    record = Nothing
                     record = New ConfigIO6Device(siteID, rs.GetGuidSafe(1))
 
                     ' A row whose XML does not set up the instance is skipped without a
@@ -100,7 +101,7 @@ Public Class CedarDBConfig
 
                 Catch ex As Exception
 
-                    RaiseMessage(SeverityLevel.Error, "C6DBIL-0070", String.Format("Cannot load '{0}' record (ID='{1}')", "C6IODEVICE", record.DeviceID), ex)
+                    RaiseMessage(SeverityLevel.Error, "C6DBIL-0070", String.Format("Cannot load '{0}' record (ID='{1}')", "C6IODEVICE", If(record Is Nothing, Nothing, CObj(record.DeviceID))), ex)
 
                 End Try
 
@@ -144,6 +145,7 @@ Public Class CedarDBConfig
 
                 Try
 
+                    record = Nothing
                     record = New ConfigIO6Channel(siteID, rs.GetGuidSafe(1))
 
                     If record.SetupInstanceUsingXValue(rs.GetStringSafe(0)) Then
@@ -152,7 +154,7 @@ Public Class CedarDBConfig
 
                 Catch ex As Exception
 
-                    RaiseMessage(SeverityLevel.Error, "C6DBIL-0072", String.Format("Cannot load '{0}' record (ID='{1}')", "C6IOCHANNEL", record.ChannelID), ex)
+                    RaiseMessage(SeverityLevel.Error, "C6DBIL-0072", String.Format("Cannot load '{0}' record (ID='{1}')", "C6IOCHANNEL", If(record Is Nothing, Nothing, CObj(record.ChannelID))), ex)
 
                 End Try
 
@@ -260,6 +262,7 @@ Public Class CedarDBConfig
 
                 Try
 
+                    record = Nothing
                     record = New ConfigNJEEMPR(siteID, rs.GetGuidSafe(1))
 
                     If record.SetupInstanceUsingXValue(rs.GetStringSafe(0)) Then
@@ -268,7 +271,7 @@ Public Class CedarDBConfig
 
                 Catch ex As Exception
 
-                    RaiseMessage(SeverityLevel.Error, "C6DBIL-0166", String.Format("Cannot load '{0}' record (GUID='{1}')", "NJEEMPR", record.RecordGUID), ex)
+                    RaiseMessage(SeverityLevel.Error, "C6DBIL-0166", String.Format("Cannot load '{0}' record (GUID='{1}')", "NJEEMPR", If(record Is Nothing, Nothing, CObj(record.RecordGUID))), ex)
 
                 End Try
 
@@ -355,7 +358,7 @@ Public Class CedarDBConfig
 
                 Catch ex As Exception
 
-                    RaiseMessage(SeverityLevel.Error, "C6DBIL-0077", String.Format("Cannot load '{0}' record (ID='{1}')", strConfigClass, record.ItemName), ex)
+                    RaiseMessage(SeverityLevel.Error, "C6DBIL-0077", String.Format("Cannot load '{0}' record (ID='{1}')", strConfigClass, If(record Is Nothing, Nothing, record.ItemName)), ex)
 
                 End Try
 
@@ -732,17 +735,18 @@ Public Class CedarDBConfig
                 .AddNewParameter("@xNewData", DbType.Xml, strXItems)
             End With
 
-            ' A failed procedure call is only reported. The method still returns True once the
+            ' A failed procedure call is reported, and the method returns False once the
             ' connection is closed.
             Try
                 cmd.ExecuteNonQuery()
             Catch ex As Exception
                 RaiseMessage(SeverityLevel.Error, "C6DBIL-0087", String.Format("Cannot save '{0}' records; Cannot execute stored procedure", strConfigClass), ex)
+                blnResult = False
             Finally
                 cn.Close()
             End Try
 
-            Return True
+            Return blnResult
 
         Catch ex As Exception
 
@@ -801,9 +805,8 @@ Public Class CedarDBConfig
                 objRecord.ItemName = strItemName
             End If
             objRecord.ItemValue = strItemValue
-            ' The description is always set from the argument, even when that argument is
-            ' Nothing.
-            objRecord.ItemDescription = strItemDescription
+            ' The description is set from the argument only when one is given.
+            If Not String.IsNullOrEmpty(strItemDescription) Then objRecord.ItemDescription = strItemDescription
 
             Return SaveLookupRecord(lngTable, strConfigClass, objRecord, blnOverwriteExistingValue)
 
