@@ -327,6 +327,7 @@ Public Class CedarDBRealtime
                 cmd.ExecuteNonQuery()
             Catch ex As Exception
                 MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0068", "Cannot delete CurrentIO records; Cannot execute stored procedure", ex)
+                Return False
             Finally
                 cn.Close()
             End Try
@@ -889,7 +890,7 @@ Public Class CedarDBRealtime
         If Not String.IsNullOrEmpty(expectedMsgClass) Then
             'expectedMsgClass may be a single message class, for example "ScheduleSummary",
             'or a pipe-delimited list of message classes, for example "ScheduleSummary|ScheduleRemove".
-            If String.Compare(expectedMsgClass, msgClass, True) <> 0 AndAlso Not expectedMsgClass.Contains(msgClass) Then
+            If Not IsExpectedMsgClass(expectedMsgClass, msgClass) Then
                 'error
                 MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0124", String.Format("Cannot load Message record; message type '{0}' is not an expected value ('{1}').", msgClass, expectedMsgClass), New String() {"GUID=" & recordGuid.ToString})
                 ' A rejected row is left out and loading goes on with the next row. The caller
@@ -933,6 +934,15 @@ Public Class CedarDBRealtime
         Return thisObj
     End Function
 
+
+    ''' <summary>True when msgClass equals, ignoring case, one entry of the pipe-delimited expectedMsgClass.</summary>
+    Private Function IsExpectedMsgClass(ByVal expectedMsgClass As String, ByVal msgClass As String) As Boolean
+        If String.IsNullOrEmpty(msgClass) Then Return False
+        For Each expected As String In expectedMsgClass.Split("|"c)
+            If String.Compare(expected.Trim(), msgClass, True) = 0 Then Return True
+        Next
+        Return False
+    End Function
 
     ''' <summary>Creates a (strongly typed) new MsgRecord object, based on the given MsgClass.</summary>
     Private Function GetNewInstanceOfSpecificMessageRecord(ByVal msgClass As String, ByVal siteID As String, ByVal recordGuid As Guid?) As IRealtimeMsgRecord
