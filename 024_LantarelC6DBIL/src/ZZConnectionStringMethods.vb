@@ -109,8 +109,8 @@ Friend Class ZZConnectionStringMethods
             ' A limit of zero or less turns the length check off. The checks run in order and
             ' the first failure returns, so at most one message is raised per call.
             If strText.Length > lngMaxLength Then
-                ' The rejected text is written into the message in full.
-                RaiseMessage(SeverityLevel.Error, "ZZ-0136", "Invalid text: " & strText)
+                ' The rejected text is written into the message with any password masked.
+                RaiseMessage(SeverityLevel.Error, "ZZ-0136", "Invalid text: " & GetSanitizedConnStr(strText))
                 Return Nothing
             End If
         End If
@@ -118,7 +118,7 @@ Friend Class ZZConnectionStringMethods
         ' Check for semi colon
         If Not blnAllowSemicolon Then
             If strText.IndexOf(";"c) >= 0 Then
-                RaiseMessage(SeverityLevel.Error, "ZZ-0137", "Invalid text: " & strText)
+                RaiseMessage(SeverityLevel.Error, "ZZ-0137", "Invalid text: " & GetSanitizedConnStr(strText))
                 Return Nothing
             End If
         End If
@@ -127,13 +127,13 @@ Friend Class ZZConnectionStringMethods
         If strText.IndexOfAny({"%"c, "'"c}) >= 0 Then
             ' Reached for either a percent sign or a single quote. Both are refused whatever
             ' blnAllowSemicolon says.
-            RaiseMessage(SeverityLevel.Error, "ZZ-0138", "Invalid text: " & strText)
+            RaiseMessage(SeverityLevel.Error, "ZZ-0138", "Invalid text: " & GetSanitizedConnStr(strText))
             Return Nothing
         End If
 
         ' Check for comment marks
         If strText.IndexOf("--") >= 0 Then
-            RaiseMessage(SeverityLevel.Error, "ZZ-0139", "Invalid text: " & strText)
+            RaiseMessage(SeverityLevel.Error, "ZZ-0139", "Invalid text: " & GetSanitizedConnStr(strText))
             Return Nothing
         End If
 
