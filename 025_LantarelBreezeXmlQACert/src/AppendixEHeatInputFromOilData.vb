@@ -1,6 +1,7 @@
 Option Explicit On
 Option Strict On
 Imports System.Xml.Serialization
+Imports System.Globalization
 
 
 Imports Lantarel.Common.General
@@ -134,9 +135,9 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property OilMass_ As Decimal?
             Get
                 ' Blank, Nothing or unparseable text all read back as Nothing. Parsing and
-                ' formatting both use the current culture.
+                ' formatting both use the invariant culture.
                 Dim val As Decimal
-                If Decimal.TryParse(Me.OilMass, val) Then
+                If Decimal.TryParse(Me.OilMass, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -146,7 +147,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 If value IsNot Nothing Then
                     ' No range check here, unlike the Flow RATA readings. The value is only
                     ' rounded to one decimal, e.g. 12.35 becomes "12.4".
-                    Me.OilMass = String.Format("{0:F1}", CDec(value.Value))
+                    Me.OilMass = String.Format(CultureInfo.InvariantCulture, "{0:F1}", CDec(value.Value))
                 Else
                     ' Clearing stores an empty string, so the element is still written, but empty.
                     Me.OilMass = String.Empty
@@ -164,7 +165,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property OilGCV_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.OilGCV, val) Then
+                If Decimal.TryParse(Me.OilGCV, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -173,7 +174,7 @@ Namespace Lantarel.Breeze.XmlQACert
             Set(value As Decimal?)
                 If value IsNot Nothing Then
                     ' One decimal place, e.g. 19500.04 becomes "19500.0".
-                    Me.OilGCV = String.Format("{0:F1}", CDec(value.Value))
+                    Me.OilGCV = String.Format(CultureInfo.InvariantCulture, "{0:F1}", CDec(value.Value))
                 Else
                     Me.OilGCV = String.Empty
                 End If
@@ -189,7 +190,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property OilHeatInput_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.OilHeatInput, val) Then
+                If Decimal.TryParse(Me.OilHeatInput, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -198,7 +199,7 @@ Namespace Lantarel.Breeze.XmlQACert
             Set(value As Decimal?)
                 If value IsNot Nothing Then
                     ' One decimal place, e.g. 3.14159 becomes "3.1".
-                    Me.OilHeatInput = String.Format("{0:F1}", CDec(value.Value))
+                    Me.OilHeatInput = String.Format(CultureInfo.InvariantCulture, "{0:F1}", CDec(value.Value))
                 Else
                     Me.OilHeatInput = String.Empty
                 End If
@@ -214,7 +215,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property OilVolume_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.OilVolume, val) Then
+                If Decimal.TryParse(Me.OilVolume, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -224,7 +225,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 If value IsNot Nothing Then
                     ' One decimal place. The reading should stay blank when the volume units are
                     ' Not_Used; AreEnumValuesOK_ warns otherwise.
-                    Me.OilVolume = String.Format("{0:F1}", CDec(value.Value))
+                    Me.OilVolume = String.Format(CultureInfo.InvariantCulture, "{0:F1}", CDec(value.Value))
                 Else
                     Me.OilVolume = String.Empty
                 End If
@@ -241,7 +242,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property OilDensity_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.OilDensity, val) Then
+                If Decimal.TryParse(Me.OilDensity, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -251,7 +252,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 If value IsNot Nothing Then
                     ' Density keeps six decimal places, e.g. 7.1234567 becomes "7.123457". It
                     ' should stay blank when the density units are Not_Used.
-                    Me.OilDensity = String.Format("{0:F6}", CDec(value.Value))
+                    Me.OilDensity = String.Format(CultureInfo.InvariantCulture, "{0:F6}", CDec(value.Value))
                 Else
                     Me.OilDensity = String.Empty
                 End If
