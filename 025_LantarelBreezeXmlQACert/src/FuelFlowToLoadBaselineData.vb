@@ -1,4 +1,5 @@
 Imports Lantarel.Common.General
+Imports System.Globalization
 Namespace Lantarel.Breeze.XmlQACert
 
 ''' <summary>
@@ -188,9 +189,9 @@ Public Class FuelFlowToLoadBaselineData
 
         Get
             Dim val As Decimal
-            ' Parsing here and formatting in the setter both use the current culture, so the text
-            ' reads back as written only under the same culture.
-            Dim ok As Boolean = Decimal.TryParse(AverageFuelFlowRate, val)
+            ' Parsing here and formatting in the setter both use the invariant culture, so the text
+            ' reads back as written under any culture.
+            Dim ok As Boolean = Decimal.TryParse(AverageFuelFlowRate, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -200,7 +201,7 @@ Public Class FuelFlowToLoadBaselineData
 
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                AverageFuelFlowRate = String.Format("{0:F1}", value.Value)
+                AverageFuelFlowRate = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
             Else
                 ' An empty string rather than Nothing, so the element is still written, just
                 ' empty.
@@ -218,7 +219,7 @@ Public Class FuelFlowToLoadBaselineData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(AverageHourlyHeatInputRate, val)
+            Dim ok As Boolean = Decimal.TryParse(AverageHourlyHeatInputRate, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -228,7 +229,7 @@ Public Class FuelFlowToLoadBaselineData
 
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                AverageHourlyHeatInputRate = String.Format("{0:F1}", value.Value)
+                AverageHourlyHeatInputRate = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
             Else
                 AverageHourlyHeatInputRate = ""
             End If
@@ -244,7 +245,7 @@ Public Class FuelFlowToLoadBaselineData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(AverageLoad, val)
+            Dim ok As Boolean = Decimal.TryParse(AverageLoad, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -254,7 +255,7 @@ Public Class FuelFlowToLoadBaselineData
 
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                AverageLoad = String.Format("{0:F0}", value.Value)
+                AverageLoad = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 AverageLoad = ""
             End If
@@ -270,7 +271,7 @@ Public Class FuelFlowToLoadBaselineData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(BaselineFuelFlowToLoadRatio, val)
+            Dim ok As Boolean = Decimal.TryParse(BaselineFuelFlowToLoadRatio, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -280,7 +281,7 @@ Public Class FuelFlowToLoadBaselineData
 
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                BaselineFuelFlowToLoadRatio = String.Format("{0:F2}", value.Value)
+                BaselineFuelFlowToLoadRatio = String.Format(CultureInfo.InvariantCulture, "{0:F2}", value.Value)
             Else
                 BaselineFuelFlowToLoadRatio = ""
             End If
@@ -295,7 +296,7 @@ Public Class FuelFlowToLoadBaselineData
     Public Property BaselineGHR_() As Nullable(Of Decimal)
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(BaselineGHR, val)
+            Dim ok As Boolean = Decimal.TryParse(BaselineGHR, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -305,7 +306,7 @@ Public Class FuelFlowToLoadBaselineData
 
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                BaselineGHR = String.Format("{0:F0}", value.Value)
+                BaselineGHR = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 BaselineGHR = ""
             End If
@@ -321,7 +322,7 @@ Public Class FuelFlowToLoadBaselineData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedCofiring, val)
+            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedCofiring, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -339,7 +340,7 @@ Public Class FuelFlowToLoadBaselineData
                     Throw New ArgumentOutOfRangeException
                 End If
 
-                NumberOfHoursExcludedCofiring = String.Format("{0:F0}", value.Value)
+                NumberOfHoursExcludedCofiring = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 NumberOfHoursExcludedCofiring = ""
             End If
@@ -355,7 +356,7 @@ Public Class FuelFlowToLoadBaselineData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedLowRange, val)
+            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedLowRange, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -370,7 +371,7 @@ Public Class FuelFlowToLoadBaselineData
                     Throw New ArgumentOutOfRangeException
                 End If
 
-                NumberOfHoursExcludedLowRange = String.Format("{0:F0}", value.Value)
+                NumberOfHoursExcludedLowRange = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 NumberOfHoursExcludedLowRange = ""
             End If
@@ -386,7 +387,7 @@ Public Class FuelFlowToLoadBaselineData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedRamping, val)
+            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedRamping, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -401,7 +402,7 @@ Public Class FuelFlowToLoadBaselineData
                     Throw New ArgumentOutOfRangeException
                 End If
 
-                NumberOfHoursExcludedRamping = String.Format("{0:F0}", value.Value)
+                NumberOfHoursExcludedRamping = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 NumberOfHoursExcludedRamping = ""
             End If
