@@ -239,9 +239,9 @@ Namespace Lantarel.Breeze.XmlQACert
 				If Me.BeginDate.HasValue Then
 					day = Me.BeginDate.GetValueOrDefault
 				Else
-					' With no BeginDate, day stays the default Date, so a valid hour and minute
-					' still give a time on that default day rather than Nothing.
-					day = Nothing
+					' With no BeginDate there is no day to place the hour and minute on, so the
+					' value is Nothing.
+					Return Nothing
 				End If
 				' TryParse fails on Nothing, empty or non-numeric text. Any of those makes the
 				' whole value Nothing, even when the date is present.
@@ -288,9 +288,9 @@ Namespace Lantarel.Breeze.XmlQACert
 				If Me.EndDate.HasValue Then
 					day = Me.EndDate.GetValueOrDefault
 				Else
-					' As in BeginDateTime_, a missing EndDate leaves day at the default Date, and
-					' valid hour and minute still yield a value.
-					day = Nothing
+					' As in BeginDateTime_, a missing EndDate gives Nothing whatever the hour and
+					' minute hold.
+					Return Nothing
 				End If
 				If (Not Integer.TryParse(Me.EndHour, hour)) OrElse _
 				   (Not Integer.TryParse(Me.EndMinute, minute)) Then
