@@ -74,7 +74,7 @@ Friend Class Cedar5CalRecord
             End If
         End If
         '    <MeasValue>100.10</MeasValue>
-        If IsDailyLevelCal Then
+        If IsDailyLevelCal AndAlso EcmpsDailyTestSummary.DailyCalibrationData_ IsNot Nothing Then
             If UseZeroInjection Then
                 sb.AppendLine(String.Format("<MeasValue>{0}</MeasValue>", EcmpsDailyTestSummary.DailyCalibrationData_.ZeroMeasuredValue_().ToString()))
             Else
