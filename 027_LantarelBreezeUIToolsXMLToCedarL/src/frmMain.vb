@@ -50,7 +50,7 @@ Public Class frmMain
                 For index = 0 To filePaths.GetUpperBound(0)
                     extension = Path.GetExtension(filePaths(index)).ToLower
 
-                    extension = extension.Substring(1) 'Strip off the leading dot
+                    If extension.Length > 0 Then extension = extension.Substring(1) 'Strip off the leading dot
 
                     Select Case extension
                         Case "cec"
@@ -172,6 +172,7 @@ Public Class frmMain
     Private Sub LoadData()
         ' The load runs on the UI thread, so the form doesn't respond until dl.Load returns.
         Me.UseWaitCursor = True
+        Try
 
         Dim dl As DataLoader = GetNewDataLoader()
 
@@ -253,13 +254,19 @@ Public Class frmMain
 
         dl.Load(True)
 
-        Me.UseWaitCursor = False
+        Catch ex As Exception
+            RaiseMsg(ex.Message, Color.Red)
+            ShowMsgWindow()
+        Finally
+            Me.UseWaitCursor = False
+        End Try
     End Sub
 
     Private Sub buttonGetVolFlowUOMFromCedar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonGetVolFlowUOMFromCedar.Click
         Me.UseWaitCursor = True
 
         Dim dl As DataLoader = GetNewDataLoader()
+        dl.ADFuelCode = txtADFuelCode.Text
         dl.ADFuelVolFlowInfo.Init(String.Format("{0} vol flow", dl.ADFuelCode), PIDFunctions.StrToPID(txtADFuelVolFlowPID.Text, False), CDec(txtADFuelVolFlowFactor.Text))
         Dim volFlowMultipler As Nullable(Of Decimal) = dl.FindGasFlowMultiplier(True)
         ' The factor box changes only when a multiplier was found. Its Text is bound to the
