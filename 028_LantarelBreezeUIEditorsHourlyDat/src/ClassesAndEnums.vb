@@ -45,7 +45,7 @@ Friend Class ColumnTag
         ConfigRec = rec
         ContainsMCData = colContainsMCData
         Me.RelevantPID = rp
-        FormatSpecifier = Lantarel.Breeze.DataImport.HourlyParameterFunctions.GetFormatString(rec.Parameter)
+        If rec IsNot Nothing Then FormatSpecifier = Lantarel.Breeze.DataImport.HourlyParameterFunctions.GetFormatString(rec.Parameter)
 
         'Determine whether editing is possible here
         CanEdit = False : CanEditUnderlyingData = False
@@ -63,7 +63,8 @@ Friend Class ColumnTag
         End If
 
         'Determine whether data is constant
-        If rec.DataSourceType <> Lantarel.Breeze.DataImport.DataSourceTypeEnum.IOPID Then
+        If rec Is Nothing Then
+        ElseIf rec.DataSourceType <> Lantarel.Breeze.DataImport.DataSourceTypeEnum.IOPID Then
             IsDataConstant = True
             ' This DIValue constant is the one non-IOPID source not treated as constant.
             If rec.DataSourceType = Lantarel.Breeze.DataImport.DataSourceTypeEnum.DIValue AndAlso rec.DataSourceConstant = Lantarel.Breeze.DataImport.DataSourceConstantEnum.USPOpSuccessCountContingent Then
@@ -78,7 +79,7 @@ Friend Class ColumnTag
         End If
 
         'Determine whether this is a CalCounter column
-        IsDataCalCounter = rec.IsQACalStatusDetailed
+        If rec IsNot Nothing Then IsDataCalCounter = rec.IsQACalStatusDetailed
     End Sub
     Public ReadOnly Property IsUSPOpTimeColumn() As Boolean
         Get
@@ -169,6 +170,7 @@ Friend Class NumberedRowSelector
                 Dim brush As New Drawing.SolidBrush(fontColor)
                 e.Graphics.DrawString(drStr, ff, brush, Me.ClientRectangle)
                 brush.Dispose()
+                If bold Then ff.Dispose()
                 ' Returning here keeps the base foreground, already painted above, from being
                 ' painted a second time.
                 Exit Sub
