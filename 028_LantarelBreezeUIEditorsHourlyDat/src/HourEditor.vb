@@ -79,6 +79,7 @@ Friend Class HourEditor
         Me.gcData.Trimming = StringTrimming.EllipsisCharacter
         Me.gcData.ScrollBars = Xceed.Grid.GridScrollBars.None
 
+        If Me.mBoldFontForDataCells IsNot Nothing Then Me.mBoldFontForDataCells.Dispose()
         Me.mBoldFontForDataCells = New Font(DefaultFont, FontStyle.Bold)
 
         'grid's column manager row
@@ -441,7 +442,7 @@ Friend Class HourEditor
         Me.SetCellColors(dc, True)
         If ct.IsValueColumn Then
             ' Every edit uses the same fixed date, whatever hours were passed to Setup.
-            Me.mChanges.AddEditedValue(ct.PID, #1/1/1900#, dc.Value.ToString)
+            Me.mChanges.AddEditedValue(ct.PID, #1/1/1900#, Convert.ToString(dc.Value))
         ElseIf ct.IsMCColumn Then
             Me.mChanges.AddEditedMC(ct.PID, #1/1/1900#, CType(dc.Value, MCFunctions.MCEnum))
         End If
@@ -468,7 +469,7 @@ Friend Class HourEditor
         ' Keeps a string-valued cell a string when the editor returns another type, e.g. 5 becomes
         ' "5". Nothing on either side skips the conversion.
         If dc IsNot Nothing AndAlso dc.Value IsNot Nothing AndAlso e.NewValue IsNot Nothing AndAlso dc.Value.GetType IsNot e.NewValue.GetType Then
-            dc.Value = e.NewValue.ToString
+            e.NewValue = e.NewValue.ToString
         End If
     End Sub
 
