@@ -142,11 +142,11 @@ Partial Public Class HourlyDataEditor
             Next
         End If
 
+        Dim calSuccess As Boolean = True
         If Success Then
             ' Get the daily cal & inter check data.
             InitProgressBar("Loading daily calibration data...")
             Dim daily_cal_status As List(Of Lantarel.Breeze.XmlEmissions.DailyTestSummaryData) = New List(Of Lantarel.Breeze.XmlEmissions.DailyTestSummaryData)
-            Dim calSuccess As Boolean = True
 
             If mDI.COMVersion <> COMWrapperVersion.WrapperNew Then
                 calSuccess = calSuccess And CalData.GetCalsForQuarterC4(daily_cal_status, mMP, mDI, cfgRecords, mFirstDateInQuarter, rawHourlyData)
@@ -165,6 +165,7 @@ Partial Public Class HourlyDataEditor
                                     mUnitFolder, mLKAnalyzerUsagePeriods, _
                                     mDataImportOverridePeriods, _
                                     conflicts)
+            Success = Success And calSuccess
 
             ' The grid is shown whenever a collection came back, even if some checks failed. When
             ' it is Nothing, the progress view stays up and False is returned.
