@@ -214,7 +214,7 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 
 			' An empty cell opens with the Invalid code selected.
 			Dim mc As MCEnum = MCEnum.Invalid
-			If Not (cell.Value Is Nothing) Then
+			If cell.Value IsNot Nothing AndAlso cell.Value IsNot cell.NullValue Then
 			  mc = CType(cell.Value, MCEnum)
 			End If
 
@@ -382,6 +382,9 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 																												 foreColor, _
 																												 e.BackColor)
 				MyBase.OnDrawItem(e2)
+				If font IsNot e.Font Then
+					font.Dispose()
+				End If
 
 			Else
 
@@ -405,6 +408,8 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 
 			End If
 
+			MyBase.OnSelectionChangeCommitted(e)
+
 		End Sub
 
 		Private Sub MonitorCodeGridComboBox_DrawItem(ByVal sender As Object, _
@@ -424,9 +429,11 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 
 				e.DrawBackground()
 
-				Dim brush As New System.Drawing.SolidBrush(e.ForeColor)
+				Using brush As New System.Drawing.SolidBrush(e.ForeColor)
 
-				e.Graphics.DrawString(mcItem.LongName, e.Font, brush, e.Bounds.X, e.Bounds.Y)
+					e.Graphics.DrawString(mcItem.LongName, e.Font, brush, e.Bounds.X, e.Bounds.Y)
+
+				End Using
 
 				e.DrawFocusRectangle()
 
