@@ -149,6 +149,7 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
         Default ReadOnly Property Item(key As String) As UnsavedEdit
             Get
                 Try
+                    If Not Me.Dictionary.Contains(key) Then Throw New ArgumentOutOfRangeException("key")
                     Return CType(Me.Dictionary(key), UnsavedEdit)
                 Catch ex As ArgumentOutOfRangeException
                     Throw New Exception(String.Format(
@@ -296,6 +297,7 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
             Dim start As UnsavedEdit = Nothing
             Dim [end] As UnsavedEdit = Nothing
             Dim anyisMC = False
+            Dim anyValueIsString = False
             ' col always holds at least 20 edits here, so start and end are set once this loop
             ' ends.
             For Each ue As UnsavedEdit In col
@@ -310,6 +312,10 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
                 If ue.IsMC Then
                     anyisMC = True
                 End If
+
+                If ue.IsValue AndAlso (TypeOf ue.NewValue Is String OrElse Not IsNumeric(ue.NewValue)) Then
+                    anyValueIsString = True
+                End If
             Next
 
             ' Next we compute the number of hours covered by the data in this collection.
@@ -317,11 +323,11 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 
             ' Now we create a DPA for the unsaved data.
             Dim dpa As IDPA = Nothing
-            ' The storage type depends on the earliest edit alone. If that edit is an MC edit, its
-            ' Integer value counts as numeric and gives the numeric DPA. Count spans the earliest
+            ' The storage type is the string one when any value edit holds a string or non-numeric
+            ' value; MC edits do not decide it. Count spans the earliest
             ' to the latest edit inclusive, including hours without edits: edits at 01:00 and
             ' 06:00 give 6 slots.
-            If TypeOf start.NewValue Is String OrElse Not IsNumeric(start.NewValue) Then
+            If anyValueIsString Then
                 If anyisMC Then
                     dpa = New DPA(Of TermiteStringMC)(
                         "[BUIHR-0043]", start.TStamp, count,
