@@ -239,6 +239,7 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
                     Dim newE As New System.Windows.Forms.DrawItemEventArgs(e.Graphics,
                         font, e.Bounds, e.Index, e.State, foreColor, e.BackColor)
                     MyBase.OnDrawItem(newE)
+                    If font IsNot e.Font Then font.Dispose()
                 Else
                     MyBase.OnDrawItem(e)
                 End If
@@ -250,7 +251,7 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
                     ' Picking a header moves the selection to the item for the header's original
                     ' code. MyBase is not called, so SelectionChangeCommitted handlers are not
                     ' raised.
-                    MyBase.SelectedItem = MyBase.Items(MyBase.FindString(CInt(currentItem.UnmodifiedPC).ToString()))
+                    MyBase.SelectedValue = CInt(currentItem.UnmodifiedPC).ToString()
                 End If
             End Sub
 
@@ -265,6 +266,7 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
                     Dim foreBrush As Brush = New SolidBrush(e.ForeColor)
                     e.Graphics.DrawString(currentItem.LongName, e.Font, foreBrush, _
                         e.Bounds.X, e.Bounds.Y)
+                    foreBrush.Dispose()
                     e.DrawFocusRectangle()
                 End If
             End Sub
