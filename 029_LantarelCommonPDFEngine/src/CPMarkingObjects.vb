@@ -653,7 +653,7 @@ Public Module CPMarkingObjects
         ''' tab, form feed, line feed, carriage return, and undefined.</remarks>
         Public Function AddNew(ByVal txt As String, ByVal fntID As PDFCommon.PDFType1Fonts, _
          ByVal fntSize As Single, ByVal bottom As Single, ByVal left As Single) As CPText
-            Return AddNew(txt, fntID, fntSize, bottom, left, Color.Black, PDFCommon.CPTextOrientation.LeftToRight)
+            Return AddNew(txt, fntID, fntSize, left, bottom, Color.Black, PDFCommon.CPTextOrientation.LeftToRight)
         End Function
         ''' <summary>Creates a new instance of CPText based on passed values,
         ''' and adds it to the list.</summary>
@@ -689,7 +689,7 @@ Public Module CPMarkingObjects
         Public Function AddNew(ByVal txt As String, ByVal fntID As PDFCommon.PDFType1Fonts, _
          ByVal fntSize As Single, ByVal bottom As Single, ByVal left As Single, _
          ByVal col As Color) As CPText
-            Return AddNew(txt, fntID, fntSize, bottom, left, col, PDFCommon.CPTextOrientation.LeftToRight)
+            Return AddNew(txt, fntID, fntSize, left, bottom, col, PDFCommon.CPTextOrientation.LeftToRight)
         End Function
 
         ''' <summary>Creates a new instance of CPText based on passed values,
@@ -1326,6 +1326,7 @@ Public Module CPMarkingObjects
             Dim p As New CPPathImage(ImageCenter.X, ImageCenter.Y, ImageSize, ImageType, Color)
             p.LineWidth = LineWidth
             p.CapStyle = CapStyle
+            p.JoinStyle = JoinStyle
             Return p
         End Function
     End Class
