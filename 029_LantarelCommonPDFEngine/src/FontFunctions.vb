@@ -22,9 +22,9 @@ Module FontFunctions
 
     ''' <summary>Prepare the graphic class for printing.</summary>
     Public Sub SetUpGraphics()
-        ' The graphics object is created only at the first setup. Nested setups reuse it and only
+        ' The graphics object is created whenever none exists. Nested setups reuse it and only
         ' raise the count.
-        If mSetUpCount <= 0 AndAlso mGraphic Is Nothing Then
+        If mGraphic Is Nothing Then
             'instantiate graphic object
             mGraphic = mGraphicContainer.CreateGraphics
             ' Point units make every measurement come out in points, the PDF unit.
@@ -209,6 +209,11 @@ Module FontFunctions
         If allRanges IsNot Nothing AndAlso allRanges.Length > 0 Then
             retSize = allRanges(0).GetBounds(mGraphic).Size
         End If
+        If allRanges IsNot Nothing Then
+            For Each rgn As Region In allRanges
+                rgn.Dispose()
+            Next
+        End If
 
         TearDownGraphics()
         Return retSize
@@ -248,6 +253,11 @@ Module FontFunctions
             ' Only the size of the substring's bounds is returned; its offset within the string is
             ' discarded.
             retSize = allRanges(0).GetBounds(mGraphic).Size
+        End If
+        If allRanges IsNot Nothing Then
+            For Each rgn As Region In allRanges
+                rgn.Dispose()
+            Next
         End If
 
 
