@@ -362,7 +362,7 @@ Namespace Lantarel.Breeze.OfficialData
 #Region "IComparable(Of HistoryXMLQACertFile) Members"
 
         Public Function CompareTo(ByVal other As HistoryQACertFile) As Integer Implements IComparable(Of HistoryQACertFile).CompareTo
-            Return Me.Key.CompareTo(other.Key)
+            Return StrComp(Me.Key, other.Key, CompareMethod.Binary)
         End Function
 
 #End Region
