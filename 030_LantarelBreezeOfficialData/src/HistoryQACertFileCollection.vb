@@ -243,9 +243,9 @@ Namespace Lantarel.Breeze.OfficialData
 
                                                                 Case QATestReturnOptions.ReturnEarliest
                                                                     'If already added test summary for this test type existed (ie is not a flow-to-load linearity or baseline)
-                                                                    'and the current test summary start time is equal to or later than the already added test summary
+                                                                    'and the current test summary start time is equal to or earlier than the already added test summary
                                                                     'then the already added test summary is removed from the list and the current one is added
-                                                                    If Not latestAlreadyAddedTestSummary Is Nothing AndAlso latestStartTimeOfAlreadyAddedTestSummary <= latestStartTime Then
+                                                                    If Not latestAlreadyAddedTestSummary Is Nothing AndAlso latestStartTimeOfAlreadyAddedTestSummary >= latestStartTime Then
                                                                         mySortedList.Remove(latestAlreadyAddedTestSummary.USPID & " " & latestAlreadyAddedTestSummary.TestNumber)
                                                                         If mySortedList.Keys.Contains(summary.USPID & " " & summary.TestNumber) Then
                                                                             mySortedList(summary.USPID & " " & summary.TestNumber) = summary
@@ -724,6 +724,11 @@ Namespace Lantarel.Breeze.OfficialData
                 End If
             End While
 
+            If (currTestSummary IsNot Nothing) AndAlso (index = intermediateDTTestNumberSortedList.Count - 1) AndAlso (currTestSummary.Items.Count > 0) Then
+                Dim firstRd As XmlQACert.RATAData = TryCast(currTestSummary.Items(0), XmlQACert.RATAData)
+                If firstRd IsNot Nothing Then BiasFactor = firstRd.OverallBiasAdjustmentFactor_
+            End If
+
             'Algorithm to loop backwards from the latest RATA to the earlier RATAs until the beginning of desired span
             Dim currDate As DateTime = myDPA.TimestampForIndex(myDPA.Count - 1)
             While (currTestSummary IsNot Nothing) AndAlso (CalendarRoutines.GetFirstDateInQuarter(currTestSummary.EndDateTime_.GetValueOrDefault()) <= myDPA.BeginDate)
@@ -923,7 +928,7 @@ Namespace Lantarel.Breeze.OfficialData
 
         Public ReadOnly Property IsReadOnly() As Boolean Implements System.Collections.Generic.ICollection(Of HistoryQACertFile).IsReadOnly
             Get
-                Return mMySortedList.Values.IsReadOnly
+                Return False
             End Get
         End Property
 
