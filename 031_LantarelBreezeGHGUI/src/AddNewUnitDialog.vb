@@ -17,9 +17,9 @@ Public Class AddNewUnitDialog
     End Sub
 
     Public Overloads Function Validate() As Boolean
-        ' Both branches check the same UnitName; only the prompt differs by unit type.
+        ' Both branches check UnitName; Part 75 units also need the ORIS number.
         If AddNewUnit1.IsPart75UnitTypeSelected Then
-            If String.IsNullOrEmpty(AddNewUnit1.UnitName) Then
+            If String.IsNullOrEmpty(AddNewUnit1.UnitName) OrElse String.IsNullOrEmpty(AddNewUnit1.PlantCode) Then
                 MsgBox("Enter Part 75 ORIS and unit ID.", MsgBoxStyle.Exclamation, My.Application.Info.ProductName)
                 Return False
             End If
