@@ -235,7 +235,6 @@ Public Class MainForm
                     If EmissionsRollup1.Setup(mGHGWrapper.GHG.FacilitySiteInformation(0)) Then
                         EmissionsRollup1.Dock = DockStyle.Fill
                         EmissionsRollup1.Visible = True
-                        mISave = SubpartAFacilityInfo1
                     End If
 
                 End If
