@@ -204,6 +204,10 @@ Public Class MainTaskPanel
     Private Sub Task_OneUnit_SelectedChanged(sender As Object, e As EventArgs)
         Dim strUnitID As String
 
+        If Not DirectCast(sender, Task).Selected Then
+            Exit Sub
+        End If
+
         strUnitID = GetUnitIDFromTask(DirectCast(sender, Task))
         RaiseEvent ItemClick(Me, New MainTaskPanelActionEventArgs(MainTaskPanelAction.ClickedUnit, DirectCast(sender, Task).Text, strUnitID))
     End Sub

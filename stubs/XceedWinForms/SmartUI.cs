@@ -142,7 +142,7 @@ namespace Xceed.SmartUI
             }
         }
 
-        internal bool Selected => Control != null && Control.SelectedItem == this;
+        public bool Selected => Control != null && Control.SelectedItem == this;
 
         /// <summary>Makes this the pane's selected item.</summary>
         public void Select() => Control?.SelectItem(this);
