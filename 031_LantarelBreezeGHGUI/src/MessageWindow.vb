@@ -124,6 +124,6 @@ Public Class MessageWindow
         Next
 
         ' Place the string in the clipboard
-        My.Computer.Clipboard.SetText(sb.ToString, TextDataFormat.UnicodeText)
+        If sb.Length > 0 Then My.Computer.Clipboard.SetText(sb.ToString, TextDataFormat.UnicodeText)
     End Sub
 End Class
