@@ -244,6 +244,7 @@ Public Class SubpartAFacilityInfo
             If TypeOf ctrl Is ParentCompanyInfo Then
                 Me.ParentCompanyTableLayoutPanel.Controls.Remove(ctrl)
                 ctrl.Visible = False
+                ctrl.Dispose()
             End If
         Next
         ' Resetting to 1 lets the next added row land in row 0.
