@@ -315,7 +315,9 @@ Public Class SubpartD
         ' Saves first so Calculate_ works from the current entries. The controls are reloaded even
         ' when the calculation fails. The reload runs with the lockout set, so refilling does not
         ' save back.
-        Save()
+        If Not Save() Then
+            Return
+        End If
 
         If mSubpartDUnit Is Nothing OrElse Not mSubpartDUnit.Calculate_() Then
             MsgBox("Can't calculate emission values. Make sure all the inputs have been filled in.", MsgBoxStyle.Exclamation, My.Application.Info.ProductName)
@@ -517,6 +519,7 @@ Public Class SubpartD
             If Not foundCO2 Then
                 MsgBox("Could not find CO2 SummaryValueData in the XML emissions file. This unit does not report CO2 mass for Part 75, so you cannot use 98 Subpart D to determine GHG emissions.", MsgBoxStyle.Critical, My.Application.Info.ProductName)
                 Lantarel.Common.General.MessageRaising.RaiseMessage(Common.General.SeverityLevel.Error, Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0061", String.Format("Did not find CO2 SummaryValueData for ORIS {0}, unit/stack/pipe ID {1} in '{2}'", oris, uspid, xmlFile))
+                LoadDataIntoControls(True)
                 Return
             End If
 
@@ -650,7 +653,7 @@ Public Class SubpartD
                   "Click Yes to delete the existing definitions." & vbNewLine &
                   "Click No to create new fuel definitions."
         deleteExistingFuels = False
-        If MsgBox(msg, MsgBoxStyle.Question Or MsgBoxStyle.Critical Or MsgBoxStyle.YesNo, My.Application.Info.ProductName) = MsgBoxResult.Yes Then
+        If MsgBox(msg, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, My.Application.Info.ProductName) = MsgBoxResult.Yes Then
             deleteExistingFuels = True
         End If
 
