@@ -96,6 +96,7 @@ Public Class AutoGenEM
                         End If
                     End If
                 End If
+                qfuDlg.Dispose()
                 qfuDlg = Nothing
             End If
 
