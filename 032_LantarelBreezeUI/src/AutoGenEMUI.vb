@@ -29,12 +29,12 @@ Public Class AutoGenEMUI
   End Sub
 
   Public Sub Start()
+    ' RunWorkerAsync cannot be called while a run is in progress.
+    If IsMultiThreaded AndAlso CreateXMLBackgroundWorker.IsBusy Then Throw New InvalidOperationException("Cannot start generating an emissions file. Another emissions file is already being generated. [BUI-0040]")
     ' mInputs must be set before the run starts, because DoDoneStuff later reads
     ' mInputs.EmissionsFile to find the file to copy.
     mInputs = DoStartStuff()
     If IsMultiThreaded Then
-      ' RunWorkerAsync cannot be called while a run is in progress.
-      If CreateXMLBackgroundWorker.IsBusy Then Throw New InvalidOperationException("Cannot start generating an emissions file. Another emissions file is already being generated. [BUI-0040]")
       CreateXMLBackgroundWorker.RunWorkerAsync(mInputs)
     Else
       Dim result As EmissionsGenerator.EmissionsGenerationResult = GenerateEmissionsData(mInputs)
@@ -93,11 +93,14 @@ Public Class AutoGenEMUI
   End Sub
 
   Private Sub CreateXMLBackgroundWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles CreateXMLBackgroundWorker.RunWorkerCompleted
-    Dim result As EmissionsGenerator.EmissionsGenerationResult = CType(e.Result, EmissionsGenerator.EmissionsGenerationResult)
+    Dim result As EmissionsGenerator.EmissionsGenerationResult = EmissionsGenerator.EmissionsGenerationResult.FailedWithUnhandledException
     If e.Error IsNot Nothing Then
       SetErrorText(String.Format("Aborted with error. {0} [BUI-0044]", e.Error.Message))
     ElseIf e.Cancelled Then
       SetProgressText("Cancelled.")
+      result = EmissionsGenerator.EmissionsGenerationResult.Cancelled
+    Else
+      result = CType(e.Result, EmissionsGenerator.EmissionsGenerationResult)
     End If
     DoDoneStuff(result)
   End Sub
