@@ -33,6 +33,7 @@ Public Class BreezeTaskPanel
             ' the fields, not the argument.
             mIsLME = Value
             ShowAppropriateQATasks()
+            ShowAppropriateEMTasks()
         End Set
     End Property
 
@@ -319,9 +320,8 @@ Public Class BreezeTaskPanel
     End Sub
 
     ''' <summary>
-    ''' taskEm_Cals is shown only when the unit is neither LME nor Appendix E. Only the IsAppE
-    ''' setter calls this method, so a new IsLME value takes effect here only when IsAppE is next
-    ''' set.
+    ''' taskEm_Cals is shown only when the unit is neither LME nor Appendix E. The IsLME and IsAppE
+    ''' setters call this method, so a new value of either flag takes effect here at once.
     ''' </summary>
     Private Sub ShowAppropriateEMTasks()
 
