@@ -19,6 +19,9 @@ Public Class ConfigureQFU
 
     Public Event Changed(ByVal sender As Object, ByVal e As System.EventArgs)
 
+    ' True from New File until the grid is saved or read from a file, so Save asks for a name.
+    Private mIsNewFile As Boolean
+
     ''' <summary>
     ''' Backed by the text box, which is bound to the FacilityFile setting with OnPropertyChanged,
     ''' so assigning here also updates that setting value.
@@ -36,6 +39,7 @@ Public Class ConfigureQFU
         ' Cleared first so a missing file or a failed load leaves an empty grid rather than the
         ' previous file's contents.
         Me.XmlGridEditor1.Clear()
+        mIsNewFile = False
         Try
             ' A missing file is not treated as an error; the grid simply stays empty.
             If File.Exists(Me.Filename) Then
@@ -109,6 +113,7 @@ Public Class ConfigureQFU
         Try
             ' Writes to Filename, so callers must set it first.
             Me.XmlGridEditor1.WriteXML(Me.Filename, Data.XmlWriteMode.IgnoreSchema)
+            mIsNewFile = False
             ' Raised only after a successful write.
             RaiseEvent Changed(Me, New EventArgs)
             Return True
@@ -148,7 +153,7 @@ Public Class ConfigureQFU
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         ' With no file name yet, fall back to Save As to get one.
-        If String.IsNullOrEmpty(Me.Filename) Then
+        If String.IsNullOrEmpty(Me.Filename) OrElse mIsNewFile Then
             Me.btnSaveAs_Click(Me, e)
         Else
             WriteXml()
@@ -193,6 +198,8 @@ Public Class ConfigureQFU
         ' Blank out the XML grid
 
         Me.XmlGridEditor1.Clear()
+        ' The blank configuration has no file yet, so Save falls back to Save As.
+        mIsNewFile = True
 
         ' Created before the Try and disposed after it. The catch swallows load errors, so Dispose
         ' is still reached.
