@@ -94,7 +94,7 @@ Public Class EmissionsGenerator
     ''' Generates emissions data
     ''' </summary>
     Public Function GenerateEmissionsData() As EmissionsGenerationResult
-        Dim result As EmissionsGenerationResult
+        Dim result As EmissionsGenerationResult = EmissionsGenerationResult.Failed
         Dim status As Boolean = True
         Dim logFileStream As FileStream = Nothing
         Try
