@@ -156,7 +156,9 @@ Public Class EmissionsGeneratorUI
     Private Sub CreateXMLBackgroundWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles CreateXMLBackgroundWorker.RunWorkerCompleted
 
         'this converts from e.Result back into the result we need
-        Dim res As EmissionsGenerator.EmissionsGenerationResult = CType(e.Result, EmissionsGenerator.EmissionsGenerationResult)
+        Dim res As EmissionsGenerator.EmissionsGenerationResult = EmissionsGenerator.EmissionsGenerationResult.FailedWithUnhandledException
+        If e.Cancelled Then res = EmissionsGenerator.EmissionsGenerationResult.Cancelled
+        If e.Error Is Nothing AndAlso Not e.Cancelled Then res = CType(e.Result, EmissionsGenerator.EmissionsGenerationResult)
 
         ' GenerateEmissionsData catches its own exceptions, so e.Error is set only when something
         ' outside that Try throws.
