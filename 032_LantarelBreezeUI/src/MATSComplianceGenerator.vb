@@ -94,6 +94,7 @@ Namespace Lantarel.Breeze.UI
                         ' The writer is closed before the stream, and closing the writer flushes
                         ' its buffered lines.
                         mLogFileStreamWriter.Close()
+                        mLogFileStreamWriter = Nothing
                         logFileStream.Close()
                     End Try
                 End If
