@@ -374,7 +374,7 @@ Public Class Main
         End If
 
         Cursor = Cursors.WaitCursor
-        Dim dlg As New SelectQFUDialog
+        Using dlg As New SelectQFUDialog
         ' The first time, the dialog is seeded from the saved user settings. After that it starts
         ' from the current selection.
         If mSelectedQFU Is Nothing Then
@@ -403,6 +403,7 @@ Public Class Main
             End If
             Return True
         End If
+        End Using
     End Function
 
     ''' <summary>
@@ -545,6 +546,7 @@ Public Class Main
             End If
         Catch ex As Exception
             MsgBox("Can't load required data. [BUI-0020] " & ex.Message, MsgBoxStyle.Critical, My.Application.Info.ProductName)
+            ok = False
             BreezeTaskPanel1.EnableOnlyQFUGroup()
         Finally
             Cursor = Cursors.Default
