@@ -192,10 +192,8 @@ Public Class QACertGenerator
     ''' are logged and returned as FailedWithUnhandledException rather than passed to the caller.
     ''' </summary>
     Public Function GenerateQAFile() As QACertGenerationResult
-        ' Nothing assigns this when a folder can't be created, so the method then returns the
-        ' enum's default, its first member Cancelled. Reordering QACertGenerationResult changes
-        ' that outcome.
-        Dim result As QACertGenerationResult
+        ' Starts as Failed, which the method returns when a folder can't be created.
+        Dim result As QACertGenerationResult = QACertGenerationResult.Failed
 
         Dim fileStream As IO.FileStream = Nothing
 
@@ -232,10 +230,10 @@ Public Class QACertGenerator
 
                 Dim backgroundWorkResult As QACertGenerationResult
                 backgroundWorkResult = Me.DoTheBackGroundWork()
-                ' Every background result except Cancelled still runs DoTheRealWork. It reads the
+                ' Every background result except Cancelled and Failed still runs DoTheRealWork. It reads the
                 ' monitor plan, hourly data and history folder left in mEmissionsMain. The Finally
                 ' block clears that field, so the real work has to run here, inside the Try.
-                If backgroundWorkResult <> QACertGenerationResult.Cancelled Then
+                If backgroundWorkResult <> QACertGenerationResult.Cancelled AndAlso backgroundWorkResult <> QACertGenerationResult.Failed Then
                     Dim realWorkResult As QACertGenerationResult = Me.DoTheRealWork()
 
                     Select Case backgroundWorkResult
@@ -256,7 +254,7 @@ Public Class QACertGenerator
                     End Select
 
                 Else
-                    result = QACertGenerationResult.Cancelled
+                    result = backgroundWorkResult
                 End If
 
             End If
@@ -311,6 +309,7 @@ Public Class QACertGenerator
                     ' The writer is closed first so its buffered text is flushed into the stream.
                     ' Closing the stream first would lose that text.
                     Me.mLogFileStreamWriter.Close()
+                    Me.mLogFileStreamWriter = Nothing
                     fileStream.Close()
                 End Try
 
