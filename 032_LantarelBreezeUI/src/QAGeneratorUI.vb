@@ -202,6 +202,24 @@ Public Class QAGeneratorUI
             Next
         End If
 
+        If qaEvents IsNot Nothing Then
+            For Each singleEvent As QACertificationEventData In qaEvents
+                Dim row As Xceed.Grid.DataRow = xgcQATests.DataRows.AddNew
+                row.Tag = singleEvent
+                row.Cells(MCONST_XGCFIELD_SUBMIT).Value = True
+                row.EndEdit()
+            Next
+        End If
+
+        If exData IsNot Nothing Then
+            For Each singleEx As TestExtensionExemptionData In exData
+                Dim row As Xceed.Grid.DataRow = xgcQATests.DataRows.AddNew
+                row.Tag = singleEx
+                row.Cells(MCONST_XGCFIELD_SUBMIT).Value = True
+                row.EndEdit()
+            Next
+        End If
+
         'Add the "no qa data" line back in, if no tests
         If xgcQATests.DataRows.Count = 0 Then
             ' The placeholder row only shows when the grid has no data rows.
