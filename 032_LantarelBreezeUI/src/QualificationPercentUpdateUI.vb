@@ -111,7 +111,7 @@ Public Class QualificationPercentUpdateUI
         Dim logfile As FileStream = Nothing
         Dim logWriter As StreamWriter = Nothing
 
-
+        Try
         If (Not bgwArgument Is Nothing) Then
 
             'create Breeze folders if they don't exist
@@ -225,13 +225,14 @@ Public Class QualificationPercentUpdateUI
                         For Each usp As IUnitStackPipe In basemp.UnitsStacksPipes_
                             For Each mqd As MonitoringQualificationData In usp.MonitoringQualificationData
 
-                                Dim priorQualFound As Boolean = False
+                                Dim priorQualFound As Boolean = True
 
                                 Select Case mqd.QualificationTypeCode
                                     Case QualTypeCodeType.C1A, QualTypeCodeType.C6A, QualTypeCodeType.C18
                                         ' Only qualifications still open after the first day of
                                         ' the quarter need percents from the prior year.
                                         If mqd.EndDate_ > bgwArgument.QFU.FirstDateInQuarter Then
+                                            priorQualFound = False
 
                                             'one or more qualifications are ongoing, so there must be previous year percents
                                             For Each pct As MonitoringQualPercentData In mqd.Items
@@ -260,6 +261,7 @@ Public Class QualificationPercentUpdateUI
         End If
 
 
+        Finally
         ' Reported on every path, including when no argument was given.
         bgwCreateQualificationXML.ReportProgress(100)
 
@@ -276,6 +278,7 @@ Public Class QualificationPercentUpdateUI
         End If
         ' Cleared so messages raised after this run are ignored by BreezeMessageEventHandler.
         WriteLineToLog = Nothing
+        End Try
 
 
         ' Read back in RunWorkerCompleted on the UI thread.
@@ -299,7 +302,8 @@ Public Class QualificationPercentUpdateUI
     ''' <param name="e">The result to use for communication</param>
     Private Sub bgwCreateQualificationXML_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgwCreateQualificationXML.RunWorkerCompleted
         ProgressBar1.Visible = False
-        Dim resultVal As bgwQualificationResults = TryCast(e.Result, bgwQualificationResults)
+        Dim resultVal As bgwQualificationResults = Nothing
+        If e.Error Is Nothing Then resultVal = TryCast(e.Result, bgwQualificationResults)
         ' A missing result and Failed share one message; the Select below handles only the other
         ' four outcomes.
         If (resultVal Is Nothing OrElse resultVal.GenerationResult = QualificationGenerationResultsEnum.Failed) Then
