@@ -26,11 +26,12 @@ Public Class C5IniFileWrapper
         ' A Static local in an instance method is kept per instance, so the read runs at most once
         ' for each wrapper.
         Static HaveAttemptedOnce As Boolean = False
+        Static FirstAttemptSucceeded As Boolean = False
 
-        ' Later calls return True without reading again and ignore dahsID, whatever the first
-        ' attempt returned.
+        ' Later calls return what the first attempt returned, without reading again, and
+        ' ignore dahsID.
         If HaveAttemptedOnce Then
-            Return True
+            Return FirstAttemptSucceeded
 
         Else
 
@@ -71,6 +72,8 @@ Public Class C5IniFileWrapper
                     mTempDir = .TempDir
 
                 End With
+
+                FirstAttemptSucceeded = True
 
             Catch ex As Exception
                 Return False
