@@ -261,11 +261,12 @@ Public Module DBUtilityConstants
                                                                     "OPTION(MAXDOP 1);"
 
     ''' <summary>
-    ''' Audit rows are chosen through their parent row via RecordID_FK, and the table names are
-    ''' fixed in the text, so {TABLENAME} is not substituted here.
+    ''' Audit rows are chosen through their parent row via RecordID_FK. {TABLENAME} names the audit
+    ''' table and also selects which parent table, QADaily or QATests, is searched.
     ''' </summary>
-    Public Const cSQLforExtract_Cedar5Data_QADailyAndQATestsAudit As String = "SELECT A.* FROM [{DATABASENAME}].[dbo].[QADailyAudit] AS A INNER JOIN [{DATABASENAME}].[dbo].[QADaily] AS Q ON A.[RecordID_FK] = Q.[RecordID] " &
-                                                                              "WHERE Q.[SiteID]='{SITEID}' AND Q.[QAStartDate]>='{STARTDATE}' AND Q.[QAStartDate]<'{ENDDATE}' OPTION(MAXDOP 1);"
+    Public Const cSQLforExtract_Cedar5Data_QADailyAndQATestsAudit As String = "SELECT A.* FROM [{DATABASENAME}].[dbo].[{TABLENAME}] AS A WHERE A.[RecordID_FK] IN (" &
+                                                                              "SELECT Q.[RecordID] FROM [{DATABASENAME}].[dbo].[QADaily] AS Q WHERE '{TABLENAME}'='QADailyAudit' AND Q.[SiteID]='{SITEID}' AND Q.[QAStartDate]>='{STARTDATE}' AND Q.[QAStartDate]<'{ENDDATE}' " &
+                                                                              "UNION ALL SELECT T.[RecordID] FROM [{DATABASENAME}].[dbo].[QATests] AS T WHERE '{TABLENAME}'='QATestsAudit' AND T.[SiteID]='{SITEID}' AND T.[QAStartDate]>='{STARTDATE}' AND T.[QAStartDate]<'{ENDDATE}') OPTION(MAXDOP 1);"
 
     Public Const cSQLforExtract_Cedar5Data_DataPoints As String = "SELECT * FROM [{DATABASENAME}].[dbo].[{TABLENAME}] WHERE ([SiteID]= '{SITEID}') AND " &
                                                           "([StartDate] >= '{STARTDATE}' AND [StartDate] < '{ENDDATE}') " &
