@@ -219,23 +219,24 @@ Public Module DBUtilityFunctions
     End Sub
 
     ''' <summary>
-    ''' Runs seconds * 10000 empty iterations with no clock involved, so the real delay depends on
-    ''' the CPU. A seconds value above 214748 overflows Integer.
+    ''' Sleeps the current thread for the given number of seconds. A seconds value above 2147483
+    ''' overflows Integer.
     ''' </summary>
     Public Sub SystemDelay(ByVal seconds As Integer)
 
         Dim i As Integer = 0
         Dim pp As Integer = 0
 
-        pp = seconds * 10000
+        pp = seconds * 1000
 
-        For i = 1 To pp Step 1
-        Next
+        If pp > 0 Then
+            System.Threading.Thread.Sleep(pp)
+        End If
 
     End Sub
 
     Public Function ZippingFilesInDestinationFolder(ByVal extractFolderPath As String, ByVal batchFilePath As String, ByVal directory As String, ByVal zipFileName As String,
-                                            Optional ByVal msg As String = "") As Boolean
+                                            Optional ByRef msg As String = "") As Boolean
 
         Dim strZipFilePath As String
 
