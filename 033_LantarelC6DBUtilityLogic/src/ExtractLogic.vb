@@ -318,10 +318,10 @@ Public Class Extract
                     ' Form the bcp command with the tag list
                     Dim bDate As Date = mStartDate
                     Dim eDate As Date = mEndDate
-                    ' Walks forward one day at a time from mStartDate while at least a whole
-                    ' hour remains before mEndDate. For a span of two and a half days this
-                    ' gives three slices, starting at +0, +1 and +2 days.
-                    While (DateDiff(DateInterval.Hour, bDate, eDate) > 0)
+                    ' Walks forward one day at a time from mStartDate while any time remains
+                    ' before mEndDate (at least a whole hour for a backup). For a span of two
+                    ' and a half days this gives three slices, starting at +0, +1 and +2 days.
+                    While (eDate > bDate AndAlso (Not mForOneDayBackup OrElse DateDiff(DateInterval.Hour, bDate, eDate) > 0))
                         ' For a plain extract, the last partial day (under 24 hours left) runs
                         ' from bDate to mEndDate. Every other slice, and every backup slice,
                         ' is formed from bDate alone.
