@@ -98,7 +98,11 @@ Public Class LogFile
         Catch ex As Exception
             mErrorMsg = "[DBUTILS-006] " & ex.Message
         Finally
-            mSW.Close()
+            Try
+                mSW.Close()
+            Catch ex As Exception
+                mErrorMsg = "[DBUTILS-006] " & ex.Message
+            End Try
             mSW = Nothing
         End Try
 
