@@ -185,9 +185,13 @@ Public Class Merge
             ' them is what the execution step runs and deletes.
             success = (success And GenerateCmdLines(sourceDataFolderPath, batchFilePath, delaySeconds))
 
-            ' VB And does not short-circuit. The batch is executed and the source folder deleted
-            ' even when GenerateCmdLines returned False, and the result is then False.
-            success = (success And ExecuteCmdLinesAndFinalizeMergeData(sourceDataFolderPath, batchFilePath))
+            ' The batch is executed only when GenerateCmdLines returned True. Otherwise the source
+            ' folder is deleted without running the batch, and the result is then False.
+            If success Then
+                success = ExecuteCmdLinesAndFinalizeMergeData(sourceDataFolderPath, batchFilePath)
+            ElseIf sourceDataFolderPath.Length > 0 AndAlso DBUtilityFunctions.DirectoryDoesExist(sourceDataFolderPath) Then
+                Directory.Delete(sourceDataFolderPath, True)
+            End If
 
             Return success
 
@@ -713,8 +717,8 @@ Public Class Merge
                            mStartDate.ToString("yyyyMMdd HH:mm:ss") & " - " & _
                            mEndDate.ToString("yyyyMMdd HH:mm:ss") & "," & _
                            ex.Message & " [DBUTILS-077].")
-            ' The partial batch file is not deleted here, and Run still passes its path to the
-            ' execution step.
+            ' The partial batch file is not deleted here; Run does not execute it after a False
+            ' result.
             If Not IsNothing(BatchFileTextStream) Then
                 BatchFileTextStream.Close()
             End If
