@@ -263,7 +263,7 @@ Public Class Purge
             ' The batch file is removed after every run, whether it succeeded or not.
             File.Delete(batchFilePath)
             WriteToLogFile("Successfully deleted the batch file, [DBUTILS-085].")
-            Return success
+            Return (success And commandLineSuccessfullyGenerated)
 
         Catch ex As Exception
             WriteToLogFile("Error occurs; unable to complete generating/executing command lines for purge," & ex.Message & " [DBUTILS-082].")
