@@ -79,7 +79,11 @@ Public Class ShellOps
                 .BeginOutputReadLine()
 
                 ' Wait the batch file to run until it is complete. 
-                .WaitForExit(43200000) ' Time out after 12 hours; 12hrs*60min/hr*60sec/min*1000mili-sec/sec = 43,200,000 mili-secs
+                If Not .WaitForExit(43200000) Then ' Time out after 12 hours; 12hrs*60min/hr*60sec/min*1000mili-sec/sec = 43,200,000 mili-secs
+                    .Kill()
+                End If
+                ' Waits for the redirected output to be fully delivered to the handlers.
+                .WaitForExit()
             End With
 
             mLogFileWriter.Close()
@@ -121,6 +125,9 @@ Public Class ShellOps
         Finally
             If mLogFileWriter IsNot Nothing Then
                 mLogFileWriter.Close()
+            End If
+            If mBatchFileProcess IsNot Nothing Then
+                mBatchFileProcess.Close()
             End If
         End Try
 
