@@ -238,7 +238,9 @@ Class ZZStringMethods
         If (commentStart >= 0) Then
 
             Do While (commentStart >= 0)
-                Dim commentEnd As Integer = xmlText.IndexOf("-->", commentStart) + "-->".Length
+                Dim commentEnd As Integer = xmlText.IndexOf("-->", commentStart)
+                If commentEnd < 0 Then Exit Do
+                commentEnd += "-->".Length
 
                 ' if there's an extra cr/lf after the comment, remove that too, because it's a " " character
                 ' and will cause an xml parse error
