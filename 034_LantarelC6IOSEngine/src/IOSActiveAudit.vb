@@ -519,6 +519,7 @@ Public Class IOSActiveAudit
                 If (Not (e.Succeeded)) Then Return
                 '
                 If (mGroup Is Nothing) Then Return
+                If (Not (mParent.AuditGroupID.HasValue)) Then Return
                 ' These guards make an empty manager write no data point.
                 If (Channels Is Nothing) Then Return
                 If (Channels.Count = 0) Then Return
