@@ -357,6 +357,7 @@ Public Class IOSAuditManager
                 ' No change
                 Return
             End If
+            mAuditDefinitionsXml = newAuditDefinitionXml
 
             ' The old definitions are dropped before the new XML is parsed. A parse failure,
             ' or a record with no IOAuditDef elements, therefore leaves no definitions loaded
