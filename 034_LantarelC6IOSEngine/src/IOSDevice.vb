@@ -49,11 +49,13 @@ Public Class IOSDevice
   End Sub
 
   Private Sub InactivateCommFaultAlarm_Handler(ByVal sender As Object, ByVal e As IOCore.IOSDeviceCore.InactivateCommFaultAlarmArgs)
-    If e Is Nothing Then
-      InactivateCommFaultAlarmRecord()
-    Else
-      InactivateCommFaultAlarmRecord(e.Message)
-    End If
+    SyncLock mCommFaultAlarmLockObject
+      If e Is Nothing Then
+        InactivateCommFaultAlarmRecord()
+      Else
+        InactivateCommFaultAlarmRecord(e.Message)
+      End If
+    End SyncLock
   End Sub
 
   ''' <summary>
