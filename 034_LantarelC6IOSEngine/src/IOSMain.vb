@@ -124,10 +124,9 @@ Public Class IOSMain
             ProcessCommandXml_RecreateAllAlarms()
 
           Case "RefreshSelectedChannels"
-            ProcessCommandXml_RefreshSelectedChannels(sourceOfXml, node, msgRecordGuid)
-            ' Once any RefreshSelectedChannels is seen, the state stays INPROCESS for the whole
+            ' Once any RefreshSelectedChannels has started a refresh, the state stays INPROCESS for the whole
             ' message, even if later commands are synchronous.
-            responseState = "INPROCESS"
+            If ProcessCommandXml_RefreshSelectedChannels(sourceOfXml, node, msgRecordGuid) Then responseState = "INPROCESS"
 
           ' Both action names take the same path and are handled identically.
           Case "SetDeviceSimulationMode", "SetDeviceToRandomMode"
@@ -235,8 +234,8 @@ Public Class IOSMain
   ''' <param name="strSourceOfXml">Identifies the source of the incoming XML (for logging).</param>
   ''' <param name="node">Single 'Command' XML node</param>
   ''' <param name="msgRecordGuid">Supplies the GUID of the message record that contains the command list.</param>
-  Private Sub ProcessCommandXml_RefreshSelectedChannels(strSourceOfXml As String, node As XmlNode, _
-                                                        msgRecordGuid As Guid)
+  Private Function ProcessCommandXml_RefreshSelectedChannels(strSourceOfXml As String, node As XmlNode, _
+                                                        msgRecordGuid As Guid) As Boolean
 
     Try
       Dim strXAttributeValue As String
@@ -259,15 +258,16 @@ Public Class IOSMain
         End If
       End If
 
-      If Len(strXAttributeValue) = 0 Then Return
+      If Len(strXAttributeValue) = 0 Then Return False
 
-      Me.RefreshSelectedChannels(strXAttributeValue, msgRecordGuid)
+      Return Me.RefreshSelectedChannels(strXAttributeValue, msgRecordGuid)
     Catch ex As Exception
       MessageRaising.RaiseMessage(SeverityLevel.Warning, _
                       "C6IOS-0270", _
                       "RefreshSelectedChannels failed.", ex)
     End Try
-  End Sub
+    Return False
+  End Function
 
 
   Private Sub ProcessCommandXml_SetDeviceSimulationMode(strSourceOfXml As String, node As XmlNode)
@@ -440,10 +440,9 @@ Public Class IOSMain
   Private Function GetIOChannelChildNodesXml(node As XmlNode) As String
     Try
       Dim channelNodes As XmlNodeList
-      ' The leading // searches the whole owning document, not just this node, so IOChannel
-      ' elements under every Command in the message are collected, not only this command's
-      ' children.
-      channelNodes = node.SelectNodes("//IOChannel")
+      ' The search is relative to this node, so only IOChannel elements under this command
+      ' are collected.
+      channelNodes = node.SelectNodes(".//IOChannel")
       If channelNodes Is Nothing OrElse channelNodes.Count = 0 Then Return Nothing
 
       ' The array is sized to the match count, and the upper bound is Count - 1.
