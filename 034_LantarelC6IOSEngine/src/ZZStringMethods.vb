@@ -259,7 +259,9 @@ Public Class ZZStringMethods
     Else
       While (idx1 >= 0)
         ' The + 3 moves past "-->".
-        idx2 = xmlText.IndexOf("-->", idx1) + 3
+        idx2 = xmlText.IndexOf("-->", idx1)
+        If idx2 < 0 Then Exit While
+        idx2 += 3
 
         ' Only a Windows line break is dropped, so a comment on its own line leaves no blank line.
         ' A bare LF stays.
