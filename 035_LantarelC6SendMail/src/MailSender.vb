@@ -122,9 +122,11 @@ Public Class MailSender
     End Property
 
     Public Function Send(throwExceptions As Boolean) As Boolean
+        Dim smtp As System.Net.Mail.SmtpClient = Nothing
+        Dim msg As System.Net.Mail.MailMessage = Nothing
         Try
-            Dim smtp As New System.Net.Mail.SmtpClient
-            Dim msg As New System.Net.Mail.MailMessage
+            smtp = New System.Net.Mail.SmtpClient
+            msg = New System.Net.Mail.MailMessage
 
             If String.IsNullOrEmpty(mSmtpNetworkCredentialUsername) AndAlso String.IsNullOrEmpty(mSmtpNetworkCredentialPassword) Then
                 smtp.UseDefaultCredentials = True
@@ -157,6 +159,9 @@ Public Class MailSender
                 Throw New Exception("Could not send email. [ZZ-0190]", ex)
             End If
             Return False
+        Finally
+            If msg IsNot Nothing Then msg.Dispose()
+            If smtp IsNot Nothing Then smtp.Dispose()
         End Try
     End Function
 End Class
