@@ -296,7 +296,7 @@ Module Main
     End Function
 
     Private Sub WriteExceptionToConsole(ex As Exception, Optional prefix As String = "")
-        Console.WriteLine(ex.Message)
+        Console.WriteLine(prefix & ex.Message)
         If Not (ex.InnerException Is Nothing) Then
             WriteExceptionToConsole(ex.InnerException, prefix & "  ")
         End If
