@@ -51,11 +51,13 @@ Public Class MainForm
       End Try
 
       Try
-         ' A failing unit test is swallowed, so startup goes on to create the engine.
+         ' A failing unit test is reported, and startup then goes on to create the engine.
          UnitTests.RunUnitTests()
          DataObjects.UnitTests.RunUnitTests()
          Engine.UnitTests.RunUnitTests()
       Catch ex As Exception
+         MessageRaising.RaiseMessage(SeverityLevel.Error, "MainForm", "Unit tests failed.", ex)
+         MsgBox("Unit tests failed: " & ex.Message, MsgBoxStyle.Critical)
       End Try
 
       Try
