@@ -722,18 +722,17 @@ Public Class SummaryValueData
             If (String.IsNullOrEmpty(Me.currentReportingPeriodTotalField)) Then
                 Return Nothing
             Else
-                ' CDec parses with the current culture, so text written under one decimal
-                ' separator can fail or be misread under another. Non-numeric text throws
-                ' InvalidCastException rather than yielding Nothing.
-                Return CDec(Me.currentReportingPeriodTotalField)
+                ' The text is parsed with the invariant culture, so it reads the same under any
+                ' thread culture. Non-numeric text throws FormatException rather than yielding
+                ' Nothing.
+                Return Decimal.Parse(Me.currentReportingPeriodTotalField, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture)
             End If
         End Get
         Set(ByVal value As Nullable(Of Decimal))
             If (value.HasValue) Then
-                ' ToString also uses the current culture and keeps the decimal's scale. For
-                ' example, 12.50D is stored as "12.50", or as "12,50" under a culture with a
-                ' comma separator.
-                Me.currentReportingPeriodTotalField = value.ToString()
+                ' ToString also uses the invariant culture and keeps the decimal's scale. For
+                ' example, 12.50D is stored as "12.50" under any thread culture.
+                Me.currentReportingPeriodTotalField = value.Value.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Else
                 ' Clearing to Nothing does not remove the element. The string property then
                 ' returns "", and an empty element is still written.
@@ -749,12 +748,12 @@ Public Class SummaryValueData
             If (String.IsNullOrEmpty(Me.ozoneSeasonToDateTotalField)) Then
                 Return Nothing
             Else
-                Return CDec(Me.ozoneSeasonToDateTotalField)
+                Return Decimal.Parse(Me.ozoneSeasonToDateTotalField, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture)
             End If
         End Get
         Set(ByVal value As Nullable(Of Decimal))
             If (value.HasValue) Then
-                Me.ozoneSeasonToDateTotalField = value.ToString()
+                Me.ozoneSeasonToDateTotalField = value.Value.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Else
                 Me.ozoneSeasonToDateTotalField = Nothing
             End If
@@ -768,12 +767,12 @@ Public Class SummaryValueData
             If (String.IsNullOrEmpty(Me.yearToDateTotalField)) Then
                 Return Nothing
             Else
-                Return CDec(Me.yearToDateTotalField)
+                Return Decimal.Parse(Me.yearToDateTotalField, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture)
             End If
         End Get
         Set(ByVal value As Nullable(Of Decimal))
             If (value.HasValue) Then
-                Me.yearToDateTotalField = value.ToString()
+                Me.yearToDateTotalField = value.Value.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Else
                 Me.yearToDateTotalField = Nothing
             End If
