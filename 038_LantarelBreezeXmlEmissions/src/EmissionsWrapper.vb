@@ -82,7 +82,7 @@ Public Class EmissionsWrapper
 
             ' Read in the XML.
 
-            theFileContents = File.ReadAllText(filename, System.Text.Encoding.Default)
+            theFileContents = File.ReadAllText(filename, System.Text.Encoding.UTF8)
 
             ' Preserve older files too.
 
@@ -343,6 +343,9 @@ Public Class EmissionsWrapper
         ' example, '[DateFrom]</Emissions><!--EOFECMPS--><LantarelNSPS4TMonthlyData>...</LantarelNSPS4TMonthlyData>'
 
         Dim theLantarelProprietaryDataIndex As Integer = xmlContent.IndexOf(String.Format("<{0}>", cTagLantarelNSPS4TMonthlyData))
+        If theLantarelProprietaryDataIndex = -1 Then
+            theLantarelProprietaryDataIndex = xmlContent.IndexOf(String.Format("<!--</{0}>-->", cTagEmissions))
+        End If
 
         ' Example: "...<DateFrom/>
         ' <LantarelNSPS4TMonthlyData>...</LantarelNSPS4TMonthlyData><!--</Emissions>--><!--EOFLantarel-->"
