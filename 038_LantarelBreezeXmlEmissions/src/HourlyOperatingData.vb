@@ -375,7 +375,7 @@ Public Class HourlyOperatingData
             ' The IsNumeric guard turns "" (what the getter returns when unset) and
             ' non-numeric text into Nothing instead of a conversion exception.
             If IsNumeric(FcFactor) Then
-                Return CInt(FcFactor)
+                Return CType(FcFactor, Decimal)
             Else
                 Return CType(Nothing, Decimal?)
             End If
@@ -394,7 +394,7 @@ Public Class HourlyOperatingData
     Public Property FdFactor_() As System.Nullable(Of Decimal)
         Get
             If IsNumeric(FdFactor) Then
-                Return CInt(FdFactor)
+                Return CType(FdFactor, Decimal)
             Else
                 Return CType(Nothing, Decimal?)
             End If
@@ -412,7 +412,7 @@ Public Class HourlyOperatingData
     Public Property FwFactor_() As System.Nullable(Of Decimal)
         Get
             If IsNumeric(FwFactor) Then
-                Return CInt(FwFactor)
+                Return CType(FwFactor, Decimal)
             Else
                 Return CType(Nothing, Decimal?)
             End If
