@@ -304,7 +304,8 @@ Public Class UnitData
             ' The enum value is turned back into its name string because the FuelCodes checks are
             ' called with the string form. An empty fuel list gives False.
             Dim fuelCode As String = fuelData.FuelCode.ToString()
-            If Not (FuelCodes.IsGas(fuelCode) OrElse FuelCodes.IsOil(fuelCode)) Then
+            If Not (FuelCodes.IsGas(fuelCode) OrElse FuelCodes.IsOil(fuelCode)) AndAlso
+                tstamp >= fuelData.BeginDate AndAlso tstamp <= fuelData.EndDateHour_() Then
                 Return True
             End If
         Next
