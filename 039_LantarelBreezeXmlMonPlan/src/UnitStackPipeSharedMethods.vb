@@ -62,8 +62,8 @@ Friend Class UnitStackPipeSharedMethods
 
     Public Shared Function FindMonSystemsDPA_(usp As IUnitStackPipe, MIDs As DPA(Of String)) As DPA(Of MonitoringSystemData)
         'Copied to BreezeTracker Pipe
+        If MIDs Is Nothing Then Return Nothing
         Dim dpa As New DPA(Of MonitoringSystemData)("[BXMP-0013]", MIDs.BeginDate, MIDs.Count, MIDs.Interval)
-        If MIDs Is Nothing Then Return dpa
         Dim prevMon As MonitoringSystemData = Nothing
         ' Slots with an empty MID are left unset.
         For K As Integer = 0 To dpa.Count - 1
@@ -422,7 +422,9 @@ Friend Class UnitStackPipeSharedMethods
         'Copied to BreezeTracker Pipe
 
         Dim foundDry As Boolean, foundWet As Boolean
-        For Each c As ComponentData In usp.FindComponentsInUse_(tstamp, ComponentTypeCodeType.O2, True, True, False)
+        Dim comps As ComponentData() = usp.FindComponentsInUse_(tstamp, ComponentTypeCodeType.O2, True, True, False)
+        If comps Is Nothing Then Return False
+        For Each c As ComponentData In comps
             Select Case c.BasisCode
                 ' B counts as both dry and wet, so a single B component returns True by
                 ' itself. Components with no basis are excluded by the False passed for
