@@ -188,10 +188,10 @@ Public Module DBUtilityConstants
     Public Const cSQLforExtract_Cedar5Data_QADailyAndQATests As String = "SELECT * FROM [{DATABASENAME}].[dbo].[{TABLENAME}] WHERE ([SiteID]= '{SITEID}') AND ([QAStartDate] >= '{STARTDATE}' AND [QAStartDate] < '{ENDDATE}') OPTION(MAXDOP 1);"
     ''' <summary>
     ''' Audit rows have no SiteID or date filter of their own here. They are picked through
-    ''' RecordID_FK by their parent QADaily row. The table names are fixed, so {TABLENAME} is
-    ''' not used.
+    ''' RecordID_FK by their parent QADaily or QATests row. {TABLENAME} names the audit table
+    ''' and selects which parent table is used.
     ''' </summary>
-    Public Const cSQLforExtract_Cedar5Data_QADailyAndQATestsAudit As String = "SELECT A.* FROM [{DATABASENAME}].[dbo].[QADailyAudit] AS A INNER JOIN [{DATABASENAME}].[dbo].[QADaily] AS Q ON A.[RecordID_FK] = Q.[RecordID] WHERE Q.[SiteID]='{SITEID}' AND Q.[QAStartDate]>='{STARTDATE}' AND Q.[QAStartDate]<'{ENDDATE}' OPTION(MAXDOP 1);"
+    Public Const cSQLforExtract_Cedar5Data_QADailyAndQATestsAudit As String = "SELECT A.* FROM [{DATABASENAME}].[dbo].[{TABLENAME}] AS A WHERE ('{TABLENAME}'='QADailyAudit' AND EXISTS (SELECT 1 FROM [{DATABASENAME}].[dbo].[QADaily] AS Q WHERE A.[RecordID_FK] = Q.[RecordID] AND Q.[SiteID]='{SITEID}' AND Q.[QAStartDate]>='{STARTDATE}' AND Q.[QAStartDate]<'{ENDDATE}')) OR ('{TABLENAME}'='QATestsAudit' AND EXISTS (SELECT 1 FROM [{DATABASENAME}].[dbo].[QATests] AS Q WHERE A.[RecordID_FK] = Q.[RecordID] AND Q.[SiteID]='{SITEID}' AND Q.[QAStartDate]>='{STARTDATE}' AND Q.[QAStartDate]<'{ENDDATE}')) OPTION(MAXDOP 1);"
     ''' <summary>
     ''' The range is half-open: STARTDATE is included and ENDDATE is excluded. Adjacent ranges
     ''' therefore share no rows when one range's ENDDATE is the next range's STARTDATE.
