@@ -322,7 +322,7 @@ Public Class ConversionRoutinesIOS
                     Dim isCalHistoryBlock As Boolean = False
                     Dim isVMCHeaderBlock As Boolean = False
                     Dim isJulianHeaderBlock As Boolean = False
-                    If block.DataAddress.IndexOf("CEmData", StringComparison.InvariantCultureIgnoreCase) = 0 AndAlso block.DataAddress.IndexOf("CemsInfo", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
+                    If Not String.IsNullOrEmpty(block.DataAddress) AndAlso block.DataAddress.IndexOf("CEmData", StringComparison.InvariantCultureIgnoreCase) = 0 AndAlso block.DataAddress.IndexOf("CemsInfo", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
                         isCEmData = True
                     End If
                     ' "VMC" is overwritten below if the block turns out to be a header.
@@ -569,7 +569,7 @@ Public Class ConversionRoutinesIOS
                     If (Not (chan.ChannelID < 10000 OrElse chan.ChannelID > 99999)) AndAlso ((chan.ChannelID Mod 10000) >= 1000 AndAlso (chan.ChannelID Mod 10000) <= 1999) Then
                         isVMCChannel = True
                         .GroupNumber = String.Concat((chan.ChannelID - (chan.ChannelID Mod 10000)).ToString(), "VMC")
-                    ElseIf (chan.DataAddress.IndexOf("CEmData", StringComparison.InvariantCultureIgnoreCase) = 0 _
+                    ElseIf Not String.IsNullOrEmpty(chan.DataAddress) AndAlso (chan.DataAddress.IndexOf("CEmData", StringComparison.InvariantCultureIgnoreCase) = 0 _
                         OrElse chan.DataAddress.IndexOf("CProcessCode", StringComparison.InvariantCultureIgnoreCase) = 0) _
                         AndAlso chan.DataAddress.IndexOf("CemsInfo", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
                         isVMCChannel = True
