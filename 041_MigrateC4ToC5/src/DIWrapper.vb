@@ -61,7 +61,11 @@ Public Class DIWrapper
 	Private Sub Finish(setupSucceeded As Boolean)
 		ProcessNewDIMessages()
 		If Not setupSucceeded Then
-			mDIWrapperCOM.Teardown()
+			Try
+				mDIWrapperCOM.Teardown()
+			Catch ex As Exception
+				RaiseMessage(SeverityLevel.Error, "CCAXB-0008", "Can't teardown DI.", ex.Message)
+			End Try
 			mDIWrapperCOM = Nothing
 			RaiseMessage(SeverityLevel.Error, "CCAXB-0004", "Can't setup DI.")
 		Else
