@@ -86,7 +86,8 @@ Public Class ImportCedarDataSqlScriptCreator
                 diWrapperDataDBShortTermConnectionStringForOccurrences, Nothing,
               My.Application.Info.AssemblyName)
             If diWrapperO.SetupIsOK = False Then
-                diWrapperO = Nothing
+                diWrapperO.Dispose() : diWrapperO = Nothing
+                datadbConnection.Close()
                 Return "-- Could not setup DI Wrapper. Can not import occurrence data."
             End If
         End If
@@ -377,7 +378,7 @@ Public Class ImportCedarDataSqlScriptCreator
         ' replacements would be escaped again, so "<" would end up as "&amp;lt;" instead of
         ' "&lt;".
         sb.AppendLine("  SET @outputString = REPLACE(@inputString, CHAR(38), '&amp;')")
-        sb.AppendLine("  SET @outputString = REPLACE(@outputString, CHAR(96), '&apos;')")
+        sb.AppendLine("  SET @outputString = REPLACE(@outputString, CHAR(39), '&apos;')")
         sb.AppendLine("  SET @outputString = REPLACE(@outputString, CHAR(34), '&quot;')")
         sb.AppendLine("  SET @outputString = REPLACE(@outputString, CHAR(60), '&lt;')")
         sb.AppendLine("  SET @outputString = REPLACE(@outputString, CHAR(62), '&gt;')")
@@ -622,7 +623,7 @@ Public Class ImportCedarDataSqlScriptCreator
                     ' at position 0, ahead of the USE header. It uses fully qualified names and
                     ' ends with GO, so its DECLAREs sit in their own batch before @user and @now
                     ' are declared.
-                    If (Not hasDeletes And deleteExistingRecords) Then
+                    If (Not hasDeletes And deleteExistingRecords And importSqlToSql) Then
                         deleteSb.AppendLine(GetScript_DeleteRecords(siteID, sqlDbName, "DataPoints", sqlTableName, False, True))
                         deleteSb.AppendLine()
                         deleteSb.AppendLine()
@@ -644,7 +645,7 @@ Public Class ImportCedarDataSqlScriptCreator
                 If tableCounter = 0 Then sqlTableName = "ShortAvg"
                 scriptOnTable = GetScript_LongOrShortAvgs_OneTable(datadbConnection, sqlTableName, "DataPointsST", fromDate, toDate, siteID, importSqlToSql, importAllLongShortData)
                 If Not String.IsNullOrEmpty(scriptOnTable) Then
-                    If (Not hasDeletes And deleteExistingRecords) Then
+                    If (Not hasDeletes And deleteExistingRecords And importSqlToSql) Then
                         deleteSb.AppendLine(GetScript_DeleteRecords(siteID, sqlDbName, "DataPointsST", sqlTableName, False, False))
                         deleteSb.AppendLine()
                         deleteSb.AppendLine()
@@ -677,13 +678,13 @@ Public Class ImportCedarDataSqlScriptCreator
             If fromDate.HasValue And toDate.HasValue Then
                 ' The dates are formatted to the minute, so any seconds in fromDate or toDate are
                 ' dropped. A toDate of 23:59:30 becomes '23:59'. BETWEEN includes both ends. In
-                ' .NET custom formats, '/' and ':' are the current culture's separators, so the
-                ' literal follows that culture.
-                queryLimits = $"WHERE ([TStamp] BETWEEN '{fromDate.Value:yyyy/MM/dd HH:mm}' AND '{toDate.Value:yyyy/MM/dd HH:mm}')"
+                ' .NET custom formats, '/' and ':' are escaped, so the literal keeps them whatever
+                ' the current culture.
+                queryLimits = $"WHERE ([TStamp] BETWEEN '{fromDate.Value:yyyy\/MM\/dd HH\:mm}' AND '{toDate.Value:yyyy\/MM\/dd HH\:mm}')"
             ElseIf fromDate.HasValue Then
-                queryLimits = $"WHERE ([TStamp] >= '{fromDate.Value:yyyy/MM/dd HH:mm}')"
+                queryLimits = $"WHERE ([TStamp] >= '{fromDate.Value:yyyy\/MM\/dd HH\:mm}')"
             ElseIf toDate.HasValue Then
-                queryLimits = $"WHERE ([TStamp] <='{toDate.Value:yyyy/MM/dd HH:mm}')"
+                queryLimits = $"WHERE ([TStamp] <='{toDate.Value:yyyy\/MM\/dd HH\:mm}')"
             End If
         End If
 
@@ -984,11 +985,11 @@ Public Class ImportCedarDataSqlScriptCreator
             If fromDate.HasValue And toDate.HasValue Then
                 ' Append without a newline leaves OPTION (MAXDOP 1) on the same line as the WHERE
                 ' clause.
-                sb.Append($"WHERE ([TStamp] BETWEEN '{fromDate.Value:yyyy/MM/dd HH:mm}' AND '{toDate.Value:yyyy/MM/dd HH:mm}')")
+                sb.Append($"WHERE ([TStamp] BETWEEN '{fromDate.Value:yyyy\/MM\/dd HH\:mm}' AND '{toDate.Value:yyyy\/MM\/dd HH\:mm}')")
             ElseIf fromDate.HasValue Then
-                sb.Append($"WHERE ([TStamp] >= '{fromDate.Value:yyyy/MM/dd HH:mm}')")
+                sb.Append($"WHERE ([TStamp] >= '{fromDate.Value:yyyy\/MM\/dd HH\:mm}')")
             ElseIf toDate.HasValue Then
-                sb.Append($"WHERE ([TStamp] <='{toDate.Value:yyyy/MM/dd HH:mm}')")
+                sb.Append($"WHERE ([TStamp] <='{toDate.Value:yyyy\/MM\/dd HH\:mm}')")
             End If
         End If
         sb.AppendLine("OPTION (MAXDOP 1);")
