@@ -317,13 +317,21 @@ Public Class StringRoutines
         Dim startCmtPos As Integer
         Dim cmtEndPos As Integer
 
+        If IsStringNZ(xmlText) Then
+            Return xmlText
+        End If
+
         startCmtPos = xmlText.IndexOf("<!--")
         If startCmtPos < 0 Then
             Return xmlText
         End If
 
         While startCmtPos >= 0
-            cmtEndPos = xmlText.IndexOf("-->", startCmtPos) + 3
+            cmtEndPos = xmlText.IndexOf("-->", startCmtPos)
+            If cmtEndPos < 0 Then
+                Exit While
+            End If
+            cmtEndPos += 3
             'Watch for scenario where there is a return just after comment end
             If xmlText.Length >= cmtEndPos + vbCrLf.Length AndAlso (xmlText.Substring(cmtEndPos, vbCrLf.Length).StartsWith(vbCrLf)) Then
                 cmtEndPos += vbCrLf.Length
