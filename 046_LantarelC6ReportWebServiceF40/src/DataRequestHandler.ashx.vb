@@ -167,13 +167,19 @@ Public Class DataRequestHandler
                     ' up to tomorrow on the server's local clock.
                     Dim firstDate As New DateTime(1900, 1, 1)
                     If queryKeyValues.TryGetValue("firstdate", requested_resultContent) Then
-                        ' TryParse uses the server's culture. An unparsable value leaves
-                        ' Date.MinValue rather than the default.
-                        Date.TryParse(requested_resultContent, firstDate)
+                        ' TryParse uses the server's culture. An unparsable value is rejected
+                        ' and no query is made.
+                        If Not Date.TryParse(requested_resultContent, firstDate) Then
+                            GetDataToShow = False
+                            context.AddError(New ArgumentException("Invalid query string; invalid firstdate in query string [C6RWS-0000]"))
+                        End If
                     End If
                     Dim lastDate As Date = Date.Today.AddDays(1)
                     If queryKeyValues.TryGetValue("lastdate", requested_resultContent) Then
-                        Date.TryParse(requested_resultContent, lastDate)
+                        If Not Date.TryParse(requested_resultContent, lastDate) Then
+                            GetDataToShow = False
+                            context.AddError(New ArgumentException("Invalid query string; invalid lastdate in query string [C6RWS-0000]"))
+                        End If
                     End If
                     If GetDataToShow Then
                         GetDataToShow = GetDataToShow_GetQATestsAsXml(context, siteID, CedarDBData.QATableEnum.Tests, firstDate, lastDate, qaTestTypes, responseContentType, responseContent)
