@@ -41,7 +41,8 @@ Public Class Global_asax
 
         ' Fire up database:
         mDahsIniInfo = New ZZDahsIniMain
-        Debug.Assert(mDahsIniInfo.ReadCedarINI3(AppCategoryForProcessorAffinityEnum.NotApplicable, True, True), "C6RWS-0030: Cannot read INI file")
+        Dim iniRead As Boolean = mDahsIniInfo.ReadCedarINI3(AppCategoryForProcessorAffinityEnum.NotApplicable, True, True)
+        Debug.Assert(iniRead, "C6RWS-0030: Cannot read INI file")
 
         mDBILMain = New DBILMain(AppDomain.CurrentDomain.SetupInformation.ApplicationName)
         Dim processedSiteIDs As New List(Of String) ' This is to make sure we only record a site once.
