@@ -54,7 +54,16 @@ Friend Class ReportRequestHandlerCore
 
             ' Copy the params into something less weird-to-manipulate.
             Try
-                requestParamsStringDictionary = requestParamsNameValueCollection.AllKeys.ToDictionary(Function(key) key, Function(key) requestParamsNameValueCollection(key))
+                requestParamsStringDictionary = requestParamsNameValueCollection.AllKeys.Where(Function(key) key IsNot Nothing).ToDictionary(Function(key) key, Function(key) requestParamsNameValueCollection(key))
+                ' Options given without '=' are kept by the collection under a null key; add them as options with no value.
+                Dim flagOptions As String() = requestParamsNameValueCollection.GetValues(CType(Nothing, String))
+                If flagOptions IsNot Nothing Then
+                    For Each flagOption As String In flagOptions
+                        If String.IsNullOrEmpty(flagOption) = False AndAlso requestParamsStringDictionary.ContainsKey(flagOption) = False Then
+                            requestParamsStringDictionary.Add(flagOption, String.Empty)
+                        End If
+                    Next
+                End If
                 If requestParamsStringDictionary Is Nothing Then
                     success = False
                     errorMessage = "Invalid query string [C6RWS-0004]"
