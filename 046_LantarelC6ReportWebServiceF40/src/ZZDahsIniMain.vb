@@ -786,7 +786,7 @@ EarlyExit:
             If String.Compare(obj.SiteID, strSiteID, True) = 0 Then ' full match 
                 newInstance.mobjDahsEntries.Add(obj)
                 newInstance.mobjDahsEntriesDict.Add(obj.DahsID, obj)
-                newInstance.ChooseDahs4(strSiteID, isNoninteractiveProcess, useDotNetConnectionStrings)
+                If Not newInstance.ChooseDahs3(obj.DahsID, isNoninteractiveProcess, useDotNetConnectionStrings) Then Return False
                 Return True
             End If
         Next
@@ -834,7 +834,11 @@ EarlyExit:
         mstrSecondaryBackupDir = mstrCedarDir & "\SecondaryBackup"
         ' Custom report templates live under the system folder from the environment, not under
         ' CedarDir.
-        mstrCustomReportTemplatesDir = mstrCedarSystemDir & "\" & cstrCustomReportTemplatesDir
+        If String.IsNullOrEmpty(mstrCedarSystemDir) Then
+            mstrCustomReportTemplatesDir = ""
+        Else
+            mstrCustomReportTemplatesDir = mstrCedarSystemDir & "\" & cstrCustomReportTemplatesDir
+        End If
         mstrTempDir = mstrCedarDir & "\Temp"
         ' CedarDir\Temp is used only if it already exists. Otherwise the system temp folder is
         ' used, without its trailing backslash. So the folder-creation step never creates
