@@ -347,7 +347,7 @@ Friend Class ZZStringMethods
 #Region "Xml Comments"
 
     ''' <summary>
-    ''' xmlText must not be Nothing. Comments are removed from left to right until none remain.
+    ''' xmlText must not be Nothing. Comments are removed from left to right until only an unclosed one, if any, remains.
     ''' </summary>
     Public Shared Function RemoveXmlComments(xmlText As String) As String
         '
@@ -365,7 +365,9 @@ Friend Class ZZStringMethods
         Do While i1 >= 0
             ' Locate the end of the comment
             '
-            i2 = xmlText.IndexOf("-->", i1) + 3
+            i2 = xmlText.IndexOf("-->", i1)
+            If i2 < 0 Then Exit Do
+            i2 += 3
 
             ' Detect and remove a trailing CRLF
             '
