@@ -190,14 +190,14 @@ Module CR_Main
                         Return True
                     Case cstrCommandLineArgs_ExcludableEmmissions
                         mExcludeExcludables = True
-                    ' Value flags are found anywhere in the argument, ignoring case, and the first
+                    ' Value flags are matched at the start of the argument, ignoring case, and the first
                     ' test that matches wins, so the order of these tests matters. The value is
                     ' everything after the first "="; without "=", IndexOf gives -1 and the whole
                     ' argument is taken, so "/start" alone fails as an invalid date.
                     Case Else
 
                         'Begin date.
-                        If strArgs(i).ToUpper.IndexOf(CR_Main.cstrCommandLineArgs_Start.ToUpper) >= 0 Then
+                        If strArgs(i).ToUpper.StartsWith(CR_Main.cstrCommandLineArgs_Start.ToUpper) Then
                             strParam = strArgs(i).Substring(strArgs(i).IndexOf("=") + 1)
                             If IsDate(strParam) Then
                                 mStart = CDate(strParam)
@@ -207,7 +207,7 @@ Module CR_Main
                             End If
 
                             'End date.
-                        ElseIf strArgs(i).ToUpper.IndexOf(CR_Main.cstrCommandLineArgs_End.ToUpper) >= 0 Then
+                        ElseIf strArgs(i).ToUpper.StartsWith(CR_Main.cstrCommandLineArgs_End.ToUpper) Then
                             strParam = strArgs(i).Substring(strArgs(i).IndexOf("=") + 1)
                             If IsDate(strParam) Then
                                 mEnd = CDate(strParam)
@@ -217,7 +217,7 @@ Module CR_Main
                             End If
 
                             'XML config filename/path.
-                        ElseIf strArgs(i).ToUpper.IndexOf(CR_Main.cstrCommandLineArgs_Config.ToUpper) >= 0 Then
+                        ElseIf strArgs(i).ToUpper.StartsWith(CR_Main.cstrCommandLineArgs_Config.ToUpper) Then
                             mXmlConfig = strArgs(i).Substring(strArgs(i).IndexOf("=") + 1)
 
                             If Not File.Exists(mXmlConfig) Then
@@ -226,7 +226,7 @@ Module CR_Main
                             End If
 
                             'PDF config template.
-                        ElseIf strArgs(i).ToUpper.IndexOf(CR_Main.cstrCommandLineArgs_Template.ToUpper) >= 0 Then
+                        ElseIf strArgs(i).ToUpper.StartsWith(CR_Main.cstrCommandLineArgs_Template.ToUpper) Then
                             mPdfTemplate = strArgs(i).Substring(strArgs(i).IndexOf("=") + 1)
 
                             If Not File.Exists(mPdfTemplate) Then
@@ -235,13 +235,13 @@ Module CR_Main
                             End If
 
                             'Final PDF report output filename.
-                        ElseIf strArgs(i).ToUpper.IndexOf(CR_Main.cstrCommandLineArgs_Report.ToUpper) >= 0 Then
+                        ElseIf strArgs(i).ToUpper.StartsWith(CR_Main.cstrCommandLineArgs_Report.ToUpper) Then
                             ' No existence check here, because this is the file WriteToPDF
                             ' creates.
                             mPdfOutputReport = strArgs(i).Substring(strArgs(i).IndexOf("=") + 1)
 
                             'DAHS ID
-                        ElseIf strArgs(i).ToUpper.IndexOf(CR_Main.cstrCommandLineArgs_DAHSID.ToUpper) >= 0 Then
+                        ElseIf strArgs(i).ToUpper.StartsWith(CR_Main.cstrCommandLineArgs_DAHSID.ToUpper) Then
                             strParam = strArgs(i).Substring(strArgs(i).IndexOf("=") + 1)
                             ' IsNumeric accepts decimals, which CInt rounds to even: "12.5" gives
                             ' 12 and "13.5" gives 14. An absent /DAHSID leaves 0.
@@ -362,6 +362,8 @@ Module CR_Main
         Catch ex As Exception
             BoolStillGood = False
             WriteProblemMsg("CR-0042", ex)
+        Finally
+            If objPdfForm IsNot Nothing Then objPdfForm.Close()
         End Try
 
         'Return success status
