@@ -58,6 +58,9 @@ Public Class XDP_Data
         mDAHSID = dahsID
 
         'Instantiate CAB DI
+        If Not mDI Is Nothing Then
+            mDI.Dispose()
+        End If
         mDI = New Lantarel.Common.CedarAxBridge.DIWrapper(mDAHSID, My.Application.Info.ProductName, Lantarel.Common.CedarAxBridge.COMWrapperVersion.RG3)
 
         If mDI.SetupIsOK = False Then
@@ -704,6 +707,7 @@ Public Class XDP_Data
 
         'Sort config fields by tagname and create array of pointers a long data summation variable
         Dim al As New ArrayList
+        Dim keys As New ArrayList
 
 #Region " REVISED CODE "
 
@@ -718,25 +722,27 @@ Public Class XDP_Data
 
             'store calculation target names and Key values in arraylist
             al.Add(sci(0) & "_" & item.Key)
+            keys.Add(item.Key)
         Next
 
         'sort calculation sequence order
-        al.Sort()
+        Dim sortText() As Object = al.ToArray
+        Dim sortedKeys() As Object = keys.ToArray
+        Array.Sort(sortText, sortedKeys)
 
 #End Region
 
 
         'create enumerator
-        Dim enum1 As System.Collections.IEnumerator = al.GetEnumerator
+        Dim enum1 As System.Collections.IEnumerator = sortedKeys.GetEnumerator
 
         'iterate thru each calculation
         While (enum1.MoveNext())
 
-            'parse the tagname and key stored in the ArrayList
-            Dim strTagNameKey() As String = Split(enum1.Current.ToString, "_", -1)
+            'save pointer to calculation configfield using the stored key
+            Dim calcConfigfield As XDP_ConfigField = mCalcDictionary.Item(enum1.Current.ToString).ConfigField
 
-            'save pointer to calculation configfield
-            Dim calcConfigfield As XDP_ConfigField = mCalcDictionary.Item(strTagNameKey(1)).ConfigField
+            Try
 
             'save the configfields being used for this calculation
             Dim sci() As String = Split(calcConfigfield.SourceArgs, ";")
@@ -829,6 +835,10 @@ Public Class XDP_Data
 
             'store the result in the calculation summary item
             Me.mCalcDictionary.Item(calcConfigfield.TagName).Value = dblSum
+
+            Catch ex As Exception
+                CR_Main.WriteProblemMsg(String.Format("Calculation failed. (TagName={0}) {1}", calcConfigfield.TagName, ex.Message))
+            End Try
 
         End While
 
