@@ -67,21 +67,25 @@ Public Class CustomTextViewer
             Dim bSerious As SolidBrush = New SolidBrush(SeriousColor)
             Dim rSerious As Rectangle = New Rectangle(e.DisplayRectangle.X, e.DisplayRectangle.Bottom - 2, e.DisplayRectangle.Width, 2)
             e.Graphics.FillRectangle(bSerious, rSerious)
+            bSerious.Dispose()
 
             Dim bWarning As SolidBrush = New SolidBrush(WarningColor)
             Dim rWarning As Rectangle = New Rectangle(e.DisplayRectangle.X, e.DisplayRectangle.Bottom - 6, e.DisplayRectangle.Width, 4)
             e.Graphics.FillRectangle(bWarning, rWarning)
+            bWarning.Dispose()
         ElseIf hasSeriousConflicts Then
             ' Fill in the bottom border with serious color.
             Dim bSerious As SolidBrush = New SolidBrush(SeriousColor)
             Dim rSerious As Rectangle = New Rectangle(e.DisplayRectangle.X, e.DisplayRectangle.Bottom - 2, e.DisplayRectangle.Width, 2)
             e.Graphics.FillRectangle(bSerious, rSerious)
+            bSerious.Dispose()
         ElseIf hasWarningConflicts Then
             ' Fill in the bottom border with warning color.
             Dim bWarning As SolidBrush = New SolidBrush(WarningColor)
             ' A warning-only band is 5 px tall, one more than in the combined case.
             Dim rWarning As Rectangle = New Rectangle(e.DisplayRectangle.X, e.DisplayRectangle.Bottom - 5, e.DisplayRectangle.Width, 5)
             e.Graphics.FillRectangle(bWarning, rWarning)
+            bWarning.Dispose()
         End If
 
         'Draw a border on the right side to match the row
@@ -91,6 +95,7 @@ Public Class CustomTextViewer
 
             Dim borderBrush As LinearGradientBrush = New LinearGradientBrush(rectBorder, Color.Transparent, SeriousColor, LinearGradientMode.Vertical)
             e.Graphics.FillRectangle(borderBrush, rectBorder)
+            borderBrush.Dispose()
         End If
 
         ' Create a glare effect on the left border.
@@ -103,18 +108,22 @@ Public Class CustomTextViewer
             clipRect.Width = e.DisplayRectangle.Width
         End If
 
-        e.Graphics.FillRectangle(GetGradientBrush(r, clr, Color.Transparent), clipRect)
+        Using glareBrush As Brush = GetGradientBrush(r, clr, Color.Transparent)
+            e.Graphics.FillRectangle(glareBrush, clipRect)
+        End Using
 
         ' The hatch and selection tint are drawn after the bands and glare so they overlay them.
         If offline Then
             Dim brush As HatchBrush = New HatchBrush(HatchStyle.DarkDownwardDiagonal, Color.FromArgb(40, Color.Black), Color.Transparent)
             e.Graphics.FillRectangle(brush, e.DisplayRectangle)
+            brush.Dispose()
         End If
 
         ' The current cell is left untinted so it stays distinct within a selected row.
         If cell.ParentRow.IsSelected AndAlso Not cell.IsCurrent Then
             Dim br As New SolidBrush(Color.FromArgb(100, SystemColors.Highlight))
             e.Graphics.FillRectangle(br, e.DisplayRectangle)
+            br.Dispose()
         End If
 
         ' Setting handled stops the base viewer from painting its own background over this.
