@@ -228,7 +228,11 @@ Public Class LegacyCalData
     ' The scale filter is added only together with a time bound. With no bound on either side, the
     ' query has no WHERE clause and returns every scale.
     If (strTStamp.Length > 0) Then
-      sql.AppendFormat("WHERE ({0} AND ([AnalyzerScale] IN ({1}))) ", strTStamp.ToString(), String.Join(",", safeTypes))
+      If (safeTypes.Count > 0) Then
+        sql.AppendFormat("WHERE ({0} AND ([AnalyzerScale] IN ({1}))) ", strTStamp.ToString(), String.Join(",", safeTypes))
+      Else
+        sql.AppendFormat("WHERE ({0}) ", strTStamp.ToString())
+      End If
     End If
     ' The order groups each timestamp's rows by parameter, scale and gas level, and records are
     ' added in this order.
