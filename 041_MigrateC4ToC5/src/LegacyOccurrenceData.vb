@@ -170,6 +170,8 @@ Public Class LegacyOccurrenceData
         sSQL.Append("SELECT DISTINCTROW * FROM [Occurrence] ")
         If sWhere.Length > 0 Then
             sSQL.AppendFormat("WHERE (({0}) AND [OccurrenceType]={1}) ", sWhere.ToString(), CInt(occType).ToString())
+        Else
+            sSQL.AppendFormat("WHERE ([OccurrenceType]={0}) ", CInt(occType).ToString())
         End If
         sSQL.Append(";")
 
