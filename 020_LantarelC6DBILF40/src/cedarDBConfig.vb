@@ -151,6 +151,7 @@ Public Class CedarDBConfig
                 Try
 
                     'Get the instance
+                    ioDevice = Nothing
                     ioDevice = New ConfigIO6Device(siteID, rsData.GetGuidSafe(1))
 
                     'Reload the instance
@@ -163,7 +164,7 @@ Public Class CedarDBConfig
 
                 Catch ex As Exception
                     ' This per-row catch reports one bad row and continues with the rest.
-                    MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0070", String.Format("Cannot load '{0}' record (ID='{1}')", "C6IODEVICE", ioDevice.DeviceID), ex)
+                    MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0070", String.Format("Cannot load '{0}' record (ID='{1}')", "C6IODEVICE", If(ioDevice Is Nothing, Nothing, CObj(ioDevice.DeviceID))), ex)
                 End Try
 
             End While
@@ -216,6 +217,7 @@ Public Class CedarDBConfig
                 Try
 
                     'Get the instance
+                    ioChannel = Nothing
                     ioChannel = New ConfigIO6Channel(siteID, rsData.GetGuidSafe(1))
 
                     'Reload the instance
@@ -227,7 +229,7 @@ Public Class CedarDBConfig
                     End If
 
                 Catch ex As Exception
-                    MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0072", String.Format("Cannot load '{0}' record (ID='{1}')", "C6IOCHANNEL", ioChannel.ChannelID), ex)
+                    MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0072", String.Format("Cannot load '{0}' record (ID='{1}')", "C6IOCHANNEL", If(ioChannel Is Nothing, Nothing, CObj(ioChannel.ChannelID))), ex)
                 End Try
 
             End While
@@ -364,6 +366,7 @@ Public Class CedarDBConfig
                 Try
 
                     'Get the instance
+                    confNJEEMPR = Nothing
                     confNJEEMPR = New ConfigNJEEMPR(siteID, rsData.GetGuidSafe(1))
 
                     'Reload the instance
@@ -375,7 +378,7 @@ Public Class CedarDBConfig
                     End If
 
                 Catch ex As Exception
-                    MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0166", String.Format("Cannot load '{0}' record (GUID='{1}')", "NJEEMPR", confNJEEMPR.RecordGUID), ex)
+                    MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0166", String.Format("Cannot load '{0}' record (GUID='{1}')", "NJEEMPR", If(confNJEEMPR Is Nothing, Nothing, CObj(confNJEEMPR.RecordGUID))), ex)
                 End Try
 
             End While
