@@ -465,7 +465,7 @@ Public Class CedarDBConfig
                     outputList.Add(rcd.ItemName, rcd)
 
                 Catch ex As Exception
-                    MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0077", String.Format("Cannot load '{0}' record (ID='{1}')", strConfigClass, rcd.ItemName), ex)
+                    MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0077", String.Format("Cannot load '{0}' record (ID='{1}')", strConfigClass, If(rcd Is Nothing, Nothing, rcd.ItemName)), ex)
                 End Try
 
             End While
