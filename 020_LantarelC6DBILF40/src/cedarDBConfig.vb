@@ -968,9 +968,8 @@ Public Class CedarDBConfig
 
             'Set the values
             myItem.ItemValue = strItemValue
-            ' The description is always set from the argument, even on an existing item, so a
-            ' Nothing argument clears the description the existing record had.
-            myItem.ItemDescription = strItemDescription
+            ' The description is set from the argument only when one is given.
+            If (String.IsNullOrEmpty(strItemDescription) = False) Then myItem.ItemDescription = strItemDescription
 
             'Save the item
             Return Me.SaveLookupRecord(lngTable, strConfigClass, myItem, overwritingExistingRecord)
