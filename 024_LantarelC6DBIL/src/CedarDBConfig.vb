@@ -707,8 +707,8 @@ Public Class CedarDBConfig
         End Try
 
         ' An empty fragment means every item lacked a GUID and went through the single-item
-        ' path above. The multi-row procedure is then skipped and False is returned.
-        If String.IsNullOrEmpty(strXItems) Then Return False
+        ' path above. The multi-row procedure is then skipped and their result is returned.
+        If String.IsNullOrEmpty(strXItems) Then Return blnResult
 
         mobjStatBuilder_SaveUserConfigLookupItems.StartTiming(True)
 
