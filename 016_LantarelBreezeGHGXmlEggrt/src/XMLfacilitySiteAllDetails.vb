@@ -86,15 +86,16 @@ Public Class FacilitySiteAllDetailsTotalBiogenicCO2FacilitySubpartsCtoJJ
     <System.Xml.Serialization.XmlIgnoreAttribute()> _
     Public Property Value_() As Nullable(Of Decimal)
         Get
-            If IsNumeric(Me.valueField) Then
-                Return CDec(valueField)
+            Dim parsed As Decimal
+            If Decimal.TryParse(Me.valueField, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, parsed) Then
+                Return parsed
             Else
                 Return New Nullable(Of Decimal)
             End If
         End Get
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                valueField = CStr(value.Value)
+                valueField = value.Value.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Else
                 valueField = Nothing
             End If
@@ -147,15 +148,16 @@ Public Class FacilitySiteAllDetailsTotalCO2eSupplierSubpartsKKtoPP
     <System.Xml.Serialization.XmlIgnoreAttribute()> _
     Public Property Value_() As Nullable(Of Decimal)
         Get
-            If IsNumeric(Me.valueField) Then
-                Return CDec(valueField)
+            Dim parsed As Decimal
+            If Decimal.TryParse(Me.valueField, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, parsed) Then
+                Return parsed
             Else
                 Return New Nullable(Of Decimal)
             End If
         End Get
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                valueField = CStr(value.Value)
+                valueField = value.Value.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Else
                 valueField = Nothing
             End If
