@@ -20,4 +20,15 @@ Public Class DatabaseTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SavingALookupValueKeepsItsDescription()
+        Using sql As New SqlServerStandIn(), dbil As DBILMain = NewDbil(sql)
+            sql.AddRow("userconfig", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "ConfigClass=C5LOOKUP",
+                       "XValue=<ItemName>AlarmDelay</ItemName><Value>-1</Value><Description>Alarm delay, seconds</Description>")
+            Assert.True(dbil.CedarDBConfig.SaveLookupValue("S1", ConfigTableEnum.UserConfig, "C5LOOKUP", "AlarmDelay", "900"))
+            Assert.Equal("<ItemName>AlarmDelay</ItemName><Value>900</Value><Description>Alarm delay, seconds</Description>",
+                         sql.Rows("userconfig").Single()("XValue"))
+        End Using
+    End Sub
+
 End Class
