@@ -31,4 +31,14 @@ Public Class DatabaseTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub NewMessagesOfAClassNotExpectedAreLeftOut()
+        Using sql As New SqlServerStandIn(), dbil As DBILMain = NewDbil(sql)
+            sql.AddRow("messages", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "MsgClass=C6IOCOMMAND", "MsgXValue=<Command/>")
+            sql.AddRow("messages", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "MsgClass=IOCOMMAND", "MsgXValue=<Command/>")
+            Dim records = dbil.CedarDBRealtime.GetNewMessageRecords("S1", Nothing, "C6IOCOMMAND")
+            Assert.Equal({"C6IOCOMMAND"}, records.Select(Function(r) r.MsgClass))
+        End Using
+    End Sub
+
 End Class
