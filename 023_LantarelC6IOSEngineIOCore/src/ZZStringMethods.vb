@@ -306,17 +306,16 @@ Friend Module ZZStringMethods
     ''' Returns new xml text string with comments removed.
     ''' </summary>
     ''' <param name="xmlText">An XL string of xml info.</param>
-    ''' <remarks>If comment occurs before any good text, returns original string</remarks>
     Public Function RemoveXmlComments(ByVal xmlText As String) As String
         ' xmlText must not be Nothing, or IndexOf throws NullReferenceException.
         Dim startIndex As Integer = xmlText.IndexOf("<!--")
 
-        'If there are no comments, return original string. If they are the first text, return original string
-        If startIndex <= 0 Then
+        'If there are no comments, return original string
+        If startIndex < 0 Then
             Return xmlText
         End If
 
-        Do While startIndex > 0
+        Do While startIndex >= 0
             'Look for end of comment ("-->"). Skip terminating "-->" and carriage returns/line feed if any
             Dim endIndex As Integer = xmlText.IndexOf("-->", startIndex)
             If endIndex = -1 Then Exit Do
