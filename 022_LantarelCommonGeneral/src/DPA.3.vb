@@ -98,13 +98,15 @@ Public Class DPA(Of T)
         Dim dpaOut As New DPA(Of T)(mDescription, mBeginDate, mCount, mInterval, newKey)
 
         If Not mDataPoints Is Nothing Then
-            ' Only the type of the first element is tested. That one test decides whether every
-            ' element is cloned or the whole array is copied as it is.
-            If TypeOf mDataPoints(0) Is ICloneable Then
+            ' The type of the first element decides whether every element is cloned or the whole
+            ' array is copied as it is; if the first element is Nothing, each element's own type decides.
+            If TypeOf mDataPoints(0) Is ICloneable OrElse mDataPoints(0) Is Nothing Then
                 For ii As Integer = 0 To mCount - 1
-                    ' Null entries are skipped and stay at their default in the new DPA.
-                    If Not mDataPoints(ii) Is Nothing Then
+                    ' Cloneable entries are cloned; others, Nothing included, are copied as they are.
+                    If TypeOf mDataPoints(ii) Is ICloneable Then
                         dpaOut.mDataPoints(ii) = CType(CType(mDataPoints(ii), ICloneable).Clone, T)
+                    Else
+                        dpaOut.mDataPoints(ii) = mDataPoints(ii)
                     End If
                 Next
             Else
