@@ -72,9 +72,8 @@ Public Class DPA(Of T)
         ' with this one.
         Dim newDPA As New DPA(Of T)(mDescription, mBeginDate, mCount, mInterval, newKey)
         If mDataPoints IsNot Nothing Then
-            ' Only the first element decides the path. If it is Nothing, every element is copied
-            ' by reference.
-            If TypeOf (mDataPoints(0)) Is ICloneable Then
+            ' The first element decides the path. If it is Nothing, each element's own type decides.
+            If TypeOf (mDataPoints(0)) Is ICloneable OrElse mDataPoints(0) Is Nothing Then
                 For i As Integer = 0 To mCount - 1
                     If TypeOf (mDataPoints(i)) Is ICloneable Then
                         newDPA.mDataPoints(i) = CType(DirectCast(mDataPoints(i), ICloneable).Clone, T) 'Note: Cloning happens here
