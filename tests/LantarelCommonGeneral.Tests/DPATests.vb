@@ -71,6 +71,14 @@ Public Class DPATests
     End Sub
 
     <Fact>
+    Public Sub DPACloneCopiesCloneableValuesAfterAnUnsetFirstValue()
+        Dim dpa As New DPA(Of ArrayList)("l", Q1, 2, TimeInterval.OneHour, "L")
+        dpa.SetValue(1, New ArrayList From {1})
+        Dim clone As DPA(Of ArrayList) = dpa.Clone("C")
+        Assert.NotSame(dpa.GetValue(1), clone.GetValue(1))
+    End Sub
+
+    <Fact>
     Public Sub WriteToCSVWritesHeaderAndSkipsZeroHours()
         Dim nox As New DPANumeric(Of TermiteDecimal)("n", Q1, 3, TimeInterval.OneHour, "NOX")
         nox.SetAllValues(New TermiteDecimal(0D))
