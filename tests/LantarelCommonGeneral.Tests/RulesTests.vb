@@ -36,6 +36,11 @@ Public Class RulesTests
     End Sub
 
     <Fact>
+    Public Sub TermiteDecimalIsEqualComparesAtTheGivenDigits()
+        Assert.True(New TermiteDecimal(1020.04D).IsEqual(New TermiteDecimal(1020.02D), 1))
+    End Sub
+
+    <Fact>
     Public Sub TermiteDecimalMCKeepsAndOrdersByMonitorCode()
         Dim a As New TermiteDecimalMC(5D, MC.MC_PrimaryDrift)
         Dim b As New TermiteDecimalMC(5D, MC.MC_AncillaryDrift)
