@@ -68,4 +68,11 @@ Public Class RulesTests
         Assert.False(CalendarRoutines.IsOzoneSeason(New Date(2024, 10, 1)))
     End Sub
 
+    <Theory>
+    <InlineData("<!--c--><a/>", "<a/>")>
+    <InlineData("<a/><!--c", "<a/><!--c")>
+    Public Sub RemoveXmlCommentsTakesALeadingCommentAndKeepsAnOpenOne(text As String, expected As String)
+        Assert.Equal(expected, StringRoutines.RemoveXmlComments(text))
+    End Sub
+
 End Class
