@@ -65,8 +65,8 @@ Public Class EngineTests
 
     Private Class TestChannel
         Inherits IOSChannelCore
-        Public Sub New(parent As IOSMainCore, id As Integer, address As String, dataType As String, Optional attributes As String = Nothing)
-            MyBase.New(parent, id, "Channel " & id, 1, address, 1, Nothing, dataType, dataType, 10000, True, True,
+        Public Sub New(parent As IOSMainCore, id As Integer, address As String, dataType As String, Optional attributes As String = Nothing, Optional bit As Integer? = Nothing)
+            MyBase.New(parent, id, "Channel " & id, 1, address, 1, bit, dataType, dataType, 10000, True, True,
                        attributes, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
         End Sub
     End Class
@@ -147,6 +147,13 @@ Public Class EngineTests
         Assert.Equal(HardwareDataTypeID.None, HardwareDataTypeFunctions.GetHardwareDataTypeIDForName("4"))
         Using e As New TestEngine()
             Assert.Throws(Of SimpleMessageException)(Function() New TestChannel(e, 10102, "%R00002", "REAL64"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChannelOnABitOfAWordIsNotWrittenAsTheWholeWord()
+        Using e As New TestEngine("10101;%R00001;INT")
+            Assert.False(New TestChannel(e, 10102, "%R00002", "INT", Nothing, 3).Write("test", "1", False))
         End Using
     End Sub
 
