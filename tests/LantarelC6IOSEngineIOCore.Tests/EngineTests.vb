@@ -157,4 +157,12 @@ Public Class EngineTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ElementOfASymbolicBlockIsFoundAtItsPlace()
+        Dim arrayIndex, memberIndex As Integer
+        Assert.True(AddressMethodsAIMN.GetAIMN("GEPAC", "Tags[2]", "Tags", 5, HardwareDataTypeID.INT, arrayIndex, memberIndex))
+        Assert.Equal(2, arrayIndex)
+        Assert.False(AddressMethodsAIMN.GetAIMN("GEPAC", "Tags", "Tags[3]", 2, HardwareDataTypeID.INT, arrayIndex, memberIndex))
+    End Sub
+
 End Class
