@@ -165,4 +165,23 @@ Public Class EngineTests
         Assert.False(AddressMethodsAIMN.GetAIMN("GEPAC", "Tags", "Tags[3]", 2, HardwareDataTypeID.INT, arrayIndex, memberIndex))
     End Sub
 
+    <Fact>
+    Public Sub WatchdogChannelTogglingBetweenZeroAndOneKeepsTheDeviceFromFreezing()
+        Using e As New TestEngine("10101;%R00001;INT;WATCHDOG")
+            e.ASCommManager.SetSimulationModeForAllASCommDevices(True)
+            e.WriteToChannel("test", 10101, "1")
+            Assert.True(WaitFor(Function() e.QueueDone("Device01:Write")))
+            ' The device is judged on its watchdog channel every 5 s; it freezes after 30 s without a change.
+            Dim value As Integer = 1
+            Dim until As Date = Date.Now.AddSeconds(50)
+            Do While Date.Now < until
+                e.ReadAll("test", IOSMainCore.ReadAllOption.AllData)
+                Thread.Sleep(3000)
+                value = 1 - value
+                e.WriteToChannel("test", 10101, value.ToString())
+            Loop
+            Assert.NotEqual(WatchdogState.Frozen, e.Device.WatchdogState)
+        End Using
+    End Sub
+
 End Class
