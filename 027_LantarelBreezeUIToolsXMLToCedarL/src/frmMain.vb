@@ -282,6 +282,7 @@ Public Class frmMain
         Me.UseWaitCursor = True
 
         Dim dl As DataLoader = GetNewDataLoader()
+        dl.ADFuelCode = txtADFuelCode.Text
         dl.ADFuelGCVInfo.Init(String.Format("{0} GCV", dl.ADFuelCode), PIDFunctions.StrToPID(txtADFuelGCVPID.Text, False), CDec(txtADFuelGCVFactor.Text))
         Dim gcvMultipler As Nullable(Of Decimal) = dl.FindGCVMultiplier(True)
         If gcvMultipler.HasValue Then
