@@ -264,6 +264,7 @@ Public Class frmMain
 
     Private Sub buttonGetVolFlowUOMFromCedar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonGetVolFlowUOMFromCedar.Click
         Me.UseWaitCursor = True
+        Try
 
         Dim dl As DataLoader = GetNewDataLoader()
         dl.ADFuelCode = txtADFuelCode.Text
@@ -275,11 +276,17 @@ Public Class frmMain
             txtADFuelVolFlowFactor.Text = volFlowMultipler.ToString
         End If
 
-        Me.UseWaitCursor = False
+        Catch ex As Exception
+            RaiseMsg(ex.Message, Color.Red)
+            ShowMsgWindow()
+        Finally
+            Me.UseWaitCursor = False
+        End Try
     End Sub
 
     Private Sub buttonGetGCVUOMFromCedar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonGetGCVUOMFromCedar.Click
         Me.UseWaitCursor = True
+        Try
 
         Dim dl As DataLoader = GetNewDataLoader()
         dl.ADFuelCode = txtADFuelCode.Text
@@ -289,7 +296,12 @@ Public Class frmMain
             txtADFuelGCVFactor.Text = gcvMultipler.ToString
         End If
 
-        Me.UseWaitCursor = False
+        Catch ex As Exception
+            RaiseMsg(ex.Message, Color.Red)
+            ShowMsgWindow()
+        Finally
+            Me.UseWaitCursor = False
+        End Try
     End Sub
 
     Private Sub CedarVersionRadioButtons_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles C4RadioButton.CheckedChanged, C5RadioButton.CheckedChanged
