@@ -187,4 +187,23 @@ Public Class QACertWrapperTests
         Assert.False(reader.ReadFromFile(mFile))
         Assert.Null(reader.RawQACert)
     End Sub
+
+    ' The readings of a file are point-decimal text, whatever the machine's culture.
+    <Fact>
+    Public Sub DecimalReadingsUseTheFilesPointUnderACommaCulture()
+        Dim saved As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim oil As New AppendixEHeatInputFromOilData With {.OilMass = "12.5"}
+            Assert.Equal(12.5D, oil.OilMass_.Value)
+            oil.OilGCV_ = 19500.4D
+            Assert.Equal("19500.4", oil.OilGCV)
+            Dim baseline As New FuelFlowToLoadBaselineData With {.AverageFuelFlowRate = "2345.7"}
+            Assert.Equal(2345.7D, baseline.AverageFuelFlowRate_.Value)
+            baseline.BaselineFuelFlowToLoadRatio_ = 1.25D
+            Assert.Equal("1.25", baseline.BaselineFuelFlowToLoadRatio)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = saved
+        End Try
+    End Sub
 End Class
