@@ -206,4 +206,12 @@ Public Class QACertWrapperTests
             Threading.Thread.CurrentThread.CurrentCulture = saved
         End Try
     End Sub
+
+    ' A run time needs its date; an hour and minute alone give no time.
+    <Fact>
+    Public Sub RunTimesWithoutTheirDateAreNothing()
+        Dim run As New RATARunData With {.BeginHour = "8", .BeginMinute = "15", .EndHour = "9", .EndMinute = "0"}
+        Assert.Null(run.BeginDateTime_)
+        Assert.Null(run.EndDateTime_)
+    End Sub
 End Class
