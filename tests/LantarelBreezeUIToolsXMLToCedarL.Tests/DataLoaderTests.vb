@@ -108,6 +108,22 @@ Public Class DataLoaderTests
         End Using
     End Sub
 
+    ' A daily cal summary without its calibration data is still written, with empty values.
+    <Fact>
+    Public Sub LoadWritesADailyCalWithoutCalibrationData()
+        WriteParams("PID=" & cZeroCal & vbTab & "SV-21=" & cAnalyzer, "PID=" & cUpscaleCal & vbTab & "SV-21=" & cAnalyzer)
+        WriteEmissionsFile("<DailyTestSummaryData><UnitID>1</UnitID><Date>2024-01-02</Date><Hour>10</Hour><Minute>15</Minute><MonitoringSystemID>S01</MonitoringSystemID>" &
+                           "<ComponentID>110</ComponentID><TestTypeCode>DAYCAL</TestTypeCode><TestResultCode>PASSED</TestResultCode><SpanScaleCode>H</SpanScaleCode></DailyTestSummaryData>")
+        Dim dl As DataLoader = NewLoader()
+        dl.CalItems.Add(New DataLoader.OneCalItem("110", "H", 500D, 5D, cZeroCal, cUpscaleCal, 0, True))
+
+        Assert.True(dl.Load(False))
+
+        Using di As New DIWrapper("PLANT1", "", "", "", "", "", "test")
+            Assert.Equal(2, di.GetQATests(Nothing, Nothing, "C5CAL", Nothing, Nothing, "", "", "").Count)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub LoadIntoAVersion4HostWritesIntoTheDataDatabasesFolder()
         WriteEmissionsFile(Hour("1", 0, "10.5", "1000"))
