@@ -101,6 +101,32 @@ Public Class HistoryFolderTests
         Assert.Empty(folder.QACertFiles.GetTestSummarySortedList(1234, "1", TestTypeCodeType.RATA, New Date(2024, 6, 30, 23, 0, 0)))
     End Sub
 
+    Private Shared Function NewRATA(ByVal number As String, ByVal ended As Date, ByVal bias As Decimal) As TestSummaryData
+        Dim tsd As New TestSummaryData With {.USPID = "CS001", .TestTypeCode = TestTypeCodeType.RATA, .MonitoringSystemID = "N01",
+                                             .TestNumber = number, .TestReasonCode = TestReasonCodeType.QA, .TestResultCode = TestSummaryTestResultCodeType.PASSED,
+                                             .GracePeriodIndicator = IndicatorType.Item0, .BeginDateTime_ = ended.AddHours(-2), .EndDateTime_ = ended}
+        tsd.Items.Add(New RATAData With {.NumberOfLoadLevels_ = 1D, .RelativeAccuracy_ = 4.5D, .OverallBiasAdjustmentFactor_ = bias})
+        Return tsd
+    End Function
+
+    ' Two RATAs of one system in the quarter, the later one first in the file.
+    Private Function ParseTwoRATAs() As HistoryFolder
+        Dim data As New QualityAssuranceAndCert With {.ORISCode = "1234", .Version_ = QualityAssuranceAndCert.QASchemaVersionType_.V13}
+        data.TestSummaryData.Add(NewRATA("RATA-B", New Date(2024, 5, 7, 11, 0, 0), 1.02D))
+        data.TestSummaryData.Add(NewRATA("RATA-A", New Date(2024, 4, 10, 11, 0, 0), 1.05D))
+        Assert.True(New QACertWrapper(data).WriteToFile(Path.Combine(mFolder, "qa.xml")))
+        Dim folder As New HistoryFolder(mFolder)
+        Assert.True(folder.ParseFiles())
+        Return folder
+    End Function
+
+    <Fact>
+    Public Sub ReturnEarliestGivesTheEarlierOfTwoTestsOfASeries()
+        Dim found = ParseTwoRATAs().QACertFiles.GetTestSummarySortedList(1234, "CS001", "N01", "", TestTypeCodeType.RATA, New Date(2024, 4, 1), New Date(2024, 6, 30, 23, 0, 0),
+                                                                         HistoryQACertFileCollection.QATestReturnOptions.ReturnEarliest)
+        Assert.Equal("CS001 RATA-A", Assert.Single(found.Keys))
+    End Sub
+
     <Fact>
     Public Sub DuplicateAndUnreadableFilesFailTheParseButTheRestIsRead()
         Dim q3 As String = WriteEmissionsFile("q3.xml", QuarterType.Quarter3, {"1"},
