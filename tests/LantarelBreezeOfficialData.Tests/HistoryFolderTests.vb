@@ -127,6 +127,15 @@ Public Class HistoryFolderTests
         Assert.Equal("CS001 RATA-A", Assert.Single(found.Keys))
     End Sub
 
+    ' The hours after the quarter's last RATA take its bias factor, the hours before it the earlier one's.
+    <Fact>
+    Public Sub BiasFactorsOfTheQuarterFollowItsRATAs()
+        Dim dpa As DPA(Of TermiteDecimal) = ParseTwoRATAs().QACertFiles.GetBiasFactorsDPAForQuarter(New Date(2024, 5, 15), 1234, "CS001", "N01")
+        Assert.Equal(1.02D, dpa.GetValue(New Date(2024, 6, 30, 23, 0, 0)).Value)
+        Assert.Equal(1.02D, dpa.GetValue(New Date(2024, 5, 7, 11, 0, 0)).Value)
+        Assert.Equal(1.05D, dpa.GetValue(New Date(2024, 5, 7, 10, 0, 0)).Value)
+    End Sub
+
     <Fact>
     Public Sub DuplicateAndUnreadableFilesFailTheParseButTheRestIsRead()
         Dim q3 As String = WriteEmissionsFile("q3.xml", QuarterType.Quarter3, {"1"},
