@@ -127,6 +127,19 @@ Public Class EmissionsWrapperTests
     End Sub
 
     <Fact>
+    Public Sub FFactorsAreReadBackWithTheirFraction()
+        Dim data As Emissions = NewQuarter()
+        data.HourlyOperatingData.Add(New HourlyOperatingData With {.UnitStackPipeID_ = "1", .DateHour_ = New Date(2024, 7, 1, 13, 0, 0),
+                                     .FcFactor_ = 1040.5D, .FdFactor_ = 9780.25D, .FwFactor_ = 10640.75D})
+
+        Dim hod As HourlyOperatingData = Assert.Single(WriteAndReadBack(data).HourlyOperatingData)
+
+        Assert.Equal(1040.5D, hod.FcFactor_.Value)
+        Assert.Equal(9780.25D, hod.FdFactor_.Value)
+        Assert.Equal(10640.75D, hod.FwFactor_.Value)
+    End Sub
+
+    <Fact>
     Public Sub ReadAndWriteFailuresReturnFalse()
         Dim reader As New EmissionsWrapper(NewQuarter())
         Assert.False(reader.ReadFromFile(mFile, False))
