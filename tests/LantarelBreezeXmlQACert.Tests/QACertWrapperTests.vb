@@ -188,20 +188,29 @@ Public Class QACertWrapperTests
         Assert.Null(reader.RawQACert)
     End Sub
 
-    ' The readings of a file are point-decimal text, whatever the machine's culture.
+    ' The readings are written and read as point-decimal text, whatever the machine's culture.
     <Fact>
-    Public Sub DecimalReadingsUseTheFilesPointUnderACommaCulture()
+    Public Sub DecimalReadingsKeepThePointUnderACommaCulture()
+        Dim tsd As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.APPE, .TestNumber = "AE-1",
+                                             .TestReasonCode = TestReasonCodeType.INITIAL, .BeginDateTime_ = New Date(2024, 2, 1, 8, 0, 0)}
+        tsd.Items.Add(NewAppELevel(1, 100D, 0.1D))
+        Dim baseline As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.FuelFlowtoLoadBaseline, .TestNumber = "FFLB-1",
+                                                  .TestReasonCode = TestReasonCodeType.QA, .EndDateTime_ = New Date(2024, 3, 1, 8, 0, 0)}
+        baseline.Items.Add(New FuelFlowToLoadBaselineData With {.AverageFuelFlowRate_ = 2345.7D})
+        Dim data As New QualityAssuranceAndCert With {.ORISCode = "1234"}
+        data.TestSummaryData.Add(tsd)
+        data.TestSummaryData.Add(baseline)
         Dim saved As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Try
-            Dim oil As New AppendixEHeatInputFromOilData With {.OilMass = "12.5"}
-            Assert.Equal(12.5D, oil.OilMass_.Value)
-            oil.OilGCV_ = 19500.4D
-            Assert.Equal("19500.4", oil.OilGCV)
-            Dim baseline As New FuelFlowToLoadBaselineData With {.AverageFuelFlowRate = "2345.7"}
-            Assert.Equal(2345.7D, baseline.AverageFuelFlowRate_.Value)
-            baseline.BaselineFuelFlowToLoadRatio_ = 1.25D
-            Assert.Equal("1.25", baseline.BaselineFuelFlowToLoadRatio)
+            Dim back As QualityAssuranceAndCert = WriteAndReadBack(data)
+
+            Dim text As String = File.ReadAllText(mFile)
+            Assert.Contains("<OilVolume>12.5</OilVolume>", text)
+            Assert.Contains("<AverageFuelFlowRate>2345.7</AverageFuelFlowRate>", text)
+            Dim lvl As AppECorrelationTestSummaryData = DirectCast(back.TestSummaryData(0).Items(0), AppECorrelationTestSummaryData)
+            Assert.Equal(12.5D, lvl.AppECorrelationTestRunData(0).AppendixEHeatInputFromOilData.OilVolume_.Value)
+            Assert.Equal(2345.7D, DirectCast(back.TestSummaryData(1).Items(0), FuelFlowToLoadBaselineData).AverageFuelFlowRate_.Value)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = saved
         End Try
@@ -209,9 +218,17 @@ Public Class QACertWrapperTests
 
     ' A run time needs its date; an hour and minute alone give no time.
     <Fact>
-    Public Sub RunTimesWithoutTheirDateAreNothing()
-        Dim run As New RATARunData With {.BeginHour = "8", .BeginMinute = "15", .EndHour = "9", .EndMinute = "0"}
-        Assert.Null(run.BeginDateTime_)
-        Assert.Null(run.EndDateTime_)
+    Public Sub RunTimesWithoutTheirDateAreReadAsNothing()
+        Dim data As New QualityAssuranceAndCert With {.ORISCode = "1234"}
+        data.TestSummaryData.Add(NewRATATest())
+        Dim run As RATARunData = DirectCast(data.TestSummaryData(0).Items(0), RATAData).RATASummaryData(0).RATARunData(0)
+        run.BeginDate = Nothing
+        run.EndDate = Nothing
+
+        Dim back As RATARunData = DirectCast(WriteAndReadBack(data).TestSummaryData(0).Items(0), RATAData).RATASummaryData(0).RATARunData(0)
+
+        Assert.Equal("9", back.BeginHour)
+        Assert.Null(back.BeginDateTime_)
+        Assert.Null(back.EndDateTime_)
     End Sub
 End Class
