@@ -136,6 +136,16 @@ Public Class MonitoringPlanTests
         Assert.False(year.IsUsedForHeatInput)
     End Sub
 
+    ' Coal burned until the end of 2019 is no fuel of the unit in 2020.
+    <Fact>
+    Public Sub AnEndedNonGasOilFuelIsNotDefinedAfterItsEnd()
+        Dim unit As UnitData = DirectCast(ReadPlan(PlanXml.Replace("<NonLoadBasedIndicator>0</NonLoadBasedIndicator>",
+            "<NonLoadBasedIndicator>0</NonLoadBasedIndicator><UnitFuelData><FuelCode>C</FuelCode><IndicatorCode>P</IndicatorCode>" &
+            "<BeginDate>2010-01-01</BeginDate><EndDate>2019-12-31</EndDate></UnitFuelData>")).FindUnitStackPipe_("1"), UnitData)
+        Assert.True(unit.IsNonGasOilFuelDefined_(New Date(2019, 6, 1)))
+        Assert.False(unit.IsNonGasOilFuelDefined_(T))
+    End Sub
+
     <Fact>
     Public Sub AddMonitorLocationMakesUnitsAndStacksOnce()
         Dim mp As New MonitoringPlan()
