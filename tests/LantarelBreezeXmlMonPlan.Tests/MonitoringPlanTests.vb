@@ -146,6 +146,14 @@ Public Class MonitoringPlanTests
         Assert.False(unit.IsNonGasOilFuelDefined_(T))
     End Sub
 
+    ' A unit without O2 components and a lookup without MIDs find nothing rather than throwing.
+    <Fact>
+    Public Sub LookupsWithNothingToSearchFindNothing()
+        Dim unit As UnitData = DirectCast(ReadPlan(PlanXml).FindUnitStackPipe_("1"), UnitData)
+        Assert.False(unit.AreBothO2WetAndDryComponentsDefined_(T))
+        Assert.Null(unit.FindMonSystemsDPA_(Nothing))
+    End Sub
+
     <Fact>
     Public Sub AddMonitorLocationMakesUnitsAndStacksOnce()
         Dim mp As New MonitoringPlan()
