@@ -1,4 +1,5 @@
 Imports System.Xml.Serialization
+Imports System.Globalization
 
 Namespace Lantarel.Breeze.XmlQACert
 
@@ -114,12 +115,12 @@ Public Class AppECorrelationTestSummaryData
 
     Private Shared Function ParseDecimal(ByVal text As String) As Decimal?
         Dim val As Decimal
-        If Decimal.TryParse(text, val) Then Return val
+        If Decimal.TryParse(text, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then Return val
         Return Nothing
     End Function
 
     Private Shared Function FormatDecimal(ByVal value As Decimal?) As String
-        Return If(value.HasValue, value.Value.ToString(), String.Empty)
+        Return If(value.HasValue, value.Value.ToString(CultureInfo.InvariantCulture), String.Empty)
     End Function
 
     ''' <summary>
