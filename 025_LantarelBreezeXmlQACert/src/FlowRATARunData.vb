@@ -5,6 +5,7 @@ Imports System.Xml.Serialization
 
 Imports Lantarel.Common.General
 Imports Lantarel.Breeze.General
+Imports System.Globalization
 
 Namespace Lantarel.Breeze.XmlQACert
 
@@ -92,9 +93,9 @@ Namespace Lantarel.Breeze.XmlQACert
             Get
                 Dim val As Decimal
                 ' An empty string, Nothing or unparseable text all come back as Nothing, so
-                ' callers cannot tell a blank reading from bad text. TryParse uses the current
+                ' callers cannot tell a blank reading from bad text. TryParse uses the invariant
                 ' culture, as does the String.Format in the setter.
-                If Decimal.TryParse(Me.NumberOfTraversePoints, val) Then
+                If Decimal.TryParse(Me.NumberOfTraversePoints, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -113,7 +114,7 @@ Namespace Lantarel.Breeze.XmlQACert
                     End If
                     ' "F0" rounds to a whole number; for Decimal, midpoints go away from zero, so
                     ' 12.5 is stored as "13".
-                    Me.NumberOfTraversePoints = String.Format("{0:F0}", CDec(value))
+                    Me.NumberOfTraversePoints = String.Format(CultureInfo.InvariantCulture, "{0:F0}", CDec(value))
                 Else
                     ' Nothing is stored as an empty string, not Nothing. The XML then gets an
                     ' empty element instead of leaving the element out.
@@ -130,7 +131,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property BarometricPressure_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.BarometricPressure, val) Then
+                If Decimal.TryParse(Me.BarometricPressure, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -145,7 +146,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         Throw New ArgumentOutOfRangeException()
                     End If
                     ' Two decimal places, e.g. 101.325 becomes "101.33".
-                    Me.BarometricPressure = String.Format("{0:F2}", CDec(value))
+                    Me.BarometricPressure = String.Format(CultureInfo.InvariantCulture, "{0:F2}", CDec(value))
                 Else
                     Me.BarometricPressure = String.Empty
                 End If
@@ -160,7 +161,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property StaticStackPressure_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.StaticStackPressure, val) Then
+                If Decimal.TryParse(Me.StaticStackPressure, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -172,7 +173,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0081", String.Format("Static pressure {0} must be between [-999.99-999.99] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException()
                     End If
-                    Me.StaticStackPressure = String.Format("{0:F2}", CDec(value))
+                    Me.StaticStackPressure = String.Format(CultureInfo.InvariantCulture, "{0:F2}", CDec(value))
                 Else
                     Me.StaticStackPressure = String.Empty
                 End If
@@ -187,7 +188,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property PercentCO2_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.PercentCO2, val) Then
+                If Decimal.TryParse(Me.PercentCO2, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -201,7 +202,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0082", String.Format("Percent CO2 {0} must be between [0.0-100.0] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException()
                     End If
-                    Me.PercentCO2 = String.Format("{0:F1}", CDec(value))
+                    Me.PercentCO2 = String.Format(CultureInfo.InvariantCulture, "{0:F1}", CDec(value))
                 Else
                     Me.PercentCO2 = String.Empty
                 End If
@@ -216,7 +217,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property PercentO2_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.PercentO2, val) Then
+                If Decimal.TryParse(Me.PercentO2, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -228,7 +229,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0083", String.Format("Percent O2 {0} must be between [0.0-100.0] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException()
                     End If
-                    Me.PercentO2 = String.Format("{0:F1}", CDec(value))
+                    Me.PercentO2 = String.Format(CultureInfo.InvariantCulture, "{0:F1}", CDec(value))
                 Else
                     Me.PercentO2 = String.Empty
                 End If
@@ -243,7 +244,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property PercentMoisture_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.PercentMoisture, val) Then
+                If Decimal.TryParse(Me.PercentMoisture, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -255,7 +256,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0084", String.Format("Percent Moisture {0} must be between [0.0-100.0] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException()
                     End If
-                    Me.PercentMoisture = String.Format("{0:F1}", CDec(value))
+                    Me.PercentMoisture = String.Format(CultureInfo.InvariantCulture, "{0:F1}", CDec(value))
                 Else
                     Me.PercentMoisture = String.Empty
                 End If
@@ -270,7 +271,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property DryMolecularWeight_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.DryMolecularWeight, val) Then
+                If Decimal.TryParse(Me.DryMolecularWeight, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -284,7 +285,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0085", String.Format("Dry molecular weight {0} must be between [-999.99-999.99] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException()
                     End If
-                    Me.DryMolecularWeight = String.Format("{0:F2}", CDec(value))
+                    Me.DryMolecularWeight = String.Format(CultureInfo.InvariantCulture, "{0:F2}", CDec(value))
                 Else
                     Me.DryMolecularWeight = String.Empty
                 End If
@@ -299,7 +300,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property WetMolecularWeight_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.WetMolecularWeight, val) Then
+                If Decimal.TryParse(Me.WetMolecularWeight, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -311,7 +312,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0086", String.Format("Wet molecular weight {0} must be between [-999.99-999.99] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException()
                     End If
-                    Me.WetMolecularWeight = String.Format("{0:F2}", CDec(value))
+                    Me.WetMolecularWeight = String.Format(CultureInfo.InvariantCulture, "{0:F2}", CDec(value))
                 Else
                     Me.WetMolecularWeight = String.Empty
                 End If
@@ -326,7 +327,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property AvgVelocityWithoutWallEffects_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.AvgVelocityWithoutWallEffects, val) Then
+                If Decimal.TryParse(Me.AvgVelocityWithoutWallEffects, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -340,7 +341,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0087", String.Format("Average velocity without wall effects {0} must be between [-9999.99-9999.99] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException()
                     End If
-                    Me.AvgVelocityWithoutWallEffects = String.Format("{0:F2}", CDec(value))
+                    Me.AvgVelocityWithoutWallEffects = String.Format(CultureInfo.InvariantCulture, "{0:F2}", CDec(value))
                 Else
                     Me.AvgVelocityWithoutWallEffects = String.Empty
                 End If
@@ -355,7 +356,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property AverageVelocityWithWallEffects_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.AverageVelocityWithWallEffects, val) Then
+                If Decimal.TryParse(Me.AverageVelocityWithWallEffects, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -367,7 +368,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0088", String.Format("Average velocity with wall effects {0} must be between [-9999.99-9999.99] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException()
                     End If
-                    Me.AverageVelocityWithWallEffects = String.Format("{0:F2}", CDec(value))
+                    Me.AverageVelocityWithWallEffects = String.Format(CultureInfo.InvariantCulture, "{0:F2}", CDec(value))
                 Else
                     Me.AverageVelocityWithWallEffects = String.Empty
                 End If
@@ -382,7 +383,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property CalculatedWAF_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.CalculatedWAF, val) Then
+                If Decimal.TryParse(Me.CalculatedWAF, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -396,7 +397,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0089", String.Format("Calculated WAF {0} must be between [-99.9999-99.9999] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException()
                     End If
-                    Me.CalculatedWAF = String.Format("{0:F4}", CDec(value))
+                    Me.CalculatedWAF = String.Format(CultureInfo.InvariantCulture, "{0:F4}", CDec(value))
                 Else
                     Me.CalculatedWAF = String.Empty
                 End If
@@ -411,7 +412,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property AverageStackFlowRate_ As Decimal?
             Get
                 Dim val As Decimal
-                If Decimal.TryParse(Me.AverageStackFlowRate, val) Then
+                If Decimal.TryParse(Me.AverageStackFlowRate, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
                     Return val
                 Else
                     Return Nothing
@@ -425,7 +426,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0090", String.Format("Average stack flow rate {0} must be between [0-9999999999] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException()
                     End If
-                    Me.AverageStackFlowRate = String.Format("{0:F0}", CDec(value))
+                    Me.AverageStackFlowRate = String.Format(CultureInfo.InvariantCulture, "{0:F0}", CDec(value))
                 Else
                     Me.AverageStackFlowRate = String.Empty
                 End If
