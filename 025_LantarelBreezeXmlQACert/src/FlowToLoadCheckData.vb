@@ -1,4 +1,5 @@
 Imports Lantarel.Common.General
+Imports System.Globalization
 Namespace Lantarel.Breeze.XmlQACert
 
 ''' <summary>
@@ -182,10 +183,10 @@ Public Class FlowToLoadCheckData
 
         Get
             Dim val As Decimal
-            ' Decimal.TryParse uses the current culture, as does String.Format in the setter, so
-            ' text written under one culture may not read back under another. Empty, missing or
+            ' Decimal.TryParse uses the invariant culture, as does String.Format in the setter, so
+            ' text reads back as written under any culture. Empty, missing or
             ' non-numeric text gives Nothing, not zero.
-            Dim ok As Boolean = Decimal.TryParse(AvgAbsolutePercentDiff, val)
+            Dim ok As Boolean = Decimal.TryParse(AvgAbsolutePercentDiff, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -197,7 +198,7 @@ Public Class FlowToLoadCheckData
             If value.HasValue Then
                 ' One decimal place, rounded: 12.34 is stored as "12.3" and reads back as 12.3,
                 ' not as the value that was set.
-                AvgAbsolutePercentDiff = String.Format("{0:F1}", value.Value)
+                AvgAbsolutePercentDiff = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
             Else
                 ' An empty string rather than Nothing, so the element is still written, just
                 ' empty.
@@ -215,7 +216,7 @@ Public Class FlowToLoadCheckData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(NumberOfHours, val)
+            Dim ok As Boolean = Decimal.TryParse(NumberOfHours, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -235,7 +236,7 @@ Public Class FlowToLoadCheckData
                 End If
 
                 ' No decimals: 3.7 hours is stored as "4".
-                NumberOfHours = String.Format("{0:F0}", value.Value)
+                NumberOfHours = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 NumberOfHours = ""
             End If
@@ -252,7 +253,7 @@ Public Class FlowToLoadCheckData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedBypass, val)
+            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedBypass, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -267,7 +268,7 @@ Public Class FlowToLoadCheckData
                     Throw New ArgumentOutOfRangeException
                 End If
 
-                NumberOfHoursExcludedBypass = String.Format("{0:F0}", value.Value)
+                NumberOfHoursExcludedBypass = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 NumberOfHoursExcludedBypass = ""
             End If
@@ -282,7 +283,7 @@ Public Class FlowToLoadCheckData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedForFuel, val)
+            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedForFuel, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -297,7 +298,7 @@ Public Class FlowToLoadCheckData
                     Throw New ArgumentOutOfRangeException
                 End If
 
-                NumberOfHoursExcludedForFuel = String.Format("{0:F0}", value.Value)
+                NumberOfHoursExcludedForFuel = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 NumberOfHoursExcludedForFuel = ""
             End If
@@ -313,7 +314,7 @@ Public Class FlowToLoadCheckData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedPreRATA, val)
+            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedPreRATA, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -328,7 +329,7 @@ Public Class FlowToLoadCheckData
                     Throw New ArgumentOutOfRangeException
                 End If
 
-                NumberOfHoursExcludedPreRATA = String.Format("{0:F0}", value.Value)
+                NumberOfHoursExcludedPreRATA = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 NumberOfHoursExcludedPreRATA = ""
             End If
@@ -344,7 +345,7 @@ Public Class FlowToLoadCheckData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedRamping, val)
+            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedRamping, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -359,7 +360,7 @@ Public Class FlowToLoadCheckData
                     Throw New ArgumentOutOfRangeException
                 End If
 
-                NumberOfHoursExcludedRamping = String.Format("{0:F0}", value.Value)
+                NumberOfHoursExcludedRamping = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 NumberOfHoursExcludedRamping = ""
             End If
@@ -375,7 +376,7 @@ Public Class FlowToLoadCheckData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedTest, val)
+            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcludedTest, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -390,7 +391,7 @@ Public Class FlowToLoadCheckData
                     Throw New ArgumentOutOfRangeException
                 End If
 
-                NumberOfHoursExcludedTest = String.Format("{0:F0}", value.Value)
+                NumberOfHoursExcludedTest = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 NumberOfHoursExcludedTest = ""
             End If
@@ -406,7 +407,7 @@ Public Class FlowToLoadCheckData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcMainBypass, val)
+            Dim ok As Boolean = Decimal.TryParse(NumberOfHoursExcMainBypass, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -421,7 +422,7 @@ Public Class FlowToLoadCheckData
                     Throw New ArgumentOutOfRangeException
                 End If
 
-                NumberOfHoursExcMainBypass = String.Format("{0:F0}", value.Value)
+                NumberOfHoursExcMainBypass = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 NumberOfHoursExcMainBypass = ""
             End If
