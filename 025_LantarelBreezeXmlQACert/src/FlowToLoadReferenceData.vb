@@ -1,4 +1,5 @@
 Imports Lantarel.Common.General
+Imports System.Globalization
 Namespace Lantarel.Breeze.XmlQACert
 
 ''' <summary>
@@ -142,9 +143,9 @@ Public Class FlowToLoadReferenceData
 
         Get
             Dim val As Decimal
-            ' Parsing here and formatting in the setter both use the current culture, so the text
-            ' reads back as written only under the same culture.
-            Dim ok As Boolean = Decimal.TryParse(AverageGrossUnitLoad, val)
+            ' Parsing here and formatting in the setter both use the invariant culture, so the text
+            ' reads back as written under any culture.
+            Dim ok As Boolean = Decimal.TryParse(AverageGrossUnitLoad, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -154,7 +155,7 @@ Public Class FlowToLoadReferenceData
 
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                AverageGrossUnitLoad = String.Format("{0:F0}", value.Value)
+                AverageGrossUnitLoad = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 AverageGrossUnitLoad = ""
             End If
@@ -171,7 +172,7 @@ Public Class FlowToLoadReferenceData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(AverageHourlyHeatInputRate, val)
+            Dim ok As Boolean = Decimal.TryParse(AverageHourlyHeatInputRate, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -181,7 +182,7 @@ Public Class FlowToLoadReferenceData
 
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                AverageHourlyHeatInputRate = String.Format("{0:F1}", value.Value)
+                AverageHourlyHeatInputRate = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
             Else
                 AverageHourlyHeatInputRate = ""
             End If
@@ -197,7 +198,7 @@ Public Class FlowToLoadReferenceData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(AverageReferenceMethodFlow, val)
+            Dim ok As Boolean = Decimal.TryParse(AverageReferenceMethodFlow, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -207,7 +208,7 @@ Public Class FlowToLoadReferenceData
 
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                AverageReferenceMethodFlow = String.Format("{0:F0}", value.Value)
+                AverageReferenceMethodFlow = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 AverageReferenceMethodFlow = ""
             End If
@@ -224,7 +225,7 @@ Public Class FlowToLoadReferenceData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(ReferenceFlowLoadRatio, val)
+            Dim ok As Boolean = Decimal.TryParse(ReferenceFlowLoadRatio, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -234,7 +235,7 @@ Public Class FlowToLoadReferenceData
 
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                ReferenceFlowLoadRatio = String.Format("{0:F2}", value.Value)
+                ReferenceFlowLoadRatio = String.Format(CultureInfo.InvariantCulture, "{0:F2}", value.Value)
             Else
                 ReferenceFlowLoadRatio = ""
             End If
@@ -251,7 +252,7 @@ Public Class FlowToLoadReferenceData
 
         Get
             Dim val As Decimal
-            Dim ok As Boolean = Decimal.TryParse(ReferenceGrossHeatRate, val)
+            Dim ok As Boolean = Decimal.TryParse(ReferenceGrossHeatRate, NumberStyles.Number, CultureInfo.InvariantCulture, val)
             If ok Then
                 Return val
             Else
@@ -261,7 +262,7 @@ Public Class FlowToLoadReferenceData
 
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                ReferenceGrossHeatRate = String.Format("{0:F0}", value.Value)
+                ReferenceGrossHeatRate = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 ReferenceGrossHeatRate = ""
             End If
