@@ -5,6 +5,7 @@ Imports System
 Imports Lantarel.Breeze.General
 Imports System.Collections.Generic
 Imports Lantarel.Common.General
+Imports System.Globalization
 
 Namespace Lantarel.Breeze.XmlQACert
 ''' <summary>
@@ -218,9 +219,9 @@ Public Class FuelFlowToLoadTestData
         Get
             Dim result As Decimal
             ' Nothing, empty or unparsable text gives Nothing, not zero. Parsing follows the
-            ' current culture, as does the decimal separator the setter writes, so text written
-            ' under one culture may not read back under another.
-            If Decimal.TryParse(Me.AverageDifference, result) Then
+            ' invariant culture, as does the decimal separator the setter writes, so text reads
+            ' back as written under any culture.
+            If Decimal.TryParse(Me.AverageDifference, NumberStyles.Number, CultureInfo.InvariantCulture, result) Then
                 Return result
             Else
                 Return Nothing
@@ -228,7 +229,7 @@ Public Class FuelFlowToLoadTestData
         End Get
         Set(ByVal value As Decimal?)
             ' 1 digit after decimal point
-            Me.AverageDifference = If(value.HasValue, String.Format("{0:F1}", value.Value), "")
+            Me.AverageDifference = If(value.HasValue, String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value), "")
         End Set
     End Property
 
@@ -249,7 +250,7 @@ Public Class FuelFlowToLoadTestData
     Public Property NumberOfHoursUsed_() As Decimal?
         Get
             Dim result As Decimal
-            If Decimal.TryParse(Me.NumberOfHoursUsed, result) Then
+            If Decimal.TryParse(Me.NumberOfHoursUsed, NumberStyles.Number, CultureInfo.InvariantCulture, result) Then
                 Return result
             Else
                 Return Nothing
@@ -266,7 +267,7 @@ Public Class FuelFlowToLoadTestData
                     Throw New ArgumentOutOfRangeException()
                 End If
                 ' F0 rounds to a whole number, e.g. 12.6 is stored as "13".
-                Me.NumberOfHoursUsed = String.Format("{0:F0}", value.Value)
+                Me.NumberOfHoursUsed = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 Me.NumberOfHoursUsed = "" 'empty
             End If
@@ -291,7 +292,7 @@ Public Class FuelFlowToLoadTestData
     Public Property NumberOfHoursExcludedCofiring_() As Decimal?
         Get
             Dim result As Decimal
-            If Decimal.TryParse(Me.NumberOfHoursExcludedCofiring, result) Then
+            If Decimal.TryParse(Me.NumberOfHoursExcludedCofiring, NumberStyles.Number, CultureInfo.InvariantCulture, result) Then
                 Return result
             Else
                 Return Nothing
@@ -303,7 +304,7 @@ Public Class FuelFlowToLoadTestData
                     MessageRaising.RaiseMessage(SeverityLevel.Critical, "BXQA-0027", String.Format("Number of hours {0} must be between [0-9999] inclusive.", value.Value))
                     Throw New ArgumentOutOfRangeException()
                 End If
-                Me.NumberOfHoursExcludedCofiring = String.Format("{0:F0}", value.Value)
+                Me.NumberOfHoursExcludedCofiring = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 ' empty
                 Me.NumberOfHoursExcludedCofiring = ""
@@ -325,7 +326,7 @@ Public Class FuelFlowToLoadTestData
     Public Property NumberOfHoursExcludedRamping_() As Decimal?
         Get
             Dim result As Decimal
-            If Decimal.TryParse(Me.NumberOfHoursExcludedRamping, result) Then
+            If Decimal.TryParse(Me.NumberOfHoursExcludedRamping, NumberStyles.Number, CultureInfo.InvariantCulture, result) Then
                 Return result
             Else
                 Return Nothing
@@ -337,7 +338,7 @@ Public Class FuelFlowToLoadTestData
                     MessageRaising.RaiseMessage(SeverityLevel.Critical, "BXQA-0029", String.Format("Number of hours {0} must be between [0-9999] inclusive.", value.Value))
                     Throw New ArgumentOutOfRangeException()
                 End If
-                Me.NumberOfHoursExcludedRamping = String.Format("{0:F0}", value.Value)
+                Me.NumberOfHoursExcludedRamping = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 ' empty
                 Me.NumberOfHoursExcludedRamping = ""
@@ -359,7 +360,7 @@ Public Class FuelFlowToLoadTestData
     Public Property NumberOfHoursExcludedLowRange_() As Decimal?
         Get
             Dim result As Decimal
-            If Decimal.TryParse(Me.NumberOfHoursExcludedLowRange, result) Then
+            If Decimal.TryParse(Me.NumberOfHoursExcludedLowRange, NumberStyles.Number, CultureInfo.InvariantCulture, result) Then
                 Return result
             Else
                 Return Nothing
@@ -371,7 +372,7 @@ Public Class FuelFlowToLoadTestData
                     MessageRaising.RaiseMessage(SeverityLevel.Critical, "BXQA-0028", String.Format("Number of hours {0} must be between [0-9999] inclusive.", value.Value))
                     Throw New ArgumentOutOfRangeException()
                 End If
-                Me.NumberOfHoursExcludedLowRange = String.Format("{0:F0}", value.Value)
+                Me.NumberOfHoursExcludedLowRange = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
             Else
                 ' empty
                 Me.NumberOfHoursExcludedLowRange = ""
@@ -455,7 +456,7 @@ Public Class LinearitySummaryData
     Public Property MeanMeasuredValue_() As Decimal?
         Get
             Dim result As Decimal
-            If Decimal.TryParse(Me.MeanMeasuredValue, result) Then
+            If Decimal.TryParse(Me.MeanMeasuredValue, NumberStyles.Number, CultureInfo.InvariantCulture, result) Then
                 Return result
             Else
                 Return Nothing
@@ -463,7 +464,7 @@ Public Class LinearitySummaryData
         End Get
         Set(ByVal value As Decimal?)
             ' 3 digits after decimal point
-            Me.MeanMeasuredValue = If(value.HasValue, String.Format("{0:F3}", value.Value), "")
+            Me.MeanMeasuredValue = If(value.HasValue, String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value), "")
         End Set
     End Property
 
@@ -481,7 +482,7 @@ Public Class LinearitySummaryData
     Public Property MeanReferenceValue_() As Decimal?
         Get
             Dim result As Decimal
-            If Decimal.TryParse(Me.MeanReferenceValue, result) Then
+            If Decimal.TryParse(Me.MeanReferenceValue, NumberStyles.Number, CultureInfo.InvariantCulture, result) Then
                 Return result
             Else
                 Return Nothing
@@ -489,7 +490,7 @@ Public Class LinearitySummaryData
         End Get
         Set(ByVal value As Decimal?)
             ' 3 digits after decimal point
-            Me.MeanReferenceValue = If(value.HasValue, String.Format("{0:F3}", value.Value), "")
+            Me.MeanReferenceValue = If(value.HasValue, String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value), "")
         End Set
     End Property
 
@@ -510,7 +511,7 @@ Public Class LinearitySummaryData
     Public Property PercentError_() As Decimal?
         Get
             Dim result As Decimal
-            If Decimal.TryParse(Me.PercentError, result) Then
+            If Decimal.TryParse(Me.PercentError, NumberStyles.Number, CultureInfo.InvariantCulture, result) Then
                 Return result
             Else
                 Return Nothing
@@ -518,7 +519,7 @@ Public Class LinearitySummaryData
         End Get
         Set(ByVal value As Decimal?)
             ' 1 digit after decimal point
-            Me.PercentError = If(value.HasValue, String.Format("{0:F1}", value.Value), "")
+            Me.PercentError = If(value.HasValue, String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value), "")
         End Set
     End Property
 
@@ -775,7 +776,7 @@ Public Class LinearityInjectionData
     Public Property MeasuredValue_() As Decimal?
         Get
             Dim result As Decimal
-            If Decimal.TryParse(Me.MeasuredValue, result) Then
+            If Decimal.TryParse(Me.MeasuredValue, NumberStyles.Number, CultureInfo.InvariantCulture, result) Then
                 Return result
             Else
                 Return Nothing
@@ -783,7 +784,7 @@ Public Class LinearityInjectionData
         End Get
         Set(ByVal value As Decimal?)
             ' 3 digit after decimal point
-            Me.MeasuredValue = If(value.HasValue, String.Format("{0:F3}", value.Value), "")
+            Me.MeasuredValue = If(value.HasValue, String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value), "")
         End Set
     End Property
 
@@ -801,7 +802,7 @@ Public Class LinearityInjectionData
     Public Property ReferenceValue_() As Decimal?
         Get
             Dim result As Decimal
-            If Decimal.TryParse(Me.ReferenceValue, result) Then
+            If Decimal.TryParse(Me.ReferenceValue, NumberStyles.Number, CultureInfo.InvariantCulture, result) Then
                 Return result
             Else
                 Return Nothing
@@ -809,7 +810,7 @@ Public Class LinearityInjectionData
         End Get
         Set(ByVal value As Decimal?)
             ' 3 digit after decimal point
-            Me.ReferenceValue = If(value.HasValue, String.Format("{0:F3}", value.Value), "")
+            Me.ReferenceValue = If(value.HasValue, String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value), "")
         End Set
     End Property
 End Class
