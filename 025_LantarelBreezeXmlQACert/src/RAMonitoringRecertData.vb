@@ -1,5 +1,6 @@
 Imports System.Xml.Serialization
 Imports Lantarel.Common.General
+Imports System.Globalization
 
 Namespace Lantarel.Breeze.XmlQACert
 
@@ -371,7 +372,7 @@ Namespace Lantarel.Breeze.XmlQACert
 
 				' Decimal.TryParse fails on Nothing or empty text, so a cleared value reads back
 				' as Nothing.
-				If Decimal.TryParse(Me.CEMValue, value) Then
+				If Decimal.TryParse(Me.CEMValue, NumberStyles.Number, CultureInfo.InvariantCulture, value) Then
 					result = value
 				Else
 					result = Nothing
@@ -381,9 +382,9 @@ Namespace Lantarel.Breeze.XmlQACert
 			End Get
 			Set(ByVal value As Nullable(Of Decimal))
 				If value.HasValue Then
-					' Written with the current culture's number format, which is the culture
+					' Written with the invariant culture's number format, which is the culture
 					' Decimal.TryParse uses when reading it back.
-					Me.CEMValue = String.Format("{0}", value.Value)
+					Me.CEMValue = String.Format(CultureInfo.InvariantCulture, "{0}", value.Value)
 				Else
 					Me.CEMValue = ""
 				End If
@@ -401,7 +402,7 @@ Namespace Lantarel.Breeze.XmlQACert
 				Dim result As Nullable(Of Decimal)
 				Dim value As Decimal
 
-				If Decimal.TryParse(Me.RATAReferenceValue, value) Then
+				If Decimal.TryParse(Me.RATAReferenceValue, NumberStyles.Number, CultureInfo.InvariantCulture, value) Then
 					result = value
 				Else
 					result = Nothing
@@ -411,7 +412,7 @@ Namespace Lantarel.Breeze.XmlQACert
 			End Get
 			Set(ByVal value As Nullable(Of Decimal))
 				If value.HasValue Then
-					Me.RATAReferenceValue = String.Format("{0}", value.Value)
+					Me.RATAReferenceValue = String.Format(CultureInfo.InvariantCulture, "{0}", value.Value)
 				Else
 					Me.RATAReferenceValue = ""
 				End If
@@ -459,7 +460,7 @@ Namespace Lantarel.Breeze.XmlQACert
 
 				' Text that does not parse, including the empty string written on clear, reads
 				' back as Nothing.
-				If Decimal.TryParse(Me.GrossUnitLoad, mtLoadVal) Then
+				If Decimal.TryParse(Me.GrossUnitLoad, NumberStyles.Number, CultureInfo.InvariantCulture, mtLoadVal) Then
 					result = mtLoadVal
 				Else
 					result = Nothing
@@ -484,7 +485,7 @@ Namespace Lantarel.Breeze.XmlQACert
 					Else
 						' Stored without decimals, so a fractional load does not read back as it
 						' was set.
-						Me.GrossUnitLoad = String.Format("{0:F0}", value.Value)
+						Me.GrossUnitLoad = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
 					End If
 				Else
 					Me.GrossUnitLoad = ""
@@ -982,7 +983,7 @@ Namespace Lantarel.Breeze.XmlQACert
 				Dim result As Nullable(Of Decimal)
 
 				Dim val As Decimal
-				If Decimal.TryParse(Me.VelocityCalibrationCoefficient, val) Then
+				If Decimal.TryParse(Me.VelocityCalibrationCoefficient, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
 					result = val
 				Else
 					result = Nothing
@@ -1007,7 +1008,7 @@ Namespace Lantarel.Breeze.XmlQACert
 						Throw New ArgumentOutOfRangeException()
 					Else
 						' Keeps three decimals, and extra digits are rounded by the format.
-						Me.VelocityCalibrationCoefficient = String.Format("{0:F3}", value.Value)
+						Me.VelocityCalibrationCoefficient = String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value)
 					End If
 				Else
 					Me.VelocityCalibrationCoefficient = ""
@@ -1051,7 +1052,7 @@ Namespace Lantarel.Breeze.XmlQACert
 				Dim result As Nullable(Of Decimal)
 
 				Dim val As Decimal
-				If Decimal.TryParse(Me.AvgVelDiffPressure, val) Then
+				If Decimal.TryParse(Me.AvgVelDiffPressure, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
 					result = val
 				Else
 					result = Nothing
@@ -1072,7 +1073,7 @@ Namespace Lantarel.Breeze.XmlQACert
 							value.Value, minVal, maxVal))
 						Throw New ArgumentOutOfRangeException()
 					Else
-						Me.AvgVelDiffPressure = String.Format("{0:F3}", value.Value)
+						Me.AvgVelDiffPressure = String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value)
 					End If
 				Else
 					Me.AvgVelDiffPressure = ""
@@ -1086,7 +1087,7 @@ Namespace Lantarel.Breeze.XmlQACert
 				Dim result As Nullable(Of Decimal)
 
 				Dim val As Decimal
-				If Decimal.TryParse(Me.AvgSquareVelDiffPressure, val) Then
+				If Decimal.TryParse(Me.AvgSquareVelDiffPressure, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
 					result = val
 				Else
 					result = Nothing
@@ -1107,7 +1108,7 @@ Namespace Lantarel.Breeze.XmlQACert
 							value.Value, minVal, maxVal))
 						Throw New ArgumentOutOfRangeException()
 					Else
-						Me.AvgSquareVelDiffPressure = String.Format("{0:F3}", value.Value)
+						Me.AvgSquareVelDiffPressure = String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value)
 					End If
 				Else
 					Me.AvgSquareVelDiffPressure = ""
@@ -1121,7 +1122,7 @@ Namespace Lantarel.Breeze.XmlQACert
 				Dim result As Nullable(Of Decimal)
 
 				Dim val As Decimal
-				If Decimal.TryParse(Me.TStackTemperature, val) Then
+				If Decimal.TryParse(Me.TStackTemperature, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
 					result = val
 				Else
 					result = Nothing
@@ -1143,7 +1144,7 @@ Namespace Lantarel.Breeze.XmlQACert
 							value.Value, minVal, maxVal))
 						Throw New ArgumentOutOfRangeException()
 					Else
-						Me.TStackTemperature = String.Format("{0:F1}", value.Value)
+						Me.TStackTemperature = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
 					End If
 				Else
 					Me.TStackTemperature = ""
@@ -1159,7 +1160,7 @@ Namespace Lantarel.Breeze.XmlQACert
 				Dim val As Decimal
 				' Parsed as Decimal even though the setter only ever writes whole numbers, so text
 				' with decimals still reads back.
-				If Decimal.TryParse(Me.NumberWallEffectsPoints, val) Then
+				If Decimal.TryParse(Me.NumberWallEffectsPoints, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
 					result = val
 				Else
 					result = Nothing
@@ -1185,7 +1186,7 @@ Namespace Lantarel.Breeze.XmlQACert
 					Else
 						' F0 drops the fraction in the stored text, so the value read back is a
 						' whole number.
-						Me.NumberWallEffectsPoints = String.Format("{0:F0}", value.Value)
+						Me.NumberWallEffectsPoints = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
 					End If
 				Else
 					Me.NumberWallEffectsPoints = ""
@@ -1199,7 +1200,7 @@ Namespace Lantarel.Breeze.XmlQACert
 				Dim result As Nullable(Of Decimal)
 
 				Dim val As Decimal
-				If Decimal.TryParse(Me.YawAngle, val) Then
+				If Decimal.TryParse(Me.YawAngle, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
 					result = val
 				Else
 					result = Nothing
@@ -1220,7 +1221,7 @@ Namespace Lantarel.Breeze.XmlQACert
 							value.Value, minVal, maxVal))
 						Throw New ArgumentOutOfRangeException()
 					Else
-						Me.YawAngle = String.Format("{0:F1}", value.Value)
+						Me.YawAngle = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
 					End If
 				Else
 					Me.YawAngle = ""
@@ -1234,7 +1235,7 @@ Namespace Lantarel.Breeze.XmlQACert
 				Dim result As Nullable(Of Decimal)
 
 				Dim val As Decimal
-				If Decimal.TryParse(Me.PitchAngle, val) Then
+				If Decimal.TryParse(Me.PitchAngle, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
 					result = val
 				Else
 					result = Nothing
@@ -1254,7 +1255,7 @@ Namespace Lantarel.Breeze.XmlQACert
 							value.Value, minVal, maxVal))
 						Throw New ArgumentOutOfRangeException()
 					Else
-						Me.PitchAngle = String.Format("{0:F1}", value.Value)
+						Me.PitchAngle = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
 					End If
 				Else
 					Me.PitchAngle = ""
@@ -1268,7 +1269,7 @@ Namespace Lantarel.Breeze.XmlQACert
 				Dim result As Nullable(Of Decimal)
 
 				Dim val As Decimal
-				If Decimal.TryParse(Me.CalculatedVelocity, val) Then
+				If Decimal.TryParse(Me.CalculatedVelocity, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
 					result = val
 				Else
 					result = Nothing
@@ -1290,7 +1291,7 @@ Namespace Lantarel.Breeze.XmlQACert
 							value.Value, minVal, maxVal))
 						Throw New ArgumentOutOfRangeException()
 					Else
-						Me.CalculatedVelocity = String.Format("{0:F2}", value.Value)
+						Me.CalculatedVelocity = String.Format(CultureInfo.InvariantCulture, "{0:F2}", value.Value)
 					End If
 				Else
 					Me.CalculatedVelocity = ""
@@ -1304,7 +1305,7 @@ Namespace Lantarel.Breeze.XmlQACert
 				Dim result As Nullable(Of Decimal)
 
 				Dim val As Decimal
-				If Decimal.TryParse(Me.ReplacementVelocity, val) Then
+				If Decimal.TryParse(Me.ReplacementVelocity, NumberStyles.Number, CultureInfo.InvariantCulture, val) Then
 					result = val
 				Else
 					result = Nothing
@@ -1325,7 +1326,7 @@ Namespace Lantarel.Breeze.XmlQACert
 							value.Value, minVal, maxVal))
 						Throw New ArgumentOutOfRangeException()
 					Else
-						Me.ReplacementVelocity = String.Format("{0:F2}", value.Value)
+						Me.ReplacementVelocity = String.Format(CultureInfo.InvariantCulture, "{0:F2}", value.Value)
 					End If
 				Else
 					Me.ReplacementVelocity = ""
