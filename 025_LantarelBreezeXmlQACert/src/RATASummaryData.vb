@@ -2,6 +2,7 @@ Imports System.Math
 Imports System.Collections.Generic
 Imports System.Xml.Serialization
 Imports Lantarel.Common.General
+Imports System.Globalization
 
 Namespace Lantarel.Breeze.XmlQACert
 
@@ -384,9 +385,9 @@ Namespace Lantarel.Breeze.XmlQACert
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
                 ' TryParse is False for Nothing, an empty string or text that does not parse, and
-                ' each of these comes back as Nothing. Parsing follows the current culture, as
+                ' each of these comes back as Nothing. Parsing follows the invariant culture, as
                 ' does the formatting in the setter.
-                If (Decimal.TryParse(Me.AverageGrossUnitLoad, d)) Then
+                If (Decimal.TryParse(Me.AverageGrossUnitLoad, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -408,7 +409,7 @@ Namespace Lantarel.Breeze.XmlQACert
                     End If
                     ' The range check sees the unrounded value: 999999.4 passes and is stored as
                     ' "999999", while 999999.6 is rejected. 0.4 is stored as "0".
-                    AverageGrossUnitLoad = String.Format("{0:F0}", value.Value)
+                    AverageGrossUnitLoad = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
                 Else
                     ' The empty string reads back as Nothing through the getter above, so the
                     ' round trip keeps the value empty.
@@ -423,7 +424,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.MeanCEMValue, d)) Then
+                If (Decimal.TryParse(Me.MeanCEMValue, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -445,7 +446,7 @@ Namespace Lantarel.Breeze.XmlQACert
                     End If
                     ' Stored with three decimal places, so 12.34567 becomes "12.346" and reads
                     ' back as 12.346, not the value that was set.
-                    MeanCEMValue = String.Format("{0:F3}", value.Value)
+                    MeanCEMValue = String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value)
                 Else
                     Me.MeanCEMValue = ""
                 End If
@@ -458,7 +459,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.MeanRATAReferenceValue, d)) Then
+                If (Decimal.TryParse(Me.MeanRATAReferenceValue, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -476,7 +477,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0107", String.Format("MeanRATAReferenceValue {0} must be between [-9999999999.999,9999999999.999] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException
                     End If
-                    MeanRATAReferenceValue = String.Format("{0:F3}", value.Value)
+                    MeanRATAReferenceValue = String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value)
                 Else
                     Me.MeanRATAReferenceValue = ""
                 End If
@@ -489,7 +490,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.MeanDifference, d)) Then
+                If (Decimal.TryParse(Me.MeanDifference, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -507,7 +508,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0108", String.Format("MeanDifference {0} must be between [-9999999999.999,9999999999.999] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException
                     End If
-                    MeanDifference = String.Format("{0:F3}", value.Value)
+                    MeanDifference = String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value)
                 Else
                     Me.MeanDifference = ""
                 End If
@@ -520,7 +521,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.StandardDeviationDifference, d)) Then
+                If (Decimal.TryParse(Me.StandardDeviationDifference, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -538,7 +539,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0108", String.Format("StandardDeviationDifference {0} must be between [-9999999999.999,9999999999.999] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException
                     End If
-                    StandardDeviationDifference = String.Format("{0:F3}", value.Value)
+                    StandardDeviationDifference = String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value)
                 Else
                     Me.StandardDeviationDifference = ""
                 End If
@@ -551,7 +552,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.ConfidenceCoefficient, d)) Then
+                If (Decimal.TryParse(Me.ConfidenceCoefficient, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -569,7 +570,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0109", String.Format("ConfidenceCoefficient {0} must be between [-9999999999.999,9999999999.999] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException
                     End If
-                    ConfidenceCoefficient = String.Format("{0:F3}", value.Value)
+                    ConfidenceCoefficient = String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value)
                 Else
                     Me.ConfidenceCoefficient = ""
                 End If
@@ -582,7 +583,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.TValue, d)) Then
+                If (Decimal.TryParse(Me.TValue, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -603,7 +604,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         Throw New ArgumentOutOfRangeException
                     End If
                     ' Three places, so 2.2622 is stored as "2.262".
-                    TValue = String.Format("{0:F3}", value.Value)
+                    TValue = String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value)
                 Else
                     Me.TValue = ""
                 End If
@@ -616,7 +617,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.RelativeAccuracy, d)) Then
+                If (Decimal.TryParse(Me.RelativeAccuracy, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -635,7 +636,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         Throw New ArgumentOutOfRangeException
                     End If
                     ' Two places, so 10.456 is stored as "10.46".
-                    RelativeAccuracy = String.Format("{0:F2}", value.Value)
+                    RelativeAccuracy = String.Format(CultureInfo.InvariantCulture, "{0:F2}", value.Value)
                 Else
                     Me.RelativeAccuracy = ""
                 End If
@@ -648,7 +649,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.BiasAdjustmentFactor, d)) Then
+                If (Decimal.TryParse(Me.BiasAdjustmentFactor, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -667,7 +668,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         Throw New ArgumentOutOfRangeException
                     End If
                     ' Three places, so 1.0345 is stored as "1.035".
-                    BiasAdjustmentFactor = String.Format("{0:F3}", value.Value)
+                    BiasAdjustmentFactor = String.Format(CultureInfo.InvariantCulture, "{0:F3}", value.Value)
                 Else
                     Me.BiasAdjustmentFactor = ""
                 End If
@@ -680,7 +681,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.StackDiameter, d)) Then
+                If (Decimal.TryParse(Me.StackDiameter, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -699,7 +700,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         Throw New ArgumentOutOfRangeException
                     End If
                     ' Two places, so 12.5 is stored as "12.50".
-                    StackDiameter = String.Format("{0:F2}", value.Value)
+                    StackDiameter = String.Format(CultureInfo.InvariantCulture, "{0:F2}", value.Value)
                 Else
                     Me.StackDiameter = ""
                 End If
@@ -712,7 +713,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.StackArea, d)) Then
+                If (Decimal.TryParse(Me.StackArea, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -731,7 +732,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         Throw New ArgumentOutOfRangeException
                     End If
                     ' One place, so 122.72 is stored as "122.7".
-                    StackArea = String.Format("{0:F1}", value.Value)
+                    StackArea = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
                 Else
                     Me.StackArea = ""
                 End If
@@ -744,7 +745,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.NumberOfTraversePoints, d)) Then
+                If (Decimal.TryParse(Me.NumberOfTraversePoints, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -765,7 +766,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0115", String.Format("NumberOfTraversePoints {0} must be between [1,99] inclusive.", value.Value))
                         Throw New ArgumentOutOfRangeException
                     End If
-                    NumberOfTraversePoints = String.Format("{0:F0}", value.Value)
+                    NumberOfTraversePoints = String.Format(CultureInfo.InvariantCulture, "{0:F0}", value.Value)
                 Else
                     Me.NumberOfTraversePoints = ""
                 End If
@@ -778,7 +779,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.CalculatedWAF, d)) Then
+                If (Decimal.TryParse(Me.CalculatedWAF, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -797,7 +798,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         Throw New ArgumentOutOfRangeException
                     End If
                     ' Four places, so 0.98765 is stored as "0.9877".
-                    CalculatedWAF = String.Format("{0:F4}", value.Value)
+                    CalculatedWAF = String.Format(CultureInfo.InvariantCulture, "{0:F4}", value.Value)
                 Else
                     Me.CalculatedWAF = ""
                 End If
@@ -810,7 +811,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 ' String to decimal.
                 Dim _result As System.Nullable(Of Decimal)
                 Dim d As Decimal
-                If (Decimal.TryParse(Me.DefaultWAF, d)) Then
+                If (Decimal.TryParse(Me.DefaultWAF, NumberStyles.Number, CultureInfo.InvariantCulture, d)) Then
                     _result = d
                 Else
                     ' Successful but parse string was invalid  or NULL case.
@@ -829,7 +830,7 @@ Namespace Lantarel.Breeze.XmlQACert
                         Throw New ArgumentOutOfRangeException
                     End If
                     ' Same four-place rule as CalculatedWAF, so 1 is stored as "1.0000".
-                    DefaultWAF = String.Format("{0:F4}", value.Value)
+                    DefaultWAF = String.Format(CultureInfo.InvariantCulture, "{0:F4}", value.Value)
                 Else
                     Me.DefaultWAF = ""
                 End If
