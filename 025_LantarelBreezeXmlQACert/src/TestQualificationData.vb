@@ -3,6 +3,7 @@ Option Strict On
 
 Imports System.Xml.Serialization
 Imports Lantarel.Common.General
+Imports System.Globalization
 
 
 Namespace Lantarel.Breeze.XmlQACert
@@ -81,7 +82,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property HighLoadPercentage_() As Decimal?
             Get
                 Dim d As Decimal
-                If Decimal.TryParse(Me.HighLoadPercentage, d) Then
+                If Decimal.TryParse(Me.HighLoadPercentage, NumberStyles.Number, CultureInfo.InvariantCulture, d) Then
                     Return d
                 Else
                     Return Nothing
@@ -91,10 +92,9 @@ Namespace Lantarel.Breeze.XmlQACert
                 If value Is Nothing Then
                     Me.HighLoadPercentage = ""
                 Else
-                    ' Rounded to one decimal place in the current culture: 87.46 becomes "87.5",
-                    ' or "87,5" where the comma is the separator. The getter parses with the same
-                    ' culture.
-                    Me.HighLoadPercentage = String.Format("{0:F1}", value.Value)
+                    ' Rounded to one decimal place in the invariant culture: 87.46 becomes "87.5"
+                    ' under any culture. The getter parses with the same culture.
+                    Me.HighLoadPercentage = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
                 End If
             End Set
         End Property
@@ -104,7 +104,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property MidLoadPercentage_() As Decimal?
             Get
                 Dim d As Decimal
-                If Decimal.TryParse(Me.MidLoadPercentage, d) Then
+                If Decimal.TryParse(Me.MidLoadPercentage, NumberStyles.Number, CultureInfo.InvariantCulture, d) Then
                     Return d
                 Else
                     Return Nothing
@@ -115,7 +115,7 @@ Namespace Lantarel.Breeze.XmlQACert
                     Me.MidLoadPercentage = ""
                 Else
                     ' Same formatting and rounding as HighLoadPercentage_.
-                    Me.MidLoadPercentage = String.Format("{0:F1}", value.Value)
+                    Me.MidLoadPercentage = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
                 End If
             End Set
         End Property
@@ -125,7 +125,7 @@ Namespace Lantarel.Breeze.XmlQACert
         Public Property LowLoadPercentage_() As Decimal?
             Get
                 Dim d As Decimal
-                If Decimal.TryParse(Me.LowLoadPercentage, d) Then
+                If Decimal.TryParse(Me.LowLoadPercentage, NumberStyles.Number, CultureInfo.InvariantCulture, d) Then
                     Return d
                 Else
                     Return Nothing
@@ -136,7 +136,7 @@ Namespace Lantarel.Breeze.XmlQACert
                     Me.LowLoadPercentage = ""
                 Else
                     ' Same formatting and rounding as HighLoadPercentage_.
-                    Me.LowLoadPercentage = String.Format("{0:F1}", value.Value)
+                    Me.LowLoadPercentage = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
                 End If
             End Set
         End Property
