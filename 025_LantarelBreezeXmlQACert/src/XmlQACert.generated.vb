@@ -1,4 +1,5 @@
 Imports Lantarel.Common.General
+Imports System.Globalization
 
 Namespace Lantarel.Breeze.XmlQACert
 
@@ -1108,7 +1109,7 @@ Public Class RATAData
             Dim temp As Decimal
             ' TryParse fails on Nothing, on "" and on any non-numeric text. All three read as
             ' Nothing, so unparseable text cannot be told apart from an absent value here.
-            If Decimal.TryParse(NumberOfLoadLevels, temp) Then
+            If Decimal.TryParse(NumberOfLoadLevels, NumberStyles.Number, CultureInfo.InvariantCulture, temp) Then
                 Return temp
             End If
             Return Nothing
@@ -1124,9 +1125,9 @@ Public Class RATAData
                     Throw New System.ArgumentOutOfRangeException()
                 End If
                 ' F0 rounds a Decimal midpoint away from zero, so 2.5 is stored as "3".
-                ' String.Format and the TryParse in the getter both use the current culture, so
-                ' the text reads back under the culture that wrote it.
-                NumberOfLoadLevels = String.Format("{0:F0}", Value.Value)
+                ' String.Format and the TryParse in the getter both use the invariant culture, so
+                ' the text reads back under any culture.
+                NumberOfLoadLevels = String.Format(CultureInfo.InvariantCulture, "{0:F0}", Value.Value)
             Else
                 ' An empty string makes the getter's TryParse fail, so a Nothing set reads back as
                 ' Nothing.
@@ -1142,7 +1143,7 @@ Public Class RATAData
     Public Property RelativeAccuracy_() As System.Nullable(Of Decimal)
         Get
             Dim temp As Decimal
-            If Decimal.TryParse(RelativeAccuracy, temp) Then
+            If Decimal.TryParse(RelativeAccuracy, NumberStyles.Number, CultureInfo.InvariantCulture, temp) Then
                 Return temp
             End If
             Return Nothing
@@ -1157,7 +1158,7 @@ Public Class RATAData
                 End If
                 ' Two decimals, with midpoints rounded away from zero: 12.345 is stored as
                 ' "12.35".
-                RelativeAccuracy = String.Format("{0:F2}", Value.Value)
+                RelativeAccuracy = String.Format(CultureInfo.InvariantCulture, "{0:F2}", Value.Value)
             Else
                 RelativeAccuracy = ""
             End If
@@ -1173,7 +1174,7 @@ Public Class RATAData
             Dim temp As Decimal
             ' Same parse rule as the other typed getters: "", Nothing or non-numeric text gives
             ' Nothing.
-            If Decimal.TryParse(OverallBiasAdjustmentFactor, temp) Then
+            If Decimal.TryParse(OverallBiasAdjustmentFactor, NumberStyles.Number, CultureInfo.InvariantCulture, temp) Then
                 Return temp
             End If
             Return Nothing
@@ -1187,7 +1188,7 @@ Public Class RATAData
                     Throw New System.ArgumentOutOfRangeException()
                 End If
                 ' Three decimals: 1.0004 is stored as "1.000", and 1.0005 as "1.001".
-                OverallBiasAdjustmentFactor = String.Format("{0:F3}", Value.Value)
+                OverallBiasAdjustmentFactor = String.Format(CultureInfo.InvariantCulture, "{0:F3}", Value.Value)
             Else
                 OverallBiasAdjustmentFactor = ""
             End If
