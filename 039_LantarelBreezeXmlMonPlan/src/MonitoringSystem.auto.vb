@@ -1,4 +1,5 @@
 Imports Lantarel.Breeze.General
+Imports System.Globalization
 
 Partial Public Class MonitoringDefaultData
 
@@ -160,7 +161,7 @@ Partial Public Class MonitoringQualPercentData
 Public Property AveragePercentValue_() As Nullable(Of Decimal)
     Get
             Dim l_value As Decimal
-            If Decimal.TryParse(Me.AveragePercentValue, l_value) Then
+            If Decimal.TryParse(Me.AveragePercentValue, NumberStyles.Number, CultureInfo.InvariantCulture, l_value) Then
                 Return l_value
             End If
 
@@ -170,8 +171,8 @@ Public Property AveragePercentValue_() As Nullable(Of Decimal)
         If value.HasValue Then
             ' F1 rounds to one decimal place, so 12.36 is stored as "12.4" and a later
             ' read returns 12.4, not the value that was set. Both the format and
-            ' Decimal.TryParse use the current culture.
-            Me.AveragePercentValue = String.Format("{0:F1}", value.Value)
+            ' Decimal.TryParse use the invariant culture.
+            Me.AveragePercentValue = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
         Else
             ' Nothing is stored as an empty string, not a null reference, and the getter
             ' turns it back into Nothing.
@@ -210,14 +211,14 @@ End Property
 Public Property Yr1PercentageValue_() As Nullable(Of Decimal)
     Get
             Dim l_value As Decimal
-            If Decimal.TryParse(Me.Yr1PercentageValue, l_value) Then
+            If Decimal.TryParse(Me.Yr1PercentageValue, NumberStyles.Number, CultureInfo.InvariantCulture, l_value) Then
                 Return l_value
             End If
             Return Nothing
     End Get
     Set(ByVal value As Nullable(Of Decimal))
         If value.HasValue Then
-            Me.Yr1PercentageValue = String.Format("{0:F1}", value.Value)
+            Me.Yr1PercentageValue = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
         Else
             Me.Yr1PercentageValue = ""
         End If
@@ -251,14 +252,14 @@ End Property
 Public Property Yr2PercentageValue_() As Nullable(Of Decimal)
     Get
             Dim l_value As Decimal
-            If Decimal.TryParse(Me.Yr2PercentageValue, l_value) Then
+            If Decimal.TryParse(Me.Yr2PercentageValue, NumberStyles.Number, CultureInfo.InvariantCulture, l_value) Then
                 Return l_value
             End If
             Return Nothing
     End Get
     Set(ByVal value As Nullable(Of Decimal))
         If value.HasValue Then
-            Me.Yr2PercentageValue = String.Format("{0:F1}", value.Value)
+            Me.Yr2PercentageValue = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
         Else
             Me.Yr2PercentageValue = ""
         End If
@@ -288,14 +289,14 @@ End Property
 Public Property Yr3PercentageValue_() As Nullable(Of Decimal)
     Get
             Dim l_value As Decimal
-            If Decimal.TryParse(Me.Yr3PercentageValue, l_value) Then
+            If Decimal.TryParse(Me.Yr3PercentageValue, NumberStyles.Number, CultureInfo.InvariantCulture, l_value) Then
                 Return l_value
             End If
             Return Nothing
     End Get
     Set(ByVal value As Nullable(Of Decimal))
         If value.HasValue Then
-            Me.Yr3PercentageValue = String.Format("{0:F1}", value.Value)
+            Me.Yr3PercentageValue = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
         Else
             Me.Yr3PercentageValue = ""
         End If
@@ -355,52 +356,52 @@ End Function
 
 ''' <summary>
 ''' The span readings are stored as text. Nothing, empty or non-numeric text yields Nothing,
-''' and CDec runs only after IsNumeric accepts the text.
+''' and the invariant-culture parse runs only after IsNumeric accepts the text.
 ''' </summary>
 Public Function ScaleTransitionPoint_() As Nullable(Of Decimal)
     If IsNumeric(Me.ScaleTransitionPoint) Then
-        Return CDec(Me.ScaleTransitionPoint)
+        Return Decimal.Parse(Me.ScaleTransitionPoint, NumberStyles.Any, CultureInfo.InvariantCulture)
     End If
     Return Nothing
 End Function
 
 Public Function DefaultHighRange_() As Nullable(Of Decimal)
     If IsNumeric(Me.DefaultHighRange) Then
-        Return CDec(Me.DefaultHighRange)
+        Return Decimal.Parse(Me.DefaultHighRange, NumberStyles.Any, CultureInfo.InvariantCulture)
     End If
     Return Nothing
 End Function
 Public Function SpanValue_() As Nullable(Of Decimal)
     If IsNumeric(Me.SpanValue) Then
-        Return CDec(Me.SpanValue)
+        Return Decimal.Parse(Me.SpanValue, NumberStyles.Any, CultureInfo.InvariantCulture)
     End If
     Return Nothing
 End Function
 
 Public Function FlowFullScaleRange_() As Nullable(Of Decimal)
     If IsNumeric(Me.FlowFullScaleRange) Then
-        Return CDec(Me.FlowFullScaleRange)
+        Return Decimal.Parse(Me.FlowFullScaleRange, NumberStyles.Any, CultureInfo.InvariantCulture)
     End If
     Return Nothing
 End Function
 
 Public Function FullScaleRange_() As Nullable(Of Decimal)
     If IsNumeric(Me.FullScaleRange) Then
-        Return CDec(Me.FullScaleRange)
+        Return Decimal.Parse(Me.FullScaleRange, NumberStyles.Any, CultureInfo.InvariantCulture)
     End If
     Return Nothing
 End Function
 
 Public Function FlowSpanValue_() As Nullable(Of Decimal)
     If IsNumeric(Me.FlowSpanValue) Then
-        Return CDec(Me.FlowSpanValue)
+        Return Decimal.Parse(Me.FlowSpanValue, NumberStyles.Any, CultureInfo.InvariantCulture)
     End If
     Return Nothing
 End Function
 
 Public Function MPCValue_() As Nullable(Of Decimal)
     If IsNumeric(Me.MPCValue) Then
-        Return CDec(Me.MPCValue)
+        Return Decimal.Parse(Me.MPCValue, NumberStyles.Any, CultureInfo.InvariantCulture)
     End If
     Return Nothing
 
@@ -408,14 +409,14 @@ End Function
 
 Public Function MPFValue_() As Nullable(Of Decimal)
     If IsNumeric(Me.MPFValue) Then
-        Return CDec(Me.MPFValue)
+        Return Decimal.Parse(Me.MPFValue, NumberStyles.Any, CultureInfo.InvariantCulture)
     End If
     Return Nothing
 End Function
 
 Public Function MECValue_() As Nullable(Of Decimal)
     If IsNumeric(Me.MECValue) Then
-        Return CDec(Me.MECValue)
+        Return Decimal.Parse(Me.MECValue, NumberStyles.Any, CultureInfo.InvariantCulture)
     End If
     Return Nothing
 End Function
