@@ -3,6 +3,7 @@ Option Strict On
 
 Imports System.Xml.Serialization
 Imports Lantarel.Common.General
+Imports System.Globalization
 
 ''' <summary>
 ''' Maximum hourly heat input for a unit from BeginDate through EndDate. The capacity and end date
@@ -59,7 +60,7 @@ Public Class UnitCapacityData
     ''' </summary>
     Public Function MaximumHourlyHeatInputCapacity_() As Decimal?
         If IsNumeric(MaximumHourlyHeatInputCapacity) Then
-            Return CDec(MaximumHourlyHeatInputCapacity)
+            Return Decimal.Parse(MaximumHourlyHeatInputCapacity, NumberStyles.Any, CultureInfo.InvariantCulture)
         Else
             Return Nothing
         End If
