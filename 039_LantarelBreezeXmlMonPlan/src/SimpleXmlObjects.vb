@@ -1,4 +1,5 @@
 Imports System.Xml.Serialization
+Imports System.Globalization
 
 ''' <summary>
 ''' Part of plan document with information about formula FormulaCode
@@ -241,10 +242,8 @@ Public Class MonitoringLoadData
     Public Function MaximumLoadValue_() As Decimal?
 
         Dim Vl As Decimal
-        ' IsNumeric and CDec both follow the current culture, so the decimal separator
-        ' accepted here depends on regional settings.
         If IsNumeric(MaximumLoadValue) Then
-            Vl = CDec(MaximumLoadValue)
+            Vl = Decimal.Parse(MaximumLoadValue, NumberStyles.Any, CultureInfo.InvariantCulture)
             MaximumLoadValue_ = Vl
         End If
 
@@ -258,7 +257,7 @@ Public Class MonitoringLoadData
 
         Dim Vl As Decimal
         If IsNumeric(UpperOperationBoundary) Then
-            Vl = CDec(UpperOperationBoundary)
+            Vl = Decimal.Parse(UpperOperationBoundary, NumberStyles.Any, CultureInfo.InvariantCulture)
             UpperOperationBoundary_ = Vl
         End If
 
@@ -272,7 +271,7 @@ Public Class MonitoringLoadData
 
         Dim Vl As Decimal
         If IsNumeric(LowerOperationBoundary) Then
-            Vl = CDec(LowerOperationBoundary)
+            Vl = Decimal.Parse(LowerOperationBoundary, NumberStyles.Any, CultureInfo.InvariantCulture)
             LowerOperationBoundary_ = Vl
         End If
 
