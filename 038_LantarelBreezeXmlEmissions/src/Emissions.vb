@@ -517,7 +517,7 @@ Public Class DailyCalibrationData
 
     Private Shared Function ToDecimal(ByVal text As String) As Nullable(Of Decimal)
         If IsNumeric(text) Then
-            Return CDec(text)
+            Return Decimal.Parse(text, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
         Else
             Return Nothing
         End If
@@ -827,19 +827,19 @@ Public Class DerivedHourlyValueData
     Public Property UnadjustedHourlyValue_() As Nullable(Of Decimal)
         Get
             ' IsNumeric is checked first so that an empty or non-numeric value gives Nothing
-            ' instead of CDec throwing. CDec and IsNumeric follow the current culture, so the same
-            ' text can parse differently on machines with other decimal separators.
+            ' instead of the parse throwing. The text is parsed with the invariant culture, so it
+            ' reads the same on machines with other decimal separators.
             If IsNumeric(UnadjustedHourlyValue) Then
-                Return CDec(UnadjustedHourlyValue)
+                Return Decimal.Parse(UnadjustedHourlyValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
                 Return Nothing
             End If
         End Get
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                ' CStr also uses the current culture, and Decimal keeps its scale, so 12.50 is
-                ' written as "12.50" and not "12.5".
-                UnadjustedHourlyValue = CStr(value.Value)
+                ' ToString also uses the invariant culture, and Decimal keeps its scale, so 12.50
+                ' is written as "12.50" and not "12.5".
+                UnadjustedHourlyValue = value.Value.ToString(Globalization.CultureInfo.InvariantCulture)
             Else
                 ' The field goes back to Nothing, which the string property then reports as "", so
                 ' the getter above returns Nothing again.
@@ -852,14 +852,14 @@ Public Class DerivedHourlyValueData
     Public Property AdjustedHourlyValue_() As Nullable(Of Decimal)
         Get
             If IsNumeric(AdjustedHourlyValue) Then
-                Return CDec(AdjustedHourlyValue)
+                Return Decimal.Parse(AdjustedHourlyValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
                 Return Nothing
             End If
         End Get
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                AdjustedHourlyValue = CStr(value.Value)
+                AdjustedHourlyValue = value.Value.ToString(Globalization.CultureInfo.InvariantCulture)
             Else
                 AdjustedHourlyValue = Nothing
             End If
@@ -870,14 +870,14 @@ Public Class DerivedHourlyValueData
     Public Property PercentAvailable_() As Nullable(Of Decimal)
         Get
             If IsNumeric(PercentAvailable) Then
-                Return CDec(PercentAvailable)
+                Return Decimal.Parse(PercentAvailable, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
                 Return Nothing
             End If
         End Get
         Set(ByVal value As Nullable(Of Decimal))
             If value.HasValue Then
-                PercentAvailable = CStr(value.Value)
+                PercentAvailable = value.Value.ToString(Globalization.CultureInfo.InvariantCulture)
             Else
                 PercentAvailable = Nothing
             End If
