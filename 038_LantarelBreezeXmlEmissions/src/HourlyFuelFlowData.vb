@@ -198,23 +198,22 @@ Public Class HourlyFuelFlowData
     End Property
 
     ''' <summary>
-    ''' Parses with the current culture. "12.5" gives 12.5 where "." is the decimal separator. "",
+    ''' Parses with the invariant culture. "12.5" gives 12.5 under any culture. "",
     ''' Nothing and other non-numeric text give Nothing.
     ''' </summary>
     <XmlIgnore()>
     Public Property VolumetricFlowRate_ As [Nullable](Of Decimal)
         Get
             If (IsNumeric(VolumetricFlowRate)) Then
-                Return CDec(VolumetricFlowRate)
+                Return Decimal.Parse(VolumetricFlowRate, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
                 Return Nothing
             End If
         End Get
         Set(value As [Nullable](Of Decimal))
             If value.HasValue Then
-                ' CStr also uses the current culture, so 12.5 is stored as "12,5" under a culture
-                ' that uses a comma separator.
-                VolumetricFlowRate = CStr(value.Value)
+                ' Written with the invariant culture, so 12.5 is stored as "12.5" under any culture.
+                VolumetricFlowRate = value.Value.ToString(Globalization.CultureInfo.InvariantCulture)
             Else
                 ' Stores Nothing, but the string getter then reads back "", which this getter
                 ' again reports as Nothing.
@@ -227,14 +226,14 @@ Public Class HourlyFuelFlowData
     Public Property MassFlowRate_ As [Nullable](Of Decimal)
         Get
             If (IsNumeric(MassFlowRate)) Then
-                Return CDec(MassFlowRate)
+                Return Decimal.Parse(MassFlowRate, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
                 Return Nothing
             End If
         End Get
         Set(value As [Nullable](Of Decimal))
             If value.HasValue Then
-                MassFlowRate = CStr(value.Value)
+                MassFlowRate = value.Value.ToString(Globalization.CultureInfo.InvariantCulture)
             Else
                 MassFlowRate = Nothing
             End If
