@@ -375,7 +375,7 @@ Public Class HourlyOperatingData
             ' The IsNumeric guard turns "" (what the getter returns when unset) and
             ' non-numeric text into Nothing instead of a conversion exception.
             If IsNumeric(FcFactor) Then
-                Return CType(FcFactor, Decimal)
+                Return Decimal.Parse(FcFactor, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
                 Return CType(Nothing, Decimal?)
             End If
@@ -383,7 +383,7 @@ Public Class HourlyOperatingData
         Set(ByVal value As System.Nullable(Of Decimal))
             ' A Nothing value stores Nothing, which the FcFactor getter then reports as "".
             If value.HasValue Then
-                FcFactor = value.ToString
+                FcFactor = value.Value.ToString(Globalization.CultureInfo.InvariantCulture)
             Else
                 FcFactor = Nothing
             End If
@@ -394,14 +394,14 @@ Public Class HourlyOperatingData
     Public Property FdFactor_() As System.Nullable(Of Decimal)
         Get
             If IsNumeric(FdFactor) Then
-                Return CType(FdFactor, Decimal)
+                Return Decimal.Parse(FdFactor, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
                 Return CType(Nothing, Decimal?)
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
             If value.HasValue Then
-                FdFactor = value.ToString
+                FdFactor = value.Value.ToString(Globalization.CultureInfo.InvariantCulture)
             Else
                 FdFactor = Nothing
             End If
@@ -412,14 +412,14 @@ Public Class HourlyOperatingData
     Public Property FwFactor_() As System.Nullable(Of Decimal)
         Get
             If IsNumeric(FwFactor) Then
-                Return CType(FwFactor, Decimal)
+                Return Decimal.Parse(FwFactor, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
                 Return CType(Nothing, Decimal?)
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
             If value.HasValue Then
-                FwFactor = value.ToString
+                FwFactor = value.Value.ToString(Globalization.CultureInfo.InvariantCulture)
             Else
                 FwFactor = Nothing
             End If
@@ -714,16 +714,15 @@ Public Class MonitorHourlyValueData
             ' Only text that passes IsNumeric is converted. Empty or non-numeric text gives
             ' Nothing instead of throwing.
             If IsNumeric(UnadjustedHourlyValue) Then
-                Return CType(UnadjustedHourlyValue, Decimal)
+                Return Decimal.Parse(UnadjustedHourlyValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
                 Return CType(Nothing, Decimal?)
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
             If value.HasValue Then
-                ' With Option Strict Off, the Decimal is converted to its text form implicitly
-                ' when it is assigned.
-                UnadjustedHourlyValue = value.Value
+                ' The Decimal is written as text in the invariant culture.
+                UnadjustedHourlyValue = value.Value.ToString(Globalization.CultureInfo.InvariantCulture)
             Else
                 UnadjustedHourlyValue = Nothing
             End If
@@ -734,14 +733,14 @@ Public Class MonitorHourlyValueData
     Public Property AdjustedHourlyValue_() As System.Nullable(Of Decimal)
         Get
             If IsNumeric(AdjustedHourlyValue) Then
-                Return CType(AdjustedHourlyValue, Decimal)
+                Return Decimal.Parse(AdjustedHourlyValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
                 Return CType(Nothing, Decimal?)
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
             If value.HasValue Then
-                AdjustedHourlyValue = value.Value
+                AdjustedHourlyValue = value.Value.ToString(Globalization.CultureInfo.InvariantCulture)
             Else
                 AdjustedHourlyValue = Nothing
             End If
@@ -752,14 +751,14 @@ Public Class MonitorHourlyValueData
     Public Property PercentAvailable_() As System.Nullable(Of Decimal)
         Get
             If IsNumeric(PercentAvailable) Then
-                Return CType(PercentAvailable, Decimal)
+                Return Decimal.Parse(PercentAvailable, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
                 Return CType(Nothing, Decimal?)
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
             If value.HasValue Then
-                PercentAvailable = value.Value
+                PercentAvailable = value.Value.ToString(Globalization.CultureInfo.InvariantCulture)
             Else
                 PercentAvailable = Nothing
             End If
@@ -926,7 +925,7 @@ Public Class MATSDerivedHourlyValueData
     Public ReadOnly Property UnadjustedHourlyValue_() As System.Nullable(Of Decimal)
         Get
             If IsNumeric(UnadjustedHourlyValue) Then
-                Return CType(UnadjustedHourlyValue, Decimal)
+                Return Decimal.Parse(UnadjustedHourlyValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
                 Return CType(Nothing, Decimal?)
             End If
