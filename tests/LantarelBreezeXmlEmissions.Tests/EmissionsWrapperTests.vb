@@ -139,6 +139,24 @@ Public Class EmissionsWrapperTests
         Assert.Equal(10640.75D, hod.FwFactor_.Value)
     End Sub
 
+    ' The totals are written and read as point-decimal text, whatever the machine's culture.
+    <Fact>
+    Public Sub SummaryTotalsKeepThePointUnderACommaCulture()
+        Dim data As Emissions = NewQuarter()
+        data.SummaryValueData.Add(New SummaryValueData With {.UnitStackPipeID_ = "1", .ParameterCode = SummaryValueParameterCodeType.CO2,
+                                  .CurrentReportingPeriodTotal_ = 10.5D, .YearToDateTotal_ = 42.25D})
+        Dim saved As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim summary As SummaryValueData = Assert.Single(WriteAndReadBack(data).SummaryValueData)
+
+            Assert.Contains("<CurrentReportingPeriodTotal>10.5</CurrentReportingPeriodTotal>", File.ReadAllText(mFile))
+            Assert.Equal(42.25D, summary.YearToDateTotal_.Value)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = saved
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ReadAndWriteFailuresReturnFalse()
         Dim reader As New EmissionsWrapper(NewQuarter())
