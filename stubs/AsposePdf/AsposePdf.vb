@@ -64,6 +64,10 @@ Namespace Aspose.Pdf.Facades
         Public Sub Save(ByVal destFileName As String)
             mDocument.Save(destFileName)
         End Sub
+
+        Public Sub Close()
+            mDocument.Close()
+        End Sub
     End Class
 
 End Namespace
