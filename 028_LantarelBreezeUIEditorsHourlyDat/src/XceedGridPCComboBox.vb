@@ -249,10 +249,10 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
                 Dim currentItem As ProcessCodeGridComboBoxItem = TryCast(MyBase.SelectedItem, ProcessCodeGridComboBoxItem)
                 If currentItem IsNot Nothing AndAlso currentItem.IsSeparator Then
                     ' Picking a header moves the selection to the item for the header's original
-                    ' code. MyBase is not called, so SelectionChangeCommitted handlers are not
-                    ' raised.
+                    ' code.
                     MyBase.SelectedValue = CInt(currentItem.UnmodifiedPC).ToString()
                 End If
+                MyBase.OnSelectionChangeCommitted(e)
             End Sub
 
             Private Sub ProcessCodeGridComboBox_DrawItem(sender As Object, e As System.Windows.Forms.DrawItemEventArgs) _
