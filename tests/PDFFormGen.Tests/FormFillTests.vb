@@ -101,6 +101,41 @@ Public Class FormFillTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Writes the field list as the program reads it.
+    ''' </summary>
+    Private Sub WriteConfig(ByVal fileName As String, ByVal ParamArray fields As PDFFormGen.XDP_ConfigField())
+        Dim config As New PDFFormGen.XDP_Config()
+        For Each field As PDFFormGen.XDP_ConfigField In fields
+            config.Add(field)
+        Next
+        Using fs As New FileStream(fileName, FileMode.Create)
+            Call New Xml.Serialization.XmlSerializer(GetType(PDFFormGen.XDP_Config)).Serialize(fs, config)
+        End Using
+    End Sub
+
+    Private Function FirstFieldValue(ByVal report As String) As String
+        Using doc As PdfDocument = PdfReader.Open(report, PdfDocumentOpenMode.Import)
+            Return doc.AcroForm.Elements.GetArray("/Fields").Elements.GetDictionary(0).Elements.GetString("/V")
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ACalculationWhoseTagNameHoldsAnUnderscoreIsFilled()
+        ' A subtraction with one term only fails alone; the other calculation is still filled.
+        Dim configFile As String = Path.Combine(mHost.Root, "config.xml")
+        WriteConfig(configFile,
+            New PDFFormGen.XDP_ConfigField("NOx_Total", PDFFormGen.XDP_ConfigField.Field_Type.FTText, "?", "0.0", PDFFormGen.XDP_ConfigField.Source_Code.SCTagSum, PDFFormGen.XDP_ConfigField.Source_Type.STCalculation, "1;""2|3.5"""),
+            New PDFFormGen.XDP_ConfigField("Diff", PDFFormGen.XDP_ConfigField.Field_Type.FTText, "?", "0.0", PDFFormGen.XDP_ConfigField.Source_Code.SCTagSubtract, PDFFormGen.XDP_ConfigField.Source_Type.STCalculation, "2;""NOx_Total"""))
+        Dim template As String = Path.Combine(mHost.Root, "template.pdf")
+        Dim report As String = Path.Combine(mHost.Root, "report.pdf")
+        MakeTemplate(template, "Unit1_NOx_Total")
+
+        Dim output As String = Nothing
+        Assert.Equal(0, Run(output, "/config=" & configFile, "/template=" & template, "/report=" & report, "/start=2024-01-01 00:00", "/end=2024-01-01 23:00", "/DAHSID=1"))
+        Assert.Equal("5.5", FirstFieldValue(report))
+    End Sub
+
     <Fact>
     Public Sub HelpIsPrinted()
         Dim output As String = Nothing
