@@ -137,6 +137,22 @@ Public Class FormFillTests
     End Sub
 
     <Fact>
+    Public Sub AFileInAFolderNamedLikeAnotherFlagIsRead()
+        Dim folder As String = Path.Combine(mHost.Root, "start")
+        Directory.CreateDirectory(folder)
+        Dim configFile As String = Path.Combine(folder, "config.xml")
+        WriteConfig(configFile,
+            New PDFFormGen.XDP_ConfigField("Total", PDFFormGen.XDP_ConfigField.Field_Type.FTText, "?", "0", PDFFormGen.XDP_ConfigField.Source_Code.SCTagSum, PDFFormGen.XDP_ConfigField.Source_Type.STCalculation, "1;""2|3"""))
+        Dim template As String = Path.Combine(folder, "template.pdf")
+        Dim report As String = Path.Combine(folder, "report.pdf")
+        MakeTemplate(template, "Total")
+
+        Dim output As String = Nothing
+        Assert.Equal(0, Run(output, "/config=" & configFile, "/template=" & template, "/report=" & report, "/start=2024-01-01 00:00", "/end=2024-01-01 23:00", "/DAHSID=1"))
+        Assert.Equal("5", FirstFieldValue(report))
+    End Sub
+
+    <Fact>
     Public Sub HelpIsPrinted()
         Dim output As String = Nothing
         Assert.Equal(0, Run(output, "/?"))
