@@ -95,6 +95,53 @@ Public Class HourlyDataEditorTests
     End Sub
 
     <Fact>
+    Public Sub AQuarterWithoutDailyCalsOpensWithTheIncompleteChecksWarning()
+        ' Unit 1 monitors SO2, CO2 and flow (analyzers A01, A03, A04); none has a daily
+        ' calibration in the quarter.
+        Dim file As String = IO.Path.Combine(mPlant.Root, "cems.xml")
+        IO.File.WriteAllText(file, "<?xml version=""1.0"" encoding=""utf-8""?><MonitoringPlan><ORISCode>1234</ORISCode><Version>1.2</Version>" &
+            "<MonitoringLocationData><UnitID>1</UnitID><UnitData><NonLoadBasedIndicator>0</NonLoadBasedIndicator>" &
+            "<UnitCapacityData><MaximumHourlyHeatInputCapacity>2500</MaximumHourlyHeatInputCapacity><BeginDate>2019-01-01</BeginDate></UnitCapacityData>" &
+            String.Concat({"SO2", "CO2", "HI"}.Select(Function(p) "<MonitoringMethodData><ParameterCode>" & p & "</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><SubstituteDataCode>SPTS</SubstituteDataCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringMethodData>")) &
+            "<MonitoringFormulaData><FormulaID>F01</FormulaID><ParameterCode>SO2</ParameterCode><FormulaCode>F-1</FormulaCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringFormulaData>" &
+            "<MonitoringFormulaData><FormulaID>F04</FormulaID><FormulaCode>F-11</FormulaCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringFormulaData>" &
+            "<MonitoringFormulaData><FormulaID>F05</FormulaID><ParameterCode>HI</ParameterCode><FormulaCode>F-15</FormulaCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringFormulaData>" &
+            "<MonitoringSpanData><ComponentTypeCode>SO2</ComponentTypeCode><SpanScaleCode>H</SpanScaleCode><MPCValue>450</MPCValue><SpanValue>500</SpanValue><FullScaleRange>500</FullScaleRange><SpanUnitsOfMeasureCode>PPM</SpanUnitsOfMeasureCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSpanData>" &
+            "<MonitoringSpanData><ComponentTypeCode>CO2</ComponentTypeCode><SpanScaleCode>H</SpanScaleCode><MPCValue>14</MPCValue><SpanValue>20</SpanValue><FullScaleRange>20</FullScaleRange><SpanUnitsOfMeasureCode>PCT</SpanUnitsOfMeasureCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSpanData>" &
+            "<MonitoringSpanData><ComponentTypeCode>FLOW</ComponentTypeCode><SpanScaleCode>H</SpanScaleCode><MPFValue>30000000</MPFValue><FlowSpanValue>30000000</FlowSpanValue><FlowFullScaleRange>35000000</FlowFullScaleRange><SpanUnitsOfMeasureCode>SCFH</SpanUnitsOfMeasureCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSpanData>" &
+            "<MonitoringLoadData><MaximumLoadValue>200</MaximumLoadValue><MaximumLoadUnitsOfMeasureCode>MW</MaximumLoadUnitsOfMeasureCode><LowerOperationBoundary>20</LowerOperationBoundary><UpperOperationBoundary>200</UpperOperationBoundary><NormalLevelCode>H</NormalLevelCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringLoadData>" &
+            String.Concat({({"A01", "SO2", "100"}), ({"A03", "CO2", "300"}), ({"A04", "FLOW", "400"})}.Select(Function(c) "<ComponentData><ComponentID>" & c(0) & "</ComponentID><ComponentTypeCode>" & c(1) & "</ComponentTypeCode><SampleAcquisitionMethodCode>DAHS</SampleAcquisitionMethodCode><BasisCode>W</BasisCode></ComponentData>" &
+                "<MonitoringSystemData><MonitoringSystemID>" & c(2) & "</MonitoringSystemID><SystemTypeCode>" & c(1) & "</SystemTypeCode><SystemDesignationCode>P</SystemDesignationCode><FuelCode>NFS</FuelCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour>" &
+                "<MonitoringSystemComponentData><ComponentID>" & c(0) & "</ComponentID><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringSystemComponentData></MonitoringSystemData>")) &
+            "</UnitData></MonitoringLocationData></MonitoringPlan>")
+        Dim wrapper As New MonPlanWrapper()
+        wrapper.ReadFromFile(file)
+        Dim items = {({"UNIT.TIME", "1-405-2-00-01"}), ({"UNIT.LOAD", "1-406-2-00-01"}), ({"UNIT.FCFACTOR", "1800"}),
+                     ({"SO2PPM.VMC", "1-301-2-00-01"}), ({"SO2PPM.CID", "A01"}), ({"SO2PPM.MID", "100"}), ({"SO2PPM.BIAS", "1.000"}), ({"SO2PPM.MDPSTART", "2020-01-01"}),
+                     ({"CO2.VMC", "1-303-2-00-01"}), ({"CO2.CID", "A03"}), ({"CO2.MID", "300"}), ({"CO2.MDPSTART", "2020-01-01"}),
+                     ({"FLOW.VMC", "1-304-2-00-01"}), ({"FLOW.CID", "A04"}), ({"FLOW.MID", "400"}), ({"FLOW.BIAS", "1.000"}), ({"FLOW.MDPSTART", "2020-01-01"})}
+        mPlant.WriteTable("breezeecmps", items.Select(Function(c, i) Row("ID=" & (i + 1), "ItemName=001234.1." & c(0), "DataSource=" & c(1))).ToArray())
+        Dim pids As Integer() = {cOpTime, cLoad, 130120001, 130320001, 130420001}
+        mPlant.WriteTable("params", pids.Select(Function(p) Row("PID=" & p, "DBDataIO=True")).ToArray())
+
+        Using di As DIWrapper = mPlant.OpenDI(), dialogs As New DialogAnswers
+            For Each pid As Integer In pids
+                Dim dpa As New DPANumeric(Of TermiteDecimalMC)("test", mQuarter, "test")
+                dpa.SetAllValues(New TermiteDecimalMC(If(pid = cOpTime, 1D, 10D), MCFunctions.MCEnum.MC_Normal))
+                di.Param_WriteValues(pid, dpa)
+            Next
+            dialogs.AnswerButton("OK")
+            Assert.True(mEditor.LoadData(di, mQuarter, wrapper.RawMP, "1", mPlant.Root, New List(Of ILKAnalyzerUsagePeriod), New List(Of IDataImportOverridePeriod)),
+                        String.Join(vbLf, mPlant.Messages.Select(Function(m) m.SourceLocation & " " & m.BasicText & " " & m.DetailText)))
+            ' The hours are shown after the warning that some checks could not be completed.
+            Assert.Empty(dialogs.Answers)
+            Assert.Null(dialogs.Unexpected)
+            Assert.Contains(mPlant.Messages, Function(m) m.SourceLocation = "BDI-0456")
+            Assert.Equal(CalendarRoutines.GetHoursInQuarter(mQuarter), Grid("gcHours").DataRows.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TheHourEditorEndsWithOKAndLeavesTheEditorUsable()
         Using di As DIWrapper = OpenPlant(), dialogs As New DialogAnswers
             Assert.True(mEditor.LoadData(di, mQuarter, UnitPlan(), "1", mPlant.Root, New List(Of ILKAnalyzerUsagePeriod), New List(Of IDataImportOverridePeriod)))
