@@ -121,7 +121,7 @@ Public Class CommandLineGenerator
                                       "OPTION(MAXDOP 1);"
                         Case TableNameEnum.QADailyAudit, TableNameEnum.QATestsAudit
                             fullSQL = "SELECT A.* " &
-                                      "FROM [{DATABASENAME}].[dbo].[QADailyAudit] AS A INNER JOIN [{DATABASENAME}].[dbo].[QADaily] AS Q " &
+                                      "FROM [{DATABASENAME}].[dbo].[{TABLENAME}] AS A INNER JOIN [{DATABASENAME}].[dbo].[" & tableName.Replace("Audit", "") & "] AS Q " &
                                       "ON A.[RecordID_FK] = Q.[RecordID] " &
                                       "WHERE Q.[SiteID]='{SITEID}' AND Q.[QAStartDate]>='{STARTDATE}' AND Q.[QAStartDate]<'{ENDDATE}' " &
                                       "OPTION(MAXDOP 1);"
