@@ -134,6 +134,16 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub QATestsAuditExtractSelectsTheAuditRowsOfQATests()
+        Dim gen As New CommandLineGenerator(mLog, ReadIni(), "S1")
+        Assert.True(gen.Setup())
+        Dim folder As String = mRoot & "\X\"
+        Assert.Equal("bcp ""SELECT A.* FROM [C6Data].[dbo].[QATestsAudit] AS A INNER JOIN [C6Data].[dbo].[QATests] AS Q ON A.[RecordID_FK] = Q.[RecordID] WHERE Q.[SiteID]='S1' AND Q.[QAStartDate]>='20240301 00:00:00' AND Q.[QAStartDate]<'20240302 00:00:00' OPTION(MAXDOP 1);"" queryout """ &
+                     folder & "QATestsAudit.dat"" -m 1 -f """ & folder & "QATestsAudit_FORMAT.xml"" -k -q -T -S " & mServer,
+                     gen.GetBCPCommandLine(folder & "{TABLENAME}_FORMAT.xml", folder & "{TABLENAME}.dat", "20240301 00:00:00", "20240302 00:00:00", UtilityTypeEnum.ExtractData, TableNameEnum.None, "QATestsAudit", "", ""))
+    End Sub
+
+    <Fact>
     Public Sub OneDayBackupCoversEveryTableTheGeneratorNames()
         Dim ini As C5IniFileWrapper = ReadIni()
         Dim captured As String = SeedBatch(mRoot & "\S1_B\S1_B.bat", mRoot)
