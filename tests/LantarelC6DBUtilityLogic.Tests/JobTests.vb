@@ -180,4 +180,18 @@ Public Class JobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ShortTermExtractShorterThanAnHourWritesItsTagLine()
+        Using sql As New SqlServerStandIn()
+            sql.AddRow("datapointsst", "SiteID=S1", "TagID=23001", "IntervalType=1m", "StartDate=2024-03-01T10:15:00")
+            Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", sql.Folder)
+            Dim ini As New C5IniFileWrapper
+            Assert.True(ini.ReadCedarIni())
+            Dim captured As String = SeedBatch(mRoot & "\S1_H\S1_H.bat", mRoot)
+
+            Assert.True(New Extract(mLog, ini, "S1").Run(mRoot, "S1_H", New Date(2024, 3, 1, 10, 0, 0), New Date(2024, 3, 1, 10, 29, 59), New Collection From {"DataPointsST"}, delaySeconds:=0))
+            Assert.Single(CapturedLines(captured).Where(Function(l) l.Contains(" queryout ") AndAlso l.Contains("([TagID] = '23001') AND ([IntervalType]='1m') AND ([StartDate] >= '20240301 10:00:00' AND [StartDate] < '20240301 10:30:00')")))
+        End Using
+    End Sub
+
 End Class
