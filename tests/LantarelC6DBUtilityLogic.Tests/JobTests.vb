@@ -134,6 +134,14 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub SettingsOfAnUnknownDahsStayUnreadOnASecondCall()
+        ReadIni()
+        Dim ini As New C5IniFileWrapper
+        Assert.False(ini.ReadCedarIni(7))
+        Assert.False(ini.ReadCedarIni(7))
+    End Sub
+
+    <Fact>
     Public Sub QATestsAuditExtractSelectsTheAuditRowsOfQATests()
         Dim gen As New CommandLineGenerator(mLog, ReadIni(), "S1")
         Assert.True(gen.Setup())
