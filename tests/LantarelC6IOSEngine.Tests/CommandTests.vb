@@ -90,6 +90,13 @@ Public Class CommandTests
     End Sub
 
     <Fact>
+    Public Sub RefreshSelectedChannelsWithNoChannelsLeavesTheMessageDone()
+        Using engine As IOSMain = NewEngine(Plc, Channel(10101, "%R00001"))
+            Assert.Equal("DONE", ProcessCommandXml(engine, "<Command action=""RefreshSelectedChannels"" value=""""/>")(0))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CommandXmlThatDoesNotParseLeavesTheStateUnset()
         Using engine As IOSMain = NewEngine(Plc, Channel(10101, "%R00001"))
             Dim result As String() = ProcessCommandXml(engine, "<Command action=""WriteToChannel"" id=""C10101""")
