@@ -33,4 +33,31 @@ Public Class ServiceTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub EachStartIOAuditCommandOfAMessageAuditsItsOwnChannels()
+        Using sql As New SqlServerStandIn()
+            sql.AddRow("config", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "ConfigClass=C6IODEVICE",
+                       "XValue=<DeviceID>1</DeviceID><DeviceName>PLC1</DeviceName><DriverName>ASGESRTP</DriverName><PLCType>GEPAC</PLCType><Connection>IP=127.0.0.1;</Connection><WatchdogTimeout>30</WatchdogTimeout>")
+            For Each id As Integer In {10101, 10102}
+                sql.AddRow("config", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "ConfigClass=C6IOCHANNEL",
+                           String.Format("XValue=<ChannelID>{0}</ChannelID><DeviceID>1</DeviceID><HWAddress>%R0000{1}</HWAddress><HWQty>1</HWQty><HWDataType>INT</HWDataType><DASDataType>INT</DASDataType><RefreshRate>10000</RefreshRate><HWRead>True</HWRead><HWWrite>True</HWWrite>", id, id Mod 10))
+            Next
+            Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", sql.Folder)
+            Try
+                Using engine As New IOSMain("/DAHSID=1")
+                    sql.AddRow("messages", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "MsgClass=C6IOCOMMAND",
+                               "MsgXValue=<Command action=""StartIOAudit"" sourceid=""A1"" desc=""One""><IOChannel id=""C10101""/></Command>" &
+                               "<Command action=""StartIOAudit"" sourceid=""A2"" desc=""Two""><IOChannel id=""C10102""/></Command>")
+
+                    Assert.True(SpinWait.SpinUntil(Function() sql.Rows("ioauditgroups").Count = 2, 30000))
+                    Dim one As String = sql.Rows("ioauditgroups").Single(Function(r) r("XValue").Contains("<Desc>One</Desc>"))("XValue")
+                    Assert.Contains("id=""C10101""", one)
+                    Assert.DoesNotContain("C10102", one)
+                End Using
+            Finally
+                Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Nothing)
+            End Try
+        End Using
+    End Sub
+
 End Class
