@@ -124,6 +124,12 @@ Public Class SiteTests
     End Sub
 
     <Fact>
+    Public Sub GetQATestsWithAnUnreadableDateShowsTheErrorPage()
+        Dim html As String = mSite.Fetch("DataRequestHandler.ashx?siteid=PLANT3&op=GetQATests&testtypes=LINE&firstdate=2024-13-45")
+        Assert.Contains("invalid firstdate in query string [C6RWS-0000]", html)
+    End Sub
+
+    <Fact>
     Public Sub GetQATestsAnswersTheQATestsOfTheDataDatabase()
         mSite.Sql.AddRow("qatests", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=PLANT3", "TagID=101", "Parameter=NOX", "TestType=LINE",
                          "QAStartDate=2024-03-05T09:00:00", "Result=PASSED", "XValue=<InstSpan>500</InstSpan>")
@@ -156,4 +162,5 @@ Public Class SiteTests
         mSite.Sql.SetField("messages", "RecordID", message("RecordID"), "State", "DONE")
         Assert.Equal("Hour,NOx" & vbLf & "0,12.5" & vbLf, request.Result)
     End Sub
+
 End Class
