@@ -163,4 +163,26 @@ Public Class SiteTests
         Assert.Equal("Hour,NOx" & vbLf & "0,12.5" & vbLf, request.Result)
     End Sub
 
+    <Fact>
+    Public Sub ReportRequestPassesOnAFlagOption()
+        Dim report As String = Path.Combine(mSite.Sql.Folder, "flagged.csv")
+        File.WriteAllText(report, "Hour,SO2" & vbLf)
+        Dim request = Task.Run(Function() mSite.Fetch("Report.axd?siteid=PLANT1&fmt=CSV&rpt=Daily&nocomments"))
+        Dim message As Dictionary(Of String, String) = Nothing
+        Assert.True(Threading.SpinWait.SpinUntil(Function()
+                                                     message = mSite.Sql.Rows("messages").FirstOrDefault(Function(r) r("MsgXValue").Contains("/nocomments"))
+                                                     Return message IsNot Nothing OrElse request.IsCompleted
+                                                 End Function, 30000))
+        Assert.NotNull(message)
+        Assert.Contains("cmdline=""/savetotempfile /siteid=PLANT1 /fmt=CSV /rpt=Daily /nocomments """, message("MsgXValue"))
+
+        mSite.Sql.SetField("messages", "RecordID", message("RecordID"), "ResponseXValue", "<ActualFilename>" & report & "</ActualFilename>")
+        mSite.Sql.SetField("messages", "RecordID", message("RecordID"), "State", "DONE")
+        Assert.Equal("Hour,SO2" & vbLf, request.Result)
+        ' The other report test answers the first C5RGCOMMAND message it finds.
+        Dim messages As String = Path.Combine(mSite.Sql.Folder, "sql", "messages.txt")
+        File.WriteAllLines(messages & ".test", File.ReadAllLines(messages).Where(Function(line) Not line.Contains(message("RecordID"))))
+        File.Replace(messages & ".test", messages, Nothing)
+    End Sub
+
 End Class
