@@ -72,6 +72,22 @@ Public Class DataScriptTests
     End Sub
 
     <Fact>
+    Public Sub AverageDateLimitsKeepSlashesAndColonsUnderAnotherCulture()
+        Dim saved As CultureInfo = Thread.CurrentThread.CurrentCulture
+        ' Finnish writes dates as 1.1.2020 and times as 0.00.
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fi-FI")
+        Try
+            Using cn As IDbConnection = OpenLegacyDB("CREATE TABLE LongAvg (TStamp DATETIME, [1412437505] REAL)")
+                Dim script As String = GetScript_LongOrShortAvgs_OneTable(cn, "LongAvg", "DataPoints",
+                    New Date(2020, 1, 1), New Date(2020, 1, 31, 23, 59, 0), "SITE1", False, False)
+                Assert.Contains("WHERE ([TStamp] BETWEEN '2020/01/01 00:00' AND '2020/01/31 23:59')", script)
+            End Using
+        Finally
+            Thread.CurrentThread.CurrentCulture = saved
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub GetScriptWithoutSiteIDGivesOnlyANote()
         ' Checked before the data file is opened (under Mono the Jet connection cannot be made).
         Dim script As String = GetScript("none.ced", "C5Data", True, False, False, False, False, Nothing, Nothing, "C5DataST", False,
