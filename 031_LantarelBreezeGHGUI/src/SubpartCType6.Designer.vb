@@ -328,7 +328,7 @@ Partial Class SubpartCType6
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 54.0!))
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 72.0!))
-        Me.TableLayoutPanel1.Controls.Add(Me.Part75ImportQ4XmlFileTextbox, 0, 3)
+        Me.TableLayoutPanel1.Controls.Add(Me.Part75ImportQ4XmlFileTextbox, 1, 3)
         Me.TableLayoutPanel1.Controls.Add(Me.Label26, 0, 3)
         Me.TableLayoutPanel1.Controls.Add(Me.Label17, 0, 0)
         Me.TableLayoutPanel1.Controls.Add(Me.Part75ImportQ1XmlFileTextbox, 1, 0)
