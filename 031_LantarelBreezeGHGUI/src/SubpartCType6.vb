@@ -369,7 +369,9 @@ Public Class SubpartCType6
     Private Sub CalculateButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CalculateButton.Click
 
         'Make sure the method has the most recent info.
-        Save()
+        If Not Save() Then
+            Exit Sub
+        End If
 
         ' The OrElse keeps CalculateType6_ from being called on a missing unit. On failure, the
         ' reload below still shows whatever the unit now holds.
