@@ -595,12 +595,13 @@ Public Class SubpartCType6
                 General.MessageRaising.RaiseMessage(General.SeverityLevel.Error, _
                          Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0107", String.Format("Found CO2 SummaryValueData for ORIS {0}, unit/stack/pipe ID {1} in '{2}'", oris, uspid, xmlEmissionsFile))
             Else
-                ' Stopping here skips the reload, so the fields cleared before import stay blank
-                ' on screen. The Finally still clears the lockout.
+                ' Stopping here reloads the controls from the unit. The Finally still clears the
+                ' lockout.
                 If Not foundHeatInputParameterCode Then 'Part75 allowed subpart C facilities NOT to report annual heat imput in their emission file, but does require it in their monthly GHG report
                     MsgBox("Could not find annual heat input SummaryValueData in the XML emissions file. You cannot use Part 98.33(a) to calculate and report GHG emissions for this unit.", MsgBoxStyle.Critical, My.Application.Info.ProductName)
                     General.MessageRaising.RaiseMessage(General.SeverityLevel.Error, _
                              Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0108", String.Format("Did not find HIT SummaryValueData for ORIS {0}, unit/stack/pipe ID {1} in '{2}'", oris, uspid, xmlEmissionsFile))
+                    LoadDataIntoControls(True)
                     Exit Sub
                 End If
             End If
