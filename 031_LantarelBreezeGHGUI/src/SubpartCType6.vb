@@ -763,7 +763,7 @@ Public Class SubpartCType6
           "Click Yes to delete the existing definitions." & vbNewLine & _
           "Click No to create new fuel definitions."
         DeleteOldFuels = False
-        If (MsgBox(DeleteOldFuelsMessage, MsgBoxStyle.Critical Or MsgBoxStyle.Question Or MsgBoxStyle.ApplicationModal Or MsgBoxStyle.YesNo, My.Application.Info.ProductName) = MsgBoxResult.Yes) Then
+        If (MsgBox(DeleteOldFuelsMessage, MsgBoxStyle.Question Or MsgBoxStyle.ApplicationModal Or MsgBoxStyle.YesNo, My.Application.Info.ProductName) = MsgBoxResult.Yes) Then
             DeleteOldFuels = True
         End If
 
