@@ -157,6 +157,7 @@ Public Class EmissionsGenerator
                     ' Closing the StreamWriter flushes the text still buffered in it. The stream
                     ' is closed only after that.
                     mLogFileStreamWriter.Close()
+                    mLogFileStreamWriter = Nothing
                     logFileStream.Close()
                 End Try
             End If
