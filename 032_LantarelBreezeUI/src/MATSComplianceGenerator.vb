@@ -29,7 +29,7 @@ Namespace Lantarel.Breeze.UI
         Private mCurrentProgressDescription As String
 
         Public Function GenerateMATSComplianceFile() As MATSComplianceGenerationResult
-            Dim result As MATSComplianceGenerationResult
+            Dim result As MATSComplianceGenerationResult = MATSComplianceGenerationResult.Failed
             Dim flag As Boolean
             Dim logFileStream As System.IO.FileStream = Nothing
 
@@ -47,7 +47,7 @@ Namespace Lantarel.Breeze.UI
                 ' And, not AndAlso, so all three folders are tried and each failure raises its own
                 ' BUI-0010 message. A LogFile with no folder part gives an empty directory name,
                 ' which CreateDirectory rejects, so the run stops here. If any folder fails,
-                ' DoTheRealWork is skipped and result keeps its default, Cancelled.
+                ' DoTheRealWork is skipped and result stays Failed.
                 If flag = True And CreateDirectoryIfNeeded(InputOptions.BreezeWorkingFolder) And CreateDirectoryIfNeeded(InputOptions.BreezeCandidateEDRsFolder) And CreateDirectoryIfNeeded(System.IO.Path.GetDirectoryName(InputOptions.LogFile)) Then
                     UpdateProgress(2, "Creating log file...")
                     ' Append creates the log if it is missing and otherwise adds to the end, so a
