@@ -239,11 +239,14 @@ Public Class MATSComplianceGeneratorUI
     End Sub
 
     Private Sub CreateFileBackgroundWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles CreateFileBackgroundWorker.RunWorkerCompleted
-        Dim result As MATSComplianceGenerator.MATSComplianceGenerationResult = e.Result
+        Dim result As MATSComplianceGenerator.MATSComplianceGenerationResult = MATSComplianceGenerator.MATSComplianceGenerationResult.FailedWithUnhandledException
         If e.Error IsNot Nothing Then
             AddMsgLine(String.Format("Aborted with error. {0} [BUI-0061]", e.Error.Message), Color.Red)
         ElseIf e.Cancelled Then
             AddMsgLine("(cancelled)", Color.Red)
+            result = MATSComplianceGenerator.MATSComplianceGenerationResult.Cancelled
+        Else
+            result = e.Result
         End If
         SetGenerationCompleteStates(result)
     End Sub
