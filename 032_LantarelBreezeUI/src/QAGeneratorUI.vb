@@ -326,7 +326,7 @@ Public Class QAGeneratorUI
     End Sub
 
     Private Sub CreateXMLBackgroundWorker_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles CreateXMLBackgroundWorker.RunWorkerCompleted
-        Dim result As QACertGenerator.QACertGenerationResult = CType(e.Result, QACertGenerator.QACertGenerationResult)
+        Dim result As QACertGenerator.QACertGenerationResult = QACertGenerator.QACertGenerationResult.FailedWithUnhandledException
 
         If e.Error IsNot Nothing Then
             ' When the worker threw, this line carries the exception text, and DoDoneStuff still
@@ -334,6 +334,9 @@ Public Class QAGeneratorUI
             AddMsgLine(String.Format("Aborted with error.  {0} [BUI-0028]", e.Error.Message), Color.Red)
         ElseIf e.Cancelled Then
             AddMsgLine("(cancelled)", Color.Red)
+            result = QACertGenerator.QACertGenerationResult.Cancelled
+        Else
+            result = CType(e.Result, QACertGenerator.QACertGenerationResult)
         End If
 
         ' Resets Cancel, Start and the progress bar whatever the outcome, so the panel is never
