@@ -141,4 +141,19 @@ Public Class MainFormTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AddUnitAsksForTheOrisOfAPart75Unit()
+        mDialogs.Answers.Enqueue(Sub(d)
+                                     Find(Of RadioButton)(d, "radPart75CO2TonsG4").Checked = True
+                                     Find(Of TextBox)(d, "Part75UspIDTextbox").Text = "1"
+                                     Click(d, "OK")
+                                 End Sub)
+        mDialogs.AnswerButton("OK")      ' Enter Part 75 ORIS and unit ID.
+        mDialogs.AnswerButton("Cancel")
+        TaskPanelClick(MainTaskPanel.MainTaskPanelAction.AddUnit)
+        Assert.Null(mDialogs.Unexpected)
+        Assert.Equal(0, mDialogs.Answers.Count)
+        Assert.False(Find(Of SubpartD)(mForm, "SubpartDInfo").Visible)
+    End Sub
+
 End Class
