@@ -156,4 +156,16 @@ Public Class MainFormTests
         Assert.False(Find(Of SubpartD)(mForm, "SubpartDInfo").Visible)
     End Sub
 
+    <Fact>
+    Public Sub CalculateWithAnUnparsableDateKeepsTheEntries()
+        AddPart75Unit("radPart75CO2TonsG4")
+        Dim editor = Find(Of SubpartD)(mForm, "SubpartDInfo")
+        Find(Of TextBox)(editor, "Part75AnnualHeatInputTextbox").Text = "50000"
+        Find(Of TextBox)(editor, "MethodologyStartDateTextbox").Text = "next spring"
+        Find(Of Button)(editor, "CalculateButton").PerformClick()
+        Assert.Null(mDialogs.Unexpected)
+        Assert.Equal("50000", Find(Of TextBox)(editor, "Part75AnnualHeatInputTextbox").Text)
+        Assert.Equal("next spring", Find(Of TextBox)(editor, "MethodologyStartDateTextbox").Text)
+    End Sub
+
 End Class
