@@ -168,4 +168,15 @@ Public Class MainFormTests
         Assert.Equal("next spring", Find(Of TextBox)(editor, "MethodologyStartDateTextbox").Text)
     End Sub
 
+    <Fact>
+    Public Sub SelectingAnotherUnitReportsOnlyThatUnit()
+        Using panel As New MainTaskPanel
+            Dim clicked As New List(Of String)
+            AddHandler panel.ItemClick, Sub(s, e) If e.Action = MainTaskPanel.MainTaskPanelAction.ClickedUnit Then clicked.Add(e.UnitID)
+            panel.AddUnit("Subpart D", "1", "ORIS 3, 1", True)
+            panel.AddUnit("Subpart D", "2", "ORIS 3, 2", True)
+            Assert.Equal({"1", "2"}, clicked)
+        End Using
+    End Sub
+
 End Class
