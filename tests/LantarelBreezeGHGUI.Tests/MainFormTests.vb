@@ -179,4 +179,12 @@ Public Class MainFormTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CopyingAnEmptyMessageListDoesNotThrow()
+        Using window As New MessageWindow
+            Dim copy = window.Menu.MenuItems.Cast(Of MenuItem)().SelectMany(Function(m) m.MenuItems.Cast(Of MenuItem)()).Single(Function(m) m.Text = "&Copy")
+            copy.PerformClick()
+        End Using
+    End Sub
+
 End Class
