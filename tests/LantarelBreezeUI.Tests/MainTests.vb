@@ -41,4 +41,25 @@ Public Class MainTests
             Assert.False(qa.Enabled)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub SaveAfterNewFileAsksForANameInsteadOfOverwritingTheOpenFile()
+        Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", mPlant.Root)
+        Dim facilityFile As String = Path.Combine(mPlant.Root, "facility-copy.xml")
+        File.Copy(Path.Combine(mPlant.Root, "facility.xml"), facilityFile, True)
+        Dim before As String = File.ReadAllText(facilityFile)
+        Using window As New Form, editor As New ConfigureQFU, dialogs As New DialogAnswers
+            window.Controls.Add(editor)
+            window.Show()
+            Dim setting As String = editor.Filename
+            editor.Filename = facilityFile
+            Find(Of Button)(editor, "btnNewFile").PerformClick()
+            dialogs.AnswerButton("Cancel")    ' Save File
+            Find(Of Button)(editor, "btnSave").PerformClick()
+            editor.Filename = setting
+            Assert.Empty(dialogs.Answers)
+            Assert.Null(dialogs.Unexpected)
+        End Using
+        Assert.Equal(before, File.ReadAllText(facilityFile))
+    End Sub
 End Class
