@@ -7,15 +7,20 @@ Imports Lantarel.C6.IOS.Engine
 ''' </summary>
 Public Class ServiceTests
 
+    ' One GE PLC (device 1) with an INT channel a register for each ID.
+    Private Shared Sub AddPlcChannels(sql As SqlServerStandIn, ParamArray ids As Integer())
+        sql.AddRow("config", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "ConfigClass=C6IODEVICE",
+                   "XValue=<DeviceID>1</DeviceID><DeviceName>PLC1</DeviceName><DriverName>ASGESRTP</DriverName><PLCType>GEPAC</PLCType><Connection>IP=127.0.0.1;</Connection><WatchdogTimeout>30</WatchdogTimeout>")
+        For Each id As Integer In ids
+            sql.AddRow("config", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "ConfigClass=C6IOCHANNEL",
+                       String.Format("XValue=<ChannelID>{0}</ChannelID><DeviceID>1</DeviceID><HWAddress>%R0000{1}</HWAddress><HWQty>1</HWQty><HWDataType>INT</HWDataType><DASDataType>INT</DASDataType><RefreshRate>10000</RefreshRate><HWRead>True</HWRead><HWWrite>True</HWWrite>", id, id Mod 10))
+        Next
+    End Sub
+
     <Fact>
     Public Sub EngineLoadsItsChannelsFromTheDatabaseAndCarriesOutACommandMessage()
         Using sql As New SqlServerStandIn()
-            sql.AddRow("config", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "ConfigClass=C6IODEVICE",
-                       "XValue=<DeviceID>1</DeviceID><DeviceName>PLC1</DeviceName><DriverName>ASGESRTP</DriverName><PLCType>GEPAC</PLCType><Connection>IP=127.0.0.1;</Connection><WatchdogTimeout>30</WatchdogTimeout>")
-            For Each id As Integer In {10101, 10102, 10103}
-                sql.AddRow("config", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "ConfigClass=C6IOCHANNEL",
-                           String.Format("XValue=<ChannelID>{0}</ChannelID><DeviceID>1</DeviceID><HWAddress>%R0000{1}</HWAddress><HWQty>1</HWQty><HWDataType>INT</HWDataType><DASDataType>INT</DASDataType><RefreshRate>10000</RefreshRate><HWRead>True</HWRead><HWWrite>True</HWWrite>", id, id Mod 10))
-            Next
+            AddPlcChannels(sql, 10101, 10102, 10103)
             Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", sql.Folder)
             Try
                 Using engine As New IOSMain("/DAHSID=1")
@@ -36,12 +41,7 @@ Public Class ServiceTests
     <Fact>
     Public Sub EachStartIOAuditCommandOfAMessageAuditsItsOwnChannels()
         Using sql As New SqlServerStandIn()
-            sql.AddRow("config", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "ConfigClass=C6IODEVICE",
-                       "XValue=<DeviceID>1</DeviceID><DeviceName>PLC1</DeviceName><DriverName>ASGESRTP</DriverName><PLCType>GEPAC</PLCType><Connection>IP=127.0.0.1;</Connection><WatchdogTimeout>30</WatchdogTimeout>")
-            For Each id As Integer In {10101, 10102}
-                sql.AddRow("config", "RecordID=" & Guid.NewGuid().ToString(), "SiteID=S1", "ConfigClass=C6IOCHANNEL",
-                           String.Format("XValue=<ChannelID>{0}</ChannelID><DeviceID>1</DeviceID><HWAddress>%R0000{1}</HWAddress><HWQty>1</HWQty><HWDataType>INT</HWDataType><DASDataType>INT</DASDataType><RefreshRate>10000</RefreshRate><HWRead>True</HWRead><HWWrite>True</HWWrite>", id, id Mod 10))
-            Next
+            AddPlcChannels(sql, 10101, 10102)
             Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", sql.Folder)
             Try
                 Using engine As New IOSMain("/DAHSID=1")
