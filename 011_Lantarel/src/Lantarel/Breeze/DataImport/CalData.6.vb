@@ -294,32 +294,10 @@ Partial Public Class CalData
                         'Mark this one as added.
                         previousRecord = Nothing
                     Else
-                        ' The held record found no partner, so it is written alone. A MULTI-scale
-                        ' record always goes in the first slot, whatever its gas level. Otherwise
-                        ' a zero reading goes first and a low or upscale reading second, and any
-                        ' other gas level fills neither slot. The current record is then held in
-                        ' its place.
-                        Dim zeroRecord As CalRecord = Nothing
-                        Dim highRecord As CalRecord = Nothing
-                        Select Case previousRecord.AnalyzerScale
-                            Case CalAnalyzerScale.MULTI
-                                zeroRecord = previousRecord
-                            Case Else
-                                Select Case previousRecord.GasLevel
-                                    Case CalGasLevel.Zero
-                                        zeroRecord = previousRecord
-                                    Case CalGasLevel.Low, CalGasLevel.Upscale
-                                        highRecord = previousRecord
-                                End Select
-                        End Select
-
-                        ' Add the row.
-                        Dim qaData As New RawAccessDBDailyQAData(previousUnitID, previousParamName, zeroRecord,
-                                                                 previousComponentTypeCode, highRecord)
-                        ' make sure the qa data is actually in the quarter.  (since we want calRecord started earlier)
-                        If qaData.SummaryTime >= firstDateOfQuarter AndAlso qaData.SummaryTime <= lastDateOfQuarter Then
-                            calData.Add(qaData)
-                        End If
+                        ' The held record found no partner, so it is written alone. The current
+                        ' record is then held in its place.
+                        AddLoneCalRecord(calData, previousRecord, previousUnitID, previousParamName, previousComponentTypeCode,
+                                         firstDateOfQuarter, lastDateOfQuarter)
 
                         ' Clean up in case the current reading is not an END reading.
                         previousRecord = thisRecord
@@ -354,27 +332,9 @@ Partial Public Class CalData
 
             ' Leftover records.
             If Not previousRecord Is Nothing Then
-                Dim zeroRecord As CalRecord = Nothing
-                Dim highRecord As CalRecord = Nothing
-                ' A record still held after the loop never found a partner. It is written alone,
-                ' with its slot chosen as in the loop.
-                Select Case previousRecord.AnalyzerScale
-                    Case CalAnalyzerScale.MULTI
-                        zeroRecord = previousRecord
-                    Case Else
-                        Select Case previousRecord.GasLevel
-                            Case CalGasLevel.Zero
-                                zeroRecord = previousRecord
-                            Case CalGasLevel.Low, CalGasLevel.Upscale
-                                highRecord = previousRecord
-                        End Select
-                End Select
-                Dim qaData As New RawAccessDBDailyQAData(previousUnitID, previousParamName, zeroRecord,
-                                                         previousComponentTypeCode, highRecord)
-                ' make sure the qa data is actually in the quarter.  (since we want calRecord started earlier)
-                If qaData.SummaryTime >= firstDateOfQuarter AndAlso qaData.SummaryTime <= lastDateOfQuarter Then
-                    calData.Add(qaData)
-                End If
+                ' A record still held after the loop never found a partner. It is written alone.
+                AddLoneCalRecord(calData, previousRecord, previousUnitID, previousParamName, previousComponentTypeCode,
+                                 firstDateOfQuarter, lastDateOfQuarter)
             End If
         Else
             Return False
@@ -382,6 +342,36 @@ Partial Public Class CalData
 
         Return pr_success
     End Function
+
+    ''' <summary>
+    ''' Adds a cal record that found no partner as a row of its own, if its time is in the quarter.
+    ''' A MULTI-scale record always goes in the first slot, whatever its gas level. Otherwise a zero
+    ''' reading goes first and a low or upscale reading second, and any other gas level fills
+    ''' neither slot.
+    ''' </summary>
+    Private Shared Sub AddLoneCalRecord(calData As List(Of IDailyQAData), record As CalRecord, unitID As String,
+                                        paramName As String, componentTypeCode As Nullable(Of ComponentTypeCodeType),
+                                        firstDateOfQuarter As DateTime, lastDateOfQuarter As DateTime)
+        Dim zeroRecord As CalRecord = Nothing
+        Dim highRecord As CalRecord = Nothing
+        Select Case record.AnalyzerScale
+            Case CalAnalyzerScale.MULTI
+                zeroRecord = record
+            Case Else
+                Select Case record.GasLevel
+                    Case CalGasLevel.Zero
+                        zeroRecord = record
+                    Case CalGasLevel.Low, CalGasLevel.Upscale
+                        highRecord = record
+                End Select
+        End Select
+
+        Dim qaData As New RawAccessDBDailyQAData(unitID, paramName, zeroRecord, componentTypeCode, highRecord)
+        ' make sure the qa data is actually in the quarter.  (since we want calRecord started earlier)
+        If qaData.SummaryTime >= firstDateOfQuarter AndAlso qaData.SummaryTime <= lastDateOfQuarter Then
+            calData.Add(qaData)
+        End If
+    End Sub
 
     ''' <summary>
     ''' Gets All DailyQA Data except for Span Change Data.
