@@ -7,6 +7,8 @@ dotnet build Lantarel.sln -nologo -v q -clp:ErrorsOnly || exit 1
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
 runner="$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
 mkdir -p TestResults
+# Mono's file dialogs (the GHG import test) fail when the home folder has no Desktop.
+mkdir -p "$HOME/Desktop"
 rm -f TestResults/*.xml
 # One X display (Xvfb) for all test projects, on the first free display number.
 n=90
