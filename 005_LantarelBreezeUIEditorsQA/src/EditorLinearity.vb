@@ -569,9 +569,9 @@ Public Class EditorLinearity
                     'Head to the next linearity
                     mdgrRow.IsSelected = False
                     mdgrRow = Me.xgcLinearities.DataRows.Item(mintLinearityIndex + 1)
-                    If CType(mdgrRow, Xceed.Grid.Row).CanBeSelected Then CType(mdgrRow, Xceed.Grid.Row).IsSelected = True
-                    If CType(mdgrRow, Xceed.Grid.Row).CanBeCurrent Then Me.xgcLinearities.CurrentRow = mdgrRow
-                    CType(mdgrRow, Xceed.Grid.Row).BringIntoView()
+                    If mdgrRow.CanBeSelected Then mdgrRow.IsSelected = True
+                    If mdgrRow.CanBeCurrent Then Me.xgcLinearities.CurrentRow = mdgrRow
+                    mdgrRow.BringIntoView()
                 End If
             End If
         End If
@@ -593,9 +593,9 @@ Public Class EditorLinearity
                     'Head to the previous linearity
                     mdgrRow.IsSelected = False
                     mdgrRow = Me.xgcLinearities.DataRows.Item(mintCurrentIndex - 1)
-                    If CType(mdgrRow, Xceed.Grid.Row).CanBeSelected Then CType(mdgrRow, Xceed.Grid.Row).IsSelected = True
-                    If CType(mdgrRow, Xceed.Grid.Row).CanBeCurrent Then Me.xgcLinearities.CurrentRow = mdgrRow
-                    CType(mdgrRow, Xceed.Grid.Row).BringIntoView()
+                    If mdgrRow.CanBeSelected Then mdgrRow.IsSelected = True
+                    If mdgrRow.CanBeCurrent Then Me.xgcLinearities.CurrentRow = mdgrRow
+                    mdgrRow.BringIntoView()
                 End If
             End If
         End If

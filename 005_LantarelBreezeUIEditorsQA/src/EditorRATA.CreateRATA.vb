@@ -483,8 +483,8 @@ Partial Public Class EditorRATA
                         ' BeginEdit and EndEdit bracket the three cell writes so they are
                         ' committed together for the row.
                         dr.BeginEdit()
-                        dr.Cells(EditorRATA.MCONST_XGCFIELD_TESTID).Value = CType(rdTagData.TestSummary.TestNumber, String)
-                        dr.Cells(EditorRATA.MCONST_XGCFIELD_MID).Value = CType(rdTagData.TestSummary.MonitoringSystemID, String)
+                        dr.Cells(EditorRATA.MCONST_XGCFIELD_TESTID).Value = rdTagData.TestSummary.TestNumber
+                        dr.Cells(EditorRATA.MCONST_XGCFIELD_MID).Value = rdTagData.TestSummary.MonitoringSystemID
                         ' The __ result code is shown as an empty cell rather than its enum name.
                         If rdTagData.TestSummary.TestResultCode = TestSummaryTestResultCodeType.__ Then
                             dr.Cells(EditorRATA.MCONST_XGCFIELD_TESTRESULT).Value = ""

@@ -296,7 +296,7 @@ Partial Public Class EditorRATA
             If tsbEvaluate.CheckState <> Windows.Forms.CheckState.Checked Then
                 ' With no selected row, the current editor state is left as it is.
                 If xgcRATAs.SelectedRows.Count > 0 Then
-                    Dim qtrtdRowTag As QAUI_RATA_RowTagData = TryCast(CType(xgcRATAs.SelectedRows(0), GridElement).Tag, QAUI_RATA_RowTagData)
+                    Dim qtrtdRowTag As QAUI_RATA_RowTagData = TryCast(xgcRATAs.SelectedRows(0).Tag, QAUI_RATA_RowTagData)
                     If qtrtdRowTag IsNot Nothing Then
                         Rata1.QATestSummaryData = qtrtdRowTag.TestSummary
                         tsbEvaluate.Enabled = (qtrtdRowTag.TestSummary IsNot Nothing)
@@ -336,11 +336,11 @@ Partial Public Class EditorRATA
                     ' Nothing happens on the last row; navigation does not wrap around.
                     If index < xgcRATAs.DataRows.Count - 1 Then
                         ' The current row is deselected first so only one row stays selected.
-                        DirectCast(currentRow, Row).IsSelected = False
+                        currentRow.IsSelected = False
                         currentRow = xgcRATAs.DataRows(index + 1)
-                        If DirectCast(currentRow, Row).CanBeSelected Then DirectCast(currentRow, Row).IsSelected = True
-                        If DirectCast(currentRow, Row).CanBeCurrent Then xgcRATAs.CurrentRow = DirectCast(currentRow, Row)
-                        DirectCast(currentRow, Row).BringIntoView()
+                        If currentRow.CanBeSelected Then currentRow.IsSelected = True
+                        If currentRow.CanBeCurrent Then xgcRATAs.CurrentRow = currentRow
+                        currentRow.BringIntoView()
                     End If
 
                 End If
@@ -360,11 +360,11 @@ Partial Public Class EditorRATA
                     Dim index As Integer = xgcRATAs.DataRows.IndexOf(currentRow)
                     ' Nothing happens on the first row; navigation does not wrap around.
                     If index > 0 Then
-                        DirectCast(currentRow, Row).IsSelected = False
+                        currentRow.IsSelected = False
                         currentRow = xgcRATAs.DataRows(index - 1)
-                        If DirectCast(currentRow, Row).CanBeSelected Then DirectCast(currentRow, Row).IsSelected = True
-                        If DirectCast(currentRow, Row).CanBeCurrent Then xgcRATAs.CurrentRow = DirectCast(currentRow, Row)
-                        DirectCast(currentRow, Row).BringIntoView()
+                        If currentRow.CanBeSelected Then currentRow.IsSelected = True
+                        If currentRow.CanBeCurrent Then xgcRATAs.CurrentRow = currentRow
+                        currentRow.BringIntoView()
                     End If
 
                 End If
@@ -408,7 +408,7 @@ Partial Public Class EditorRATA
                 ' The test is remembered before the grid switches to conflicts, so it can be
                 ' reselected when evaluation is turned off.
                 Dim qtrtd As QAUI_RATA_RowTagData = Nothing
-                If xgcRATAs.SelectedRows.Count > 0 Then qtrtd = TryCast(CType(xgcRATAs.SelectedRows(0), GridElement).Tag, QAUI_RATA_RowTagData)
+                If xgcRATAs.SelectedRows.Count > 0 Then qtrtd = TryCast(xgcRATAs.SelectedRows(0).Tag, QAUI_RATA_RowTagData)
                 If qtrtd IsNot Nothing Then
                     mtsdTestToCheck = qtrtd.TestSummary
                 Else
@@ -435,7 +435,7 @@ Partial Public Class EditorRATA
                     'Select the test entry to check
                     Do While blnFound = False AndAlso intIndex < xgcRATAs.DataRows.Count
                         selectedRow = xgcRATAs.DataRows(intIndex)
-                        Dim qtrtd As QAUI_RATA_RowTagData = TryCast(CType(xgcRATAs.DataRows(intIndex), GridElement).Tag, QAUI_RATA_RowTagData)
+                        Dim qtrtd As QAUI_RATA_RowTagData = TryCast(xgcRATAs.DataRows(intIndex).Tag, QAUI_RATA_RowTagData)
                         ' The match is by reference to the same TestSummaryData instance that was
                         ' remembered before evaluation.
                         If qtrtd.TestSummary Is mtsdTestToCheck Then
@@ -495,7 +495,7 @@ Partial Public Class EditorRATA
                 ' selected afterwards.
                 Dim index As Integer = xgcRATAs.DataRows.IndexOf(currentRow)
 
-                Dim qtrtd As QAUI_RATA_RowTagData = TryCast(CType(currentRow, GridElement).Tag, QAUI_RATA_RowTagData)
+                Dim qtrtd As QAUI_RATA_RowTagData = TryCast(currentRow.Tag, QAUI_RATA_RowTagData)
 
                 ' The tag is dropped from all three origin lists before the database prompt.
                 ' Answering No still removes the test from this editor and from QATests; only the
@@ -533,14 +533,14 @@ Partial Public Class EditorRATA
                     ' position is now past the end.
                     If index < xgcRATAs.DataRows.Count - 1 Then
                         currentRow = xgcRATAs.DataRows(index)
-                        If DirectCast(currentRow, Row).CanBeSelected Then DirectCast(currentRow, Row).IsSelected = True
-                        If DirectCast(currentRow, Row).CanBeCurrent Then xgcRATAs.CurrentRow = DirectCast(currentRow, Row)
-                        DirectCast(currentRow, Row).BringIntoView()
+                        If currentRow.CanBeSelected Then currentRow.IsSelected = True
+                        If currentRow.CanBeCurrent Then xgcRATAs.CurrentRow = currentRow
+                        currentRow.BringIntoView()
                     Else
                         currentRow = xgcRATAs.DataRows(xgcRATAs.DataRows.Count - 1)
-                        If DirectCast(currentRow, Row).CanBeSelected Then DirectCast(currentRow, Row).IsSelected = True
-                        If DirectCast(currentRow, Row).CanBeCurrent Then xgcRATAs.CurrentRow = DirectCast(currentRow, Row)
-                        DirectCast(currentRow, Row).BringIntoView()
+                        If currentRow.CanBeSelected Then currentRow.IsSelected = True
+                        If currentRow.CanBeCurrent Then xgcRATAs.CurrentRow = currentRow
+                        currentRow.BringIntoView()
                     End If
                 End If
             End If

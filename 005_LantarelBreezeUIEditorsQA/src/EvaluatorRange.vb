@@ -179,7 +179,7 @@ Partial Public Class EvaluatorRange
                     xrwrowMain = Me.xcgRangeEvaluations.DataRows.AddNew
                     xrwrowMain.Tag = evaldtagData
 
-                    CType(xrwrowMain, Xceed.Grid.CellRow).Cells(MCONST_XCGFIELD_USPID).Value = evaldtagData.USP.ID_()
+                    xrwrowMain.Cells(MCONST_XCGFIELD_USPID).Value = evaldtagData.USP.ID_()
                     span_string = evaldtagData.ExistingMonitorSpanData.ComponentTypeCode.ToString()
                     If Not evaldtagData.ExistingMonitorSpanData.SpanScaleCode = Lantarel.Breeze.XmlQACert.SpanScaleCodeType._NONE Then
                         span_string &= "/" & FirstEnumName(evaldtagData.ExistingMonitorSpanData.SpanScaleCode)
@@ -191,17 +191,17 @@ Partial Public Class EvaluatorRange
                             span_string &= " Dry"
                         End If
                     End If
-                    CType(xrwrowMain, Xceed.Grid.CellRow).Cells(MCONST_XCGFIELD_COMPONENT).Value = span_string
-                    CType(xrwrowMain, Xceed.Grid.CellRow).Cells(MCONST_XCGFIELD_START).Value = _
-                        CType(evaldtagData.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).HistoryStartTime
-                    CType(xrwrowMain, Xceed.Grid.CellRow).Cells(MCONST_XCGFIELD_END).Value = _
-                        CType(evaldtagData.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).HistoryEndTime
+                    xrwrowMain.Cells(MCONST_XCGFIELD_COMPONENT).Value = span_string
+                    xrwrowMain.Cells(MCONST_XCGFIELD_START).Value = _
+                        evaldtagData.RangeLevelCountData.HistoryStartTime
+                    xrwrowMain.Cells(MCONST_XCGFIELD_END).Value = _
+                        evaldtagData.RangeLevelCountData.HistoryEndTime
 
                     ' Deselect each of the rows.
                     xrwrowMain.IsSelected = False
 
                     counter += 1
-                    CType(xrwrowMain, Xceed.Grid.CellRow).EndEdit()
+                    xrwrowMain.EndEdit()
                 End If
 
             Next
@@ -738,7 +738,7 @@ Partial Public Class EvaluatorRange
             outstring = outstring.PadRight(58).PadRight(60, "*")
             txtStream.WriteLine(outstring)
 
-            outstring = "".PadLeft(2, "*") & String.Format(" Range:  {0}", CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).UpperBound)
+            outstring = "".PadLeft(2, "*") & String.Format(" Range:  {0}", rowTag.RangeLevelCountData.UpperBound)
             outstring = outstring.PadRight(58).PadRight(60, "*")
             txtStream.WriteLine(outstring)
 
@@ -777,7 +777,7 @@ Partial Public Class EvaluatorRange
             outstring = outstring.PadRight(58).PadRight(60, "*")
             txtStream.WriteLine(outstring)
 
-            outstring = "".PadLeft(2, "*") & String.Format(" Evaluation period:  {0:MM/dd/yyyy} - {1:MM/dd/yyyy}", CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).HistoryStartTime, CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).HistoryEndTime)
+            outstring = "".PadLeft(2, "*") & String.Format(" Evaluation period:  {0:MM/dd/yyyy} - {1:MM/dd/yyyy}", rowTag.RangeLevelCountData.HistoryStartTime, rowTag.RangeLevelCountData.HistoryEndTime)
             outstring = outstring.PadRight(58).PadRight(60, "*")
             txtStream.WriteLine(outstring)
 
@@ -796,9 +796,9 @@ Partial Public Class EvaluatorRange
             Dim county_inrange As Integer = rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Low) + _
                             rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Mid) + _
                             rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.High)
-            Dim countOverRangeData As Integer = county_inrange + CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).AboveUpperBoundaryCount + _
-                        CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).BelowLowerBoundaryCount
-            Dim counterror As Integer = countOverRangeData + CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).InvalidDataCount
+            Dim countOverRangeData As Integer = county_inrange + rowTag.RangeLevelCountData.AboveUpperBoundaryCount + _
+                        rowTag.RangeLevelCountData.BelowLowerBoundaryCount
+            Dim counterror As Integer = countOverRangeData + rowTag.RangeLevelCountData.InvalidDataCount
 
             Dim countunderscaletransition As Integer = rowTag.RangeLevelCountData.UnderTransitionCount
 
@@ -826,16 +826,16 @@ Partial Public Class EvaluatorRange
                     ' VB's / on integers yields a Double, so percentages are not truncated; 1 hour
                     ' out of 3 prints as " 33.3%". Invalid hours are divided by counterror, and
                     ' every other line by countOverRangeData.
-                    outstring &= countunderscaletransition.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", CType(100 * countunderscaletransition / countOverRangeData, Double)).PadLeft(6)
+                    outstring &= countunderscaletransition.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", 100 * countunderscaletransition / countOverRangeData).PadLeft(6)
                     txtStream.WriteLine(outstring)
                 Else
                     outstring = "Hour(s) above scale transition:".PadRight(39)
-                    outstring &= (countOverRangeData - countunderscaletransition).ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", CType(100 * (countOverRangeData - countunderscaletransition) / countOverRangeData, Double)).PadLeft(6)
+                    outstring &= (countOverRangeData - countunderscaletransition).ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", 100 * (countOverRangeData - countunderscaletransition) / countOverRangeData).PadLeft(6)
                     txtStream.WriteLine(outstring)
                 End If
 
                 outstring = "Hour(s) in range:".PadRight(39)
-                outstring &= county_inrange.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", CType(100 * county_inrange / countOverRangeData, Double)).PadLeft(6)
+                outstring &= county_inrange.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", 100 * county_inrange / countOverRangeData).PadLeft(6)
                 txtStream.WriteLine(outstring)
 
             End If
@@ -849,7 +849,7 @@ Partial Public Class EvaluatorRange
                 ' A non-zero mid count implies a non-zero county_inrange, so this percentage is
                 ' only computed when its denominator is non-zero.
                 If Not rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Mid) = 0 Then
-                    outstring &= String.Format("{0:0.0}%", CType(100 * rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Mid) / county_inrange, Double)).PadLeft(6)
+                    outstring &= String.Format("{0:0.0}%", 100 * rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Mid) / county_inrange).PadLeft(6)
                 End If
                 txtStream.WriteLine(outstring)
             End If
@@ -857,21 +857,21 @@ Partial Public Class EvaluatorRange
             txtStream.WriteLine()
 
             outstring = "Invalid hour(s):".PadRight(39)
-            outstring &= CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).InvalidDataCount.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", CType(100 * CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).InvalidDataCount / counterror, Double)).PadLeft(6)
+            outstring &= rowTag.RangeLevelCountData.InvalidDataCount.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", 100 * rowTag.RangeLevelCountData.InvalidDataCount / counterror).PadLeft(6)
             txtStream.WriteLine(outstring)
 
             outstring = "Hour(s) marked with 200% replacement:".PadRight(39)
-            outstring &= rowTag.RangeLevelCountData.Substituted2XCount.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", CType(100 * rowTag.RangeLevelCountData.Substituted2XCount / countOverRangeData, Double)).PadLeft(6)
+            outstring &= rowTag.RangeLevelCountData.Substituted2XCount.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", 100 * rowTag.RangeLevelCountData.Substituted2XCount / countOverRangeData).PadLeft(6)
             txtStream.WriteLine(outstring)
 
 
             txtStream.WriteLine()
 
             outstring = "Hour(s) over instrument range:".PadRight(39)
-            outstring &= CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).AboveUpperBoundaryCount.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", CType(100 * CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).AboveUpperBoundaryCount / countOverRangeData, Double)).PadLeft(6)
+            outstring &= rowTag.RangeLevelCountData.AboveUpperBoundaryCount.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", 100 * rowTag.RangeLevelCountData.AboveUpperBoundaryCount / countOverRangeData).PadLeft(6)
             txtStream.WriteLine(outstring)
-            If CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).AboveUpperBoundaryCount > 0 Then
-                outstring = "  Maximimum value - " & CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).MaximumReportedValue.ToString
+            If rowTag.RangeLevelCountData.AboveUpperBoundaryCount > 0 Then
+                outstring = "  Maximimum value - " & rowTag.RangeLevelCountData.MaximumReportedValue.ToString
                 txtStream.WriteLine(outstring)
             End If
 
@@ -881,12 +881,12 @@ Partial Public Class EvaluatorRange
                 Else
                     outstring = "Hour(s) over MPC:".PadRight(39)
                 End If
-                outstring &= rowTag.RangeLevelCountData.OverMPCCount.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", CType(100 * rowTag.RangeLevelCountData.OverMPCCount / countOverRangeData, Double)).PadLeft(6)
+                outstring &= rowTag.RangeLevelCountData.OverMPCCount.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", 100 * rowTag.RangeLevelCountData.OverMPCCount / countOverRangeData).PadLeft(6)
                 txtStream.WriteLine(outstring)
             End If
             If rowTag.RangeLevelCountData.MEC.HasValue Then
                 outstring = "Hour(s) over MEC:".PadRight(39)
-                outstring &= rowTag.RangeLevelCountData.OverMECCount.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", CType(100 * rowTag.RangeLevelCountData.OverMECCount / countOverRangeData, Double)).PadLeft(6)
+                outstring &= rowTag.RangeLevelCountData.OverMECCount.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", 100 * rowTag.RangeLevelCountData.OverMECCount / countOverRangeData).PadLeft(6)
                 txtStream.WriteLine(outstring)
             End If
         Catch ex As Exception
@@ -961,7 +961,7 @@ Partial Public Class EvaluatorRange
             left_coor = CSng(Math.Round(middle - (cptextTitle.TextSize.Width / 2), 3))
             y_coor -= cptextTitle.LineHeight
             cptextTitle.Location = New PointF(left_coor, y_coor)
-            cptextTitle = pdfpage.Texts.AddNew(String.Format("{0:yyyy/MM/dd HH:00} - {1:yyyy/MM/dd HH:00}", CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).HistoryStartTime, CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).HistoryEndTime), Common.PDFEngine.PDFCommon.PDFType1Fonts.Helvetica, 12)
+            cptextTitle = pdfpage.Texts.AddNew(String.Format("{0:yyyy/MM/dd HH:00} - {1:yyyy/MM/dd HH:00}", rowTag.RangeLevelCountData.HistoryStartTime, rowTag.RangeLevelCountData.HistoryEndTime), Common.PDFEngine.PDFCommon.PDFType1Fonts.Helvetica, 12)
             left_coor = CSng(Math.Round(middle - (cptextTitle.TextSize.Width / 2), 3))
             y_coor -= cptextTitle.LineHeight
             cptextTitle.Location = New PointF(left_coor, y_coor)
@@ -985,7 +985,7 @@ Partial Public Class EvaluatorRange
             End If
             cptextTitle = New Common.PDFEngine.CPMarkingObjects.CPText(strSubLine, Common.PDFEngine.PDFCommon.PDFType1Fonts.Helvetica, 10)
             cpshapeTitleDetails.Texts.Add(cptextTitle)
-            strSubLine = String.Format("Instrument Range: {0}", CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).UpperBound)
+            strSubLine = String.Format("Instrument Range: {0}", rowTag.RangeLevelCountData.UpperBound)
             cptextTitle = New Common.PDFEngine.CPMarkingObjects.CPText(strSubLine, Common.PDFEngine.PDFCommon.PDFType1Fonts.Helvetica, 10)
             cpshapeTitleDetails.TranslatePad(New SizeF(0, cptextTitle.LineHeight))
             cpshapeTitleDetails.Texts.Add(cptextTitle)
@@ -1085,14 +1085,14 @@ Partial Public Class EvaluatorRange
             y_coor += cptextEmissionsData.LineHeight
 
 
-            cptextEmissionsData = pdfpage.Texts.AddNew(String.Format("Invalid hour(s): {0}", CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).InvalidDataCount), Common.PDFEngine.PDFCommon.PDFType1Fonts.Helvetica, 10)
+            cptextEmissionsData = pdfpage.Texts.AddNew(String.Format("Invalid hour(s): {0}", rowTag.RangeLevelCountData.InvalidDataCount), Common.PDFEngine.PDFCommon.PDFType1Fonts.Helvetica, 10)
             cptextEmissionsData.Location = New PointF(left_margin, y_coor)
             y_coor += cptextEmissionsData.LineHeight
 
             ' The PDF lists over-range, in-range and below-transition hours only for spans with a
             ' scale transition.
             If rowTag.RangeLevelCountData.ScaleTransition.HasValue Then
-                cptextEmissionsData = pdfpage.Texts.AddNew(String.Format("Hour(s) over instrument range: {0}", CType(rowTag.RangeLevelCountData, MonitoringPlanEvaluations.LevelCountSummary).AboveUpperBoundaryCount), Common.PDFEngine.PDFCommon.PDFType1Fonts.Helvetica, 10)
+                cptextEmissionsData = pdfpage.Texts.AddNew(String.Format("Hour(s) over instrument range: {0}", rowTag.RangeLevelCountData.AboveUpperBoundaryCount), Common.PDFEngine.PDFCommon.PDFType1Fonts.Helvetica, 10)
                 cptextEmissionsData.Location = New PointF(left_margin, y_coor)
                 y_coor += cptextEmissionsData.LineHeight
 

@@ -33,7 +33,7 @@ Partial Public Class LinearityCheck
                             mblnEdited = True
                             RaiseEvent DataEdited(Me, New EventArgs)
                         ElseIf xgcCurrentCell.Value IsNot Nothing AndAlso xgcCurrentCell.Value.ToString <> pgvp.VendorIdentifier Then
-                            pgvp.VendorIdentifier = CStr(xgcCurrentCell.Value.ToString)
+                            pgvp.VendorIdentifier = xgcCurrentCell.Value.ToString
                             mblnEdited = True
                             RaiseEvent DataEdited(Me, New EventArgs)
                         End If

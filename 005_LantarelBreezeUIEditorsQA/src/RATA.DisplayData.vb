@@ -501,7 +501,7 @@ Partial Public Class RATA
         Dim grdDetailGrid As Xceed.Grid.DetailGrid = e.Grid
         Dim grdDataRow As Xceed.Grid.DataRow
 
-        Dim rataSummary As RATARunData = TryCast(CType(e.Grid.ParentDataRow, Xceed.Grid.GridElement).Tag, RATARunData)
+        Dim rataSummary As RATARunData = TryCast(e.Grid.ParentDataRow.Tag, RATARunData)
         Dim flowRun As FlowRATARunData = Nothing
         If rataSummary IsNot Nothing Then
             flowRun = rataSummary.FlowRATARunData
@@ -524,7 +524,7 @@ Partial Public Class RATA
         Dim grdDataRow As Xceed.Grid.DataRow
 
         ' The parent row's Tag must be a FlowRATARunData. Any other tag leaves the grid empty.
-        Dim flowRun As FlowRATARunData = TryCast(CType(e.Grid.ParentDataRow, Xceed.Grid.GridElement).Tag, FlowRATARunData)
+        Dim flowRun As FlowRATARunData = TryCast(e.Grid.ParentDataRow.Tag, FlowRATARunData)
         Dim traverseData As List(Of XmlQACert.RATATraverseData) = Nothing
         If flowRun IsNot Nothing Then
             traverseData = flowRun.RATATraverseData

@@ -78,33 +78,33 @@ Partial Public Class RATA
         ' gcolNew.Index and the header cell for it exist only after Columns.Add, because the
         ' header row was already added to the grid. Reading the cell before adding the column
         ' would fail.
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "QI Last Name"
+        cmrColumns.Cells(gcolNew.Index).Value = "QI Last Name"
         'QI First Name
         gcolNew = New Xceed.Grid.Column(MCONST_AETBCOL_QI_FIRSTNAME, GetType(String))
         gcolNew.Width = 120
         Me.xgcAETB.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "QI First Name"
+        cmrColumns.Cells(gcolNew.Index).Value = "QI First Name"
         'QI Middle Initial
         gcolNew = New Xceed.Grid.Column(MCONST_AETBCOL_QI_MINITIAL, GetType(String))
         gcolNew.Width = 30
         Me.xgcAETB.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "QI MI"
+        cmrColumns.Cells(gcolNew.Index).Value = "QI MI"
 
         'AETB Name
         gcolNew = New Xceed.Grid.Column(MCONST_AETBCOL_AETB_NAME, GetType(String))
         gcolNew.Width = 120
         Me.xgcAETB.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "AETB Name"
+        cmrColumns.Cells(gcolNew.Index).Value = "AETB Name"
         'AETB Phone
         gcolNew = New Xceed.Grid.Column(MCONST_AETBCOL_AETB_PHONE, GetType(String))
         gcolNew.Width = 120
         Me.xgcAETB.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "AETB Phone"
+        cmrColumns.Cells(gcolNew.Index).Value = "AETB Phone"
         'AETB Email
         gcolNew = New Xceed.Grid.Column(MCONST_AETBCOL_AETB_EMAIL, GetType(String))
         gcolNew.Width = 120
         Me.xgcAETB.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "AETB E-Mail"
+        cmrColumns.Cells(gcolNew.Index).Value = "AETB E-Mail"
 
         'Exam Date
         gcolNew = New Xceed.Grid.Column(MCONST_AETBCOL_QI_EXAMDATE, GetType(Date))
@@ -112,22 +112,22 @@ Partial Public Class RATA
         gcolNew.CellEditorManager = mdateEditor
         gcolNew.FormatSpecifier = MCONST_DATEFORMAT
         Me.xgcAETB.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "QI Exam Date"
+        cmrColumns.Cells(gcolNew.Index).Value = "QI Exam Date"
 
         'PROVIDER NAME
         gcolNew = New Xceed.Grid.Column(MCONST_AETBCOL_PROV_NAME, GetType(String))
         gcolNew.Width = 65
         Me.xgcAETB.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "Provider Name"
+        cmrColumns.Cells(gcolNew.Index).Value = "Provider Name"
 
         'PROVIDER Email
         gcolNew = New Xceed.Grid.Column(MCONST_AETBCOL_PROV_EMAIL, GetType(String))
         gcolNew.Width = 65
         Me.xgcAETB.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "Provider E-Mail"
+        cmrColumns.Cells(gcolNew.Index).Value = "Provider E-Mail"
 
         'Adding Handlers to the Cell events that are happening on this grid
-        For Each c As Xceed.Grid.Cell In CType(Me.xgcAETB.DataRowTemplate, Xceed.Grid.CellRow).Cells
+        For Each c As Xceed.Grid.Cell In Me.xgcAETB.DataRowTemplate.Cells
             AddHandler c.ValueChanging, AddressOf AETBCell_ValueChanging
             AddHandler c.ValueChanged, AddressOf AETBCell_ValueChanged
         Next
@@ -188,7 +188,7 @@ Partial Public Class RATA
         gcolNew.BackColor = ColorFunctions.GetGrayerColor(gcolNew.BackColor, 10)
         gcolNew.Width = 50
         Me.xceedRunGrid.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "Run"
+        cmrColumns.Cells(gcolNew.Index).Value = "Run"
 
         'BEGIN DATE
         gcolNew = New Xceed.Grid.Column(MCONST_RATARUNCOL_BEGINDATE, GetType(Date))
@@ -199,7 +199,7 @@ Partial Public Class RATA
         gcolNew.Width = 80
         gcolNew.FormatSpecifier = MCONST_DATEFORMAT
         Me.xceedRunGrid.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "Begin Date"
+        cmrColumns.Cells(gcolNew.Index).Value = "Begin Date"
 
         'BEGIN TIME
         gcolNew = New Xceed.Grid.Column(MCONST_RATARUNCOL_BEGINTIME, GetType(DateTime))
@@ -208,7 +208,7 @@ Partial Public Class RATA
         gcolNew.CellEditorManager = mTimeEditor
         gcolNew.FormatSpecifier = MCONST_TIMEFORMAT
         Me.xceedRunGrid.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "Begin Time"
+        cmrColumns.Cells(gcolNew.Index).Value = "Begin Time"
 
         'End DATE
         gcolNew = New Xceed.Grid.Column(MCONST_RATARUNCOL_ENDDATE, GetType(Date))
@@ -216,7 +216,7 @@ Partial Public Class RATA
         gcolNew.Width = 80
         gcolNew.FormatSpecifier = MCONST_DATEFORMAT
         Me.xceedRunGrid.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "End Date"
+        cmrColumns.Cells(gcolNew.Index).Value = "End Date"
 
         'End Time
         gcolNew = New Xceed.Grid.Column(MCONST_RATARUNCOL_ENDTIME, GetType(DateTime))
@@ -225,21 +225,21 @@ Partial Public Class RATA
         gcolNew.CellEditorManager = mTimeEditor
         gcolNew.FormatSpecifier = MCONST_TIMEFORMAT
         Me.xceedRunGrid.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "End Time"
+        cmrColumns.Cells(gcolNew.Index).Value = "End Time"
 
         'CEM VALUE:
         gcolNew = New Xceed.Grid.Column(MCONST_RATARUNCOL_CEMVALUE, GetType(Decimal))
         gcolNew.ReadOnly = mblnReadOnly
         gcolNew.Width = 100
         Me.xceedRunGrid.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "CEM Value"
+        cmrColumns.Cells(gcolNew.Index).Value = "CEM Value"
 
         'REF Value:
         gcolNew = New Xceed.Grid.Column(MCONST_RATARUNCOL_REFVALUE, GetType(Decimal))
         gcolNew.ReadOnly = mblnReadOnly
         gcolNew.Width = 100
         Me.xceedRunGrid.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "RATA Value"
+        cmrColumns.Cells(gcolNew.Index).Value = "RATA Value"
 
         'ERROR:
         gcolNew = New Xceed.Grid.Column(MCONST_RATARUNCOL_VALUEDIFF, GetType(Decimal))
@@ -247,21 +247,21 @@ Partial Public Class RATA
         gcolNew.Width = 100
         gcolNew.BackColor = ColorFunctions.GetGrayerColor(gcolNew.BackColor, 10)
         Me.xceedRunGrid.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "Error Value"
+        cmrColumns.Cells(gcolNew.Index).Value = "Error Value"
 
         'UNIT LOAD:
         gcolNew = New Xceed.Grid.Column(MCONST_RATARUNCOL_LOAD, GetType(Decimal))
         gcolNew.ReadOnly = mblnReadOnly
         gcolNew.Width = 75
         Me.xceedRunGrid.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "Unit Load"
+        cmrColumns.Cells(gcolNew.Index).Value = "Unit Load"
 
         'STATUS:
         gcolNew = New Xceed.Grid.Column(MCONST_RATARUNCOL_STATUS, GetType(Boolean))
         gcolNew.ReadOnly = mblnReadOnly
         gcolNew.Width = 60
         Me.xceedRunGrid.Columns.Add(gcolNew)
-        CType(cmrColumns.Cells(gcolNew.Index), Xceed.Grid.Cell).Value = "Run Used"
+        cmrColumns.Cells(gcolNew.Index).Value = "Run Used"
 
         'Adjust all header rows heights.
         cmrColumns.Height = cmrColumns.GetFittedHeight(Xceed.Grid.AutoHeightMode.WrapText)
@@ -295,42 +295,42 @@ Partial Public Class RATA
             gcolNew.ReadOnly = mblnReadOnly
             intFlowPos = dgdFlowGrid.Columns.Add(gcolNew)
             gcolNew.Width = 80
-            CType(cmrFlowColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Traverse" & ControlChars.CrLf & "Points"
+            cmrFlowColumns.Cells(intFlowPos).Value = "Traverse" & ControlChars.CrLf & "Points"
 
             'Barometric Pressure
             gcolNew = New Xceed.Grid.Column(MCONST_FLOWRUNCOL_BAR, GetType(Decimal))
             gcolNew.ReadOnly = mblnReadOnly
             gcolNew.Width = 80
             intFlowPos = dgdFlowGrid.Columns.Add(gcolNew)
-            CType(cmrFlowColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Barometric" & ControlChars.CrLf & "Pressure"
+            cmrFlowColumns.Cells(intFlowPos).Value = "Barometric" & ControlChars.CrLf & "Pressure"
 
             'Static Pressure
             gcolNew = New Xceed.Grid.Column(MCONST_FLOWRUNCOL_STATIC, GetType(Decimal))
             gcolNew.ReadOnly = mblnReadOnly
             gcolNew.Width = 60
             intFlowPos = dgdFlowGrid.Columns.Add(gcolNew)
-            CType(cmrFlowColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Static" & ControlChars.CrLf & "Pressure"
+            cmrFlowColumns.Cells(intFlowPos).Value = "Static" & ControlChars.CrLf & "Pressure"
 
             'O2%
             gcolNew = New Xceed.Grid.Column(MCONST_FLOWRUNCOL_O2, GetType(Decimal))
             gcolNew.ReadOnly = mblnReadOnly
             gcolNew.Width = 50
             intFlowPos = dgdFlowGrid.Columns.Add(gcolNew)
-            CType(cmrFlowColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "O2 %"
+            cmrFlowColumns.Cells(intFlowPos).Value = "O2 %"
 
             'CO2%
             gcolNew = New Xceed.Grid.Column(MCONST_FLOWRUNCOL_CO2, GetType(Decimal))
             gcolNew.ReadOnly = mblnReadOnly
             gcolNew.Width = 50
             intFlowPos = dgdFlowGrid.Columns.Add(gcolNew)
-            CType(cmrFlowColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "CO2 %"
+            cmrFlowColumns.Cells(intFlowPos).Value = "CO2 %"
 
             'H2O%
             gcolNew = New Xceed.Grid.Column(MCONST_FLOWRUNCOL_H2O, GetType(Decimal))
             gcolNew.ReadOnly = mblnReadOnly
             gcolNew.Width = 75
             intFlowPos = dgdFlowGrid.Columns.Add(gcolNew)
-            CType(cmrFlowColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Moisture %"
+            cmrFlowColumns.Cells(intFlowPos).Value = "Moisture %"
 
             'DRYMOL
             gcolNew = New Xceed.Grid.Column(MCONST_FLOWRUNCOL_DRYMOL, GetType(Decimal))
@@ -338,7 +338,7 @@ Partial Public Class RATA
             gcolNew.BackColor = ColorFunctions.GetGrayerColor(gcolNew.BackColor, 10)
             gcolNew.Width = 80
             intFlowPos = dgdFlowGrid.Columns.Add(gcolNew)
-            CType(cmrFlowColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Dry Molecular" & ControlChars.CrLf & "Weight"
+            cmrFlowColumns.Cells(intFlowPos).Value = "Dry Molecular" & ControlChars.CrLf & "Weight"
 
             'WETMOL
             gcolNew = New Xceed.Grid.Column(MCONST_FLOWRUNCOL_WETMOL, GetType(Decimal))
@@ -346,7 +346,7 @@ Partial Public Class RATA
             gcolNew.BackColor = ColorFunctions.GetGrayerColor(gcolNew.BackColor, 10)
             gcolNew.Width = 80
             intFlowPos = dgdFlowGrid.Columns.Add(gcolNew)
-            CType(cmrFlowColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Wet Molecular" & ControlChars.CrLf & "Weight"
+            cmrFlowColumns.Cells(intFlowPos).Value = "Wet Molecular" & ControlChars.CrLf & "Weight"
 
             'VELOCITY WAF
             gcolNew = New Xceed.Grid.Column(MCONST_FLOWRUNCOL_VELNOWAF, GetType(Decimal))
@@ -354,7 +354,7 @@ Partial Public Class RATA
             gcolNew.BackColor = ColorFunctions.GetGrayerColor(gcolNew.BackColor, 10)
             gcolNew.Width = 80
             intFlowPos = dgdFlowGrid.Columns.Add(gcolNew)
-            CType(cmrFlowColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Avg Stack" & ControlChars.CrLf & "Velocity"
+            cmrFlowColumns.Cells(intFlowPos).Value = "Avg Stack" & ControlChars.CrLf & "Velocity"
 
             'VELOCITY WITHOUT WAF
             gcolNew = New Xceed.Grid.Column(MCONST_FLOWRUNCOL_VELWITHWAF, GetType(Decimal))
@@ -362,7 +362,7 @@ Partial Public Class RATA
             gcolNew.BackColor = ColorFunctions.GetGrayerColor(gcolNew.BackColor, 10)
             gcolNew.Width = 80
             intFlowPos = dgdFlowGrid.Columns.Add(gcolNew)
-            CType(cmrFlowColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Avg Velocity" & ControlChars.CrLf & "w/o WAF"
+            cmrFlowColumns.Cells(intFlowPos).Value = "Avg Velocity" & ControlChars.CrLf & "w/o WAF"
 
             'Calculated WAF
             gcolNew = New Xceed.Grid.Column(MCONST_FLOWRUNCOL_CALWAF, GetType(Decimal))
@@ -370,7 +370,7 @@ Partial Public Class RATA
             gcolNew.BackColor = ColorFunctions.GetGrayerColor(gcolNew.BackColor, 10)
             gcolNew.Width = 80
             intFlowPos = dgdFlowGrid.Columns.Add(gcolNew)
-            CType(cmrFlowColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Calculated" & ControlChars.CrLf & "WAF"
+            cmrFlowColumns.Cells(intFlowPos).Value = "Calculated" & ControlChars.CrLf & "WAF"
 
             'Flow Rate SCFM
             gcolNew = New Xceed.Grid.Column(MCONST_FLOWRUNCOL_FLOW, GetType(Decimal))
@@ -378,7 +378,7 @@ Partial Public Class RATA
             gcolNew.BackColor = ColorFunctions.GetGrayerColor(gcolNew.BackColor, 10)
             gcolNew.Width = 80
             intFlowPos = dgdFlowGrid.Columns.Add(gcolNew)
-            CType(cmrFlowColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Avg Stack" & ControlChars.CrLf & "Flow"
+            cmrFlowColumns.Cells(intFlowPos).Value = "Avg Stack" & ControlChars.CrLf & "Flow"
 
             'Add the details grid to the run grid.
             Dim intDetailPos As Integer = 0
@@ -409,33 +409,33 @@ Partial Public Class RATA
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_PROBEID, GetType(String))
             gcolNew.ReadOnly = mblnReadOnly
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Probe" & ControlChars.CrLf & "ID"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Probe" & ControlChars.CrLf & "ID"
 
             'PROBE TYPE
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_PROBETYPE, GetType(String))
             gcolNew.ReadOnly = mblnReadOnly
             gcolNew.CellEditorManager = mprobeTypeEditor
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Probe" & ControlChars.CrLf & "Type"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Probe" & ControlChars.CrLf & "Type"
 
             'PRESS CODE
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_PRESSCODE, GetType(String))
             gcolNew.ReadOnly = mblnReadOnly
             gcolNew.CellEditorManager = mpressMeasEditor
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Pressure" & ControlChars.CrLf & "Measure"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Pressure" & ControlChars.CrLf & "Measure"
 
             'TRAVERSE METHOD ID
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_TRAVMETHID, GetType(String))
             gcolNew.ReadOnly = mblnReadOnly
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Traverse" & ControlChars.CrLf & "Point ID"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Traverse" & ControlChars.CrLf & "Point ID"
 
             'VELOCITY COEFF
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_VELCOEF, GetType(Decimal))
             gcolNew.ReadOnly = mblnReadOnly
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Calibration" & ControlChars.CrLf & "Coefficient"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Calibration" & ControlChars.CrLf & "Coefficient"
 
             'PROBE DATE
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_PROBEDATE, GetType(Date))
@@ -443,49 +443,49 @@ Partial Public Class RATA
             gcolNew.FormatSpecifier = MCONST_DATEFORMAT
             gcolNew.CellEditorManager = mdateEditor
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Last" & ControlChars.CrLf & "Probe Date"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Last" & ControlChars.CrLf & "Probe Date"
 
             'VELOCITY DIFFERENTIAL PRESSURE
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_VELDIFF, GetType(Decimal))
             gcolNew.ReadOnly = mblnReadOnly
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Differential" & ControlChars.CrLf & "Pressure"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Differential" & ControlChars.CrLf & "Pressure"
 
             'SQUARE VELOCITY DIFFERENTIAL PRESSURE
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_VELDIFFPRESS2, GetType(Decimal))
             gcolNew.ReadOnly = mblnReadOnly
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Square Diff" & ControlChars.CrLf & "Pressure"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Square Diff" & ControlChars.CrLf & "Pressure"
 
             'STACK TEMP
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_TTEMP, GetType(Decimal))
             gcolNew.ReadOnly = mblnReadOnly
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Stack" & ControlChars.CrLf & "Temp"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Stack" & ControlChars.CrLf & "Temp"
 
             'POINT USED FOR WAF
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_USED, GetType(Boolean))
             gcolNew.ReadOnly = mblnReadOnly
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Point Used" & ControlChars.CrLf & "for WAF"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Point Used" & ControlChars.CrLf & "for WAF"
 
             'TRAVERSE POINT NUMBER IN WAF CALCULATIONS
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_WAFCOUNT, GetType(Int32))
             gcolNew.ReadOnly = mblnReadOnly
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "WAF" & ControlChars.CrLf & "Points"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "WAF" & ControlChars.CrLf & "Points"
 
             'YAW ANGLE
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_YAW, GetType(Decimal))
             gcolNew.ReadOnly = mblnReadOnly
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Yaw" & ControlChars.CrLf & "Angle"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Yaw" & ControlChars.CrLf & "Angle"
 
             'PITCH ANGLE
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_PITCH, GetType(Decimal))
             gcolNew.ReadOnly = mblnReadOnly
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Pitch" & ControlChars.CrLf & "Angle"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Pitch" & ControlChars.CrLf & "Angle"
 
             'VELOCITY
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_CALCVEL, GetType(Decimal))
@@ -494,13 +494,13 @@ Partial Public Class RATA
             gcolNew.ReadOnly = True
             gcolNew.BackColor = ColorFunctions.GetGrayerColor(gcolNew.BackColor, 10)
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Calculated" & ControlChars.CrLf & "Velocity"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Calculated" & ControlChars.CrLf & "Velocity"
 
             'REPLACEMENT VELOCITY
             gcolNew = New Xceed.Grid.Column(MCONST_TRAVRUNCOL_REPLACEVEL, GetType(Decimal))
             gcolNew.ReadOnly = mblnReadOnly
             intFlowPos = dgdTraverseGrid.Columns.Add(gcolNew)
-            CType(cmrTraverseColumns.Cells(intFlowPos), Xceed.Grid.Cell).Value = "Replacement" & ControlChars.CrLf & "Velocity"
+            cmrTraverseColumns.Cells(intFlowPos).Value = "Replacement" & ControlChars.CrLf & "Velocity"
 
             'Add the traverse grid to the flow grid.
             intDetailPos = dgdFlowGrid.DetailGridTemplates.Add(dgdTraverseGrid)

@@ -27,7 +27,7 @@ Partial Public Class RATA
                 Dim datTraverse As RATATraverseData = Nothing
                 If objTrav Is Nothing = False Then
                     datTraverse = _
-                        TryCast(CType(objTrav, Xceed.Grid.GridElement).Tag, RATATraverseData)
+                        TryCast(objTrav.Tag, RATATraverseData)
                 End If
                 ' Rows whose Tag does not hold RATATraverseData are not validated at all.
                 If datTraverse Is Nothing = False Then

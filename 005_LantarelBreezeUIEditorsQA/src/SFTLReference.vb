@@ -54,7 +54,7 @@ Public Class SFTLReference
     Public Function CheckQATestType() As Boolean Implements IQATestDataView.CheckQATestType
         ' TypeOf is False for Nothing, so an empty view reports the wrong test type.
         Return TypeOf mtsdTestData Is TestSummaryData AndAlso _
-               DirectCast(mtsdTestData, TestSummaryData).TestTypeCode = TestTypeCodeType.SFTL
+               mtsdTestData.TestTypeCode = TestTypeCodeType.SFTL
     End Function
 #End Region
 
@@ -105,7 +105,7 @@ Public Class SFTLReference
         Set(ByVal value As TestSummaryData)
             ' Validate that we are getting the right type of Test Summary Data
             If TypeOf value Is TestSummaryData AndAlso _
-               DirectCast(value, TestSummaryData).TestTypeCode <> TestTypeCodeType.SFTL Then
+               value.TestTypeCode <> TestTypeCodeType.SFTL Then
                 MessageRaising.RaiseMessage( _
                 SeverityLevel.Warning, _
                 "BUIQA-0148", _
@@ -179,7 +179,7 @@ Public Class SFTLReference
     Public Sub Setup(ByVal tsdTestSummaryData As TestSummaryData, ByVal mpMonitoringPlan As XmlMonPlan.MonitoringPlan) Implements IQATestDataView.Setup
         ' Validate that we are getting the right type of Test Summary Data
         If TypeOf tsdTestSummaryData Is TestSummaryData AndAlso _
-           DirectCast(tsdTestSummaryData, TestSummaryData).TestTypeCode <> TestTypeCodeType.SFTL Then
+           tsdTestSummaryData.TestTypeCode <> TestTypeCodeType.SFTL Then
             MessageRaising.RaiseMessage( _
             SeverityLevel.Warning, _
             "BUIQA-0149", _
