@@ -558,7 +558,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 If Me.mtsdTestData IsNot Nothing Then
                     Dim blnExecuteChange As Boolean = False
                     ' This placeholder is always overwritten by one of the two branches below.
-                    Dim typGracePeriodIndicator As IndicatorType = CType(0, IndicatorType)
+                    Dim typGracePeriodIndicator As IndicatorType = IndicatorType.Blank
                     Try
                         If Me.chkGracePeriod.Checked Then
                             ' A write happens only when the indicator actually differs.
@@ -603,7 +603,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 ' "Item" prefix, because enum member names cannot start with a digit. The
                 ' Substring call is reached only when the text is non-empty.
                 If String.IsNullOrEmpty(Me.cmbFrequency.Text) Then
-                    strFreq = CType(0, RATAFrequencyCodeType).ToString
+                    strFreq = RATAFrequencyCodeType.Blank.ToString
                 ElseIf IsNumeric(Me.cmbFrequency.Text.Substring(0, 1)) Then
                     'The XSD decremented the case transition down by one with the leading alpha characters in the enumeration list! 
                     'Value validation will likely fail now.
@@ -651,7 +651,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                         Dim blnExecuteChange As Boolean = False
                         Dim strRATAFrequency As String = Me.cmbFrequency.Text
                         If String.IsNullOrEmpty(strRATAFrequency) Then
-                            strRATAFrequency = CType(0, RATAFrequencyCodeType).ToString
+                            strRATAFrequency = RATAFrequencyCodeType.Blank.ToString
                         ElseIf IsNumeric(strRATAFrequency.Substring(0, 1)) Then
                             'The XSD decremented the case transition down by one with the leading alpha characters in the enumeration list! 
                             'Value validation will likely fail now.
@@ -661,7 +661,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                         'The default value for RATAFrequencyCode, could 
                         'be set to frequency value 0...but, if I leave the code
                         'less than optimal as-is, then it is at least handled safely here...
-                        Dim rtFrequency As RATAFrequencyCodeType = CType(0, RATAFrequencyCodeType)
+                        Dim rtFrequency As RATAFrequencyCodeType = RATAFrequencyCodeType.Blank
 
                         If [Enum].IsDefined(GetType(RATAFrequencyCodeType), strRATAFrequency) Then
 
@@ -703,7 +703,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 If Me.cmbLoadCO2O2Ref.Text <> "" Then
                     ' A non-empty text that maps to value 0 is rejected, so value 0 can never be
                     ' chosen by typing. Empty text is accepted without a lookup.
-                    If QACertMain.QACertMainCommon.DiluentRefMethodEnumFromFriendlyText(Me.cmbLoadCO2O2Ref.Text) = CType(0, CO2OrO2ReferenceMethodType) Then
+                    If QACertMain.QACertMainCommon.DiluentRefMethodEnumFromFriendlyText(Me.cmbLoadCO2O2Ref.Text) = CO2OrO2ReferenceMethodType.Blank Then
                         'If the combo box had a fake value in it, remove it and prompt the user
                         MsgBox(String.Format("{0} is not a valid diluent reference code.", Me.cmbLoadCO2O2Ref.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                         e.Cancel = True
