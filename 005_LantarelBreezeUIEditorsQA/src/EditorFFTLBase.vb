@@ -288,7 +288,7 @@ Partial Public Class EditorFFTLBase
     ''' reloads them.
     ''' </summary>
     Public Sub ChangeEmissionInputs(ByVal emmInputs As Lantarel.Breeze.EmissionsMain.InputOptions)
-        Dim bChanrged As Boolean = False
+        Dim bChanged As Boolean = False
         mReportData = Nothing
         mHistory = Nothing
 
@@ -309,9 +309,9 @@ Partial Public Class EditorFFTLBase
                memmInputs.CedarDataDB <> emmInputs.CedarDataDB OrElse
                memmInputs.CedarConfigDB <> emmInputs.CedarConfigDB OrElse
                memmInputs.CedarUserDB <> emmInputs.CedarUserDB Then
-                bChanrged = True
+                bChanged = True
             Else
-                bChanrged = False
+                bChanged = False
             End If
             memmInputs = emmInputs
         End If
@@ -326,7 +326,7 @@ Partial Public Class EditorFFTLBase
         End If
 
 
-        If bChanrged Then
+        If bChanged Then
             mfbadImportedFFTLBases.Clear()
             mfbadReportFFTLBases.Clear()
             mfbadCreatedFFTLBases.Clear()
@@ -1566,8 +1566,8 @@ Partial Public Class EditorFFTLBase
         ' Times outside it are ignored here, and Validating reports them.
         If e.KeyCode = Keys.Enter AndAlso DateTime.TryParse(tstbFinishTime.Text, finishTime) Then
             Dim data As QAUI_FFBase_RowTagData = TryCast(xgcFFTLBases.SelectedRows(0).Tag, QAUI_FFBase_RowTagData)
-            Dim dPAStuff As IDPA = data.Data.FirstItem
-            If finishTime >= dPAStuff.BeginDate AndAlso finishTime <= dPAStuff.EndDate Then
+            Dim firstDPA As IDPA = data.Data.FirstItem
+            If finishTime >= firstDPA.BeginDate AndAlso finishTime <= firstDPA.EndDate Then
                 tsbRefreshFinish_Click(sender, New System.EventArgs)
             End If
         End If
@@ -1587,10 +1587,10 @@ Partial Public Class EditorFFTLBase
         Else
             If tsbEvaluate.CheckState <> CheckState.Checked AndAlso xgcFFTLBases.SelectedRows.Count > 0 Then
                 Dim data As QAUI_FFBase_RowTagData = TryCast(xgcFFTLBases.SelectedRows(0).Tag, QAUI_FFBase_RowTagData)
-                Dim dPAStuff As IDPA = data.Data.FirstItem
+                Dim firstDPA As IDPA = data.Data.FirstItem
                 ' The allowed range is the begin and end of the first series in the row's data.
-                If finishTime < dPAStuff.BeginDate OrElse finishTime > dPAStuff.EndDate Then
-                    MsgBox(String.Format("Valid time entries must be between {0} and {1}.", dPAStuff.BeginDate.ToString, dPAStuff.EndDate.ToString))
+                If finishTime < firstDPA.BeginDate OrElse finishTime > firstDPA.EndDate Then
+                    MsgBox(String.Format("Valid time entries must be between {0} and {1}.", firstDPA.BeginDate.ToString, firstDPA.EndDate.ToString))
                     e.Cancel = True
                 End If
             End If

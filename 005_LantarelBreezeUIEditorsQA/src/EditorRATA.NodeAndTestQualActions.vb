@@ -386,9 +386,9 @@ Namespace Lantarel.Breeze.UI.Editors.QA
             Try
 
                 If TypeOf oParentDataObject Is List(Of RATARunData) Then
-                    Dim oRungData As List(Of RATARunData) = TryCast(Rata1.ViewedTestSummaryElement, List(Of RATARunData))
+                    Dim oRunData As List(Of RATARunData) = TryCast(Rata1.ViewedTestSummaryElement, List(Of RATARunData))
 
-                    If oRungData Is Nothing OrElse oRungData.Count = 0 Then
+                    If oRunData Is Nothing OrElse oRunData.Count = 0 Then
                         Exit Sub
                     End If
 
@@ -450,7 +450,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
 
                     ' The live run list is passed, not a copy, so the worker writes loads into the
                     ' same run objects the editor shows.
-                    Dim oBGWData As New BGW_PopulateRunLoadArgs(oRungData, mdiDIWrapper, iPID)
+                    Dim oBGWData As New BGW_PopulateRunLoadArgs(oRunData, mdiDIWrapper, iPID)
                     oBGWorker.RunWorkerAsync(oBGWData)
                 End If
 

@@ -450,17 +450,17 @@ Public Class EvaluatorLoad
                              historydatetime, runningTestBeginDate)
                     ' Only these three units of measure get a label. Any other leaves the label as
                     ' Nothing for the display data.
-                    Dim nombertext As String = Nothing
+                    Dim uomText As String = Nothing
                     Select Case mload.MaximumLoadUnitsOfMeasureCode
                         Case XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.KLBHR
-                            nombertext = "klb/hr"
+                            uomText = "klb/hr"
                         Case XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MMBTUHR
-                            nombertext = "mmBtu/hr"
+                            uomText = "mmBtu/hr"
                         Case XmlMonPlan.MaximumLoadUnitsOfMeasureCodeType.MW
-                            nombertext = "MW"
+                            uomText = "MW"
                     End Select
 
-                    loadtag.LoadDisplayData = New LoadEvaluation.LoadEvaluationDisplayData(loadtag.LoadLevelCountData, nombertext)
+                    loadtag.LoadDisplayData = New LoadEvaluation.LoadEvaluationDisplayData(loadtag.LoadLevelCountData, uomText)
                 Else
                     loadtag.LoadLevelCountData = Nothing
                     loadtag.LoadDisplayData = Nothing

@@ -789,14 +789,14 @@ Partial Public Class EvaluatorRange
             txtStream.WriteLine(outstring)
             txtStream.WriteLine()
 
-            ' county_inrange counts hours in the low, mid and high bands. countOverRangeData adds
+            ' count_inrange counts hours in the low, mid and high bands. countOverRangeData adds
             ' the hours above and below the bounds, giving every valid hour. counterror then adds
             ' the invalid hours, giving every operating hour. With 10 low, 70 mid, 5 high, 3
             ' above, 2 below and 10 invalid, the three values are 85, 90 and 100.
-            Dim county_inrange As Integer = rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Low) + _
+            Dim count_inrange As Integer = rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Low) + _
                             rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Mid) + _
                             rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.High)
-            Dim countOverRangeData As Integer = county_inrange + rowTag.RangeLevelCountData.AboveUpperBoundaryCount + _
+            Dim countOverRangeData As Integer = count_inrange + rowTag.RangeLevelCountData.AboveUpperBoundaryCount + _
                         rowTag.RangeLevelCountData.BelowLowerBoundaryCount
             Dim counterror As Integer = countOverRangeData + rowTag.RangeLevelCountData.InvalidDataCount
 
@@ -835,7 +835,7 @@ Partial Public Class EvaluatorRange
                 End If
 
                 outstring = "Hour(s) in range:".PadRight(39)
-                outstring &= county_inrange.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", 100 * county_inrange / countOverRangeData).PadLeft(6)
+                outstring &= count_inrange.ToString().PadLeft(5) & " - " & String.Format("{0:0.0}%", 100 * count_inrange / countOverRangeData).PadLeft(6)
                 txtStream.WriteLine(outstring)
 
             End If
@@ -846,10 +846,10 @@ Partial Public Class EvaluatorRange
                 'write out the low mid high hours here
                 outstring = "Hour(s) in 20-80% of range:".PadRight(39)
                 outstring &= rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Mid).ToString().PadLeft(5) & " - "
-                ' A non-zero mid count implies a non-zero county_inrange, so this percentage is
+                ' A non-zero mid count implies a non-zero count_inrange, so this percentage is
                 ' only computed when its denominator is non-zero.
                 If Not rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Mid) = 0 Then
-                    outstring &= String.Format("{0:0.0}%", 100 * rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Mid) / county_inrange).PadLeft(6)
+                    outstring &= String.Format("{0:0.0}%", 100 * rowTag.RangeLevelCountData.RangeCount(MonitoringPlanEvaluations.RangeLevelCountSummary.RangeLevelEnum.Mid) / count_inrange).PadLeft(6)
                 End If
                 txtStream.WriteLine(outstring)
             End If

@@ -317,12 +317,12 @@ Partial Public Class RATA
                 '   this was the row selected on the flow grid
                 Return TryCast(rw.Tag, FlowRATARunData)
             ElseIf TypeOf rw.Tag Is RATARunData Then
-                Dim runata As RATARunData = TryCast(rw.Tag, RATARunData)
-                If runata Is Nothing Then
+                Dim runData As RATARunData = TryCast(rw.Tag, RATARunData)
+                If runData Is Nothing Then
                     Return Nothing
                 Else
                     ' Returns the run's own FlowRATARunData, whatever it holds.
-                    Return runata.FlowRATARunData
+                    Return runData.FlowRATARunData
                 End If
             ElseIf TypeOf rw.Tag Is RATATraverseData Then
                 '   the selected row was the grid for the FlowRATATraverseData array

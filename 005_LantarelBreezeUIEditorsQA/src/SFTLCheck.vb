@@ -664,7 +664,7 @@ Public Class SFTLCheck
             End If
 
             If Not (IsNothing(fltlcdData)) Then
-                Dim decTmep As Decimal
+                Dim decTemp As Decimal
                 Dim ndecValue As Nullable(Of Decimal) = Nothing
                 Dim blnEdited As Boolean = False
 
@@ -672,12 +672,12 @@ Public Class SFTLCheck
                 ' empty text, because Validating refuses everything else. Parsing follows the
                 ' current culture's number format, so the decimal separator depends on the user's
                 ' settings.
-                If (Decimal.TryParse(Me.txtError.Text, decTmep)) Then
+                If (Decimal.TryParse(Me.txtError.Text, decTemp)) Then
                     'the value is parsable, therefore value is the tmep or null if tmep is a bad parsing
                     'avoid having to set the data value unless it actully changes (i.e. the textbox has something in it thats not the same or the textbox is empty
                     'but infact the underlying data isnt)
-                    blnEdited = fltlcdData.AvgAbsolutePercentDiff_ Is Nothing OrElse Decimal.Compare(fltlcdData.AvgAbsolutePercentDiff_.Value, decTmep) <> 0
-                    ndecValue = New Nullable(Of Decimal)(decTmep)
+                    blnEdited = fltlcdData.AvgAbsolutePercentDiff_ Is Nothing OrElse Decimal.Compare(fltlcdData.AvgAbsolutePercentDiff_.Value, decTemp) <> 0
+                    ndecValue = New Nullable(Of Decimal)(decTemp)
                 Else
                     ' empty text counts as an edit only when a value is currently stored, so
                     ' clearing an already-empty field raises no event.
@@ -703,12 +703,12 @@ Public Class SFTLCheck
     End Sub
 
     Private Sub txtError_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtError.Validating
-        Dim decTmep As Decimal
+        Dim decTemp As Decimal
         ' unlike the hour fields, the difference has no range check. Any parsable decimal is
         ' accepted, negative ones included.
         If (Me.txtError.Text <> "") Then
             'a none-nothing string is only acceptiable if the value is a valid deciaml
-            If Not (Decimal.TryParse(Me.txtError.Text, decTmep)) Then
+            If Not (Decimal.TryParse(Me.txtError.Text, decTemp)) Then
                 'the string passed in is non-nothing, but isnt a valid decimal so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not a valid numeric entry.", Me.txtError.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
@@ -740,18 +740,18 @@ Public Class SFTLCheck
             End If
 
             If Not (IsNothing(fltlcdData)) Then
-                Dim decTmep As Decimal
+                Dim decTemp As Decimal
                 Dim ndecValue As Nullable(Of Decimal) = Nothing
                 Dim blnEdited As Boolean = False
 
-                If (Decimal.TryParse(Me.txtHoursUsed.Text, decTmep)) Then
+                If (Decimal.TryParse(Me.txtHoursUsed.Text, decTemp)) Then
                     'the value is parsable, therefore value is the tmep or null if tmep is a bad parsing
                     'avoid having to set the data value unless it actully changes (i.e. the textbox has something in it thats not the same or the textbox is empty
                     'but infact the underlying data isnt)
-                    blnEdited = fltlcdData.NumberOfHours_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHours_.Value, decTmep) <> 0
+                    blnEdited = fltlcdData.NumberOfHours_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHours_.Value, decTemp) <> 0
                     ' the same parse-then-compare as the difference field. A value is written only
                     ' when it differs from the stored one, or when none is stored.
-                    ndecValue = New Nullable(Of Decimal)(decTmep)
+                    ndecValue = New Nullable(Of Decimal)(decTemp)
                 Else
                     blnEdited = fltlcdData.NumberOfHours_ IsNot Nothing
                     ndecValue = Nothing
@@ -771,10 +771,10 @@ Public Class SFTLCheck
 
     Private Sub txtHoursUsed_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtHoursUsed.Validating
         ' the initial value is never used for the range test, because a failed parse exits first.
-        Dim decTmep As Decimal = Decimal.MinValue
+        Dim decTemp As Decimal = Decimal.MinValue
         If (Me.txtHoursUsed.Text <> "") Then
             'a none-nothing string is only acceptiable if the value is a valid deciaml
-            If Not (Decimal.TryParse(Me.txtHoursUsed.Text, decTmep)) Then
+            If Not (Decimal.TryParse(Me.txtHoursUsed.Text, decTemp)) Then
                 'the string passed in is non-nothing, but isnt a valid decimal so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not a valid numeric entry.", Me.txtHoursUsed.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
@@ -785,8 +785,8 @@ Public Class SFTLCheck
             ' while -0.5 and 2208.01 are refused. An empty box skips both checks and later clears
             ' the stored value. The same bounds and message are repeated in every excluded-hours
             ' field, so change them together.
-            If Decimal.Compare(decTmep, Decimal.Zero) < 0 OrElse _
-                Decimal.Compare(decTmep, 2208) > 0 Then
+            If Decimal.Compare(decTemp, Decimal.Zero) < 0 OrElse _
+                Decimal.Compare(decTemp, 2208) > 0 Then
                 'the string passed in is non-nothing, but isnt a valid decimal within range, so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not between 0 and 2208.", Me.txtHoursUsed.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
@@ -818,16 +818,16 @@ Public Class SFTLCheck
             End If
 
             If Not (IsNothing(fltlcdData)) Then
-                Dim decTmep As Decimal
+                Dim decTemp As Decimal
                 Dim ndecValue As Nullable(Of Decimal) = Nothing
                 Dim blnEdited As Boolean = False
 
-                If (Decimal.TryParse(Me.txtFuel.Text, decTmep)) Then
+                If (Decimal.TryParse(Me.txtFuel.Text, decTemp)) Then
                     'the value is parsable, therefore value is the tmep or null if tmep is a bad parsing
                     'avoid having to set the data value unless it actully changes (i.e. the textbox has something in it thats not the same or the textbox is empty
                     'but infact the underlying data isnt)
-                    blnEdited = fltlcdData.NumberOfHoursExcludedForFuel_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHoursExcludedForFuel_.Value, decTmep) <> 0
-                    ndecValue = New Nullable(Of Decimal)(decTmep)
+                    blnEdited = fltlcdData.NumberOfHoursExcludedForFuel_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHoursExcludedForFuel_.Value, decTemp) <> 0
+                    ndecValue = New Nullable(Of Decimal)(decTemp)
                 Else
                     blnEdited = fltlcdData.NumberOfHoursExcludedForFuel_ IsNot Nothing
                     ndecValue = Nothing
@@ -846,10 +846,10 @@ Public Class SFTLCheck
     End Sub
 
     Private Sub txtFuel_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtFuel.Validating
-        Dim decTmep As Decimal = Decimal.MinValue
+        Dim decTemp As Decimal = Decimal.MinValue
         If (Me.txtFuel.Text <> "") Then
             'a none-nothing string is only acceptiable if the value is a valid deciaml
-            If Not (Decimal.TryParse(Me.txtFuel.Text, decTmep)) Then
+            If Not (Decimal.TryParse(Me.txtFuel.Text, decTemp)) Then
                 'the string passed in is non-nothing, but isnt a valid decimal so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not a valid numeric entry.", Me.txtFuel.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
@@ -857,8 +857,8 @@ Public Class SFTLCheck
             End If
 
             ' same 0 to 2208 bounds as hours used.
-            If Decimal.Compare(decTmep, Decimal.Zero) < 0 OrElse _
-                Decimal.Compare(decTmep, 2208) > 0 Then
+            If Decimal.Compare(decTemp, Decimal.Zero) < 0 OrElse _
+                Decimal.Compare(decTemp, 2208) > 0 Then
                 'the string passed in is non-nothing, but isnt a valid decimal within range, so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not between 0 and 2208.", Me.txtFuel.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
@@ -890,16 +890,16 @@ Public Class SFTLCheck
             End If
 
             If Not (IsNothing(fltlcdData)) Then
-                Dim decTmep As Decimal
+                Dim decTemp As Decimal
                 Dim ndecValue As Nullable(Of Decimal) = Nothing
                 Dim blnEdited As Boolean = False
 
-                If (Decimal.TryParse(Me.txtRamping.Text, decTmep)) Then
+                If (Decimal.TryParse(Me.txtRamping.Text, decTemp)) Then
                     'the value is parsable, therefore value is the tmep or null if tmep is a bad parsing
                     'avoid having to set the data value unless it actully changes (i.e. the textbox has something in it thats not the same or the textbox is empty
                     'but infact the underlying data isnt)
-                    blnEdited = fltlcdData.NumberOfHoursExcludedRamping_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHoursExcludedRamping_.Value, decTmep) <> 0
-                    ndecValue = New Nullable(Of Decimal)(decTmep)
+                    blnEdited = fltlcdData.NumberOfHoursExcludedRamping_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHoursExcludedRamping_.Value, decTemp) <> 0
+                    ndecValue = New Nullable(Of Decimal)(decTemp)
                 Else
                     blnEdited = fltlcdData.NumberOfHoursExcludedRamping_ IsNot Nothing
                     ndecValue = Nothing
@@ -918,10 +918,10 @@ Public Class SFTLCheck
     End Sub
 
     Private Sub txtRamping_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtRamping.Validating
-        Dim decTmep As Decimal = Decimal.MinValue
+        Dim decTemp As Decimal = Decimal.MinValue
         If (Me.txtRamping.Text <> "") Then
             'a none-nothing string is only acceptiable if the value is a valid deciaml
-            If Not (Decimal.TryParse(Me.txtRamping.Text, decTmep)) Then
+            If Not (Decimal.TryParse(Me.txtRamping.Text, decTemp)) Then
                 'the string passed in is non-nothing, but isnt a valid decimal so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not a valid numeric entry.", Me.txtRamping.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
@@ -929,8 +929,8 @@ Public Class SFTLCheck
             End If
 
             ' same 0 to 2208 bounds as hours used.
-            If Decimal.Compare(decTmep, Decimal.Zero) < 0 OrElse _
-                Decimal.Compare(decTmep, 2208) > 0 Then
+            If Decimal.Compare(decTemp, Decimal.Zero) < 0 OrElse _
+                Decimal.Compare(decTemp, 2208) > 0 Then
                 'the string passed in is non-nothing, but isnt a valid decimal within range, so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not between 0 and 2208.", Me.txtRamping.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
@@ -962,16 +962,16 @@ Public Class SFTLCheck
             End If
 
             If Not (IsNothing(fltlcdData)) Then
-                Dim decTmep As Decimal
+                Dim decTemp As Decimal
                 Dim ndecValue As Nullable(Of Decimal) = Nothing
                 Dim blnEdited As Boolean = False
 
-                If (Decimal.TryParse(Me.txtBypass.Text, decTmep)) Then
+                If (Decimal.TryParse(Me.txtBypass.Text, decTemp)) Then
                     'the value is parsable, therefore value is the tmep or null if tmep is a bad parsing
                     'avoid having to set the data value unless it actully changes (i.e. the textbox has something in it thats not the same or the textbox is empty
                     'but infact the underlying data isnt)
-                    blnEdited = fltlcdData.NumberOfHoursExcludedBypass_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHoursExcludedBypass_.Value, decTmep) <> 0
-                    ndecValue = New Nullable(Of Decimal)(decTmep)
+                    blnEdited = fltlcdData.NumberOfHoursExcludedBypass_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHoursExcludedBypass_.Value, decTemp) <> 0
+                    ndecValue = New Nullable(Of Decimal)(decTemp)
                 Else
                     blnEdited = fltlcdData.NumberOfHoursExcludedBypass_ IsNot Nothing
                     ndecValue = Nothing
@@ -990,10 +990,10 @@ Public Class SFTLCheck
     End Sub
 
     Private Sub txtBypass_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtBypass.Validating
-        Dim decTmep As Decimal = Decimal.MinValue
+        Dim decTemp As Decimal = Decimal.MinValue
         If (Me.txtBypass.Text <> "") Then
             'a none-nothing string is only acceptiable if the value is a valid deciaml
-            If Not (Decimal.TryParse(Me.txtBypass.Text, decTmep)) Then
+            If Not (Decimal.TryParse(Me.txtBypass.Text, decTemp)) Then
                 'the string passed in is non-nothing, but isnt a valid decimal so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not a valid numeric entry.", Me.txtBypass.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
@@ -1001,8 +1001,8 @@ Public Class SFTLCheck
             End If
 
             ' same 0 to 2208 bounds as hours used.
-            If Decimal.Compare(decTmep, Decimal.Zero) < 0 OrElse _
-                Decimal.Compare(decTmep, 2208) > 0 Then
+            If Decimal.Compare(decTemp, Decimal.Zero) < 0 OrElse _
+                Decimal.Compare(decTemp, 2208) > 0 Then
                 'the string passed in is non-nothing, but isnt a valid decimal within range, so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not between 0 and 2208.", Me.txtBypass.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
@@ -1034,16 +1034,16 @@ Public Class SFTLCheck
             End If
 
             If Not (IsNothing(fltlcdData)) Then
-                Dim decTmep As Decimal
+                Dim decTemp As Decimal
                 Dim ndecValue As Nullable(Of Decimal) = Nothing
                 Dim blnEdited As Boolean = False
 
-                If (Decimal.TryParse(Me.txtPreRATA.Text, decTmep)) Then
+                If (Decimal.TryParse(Me.txtPreRATA.Text, decTemp)) Then
                     'the value is parsable, therefore value is the tmep or null if tmep is a bad parsing
                     'avoid having to set the data value unless it actully changes (i.e. the textbox has something in it thats not the same or the textbox is empty
                     'but infact the underlying data isnt)
-                    blnEdited = fltlcdData.NumberOfHoursExcludedPreRATA_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHoursExcludedPreRATA_.Value, decTmep) <> 0
-                    ndecValue = New Nullable(Of Decimal)(decTmep)
+                    blnEdited = fltlcdData.NumberOfHoursExcludedPreRATA_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHoursExcludedPreRATA_.Value, decTemp) <> 0
+                    ndecValue = New Nullable(Of Decimal)(decTemp)
                 Else
                     blnEdited = fltlcdData.NumberOfHoursExcludedPreRATA_ IsNot Nothing
                     ndecValue = Nothing
@@ -1062,10 +1062,10 @@ Public Class SFTLCheck
     End Sub
 
     Private Sub txtPreRATA_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtPreRATA.Validating
-        Dim decTmep As Decimal = Decimal.MinValue
+        Dim decTemp As Decimal = Decimal.MinValue
         If (Me.txtPreRATA.Text <> "") Then
             'a none-nothing string is only acceptiable if the value is a valid deciaml
-            If Not (Decimal.TryParse(Me.txtPreRATA.Text, decTmep)) Then
+            If Not (Decimal.TryParse(Me.txtPreRATA.Text, decTemp)) Then
                 'the string passed in is non-nothing, but isnt a valid decimal so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not a valid numeric entry.", Me.txtPreRATA.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
@@ -1073,8 +1073,8 @@ Public Class SFTLCheck
             End If
 
             ' same 0 to 2208 bounds as hours used.
-            If Decimal.Compare(decTmep, Decimal.Zero) < 0 OrElse _
-                Decimal.Compare(decTmep, 2208) > 0 Then
+            If Decimal.Compare(decTemp, Decimal.Zero) < 0 OrElse _
+                Decimal.Compare(decTemp, 2208) > 0 Then
                 'the string passed in is non-nothing, but isnt a valid decimal within range, so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not between 0 and 2208.", Me.txtPreRATA.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
@@ -1106,16 +1106,16 @@ Public Class SFTLCheck
             End If
 
             If Not (IsNothing(fltlcdData)) Then
-                Dim decTmep As Decimal
+                Dim decTemp As Decimal
                 Dim ndecValue As Nullable(Of Decimal) = Nothing
                 Dim blnEdited As Boolean = False
 
-                If (Decimal.TryParse(Me.txtTest.Text, decTmep)) Then
+                If (Decimal.TryParse(Me.txtTest.Text, decTemp)) Then
                     'the value is parsable, therefore value is the tmep or null if tmep is a bad parsing
                     'avoid having to set the data value unless it actully changes (i.e. the textbox has something in it thats not the same or the textbox is empty
                     'but infact the underlying data isnt)
-                    blnEdited = fltlcdData.NumberOfHoursExcludedTest_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHoursExcludedTest_.Value, decTmep) <> 0
-                    ndecValue = New Nullable(Of Decimal)(decTmep)
+                    blnEdited = fltlcdData.NumberOfHoursExcludedTest_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHoursExcludedTest_.Value, decTemp) <> 0
+                    ndecValue = New Nullable(Of Decimal)(decTemp)
                 Else
                     blnEdited = fltlcdData.NumberOfHoursExcludedTest_ IsNot Nothing
                     ndecValue = Nothing
@@ -1178,16 +1178,16 @@ Public Class SFTLCheck
             End If
 
             If Not (IsNothing(fltlcdData)) Then
-                Dim decTmep As Decimal
+                Dim decTemp As Decimal
                 Dim ndecValue As Nullable(Of Decimal) = Nothing
                 Dim blnEdited As Boolean = False
 
-                If (Decimal.TryParse(Me.txtMainBypass.Text, decTmep)) Then
+                If (Decimal.TryParse(Me.txtMainBypass.Text, decTemp)) Then
                     'the value is parsable, therefore value is the tmep or null if tmep is a bad parsing
                     'avoid having to set the data value unless it actully changes (i.e. the textbox has something in it thats not the same or the textbox is empty
                     'but infact the underlying data isnt)
-                    blnEdited = fltlcdData.NumberOfHoursExcMainBypass_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHoursExcMainBypass_.Value, decTmep) <> 0
-                    ndecValue = New Nullable(Of Decimal)(decTmep)
+                    blnEdited = fltlcdData.NumberOfHoursExcMainBypass_ Is Nothing OrElse Decimal.Compare(fltlcdData.NumberOfHoursExcMainBypass_.Value, decTemp) <> 0
+                    ndecValue = New Nullable(Of Decimal)(decTemp)
                 Else
                     blnEdited = fltlcdData.NumberOfHoursExcMainBypass_ IsNot Nothing
                     ndecValue = Nothing
@@ -1206,10 +1206,10 @@ Public Class SFTLCheck
     End Sub
 
     Private Sub txtMainBypass_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtMainBypass.Validating
-        Dim decTmep As Decimal = Decimal.MinValue
+        Dim decTemp As Decimal = Decimal.MinValue
         If (Me.txtMainBypass.Text <> "") Then
             'a none-nothing string is only acceptiable if the value is a valid deciaml
-            If Not (Decimal.TryParse(Me.txtMainBypass.Text, decTmep)) Then
+            If Not (Decimal.TryParse(Me.txtMainBypass.Text, decTemp)) Then
                 'the string passed in is non-nothing, but isnt a valid decimal so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not a valid numeric entry.", Me.txtMainBypass.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
@@ -1217,8 +1217,8 @@ Public Class SFTLCheck
             End If
 
             ' same 0 to 2208 bounds as hours used.
-            If Decimal.Compare(decTmep, Decimal.Zero) < 0 OrElse _
-                Decimal.Compare(decTmep, 2208) > 0 Then
+            If Decimal.Compare(decTemp, Decimal.Zero) < 0 OrElse _
+                Decimal.Compare(decTemp, 2208) > 0 Then
                 'the string passed in is non-nothing, but isnt a valid decimal within range, so raise an error and cancel the event
                 MsgBox(String.Format("{0} is not between 0 and 2208.", Me.txtMainBypass.Text), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                 e.Cancel = True
