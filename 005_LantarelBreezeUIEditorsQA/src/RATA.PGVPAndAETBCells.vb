@@ -279,7 +279,7 @@ Partial Public Class RATA
                     End If
                 Case MCONST_AETBCOL_QI_EXAMDATE
                     'current date is stored as a date/time object. Just check for date difference
-                    If CDate(adData.ExamDate).Date <> CDate(xcdCell.Value).Date Then
+                    If adData.ExamDate.Date <> CDate(xcdCell.Value).Date Then
                         adData.ExamDate = CDate(xcdCell.Value)
                         mblnEdited = True
                         RaiseEvent DataEdited(Me, New EventArgs)
