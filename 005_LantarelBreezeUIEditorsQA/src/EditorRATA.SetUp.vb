@@ -122,8 +122,7 @@ Partial Public Class EditorRATA
         ' resets the cursor to Default.
         If mBackGroundWorkers.Count > 0 Then
             While mBackGroundWorkers.Count > 0
-                Dim bgwWorker As BackgroundWorker = mBackGroundWorkers(0)
-                mBackGroundWorkers.Remove(bgwWorker)
+                mBackGroundWorkers.Remove(mBackGroundWorkers(0))
             End While
             Me.Cursor = Cursors.Default
         End If

@@ -176,9 +176,7 @@ Module QAUIUtilities
           Implements IComparer.Compare
             ' Only string pairs are ordered; any other pair returns 0 and is treated as equal.
             If TypeName(x) = "String" AndAlso TypeName(y) = "String" Then
-                Dim xx As String = CStr(x)
-                Dim yy As String = CStr(y)
-                Return Compare(xx, yy)
+                Return Compare(CStr(x), CStr(y))
             Else
                 Return 0
             End If

@@ -428,8 +428,7 @@ Partial Public Class RATA
         Me.cmbLoadOpLevel.Items.Clear()
         ' Unlike the other lists, every operating level name is listed, including the 0 member.
         For Each enumNext As String In System.Enum.GetNames(GetType(OperatingLevelCodeType))
-            Dim tmpval As OperatingLevelCodeType = CType(System.Enum.Parse(GetType(OperatingLevelCodeType), enumNext), OperatingLevelCodeType)
-            If FirstEnumName(tmpval) <> enumNext Then Continue For
+            If FirstEnumName(CType(System.Enum.Parse(GetType(OperatingLevelCodeType), enumNext), OperatingLevelCodeType)) <> enumNext Then Continue For
             Me.cmbLoadOpLevel.Items.Add(enumNext)
         Next
 
