@@ -700,10 +700,10 @@ Public Class AppendixDCommon
         ' Construct the dimension for the Data that will contain FuelFlow Data
         ' for comon stacks, do NOT assume that the units/stacks all use the same fuels.
         ' 
-        Dim uspAfterwhich As IUnitStackPipe() = mp.UnitsStacksPipes_
+        Dim unitsStacksPipes As IUnitStackPipe() = mp.UnitsStacksPipes_
         ' Scans every unit, stack and pipe in the plan, because fuels metered on common pipes feed
         ' the level arrays.
-        For Each uspnext As IUnitStackPipe In uspAfterwhich
+        For Each uspnext As IUnitStackPipe In unitsStacksPipes
             For Each monsystemdata As MonitoringSystemData In uspnext.MonitoringSystemData
                 If monsystemdata.IsGasFlowSystem_ OrElse monsystemdata.IsOilFlowSystem_ Then
                     If monsystemdata.BeginDateHour_ <= lastDateInQuarter AndAlso monsystemdata.EndDateHour_ >= firstDateInQuarter Then

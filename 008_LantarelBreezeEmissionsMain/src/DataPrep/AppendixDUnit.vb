@@ -652,7 +652,7 @@ Public Class AppendixDUnit
                 unitKD.dpaUnitTime.BeginDate, unitKD.dpaUnitTime.EndDate)
         ' A common stack ID switches on the multiple-unit stack path, which reads the fuel DPAs of
         ' every unit on the stack.
-        Dim CSTPU As Boolean = UnitStackPipeIDFunctions.IsCommonStackID(usp.ID_)
+        Dim isCommonStack As Boolean = UnitStackPipeIDFunctions.IsCommonStackID(usp.ID_)
 
         ' --------------------------------------
         '    Setup per method fuelKey lists. 
@@ -679,7 +679,7 @@ Public Class AppendixDUnit
         ' Common stack or pipe (multiple unit stack method) Collect DPAs based on UnitStackPipeIDs.
         Dim reportedFuelDPAsByUSPIDAndFuel As USPFuelKeyDictionaryTree(Of FuelKeysAndDPAs) = Nothing
         Dim unitIDsForStackPipeList As List(Of String) = Nothing
-        If CSTPU Then
+        If isCommonStack Then
             reportedFuelDPAsByUSPIDAndFuel = New USPFuelKeyDictionaryTree(Of FuelKeysAndDPAs)
 
             ' Units linked to the stack at any time in the period are loaded. The hourly loop asks
@@ -1585,7 +1585,7 @@ Public Class AppendixDUnit
             Dim lastDateInQuarter As DateTime = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
 
             ' The DPAs that apply to this fuel are active until proven unused.
-            Dim lnfueldpaactive As Boolean = True
+            Dim fuelDPAsActive As Boolean = True
 
             ' Both F-factor flags at once are rejected without a message. GetKDsForAllFuels then
             ' raises BEM-0352 for the fuel.
@@ -1684,13 +1684,13 @@ Public Class AppendixDUnit
                 success = False
             Else
                 ' This represents the fuel based on the existing and reported fuel op time DPA 
-                lnfueldpaactive = dpaFuelTime.IsAnyValueNonZero
+                fuelDPAsActive = dpaFuelTime.IsAnyValueNonZero
             End If
 
             ' When the op time DPA exists but is zero in every hour, the other fuel DPAs are left
             ' Nothing and no warning is raised. Callers must test the fuel op time for > 0 before
             ' reading any other DPA of that fuel.
-            If lnfueldpaactive Then
+            If fuelDPAsActive Then
                 ' ------------------------------------------------------
                 '    Initialize the fuel based reported hourly data DPAs.
                 ' ------------------------------------------------------
@@ -1714,7 +1714,7 @@ Public Class AppendixDUnit
 
             End If
 
-            If lnfueldpaactive Then
+            If fuelDPAsActive Then
                 If setupFuelHIRate Then
 
                     keyFuelHIRate = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, keyCodeFuelHIRate, fuelCode)
@@ -1746,7 +1746,7 @@ Public Class AppendixDUnit
                 End If
             End If
 
-            If lnfueldpaactive Then
+            If fuelDPAsActive Then
                 ' keyCodeFFactor was assigned only when one of the two F-factor flags is set, and
                 ' this lookup runs only under that condition.
                 If setupFuelFdFactor OrElse setupFuelFcFactor Then
@@ -1766,7 +1766,7 @@ Public Class AppendixDUnit
                 End If
             End If
 
-            If lnfueldpaactive Then
+            If fuelDPAsActive Then
 
                 If setupFuelSO2 Then
 
@@ -1800,7 +1800,7 @@ Public Class AppendixDUnit
             End If
 
 
-            If lnfueldpaactive Then
+            If fuelDPAsActive Then
                 If setupFuelCO2 Then
 
                     keyFuelCO2MassRate = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, keyCodeFuelCO2MassRate, fuelCode)

@@ -874,11 +874,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             noxppmMODC = MODCFunctions.MODCEnum.PrimaryMonitorWithBackup
 
             'locate NOx data (req for preliminary screening)
-            Dim co21 As CO2ConcUsage = usp.GetCO2Usage_(tstamp)
+            Dim co2Usage As CO2ConcUsage = usp.GetCO2Usage_(tstamp)
 
             ' NOx ppm is consulted only when CO2 feeds NOx rate and not mass, heat input or SO2
             ' rate.
-            If co21.IsUsedForNOxRate AndAlso Not co21.IsUsedForCO2Mass AndAlso Not co21.IsUsedForHeatInput AndAlso Not co21.IsUsedForSO2Rate Then
+            If co2Usage.IsUsedForNOxRate AndAlso Not co2Usage.IsUsedForCO2Mass AndAlso Not co2Usage.IsUsedForHeatInput AndAlso Not co2Usage.IsUsedForSO2Rate Then
                 keyNox = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.NOxppm_MODC)
                 If usePBData Then keyNox = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.NOxppm_Sys2_MODC)
             End If

@@ -562,7 +562,7 @@ CheckFormula:
             Dim success As Boolean = True
             Dim validSample As Boolean
             Dim useDefaultCO2 As Boolean
-            Dim suspSISD As MATSStartupShutdownFlagType
+            Dim suSdStatus As MATSStartupShutdownFlagType
             Dim decWork As TermiteDecimal
             Dim modcWork As TermiteDecimal
             Dim Cd As Decimal
@@ -614,14 +614,14 @@ CheckFormula:
                     ' A flag value outside the enum is treated as 0, so no CO2 cap applies that
                     ' hour.
                     If [Enum].IsDefined(GetType(MATSStartupShutdownFlagType), reportDPAs.dpaUnitOpCode.GetValue(Index)) Then
-                        suspSISD = reportDPAs.dpaUnitOpCode.GetValue(Index)
+                        suSdStatus = reportDPAs.dpaUnitOpCode.GetValue(Index)
                     Else
-                        suspSISD = 0
+                        suSdStatus = 0
                     End If
 
                     ' In flagged hours that have a cap default, CO2 below the default is raised to
                     ' it. CO2 is never lowered.
-                    If suspSISD <> 0 AndAlso reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso reportDPAs.dpaCO2DiliuentCap.GetValue(Index) IsNot Nothing Then
+                    If suSdStatus <> 0 AndAlso reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso reportDPAs.dpaCO2DiliuentCap.GetValue(Index) IsNot Nothing Then
                         Dim defData As MonitoringDefaultData
                         defData = reportDPAs.dpaCO2DiliuentCap.GetValue(Index)
                         If CO2d < defData.DefaultValue Then
@@ -692,7 +692,7 @@ CheckFormula:
             Dim success As Boolean = True
             Dim validSample As Boolean
             Dim useDefaultCO2 As Boolean
-            Dim suspSISD As MATSStartupShutdownFlagType
+            Dim suSdStatus As MATSStartupShutdownFlagType
             Dim decWork As TermiteDecimal
             Dim modcWork As TermiteDecimal
             Dim Cw As Decimal
@@ -741,12 +741,12 @@ CheckFormula:
                     'have a replacement for CO2?
                     useDefaultCO2 = False
                     If [Enum].IsDefined(GetType(MATSStartupShutdownFlagType), reportDPAs.dpaUnitOpCode.GetValue(Index)) Then
-                        suspSISD = reportDPAs.dpaUnitOpCode.GetValue(Index)
+                        suSdStatus = reportDPAs.dpaUnitOpCode.GetValue(Index)
                     Else
-                        suspSISD = 0
+                        suSdStatus = 0
                     End If
 
-                    If suspSISD <> 0 AndAlso reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso reportDPAs.dpaCO2DiliuentCap.GetValue(Index) IsNot Nothing Then
+                    If suSdStatus <> 0 AndAlso reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso reportDPAs.dpaCO2DiliuentCap.GetValue(Index) IsNot Nothing Then
                         Dim defData As MonitoringDefaultData
                         defData = reportDPAs.dpaCO2DiliuentCap.GetValue(Index)
                         If CO2w < defData.DefaultValue Then
@@ -816,7 +816,7 @@ CheckFormula:
             Dim success As Boolean = True
             Dim validSample As Boolean
             Dim useDefaultCO2 As Boolean
-            Dim suspSISD As MATSStartupShutdownFlagType
+            Dim suSdStatus As MATSStartupShutdownFlagType
             Dim decWork As TermiteDecimal
             Dim modcWork As TermiteDecimal
             Dim Cd As Decimal
@@ -866,12 +866,12 @@ CheckFormula:
                     'have a replacement for CO2?
                     useDefaultCO2 = False
                     If [Enum].IsDefined(GetType(MATSStartupShutdownFlagType), reportDPAs.dpaUnitOpCode.GetValue(Index)) Then
-                        suspSISD = reportDPAs.dpaUnitOpCode.GetValue(Index)
+                        suSdStatus = reportDPAs.dpaUnitOpCode.GetValue(Index)
                     Else
-                        suspSISD = 0
+                        suSdStatus = 0
                     End If
 
-                    If suspSISD <> 0 AndAlso reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso reportDPAs.dpaCO2DiliuentCap.GetValue(Index) IsNot Nothing Then
+                    If suSdStatus <> 0 AndAlso reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso reportDPAs.dpaCO2DiliuentCap.GetValue(Index) IsNot Nothing Then
                         Dim defData As MonitoringDefaultData
                         defData = reportDPAs.dpaCO2DiliuentCap.GetValue(Index)
                         If CO2d < defData.DefaultValue Then

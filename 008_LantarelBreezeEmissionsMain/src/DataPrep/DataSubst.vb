@@ -968,18 +968,18 @@ Friend Class DataSubst
         Dim success As Boolean = True
         Dim lastDateInQuarter As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
 
-        ' defpm_prcd selects which default data lists the candidate fuels at each MIX hour.
-        Dim defpm_prcd As DefaultParameterCodeType
+        ' defaultParamCode selects which default data lists the candidate fuels at each MIX hour.
+        Dim defaultParamCode As DefaultParameterCodeType
         Select Case historyParam
 
             Case HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC
-                defpm_prcd = DefaultParameterCodeType.NOxConcentration
+                defaultParamCode = DefaultParameterCodeType.NOxConcentration
 
             Case HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC
-                defpm_prcd = DefaultParameterCodeType.NOxRate
+                defaultParamCode = DefaultParameterCodeType.NOxRate
 
             Case HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC
-                defpm_prcd = DefaultParameterCodeType.StackFlow
+                defaultParamCode = DefaultParameterCodeType.StackFlow
 
             Case Else
                 MessageRaising.RaiseMessage(SeverityLevel.Serious, "BEM-0832", _
@@ -1042,7 +1042,7 @@ Friend Class DataSubst
                 Dim tstamp As Date = mda_unit_fuel_usage_sec.IndexToDate(i)
 
                 ' get the fuels in the monitoring default data at tstamp
-                Dim lstFuels As List(Of String) = usp.GetFuelsInMonitorDefaultData_(tstamp, defpm_prcd, DefaultPurposeCodeType.Maximum, Nothing)
+                Dim lstFuels As List(Of String) = usp.GetFuelsInMonitorDefaultData_(tstamp, defaultParamCode, DefaultPurposeCodeType.Maximum, Nothing)
 
                 ' determine which MER is greatest and get fuel for that MER.
                 Dim secondFuelType As String = ""

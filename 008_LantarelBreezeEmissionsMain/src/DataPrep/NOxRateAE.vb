@@ -914,11 +914,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ElseIf curveFunctions.IsHIRateAboveHighestTestPoint(hiRate.GetValueOrDefault) Then
                     'Result - Report "W" and 125% of the highest NOx rate, or the MER if it is lower.
                     usedCurve = "W"c
-                    Dim srcapi25test As Decimal? = Nothing
-                    srcapi25test = kdFuel.dpaNOxRateMER.GetValue_Decimal(hourIndex)
+                    Dim noxRateMER As Decimal? = Nothing
+                    noxRateMER = kdFuel.dpaNOxRateMER.GetValue_Decimal(hourIndex)
                     curveNOxRate = 1.25D * curveFunctions.HighestNOxRate
                     curveNOxRate = Decimal.Round(curveNOxRate.GetValueOrDefault, 3, MidpointRounding.AwayFromZero)
-                    If srcapi25test.HasValue AndAlso srcapi25test.Value < curveNOxRate.Value Then
+                    If noxRateMER.HasValue AndAlso noxRateMER.Value < curveNOxRate.Value Then
                         doUseMER = True
                     End If
                 Else

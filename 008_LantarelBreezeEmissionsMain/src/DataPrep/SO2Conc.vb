@@ -225,7 +225,7 @@ Public Class SO2Conc
         Public Function Setup(ByVal mp As MonitoringPlan, ByVal usp As IUnitStackPipe, ByVal firstDateInQuarter As Date, ByVal reportHourlyData As DPADictionary, ByVal stepNumber As KDStep) As Boolean
             Dim isOK As Boolean = True
             Dim lastDateInQuarter As Date = GetLastDateTimeInQuarter(firstDateInQuarter)
-            Dim nscndMethodNeeded As Boolean
+            Dim mecAndCemMethodsDefined As Boolean
 
             mReportHourlyData = reportHourlyData
             mStepNumber = stepNumber
@@ -301,12 +301,12 @@ Public Class SO2Conc
             End If
 
             If stepNumber = KDStep.Step4_RecordPrep Then
-                nscndMethodNeeded = usp.IsMonMethodDefined_(MonMethodCategory.SO2PmassRateMEC_AND_SO2PmassRateCEM, firstDateInQuarter, lastDateInQuarter)
+                mecAndCemMethodsDefined = usp.IsMonMethodDefined_(MonMethodCategory.SO2PmassRateMEC_AND_SO2PmassRateCEM, firstDateInQuarter, lastDateInQuarter)
             End If
 
             ' The F-23 usage flag is required only in record preparation, and only when both MEC
             ' and CEM methods are defined for the quarter.
-            If stepNumber = KDStep.Step4_RecordPrep AndAlso nscndMethodNeeded Then
+            If stepNumber = KDStep.Step4_RecordPrep AndAlso mecAndCemMethodsDefined Then
                 If dpaF23Used Is Nothing Then
                     MessageRaising.RaiseMessage(SeverityLevel.Critical, "BEM-0855", "Can't determine when formula F-23 should be used, and when SO2 CEMS should be used. Usage flag is missing.", "Key=" & keyF23Used)
                     isOK = False

@@ -1056,7 +1056,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             Dim Cd As Decimal
             Dim Fc As Decimal
             Dim CO2d As Decimal
-            Dim Defaulter As MonitoringDefaultData
+            Dim defData As MonitoringDefaultData
 
             'Initialize to success
             successful = True
@@ -1118,11 +1118,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                             reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso _
                                 reportDPAs.dpaCO2DiliuentCap.GetValue(i) IsNot Nothing Then
                         'Get the minimum diluent cap
-                        Defaulter = reportDPAs.dpaCO2DiliuentCap.GetValue(i)
+                        defData = reportDPAs.dpaCO2DiliuentCap.GetValue(i)
                         'Is the value less than the cap?
-                        If CO2d < Defaulter.DefaultValue Then
+                        If CO2d < defData.DefaultValue Then
                             'Yes, use the diluent cap
-                            CO2d = Defaulter.DefaultValue
+                            CO2d = defData.DefaultValue
                             'Indicate that capping has occured. We will set MODC = 37 at the end of this
                             capApplied = True
                         End If
@@ -1206,7 +1206,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             Dim Cw As Decimal
             Dim Fc As Decimal
             Dim CO2w As Decimal
-            Dim Defaulter As MonitoringDefaultData
+            Dim defData As MonitoringDefaultData
 
             'Initialize to successful completion
             successful = True
@@ -1264,11 +1264,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                             reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso _
                                 reportDPAs.dpaCO2DiliuentCap.GetValue(i) IsNot Nothing Then
                         'Get the minimum diluent cap
-                        Defaulter = reportDPAs.dpaCO2DiliuentCap.GetValue(i)
+                        defData = reportDPAs.dpaCO2DiliuentCap.GetValue(i)
                         'Is the value less than the cap?
-                        If CO2w < Defaulter.DefaultValue Then
+                        If CO2w < defData.DefaultValue Then
                             'Yes, use the diluent cap
-                            CO2w = Defaulter.DefaultValue
+                            CO2w = defData.DefaultValue
                             'Indicate that capping has occured.  We will set MODC = 37 at the end of this
                             capApplied = True
                         End If
@@ -1352,7 +1352,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             Dim Fc As Decimal
             Dim CO2d As Decimal
             Dim Bws As Decimal
-            Dim Defaulter As MonitoringDefaultData
+            Dim defData As MonitoringDefaultData
 
             'Initialize to successful completion
             successful = True
@@ -1409,11 +1409,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                             reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso _
                                 reportDPAs.dpaCO2DiliuentCap.GetValue(i) IsNot Nothing Then
                         'Get the minimum diluent cap
-                        Defaulter = reportDPAs.dpaCO2DiliuentCap.GetValue(i)
+                        defData = reportDPAs.dpaCO2DiliuentCap.GetValue(i)
                         'Is the value less than the cap?
-                        If CO2d < Defaulter.DefaultValue Then
+                        If CO2d < defData.DefaultValue Then
                             'Yes, use the diluent cap
-                            CO2d = Defaulter.DefaultValue
+                            CO2d = defData.DefaultValue
                             'Indicate that capping has occured.  We will set MODC = 37 at the end of this
                             capApplied = True
                         End If

@@ -985,12 +985,12 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             Dim breezeUnitConfig As BreezeConfigSubpartTTTTUnit = Nothing
             For Each item In subpartTTTTUnits
                 If item.UnitID = usp.ID_ Then
-                    Dim tu As Integer? = item.GetFirstYear
-                    Dim tl As Integer? = item.GetLastYear
+                    Dim firstYear As Integer? = item.GetFirstYear
+                    Dim lastYear As Integer? = item.GetLastYear
                     ' The first configuration row for this unit whose year range covers the
                     ' quarter's year wins. A row without a first year never matches. A row without
                     ' a last year is open-ended.
-                    If tu.HasValue AndAlso tu.Value <= firstDateInQuarter.Year AndAlso (Not tl.HasValue OrElse tl.Value >= firstDateInQuarter.Year) Then
+                    If firstYear.HasValue AndAlso firstYear.Value <= firstDateInQuarter.Year AndAlso (Not lastYear.HasValue OrElse lastYear.Value >= firstDateInQuarter.Year) Then
                         breezeUnitConfig = item
                         Exit For
                     End If

@@ -45,10 +45,10 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
 
             ' A primary bypass NOx system is looked for only at the quarter's first and last
             ' hours.
-            Dim nopermsbat As Boolean = (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstDateInQuarter) IsNot Nothing OrElse _
+            Dim hasPrimaryBypassNOxSystem As Boolean = (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstDateInQuarter) IsNot Nothing OrElse _
                                          usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastDateInQuarter) IsNot Nothing)
 
-            If usePBData AndAlso Not nopermsbat Then
+            If usePBData AndAlso Not hasPrimaryBypassNOxSystem Then
                 MessageRaising.RaiseMessage(SeverityLevel.Status, "BEM-1191", "Primary Bypass NOX rate system not defined.")
                 Return result
             End If
