@@ -373,7 +373,7 @@ CheckFormula:
                     ' 1.248 becomes "1.25E+0", then 1.25; 0.00045678 becomes "4.57E-4", then
                     ' 0.000457.
                     Mh = Decimal.Parse(Mh.ToString("0.00E+0"), Globalization.NumberStyles.Float)
-                    reportDPAs.dpaValue.SetValue(Index, CType(Mh, Decimal))
+                    reportDPAs.dpaValue.SetValue(Index, Mh)
                     reportDPAs.dpaMODC.SetValue(Index, CType(36, Decimal))
                 End If
 
@@ -516,7 +516,7 @@ CheckFormula:
                     Mh = Formula_PM3(Mh, loadWork)
 
                     Mh = Decimal.Parse(Mh.ToString("0.00E+0"), Globalization.NumberStyles.Float)
-                    reportDPAs.dpaValue.SetValue(Index, CType(Mh, Decimal))
+                    reportDPAs.dpaValue.SetValue(Index, Mh)
                     reportDPAs.dpaMODC.SetValue(Index, CType(36, Decimal))
                 End If
 
@@ -649,7 +649,7 @@ CheckFormula:
                     Er = Formula_19_6(Cd, Fc, CO2d)
 
                     Er = Decimal.Parse(Er.ToString("0.00E+0"), Globalization.NumberStyles.Float)
-                    reportDPAs.dpaValue.SetValue(Index, CType(Er, Decimal))
+                    reportDPAs.dpaValue.SetValue(Index, Er)
                     ' Code 37 marks hours computed with the CO2 cap, 36 those with measured CO2
                     ' only.
                     If Not useDefaultCO2 Then
@@ -772,7 +772,7 @@ CheckFormula:
                     Er = Formula_19_7(Cw, Fc, CO2w)
 
                     Er = Decimal.Parse(Er.ToString("0.00E+0"), Globalization.NumberStyles.Float)
-                    reportDPAs.dpaValue.SetValue(Index, CType(Er, Decimal))
+                    reportDPAs.dpaValue.SetValue(Index, Er)
                     If Not useDefaultCO2 Then
                         reportDPAs.dpaMODC.SetValue(Index, CType(36, Decimal))
                     Else
@@ -928,7 +928,7 @@ CheckFormula:
                     Er = Formula_19_8(Cd, Fc, CO2d, Bws)
 
                     Er = Decimal.Parse(Er.ToString("0.00E+0"), Globalization.NumberStyles.Float)
-                    reportDPAs.dpaValue.SetValue(Index, CType(Er, Decimal))
+                    reportDPAs.dpaValue.SetValue(Index, Er)
                     If Not useDefaultCO2 Then
                         reportDPAs.dpaMODC.SetValue(Index, CType(36, Decimal))
                     Else
