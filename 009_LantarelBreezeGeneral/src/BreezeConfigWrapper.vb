@@ -138,7 +138,7 @@ Public Class BreezeConfigWrapper
             For Each unit As BreezeConfigFacilityUnit In facility.Units
 
                 ' Remove blank Like Kind Analyzer Usage items
-                Dim blankKindErrors As List(Of BreezeConfigFacilityUnitLKAnalyzerUsagePeriod) = New List(Of BreezeConfigFacilityUnitLKAnalyzerUsagePeriod)
+                Dim blankUsagePeriods As List(Of BreezeConfigFacilityUnitLKAnalyzerUsagePeriod) = New List(Of BreezeConfigFacilityUnitLKAnalyzerUsagePeriod)
                 ' An entry is blank only when all four fields are empty. Any kept entry with an
                 ' empty UnitStackID gets the unit's UnitID.
                 For Each lk As BreezeConfigFacilityUnitLKAnalyzerUsagePeriod In unit.LikeKindAnalyzerUsage
@@ -146,28 +146,28 @@ Public Class BreezeConfigWrapper
                        String.IsNullOrEmpty(lk.LastDateHourString) AndAlso _
                        String.IsNullOrEmpty(lk.LikeKindCID) AndAlso _
                        String.IsNullOrEmpty(lk.OriginalCID) Then
-                        blankKindErrors.Add(lk) ' Collect empty slots, removing in next step (avoids "for.. enumerate collection" error)
+                        blankUsagePeriods.Add(lk) ' Collect empty slots, removing in next step (avoids "for.. enumerate collection" error)
                     ElseIf String.IsNullOrEmpty(lk.UnitStackID) Then
                         lk.UnitStackID = unit.UnitID
                     End If
                 Next
-                For Each ge As BreezeConfigFacilityUnitLKAnalyzerUsagePeriod In blankKindErrors
-                    unit.LikeKindAnalyzerUsage.Remove(ge)
+                For Each blank As BreezeConfigFacilityUnitLKAnalyzerUsagePeriod In blankUsagePeriods
+                    unit.LikeKindAnalyzerUsage.Remove(blank)
                 Next
 
                 ' Remove blank Data Import Override Period items
-                Dim blankPeriodErrors As List(Of BreezeConfigFacilityUnitDataImportOverridePeriod) = New List(Of BreezeConfigFacilityUnitDataImportOverridePeriod)
+                Dim blankOverridePeriods As List(Of BreezeConfigFacilityUnitDataImportOverridePeriod) = New List(Of BreezeConfigFacilityUnitDataImportOverridePeriod)
                 ' Unlike analyzer usage entries, kept override periods get no default filled in.
                 For Each period As BreezeConfigFacilityUnitDataImportOverridePeriod In unit.DataImportOverridePeriods
                     If String.IsNullOrEmpty(period.FirstDateHourString) AndAlso _
                        String.IsNullOrEmpty(period.LastDateHourString) AndAlso _
                        String.IsNullOrEmpty(period.BreezeHourlyConfigItemName) AndAlso _
                        String.IsNullOrEmpty(period.OverrideValue) Then
-                        blankPeriodErrors.Add(period)
+                        blankOverridePeriods.Add(period)
                     End If
                 Next
-                For Each ge As BreezeConfigFacilityUnitDataImportOverridePeriod In blankPeriodErrors
-                    unit.DataImportOverridePeriods.Remove(ge)
+                For Each blank As BreezeConfigFacilityUnitDataImportOverridePeriod In blankOverridePeriods
+                    unit.DataImportOverridePeriods.Remove(blank)
                 Next
 
             Next

@@ -87,14 +87,14 @@ Public Class frmGasCodeEditor
                 ' Enum.Parse is case-sensitive here. A box with any other name is ignored and
                 ' never changes the text.
                 If [Enum].IsDefined(GetType(GasTypeCodeUtilities.CylinderGasComponentsEnum), c.Name) Then
-                    Dim e1 As GasTypeCodeUtilities.CylinderGasComponentsEnum = CType([Enum].Parse(GetType(GasTypeCodeUtilities.CylinderGasComponentsEnum), c.Name), GasTypeCodeUtilities.CylinderGasComponentsEnum)
+                    Dim clickedCode As GasTypeCodeUtilities.CylinderGasComponentsEnum = CType([Enum].Parse(GetType(GasTypeCodeUtilities.CylinderGasComponentsEnum), c.Name), GasTypeCodeUtilities.CylinderGasComponentsEnum)
                     Dim newGasCode = txtGasCode.Text
                     ' Click is raised after the box has toggled, so an unchecked box here means
                     ' the user just cleared it.
                     If Not c.Checked Then
-                        newGasCode = RemoveGasCode(e1, newGasCode)
+                        newGasCode = RemoveGasCode(clickedCode, newGasCode)
                         'Add correct balance gas to new gases
-                        Select Case e1
+                        Select Case clickedCode
                             ' Clearing a balance gas is undone unless a standalone type is
                             ' checked, so a component mix always keeps BALN or BALA. Example:
                             ' "SO2,BALN" with BALN cleared goes to "SO2" and back to "SO2,BALN".
@@ -110,7 +110,7 @@ Public Class frmGasCodeEditor
                                 AndAlso (Not Me.RGM.Checked) _
                                 AndAlso (Not Me.ZERO.Checked) _
                                 Then
-                                    If e1 = GasTypeCodeUtilities.CylinderGasComponentsEnum.BALN Then
+                                    If clickedCode = GasTypeCodeUtilities.CylinderGasComponentsEnum.BALN Then
                                         newGasCode = AddGasCode(GasTypeCodeUtilities.CylinderGasComponentsEnum.BALN, newGasCode)
                                     Else
                                         newGasCode = AddGasCode(GasTypeCodeUtilities.CylinderGasComponentsEnum.BALA, newGasCode)
@@ -212,7 +212,7 @@ Public Class frmGasCodeEditor
 
                     Else 'The checkbox is checked
                         Dim addBaln As Boolean = False
-                        Select Case e1
+                        Select Case clickedCode
                             ' BALN and BALA exclude each other and every standalone type. The
                             ' Checked states read here still show the text from before this click.
                             Case GasTypeCodeUtilities.CylinderGasComponentsEnum.BALA
@@ -286,7 +286,7 @@ Public Class frmGasCodeEditor
                         End Select
                         ' The clicked code is appended before BALN, so an automatically added BALN
                         ' always comes last.
-                        newGasCode = AddGasCode(e1, newGasCode)
+                        newGasCode = AddGasCode(clickedCode, newGasCode)
                         If addBaln Then
                             newGasCode = AddGasCode(GasTypeCodeUtilities.CylinderGasComponentsEnum.BALN, newGasCode)
                         End If
