@@ -194,7 +194,7 @@ Public Class XMLGridEditor
 			Dim new_dr As DataRow
 			Dim newRelation As DataRelation
 
-			Dim tableNames As String = ""
+			Dim tableName As String = ""
 			Dim unitDataEntries As New Dictionary(Of String, Integer)
 			Dim pipeDataEntries As New Dictionary(Of String, Integer)
 
@@ -220,11 +220,11 @@ Public Class XMLGridEditor
 				' relations are rebuilt further down or not at all.
 				new_dt = New DataTable(old_dt.TableName)
 
-				For Each new_dc In old_dt.Columns
-					Dim old_dc As DataColumn = New DataColumn(new_dc.ColumnName, new_dc.DataType)
-					old_dc.AllowDBNull = new_dc.AllowDBNull
-					old_dc.ColumnMapping = new_dc.ColumnMapping
-					new_dt.Columns.Add(old_dc)
+				For Each old_dc As DataColumn In old_dt.Columns
+					new_dc = New DataColumn(old_dc.ColumnName, old_dc.DataType)
+					new_dc.AllowDBNull = old_dc.AllowDBNull
+					new_dc.ColumnMapping = old_dc.ColumnMapping
+					new_dt.Columns.Add(new_dc)
 				Next
 
 				For Each old_dr In old_dt.Rows
@@ -244,21 +244,21 @@ Public Class XMLGridEditor
 			new_ds.AcceptChanges()
 
 			If new_ds.Tables.Contains("UnitData") Then
-				old_dt = new_ds.Tables("UnitData")
+				new_dt = new_ds.Tables("UnitData")
 				' Hidden columns are left out of WriteXml output and are hidden in the grid by
 				' HideHiddenColumns.
 				new_dc = New DataColumn("StackPipeData_Id", GetType(String))
 				new_dc.ColumnMapping = MappingType.Hidden
 				new_dc.AllowDBNull = True
-				old_dt.Columns.Add(new_dc)
+				new_dt.Columns.Add(new_dc)
 			End If
 
 			If new_ds.Tables.Contains("StackPipeData") Then
-				old_dt = new_ds.Tables("StackPipeData")
+				new_dt = new_ds.Tables("StackPipeData")
 				new_dc = New DataColumn("UnitData_Id", GetType(String))
 				new_dc.ColumnMapping = MappingType.Hidden
 				new_dc.AllowDBNull = True
-				old_dt.Columns.Add(new_dc)
+				new_dt.Columns.Add(new_dc)
 			End If
 
 			' The upper bound must match the number of Case branches. Each listed table that
@@ -266,50 +266,50 @@ Public Class XMLGridEditor
 			For i As Integer = 0 To 12
 				Select Case i
 					Case 0
-						tableNames = "MonitoringLocationAttribData"
+						tableName = "MonitoringLocationAttribData"
 					Case 1
-						tableNames = "MonitoringMethodData"
+						tableName = "MonitoringMethodData"
 					Case 2
-						tableNames = "MonitoringFormulaData"
+						tableName = "MonitoringFormulaData"
 					Case 3
-						tableNames = "MonitoringDefaultData"
+						tableName = "MonitoringDefaultData"
 					Case 4
-						tableNames = "MonitoringQualificationData"
+						tableName = "MonitoringQualificationData"
 					Case 5
-						tableNames = "MonitoringSystemData"
+						tableName = "MonitoringSystemData"
 					Case 6
-						tableNames = "ComponentData"
+						tableName = "ComponentData"
 					Case 7
-						tableNames = "MonitoringSpanData"
+						tableName = "MonitoringSpanData"
 					Case 8
-						tableNames = "RectangularDuctWAF"
+						tableName = "RectangularDuctWAF"
 					Case 9
-						tableNames = "MonitoringLoadData"
+						tableName = "MonitoringLoadData"
 					Case 10
-						tableNames = "UnitCapacityData"
+						tableName = "UnitCapacityData"
 					Case 11
-						tableNames = "UnitControlData"
+						tableName = "UnitControlData"
 					Case 12
-						tableNames = "UnitFuelData"
+						tableName = "UnitFuelData"
 				End Select
 
-				If new_ds.Tables.Contains(tableNames) Then
-					old_dt = new_ds.Tables(tableNames)
+				If new_ds.Tables.Contains(tableName) Then
+					new_dt = new_ds.Tables(tableName)
 					' If a table already has a MonitoringLocationData_Id column, Add throws and
 					' the whole rebuild is abandoned.
 					new_dc = New DataColumn("MonitoringLocationData_Id", GetType(Integer))
 					new_dc.ColumnMapping = MappingType.Hidden
-					old_dt.Columns.Add(new_dc)
+					new_dt.Columns.Add(new_dc)
 
-					For Each old_dr In old_dt.Rows
-						If old_dr.Table.Columns.Contains("StackPipeData_Id") AndAlso Not old_dr.IsNull("StackPipeData_Id") Then
+					For Each new_dr In new_dt.Rows
+						If new_dr.Table.Columns.Contains("StackPipeData_Id") AndAlso Not new_dr.IsNull("StackPipeData_Id") Then
 							' A non-null StackPipeData_Id takes precedence. Otherwise the row's
 							' UnitData_Id must be in the UnitData map, or the lookup throws.
 							' Example: a row with StackPipeData_Id "3" gets the location id stored
 							' for stack "3".
-							old_dr("MonitoringLocationData_Id") = pipeDataEntries(old_dr("StackPipeData_Id").ToString())
+							new_dr("MonitoringLocationData_Id") = pipeDataEntries(new_dr("StackPipeData_Id").ToString())
 						Else
-							old_dr("MonitoringLocationData_Id") = unitDataEntries(old_dr("UnitData_Id").ToString())
+							new_dr("MonitoringLocationData_Id") = unitDataEntries(new_dr("UnitData_Id").ToString())
 						End If
 					Next
 				End If
