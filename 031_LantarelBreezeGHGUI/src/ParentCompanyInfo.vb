@@ -107,7 +107,7 @@ Public Class ParentCompanyInfo
     End Function
 
     Public Function Save() As Boolean Implements ISave.Save
-        Dim uccess As Boolean = True
+        Dim success As Boolean = True
 
         Try
             If mParentCompanyData Is Nothing Then
@@ -136,7 +136,7 @@ Public Class ParentCompanyInfo
             Return False
         End Try
 
-        Return uccess
+        Return success
     End Function
 
     Private Sub PopulateAddressStateCombobox()
