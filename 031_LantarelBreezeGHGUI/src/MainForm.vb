@@ -647,7 +647,7 @@ Public Class MainForm
             End If
 
             'Remove the name from the unit list
-            MainTaskPanel1.RemoveUnit(CType(u.UnitIdentification, SubpartCUnitIdentificationDetailsDataType).UnitName)
+            MainTaskPanel1.RemoveUnit(u.UnitIdentification.UnitName)
 
         Catch ex As Exception
             Common.General.MessageRaising.RaiseMessage(Common.General.SeverityLevel.Error, Assembly.GetExecutingAssembly.GetName.Name & "-0081", String.Format("An error occurred. {0}", ex.Message), ex)
@@ -675,7 +675,7 @@ Public Class MainForm
             End If
 
             'Remove the name from the unit list
-            MainTaskPanel1.RemoveUnit(CType(u.UnitIdentification, UnitIdentificationDetailsDataType).UnitName)
+            MainTaskPanel1.RemoveUnit(u.UnitIdentification.UnitName)
 
         Catch ex As Exception
             Common.General.MessageRaising.RaiseMessage(Common.General.SeverityLevel.Error, Assembly.GetExecutingAssembly.GetName.Name & "-0082", String.Format("An error occurred. {0}", ex.Message), ex)

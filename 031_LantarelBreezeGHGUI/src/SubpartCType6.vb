@@ -61,9 +61,9 @@ Public Class SubpartCType6
         End If
 
         Try
-            UspIDTextbox.Text = CType(mSubpartCUnit.UnitIdentification, XmlEggrt.SubpartCUnitIdentificationDetailsDataType).UnitName
-            UnitDescriptionTextbox.Text = CType(mSubpartCUnit.UnitIdentification, XmlEggrt.SubpartCUnitIdentificationDetailsDataType).UnitDescription
-            UnitTypeTextbox.Text = General.Conversion.GetXmlEnumValue(CType(mSubpartCUnit.UnitIdentification, XmlEggrt.SubpartCUnitIdentificationDetailsDataType).UnitType.Value, True)
+            UspIDTextbox.Text = mSubpartCUnit.UnitIdentification.UnitName
+            UnitDescriptionTextbox.Text = mSubpartCUnit.UnitIdentification.UnitDescription
+            UnitTypeTextbox.Text = General.Conversion.GetXmlEnumValue(mSubpartCUnit.UnitIdentification.UnitType.Value, True)
             UnitOrisTextbox.Text = mSubpartCUnit.PlantCode
 
             CO2MethodologyTextbox.Text = General.Conversion.GetXmlEnumValue(mSubpartCUnit.Part75Details.PartCO2Method.Value, True)
@@ -83,7 +83,7 @@ Public Class SubpartCType6
             Part75ImportUspIDTextbox.Text = mSubpartCUnit.Part75Details.P75ImportUspID_
             ' With no stored import ID, the unit name is used as the unit/stack/pipe ID.
             If (String.IsNullOrEmpty(mSubpartCUnit.Part75Details.P75ImportUspID_)) Then
-                Part75ImportUspIDTextbox.Text = CType(mSubpartCUnit.UnitIdentification, XmlEggrt.SubpartCUnitIdentificationDetailsDataType).UnitName
+                Part75ImportUspIDTextbox.Text = mSubpartCUnit.UnitIdentification.UnitName
             End If
             Part75ImportFolderTextbox.Text = mSubpartCUnit.Part75Details.P75ImportFileFolder_
             Part75ImportQ1XmlFileTextbox.Text = mSubpartCUnit.Part75Details.P75ImportQ1File_
@@ -96,9 +96,9 @@ Public Class SubpartCType6
             TotalAnnualBioCO2ShortTonsTextbox.Text = mSubpartCUnit.Part75Details.UIAnnualBiogenicCO2ShortTons_
             ShortTonsToMetricTonsDivisorTextbox.Text = mSubpartCUnit.Part75Details.UIShortToMetricTonsDivisor_
             ' An uncalculated value shows as 0 rather than blank.
-            TotalAnnualCO2MetricTonsTextbox.Text = CType(mSubpartCUnit.Part75Details.AnnualCO2EmissionsMeasuredByPart75Method, XmlEggrt.CalculatedDetailsDataType).CalculatedValue_.GetValueOrDefault()
+            TotalAnnualCO2MetricTonsTextbox.Text = mSubpartCUnit.Part75Details.AnnualCO2EmissionsMeasuredByPart75Method.CalculatedValue_.GetValueOrDefault()
 
-            TotalAnnualBioCO2MetricTonsTextbox.Text = CType(mSubpartCUnit.CO2EmissionsAllBiomassFuelsCombined, XmlEggrt.CalculatedDetailsDataType).CalculatedValue_.GetValueOrDefault()
+            TotalAnnualBioCO2MetricTonsTextbox.Text = mSubpartCUnit.CO2EmissionsAllBiomassFuelsCombined.CalculatedValue_.GetValueOrDefault()
 
             'Some Appendix D & G fields are hidden if we aren't using Appendix D or G methods.
             Dim showAppendixDG As Boolean = False
@@ -204,7 +204,7 @@ Public Class SubpartCType6
         Try
             ' Fields are assigned one by one. If a later line throws, for example CDate on an
             ' unparsable date, the fields before it stay updated and the method returns False.
-            CType(mSubpartCUnit.UnitIdentification, XmlEggrt.SubpartCUnitIdentificationDetailsDataType).UnitDescription = UnitDescriptionTextbox.Text
+            mSubpartCUnit.UnitIdentification.UnitDescription = UnitDescriptionTextbox.Text
             mSubpartCUnit.PlantCode = UnitOrisTextbox.Text
 
             ' CDate throws on text that is not a date. The Catch turns that into a False result.
@@ -223,9 +223,9 @@ Public Class SubpartCType6
             mSubpartCUnit.Part75Details.UIAnnualCO2EmissionsMonitoredLocationShortTons_ = TotalAnnualCO2ShortTonsTextbox.Text
             mSubpartCUnit.Part75Details.UIAnnualBiogenicCO2ShortTons_ = TotalAnnualBioCO2ShortTonsTextbox.Text
 
-            CType(mSubpartCUnit.Part75Details.AnnualCO2EmissionsMeasuredByPart75Method, XmlEggrt.CalculatedDetailsDataType).CalculatedValue = TotalAnnualCO2MetricTonsTextbox.Text
+            mSubpartCUnit.Part75Details.AnnualCO2EmissionsMeasuredByPart75Method.CalculatedValue = TotalAnnualCO2MetricTonsTextbox.Text
             mSubpartCUnit.Part75Details.AnnualCO2EmissionsMeasuredByPart75Method.massUOM = XmlEggrt.massUOM.Item2000pounds
-            CType(mSubpartCUnit.CO2EmissionsAllBiomassFuelsCombined, XmlEggrt.CalculatedDetailsDataType).CalculatedValue = TotalAnnualBioCO2MetricTonsTextbox.Text
+            mSubpartCUnit.CO2EmissionsAllBiomassFuelsCombined.CalculatedValue = TotalAnnualBioCO2MetricTonsTextbox.Text
             mSubpartCUnit.CO2EmissionsAllBiomassFuelsCombined.massUOM = XmlEggrt.massUOM.Item2000pounds
 
             'Save the Appendix D & G fields only when that method is being used.

@@ -60,9 +60,9 @@ Public Class SubpartD
             SubpartDFuelDetails1.LockoutSaveOperation = True
         End If
         Try
-            UspIDTextbox.Text = CType(mSubpartDUnit.UnitIdentification, UnitIdentificationDetailsDataType).UnitName
-            UnitDescriptionTextbox.Text = CType(mSubpartDUnit.UnitIdentification, UnitIdentificationDetailsDataType).UnitDescription
-            UnitTypeTextbox.Text = Lantarel.Common.General.Conversion.GetXmlEnumValue(CType(mSubpartDUnit.UnitIdentification, UnitIdentificationDetailsDataType).UnitType.Value, True)
+            UspIDTextbox.Text = mSubpartDUnit.UnitIdentification.UnitName
+            UnitDescriptionTextbox.Text = mSubpartDUnit.UnitIdentification.UnitDescription
+            UnitTypeTextbox.Text = Lantarel.Common.General.Conversion.GetXmlEnumValue(mSubpartDUnit.UnitIdentification.UnitType.Value, True)
             UnitOrisTextbox.Text = mSubpartDUnit.PlantCode
             CO2MethodologyTextbox.Text = Lantarel.Common.General.Conversion.GetXmlEnumValue(mSubpartDUnit.Part75Methodology.Value, True)
             MethodologyStartDateTextbox.Text = mSubpartDUnit.TierMethodologyStartDate.Value
@@ -87,7 +87,7 @@ Public Class SubpartD
             End If
             Part75ImportUspIDTextbox.Text = mSubpartDUnit.P75ImportUspID_
             If String.IsNullOrEmpty(mSubpartDUnit.P75ImportUspID_) Then
-                Part75ImportUspIDTextbox.Text = CType(mSubpartDUnit.UnitIdentification, UnitIdentificationDetailsDataType).UnitName
+                Part75ImportUspIDTextbox.Text = mSubpartDUnit.UnitIdentification.UnitName
             End If
             Part75ImportFolderTextbox.Text = mSubpartDUnit.P75ImportFileFolder_
             Part75ImportQ1XmlFileTextbox.Text = mSubpartDUnit.P75ImportQ1File_
@@ -96,11 +96,11 @@ Public Class SubpartD
             Part75ImportQ4XmlFileTextbox.Text = mSubpartDUnit.P75ImportQ4File_
             Part75TotalAnnualHeatInputTextbox.Text = mSubpartDUnit.UITotalAnnualHeatInput_
             ' A missing calculated value shows as 0 rather than blank.
-            TotalAnnualCO2ShortTonsTextbox.Text = CType(mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationShortTons, CalculatedDetailsDataType).CalculatedValue_.GetValueOrDefault
+            TotalAnnualCO2ShortTonsTextbox.Text = mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationShortTons.CalculatedValue_.GetValueOrDefault
             TotalAnnualBioCO2ShortTonsTextbox.Text = mSubpartDUnit.UIAnnualBiogenicCO2ShortTons_
             ShortTonsToMetricTonsDivisorTextbox.Text = mSubpartDUnit.UIShortToMetricTonsDivisor_
-            TotalAnnualCO2MetricTonsTextbox.Text = CType(mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationMetricTons, CalculatedDetailsDataType).CalculatedValue_.GetValueOrDefault
-            TotalAnnualBioCO2MetricTonsTextbox.Text = CType(mSubpartDUnit.AnnualCO2EmissionsAllBiomassFuelsCombined, CalculatedDetailsDataType).CalculatedValue_.GetValueOrDefault
+            TotalAnnualCO2MetricTonsTextbox.Text = mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationMetricTons.CalculatedValue_.GetValueOrDefault
+            TotalAnnualBioCO2MetricTonsTextbox.Text = mSubpartDUnit.AnnualCO2EmissionsAllBiomassFuelsCombined.CalculatedValue_.GetValueOrDefault
 
             ' Creates the G4 holder whenever the methodology needs it. Save writes into
             ' AppendixGEquationG4 and CEMSDetails without a null check, so this load must run
@@ -190,7 +190,7 @@ Public Class SubpartD
         End If
         Dim result As Boolean = True
         Try
-            CType(mSubpartDUnit.UnitIdentification, UnitIdentificationDetailsDataType).UnitDescription = UnitDescriptionTextbox.Text
+            mSubpartDUnit.UnitIdentification.UnitDescription = UnitDescriptionTextbox.Text
             mSubpartDUnit.PlantCode = UnitOrisTextbox.Text
             mSubpartDUnit.TierMethodologyStartDate.Value = CType(MethodologyStartDateTextbox.Text, DateTime)
             mSubpartDUnit.TierMethodologyEndDate.Value = CType(MethodologyEndDateTextbox.Text, DateTime)
@@ -211,12 +211,12 @@ Public Class SubpartD
             mSubpartDUnit.P75ImportQ3File_ = Part75ImportQ3XmlFileTextbox.Text
             mSubpartDUnit.P75ImportQ4File_ = Part75ImportQ4XmlFileTextbox.Text
             mSubpartDUnit.UITotalAnnualHeatInput_ = Part75TotalAnnualHeatInputTextbox.Text
-            CType(mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationShortTons, CalculatedDetailsDataType).CalculatedValue = TotalAnnualCO2ShortTonsTextbox.Text
+            mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationShortTons.CalculatedValue = TotalAnnualCO2ShortTonsTextbox.Text
             mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationShortTons.massUOM = massUOM.ST
             mSubpartDUnit.UIAnnualBiogenicCO2ShortTons_ = TotalAnnualBioCO2ShortTonsTextbox.Text
-            CType(mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationMetricTons, CalculatedDetailsDataType).CalculatedValue = TotalAnnualCO2MetricTonsTextbox.Text
+            mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationMetricTons.CalculatedValue = TotalAnnualCO2MetricTonsTextbox.Text
             mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationMetricTons.massUOM = massUOM.MT
-            CType(mSubpartDUnit.AnnualCO2EmissionsAllBiomassFuelsCombined, CalculatedDetailsDataType).CalculatedValue = TotalAnnualBioCO2MetricTonsTextbox.Text
+            mSubpartDUnit.AnnualCO2EmissionsAllBiomassFuelsCombined.CalculatedValue = TotalAnnualBioCO2MetricTonsTextbox.Text
             mSubpartDUnit.AnnualCO2EmissionsAllBiomassFuelsCombined.massUOM = massUOM.MT
 
             ' Relies on LoadDataIntoControls having created AppendixGEquationG4 and CEMSDetails
@@ -506,10 +506,10 @@ Public Class SubpartD
                         foundCO2 = True
                         ' Decimal.Round uses banker's rounding, so 1234.56 becomes 1234.6 and 0.25
                         ' becomes 0.2. A key with no value imports as 0.
-                        CType(mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationShortTons, CalculatedDetailsDataType).CalculatedValue = Decimal.Round(summaryValue.Item(ty).GetValueOrDefault(), 1)
+                        mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationShortTons.CalculatedValue = Decimal.Round(summaryValue.Item(ty).GetValueOrDefault(), 1)
                     Case SummaryValueParameterCodeType.co2bio
                         foundCO2Bio = True
-                        CType(mSubpartDUnit.AnnualCO2EmissionsAllBiomassFuelsCombined, CalculatedDetailsDataType).CalculatedValue = Decimal.Round(summaryValue.Item(ty).GetValueOrDefault(), 1)
+                        mSubpartDUnit.AnnualCO2EmissionsAllBiomassFuelsCombined.CalculatedValue = Decimal.Round(summaryValue.Item(ty).GetValueOrDefault(), 1)
                     Case SummaryValueParameterCodeType.hi
                         foundHeatInput = True
                         mSubpartDUnit.UITotalAnnualHeatInput_ = Decimal.Round(summaryValue.Item(ty).GetValueOrDefault(), 1)

@@ -79,11 +79,11 @@ Public Class SubpartDFuelDetails
             AnnualCH4CO2eTextbox.Text = Nothing
             ' The cast throws if the object is not a CalculatedDetailsDataType. The Catch then
             ' reports the error and returns False.
-            Dim annualCH4CO2e = CType(mFuelDetails.CH4EmissionsCO2Equivalent, XmlEggrt.CalculatedDetailsDataType).CalculatedValue_
+            Dim annualCH4CO2e = mFuelDetails.CH4EmissionsCO2Equivalent.CalculatedValue_
             ' The textbox stays empty when there is no calculated value.
             If annualCH4CO2e.HasValue() Then AnnualCH4CO2eTextbox.Text = annualCH4CO2e
             AnnualN2OCO2eTextbox.Text = Nothing
-            Dim annualN2OCO2e = CType(mFuelDetails.N2OEmissionsCO2Equivalent, XmlEggrt.CalculatedDetailsDataType).CalculatedValue_
+            Dim annualN2OCO2e = mFuelDetails.N2OEmissionsCO2Equivalent.CalculatedValue_
             If annualN2OCO2e.HasValue() Then AnnualN2OCO2eTextbox.Text = annualN2OCO2e
 
 
@@ -138,10 +138,10 @@ Public Class SubpartDFuelDetails
             If String.IsNullOrEmpty(BlendFuelNameTextbox.Text) Then mFuelDetails.BlendFuelName = Nothing Else mFuelDetails.BlendFuelName = New XmlEggrt.ElectricityFuelDetailsDataTypeBlendFuelName With {.Value = BlendFuelNameTextbox.Text}
             mFuelDetails.IsBiogenicFuel_ = IsBiogenicFuelCheckbox.Checked
             mFuelDetails.UICalculateCH4AndN2O_ = CalcCH4andN2OYesRadioButton.Checked
-            CType(mFuelDetails.CH4EmissionsCO2Equivalent, XmlEggrt.CalculatedDetailsDataType).CalculatedValue = AnnualCH4CO2eTextbox.Text
+            mFuelDetails.CH4EmissionsCO2Equivalent.CalculatedValue = AnnualCH4CO2eTextbox.Text
             ' The unit is set on every save, whatever unit was loaded.
             mFuelDetails.CH4EmissionsCO2Equivalent.massUOM = XmlEggrt.massUOM.Item_short_ton
-            CType(mFuelDetails.N2OEmissionsCO2Equivalent, XmlEggrt.CalculatedDetailsDataType).CalculatedValue = AnnualN2OCO2eTextbox.Text
+            mFuelDetails.N2OEmissionsCO2Equivalent.CalculatedValue = AnnualN2OCO2eTextbox.Text
             mFuelDetails.N2OEmissionsCO2Equivalent.massUOM = XmlEggrt.massUOM.Item_short_ton
 
 
