@@ -303,9 +303,7 @@ Public Class GHGWrapper
         ' Add the basic stuff to our empty GHG data container.
         ghgFile.FacilitySiteInformation.Add(recordZero)
 
-        Dim newGHG = New GHGWrapper(ghgFile)
-
-        Return newGHG
+        Return New GHGWrapper(ghgFile)
     End Function
 
     Public Function DoesUnitExist(unitName As String) As Boolean
