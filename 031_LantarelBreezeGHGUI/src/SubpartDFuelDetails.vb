@@ -52,8 +52,7 @@ Public Class SubpartDFuelDetails
     Public Function Setup(ByVal fuelDetails As XmlEggrt.ElectricityFuelDetailsDataType) As Boolean
         mFuelDetails = fuelDetails
         ' Returns False when LoadDataIntoControls caught an error.
-        Dim isSaveSuccessful = LoadDataIntoControls()
-        Return isSaveSuccessful
+        Return LoadDataIntoControls()
     End Function
 #End Region
 
