@@ -15,7 +15,7 @@ Public Module Part75XmlImportFunctions
     ''' </summary>
     Public Function GetECMPSSummaryValues(ByVal oris As String, ByVal uspID As String, ByVal q4XMLFile As String) As IDictionary(Of SummaryValueParameterCodeType, Nullable(Of Decimal))
 
-        Dim aretVal As New Dictionary(Of SummaryValueParameterCodeType, Nullable(Of Decimal))
+        Dim retVal As New Dictionary(Of SummaryValueParameterCodeType, Nullable(Of Decimal))
         Try
             Dim q4Wrapper As New EmissionsWrapper()
             q4Wrapper.ReadFromFile(q4XMLFile, True)
@@ -32,18 +32,18 @@ Public Module Part75XmlImportFunctions
                             Case Else
                                 Continue For
                         End Select
-                        If Not aretVal.ContainsKey(summary.ParameterCode) Then
-                            aretVal.Add(summary.ParameterCode, summary.YearToDateTotal_)
+                        If Not retVal.ContainsKey(summary.ParameterCode) Then
+                            retVal.Add(summary.ParameterCode, summary.YearToDateTotal_)
                         Else
                             RaiseMessage(SeverityLevel.WARN, Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0064", String.Format("Duplicate summary data found for {0}.", summary.ParameterCode.ToString))
                             ' Later duplicates replace earlier values; the warning is the only
                             ' trace.
-                            aretVal(summary.ParameterCode) = summary.YearToDateTotal_
+                            retVal(summary.ParameterCode) = summary.YearToDateTotal_
                         End If
 
                     End If
                 Next
-                Return aretVal
+                Return retVal
             Else
                 '   bad file, empty file or other ORIS code
                 RaiseMessage(SeverityLevel.WARN, Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0063", "Bad ORIS code for XML File.")
@@ -74,35 +74,35 @@ Public Module Part75XmlImportFunctions
                 Case 3 : filename = q3XMLFile
                 Case 4 : filename = q4XMLFile
             End Select
-            Dim q1Data As Emissions = Nothing
+            Dim quarterData As Emissions = Nothing
             Try
-                Dim q1Wrapper As New EmissionsWrapper()
-                q1Wrapper.ReadFromFile(filename, True)
-                If q1Wrapper.RawEmissions IsNot Nothing AndAlso IsNumeric(q1Wrapper.RawEmissions.ORISCode) _
-                  AndAlso IsNumeric(oris) AndAlso CInt(q1Wrapper.RawEmissions.ORISCode) = CInt(oris) Then
-                    q1Data = q1Wrapper.RawEmissions
+                Dim quarterWrapper As New EmissionsWrapper()
+                quarterWrapper.ReadFromFile(filename, True)
+                If quarterWrapper.RawEmissions IsNot Nothing AndAlso IsNumeric(quarterWrapper.RawEmissions.ORISCode) _
+                  AndAlso IsNumeric(oris) AndAlso CInt(quarterWrapper.RawEmissions.ORISCode) = CInt(oris) Then
+                    quarterData = quarterWrapper.RawEmissions
                 Else
                     RaiseMessage(SeverityLevel.WARN, Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0066", "Bad ORIS code for XML File.")
-                    q1Data = Nothing
+                    quarterData = Nothing
                 End If
 
             Catch ex As Exception
                 RaiseMessage(SeverityLevel.WARN, Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0067", ex.Message)
             End Try
             ' A failed quarter is only logged at DEBUG level and counts as zero emissions.
-            If q1Data Is Nothing Then
+            If quarterData Is Nothing Then
                 RaiseMessage(SeverityLevel.DEBUG, Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0068", String.Format("Using zero emissions for file {0}.", filename))
             Else
-                Dim q1FuelCO2Recalc As New Dictionary(Of String, Decimal)
-                Dim q1CO2ReCalcTotal As Decimal = 0
+                Dim quarterFuelCO2Recalc As New Dictionary(Of String, Decimal)
+                Dim quarterCO2RecalcTotal As Decimal = 0
 
-                For Each hourlyOperating As HourlyOperatingData In q1Data.HourlyOperatingData
+                For Each hourlyOperating As HourlyOperatingData In quarterData.HourlyOperatingData
                     If hourlyOperating.UnitStackPipeID_ = uspID _
                       AndAlso hourlyOperating.OperatingTime > 0 Then
                         Dim hasInvalidFuelFlowData As Boolean = False
-                        Dim hasInvlidGCVData As Boolean = False
+                        Dim hasInvalidGCVData As Boolean = False
                         Dim fuelusagetimecount As Integer = 0
-                        Dim C02Total As Decimal = 0
+                        Dim co2RecalcTotal As Decimal = 0
                         Dim unitoperatingfuelcode As String = hourlyOperating.FuelCode_
                         ' Hours with no fuel flow records start as "used" so they never raise the
                         ' conflict message below.
@@ -120,14 +120,14 @@ Public Module Part75XmlImportFunctions
                                     ' The fuel may exist from an earlier quarter while the
                                     ' recalculation dictionary is new for each quarter; without
                                     ' this entry the addition below throws KeyNotFoundException.
-                                    If Not q1FuelCO2Recalc.ContainsKey(key) Then
-                                        q1FuelCO2Recalc.Add(key, 0)
+                                    If Not quarterFuelCO2Recalc.ContainsKey(key) Then
+                                        quarterFuelCO2Recalc.Add(key, 0)
                                     End If
                                 Else
                                     fuelData = New GHGFuelSummaryDictionary.GHGFuelData
                                     fuelData.CO2RecalculationFcFactor = GetFuelFcFactor(key)
                                     fuelSummaryDictionary.Add(key, fuelData)
-                                    q1FuelCO2Recalc.Add(key, 0)
+                                    quarterFuelCO2Recalc.Add(key, 0)
                                 End If
 
                                 With fuelData
@@ -147,7 +147,7 @@ Public Module Part75XmlImportFunctions
                                             Case HourlyParameterFuelFlowParameterCodeType.GCV
                                                 If (FuelFlowDatum.SampleTypeCode = SulfurSampleTypeCodeType.Invalid) Then
                                                     .InvalidGCVCount += 1
-                                                    hasInvlidGCVData = True
+                                                    hasInvalidGCVData = True
 
                                                 End If
                                                 ' This source-of-data check sits inside the GCV
@@ -174,8 +174,8 @@ Public Module Part75XmlImportFunctions
                                     ' record.
                                     co2Recalc = FormulaG4(HI, .CO2RecalculationFcFactor)
                                     co2Recalc *= hourlyFuelFlowData.FuelUsageTime_
-                                    q1FuelCO2Recalc(key) += co2Recalc
-                                    C02Total += co2Recalc
+                                    quarterFuelCO2Recalc(key) += co2Recalc
+                                    co2RecalcTotal += co2Recalc
                                 End With
 
                             End If
@@ -184,10 +184,10 @@ Public Module Part75XmlImportFunctions
                         ' one decimal, then scaled back by operating time, so rounding happens per
                         ' hour. Example: 2.37 over 0.75 h gives 3.16, rounded to 3.2, which adds
                         ' 2.4 to the quarter total.
-                        C02Total /= hourlyOperating.OperatingTime_
-                        C02Total = Math.Round(C02Total, mCO2Round)
+                        co2RecalcTotal /= hourlyOperating.OperatingTime_
+                        co2RecalcTotal = Math.Round(co2RecalcTotal, mCO2Round)
 
-                        q1CO2ReCalcTotal += C02Total * hourlyOperating.OperatingTime_
+                        quarterCO2RecalcTotal += co2RecalcTotal * hourlyOperating.OperatingTime_
                         If (Not String.IsNullOrEmpty(unitoperatingfuelcode)) Then
                             ' The unit-level fuel code takes the hour when there are no fuel flow
                             ' records, or when it matches none of the used fuel flow codes and is
@@ -243,7 +243,7 @@ Public Module Part75XmlImportFunctions
                                 .InvalidFuelHourCount += 1
                             End With
                         End If
-                        If hasInvlidGCVData Then
+                        If hasInvalidGCVData Then
                             With fuelSummaryDictionary
                                 .InvalidGCVHourCount += 1
                             End With
@@ -253,10 +253,10 @@ Public Module Part75XmlImportFunctions
                 With fuelSummaryDictionary
                     ' Recalculated totals are rounded once per quarter, so the yearly value is the
                     ' sum of four rounded quarterly values.
-                    .CO2RecalculationTotal += Math.Round(q1CO2ReCalcTotal, mCO2Round)
-                    For Each key As String In q1FuelCO2Recalc.Keys
+                    .CO2RecalculationTotal += Math.Round(quarterCO2RecalcTotal, mCO2Round)
+                    For Each key As String In quarterFuelCO2Recalc.Keys
                         With fuelSummaryDictionary(key)
-                            .CO2RecalculationTotal += Math.Round(q1FuelCO2Recalc(key), mCO2Round)
+                            .CO2RecalculationTotal += Math.Round(quarterFuelCO2Recalc(key), mCO2Round)
                         End With
                     Next
                 End With
@@ -319,25 +319,25 @@ Public Module Part75XmlImportFunctions
                 Case 3 : filename = q3XMLFile
                 Case 4 : filename = q4XMLFile
             End Select
-            Dim q1Data As Emissions = Nothing
+            Dim quarterData As Emissions = Nothing
             Try
-                Dim q1Wrapper As New EmissionsWrapper()
-                q1Wrapper.ReadFromFile(filename, True)
-                If q1Wrapper.RawEmissions IsNot Nothing AndAlso IsNumeric(q1Wrapper.RawEmissions.ORISCode) _
-                  AndAlso IsNumeric(oris) AndAlso CInt(q1Wrapper.RawEmissions.ORISCode) = CInt(oris) Then
-                    q1Data = q1Wrapper.RawEmissions
+                Dim quarterWrapper As New EmissionsWrapper()
+                quarterWrapper.ReadFromFile(filename, True)
+                If quarterWrapper.RawEmissions IsNot Nothing AndAlso IsNumeric(quarterWrapper.RawEmissions.ORISCode) _
+                  AndAlso IsNumeric(oris) AndAlso CInt(quarterWrapper.RawEmissions.ORISCode) = CInt(oris) Then
+                    quarterData = quarterWrapper.RawEmissions
                 Else
                     RaiseMessage(SeverityLevel.WARN, Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0076", "Bad ORIS code for XML File.")
-                    q1Data = Nothing
+                    quarterData = Nothing
                 End If
 
             Catch ex As Exception
                 RaiseMessage(SeverityLevel.WARN, Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0077", ex.Message)
             End Try
-            If q1Data Is Nothing Then
+            If quarterData Is Nothing Then
                 RaiseMessage(SeverityLevel.DEBUG, Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0078", String.Format("Using zero emissions for file {0}.", filename))
             Else
-                For Each hourlyOperating As HourlyOperatingData In q1Data.HourlyOperatingData
+                For Each hourlyOperating As HourlyOperatingData In quarterData.HourlyOperatingData
                     If hourlyOperating.UnitStackPipeID_ = uspID AndAlso hourlyOperating.OperatingTime_ > 0 Then
                         Dim invalidCO2 As Boolean = False
                         Dim invalidH2O As Boolean = False
