@@ -134,7 +134,6 @@ Public Class GHGWrapper
 
         Dim s As New MemoryStream
         Dim rval As String = ""
-        Dim closeStreamWhenDone = True
 
         Try
             s = New MemoryStream
