@@ -377,7 +377,7 @@ Public Class HourlyOperatingData
             If IsNumeric(FcFactor) Then
                 Return Decimal.Parse(FcFactor, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
-                Return CType(Nothing, Decimal?)
+                Return Nothing
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
@@ -396,7 +396,7 @@ Public Class HourlyOperatingData
             If IsNumeric(FdFactor) Then
                 Return Decimal.Parse(FdFactor, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
-                Return CType(Nothing, Decimal?)
+                Return Nothing
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
@@ -414,7 +414,7 @@ Public Class HourlyOperatingData
             If IsNumeric(FwFactor) Then
                 Return Decimal.Parse(FwFactor, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
-                Return CType(Nothing, Decimal?)
+                Return Nothing
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
@@ -501,7 +501,7 @@ Public Class HourlyOperatingData
             If IsNumeric(MATSHourLoad) Then
                 Return CInt(MATSHourLoad)
             Else
-                Return CType(Nothing, Decimal?)
+                Return Nothing
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
@@ -519,7 +519,7 @@ Public Class HourlyOperatingData
             If IsNumeric(LoadRange) Then
                 Return CInt(LoadRange)
             Else
-                Return CType(Nothing, Decimal?)
+                Return Nothing
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
@@ -537,7 +537,7 @@ Public Class HourlyOperatingData
             If IsNumeric(CommonStackLoadRange) Then
                 Return CInt(CommonStackLoadRange)
             Else
-                Return CType(Nothing, Decimal?)
+                Return Nothing
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
@@ -555,14 +555,14 @@ Public Class HourlyOperatingData
             If OperatingTime.HasValue Then
                 Return OperatingTime.Value
             Else
-                Return CType(Nothing, Decimal?)
+                Return Nothing
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
             If value.HasValue Then
                 OperatingTime = value.Value
             Else
-                OperatingTime = CType(Nothing, Decimal?)
+                OperatingTime = Nothing
             End If
         End Set
     End Property
@@ -716,7 +716,7 @@ Public Class MonitorHourlyValueData
             If IsNumeric(UnadjustedHourlyValue) Then
                 Return Decimal.Parse(UnadjustedHourlyValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
-                Return CType(Nothing, Decimal?)
+                Return Nothing
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
@@ -735,7 +735,7 @@ Public Class MonitorHourlyValueData
             If IsNumeric(AdjustedHourlyValue) Then
                 Return Decimal.Parse(AdjustedHourlyValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
-                Return CType(Nothing, Decimal?)
+                Return Nothing
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
@@ -753,7 +753,7 @@ Public Class MonitorHourlyValueData
             If IsNumeric(PercentAvailable) Then
                 Return Decimal.Parse(PercentAvailable, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
-                Return CType(Nothing, Decimal?)
+                Return Nothing
             End If
         End Get
         Set(ByVal value As System.Nullable(Of Decimal))
@@ -927,7 +927,7 @@ Public Class MATSDerivedHourlyValueData
             If IsNumeric(UnadjustedHourlyValue) Then
                 Return Decimal.Parse(UnadjustedHourlyValue, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture)
             Else
-                Return CType(Nothing, Decimal?)
+                Return Nothing
             End If
         End Get
     End Property
