@@ -66,8 +66,7 @@ Public Class MainTaskPanel
             strUnitType = "Subpart C Type 6"
         End If
 
-        ' DirectCast throws InvalidCastException if UnitIdentification is any other type.
-        AddUnit(strUnitType, DirectCast(u.UnitIdentification, XmlEggrt.SubpartCUnitIdentificationDetailsDataType).UnitName, DirectCast(u.UnitIdentification, XmlEggrt.SubpartCUnitIdentificationDetailsDataType).UnitDescription, selectUnitTask)
+        AddUnit(strUnitType, u.UnitIdentification.UnitName, u.UnitIdentification.UnitDescription, selectUnitTask)
     End Sub
 
     Public Sub AddUnit_SubpartD(ByVal u As XmlEggrt.UnitDDetailsDataType, ByVal selectUnitTask As Boolean)
