@@ -339,9 +339,9 @@ Public Class GHGWrapper
         Try
             ' Only the first site is searched. If there is no report or no site, the exception
             ' path returns Nothing, the same result as "not found".
-            Dim subPartCUnitList = ghgField.FacilitySiteInformation(0).FacilitySiteDetails.SubPartInformation.SubPartC
-            If subPartCUnitList IsNot Nothing Then
-                For Each unit As UnitsCDetailsDataType In subPartCUnitList.UnitsCDetails
+            Dim subPartCObj = ghgField.FacilitySiteInformation(0).FacilitySiteDetails.SubPartInformation.SubPartC
+            If subPartCObj IsNot Nothing Then
+                For Each unit As UnitsCDetailsDataType In subPartCObj.UnitsCDetails
                     ' Passing True to String.Compare makes the match case-insensitive.
                     If String.Compare(unit.UnitIdentification.UnitName, unitName, True) = 0 Then
                         ' Utility found.
@@ -365,9 +365,9 @@ Public Class GHGWrapper
     ''' <returns>Reference to utility data structure if found; Nothing if not found or another error occurred.</returns>
     Public Function FindSubpartDUnit(unitName As String) As UnitDDetailsDataType
         Try
-            Dim subPartDUnitList = ghgField.FacilitySiteInformation(0).FacilitySiteDetails.SubPartInformation.SubPartD
-            If subPartDUnitList IsNot Nothing Then
-                For Each unit As UnitDDetailsDataType In subPartDUnitList.UnitDDetails
+            Dim subPartDObj = ghgField.FacilitySiteInformation(0).FacilitySiteDetails.SubPartInformation.SubPartD
+            If subPartDObj IsNot Nothing Then
+                For Each unit As UnitDDetailsDataType In subPartDObj.UnitDDetails
                     If String.Compare(unit.UnitIdentification.UnitName, unitName, True) = 0 Then
                         ' Utility found.
                         Return unit
