@@ -414,18 +414,18 @@ Partial Public Class CalData
   ''' Keys are CEDAR PIDs
   ''' Values are offsets, in minutes
   ''' </summary>
-  ''' <param name="bcnfg">The breeze config parameters</param>
+  ''' <param name="breezeConfig">The breeze config parameters</param>
   ''' <returns>A dictionary like this: {389, 3}</returns>
-  Private Shared Function GetInjectionOffsets(ByVal bcnfg As BreezeHourlyConfigDictionary) As Dictionary(Of Integer, Integer)
+  Private Shared Function GetInjectionOffsets(ByVal breezeConfig As BreezeHourlyConfigDictionary) As Dictionary(Of Integer, Integer)
 
     Dim offsets As Dictionary(Of Integer, Integer) = New Dictionary(Of Integer, Integer)()
 
     ' With no config the result is an empty dictionary, never Nothing.
-    If Not bcnfg Is Nothing Then
-      For Each config As BreezeHourlyConfigRecord In bcnfg.Values
+    If Not breezeConfig Is Nothing Then
+      For Each config As BreezeHourlyConfigRecord In breezeConfig.Values
         If config.Parameter = BreezeHourlyParameterEnum.Calibration_InjOffset _
         AndAlso PIDFunctions.IsPID(config.FuelType, False) Then
-          ' When several records name the same PID, the last one enumerated from bcnfg.Values
+          ' When several records name the same PID, the last one enumerated from breezeConfig.Values
           ' wins.
           If offsets.ContainsKey(PIDFunctions.StrToPID(config.FuelType, False)) Then
             offsets(PIDFunctions.StrToPID(config.FuelType, False)) = Convert.ToInt32(config.DataSourceNumber)

@@ -55,7 +55,7 @@ Public Module LinearityFunctions
         Dim refVal As Decimal = 0.0
         Dim refVals As Integer = 0
         Dim measVal As Decimal = 0.0
-        Dim meastals As Integer = 0
+        Dim measVals As Integer = 0
 
         Dim minT As Date = Date.MaxValue
         Dim maxT As Date = Date.MinValue
@@ -76,7 +76,7 @@ Public Module LinearityFunctions
 
                 If inj.MeasuredValue_.HasValue Then
                     measVal = measVal + inj.MeasuredValue_.Value
-                    meastals = meastals + 1
+                    measVals = measVals + 1
                 End If
 
                 If inj.ReferenceValue_.HasValue Then
@@ -96,8 +96,8 @@ Public Module LinearityFunctions
             Next
 
             ' A nonzero Integer converts to True, so this guards against dividing by zero.
-            If meastals Then
-                res2 = measVal / meastals
+            If measVals Then
+                res2 = measVal / measVals
             End If
 
             If refVals Then
@@ -342,10 +342,10 @@ Public Module LinearityFunctions
         Dim maxT As Date = Date.MaxValue
 
         Dim pass As Boolean = True
-        Dim userc3 As Boolean = False
+        Dim usesAPS As Boolean = False
 
 
-        ' A null or empty list leaves pass True and userc3 False, so the result is PASSED with no
+        ' A null or empty list leaves pass True and usesAPS False, so the result is PASSED with no
         ' times.
         If Not (lsds Is Nothing) Then
 
@@ -380,7 +380,7 @@ Public Module LinearityFunctions
                 ' This is set when a level passes only on absolute error. That turns an otherwise
                 ' passing test into PASSAPS.
                 If (Not r.PassesLE()) And (r.PassesAPS()) Then
-                    userc3 = True
+                    usesAPS = True
                 End If
 
             Next
@@ -401,7 +401,7 @@ Public Module LinearityFunctions
         ' FAILED is checked first, so one failing level outweighs any pending one.
         If Not pass Then
             res = TestSummaryTestResultCodeType.FAILED
-        ElseIf userc3 Then
+        ElseIf usesAPS Then
             res = TestSummaryTestResultCodeType.PASSAPS
         Else
             res = TestSummaryTestResultCodeType.PASSED
