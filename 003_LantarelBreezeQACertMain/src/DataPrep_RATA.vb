@@ -375,11 +375,11 @@ Public Module DataPrep_RATA
 
         'Use the "calculator" definition for standard deviation of a "Sample V{Difference[i]}" since this is a sample of possible Runs
         'Math.Sqrt(SumSquared(Difference[i]) - ((Sum(Difference[i])^2) / n)) / (n - 1))
-        Dim sumOfDiffSquaredSumOfDiffSquared As Decimal = sumOfDiff * sumOfDiff
+        Dim squaredSumOfDiff As Decimal = sumOfDiff * sumOfDiff
         ' Sample standard deviation with n - 1. Example: differences 1, 2 and 3 give a sum of 6
         ' and a sum of squares of 14, then (14 - 36 / 3) / 2 = 1, whose root is 1. The quotient
         ' goes through Double for Math.Sqrt, so the result carries Double precision.
-        Dim result As Double = Math.Sqrt((CDec(sumOfDiffSquared - (sumOfDiffSquaredSumOfDiffSquared / n)) / CDec(n - 1)))
+        Dim result As Double = Math.Sqrt((CDec(sumOfDiffSquared - (squaredSumOfDiff / n)) / CDec(n - 1)))
 
         Dim stdDev As Nullable(Of Decimal) = New Decimal(result)
 

@@ -526,13 +526,13 @@ Namespace Lantarel.Breeze.QACertMain
             Dim decAdjError As New DPANumeric(Of TermiteDecimal)("Adjusted Error Values", _
                                                                  idpaTimeSource.BeginDate, idpaTimeSource.Count, idpaTimeSource.Interval, _
                                                                  AssembleSFTLDataKey(mpMonPlan.ORISCode_, strUSPID, StackFlowToLoadParamEnum.AdjustedError))
-            Dim ysttInRef As New DPA(Of Boolean)("At Reference Load", _
+            Dim dpaInRef As New DPA(Of Boolean)("At Reference Load", _
                                                  idpaTimeSource.BeginDate, idpaTimeSource.Count, idpaTimeSource.Interval, _
                                                  AssembleSFTLDataKey(mpMonPlan.ORISCode_, strUSPID, StackFlowToLoadParamEnum.IsAtReferenceLoad))
-            Dim ysttRamp As New DPA(Of Boolean)("Ramping", _
+            Dim dpaRamp As New DPA(Of Boolean)("Ramping", _
                                                 idpaTimeSource.BeginDate, idpaTimeSource.Count, idpaTimeSource.Interval, _
                                                 AssembleSFTLDataKey(mpMonPlan.ORISCode_, strUSPID, StackFlowToLoadParamEnum.IsRamping))
-            Dim ysttPreRata As New DPA(Of Boolean)("Pre-RATA", _
+            Dim dpaPreRata As New DPA(Of Boolean)("Pre-RATA", _
                                                    idpaTimeSource.BeginDate, idpaTimeSource.Count, idpaTimeSource.Interval, _
                                                    AssembleSFTLDataKey(mpMonPlan.ORISCode_, strUSPID, StackFlowToLoadParamEnum.IsPreRata))
 
@@ -542,9 +542,9 @@ Namespace Lantarel.Breeze.QACertMain
             CalculateErrorValues(decAdjFlowValue, decLoads, decAdjError, decRatio, blnUseHeatRate)
             ' Passes the location operating time series. If it is Nothing here, blnAllRead is
             ' already false and this line is never reached.
-            CalculateAtReferenceLoad(decLoads, decToCheckOpTime, ysttInRef, decReference)
-            CalculateRamping(decLoads, ysttRamp)
-            CalculatePreRATA(ysttPreRata, dtmReportEnd)
+            CalculateAtReferenceLoad(decLoads, decToCheckOpTime, dpaInRef, decReference)
+            CalculateRamping(decLoads, dpaRamp)
+            CalculatePreRATA(dpaPreRata, dtmReportEnd)
 
             ' Entries are keyed by AssembleSFTLDataKey. SFTLSummaries looks them up with the same
             ' keys, so any key change must be made in both places.
@@ -555,9 +555,9 @@ Namespace Lantarel.Breeze.QACertMain
             dpadReturn.Add(decLoads.Key, decLoads)
             dpadReturn.Add(decUnadjError.Key, decUnadjError)
             dpadReturn.Add(decAdjError.Key, decAdjError)
-            dpadReturn.Add(ysttInRef.Key, ysttInRef)
-            dpadReturn.Add(ysttRamp.Key, ysttRamp)
-            dpadReturn.Add(ysttPreRata.Key, ysttPreRata)
+            dpadReturn.Add(dpaInRef.Key, dpaInRef)
+            dpadReturn.Add(dpaRamp.Key, dpaRamp)
+            dpadReturn.Add(dpaPreRata.Key, dpaPreRata)
 
             Return dpadReturn
 
@@ -624,8 +624,8 @@ Namespace Lantarel.Breeze.QACertMain
                 strOpTime.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
                                                              ReportedHourlyDataParameterEnum.Unit_Time, Nothing))
 
-                Dim khlNew As New ReportKeysAndLoadData(strUnadj, strMODC, strlLoadKeys, mldLoads, strAdj, strBias, strOpTime, strFlowKey, strlFlowKeys)
-                dpaKeysAndLoadData.SetValue(0, khlNew)
+                Dim rklNew As New ReportKeysAndLoadData(strUnadj, strMODC, strlLoadKeys, mldLoads, strAdj, strBias, strOpTime, strFlowKey, strlFlowKeys)
+                dpaKeysAndLoadData.SetValue(0, rklNew)
 
                 For inxTime As Integer = 1 To dpaKeysAndLoadData.Count - 1
                     Dim dtmTime As Date = dpaKeysAndLoadData.TimestampForIndex(inxTime)
@@ -634,9 +634,9 @@ Namespace Lantarel.Breeze.QACertMain
                     ' treats it as inclusive.
                     If mldLoads Is Nothing OrElse mldLoads.EndDateHour_ <= dtmTime Then
                         mldLoads = FindMonitoringLoadData(mpMonPlan, strUSPID, dtmTime)
-                        khlNew = New ReportKeysAndLoadData(strUnadj, strMODC, strlLoadKeys, mldLoads, strAdj, strBias, strOpTime, strFlowKey, strlFlowKeys)
+                        rklNew = New ReportKeysAndLoadData(strUnadj, strMODC, strlLoadKeys, mldLoads, strAdj, strBias, strOpTime, strFlowKey, strlFlowKeys)
                     End If
-                    dpaKeysAndLoadData.SetValue(inxTime, khlNew)
+                    dpaKeysAndLoadData.SetValue(inxTime, rklNew)
                 Next inxTime
             Else
                 ' Flow System is in a Multi-unit configuration.
@@ -706,8 +706,8 @@ Namespace Lantarel.Breeze.QACertMain
                     strlFlowKeys.Add(ReportedHourlyData.AssembleKey(mpMonPlan.ORISCode_, strUSPID, _
                                                                     ReportedHourlyDataParameterEnum.Unknown, Nothing))
                 End If
-                Dim khlNew As New ReportKeysAndLoadData(strUnadj, strMODC, strlLoadKeys, mldLoads, strAdj, strBias, strOpTime, strFlowKey, strlFlowKeys)
-                dpaKeysAndLoadData.SetValue(0, khlNew)
+                Dim rklNew As New ReportKeysAndLoadData(strUnadj, strMODC, strlLoadKeys, mldLoads, strAdj, strBias, strOpTime, strFlowKey, strlFlowKeys)
+                dpaKeysAndLoadData.SetValue(0, rklNew)
 
                 For inxTime As Integer = 1 To dpaKeysAndLoadData.Count - 1
                     Dim dtmTime As Date = dpaKeysAndLoadData.TimestampForIndex(inxTime)
@@ -788,9 +788,9 @@ Namespace Lantarel.Breeze.QACertMain
                     ' A new instance is created only when load data or configurations changed,
                     ' which preserves the reference comparison used by FindStackFlowToLoadData.
                     If blnNewUnitIDs Then
-                        khlNew = New ReportKeysAndLoadData(strUnadj, strMODC, strlLoadKeys, mldLoads, strAdj, strBias, strOpTime, strFlowKey, strlFlowKeys)
+                        rklNew = New ReportKeysAndLoadData(strUnadj, strMODC, strlLoadKeys, mldLoads, strAdj, strBias, strOpTime, strFlowKey, strlFlowKeys)
                     End If
-                    dpaKeysAndLoadData.SetValue(inxTime, khlNew)
+                    dpaKeysAndLoadData.SetValue(inxTime, rklNew)
                 Next inxTime
 
             End If
@@ -1320,13 +1320,13 @@ Namespace Lantarel.Breeze.QACertMain
                 Dim dpaAtLoad As DPA(Of Boolean) = TryCast(dpadSFTLData.ItemOrNothing(AssembleSFTLDataKey(mpMonPlan.ORISCode_, strUSPID, StackFlowToLoadParamEnum.IsAtReferenceLoad)), DPA(Of Boolean))
                 Dim decAdjError As DPANumeric(Of TermiteDecimal) = TryCast(dpadSFTLData.ItemOrNothing(AssembleSFTLDataKey(mpMonPlan.ORISCode_, strUSPID, StackFlowToLoadParamEnum.AdjustedError)), DPANumeric(Of TermiteDecimal))
                 Dim decUnadjError As DPANumeric(Of TermiteDecimal) = TryCast(dpadSFTLData.ItemOrNothing(AssembleSFTLDataKey(mpMonPlan.ORISCode_, strUSPID, StackFlowToLoadParamEnum.UnadjustedError)), DPANumeric(Of TermiteDecimal))
-                Dim ysttRamping As DPA(Of Boolean) = TryCast(dpadSFTLData.ItemOrNothing(AssembleSFTLDataKey(mpMonPlan.ORISCode_, strUSPID, StackFlowToLoadParamEnum.IsRamping)), DPA(Of Boolean))
-                Dim ysttPreRata As DPA(Of Boolean) = TryCast(dpadSFTLData.ItemOrNothing(AssembleSFTLDataKey(mpMonPlan.ORISCode_, strUSPID, StackFlowToLoadParamEnum.IsPreRata)), DPA(Of Boolean))
+                Dim dpaRamping As DPA(Of Boolean) = TryCast(dpadSFTLData.ItemOrNothing(AssembleSFTLDataKey(mpMonPlan.ORISCode_, strUSPID, StackFlowToLoadParamEnum.IsRamping)), DPA(Of Boolean))
+                Dim dpaPreRata As DPA(Of Boolean) = TryCast(dpadSFTLData.ItemOrNothing(AssembleSFTLDataKey(mpMonPlan.ORISCode_, strUSPID, StackFlowToLoadParamEnum.IsPreRata)), DPA(Of Boolean))
 
                 ' On a bad dictionary, all summaries remain zeroed with AvgError Nothing and
                 ' HoursUsed 0.
                 If dpaAtLoad Is Nothing OrElse decAdjError Is Nothing OrElse decUnadjError Is Nothing OrElse _
-                   ysttRamping Is Nothing OrElse ysttPreRata Is Nothing Then
+                   dpaRamping Is Nothing OrElse dpaPreRata Is Nothing Then
                     ' Error - bad set
                     MessageRaising.RaiseMessage(SeverityLevel.ProgrammingError, "BQAM-0110", "Error in initializing SFTLSummaries, data dictionary not set correctly.")
                     Return
@@ -1339,8 +1339,8 @@ Namespace Lantarel.Breeze.QACertMain
                         ' At reference ...
                         Dim decAdjErrorValue As TermiteDecimal = decAdjError.GetValue(inxSFTL)
                         Dim decUnadjErrorValue As TermiteDecimal = decUnadjError.GetValue(inxSFTL)
-                        Dim blnRamping As Boolean = ysttRamping.GetValue(inxSFTL)
-                        Dim blnPreRata As Boolean = ysttPreRata.GetValue(inxSFTL)
+                        Dim blnRamping As Boolean = dpaRamping.GetValue(inxSFTL)
+                        Dim blnPreRata As Boolean = dpaPreRata.GetValue(inxSFTL)
                         For inxRefLoad As Integer = 0 To 1
                             For inxHOFuel As Integer = 0 To 1
                                 For inxRamp As Integer = 0 To 1
