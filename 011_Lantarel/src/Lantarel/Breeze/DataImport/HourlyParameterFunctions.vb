@@ -704,10 +704,10 @@ Namespace Lantarel.Breeze.DataImport
 
                 ' This check only raises BDI-0008 and leaves success True, so an ORIS segment of
                 ' "1234" is accepted as ORIS 1234.
-                If nameSegments(0).Trim.Length <> 6 Then
+                If nameSegments(0).Trim.Length <> Lantarel.Breeze.General.Constants.OrisLength Then
                     If createErrorMsgs Then
                         RaiseMessage(SeverityLevel.Err, "BDI-0008", "ORIS must be " & _
-                            CStr(6) + " digits.", _
+                            CStr(Lantarel.Breeze.General.Constants.OrisLength) + " digits.", _
                             "ORIS=" & nameSegments(0), _
                             "ItemName=" & itemName, _
                             "DataSource=" & dataSourceTextForErrMsg)
@@ -716,7 +716,7 @@ Namespace Lantarel.Breeze.DataImport
             End If
 
             ' Ensure that USP is not too long.  
-            If nameSegments(1).Trim.Length > 6 OrElse nameSegments(1).Trim.Length = 0 Then
+            If nameSegments(1).Trim.Length > Lantarel.Breeze.General.Constants.UnitIDLength OrElse nameSegments(1).Trim.Length = 0 Then
                 If createErrorMsgs Then
                     RaiseMessage(SeverityLevel.Err, "BDI-0009", "Unit/stack/pipe ID is invalid.", _
                         "UnitStackPipeID=" & nameSegments(1), _
