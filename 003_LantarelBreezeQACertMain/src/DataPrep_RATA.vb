@@ -379,7 +379,7 @@ Public Module DataPrep_RATA
         ' Sample standard deviation with n - 1. Example: differences 1, 2 and 3 give a sum of 6
         ' and a sum of squares of 14, then (14 - 36 / 3) / 2 = 1, whose root is 1. The quotient
         ' goes through Double for Math.Sqrt, so the result carries Double precision.
-        Dim result As Double = Math.Sqrt((CDec(sumOfDiffSquared - (squaredSumOfDiff / n)) / CDec(n - 1)))
+        Dim result As Double = Math.Sqrt(((sumOfDiffSquared - (squaredSumOfDiff / n)) / CDec(n - 1)))
 
         Dim stdDev As Nullable(Of Decimal) = New Decimal(result)
 
@@ -889,7 +889,7 @@ Public Module DataPrep_RATA
             Dim hourlyFlow As Decimal = DataPrep_RATA.WetStackFlow(v, a, Ps, Ts)
 
             'Round this to the nearest thousand (Numeric(7,0))
-            frrd.AverageStackFlowRate_ = Math.Round(CDec(hourlyFlow / 1000), 0) * 1000
+            frrd.AverageStackFlowRate_ = Math.Round(hourlyFlow / 1000, 0) * 1000
 
         Else
             'Just in case we can not calculate this Null it out
@@ -1442,7 +1442,7 @@ Public Module DataPrep_RATA
         Next
 
         If validPtCount > 0 Then
-            Return New Decimal?(CDec(total / validPtCount))
+            Return New Decimal?(total / validPtCount)
         End If
 
         Return Nothing
