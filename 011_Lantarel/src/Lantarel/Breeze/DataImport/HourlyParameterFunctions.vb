@@ -152,7 +152,7 @@ Namespace Lantarel.Breeze.DataImport
             '   the subparameter.
             '       Assumes groups are arranged into groups of 100.
             '-------------------------------------------------------------------
-            Return CType(CInt((param \ 100) * 100), BreezeHourlyParameterGroupEnum)
+            Return CType((param \ 100) * 100, BreezeHourlyParameterGroupEnum)
         End Function
 #End Region
 
