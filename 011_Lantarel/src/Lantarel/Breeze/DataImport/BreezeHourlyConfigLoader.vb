@@ -294,7 +294,7 @@ Namespace Lantarel.Breeze.DataImport
             ' and the F-23 records, including SO2RATECEM.TIME.
             Dim monCEM_Needed As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.SO2_CEM, firstTStamp, lastTStamp) OrElse _
                                            usp.IsMonMethodDefined_(MonMethodCategory.SO2_Rate, firstTStamp, lastTStamp)
-            Dim f_emAbbrev_Needed As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.SO2_F_Equation, firstTStamp, lastTStamp) OrElse _
+            Dim f23_Needed As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.SO2_F_Equation, firstTStamp, lastTStamp) OrElse _
                                                usp.IsMonMethodDefined_(MonMethodCategory.SO2_Rate, firstTStamp, lastTStamp)
             Dim mdpStart_Needed As Boolean = False
             ' SO2ConcOnly always requires the CEM records. A substitution record is recommended
@@ -309,7 +309,7 @@ Namespace Lantarel.Breeze.DataImport
             ' VB's And does not short-circuit, so every unit/stack is checked and reports its own
             ' messages even after an earlier one has failed. Switching to AndAlso would stop
             ' checking after the first failure.
-            isOK = isOK And CheckRecords_SO2_OneUSP(records, mp, firstTStamp, lastTStamp, usp, monCEM_Needed, f_emAbbrev_Needed, mdpStart_Needed)
+            isOK = isOK And CheckRecords_SO2_OneUSP(records, mp, firstTStamp, lastTStamp, usp, monCEM_Needed, f23_Needed, mdpStart_Needed)
          Next
 
          Return isOK

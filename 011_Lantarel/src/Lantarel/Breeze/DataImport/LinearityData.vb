@@ -1013,11 +1013,11 @@ Namespace Lantarel.Breeze.DataImport
                     End Select
 
                     'gases & injs
-                    For Each gasummary As GasLevelCodeType In System.Enum.GetValues(GetType(GasLevelCodeType))
+                    For Each gasLevel As GasLevelCodeType In System.Enum.GetValues(GetType(GasLevelCodeType))
                         ' Injections are matched through the wrapper in their Tag, so their order
                         ' within a summary does not matter. Injections without a wrapper are left
                         ' out.
-                        Dim tsdGas As LinearitySummaryData = linearity.GetLinearityGasSummary_(gasummary)
+                        Dim tsdGas As LinearitySummaryData = linearity.GetLinearityGasSummary_(gasLevel)
                         If (tsdGas IsNot Nothing) Then
                             For Each tsdLinInj As LinearityInjectionData In tsdGas.LinearityInjectionData
                                 Dim cgalInj As CGALinInjectionWrapper = TryCast(tsdLinInj.Tag, CGALinInjectionWrapper)
@@ -1040,7 +1040,7 @@ Namespace Lantarel.Breeze.DataImport
                                 End If
                             Next
                         End If
-                    Next gasummary
+                    Next gasLevel
 
                     'protocol gases, bottles
                     Dim dictGas As New Dictionary(Of CGALinGasLevelEnum, List(Of ProtocolGasData))
