@@ -217,21 +217,21 @@ Public Module DataCheck_RATA
                End If
 
                'Check the mean difference
-               dMeanDiffPass = rsd.RelativeAccuracy_.HasValue AndAlso rsd.RelativeAccuracy_.Value <= 7.5D
+               dMeanDiffPass = rsd.RelativeAccuracy_.HasValue AndAlso rsd.RelativeAccuracy_.Value <= CONST_FreqLimit_RA
                If Not dMeanDiffPass Then
                   Select Case sys.SystemTypeCode
                      Case SystemTypeCodeType.Gas, SystemTypeCodeType.NOxE, SystemTypeCodeType.NOxP
                         'These do not need a mean difference
                      Case SystemTypeCodeType.NOx 'NOx
-                        dMeanDiffPass = rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= 0.2D
+                        dMeanDiffPass = rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= CONST_LowEmitter_lbmmBtu
                         If dMeanDiffPass Then
-                           dMeanDiffPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= 0.015D
+                           dMeanDiffPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_lbmmBtu
                         End If
 
                      Case SystemTypeCodeType.NOxC, SystemTypeCodeType.SO2 'NOxC, SO2
-                        dMeanDiffPass = rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= 250
+                        dMeanDiffPass = rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= CONST_LowEmitter_ppm
                         If dMeanDiffPass Then
-                           dMeanDiffPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= 12
+                           dMeanDiffPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_ppm
                         End If
 
                      Case SystemTypeCodeType.Flow
@@ -247,18 +247,18 @@ Public Module DataCheck_RATA
                            ' passes.
                            dRefVel = rsd.MeanRATAReferenceValue_.Value * 3600 / rsd.StackArea_.Value
                            dRata = rsd.MeanDifference_.Value * 3600 / rsd.StackArea_.Value
-                           If dRefVel <= 10 Then
-                              dMeanDiffPass = Math.Abs(dRata) <= 1.5D
+                           If dRefVel <= CONST_LowEmitter_fps Then
+                              dMeanDiffPass = Math.Abs(dRata) <= CONST_FreqLimit_APS_Flow
                            Else
                               dMeanDiffPass = False
                            End If
                         End If
 
                      Case SystemTypeCodeType.CO2, SystemTypeCodeType.O2
-                        dMeanDiffPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= 0.7D
+                        dMeanDiffPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_CO2O2
 
                      Case SystemTypeCodeType.H2O, SystemTypeCodeType.H2OM
-                        dMeanDiffPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= 1
+                        dMeanDiffPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_H2O
 
                   End Select
 
@@ -769,8 +769,8 @@ Public Module DataCheck_RATA
       Dim dicRuns As New Dictionary(Of Integer, RATARunData)
       Dim bGapInSequence As Boolean = False
       ' Minimum length of a used run, in minutes: 21, or 5 for flow systems.
-      Dim tRATADur As Decimal = 21
-      If Not sys Is Nothing AndAlso sys.SystemTypeCode = SystemTypeCodeType.Flow Then tRATADur = 5
+      Dim tRATADur As Decimal = CONST_RunTime_Min_Gas
+      If Not sys Is Nothing AndAlso sys.SystemTypeCode = SystemTypeCodeType.Flow Then tRATADur = CONST_RunTime_Min_Flow
       If rsd.RATARunData IsNot Nothing Then
          For Each rrd As RATARunData In rsd.RATARunData
             Dim bActive As Boolean = False
@@ -1110,8 +1110,8 @@ Public Module DataCheck_RATA
       If dAPSPass AndAlso dRelAcc.HasValue Then
          ' There are two tiers. A relative accuracy up to 10 passes the outer tier, and up to 7.5
          ' also passes the initial tier. Example: 8.0 passes only the outer tier.
-         dAPSPass = dRelAcc.Value <= 10
-         dAPSInitPass = dRelAcc.Value <= 7.5D
+         dAPSPass = dRelAcc.Value <= CONST_PassLimit_RA
+         dAPSInitPass = dRelAcc.Value <= CONST_FreqLimit_RA
 
          ' The mean-difference alternatives are only evaluated when relative accuracy exceeds 10.
          ' They stay False for any level that passed on relative accuracy.
@@ -1120,26 +1120,26 @@ Public Module DataCheck_RATA
                Case SystemTypeCodeType.Gas, SystemTypeCodeType.NOxE, SystemTypeCodeType.NOxP
                   'These do not need a mean difference
                Case SystemTypeCodeType.NOx 'NOx
-                  If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= 0.2D Then
-                     dMeanDiffAPSPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= 0.02D
-                     dMeanDiffAPSInitPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= 0.015D
+                  If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= CONST_LowEmitter_lbmmBtu Then
+                     dMeanDiffAPSPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_PassLimit_APS_lbmmBtu
+                     dMeanDiffAPSInitPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_lbmmBtu
                   End If
 
                Case SystemTypeCodeType.NOxC, SystemTypeCodeType.SO2 'NOxC, SO2
                   ' The reference-value ceiling here is 15, while the frequency check in
                   ' CheckRATAOneTest uses 250 for the same systems.
                   If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= 15 Then
-                     dMeanDiffAPSPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= 15
-                     dMeanDiffAPSInitPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= 12
+                     dMeanDiffAPSPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_PassLimit_APS_ppm
+                     dMeanDiffAPSInitPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_ppm
                   End If
 
                Case SystemTypeCodeType.CO2, SystemTypeCodeType.O2
-                  dMeanDiffAPSPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= 1
-                  dMeanDiffAPSInitPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= 0.7D
+                  dMeanDiffAPSPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_PassLimit_APS_CO2O2
+                  dMeanDiffAPSInitPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_CO2O2
 
                Case SystemTypeCodeType.H2O, SystemTypeCodeType.H2OM
-                  dMeanDiffAPSPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= 1.5D
-                  dMeanDiffAPSInitPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= 1
+                  dMeanDiffAPSPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_PassLimit_APS_H2O
+                  dMeanDiffAPSInitPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_H2O
 
                Case SystemTypeCodeType.Flow
                   ' As in CheckRATAOneTest, a zero stack area throws here, and the catch in
@@ -1148,9 +1148,9 @@ Public Module DataCheck_RATA
                      Dim dRefVel As Decimal, dRata As Decimal
                      dRefVel = rsd.MeanRATAReferenceValue_.Value * 3600 / rsd.StackArea_.Value
                      dRata = rsd.MeanDifference_.Value * 3600 / rsd.StackArea_.Value
-                     If dRefVel <= 10 Then
+                     If dRefVel <= CONST_LowEmitter_fps Then
                         dMeanDiffAPSPass = Math.Abs(dRata) <= 1.5D
-                        dMeanDiffAPSInitPass = Math.Abs(dRata) <= 1.5D
+                        dMeanDiffAPSInitPass = Math.Abs(dRata) <= CONST_FreqLimit_APS_Flow
                      End If
                   End If
 
@@ -1207,16 +1207,16 @@ Public Module DataCheck_RATA
                dBAF = 1
                dSpecialBAF = Nothing
             Case SystemTypeCodeType.NOx 'NOx
-               If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= 0.2D Then
-                  dSpecialBAF = 1.111D
+               If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= CONST_LowEmitter_lbmmBtu Then
+                  dSpecialBAF = CONST_LowEmitter_BAFMax
                End If
             Case SystemTypeCodeType.NOxC, SystemTypeCodeType.SO2 'NOxC, SO2
-               If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= 250 Then
-                  dSpecialBAF = 1.111D
+               If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= CONST_LowEmitter_ppm Then
+                  dSpecialBAF = CONST_LowEmitter_BAFMax
                End If
             Case SystemTypeCodeType.Flow 'Flow
                If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.StackArea_.HasValue Then
-                  If rsd.MeanRATAReferenceValue_.Value * 3600 / rsd.StackArea_.Value <= 10 Then dSpecialBAF = 1.111D
+                  If rsd.MeanRATAReferenceValue_.Value * 3600 / rsd.StackArea_.Value <= CONST_LowEmitter_fps Then dSpecialBAF = CONST_LowEmitter_BAFMax
                End If
          End Select
       End If
