@@ -335,11 +335,11 @@ Public Module LinearityFunctions
     End Class
 
     Public Function CalculateTestSummarySummary(ByVal comp As ComponentTypeCodeType, ByVal lsds As ArrayList) As LinearityTestSummarySummaryResult
-        ' minT and maxT hold the opposite of what their names suggest. minT starts at
-        ' Date.MinValue and rises to the latest injection time. maxT starts at Date.MaxValue and
-        ' falls to the earliest. The sentinel checks near the end swap them back into min and max.
-        Dim minT As Date = Date.MinValue
-        Dim maxT As Date = Date.MaxValue
+        ' latestT starts at Date.MinValue and rises to the latest injection time. earliestT starts at
+        ' Date.MaxValue and falls to the earliest. The sentinel checks near the end turn them into min
+        ' and max.
+        Dim latestT As Date = Date.MinValue
+        Dim earliestT As Date = Date.MaxValue
 
         Dim pass As Boolean = True
         Dim usesAPS As Boolean = False
@@ -361,14 +361,14 @@ Public Module LinearityFunctions
                 Dim si As LinearityInjectionSummaryResult = CalculateInjectionSummary(lsd.LinearityInjectionData)
 
                 If si.MinimumTime.HasValue Then
-                    If (si.MinimumTime.Value < maxT) Then
-                        maxT = si.MinimumTime.Value
+                    If (si.MinimumTime.Value < earliestT) Then
+                        earliestT = si.MinimumTime.Value
                     End If
                 End If
 
                 If si.MaximumTime.HasValue Then
-                    If (si.MaximumTime.Value > minT) Then
-                        minT = si.MaximumTime.Value
+                    If (si.MaximumTime.Value > latestT) Then
+                        latestT = si.MaximumTime.Value
                     End If
                 End If
 
@@ -390,12 +390,12 @@ Public Module LinearityFunctions
         Dim max As Nullable(Of DateTime) = Nothing
         Dim res As TestSummaryTestResultCodeType = Nothing
 
-        If (maxT <> Date.MaxValue) Then
-            min = maxT
+        If (earliestT <> Date.MaxValue) Then
+            min = earliestT
         End If
 
-        If (minT <> Date.MinValue) Then
-            max = minT
+        If (latestT <> Date.MinValue) Then
+            max = latestT
         End If
 
         ' FAILED is checked first, so one failing level outweighs any pending one.
