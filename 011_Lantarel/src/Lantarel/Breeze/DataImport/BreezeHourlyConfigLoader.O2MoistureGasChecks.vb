@@ -935,8 +935,7 @@ Partial Public Class BreezeHourlyConfigLoader
         ' GAS records are looked up by plant, unit/stack ID, parameter and the system's fuel code.
         ' Two gas flow systems with the same fuel code on one unit/stack therefore read the same
         ' records and get the same flags.
-        Dim isDefault As Boolean = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_SO2DefaultRate, ms.FuelCode_) IsNot Nothing
-        ms.UseFormulaD5_ = isDefault
+        ms.UseFormulaD5_ = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_SO2DefaultRate, ms.FuelCode_) IsNot Nothing
 
         Dim isSulfur As Boolean = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_Sulfur, ms.FuelCode_) IsNot Nothing
         Dim isSulfurSource As Boolean = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Gas_SulfurSource, ms.FuelCode_) IsNot Nothing
