@@ -1454,9 +1454,9 @@ Namespace Lantarel.Breeze.QACertMain
                 ' location and locations in plan order.
                 If strUSPID = "" OrElse locInfo.USPID = strUSPID Then
 
-                    For Each uaInfo As UnitData In locInfo.UnitData
+                    For Each unitInfo As UnitData In locInfo.UnitData
 
-                        For Each msInfo As MonitoringSystemData In uaInfo.MonitoringSystemData
+                        For Each msInfo As MonitoringSystemData In unitInfo.MonitoringSystemData
                             If msInfo.MonitoringSystemID = strMID Then Return msInfo
                         Next
 
