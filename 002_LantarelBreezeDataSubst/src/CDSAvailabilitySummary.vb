@@ -788,7 +788,7 @@ Public Class CDSAvailabilitySummary
                     blnContinue = True
 
                     'Bring it back to exactly 8760 hours worth of data.
-                    lngStartFillCount = intGoodHours + intInvalidHours - 8760
+                    lngStartFillCount = intGoodHours + intInvalidHours - CDSDefs.CDSP75_NeededOpHours
                     lngStartFillDataPoint = sbaStatusBlocks(lngStartFillIndex).intStartIndex + lngStartFillCount - 1
 
                     'Subtract the bump over from the running totals.
@@ -1185,12 +1185,12 @@ Public Class CDSAvailabilitySummary
 
                                 'Test to see if we must remove back in.
                                 If lngStartDataPoint - lngStartFillDataPoint > CDSDefs.CDSMaxLookBackHours Or _
-                                    intGoodHours + intInvalidHours > 8760 Then
+                                    intGoodHours + intInvalidHours > CDSDefs.CDSP75_NeededOpHours Then
 
 
                                     'Test case version
                                     If sbaStatusBlocks(lngStartFillIndex).intValidity = CDSDefs.CDSValidityTags.Down AndAlso _
-                                      intGoodHours + intInvalidHours > 8760 Then
+                                      intGoodHours + intInvalidHours > CDSDefs.CDSP75_NeededOpHours Then
                                         While lngStartFillIndex < sbaStatusBlocks.Length - 1 AndAlso _
                                             sbaStatusBlocks(lngStartFillIndex).intValidity = CDSDefs.CDSValidityTags.Down
                                             lngStartFillIndex += 1
@@ -1236,12 +1236,12 @@ Public Class CDSAvailabilitySummary
 
                                     'Test to see if we must remove in.
                                     If lngStartDataPoint - lngStartFillDataPoint > CDSDefs.CDSMaxLookBackHours Or _
-                                        intGoodHours + intInvalidHours > 8760 Then
+                                        intGoodHours + intInvalidHours > CDSDefs.CDSP75_NeededOpHours Then
 
 
                                         'Adding check to assure available is there.  If the change is later in a block, we need this.
                                         If sbaStatusBlocks(lngStartFillIndex).intValidity = CDSDefs.CDSValidityTags.Down AndAlso _
-                                          intGoodHours + intInvalidHours > 8760 Then
+                                          intGoodHours + intInvalidHours > CDSDefs.CDSP75_NeededOpHours Then
                                             While lngStartFillIndex < sbaStatusBlocks.Length - 1 AndAlso _
                                                 sbaStatusBlocks(lngStartFillIndex).intValidity = CDSDefs.CDSValidityTags.Down
                                                 lngStartFillIndex += 1
@@ -1346,7 +1346,7 @@ Public Class CDSAvailabilitySummary
                                     'Then find how much over it goes and trim removing any small data points until
                                     '  all the good hours are under 8760.
                                     While lngFullStartIndex - lngStartFillDataPoint > CDSDefs.CDSMaxLookBackHours Or _
-                                        intGoodHours + intInvalidHours > 8760
+                                        intGoodHours + intInvalidHours > CDSDefs.CDSP75_NeededOpHours
 
                                         ' Out-of-season tail hours were never counted, so the tail
                                         ' moves past them without changing the totals.

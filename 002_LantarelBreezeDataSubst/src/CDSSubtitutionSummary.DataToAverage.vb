@@ -242,10 +242,10 @@ Partial Public Class CDSSubtitutionSummary
                             ' the target, ends the whole walk.
                             If intCurrentDataIndex < 0 Then
                                 bolReadyToLeave_Block = True
-                            ElseIf intTotalDataUsed >= 720 Then
+                            ElseIf intTotalDataUsed >= CDSDefs.CDSSO2_NeededValidHours Then
                                 bolReadyToLeave_Block = True
                                 bolReadyToLeave = True
-                            ElseIf intTargetIndex - intDataIndex >= 26280 Then
+                            ElseIf intTargetIndex - intDataIndex >= CDSDefs.CDSMaxLookBackHours Then
                                 bolReadyToLeave_Block = True
                                 bolReadyToLeave = True
                             End If
@@ -263,7 +263,7 @@ Partial Public Class CDSSubtitutionSummary
                         intCurrentDataIndex = _sbaStatusBlocks(intBlockIndex).intBlockSize - 1
                         intDataIndex = _sbaStatusBlocks(intBlockIndex).intStartIndex + intCurrentDataIndex
 
-                        If intTargetIndex - intDataIndex >= 26280 Then
+                        If intTargetIndex - intDataIndex >= CDSDefs.CDSMaxLookBackHours Then
                             bolReadyToLeave = True
                         End If
                     End If
@@ -480,10 +480,10 @@ Partial Public Class CDSSubtitutionSummary
                             ' Same exits as the SO2/O2 family, but the count limit is 2160.
                             If intCurrentDataIndex < 0 Then
                                 bolReadyToLeave_Block = True
-                            ElseIf intTotalDataUsed >= 2160 Then
+                            ElseIf intTotalDataUsed >= CDSDefs.CDSNOx_NeededValidHours Then
                                 bolReadyToLeave_Block = True
                                 bolReadyToLeave = True
-                            ElseIf intTargetIndex - intDataIndex >= 26280 Then
+                            ElseIf intTargetIndex - intDataIndex >= CDSDefs.CDSMaxLookBackHours Then
                                 bolReadyToLeave_Block = True
                                 bolReadyToLeave = True
                             End If
@@ -503,7 +503,7 @@ Partial Public Class CDSSubtitutionSummary
                             intCurrentDataIndex = _sbaStatusBlocks(intBlockIndex).intBlockSize - 1
                             intDataIndex = _sbaStatusBlocks(intBlockIndex).intStartIndex + intCurrentDataIndex
 
-                            If intTargetIndex - intDataIndex >= 26280 Then
+                            If intTargetIndex - intDataIndex >= CDSDefs.CDSMaxLookBackHours Then
                                 bolReadyToLeave = True
                             End If
                         End If
@@ -644,7 +644,7 @@ Partial Public Class CDSSubtitutionSummary
                             ' Non-co-fired and co-fired readings have separate caps of 720. Once
                             ' one cap is full, its hours are passed over while the walk keeps
                             ' looking for the other kind.
-                            If intFuel = 0 AndAlso intTotalDataUsed < 720 Then
+                            If intFuel = 0 AndAlso intTotalDataUsed < CDSDefs.CDSFuel_NeededOpHours Then
 
                                 If _intSubRule <> CDSDefs.CDSSubstitutionRules.OzoneOnlyFuel OrElse _
                                     (_intSubRule = CDSDefs.CDSSubstitutionRules.OzoneOnlyFuel AndAlso bolTargetIsOzone = True) Then
@@ -667,7 +667,7 @@ Partial Public Class CDSSubtitutionSummary
                                 End If
                             End If
 
-                            If intFuel = 1 AndAlso intTotalCoFiredDataUsed < 720 Then
+                            If intFuel = 1 AndAlso intTotalCoFiredDataUsed < CDSDefs.CDSFuel_NeededOpHours Then
 
                                 If _intSubRule <> CDSDefs.CDSSubstitutionRules.OzoneOnlyFuel OrElse _
                                     (_intSubRule = CDSDefs.CDSSubstitutionRules.OzoneOnlyFuel AndAlso bolTargetIsOzone = True) Then
@@ -695,13 +695,13 @@ SkipFuelPastLabel:
 
                             If intCurrentDataIndex < 0 Then
                                 bolReadyToLeave_Block = True
-                            ElseIf _intDefinedFuelCount <= 1 AndAlso intTotalDataUsed >= 720 Then
+                            ElseIf _intDefinedFuelCount <= 1 AndAlso intTotalDataUsed >= CDSDefs.CDSFuel_NeededOpHours Then
                                 bolReadyToLeave_Block = True
                                 bolReadyToLeave = True
-                            ElseIf intTotalDataUsed >= 720 AndAlso intTotalCoFiredDataUsed >= 720 Then
+                            ElseIf intTotalDataUsed >= CDSDefs.CDSFuel_NeededOpHours AndAlso intTotalCoFiredDataUsed >= CDSDefs.CDSFuel_NeededOpHours Then
                                 bolReadyToLeave_Block = True
                                 bolReadyToLeave = True
-                            ElseIf intTargetIndex - intDataIndex >= 26280 Then
+                            ElseIf intTargetIndex - intDataIndex >= CDSDefs.CDSMaxLookBackHours Then
                                 bolReadyToLeave_Block = True
                                 bolReadyToLeave = True
                             End If
@@ -717,7 +717,7 @@ SkipFuelPastLabel:
                         intCurrentDataIndex = _sbaStatusBlocks(intBlockIndex).intBlockSize - 1
                         intDataIndex = _sbaStatusBlocks(intBlockIndex).intStartIndex + intCurrentDataIndex
 
-                        If intTargetIndex - intDataIndex >= 26280 Then
+                        If intTargetIndex - intDataIndex >= CDSDefs.CDSMaxLookBackHours Then
                             bolReadyToLeave = True
                         End If
                     End If

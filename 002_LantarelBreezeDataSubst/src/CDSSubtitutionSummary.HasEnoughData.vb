@@ -271,7 +271,7 @@ Partial Public Class CDSSubtitutionSummary
                             Case Is = CDSValidityTags.Good
                                 intTotalValidCount += _sbaStatusBlocks(intNewStartIndex).intBlockSize
                         End Select
-                        If intTotalValidCount >= 720 Then
+                        If intTotalValidCount >= CDSDefs.CDSSO2_NeededValidHours Then
                             done = True
                             ' Values in the block that reaches the threshold are removed if
                             ' they lie past the target. For example, a block from 100 to 149
@@ -290,7 +290,7 @@ Partial Public Class CDSSubtitutionSummary
                         ' Running out of blocks ends the loop with whatever count was reached.
                         If intNewStartIndex >= _sbaStatusBlocks.Length Then done = True
                     End While
-                    If intTotalValidCount >= 720 Then Return True
+                    If intTotalValidCount >= CDSDefs.CDSSO2_NeededValidHours Then Return True
                 Case CDSSubstitutionRules.OzoneOnlySO2, CDSSubstitutionRules.OzoneNonOzoneSO2, _
                         CDSSubstitutionRules.OzoneOnlyO2, CDSSubstitutionRules.OzoneNonOzoneO2
 
@@ -371,7 +371,7 @@ Partial Public Class CDSSubtitutionSummary
                         End Select
                         ' The block index advances after every block. The exit checks below
                         ' decide whether the loop ends.
-                        If tempint3 >= 720 Then
+                        If tempint3 >= CDSDefs.CDSSO2_NeededValidHours Then
                             intTotalNeededCounter = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 - tempint2
                             If intTotalNeededCounter > 0 Then
                                 Select Case _sbaStatusBlocks(intNewStartIndex).intValidity
@@ -379,7 +379,7 @@ Partial Public Class CDSSubtitutionSummary
                                         tempint3 -= intTotalNeededCounter
                                 End Select
                             End If
-                        ElseIf tempint4 >= 720 Then
+                        ElseIf tempint4 >= CDSDefs.CDSSO2_NeededValidHours Then
                             intTotalNeededCounter = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 - intNonOzoneStartIndex
                             If intTotalNeededCounter > 0 Then
                                 Select Case _sbaStatusBlocks(intNewStartIndex).intValidity
@@ -394,21 +394,21 @@ Partial Public Class CDSSubtitutionSummary
                         ' are met.
                         If intNewStartIndex >= _sbaStatusBlocks.Length Then
                             done = True
-                        ElseIf (Not blnCountNonCoFireHours) AndAlso tempint3 >= 720 Then
+                        ElseIf (Not blnCountNonCoFireHours) AndAlso tempint3 >= CDSDefs.CDSSO2_NeededValidHours Then
                             done = True
-                        ElseIf (Not blnOzoneOnlyStartReached) AndAlso tempint4 >= 720 Then
+                        ElseIf (Not blnOzoneOnlyStartReached) AndAlso tempint4 >= CDSDefs.CDSSO2_NeededValidHours Then
                             done = True
-                        ElseIf tempint3 >= 720 AndAlso tempint4 >= 720 Then
+                        ElseIf tempint3 >= CDSDefs.CDSSO2_NeededValidHours AndAlso tempint4 >= CDSDefs.CDSSO2_NeededValidHours Then
                             done = True
                         End If
                     End While
                     ' The return uses the same three cases as the loop exit. Anything else
                     ' falls through to Return False.
-                    If (Not blnCountNonCoFireHours) AndAlso tempint3 >= 720 Then
+                    If (Not blnCountNonCoFireHours) AndAlso tempint3 >= CDSDefs.CDSSO2_NeededValidHours Then
                         Return True
-                    ElseIf (Not blnOzoneOnlyStartReached) AndAlso tempint4 >= 720 Then
+                    ElseIf (Not blnOzoneOnlyStartReached) AndAlso tempint4 >= CDSDefs.CDSSO2_NeededValidHours Then
                         Return True
-                    ElseIf tempint3 >= 720 AndAlso tempint4 >= 720 Then
+                    ElseIf tempint3 >= CDSDefs.CDSSO2_NeededValidHours AndAlso tempint4 >= CDSDefs.CDSSO2_NeededValidHours Then
                         Return True
                     End If
                 ' NOx rules need 2160 Good values, against 720 for SO2, O2 and Hg. The
@@ -425,7 +425,7 @@ Partial Public Class CDSSubtitutionSummary
                                 intTotalValidCount += _sbaStatusBlocks(intNewStartIndex).intBlockSize
                         End Select
                         ' Trimming works as in the 720 case, with 2160 as the threshold.
-                        If intTotalValidCount >= 2160 Then
+                        If intTotalValidCount >= CDSDefs.CDSNOx_NeededValidHours Then
                             done = True
                             intTotalNeededCounter = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 - intTargetIndex
                             If intTotalNeededCounter > 0 Then
@@ -439,7 +439,7 @@ Partial Public Class CDSSubtitutionSummary
                         End If
                         If intNewStartIndex >= _sbaStatusBlocks.Length Then done = True
                     End While
-                    If intTotalValidCount >= 2160 Then Return True
+                    If intTotalValidCount >= CDSDefs.CDSNOx_NeededValidHours Then Return True
 
                 ' Same ozone and non-ozone split as the SO2 and O2 ozone rules, with 2160 as
                 ' the threshold.
@@ -507,7 +507,7 @@ Partial Public Class CDSSubtitutionSummary
                                     tempint4 += _sbaStatusBlocks(intNewStartIndex).intBlockSize
                                 End If
                         End Select
-                        If tempint3 >= 2160 Then
+                        If tempint3 >= CDSDefs.CDSNOx_NeededValidHours Then
                             intTotalNeededCounter = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 - tempint2
                             If intTotalNeededCounter > 0 Then
                                 Select Case _sbaStatusBlocks(intNewStartIndex).intValidity
@@ -515,7 +515,7 @@ Partial Public Class CDSSubtitutionSummary
                                         tempint3 -= intTotalNeededCounter
                                 End Select
                             End If
-                        ElseIf tempint4 >= 2160 Then
+                        ElseIf tempint4 >= CDSDefs.CDSNOx_NeededValidHours Then
                             intTotalNeededCounter = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 - intNonOzoneStartIndex
                             If intTotalNeededCounter > 0 Then
                                 Select Case _sbaStatusBlocks(intNewStartIndex).intValidity
@@ -527,19 +527,19 @@ Partial Public Class CDSSubtitutionSummary
                         intNewStartIndex += 1
                         If intNewStartIndex >= _sbaStatusBlocks.Length Then
                             done = True
-                        ElseIf (Not blnCountNonCoFireHours) AndAlso tempint3 >= 2160 Then
+                        ElseIf (Not blnCountNonCoFireHours) AndAlso tempint3 >= CDSDefs.CDSNOx_NeededValidHours Then
                             done = True
-                        ElseIf (Not blnOzoneOnlyStartReached) AndAlso tempint4 >= 2160 Then
+                        ElseIf (Not blnOzoneOnlyStartReached) AndAlso tempint4 >= CDSDefs.CDSNOx_NeededValidHours Then
                             done = True
-                        ElseIf tempint3 >= 2160 AndAlso tempint4 >= 2160 Then
+                        ElseIf tempint3 >= CDSDefs.CDSNOx_NeededValidHours AndAlso tempint4 >= CDSDefs.CDSNOx_NeededValidHours Then
                             done = True
                         End If
                     End While
-                    If (Not blnCountNonCoFireHours) AndAlso tempint3 >= 2160 Then
+                    If (Not blnCountNonCoFireHours) AndAlso tempint3 >= CDSDefs.CDSNOx_NeededValidHours Then
                         Return True
-                    ElseIf (Not blnOzoneOnlyStartReached) AndAlso tempint4 >= 2160 Then
+                    ElseIf (Not blnOzoneOnlyStartReached) AndAlso tempint4 >= CDSDefs.CDSNOx_NeededValidHours Then
                         Return True
-                    ElseIf tempint3 >= 2160 AndAlso tempint4 >= 2160 Then
+                    ElseIf tempint3 >= CDSDefs.CDSNOx_NeededValidHours AndAlso tempint4 >= CDSDefs.CDSNOx_NeededValidHours Then
                         Return True
                     End If
                 Case CDSSubstitutionRules.StandardFuel, CDSSubstitutionRules.OpBinFuel, CDSSubstitutionRules.NonOpBinFuel
@@ -571,18 +571,18 @@ Partial Public Class CDSSubtitutionSummary
                                         ' intoildays. Both counts stop at 720, so they can
                                         ' never pass it.
                                         If CInt(FindFuelStatus(intstarthourindex).Value) = CoFiredFuel Then
-                                            If intcofiredays < 720 Then
+                                            If intcofiredays < CDSDefs.CDSFuel_NeededOpHours Then
                                                 intcofiredays += 1
                                             End If
                                         Else
-                                            If intoildays < 720 Then
+                                            If intoildays < CDSDefs.CDSFuel_NeededOpHours Then
                                                 intoildays += 1
                                             End If
                                         End If
-                                        If bAnnual = False AndAlso intoildays >= 720 Then
+                                        If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
                                             'End the while, We have had moer than 720 consecutive hours of the same fuel type.
                                             bdone2 = True
-                                        ElseIf intoildays >= 720 AndAlso intcofiredays >= 720 Then
+                                        ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
                                             'End the while, We have had 720 hours of both fuels in the year
                                             bdone2 = True
                                         ElseIf intstarthourindex >= _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 Then
@@ -602,10 +602,10 @@ Partial Public Class CDSSubtitutionSummary
                                     ' the lookback.
                                     intstarthourindex = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1
                             End Select
-                            If bAnnual = False AndAlso intoildays >= 720 Then
+                            If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
                                 'exit the while.  We have had more than 720 consecutive hours of the same fuel type.
                                 done = True
-                            ElseIf intoildays >= 720 AndAlso intcofiredays >= 720 Then
+                            ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
                                 'End the while, We have had 720 hours of both fuels in the year
                                 done = True
                             ElseIf intstarthourindex >= intTargetIndex Then
@@ -620,9 +620,9 @@ Partial Public Class CDSSubtitutionSummary
                         End While
                         ' The result is True when several fuels are defined and 720
                         ' non-co-fired values were seen, or when both counts reached 720.
-                        If bAnnual AndAlso intoildays >= 720 Then
+                        If bAnnual AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
                             Return True
-                        ElseIf intoildays >= 720 AndAlso intcofiredays >= 720 Then
+                        ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
                             Return True
                         End If
                     Else
@@ -646,18 +646,18 @@ Partial Public Class CDSSubtitutionSummary
                                         bdone2 = False
                                         While bdone2 = False
                                             If CInt(FindFuelStatus(intstarthourindex).Value) = CoFiredFuel Then
-                                                If intcofiredays < 720 Then
+                                                If intcofiredays < CDSDefs.CDSFuel_NeededOpHours Then
                                                     intcofiredays += 1
                                                 End If
                                             Else
-                                                If intoildays < 720 Then
+                                                If intoildays < CDSDefs.CDSFuel_NeededOpHours Then
                                                     intoildays += 1
                                                 End If
                                             End If
-                                            If bAnnual = False AndAlso intoildays >= 720 Then
+                                            If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
                                                 'End the while, We have had moer than 720 consecutive hours of the same fuel type.
                                                 bdone2 = True
-                                            ElseIf intoildays >= 720 AndAlso intcofiredays >= 720 Then
+                                            ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
                                                 'End the while, We have had 720 hours of both fuels in the year
                                                 bdone2 = True
                                             ElseIf intstarthourindex >= _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 Then
@@ -674,10 +674,10 @@ Partial Public Class CDSSubtitutionSummary
                                     Case Else
                                         intstarthourindex = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1
                                 End Select
-                                If bAnnual = False AndAlso intoildays >= 720 Then
+                                If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
                                     'exit the while.  We have had more than 720 consecutive hours of the same fuel type.
                                     done = True
-                                ElseIf intoildays >= 720 AndAlso intcofiredays >= 720 Then
+                                ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
                                     'End the while, We have had 720 hours of both fuels in the year
                                     done = True
                                 ElseIf intstarthourindex >= intTargetIndex Then
@@ -690,11 +690,11 @@ Partial Public Class CDSSubtitutionSummary
                                     done = True
                                 End If
                             End While
-                            If bAnnual AndAlso intoildays >= 720 Then
+                            If bAnnual AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
                                 ' And True keeps the flag as it was, so one failing fuel makes
                                 ' the whole check fail.
                                 blnCountNonCoFireHours = blnCountNonCoFireHours And True
-                            ElseIf intoildays >= 720 AndAlso intcofiredays >= 720 Then
+                            ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
                                 blnCountNonCoFireHours = blnCountNonCoFireHours And True
                             Else
                                 blnCountNonCoFireHours = False
@@ -730,18 +730,18 @@ Partial Public Class CDSSubtitutionSummary
                                     bdone2 = False
                                     While bdone2 = False
                                         If CInt(FindFuelStatus(intstarthourindex).Value) = CoFiredFuel Then
-                                            If intcofiredays < 720 AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
+                                            If intcofiredays < CDSDefs.CDSFuel_NeededOpHours AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
                                                 intcofiredays += 1
                                             End If
                                         Else
-                                            If intoildays < 720 AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
+                                            If intoildays < CDSDefs.CDSFuel_NeededOpHours AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
                                                 intoildays += 1
                                             End If
                                         End If
-                                        If bAnnual = False AndAlso intoildays >= 720 Then
+                                        If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
                                             'exit the while.  We have had moer than 720 consecutive hours of the same fuel type.
                                             bdone2 = True
-                                        ElseIf intoildays >= 720 AndAlso intcofiredays >= 720 Then
+                                        ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
                                             'End the while, We have had 720 hours of both fuels in the year
                                             bdone2 = True
                                         ElseIf intstarthourindex >= _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 Then
@@ -758,10 +758,10 @@ Partial Public Class CDSSubtitutionSummary
                                 Case Else
                                     intstarthourindex = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1
                             End Select
-                            If bAnnual = False AndAlso intoildays >= 720 Then
+                            If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
                                 'exit the while.  We have had moer than 720 consecutive hours of the same fuel type.
                                 done = True
-                            ElseIf intoildays >= 720 AndAlso intcofiredays >= 720 Then
+                            ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
                                 'End the while, We have had 720 hours of both fuels in the year
                                 done = True
                             ElseIf intstarthourindex >= intTargetIndex Then
@@ -776,9 +776,9 @@ Partial Public Class CDSSubtitutionSummary
                         End While
                         ' Same return rule as the standard fuel case, using only values
                         ' counted in ozone season.
-                        If bAnnual AndAlso intoildays >= 720 Then
+                        If bAnnual AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
                             Return True
-                        ElseIf intoildays >= 720 AndAlso intcofiredays >= 720 Then
+                        ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
                             Return True
                         End If
                     Else
@@ -800,18 +800,18 @@ Partial Public Class CDSSubtitutionSummary
                                         bdone2 = False
                                         While bdone2 = False
                                             If CInt(FindFuelStatus(intstarthourindex).Value) = CoFiredFuel Then
-                                                If intcofiredays < 720 AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
+                                                If intcofiredays < CDSDefs.CDSFuel_NeededOpHours AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
                                                     intcofiredays += 1
                                                 End If
                                             Else
-                                                If intoildays < 720 AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
+                                                If intoildays < CDSDefs.CDSFuel_NeededOpHours AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
                                                     intoildays += 1
                                                 End If
                                             End If
-                                            If bAnnual = False AndAlso intoildays >= 720 Then
+                                            If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
                                                 'exit the while.  We have had moer than 720 consecutive hours of the same fuel type.
                                                 bdone2 = True
-                                            ElseIf intoildays >= 720 AndAlso intcofiredays >= 720 Then
+                                            ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
                                                 'End the while, We have had 720 hours of both fuels in the year
                                                 bdone2 = True
                                             ElseIf intstarthourindex >= _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 Then
@@ -828,10 +828,10 @@ Partial Public Class CDSSubtitutionSummary
                                     Case Else
                                         intstarthourindex = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1
                                 End Select
-                                If bAnnual = False AndAlso intoildays >= 720 Then
+                                If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
                                     'exit the while.  We have had moer than 720 consecutive hours of the same fuel type.
                                     done = True
-                                ElseIf intoildays >= 720 AndAlso intcofiredays >= 720 Then
+                                ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
                                     'End the while, We have had 720 hours of both fuels in the year
                                     done = True
                                 ElseIf intstarthourindex >= intTargetIndex Then
@@ -844,9 +844,9 @@ Partial Public Class CDSSubtitutionSummary
                                     done = True
                                 End If
                             End While
-                            If bAnnual AndAlso intoildays >= 720 Then
+                            If bAnnual AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
                                 blnCountNonCoFireHours = blnCountNonCoFireHours And True
-                            ElseIf intoildays >= 720 AndAlso intcofiredays >= 720 Then
+                            ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
                                 blnCountNonCoFireHours = blnCountNonCoFireHours And True
                             Else
                                 blnCountNonCoFireHours = False
