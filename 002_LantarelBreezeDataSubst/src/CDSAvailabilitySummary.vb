@@ -887,7 +887,7 @@ Public Class CDSAvailabilitySummary
                         ' For example, 8700 good and 60 invalid hours give 870000 / 8760 =
                         ' 99.315..., stored as 99.3 with the "0.0" format. With no counted hours
                         ' at all, the value is 100.
-                        dblResult = CInt(100 * intGoodHours) / (intGoodHours + intInvalidHours)
+                        dblResult = 100 * intGoodHours / (intGoodHours + intInvalidHours)
                     Else
                         dblResult = 100
                         'NOTE: If this is the case, we may have a problem.
@@ -1143,7 +1143,7 @@ Public Class CDSAvailabilitySummary
                 For intDataHour = 0 To intDataCount - 1
                     'Assign values.
                     If intGoodHours + intInvalidHours <> 0 Then
-                        dblResult = CInt(100 * intGoodHours) / (intGoodHours + intInvalidHours)
+                        dblResult = 100 * intGoodHours / (intGoodHours + intInvalidHours)
                     Else
                         dblResult = 100
                         'NOTE: If this is the case, we may have a problem.
