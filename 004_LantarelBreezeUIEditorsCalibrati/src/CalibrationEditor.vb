@@ -726,7 +726,7 @@ Friend Class CalibrationEditor
 
         ' Online is reported as "TRUE" or "FALSE" only when the state differs from the one loaded.
         If (Me.chkOnline.Tag Is Nothing AndAlso Not Me.chkOnline.CheckState = CheckState.Indeterminate) _
-            OrElse (Me.chkOnline.Tag.GetType Is GetType(CheckState) AndAlso Not CType(Me.chkOnline.CheckState, CheckState) = CType(Me.chkOnline.Tag, CheckState)) Then
+            OrElse (Me.chkOnline.Tag.GetType Is GetType(CheckState) AndAlso Not Me.chkOnline.CheckState = CType(Me.chkOnline.Tag, CheckState)) Then
             If Me.chkOnline.Checked Then
                 newEdits.Add(CalibrationFieldEdits.CalEditField.Online, "TRUE")
             Else

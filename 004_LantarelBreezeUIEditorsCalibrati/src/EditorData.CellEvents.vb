@@ -90,7 +90,7 @@ Partial Class EditorData
         If c IsNot Nothing Then
             ' Rows without a CalibrationRowTag, or with no calibration, are ignored completely. No
             ' edit is recorded and the cell is not bolded.
-            Dim tag As CalibrationRowTag = TryCast(CType(c.ParentRow, GridElement).Tag, CalibrationRowTag)
+            Dim tag As CalibrationRowTag = TryCast(c.ParentRow.Tag, CalibrationRowTag)
             If tag IsNot Nothing AndAlso tag.Calibration IsNot Nothing Then
 
                 ' Find the appropriate edit entry if it exists.

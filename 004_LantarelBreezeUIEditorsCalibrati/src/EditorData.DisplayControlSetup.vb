@@ -355,7 +355,7 @@ Partial Friend Class EditorData
     'Tried setting up individual style templates for dates, booleans, and numerics; while this was faster (like, seemingly instantaneous vs takes
     'a half second or so), it did not seem to apply the numeric value change event handler that I created, so I really couldn't make the save state
     'thing work...
-    For Each dtcell As Xceed.Grid.Cell In CType(gcCalibrations.DataRowTemplate, Xceed.Grid.CellRow).Cells
+    For Each dtcell As Xceed.Grid.Cell In gcCalibrations.DataRowTemplate.Cells
       'going to setup a couple of their events
       AddHandler dtcell.MouseEnter, AddressOf Me.DataCell_MouseEnter
       AddHandler dtcell.MouseLeave, AddressOf Me.DataCell_MouseLeave
@@ -394,7 +394,7 @@ Partial Friend Class EditorData
         newDR.Tag = cltag
 
         'now fill in some basic fields in the row that will not vary by test type:
-        With CType(newDR, Xceed.Grid.CellRow).Cells
+        With newDR.Cells
 
           .Item("TimeStamp").Value = cal.RecordTime
           .Item(MCONST_CALCOLUMN_USP).Value = cal.USPID
