@@ -208,11 +208,11 @@ Public Class AutoGenEM
             result.SubpartTTTTVisible = u.IsSubpartTTTTEnabled
 
             For Each aUsagePeriod As BreezeConfigFacilityUnitLKAnalyzerUsagePeriod In (u.LikeKindAnalyzerUsage)
-                result.LKAnalyzerUsagePeriods.Add(CType(aUsagePeriod.Clone2, ILKAnalyzerUsagePeriod))
+                result.LKAnalyzerUsagePeriods.Add(aUsagePeriod.Clone2)
             Next
 
             For Each aPeriod As BreezeConfigFacilityUnitDataImportOverridePeriod In (u.DataImportOverridePeriods)
-                result.DataImportOverridePeriods.Add(CType(aPeriod.Clone2, IDataImportOverridePeriod))
+                result.DataImportOverridePeriods.Add(aPeriod.Clone2)
             Next
 
             For Each aTTTTUnit As BreezeConfigSubpartTTTTUnit In (u.SubpartTTTTUnits)

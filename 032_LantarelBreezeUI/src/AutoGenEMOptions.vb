@@ -145,9 +145,9 @@ Public Class AutoGenEMOptions
             ' quarter and -1 the one before, so -1 during quarter 1 gives quarter 4 of the
             ' previous year. This overwrites mYear, so a later YearInput assignment replaces the
             ' year worked out here.
-            If mQuarterInput.HasValue = True AndAlso mQuarterInput.Value <= CInt(0) Then
+            If mQuarterInput.HasValue = True AndAlso mQuarterInput.Value <= 0 Then
                 Dim d As Date = CalendarRoutines.GetFirstDateInQuarter(Date.Now)
-                If mQuarterInput.Value <> CInt(0) Then
+                If mQuarterInput.Value <> 0 Then
                     d = d.AddMonths(mQuarterInput.Value * 3)
                 End If
                 mYear = d.Year
@@ -166,7 +166,7 @@ Public Class AutoGenEMOptions
             If mFilenameInput Is Nothing Then Return Nothing
             Dim result As String = mFilenameInput
             result = result.Replace("{YYYY}", Year.ToString)
-            result = result.Replace("{YY}", (Year Mod CInt(100)).ToString)
+            result = result.Replace("{YY}", (Year Mod 100).ToString)
             result = result.Replace("{Q}", Quarter.ToString)
             result = result.Replace("{ORIS}", ORIS.ToString)
             result = result.Replace("{UNIT}", USPID)
@@ -209,7 +209,7 @@ Public Class AutoGenEMOptions
     Public ReadOnly Property AskUserForORIS As Boolean
         Get
             If mORIS.HasValue = False Then Return True
-            If mORIS.Value <= CInt(0) Then Return True
+            If mORIS.Value <= 0 Then Return True
             If mORIS.Value > 999999 Then Return True
             Return False
         End Get
@@ -228,8 +228,8 @@ Public Class AutoGenEMOptions
         Get
             ' With no /year= or /q= argument both values are 0, so the user is always asked for
             ' the quarter. Valid years run from 2000 through 2099.
-            If mYear < CInt(2000) OrElse mYear >= CInt(2100) Then Return True
-            If mQuarter < CInt(1) OrElse mQuarter > CInt(4) Then Return True
+            If mYear < 2000 OrElse mYear >= 2100 Then Return True
+            If mQuarter < 1 OrElse mQuarter > 4 Then Return True
             Return False
         End Get
     End Property

@@ -139,15 +139,13 @@ Public Class MATSComplianceGeneratorUI
 
             Dim lkPeriods As New List(Of ILKAnalyzerUsagePeriod)
             For Each kvp As BreezeConfigFacilityUnitLKAnalyzerUsagePeriod In mSelectedQFU.LKAnalyzerUsagePeriods
-                ' CType throws InvalidCastException if a clone does not implement
-                ' ILKAnalyzerUsagePeriod.
-                lkPeriods.Add(CType(kvp.Clone2(), ILKAnalyzerUsagePeriod))
+                lkPeriods.Add(kvp.Clone2())
             Next
             .LKAnalyzerUsagePeriods = lkPeriods
 
             Dim overridePeriods As New List(Of IDataImportOverridePeriod)
             For Each kvp As BreezeConfigFacilityUnitDataImportOverridePeriod In mSelectedQFU.DataImportOverridePeriods
-                overridePeriods.Add(CType(kvp.Clone2, IDataImportOverridePeriod))
+                overridePeriods.Add(kvp.Clone2)
             Next
             .DataImportOverridePeriods = overridePeriods
         End With
