@@ -217,8 +217,7 @@ Public Class AutoGenEMUI
       AddHandler generator.ReportProgress, AddressOf ProgressEventHandler
       generator.SuppressSimilarMessages = True
       generator.InputOptions = inputs
-      Dim result As EmissionsGenerator.EmissionsGenerationResult = generator.GenerateEmissionsData()
-      Return result
+      Return generator.GenerateEmissionsData()
     Catch ex As Exception
       Dim result As EmissionsGenerator.EmissionsGenerationResult = EmissionsGenerator.EmissionsGenerationResult.FailedWithUnhandledException
       Lantarel.Common.General.MessageRaising.RaiseMessage(Lantarel.Common.General.SeverityLevel._ERROR, Lantarel.Common.General.UserDisplayLevel.AlwaysToUser, "BUI-0045", "FAILED. " & ex.Message)

@@ -461,8 +461,7 @@ Public Class QAGeneratorUI
             generator.SuppressSimilarMessages = True
             generator.InputOptions = inputs
 
-            Dim result As QACertGenerator.QACertGenerationResult = generator.GenerateQAFile
-            Return result
+            Return generator.GenerateQAFile
 
         Catch ex As Exception
             ' Raised while the handler is still attached, so it reaches the message window

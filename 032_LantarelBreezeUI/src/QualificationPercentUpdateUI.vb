@@ -327,8 +327,7 @@ Public Class QualificationPercentUpdateUI
     Private Sub EvaluationProgressChanged(ByVal sender As Object, ByVal e As MonitoringPlanEvaluations.QualificationEvaluationProgressChangedEvent)
         ' Maps the evaluation's progress into the range 15 to 95. With PercentDone at 50 this
         ' reports 15 + 40 = 55; at 100, 95. CInt rounds half to even.
-        Dim intDone As Integer = 15 + CInt(e.PercentDone * 0.8)
-        bgwCreateQualificationXML.ReportProgress(intDone)
+        bgwCreateQualificationXML.ReportProgress(15 + CInt(e.PercentDone * 0.8))
     End Sub
 
     ''' <summary>
