@@ -470,10 +470,10 @@ Public Class frmMain
 
         ' CreateReport runs synchronously on this thread while the progress form is shown, and the
         ' form is closed whatever the result.
-        Dim TesT As Boolean = CreateReport(prgrss)
+        Dim reportCreated As Boolean = CreateReport(prgrss)
 
         prgrss.Close()
-        If Not TesT Then
+        If Not reportCreated Then
             msg = "Error in creating report"
 
             MsgBox(msg)
