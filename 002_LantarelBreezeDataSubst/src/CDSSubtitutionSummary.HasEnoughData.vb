@@ -35,9 +35,9 @@ Partial Public Class CDSSubtitutionSummary
         Dim intTotalNeededCounter As Integer
         Dim newDate As Date
         ' tempint1 is a block index in the Down branches and the fuel counter in the For
-        ' loops. tempint2 is where the ozone count is trimmed to. tempint3 and tempint4 are
+        ' loops. intOzoneStartIndex is where the ozone count is trimmed to. intOzoneGoodCount and intNonOzoneGoodCount are
         ' good ozone-season and non-ozone counts.
-        Dim tempint1 As Integer, tempint2 As Integer, tempint3 As Integer, tempint4 As Integer
+        Dim tempint1 As Integer, intOzoneStartIndex As Integer, intOzoneGoodCount As Integer, intNonOzoneGoodCount As Integer
         Dim intNonOzoneStartIndex As Integer
         ' This flag has two uses. In the per-fuel loops it records whether every fuel passed.
         ' In the ozone rules it records whether a non-ozone count is also required.
@@ -299,7 +299,7 @@ Partial Public Class CDSSubtitutionSummary
                     ' one is found, non-ozone values must also reach the threshold, trimmed at
                     ' that block's start.
                     If MonthIsOzoneSeason(dtmTargetDate.Month) Then
-                        tempint2 = intTargetIndex
+                        intOzoneStartIndex = intTargetIndex
                         intNewStartIndex = FindStatusBlockIndex(intTargetIndex)
                         ' When the target is in the last block there is nothing later to scan,
                         ' so neither extra boundary is set.
@@ -335,7 +335,7 @@ Partial Public Class CDSSubtitutionSummary
                             If MonthIsOzoneSeason(newDate.Month) Then
                                 blnOzoneOnlyStartReached = True
                                 done = True
-                                tempint2 = _sbaStatusBlocks(intNewStartIndex).intStartIndex
+                                intOzoneStartIndex = _sbaStatusBlocks(intNewStartIndex).intStartIndex
                             End If
                             If intNewStartIndex >= _sbaStatusBlocks.Length Then
                                 done = True
@@ -348,43 +348,43 @@ Partial Public Class CDSSubtitutionSummary
                     ' Ozone-only rules never need non-ozone values. They always trim the ozone
                     ' count at the target.
                     If _intSubRule = CDSSubstitutionRules.OzoneOnlySO2 OrElse _intSubRule = CDSSubstitutionRules.OzoneOnlyO2 Then
-                        tempint2 = intTargetIndex
+                        intOzoneStartIndex = intTargetIndex
                         blnCountNonCoFireHours = False
                         blnOzoneOnlyStartReached = True
                     End If
 
-                    ' Each Good block goes to tempint3 or tempint4 by the month of its first
+                    ' Each Good block goes to intOzoneGoodCount or intNonOzoneGoodCount by the month of its first
                     ' value. The whole block is credited to one season even if it crosses the
                     ' boundary.
                     intNewStartIndex = 0
                     done = False
-                    tempint3 = 0
-                    tempint4 = 0
+                    intOzoneGoodCount = 0
+                    intNonOzoneGoodCount = 0
                     While done = False
                         Select Case _sbaStatusBlocks(intNewStartIndex).intValidity
                             Case Is = CDSValidityTags.Good
                                 If MonthIsOzoneSeason(_mdaRawData.IndexToDate(_sbaStatusBlocks(intNewStartIndex).intStartIndex).Month) Then
-                                    tempint3 += _sbaStatusBlocks(intNewStartIndex).intBlockSize
+                                    intOzoneGoodCount += _sbaStatusBlocks(intNewStartIndex).intBlockSize
                                 Else
-                                    tempint4 += _sbaStatusBlocks(intNewStartIndex).intBlockSize
+                                    intNonOzoneGoodCount += _sbaStatusBlocks(intNewStartIndex).intBlockSize
                                 End If
                         End Select
                         ' The block index advances after every block. The exit checks below
                         ' decide whether the loop ends.
-                        If tempint3 >= CDSDefs.CDSSO2_NeededValidHours Then
-                            intTotalNeededCounter = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 - tempint2
+                        If intOzoneGoodCount >= CDSDefs.CDSSO2_NeededValidHours Then
+                            intTotalNeededCounter = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 - intOzoneStartIndex
                             If intTotalNeededCounter > 0 Then
                                 Select Case _sbaStatusBlocks(intNewStartIndex).intValidity
                                     Case Is = CDSValidityTags.Good
-                                        tempint3 -= intTotalNeededCounter
+                                        intOzoneGoodCount -= intTotalNeededCounter
                                 End Select
                             End If
-                        ElseIf tempint4 >= CDSDefs.CDSSO2_NeededValidHours Then
+                        ElseIf intNonOzoneGoodCount >= CDSDefs.CDSSO2_NeededValidHours Then
                             intTotalNeededCounter = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 - intNonOzoneStartIndex
                             If intTotalNeededCounter > 0 Then
                                 Select Case _sbaStatusBlocks(intNewStartIndex).intValidity
                                     Case Is = CDSValidityTags.Good
-                                        tempint4 -= intTotalNeededCounter
+                                        intNonOzoneGoodCount -= intTotalNeededCounter
                                 End Select
                             End If
                         End If
@@ -394,21 +394,21 @@ Partial Public Class CDSSubtitutionSummary
                         ' are met.
                         If intNewStartIndex >= _sbaStatusBlocks.Length Then
                             done = True
-                        ElseIf (Not blnCountNonCoFireHours) AndAlso tempint3 >= CDSDefs.CDSSO2_NeededValidHours Then
+                        ElseIf (Not blnCountNonCoFireHours) AndAlso intOzoneGoodCount >= CDSDefs.CDSSO2_NeededValidHours Then
                             done = True
-                        ElseIf (Not blnOzoneOnlyStartReached) AndAlso tempint4 >= CDSDefs.CDSSO2_NeededValidHours Then
+                        ElseIf (Not blnOzoneOnlyStartReached) AndAlso intNonOzoneGoodCount >= CDSDefs.CDSSO2_NeededValidHours Then
                             done = True
-                        ElseIf tempint3 >= CDSDefs.CDSSO2_NeededValidHours AndAlso tempint4 >= CDSDefs.CDSSO2_NeededValidHours Then
+                        ElseIf intOzoneGoodCount >= CDSDefs.CDSSO2_NeededValidHours AndAlso intNonOzoneGoodCount >= CDSDefs.CDSSO2_NeededValidHours Then
                             done = True
                         End If
                     End While
                     ' The return uses the same three cases as the loop exit. Anything else
                     ' falls through to Return False.
-                    If (Not blnCountNonCoFireHours) AndAlso tempint3 >= CDSDefs.CDSSO2_NeededValidHours Then
+                    If (Not blnCountNonCoFireHours) AndAlso intOzoneGoodCount >= CDSDefs.CDSSO2_NeededValidHours Then
                         Return True
-                    ElseIf (Not blnOzoneOnlyStartReached) AndAlso tempint4 >= CDSDefs.CDSSO2_NeededValidHours Then
+                    ElseIf (Not blnOzoneOnlyStartReached) AndAlso intNonOzoneGoodCount >= CDSDefs.CDSSO2_NeededValidHours Then
                         Return True
-                    ElseIf tempint3 >= CDSDefs.CDSSO2_NeededValidHours AndAlso tempint4 >= CDSDefs.CDSSO2_NeededValidHours Then
+                    ElseIf intOzoneGoodCount >= CDSDefs.CDSSO2_NeededValidHours AndAlso intNonOzoneGoodCount >= CDSDefs.CDSSO2_NeededValidHours Then
                         Return True
                     End If
                 ' NOx rules need 2160 Good values, against 720 for SO2, O2 and Hg. The
@@ -446,7 +446,7 @@ Partial Public Class CDSSubtitutionSummary
                 Case CDSSubstitutionRules.OzoneOnlyNOx, CDSSubstitutionRules.OzoneNonOzoneNOx
 
                     If MonthIsOzoneSeason(dtmTargetDate.Month) Then
-                        tempint2 = intTargetIndex
+                        intOzoneStartIndex = intTargetIndex
                         intNewStartIndex = FindStatusBlockIndex(intTargetIndex)
                         done = intNewStartIndex >= _sbaStatusBlocks.Length - 1
                         blnOzoneOnlyStartReached = True
@@ -477,7 +477,7 @@ Partial Public Class CDSSubtitutionSummary
                             If MonthIsOzoneSeason(newDate.Month) Then
                                 blnOzoneOnlyStartReached = True
                                 done = True
-                                tempint2 = _sbaStatusBlocks(intNewStartIndex).intStartIndex
+                                intOzoneStartIndex = _sbaStatusBlocks(intNewStartIndex).intStartIndex
                             End If
                             If intNewStartIndex >= _sbaStatusBlocks.Length Then
                                 done = True
@@ -489,57 +489,57 @@ Partial Public Class CDSSubtitutionSummary
                     ' OzoneOnlyNOx ignores non-ozone values and always trims the ozone count
                     ' at the target.
                     If _intSubRule = CDSDefs.CDSSubstitutionRules.OzoneOnlyNOx Then
-                        tempint2 = intTargetIndex
+                        intOzoneStartIndex = intTargetIndex
                         blnCountNonCoFireHours = False
                         blnOzoneOnlyStartReached = True
                     End If
 
                     intNewStartIndex = 0
                     done = False
-                    tempint3 = 0
-                    tempint4 = 0
+                    intOzoneGoodCount = 0
+                    intNonOzoneGoodCount = 0
                     While done = False  'Loop until enough good values are detected
                         Select Case _sbaStatusBlocks(intNewStartIndex).intValidity
                             Case Is = CDSValidityTags.Good
                                 If MonthIsOzoneSeason(_mdaRawData.IndexToDate(_sbaStatusBlocks(intNewStartIndex).intStartIndex).Month) Then
-                                    tempint3 += _sbaStatusBlocks(intNewStartIndex).intBlockSize
+                                    intOzoneGoodCount += _sbaStatusBlocks(intNewStartIndex).intBlockSize
                                 Else
-                                    tempint4 += _sbaStatusBlocks(intNewStartIndex).intBlockSize
+                                    intNonOzoneGoodCount += _sbaStatusBlocks(intNewStartIndex).intBlockSize
                                 End If
                         End Select
-                        If tempint3 >= CDSDefs.CDSNOx_NeededValidHours Then
-                            intTotalNeededCounter = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 - tempint2
+                        If intOzoneGoodCount >= CDSDefs.CDSNOx_NeededValidHours Then
+                            intTotalNeededCounter = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 - intOzoneStartIndex
                             If intTotalNeededCounter > 0 Then
                                 Select Case _sbaStatusBlocks(intNewStartIndex).intValidity
                                     Case Is = CDSValidityTags.Good
-                                        tempint3 -= intTotalNeededCounter
+                                        intOzoneGoodCount -= intTotalNeededCounter
                                 End Select
                             End If
-                        ElseIf tempint4 >= CDSDefs.CDSNOx_NeededValidHours Then
+                        ElseIf intNonOzoneGoodCount >= CDSDefs.CDSNOx_NeededValidHours Then
                             intTotalNeededCounter = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 - intNonOzoneStartIndex
                             If intTotalNeededCounter > 0 Then
                                 Select Case _sbaStatusBlocks(intNewStartIndex).intValidity
                                     Case Is = CDSValidityTags.Good
-                                        tempint4 -= intTotalNeededCounter
+                                        intNonOzoneGoodCount -= intTotalNeededCounter
                                 End Select
                             End If
                         End If
                         intNewStartIndex += 1
                         If intNewStartIndex >= _sbaStatusBlocks.Length Then
                             done = True
-                        ElseIf (Not blnCountNonCoFireHours) AndAlso tempint3 >= CDSDefs.CDSNOx_NeededValidHours Then
+                        ElseIf (Not blnCountNonCoFireHours) AndAlso intOzoneGoodCount >= CDSDefs.CDSNOx_NeededValidHours Then
                             done = True
-                        ElseIf (Not blnOzoneOnlyStartReached) AndAlso tempint4 >= CDSDefs.CDSNOx_NeededValidHours Then
+                        ElseIf (Not blnOzoneOnlyStartReached) AndAlso intNonOzoneGoodCount >= CDSDefs.CDSNOx_NeededValidHours Then
                             done = True
-                        ElseIf tempint3 >= CDSDefs.CDSNOx_NeededValidHours AndAlso tempint4 >= CDSDefs.CDSNOx_NeededValidHours Then
+                        ElseIf intOzoneGoodCount >= CDSDefs.CDSNOx_NeededValidHours AndAlso intNonOzoneGoodCount >= CDSDefs.CDSNOx_NeededValidHours Then
                             done = True
                         End If
                     End While
-                    If (Not blnCountNonCoFireHours) AndAlso tempint3 >= CDSDefs.CDSNOx_NeededValidHours Then
+                    If (Not blnCountNonCoFireHours) AndAlso intOzoneGoodCount >= CDSDefs.CDSNOx_NeededValidHours Then
                         Return True
-                    ElseIf (Not blnOzoneOnlyStartReached) AndAlso tempint4 >= CDSDefs.CDSNOx_NeededValidHours Then
+                    ElseIf (Not blnOzoneOnlyStartReached) AndAlso intNonOzoneGoodCount >= CDSDefs.CDSNOx_NeededValidHours Then
                         Return True
-                    ElseIf tempint3 >= CDSDefs.CDSNOx_NeededValidHours AndAlso tempint4 >= CDSDefs.CDSNOx_NeededValidHours Then
+                    ElseIf intOzoneGoodCount >= CDSDefs.CDSNOx_NeededValidHours AndAlso intNonOzoneGoodCount >= CDSDefs.CDSNOx_NeededValidHours Then
                         Return True
                     End If
                 Case CDSSubstitutionRules.StandardFuel, CDSSubstitutionRules.OpBinFuel, CDSSubstitutionRules.NonOpBinFuel
