@@ -49,9 +49,9 @@ Namespace SimpleWrappers
 
             ' AddRawLoadFuelData takes an array of max-flow series, so the single series is
             ' wrapped in a one-element array.
-            Dim mna(0) As CDSMonitorDataArray
-            mna(0) = mdaSingleFuelMaxFlowValues
-            Return sbsSubSummary.AddRawLoadFuelData(mdaSingleFuelValues, mna, mdaOpBinValues, mdaFuelValues)
+            Dim mdaaMaxFlowValues(0) As CDSMonitorDataArray
+            mdaaMaxFlowValues(0) = mdaSingleFuelMaxFlowValues
+            Return sbsSubSummary.AddRawLoadFuelData(mdaSingleFuelValues, mdaaMaxFlowValues, mdaOpBinValues, mdaFuelValues)
 
         End Function
 
