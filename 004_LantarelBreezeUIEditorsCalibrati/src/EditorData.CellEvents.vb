@@ -96,38 +96,38 @@ Partial Class EditorData
                 ' Find the appropriate edit entry if it exists.
                 ' Create it if it doesn't exist.
                 ' Update the edit entry based on the current column and cell value.
-                Dim e_f As CalEditField? = Nothing
+                Dim calField As CalEditField? = Nothing
                 Select Case c.FieldName
                     Case MCONST_CALCOLUMN_CID
-                        e_f = CalEditField.CID
+                        calField = CalEditField.CID
                     Case MCONST_CALCOLUMN_ONLINE
-                        e_f = CalEditField.Online
+                        calField = CalEditField.Online
                     Case MCONST_CALCOLUMN_ZEROREF
                         ' A null value leaves before an edit is recorded or the cell is
                         ' highlighted.
                         If c.Value Is Nothing Then Exit Sub
-                        e_f = CalEditField.Zero_ReferenceValue
+                        calField = CalEditField.Zero_ReferenceValue
                     Case MCONST_CALCOLUMN_ZEROTIME
                         If c.Value Is Nothing Then Exit Sub
-                        e_f = CalEditField.Zero_InjectionTime
+                        calField = CalEditField.Zero_InjectionTime
                     Case MCONST_CALCOLUMN_SPANREF
                         If c.Value Is Nothing Then Exit Sub
-                        e_f = CalEditField.Upscale_ReferenceValue
+                        calField = CalEditField.Upscale_ReferenceValue
                     Case MCONST_CALCOLUMN_SPANTIME
                         If c.Value Is Nothing Then Exit Sub
-                        e_f = CalEditField.Upscale_InjectionTime
+                        calField = CalEditField.Upscale_InjectionTime
                     Case MCONST_CALCOLUMN_SPAN
                         If c.Value Is Nothing Then Exit Sub
-                        e_f = CalEditField.InstrumentSpan
+                        calField = CalEditField.InstrumentSpan
                     Case MCONST_CALCOLUMN_SPANCYL_VENDOR
-                        e_f = CalEditField.CylinderVendor
+                        calField = CalEditField.CylinderVendor
                     Case MCONST_CALCOLUMN_SPANCYL_ID
-                        e_f = CalEditField.CylinderID
+                        calField = CalEditField.CylinderID
                     Case MCONST_CALCOLUMN_SPANCYL_EXP
-                        e_f = CalEditField.CylinderExpiration
+                        calField = CalEditField.CylinderExpiration
                     Case MCONST_CALCOLUMN_SPANCYL_GASTYPE
-                        e_f = CalEditField.CylinderGasTypeCode
-                    ' The duplicate columns leave e_f unset, so no CalEdit is stored for them. The
+                        calField = CalEditField.CylinderGasTypeCode
+                    ' The duplicate columns leave calField unset, so no CalEdit is stored for them. The
                     ' cell is still bolded below.
                     Case MCONST_CALCOLUMN_ZERODUP
                         ' Check for a duplicate zero membership.
@@ -228,14 +228,14 @@ Partial Class EditorData
                         End If
                 End Select
                 Dim edit As CalEdit = Nothing
-                If e_f.HasValue Then
+                If calField.HasValue Then
                     ' A repeated edit of the same field on the same calibration reuses the
                     ' existing entry. NewValue therefore always holds the latest value, not the
                     ' first.
-                    If mUnsavedEdits.ContainsEdit(tag.Calibration, e_f.Value) Then
-                        edit = mUnsavedEdits.Item(tag.Calibration, e_f.Value)
+                    If mUnsavedEdits.ContainsEdit(tag.Calibration, calField.Value) Then
+                        edit = mUnsavedEdits.Item(tag.Calibration, calField.Value)
                     Else
-                        edit = New CalEdit(e_f.Value)
+                        edit = New CalEdit(calField.Value)
                         mUnsavedEdits.Add(tag.Calibration, edit)
                     End If
                     edit.NewValue = c.Value
