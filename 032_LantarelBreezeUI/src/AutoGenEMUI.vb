@@ -150,17 +150,17 @@ Public Class AutoGenEMUI
 
     ' New lists of the interface types are built from each period's Clone2 result. The lists from
     ' mSelectedQFU are not handed to the inputs directly.
-    Dim newList As New List(Of General.ILKAnalyzerUsagePeriod)
+    Dim lkPeriods As New List(Of General.ILKAnalyzerUsagePeriod)
     For Each period As General.BreezeConfigFacilityUnitLKAnalyzerUsagePeriod In mSelectedQFU.LKAnalyzerUsagePeriods
-      newList.Add(period.Clone2)
+      lkPeriods.Add(period.Clone2)
     Next
-    inputs.LKAnalyzerUsagePeriods = newList
+    inputs.LKAnalyzerUsagePeriods = lkPeriods
 
-    Dim newList2 As New List(Of General.IDataImportOverridePeriod)
+    Dim overridePeriods As New List(Of General.IDataImportOverridePeriod)
     For Each period As General.BreezeConfigFacilityUnitDataImportOverridePeriod In mSelectedQFU.DataImportOverridePeriods
-      newList2.Add(period.Clone2)
+      overridePeriods.Add(period.Clone2)
     Next
-    inputs.DataImportOverridePeriods = newList2
+    inputs.DataImportOverridePeriods = overridePeriods
 
     Return inputs
   End Function

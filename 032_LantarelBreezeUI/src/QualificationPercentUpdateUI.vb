@@ -473,10 +473,10 @@ Public Class QualificationPercentUpdateUI
 
             'Define the row of stars for the "banner"
 
-            Dim line35 As String = New String("*"c, maxlength + 6)
+            Dim starLine As String = New String("*"c, maxlength + 6)
 
             'Write out the banner
-            writer.WriteLine(line35)
+            writer.WriteLine(starLine)
             For k = 0 To lines.GetUpperBound(0)
 
                 writer.Write("*"c)
@@ -487,7 +487,7 @@ Public Class QualificationPercentUpdateUI
                 writer.Write("*"c)
                 writer.WriteLine("*"c)
             Next
-            writer.WriteLine(line35)
+            writer.WriteLine(starLine)
 
             ' Flushed so the header is on disk even if the run ends before the writer is closed.
             writer.Flush()
