@@ -16,7 +16,7 @@ Public Module MATSDailySummaries
             Return Nothing
         End If
 
-        Dim D As SortedList(Of Date, MATSDailySummary) = New SortedList(Of Date, MATSDailySummary)
+        Dim summaries As SortedList(Of Date, MATSDailySummary) = New SortedList(Of Date, MATSDailySummary)
         Dim previousDay As Date = Date.MinValue
         Dim currentSummary As MATSDailySummary = New MATSDailySummary(Date.MinValue)
 
@@ -38,7 +38,7 @@ Public Module MATSDailySummaries
             If tstamp.Date <> previousDay.Date Then
                 previousDay = tstamp.Date
                 currentSummary = New MATSDailySummary(previousDay)
-                D.Add(currentSummary.TStamp, currentSummary)
+                summaries.Add(currentSummary.TStamp, currentSummary)
             End If
 
             ' Hours with a down monitor code, or not reported in the file (official files hold
@@ -67,7 +67,7 @@ Public Module MATSDailySummaries
 
         Next
 
-        Return D
+        Return summaries
     End Function
 #End Region
 
@@ -86,7 +86,7 @@ Public Module MATSDailySummaries
             Return Nothing
         End If
 
-        Dim D As SortedList(Of Date, MATSDailySummary) = New SortedList(Of Date, MATSDailySummary)
+        Dim summaries As SortedList(Of Date, MATSDailySummary) = New SortedList(Of Date, MATSDailySummary)
         Dim previousDay As Date = Date.MinValue
         Dim currentSummary As MATSDailySummary = New MATSDailySummary(Date.MinValue)
 
@@ -98,7 +98,7 @@ Public Module MATSDailySummaries
             If tstamp.Date <> previousDay.Date Then
                 previousDay = tstamp.Date
                 currentSummary = New MATSDailySummary(previousDay)
-                D.Add(currentSummary.TStamp, currentSummary)
+                summaries.Add(currentSummary.TStamp, currentSummary)
             End If
 
             ' Hours without positive op time still open a day but add to no count.
@@ -127,7 +127,7 @@ Public Module MATSDailySummaries
 
         Next
 
-        Return D
+        Return summaries
     End Function
 #End Region
 
