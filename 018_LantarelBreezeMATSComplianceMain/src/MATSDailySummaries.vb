@@ -29,7 +29,7 @@ Public Module MATSDailySummaries
             ' differently cased text becomes the enum's zero value instead of making Parse
             ' throw. Nothing (an hour the file does not report) would make IsDefined throw.
             If opcodevalue Is Nothing OrElse Not [Enum].IsDefined(GetType(MATSStartupShutdownFlagType), opcodevalue) Then
-                opCode = 0
+                opCode = MATSStartupShutdownFlagType.novalue
             Else
                 opCode = [Enum].Parse(GetType(MATSStartupShutdownFlagType), opcodevalue)
             End If
