@@ -199,7 +199,7 @@ Partial Public Class CDSSubtitutionSummary
         If blnRunFail Then
             ' Scans forward from the failing block for the next block whose validity is 0.
             ' Reaching the end of the array means the supplied data ends inside the failing run.
-            Do While intSBIndex < _sbaStatusBlocks.Length AndAlso _sbaStatusBlocks(intSBIndex).intValidity <> 0
+            Do While intSBIndex < _sbaStatusBlocks.Length AndAlso _sbaStatusBlocks(intSBIndex).intValidity <> CDSValidityTags.Good
                 intSBIndex = intSBIndex + 1
             Loop
             If intSBIndex >= _sbaStatusBlocks.Length Then

@@ -223,7 +223,7 @@ Partial Public Class CDSSubtitutionSummary
                         ' block precedes the run, no before value is used. Only a tag that is good
                         ' with a number counts.
                         intLatestValidIndex = FindFirstValidBlockBefore(intCurrBlockIndex)
-                        If _sbaStatusBlocks(intLatestValidIndex).intValidity = 0 Then
+                        If _sbaStatusBlocks(intLatestValidIndex).intValidity = CDSValidityTags.Good Then
                             mdPrevHour = _mdaRawData.RetrieveByIndex(_sbaStatusBlocks(intLatestValidIndex).intStartIndex + _sbaStatusBlocks(intLatestValidIndex).intBlockSize - 1)
                             If mdPrevHour IsNot Nothing Then
                                 If mdPrevHour.IsTagGoodWithNumber = True Then blHaveBeforeHourAverage = True
@@ -232,7 +232,7 @@ Partial Public Class CDSSubtitutionSummary
                         ' The after value is the first hour of the nearest valid block after the
                         ' run.
                         intLatestValidIndex = FindFirstValidBlockAfter(intCurrBlockIndex)
-                        If _sbaStatusBlocks(intLatestValidIndex).intValidity = 0 Then
+                        If _sbaStatusBlocks(intLatestValidIndex).intValidity = CDSValidityTags.Good Then
                             mdCurrHour = _mdaRawData.RetrieveByIndex(_sbaStatusBlocks(intLatestValidIndex).intStartIndex)
                             If mdCurrHour IsNot Nothing Then
                                 If mdCurrHour.IsTagGoodWithNumber = True Then blHaveAfterHourAverage = True
@@ -1006,7 +1006,7 @@ Partial Public Class CDSSubtitutionSummary
                                                 Dim mdMaxControlled As CDSMonitorData = _mdaMaxControlledValues.RetrieveByIndex(intCurrIndex)
                                                 If mdMaxControlled IsNot Nothing AndAlso IsNumeric(mdMaxControlled.Value) Then
                                                     hapCurr.ReplacedData.Value = mdMaxControlled.Value
-                                                    hapCurr.ReplacedData.Tag = 18
+                                                    hapCurr.ReplacedData.Tag = CDSReplaceTags.MaxControlledValueInitial
                                                 End If
                                             End If
                                         End If
@@ -1385,12 +1385,12 @@ Partial Public Class CDSSubtitutionSummary
                                                                     'use MODC19 and the Max Value controlled for the value to replace with for availability < 80% 
                                                                     'while maintaining the lower of the values required by the regulation.
                                                                     mdPrevHour.Value = dblMaxValueControlled
-                                                                    mdPrevHour.Tag = 19
+                                                                    mdPrevHour.Tag = CDSReplaceTags.MaxControlledValue
                                                                 Else
                                                                     'use MODC20 and the Max Value for MODC22 for the value to replace with for availability < 80% 
                                                                     'while maintaining the lower of the values required by the regulation.
                                                                     mdPrevHour.Value = dblMaxValueFor22
-                                                                    mdPrevHour.Tag = 20
+                                                                    mdPrevHour.Tag = CDSReplaceTags.LookBackMaxTimes125
                                                                 End If
                                                             End If
                                                         End If

@@ -13,7 +13,7 @@ Public Class CDSMessageInfo
 
         ' Strings start empty rather than Nothing, so the properties return text until explicitly
         ' set otherwise.
-        intCategory = 0
+        intCategory = CDSMessageTypes.Information
         strSourceRoutine = ""
         strCode = ""
         strDetails = ""
