@@ -86,12 +86,12 @@ Module BiasFactorCheck
 
                 If biasValue.IsNull Then
                     conflicts.Add("BCC-0003", String.Format(cValueIsNull, biasBreezeRec.UserFriendlyItemName), ConflictSeverity.Serious, timestamp, itemNames)
-                ElseIf biasValue.Value < 1D Then
-                    conflicts.Add("BCC-0004", String.Format(cValueTooSmall, biasBreezeRec.UserFriendlyItemName, biasValue.Value, 1D), ConflictSeverity.Serious, timestamp, itemNames)
-                ElseIf biasValue.Value > 1.111D Then
+                ElseIf biasValue.Value < MinValue_BiasFactor Then
+                    conflicts.Add("BCC-0004", String.Format(cValueTooSmall, biasBreezeRec.UserFriendlyItemName, biasValue.Value, MinValue_BiasFactor), ConflictSeverity.Serious, timestamp, itemNames)
+                ElseIf biasValue.Value > MaxValue_BiasFactor Then
                     ' Values above the upper limit are only an online warning, while null and
                     ' below-1 values are serious.
-                    conflicts.Add("BCC-0005", String.Format(cValueTooLarge, biasBreezeRec.UserFriendlyItemName, biasValue.Value, 1.111D), ConflictSeverity.OnlineWarning, timestamp, itemNames)
+                    conflicts.Add("BCC-0005", String.Format(cValueTooLarge, biasBreezeRec.UserFriendlyItemName, biasValue.Value, MaxValue_BiasFactor), ConflictSeverity.OnlineWarning, timestamp, itemNames)
                 End If
             End If
         Next index

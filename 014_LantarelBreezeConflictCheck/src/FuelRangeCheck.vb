@@ -588,11 +588,11 @@ Module FuelRangeCheck
 
             ' all gas check the same
             If gcvBreezeRec.FuelType = "PNG" Then
-                dpaMinExpected.SetAllValues(90000, False)
-                dpaMaxExpected.SetAllValues(110000, False)
+                dpaMinExpected.SetAllValues(MinValue_PNGGasGCV, False)
+                dpaMaxExpected.SetAllValues(MaxValue_PNGGasGCV, False)
             Else
-                dpaMinExpected.SetAllValues(30000, False)
-                dpaMaxExpected.SetAllValues(210000, False)
+                dpaMinExpected.SetAllValues(MinValue_AnyGasGCV, False)
+                dpaMaxExpected.SetAllValues(MaxValue_AnyGasGCV, False)
             End If
             dpaMeasUnits.SetAllValues("btu/100scf", False)
 
@@ -673,30 +673,30 @@ Module FuelRangeCheck
                     Dim oilFuelFlowMax As Decimal
                     Select Case gcvUOM
                         Case SystemFuelFlowUOMCodeType.Lb_hr
-                            oilFuelFlowMin = 18000
-                            oilFuelFlowMax = 22000
+                            oilFuelFlowMin = MinValue_OilGCV_BtuLB
+                            oilFuelFlowMax = MaxValue_OilGCV_BtuLB
                             dpaUOM = "btu/lb"
                         Case SystemFuelFlowUOMCodeType.Gal_hr
-                            oilFuelFlowMin = 125000
-                            oilFuelFlowMax = 160000
+                            oilFuelFlowMin = MinValue_OilGCV_BtuGAL
+                            oilFuelFlowMax = MaxValue_OilGCV_BtuGAL
                             dpaUOM = "btu/gal"
                         Case SystemFuelFlowUOMCodeType.Bbl_hr
                             ' The barrel limits are the gal/hr limits times 42. For example,
                             ' 125000 × 42 = 5250000 and 160000 × 42 = 6720000.
-                            oilFuelFlowMin = 5250000
-                            oilFuelFlowMax = 6720000
+                            oilFuelFlowMin = MinValue_OilGCV_BtuBBL
+                            oilFuelFlowMax = MaxValue_OilGCV_BtuBBL
                             dpaUOM = "btu/bbl"
                         Case SystemFuelFlowUOMCodeType.Scf_hr
                             ' The scf limits are the gal/hr limits times 7.481. For example,
                             ' 125000 × 7.481 = 935125 and 160000 × 7.481 = 1196960.
-                            oilFuelFlowMin = 935125.000D
-                            oilFuelFlowMax = 1196960.000D
+                            oilFuelFlowMin = MinValue_OilGCV_BtuSCF
+                            oilFuelFlowMax = MaxValue_OilGCV_BtuSCF
                             dpaUOM = "btu/scf"
                         Case SystemFuelFlowUOMCodeType.M3_hr
                             ' The m^3 limits are the gal/hr limits times 264.172. For example,
                             ' 125000 × 264.172 = 33021500 and 160000 × 264.172 = 42267520.
-                            oilFuelFlowMin = 33021500.000D
-                            oilFuelFlowMax = 42267520.000D
+                            oilFuelFlowMin = MinValue_OilGCV_BtuM3
+                            oilFuelFlowMax = MaxValue_OilGCV_BtuM3
                             dpaUOM = "btu/m^3"
                         ' An unrecognised fuel flow UOM marks the method as failed and leaves that
                         ' hour's limits null, so the hour is not range-checked.
@@ -1276,9 +1276,9 @@ Module FuelRangeCheck
                     {New OneConflict.OneConflictItemName(so2DERBreezeRec.ItemName, True, False)}
         Dim dpaMinExpectedDER As New DPANumeric(Of TermiteDecimal)("[BCC-0061]", dpaFuelTime.BeginDate, dpaFuelTime.Count, dpaFuelTime.Interval, Nothing)
         ' The same limits apply to every hour: 0.0006 to 1 lb/mmbtu.
-        dpaMinExpectedDER.SetAllValues(0.0006D, False)
+        dpaMinExpectedDER.SetAllValues(MinValue_GasDefaultSO2Rate, False)
         Dim dpaMaxExpectedDER As New DPANumeric(Of TermiteDecimal)("[BCC-0062]", dpaFuelTime.BeginDate, dpaFuelTime.Count, dpaFuelTime.Interval, Nothing)
-        dpaMaxExpectedDER.SetAllValues(1D, False)
+        dpaMaxExpectedDER.SetAllValues(MaxValue_GasDefaultSO2Rate, False)
         Dim dpaDERUOM As New DPA(Of String)("[BCC-0063]", dpaFuelTime.BeginDate, dpaFuelTime.Count, dpaFuelTime.Interval, Nothing)
         dpaDERUOM.SetAllValues("lb/mmbtu", False)
 
@@ -1353,14 +1353,14 @@ Module FuelRangeCheck
         Dim isGas As Boolean = False
         If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             ' gas range values
-            dpaMinExpectedSulfur.SetAllValues(0.1D, False)
-            dpaMaxExpectedSulfur.SetAllValues(500D, False)
+            dpaMinExpectedSulfur.SetAllValues(MinValue_GasSulfurContent, False)
+            dpaMaxExpectedSulfur.SetAllValues(MaxValue_GasSulfurContent, False)
             dpaSulfurUOM.SetAllValues("grains/100scf", False)
             isGas = True
         Else
             ' oil range values
-            dpaMinExpectedSulfur.SetAllValues(0.0001D, False)
-            dpaMaxExpectedSulfur.SetAllValues(5D, False)
+            dpaMinExpectedSulfur.SetAllValues(MinValue_OilSulfurContent, False)
+            dpaMaxExpectedSulfur.SetAllValues(MaxValue_OilSulfurContent, False)
             dpaSulfurUOM.SetAllValues("%", False)
         End If
 
@@ -1603,8 +1603,8 @@ Module FuelRangeCheck
                         Select Case monFuelFlowData.SystemFuelFlowUOMCode
                             Case SystemFuelFlowUOMCodeType.Gal_hr
                                 ' set 6.6 to 7.5 lb/gal
-                                dpaMinExpected.SetValue(i, 6.6D)
-                                dpaMaxExpected.SetValue(i, 7.5D)
+                                dpaMinExpected.SetValue(i, MinValue_OilDensity_LbGal)
+                                dpaMaxExpected.SetValue(i, MaxValue_OilDensity_LbGal)
                             Case Else
                                 ' can't check (not gal/hr)
                                 If cantDoThis Then

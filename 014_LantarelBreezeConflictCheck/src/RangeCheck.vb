@@ -405,32 +405,32 @@ Friend Class RangeCheck
         ' factor itself is constant.
         Select Case ffactorParam
             Case BreezeHourlyParameterEnum.Gas_FcFactor
-                minExpectedValue.SetAllValues(CType(900D, Common.General.TermiteDecimal), False)
-                maxExpectedValue.SetAllValues(CType(1300D, Common.General.TermiteDecimal), False)
+                minExpectedValue.SetAllValues(CType(MinValue_GasFcFactor, Common.General.TermiteDecimal), False)
+                maxExpectedValue.SetAllValues(CType(MaxValue_GasFcFactor, Common.General.TermiteDecimal), False)
 
             Case BreezeHourlyParameterEnum.Gas_FdFactor
-                minExpectedValue.SetAllValues(CType(7000D, Common.General.TermiteDecimal), False)
-                maxExpectedValue.SetAllValues(CType(9000D, Common.General.TermiteDecimal), False)
+                minExpectedValue.SetAllValues(CType(MinValue_GasFdFactor, Common.General.TermiteDecimal), False)
+                maxExpectedValue.SetAllValues(CType(MaxValue_GasFdFactor, Common.General.TermiteDecimal), False)
 
             Case BreezeHourlyParameterEnum.Oil_FcFactor
-                minExpectedValue.SetAllValues(CType(1320D, Common.General.TermiteDecimal), False)
-                maxExpectedValue.SetAllValues(CType(1520D, Common.General.TermiteDecimal), False)
+                minExpectedValue.SetAllValues(CType(MinValue_OilFcFactor, Common.General.TermiteDecimal), False)
+                maxExpectedValue.SetAllValues(CType(MaxValue_OilFcFactor, Common.General.TermiteDecimal), False)
 
             Case BreezeHourlyParameterEnum.Oil_FdFactor
-                minExpectedValue.SetAllValues(CType(9000D, Common.General.TermiteDecimal), False)
-                maxExpectedValue.SetAllValues(CType(9500D, Common.General.TermiteDecimal), False)
+                minExpectedValue.SetAllValues(CType(MinValue_OilFdFactor, Common.General.TermiteDecimal), False)
+                maxExpectedValue.SetAllValues(CType(MaxValue_OilFdFactor, Common.General.TermiteDecimal), False)
 
             Case BreezeHourlyParameterEnum.Unit_FcFactor
-                minExpectedValue.SetAllValues(CType(900D, Common.General.TermiteDecimal), False)
-                maxExpectedValue.SetAllValues(CType(1970D, Common.General.TermiteDecimal), False)
+                minExpectedValue.SetAllValues(CType(MinValue_UnitFcFactor, Common.General.TermiteDecimal), False)
+                maxExpectedValue.SetAllValues(CType(MaxValue_UnitFcFactor, Common.General.TermiteDecimal), False)
 
             Case BreezeHourlyParameterEnum.Unit_FdFactor
-                minExpectedValue.SetAllValues(CType(7000D, Common.General.TermiteDecimal), False)
-                maxExpectedValue.SetAllValues(CType(10100D, Common.General.TermiteDecimal), False)
+                minExpectedValue.SetAllValues(CType(MinValue_UnitFdFactor, Common.General.TermiteDecimal), False)
+                maxExpectedValue.SetAllValues(CType(MaxValue_UnitFdFactor, Common.General.TermiteDecimal), False)
 
             Case BreezeHourlyParameterEnum.Unit_FwFactor
-                minExpectedValue.SetAllValues(CType(10000D, Common.General.TermiteDecimal), False)
-                maxExpectedValue.SetAllValues(CType(11950D, Common.General.TermiteDecimal), False)
+                minExpectedValue.SetAllValues(CType(MinValue_UnitFwFactor, Common.General.TermiteDecimal), False)
+                maxExpectedValue.SetAllValues(CType(MaxValue_UnitFwFactor, Common.General.TermiteDecimal), False)
         End Select
 
         'Create measurement units
