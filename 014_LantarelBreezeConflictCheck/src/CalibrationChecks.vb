@@ -264,7 +264,7 @@ Public Module CalibrationChecks
             Dim uspTotalOpTime As New TermiteDecimal
             ' This starts as True so that a unit with no component series is judged on operating
             ' time alone.
-            Dim ZoPIsAssociated As Boolean = True ' Default to true for zero injection.
+            Dim componentIsAssociated As Boolean = True ' Default to true for zero injection.
             Dim qaUSP As IUnitStackPipe = Nothing
 
             ' Backward looking will take the minimum of the current or previous hour.
@@ -330,14 +330,14 @@ Public Module CalibrationChecks
                 If pollutantDict.ContainsKey(rawQACal.USPID) Then
                     ' Check if the component/usp and time match list of pollutant parameters.
 
-                    ZoPIsAssociated = False ' Change default to false to check components versus operating time.
+                    componentIsAssociated = False ' Change default to false to check components versus operating time.
                     ' The component series are read at backwardIndex, the hour whose operating
                     ' time was kept above.
                     For Each uspOpTime As DPA(Of String) In pollutantDict.Item(rawQACal.USPID)
                         Dim uspComponentCode As String = uspOpTime.GetValue(backwardIndex)
                         ' Both sides are trimmed, and an empty hourly value never matches.
                         If Not String.IsNullOrEmpty(uspComponentCode) AndAlso rawQACal.CID.Trim = uspComponentCode.Trim Then
-                            ZoPIsAssociated = True
+                            componentIsAssociated = True
                             Exit For
                         End If
                     Next
@@ -374,7 +374,7 @@ Public Module CalibrationChecks
                 ' An offline test is flagged only when the unit ran a full hour (1.0 or more) and
                 ' the component appears in the hourly component series. Partial operation such as
                 ' 0.50 raises nothing, whether the test was online or offline.
-                If ZoPIsAssociated AndAlso uspTotalOpTime.GetValueOrDefault >= 1.0D AndAlso rawQACal.IsTestOffline AndAlso Not isTestOfflineButConsistentWithMC Then
+                If componentIsAssociated AndAlso uspTotalOpTime.GetValueOrDefault >= 1.0D AndAlso rawQACal.IsTestOffline AndAlso Not isTestOfflineButConsistentWithMC Then
                     ' This is an error in the data...
                     conflicts.Add("BCC-0354", _
                                String.Format("Operating time ({0:0.00}) does not match zero injection online status.", uspTotalOpTime.GetValueOrDefault), _

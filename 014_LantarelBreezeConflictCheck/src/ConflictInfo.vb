@@ -197,9 +197,9 @@ Public Class OneCalConflict
         ' Ordering is by RecordTime, then AffectedPID, then AnalyzerScale, and applies only when
         ' both summaries are RawAccessDBDailyQAData.
         If TypeOf obj Is OneCalConflict Then
-            Dim cconflict1 As OneCalConflict = CType(obj, OneCalConflict)
+            Dim otherConflict As OneCalConflict = CType(obj, OneCalConflict)
             Dim Daily1 As CalData.RawAccessDBDailyQAData = TryCast(Me.TestSummary, CalData.RawAccessDBDailyQAData)
-            Dim Daily2 As CalData.RawAccessDBDailyQAData = TryCast(cconflict1.TestSummary, CalData.RawAccessDBDailyQAData)
+            Dim Daily2 As CalData.RawAccessDBDailyQAData = TryCast(otherConflict.TestSummary, CalData.RawAccessDBDailyQAData)
             If Daily1 IsNot Nothing AndAlso Daily2 IsNot Nothing Then
                 If Daily1.RecordTime < Daily2.RecordTime Then
                     Return -1
