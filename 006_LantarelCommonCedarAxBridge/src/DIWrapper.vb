@@ -2052,7 +2052,7 @@ Public Class DIWrapper
         For idx As Integer = mEDRUnitIDs.GetLowerBound(0) To mEDRUnitIDs.GetUpperBound(0)
             ' This is a plain String "=" comparison. Stored IDs were trimmed at load, so the
             ' caller's unitID must be trimmed too.
-            If unitID = CType(mEDRUnitIDs(idx), String) Then
+            If unitID = mEDRUnitIDs(idx) Then
                 Return True
             End If
         Next idx
@@ -2073,7 +2073,7 @@ Public Class DIWrapper
         If mLongMCNames Is Nothing OrElse CInt(mc) < mLongMCNames.GetLowerBound(0) OrElse CInt(mc) > mLongMCNames.GetUpperBound(0) Then
             Return ""
         Else
-            Return CStr(mLongMCNames(CInt(mc)))
+            Return mLongMCNames(CInt(mc))
         End If
     End Function
 
@@ -2100,7 +2100,7 @@ Public Class DIWrapper
         If mShortMCNames Is Nothing OrElse CInt(mc) < mShortMCNames.GetLowerBound(0) OrElse CInt(mc) > mShortMCNames.GetUpperBound(0) Then
             Return ""
         Else
-            Return CStr(mShortMCNames(CInt(mc)))
+            Return mShortMCNames(CInt(mc))
         End If
     End Function
 
@@ -2116,7 +2116,7 @@ Public Class DIWrapper
         If mLongPCNames Is Nothing OrElse CInt(pc) < mLongPCNames.GetLowerBound(0) OrElse CInt(pc) > mLongPCNames.GetUpperBound(0) Then
             Return ""
         Else
-            Return CStr(mLongPCNames(CInt(pc)))
+            Return mLongPCNames(CInt(pc))
         End If
     End Function
 
@@ -2131,7 +2131,7 @@ Public Class DIWrapper
         If mShortPCNames Is Nothing OrElse CInt(pc) < mShortPCNames.GetLowerBound(0) OrElse CInt(pc) > mShortPCNames.GetUpperBound(0) Then
             Return ""
         Else
-            Return CStr(mShortPCNames(CInt(pc)))
+            Return mShortPCNames(CInt(pc))
         End If
     End Function
 

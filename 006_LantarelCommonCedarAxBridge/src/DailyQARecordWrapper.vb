@@ -379,7 +379,7 @@ Public Class DailyQARecordWrapper
 			' are stored by enum name, the form the getter parses back.
 			If (injRecord IsNot Nothing) AndAlso (value <> DailyQATestRegulationsEnum.UNKNOWN) Then
 				Try
-					injRecord.Regulations = CStr(value.ToString)
+					injRecord.Regulations = value.ToString
 				Catch ex As Exception
 					MessageRaising.RaiseMessage(SeverityLevel.Debug, "CCAXB-0142", "Failed late bound call.", ex.Message)
 				End Try
@@ -558,7 +558,7 @@ Public Class DailyQARecordWrapper
 			' getter can parse them back.
 			If (injRecord IsNot Nothing) AndAlso (value <> DailyQATestGasLevelEnum.UNKNOWN) Then
 				Try
-					injRecord.GasLevel = CStr(value.ToString)
+					injRecord.GasLevel = value.ToString
 				Catch ex As Exception
 					MessageRaising.RaiseMessage(SeverityLevel.Debug, "CCAXB-0152", "Failed late bound call.", ex.Message)
 				End Try

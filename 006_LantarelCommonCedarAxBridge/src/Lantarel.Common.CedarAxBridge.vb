@@ -153,7 +153,7 @@ Public Class PIDFunctions
         If IsPID(pid) Then
             ' Pads to nine digits, so unit 0 keeps its leading zeros: 8820507 gives "008820507",
             ' which StrToPID reads back.
-            Return CStr(Format(pid, cPIDShortFormat))
+            Return Format(pid, cPIDShortFormat)
         Else
             Return ""
         End If
