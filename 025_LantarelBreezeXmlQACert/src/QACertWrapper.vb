@@ -69,7 +69,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 End If
 
                 fs = New System.IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.Read)
-                rdr = Xml.XmlReader.Create(CType(fs, System.IO.Stream), settings)
+                rdr = Xml.XmlReader.Create(fs, settings)
 
                 QASerializer = New XmlSerializer(GetType(QualityAssuranceAndCert))
                 ' A file whose root element is not the QA/cert root is turned away here with a
@@ -162,7 +162,7 @@ Namespace Lantarel.Breeze.XmlQACert
 
                 Dim qaserializer As XmlSerializer = New XmlSerializer(GetType(QualityAssuranceAndCert))
 
-                Dim xwriter As New XmlTextWriter(CType(fs, IO.Stream), System.Text.Encoding.UTF8)
+                Dim xwriter As New XmlTextWriter(fs, System.Text.Encoding.UTF8)
                 xwriter.Formatting = Formatting.Indented
                 ' The declaration goes out before the header comments so it stays first. Because
                 ' the writer is then past its start state, Serialize does not write a second
