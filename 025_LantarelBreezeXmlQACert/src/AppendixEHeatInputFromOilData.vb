@@ -98,20 +98,20 @@ Namespace Lantarel.Breeze.XmlQACert
             ' Each density code fixes the volume code it must be paired with. For example, LBGAL
             ' density with BBL volume is reported as a mismatch. Density codes not listed here,
             ' Not_Used among them, leave this True, so no mismatch is raised for them.
-            Dim volSameAsb As Boolean = True
+            Dim volumeMatchesDensity As Boolean = True
             Select Case Me.OilDensityUnitsOfMeasureCode
                 Case DensityUnitsOfMeasureCodeType.LBBBL
-                    volSameAsb = (Me.OilVolumeUnitsOfMeasureCode = VolumeUnitsOfMeasureCodeType.BBL)
+                    volumeMatchesDensity = (Me.OilVolumeUnitsOfMeasureCode = VolumeUnitsOfMeasureCodeType.BBL)
                 Case DensityUnitsOfMeasureCodeType.LBGAL
-                    volSameAsb = (Me.OilVolumeUnitsOfMeasureCode = VolumeUnitsOfMeasureCodeType.GAL)
+                    volumeMatchesDensity = (Me.OilVolumeUnitsOfMeasureCode = VolumeUnitsOfMeasureCodeType.GAL)
                 Case DensityUnitsOfMeasureCodeType.LBM3
-                    volSameAsb = (Me.OilVolumeUnitsOfMeasureCode = VolumeUnitsOfMeasureCodeType.M3)
+                    volumeMatchesDensity = (Me.OilVolumeUnitsOfMeasureCode = VolumeUnitsOfMeasureCodeType.M3)
                 Case DensityUnitsOfMeasureCodeType.LBSCF
-                    volSameAsb = (Me.OilVolumeUnitsOfMeasureCode = VolumeUnitsOfMeasureCodeType.SCF)
+                    volumeMatchesDensity = (Me.OilVolumeUnitsOfMeasureCode = VolumeUnitsOfMeasureCodeType.SCF)
             End Select
 
             ' A mismatch is only a warning; the values are left as they are.
-            If Not volSameAsb Then
+            If Not volumeMatchesDensity Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BXQA-0015", String.Format("Volumetric units of measurement '{0}' don't match density units of measurement.", Me.OilVolumeUnitsOfMeasureCode, Me.OilDensityUnitsOfMeasureCode), New String() {Me.GetType().Name, errorDesc})
                 retval = False
             End If
