@@ -836,7 +836,7 @@ Namespace Lantarel.Breeze.OfficialData
                         ' Get the data time of the corresponding reinstallation data
                         Dim ffat As FuelFlowmeterAccuracyData = Nothing
                         Dim reinstallationDate As DateTime = DateTime.MinValue
-                        Dim reinstallationnHr As Integer = 0
+                        Dim reinstallationHr As Integer = 0
 
 
                         ' Only the first item is examined for reinstallation data.
@@ -845,12 +845,12 @@ Namespace Lantarel.Breeze.OfficialData
                         End If
 
                         If (ffat IsNot Nothing) AndAlso (DateTime.TryParse(ffat.ReinstallationDate, reinstallationDate)) Then
-                            ' A missing or unparsable hour leaves reinstallationnHr at 0, so the
+                            ' A missing or unparsable hour leaves reinstallationHr at 0, so the
                             ' reinstallation counts from the parsed date's own time. Example: a
                             ' date-only value with hour "14" gives 14:00 that day. If that is
                             ' after the test end, both times move to it.
-                            Integer.TryParse(ffat.ReinstallationHour, reinstallationnHr)
-                            reinstallationDate = reinstallationDate.AddHours(CDbl(reinstallationnHr))
+                            Integer.TryParse(ffat.ReinstallationHour, reinstallationHr)
+                            reinstallationDate = reinstallationDate.AddHours(CDbl(reinstallationHr))
 
                             ' If the reinstallation date time is later than the FF/AT date time
                             If reinstallationDate > endTime Then
