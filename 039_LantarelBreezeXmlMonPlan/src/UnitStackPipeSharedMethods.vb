@@ -54,8 +54,7 @@ Friend Class UnitStackPipeSharedMethods
         'Copied to BreezeTracker Pipe
         If String.IsNullOrEmpty(mid) Then Return Nothing
         For Each msd As MonitoringSystemData In usp.MonitoringSystemData
-            Dim m As MonitoringSystemData = msd
-            If m.MID_ = mid Then Return msd
+            If msd.MID_ = mid Then Return msd
         Next
         Return Nothing
     End Function
