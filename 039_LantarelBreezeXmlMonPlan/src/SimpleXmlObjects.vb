@@ -241,10 +241,10 @@ Public Class MonitoringLoadData
     ''' </summary>
     Public Function MaximumLoadValue_() As Decimal?
 
-        Dim Vl As Decimal
+        Dim parsedValue As Decimal
         If IsNumeric(MaximumLoadValue) Then
-            Vl = Decimal.Parse(MaximumLoadValue, NumberStyles.Any, CultureInfo.InvariantCulture)
-            MaximumLoadValue_ = Vl
+            parsedValue = Decimal.Parse(MaximumLoadValue, NumberStyles.Any, CultureInfo.InvariantCulture)
+            MaximumLoadValue_ = parsedValue
         End If
 
     End Function
@@ -255,10 +255,10 @@ Public Class MonitoringLoadData
     ''' </summary>
     Public Function UpperOperationBoundary_() As Decimal?
 
-        Dim Vl As Decimal
+        Dim parsedValue As Decimal
         If IsNumeric(UpperOperationBoundary) Then
-            Vl = Decimal.Parse(UpperOperationBoundary, NumberStyles.Any, CultureInfo.InvariantCulture)
-            UpperOperationBoundary_ = Vl
+            parsedValue = Decimal.Parse(UpperOperationBoundary, NumberStyles.Any, CultureInfo.InvariantCulture)
+            UpperOperationBoundary_ = parsedValue
         End If
 
     End Function
@@ -269,10 +269,10 @@ Public Class MonitoringLoadData
     ''' </summary>
     Public Function LowerOperationBoundary_() As Decimal?
 
-        Dim Vl As Decimal
+        Dim parsedValue As Decimal
         If IsNumeric(LowerOperationBoundary) Then
-            Vl = Decimal.Parse(LowerOperationBoundary, NumberStyles.Any, CultureInfo.InvariantCulture)
-            LowerOperationBoundary_ = Vl
+            parsedValue = Decimal.Parse(LowerOperationBoundary, NumberStyles.Any, CultureInfo.InvariantCulture)
+            LowerOperationBoundary_ = parsedValue
         End If
 
     End Function
