@@ -2075,9 +2075,9 @@ Module FuelRangeCheck
             Dim dpaTestSummaryData As TestSummaryData = dpaTestSummaries.GetValue(i)
             If Not dpaTestSummaryData Is Nothing Then
 
-                For Each apperananceData As Object In dpaTestSummaryData.Items
+                For Each summaryItem As Object In dpaTestSummaryData.Items
                     Dim appEData As AppECorrelationTestSummaryData
-                    appEData = TryCast(apperananceData, AppECorrelationTestSummaryData)
+                    appEData = TryCast(summaryItem, AppECorrelationTestSummaryData)
                     If appEData Is Nothing Then Continue For
                     ' A test run is used for the curve points only if it has an operating level, a
                     ' mean reference value, a heat input rate and an F-factor. Only the heat input
