@@ -129,7 +129,7 @@ Public Class CalData
                     Dim measValueOrdinal As Integer = dr.GetOrdinal("MeasValue")
                     Dim allowableDriftOrdinal As Integer = dr.GetOrdinal("AllowableDrift")
                     Dim absoluteDriftOrdinal As Integer = dr.GetOrdinal("AbsoluteDrift")
-                    Dim instumentSpanOrdinal As Integer = dr.GetOrdinal("InstrumentSpan")
+                    Dim instrumentSpanOrdinal As Integer = dr.GetOrdinal("InstrumentSpan")
                     Dim failAboveOrdinal As Integer = dr.GetOrdinal("FailAbove")
                     Dim failBelowOrdinal As Integer = dr.GetOrdinal("FailBelow")
                     Dim failOOCOrdinal As Integer = dr.GetOrdinal("FailOOC")
@@ -222,8 +222,8 @@ Public Class CalData
                                 rec.AbsoluteDrift = dr(absoluteDriftOrdinal)
                             End If
 
-                            If Not IsDBNull(dr(instumentSpanOrdinal)) Then
-                                rec.InstrumentSpan = CSng(dr(instumentSpanOrdinal))
+                            If Not IsDBNull(dr(instrumentSpanOrdinal)) Then
+                                rec.InstrumentSpan = CSng(dr(instrumentSpanOrdinal))
                             End If
 
                             If Not IsDBNull(dr(failAboveOrdinal)) Then
