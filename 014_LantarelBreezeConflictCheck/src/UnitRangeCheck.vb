@@ -677,20 +677,20 @@ Module UnitRangeCheck
         End If
 
         Dim comboItems() As OneConflict.OneConflictItemName = {New OneConflict.OneConflictItemName(fuelTypeBreezeRec.ItemName, True)}
-        Dim opTimeIndexDelta1 As Integer = dpaUnitTime.Count - 1
+        Dim lastIndex As Integer = dpaUnitTime.Count - 1
         If dpaFuelType.AreAllValuesTheSame Then
-            opTimeIndexDelta1 = 0
+            lastIndex = 0
         End If
         ' When every hour holds the same fuel code, only index 0 is checked. Its conflicts then
         ' carry DateTime.MinValue instead of an hour's timestamp.
-        For i As Integer = 0 To opTimeIndexDelta1
+        For i As Integer = 0 To lastIndex
             Dim fuelCode As String = dpaFuelType.GetValue(i)
             Dim operating As Boolean = (dpaUnitTime.GetValue_Decimal(i).ValueOrZero > 0)
             Dim cDefTStamp As DateTime = dpaUnitTime.TimestampForIndex(i)
             Dim cUseTStamp As DateTime = cDefTStamp
             ' DateTime.MinValue marks a conflict that applies to the whole period rather than to
             ' one hour.
-            If opTimeIndexDelta1 = 0 Then cUseTStamp = DateTime.MinValue
+            If lastIndex = 0 Then cUseTStamp = DateTime.MinValue
 
             If StringRoutines.IsStringNZS(fuelCode) Then
                 If operating Then
