@@ -686,8 +686,7 @@ Module UnitRangeCheck
         For i As Integer = 0 To lastIndex
             Dim fuelCode As String = dpaFuelType.GetValue(i)
             Dim operating As Boolean = (dpaUnitTime.GetValue_Decimal(i).ValueOrZero > 0)
-            Dim cDefTStamp As DateTime = dpaUnitTime.TimestampForIndex(i)
-            Dim cUseTStamp As DateTime = cDefTStamp
+            Dim cUseTStamp As DateTime = dpaUnitTime.TimestampForIndex(i)
             ' DateTime.MinValue marks a conflict that applies to the whole period rather than to
             ' one hour.
             If lastIndex = 0 Then cUseTStamp = DateTime.MinValue
