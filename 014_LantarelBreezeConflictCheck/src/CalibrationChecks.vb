@@ -69,8 +69,7 @@ Public Module CalibrationChecks
 
             Dim testList As List(Of IDailyQAData) = resultDict(currKey)
 
-            Dim listLength As Integer = testList.Count
-            If listLength > 1 Then
+            If testList.Count > 1 Then
 
                 ' Every record in a group is compared with every other one. A group of three
                 ' records all holding zero injections yields three BCC-0345 conflicts, each
