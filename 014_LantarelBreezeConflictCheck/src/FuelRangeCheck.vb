@@ -2072,10 +2072,10 @@ Module FuelRangeCheck
             ' Test summaries come from the DPA built for this quarter, so the curve can differ
             ' from hour to hour. An hour with no summary leaves both points at their starting
             ' values.
-            Dim dpaTestSummaryData As TestSummaryData = dpaTestSummaries.GetValue(i)
-            If Not dpaTestSummaryData Is Nothing Then
+            Dim testSummary As TestSummaryData = dpaTestSummaries.GetValue(i)
+            If Not testSummary Is Nothing Then
 
-                For Each summaryItem As Object In dpaTestSummaryData.Items
+                For Each summaryItem As Object In testSummary.Items
                     Dim appEData As AppECorrelationTestSummaryData
                     appEData = TryCast(summaryItem, AppECorrelationTestSummaryData)
                     If appEData Is Nothing Then Continue For
