@@ -557,9 +557,9 @@ Public Class RG2OccRptDataWrapper
     End Function
 
     Private Function ConvertStringToStream(ByVal s As String) As IO.MemoryStream
-        Dim str As New IO.MemoryStream(New System.Text.UnicodeEncoding().GetBytes(s))
-        str.Seek(0, IO.SeekOrigin.Begin)
-        Return str
+        Dim stream As New IO.MemoryStream(New System.Text.UnicodeEncoding().GetBytes(s))
+        stream.Seek(0, IO.SeekOrigin.Begin)
+        Return stream
 
     End Function
 
