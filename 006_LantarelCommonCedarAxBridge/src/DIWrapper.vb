@@ -2714,7 +2714,7 @@ Public Class DIWrapper
         Dim LocalUnitList As List(Of Integer)
         Dim LocalStartTStamp As Date
         Dim LocalEndTStamp As Date
-        Dim blnExcludeLocalDowntimes As Integer
+        Dim intExclusionFilter As Integer
         Dim OccObject As Object
 
         If intUnitTagList IsNot Nothing Then LocalUnitList = intUnitTagList Else LocalUnitList = New List(Of Integer)
@@ -2726,7 +2726,7 @@ Public Class DIWrapper
         If dtmEndTStamp IsNot Nothing Then LocalEndTStamp = dtmEndTStamp
 
         ' The exclusion filter is passed to COM as its Integer value.
-        blnExcludeLocalDowntimes = CInt(exclusionFilter)
+        intExclusionFilter = CInt(exclusionFilter)
 
         Try
             'since this is an array function, the third parameter, which is passed by reference as an Array
@@ -2736,7 +2736,7 @@ Public Class DIWrapper
                                         LocalEndTStamp, _
                                         blnShowDowntimes, _
                                         blnShowExceedences, _
-                                        blnExcludeLocalDowntimes, _
+                                        intExclusionFilter, _
                                         blnOrderByTag, _
                                         LocalUnitList.ToArray)
 
