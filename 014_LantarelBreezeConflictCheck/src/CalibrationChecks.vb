@@ -125,7 +125,7 @@ Public Module CalibrationChecks
 
         ' Bypass systems are looked for at the first date and at this last moment of the quarter,
         ' so one present at either end counts for every record.
-        Dim hasBypassStackEnd As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
+        Dim lastDateTimeInQuarter As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
 
         ' Messages for this check.
         Dim zeroEntry As New List(Of CalAffectedEntry)
@@ -274,7 +274,7 @@ Public Module CalibrationChecks
                 qaUSP = mp.FindUnitStackPipe_(rawQACal.USPID)
                 ' This is True when a NOX bypass system exists at either end of the quarter.
                 hasBypassStack = Not qaUSP.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstDateInQuarter) Is Nothing _
-                    OrElse Not qaUSP.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, hasBypassStackEnd) Is Nothing
+                    OrElse Not qaUSP.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastDateTimeInQuarter) Is Nothing
                 Dim timeValues As IDPANumeric = opTimeDict(rawQACal.USPID)
                 ' The starting value is the operating time in the summary hour.
                 uspTotalOpTime = timeValues.GetValue_Decimal(rawQACal.SummaryTime)
