@@ -446,7 +446,7 @@ Public Class IOSMainCore
     Public Sub ReadAll(ByVal requestor As String, ByVal dataToRead As ReadAllOption)
 
         Try
-            '#720 'Append dataToRead option to requestor to help determine requestor.
+            'Append dataToRead option to requestor to help determine requestor.
             requestor = String.Format("{0} [{1}]", requestor, dataToRead.ToString)
             RaiseMessage(SeverityLevel.INFO_TRACE_NORMAL, "C6IOSCORE-0042", String.Format("ReadAll starting; Requestor='{0}'", requestor))
             ' A new ReadAll starts a fresh set of completion markers.
