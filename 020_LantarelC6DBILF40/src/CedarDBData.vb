@@ -88,7 +88,7 @@ Public Class CedarDBData
         Dim objResult As Object = Nothing
         Dim dictLookupItems As New Dictionary(Of String, ConfigLookupItem)
         Dim strProcNameCore As String
-        Dim objSB As New System.Text.StringBuilder(CInt(4000))
+        Dim objSB As New System.Text.StringBuilder(4000)
 
         Try
             ' Only QATests is served. Each other table value reports its own message code and
