@@ -71,7 +71,7 @@ Public Class IOSAuditManager
                                                                 , EnabledEnum.Enabled)
 
         ' Repeats every 3600 seconds, i.e. once an hour.
-        mReadAuditDefinitionsHourlyInterval = mMain.Intervals.AddRepeatingInterval(CInt(3600) _
+        mReadAuditDefinitionsHourlyInterval = mMain.Intervals.AddRepeatingInterval(3600 _
                                                 , 2220 _
                                                 , 1000 _
                                                 , WhenToFireEnum.AsSoonAsPossible _
