@@ -168,7 +168,7 @@ Public Class MainForm
 
       Dim workerThread As New Thread(Sub(param As Object)
                                         Debug.Assert(TypeOf param Is Boolean)
-                                        For Each device In CType(mIOS, IOCore.IOSMainCore).DevicesManager.Devices.Values
+                                        For Each device In mIOS.DevicesManager.Devices.Values
                                            device.SetSimulate(CBool(param))
                                         Next
                                      End Sub)
@@ -183,7 +183,7 @@ Public Class MainForm
       Dim workerThread As New Thread(Sub(param As Object)
                                         Debug.Assert(TypeOf param Is ChannelRow.WriteToChannelEventArgs)
                                         Dim event_ As ChannelRow.WriteToChannelEventArgs = DirectCast(param, ChannelRow.WriteToChannelEventArgs)
-                                        CType(mIOS, IOCore.IOSMainCore).WriteToChannel(My.Application.Info.Title, event_.ChannelID, event_.Value, False)
+                                        mIOS.WriteToChannel(My.Application.Info.Title, event_.ChannelID, event_.Value, False)
                                      End Sub)
       workerThread.Start(e)
    End Sub
@@ -191,17 +191,17 @@ Public Class MainForm
    Private Sub ASCommSimulationActiveCheckbox_CheckedChanged(sender As Object, e As EventArgs) Handles ASCommSimulationActiveCheckbox.CheckedChanged
       If mIOS Is Nothing Then Return
 
-      If CType(mIOS, IOCore.IOSMainCore).ASCommManager IsNot Nothing Then
-         CType(mIOS, IOCore.IOSMainCore).ASCommManager.SetSimulationModeForAllASCommDevices(ASCommSimulationActiveCheckbox.Checked)
+      If mIOS.ASCommManager IsNot Nothing Then
+         mIOS.ASCommManager.SetSimulationModeForAllASCommDevices(ASCommSimulationActiveCheckbox.Checked)
          ' This checks that every ASComm device followed the checkbox.
-         Debug.Assert(CType(mIOS, IOCore.IOSMainCore).ASCommManager.IsAnyASCommDeviceInSimulationMode = ASCommSimulationActiveCheckbox.Checked)
+         Debug.Assert(mIOS.ASCommManager.IsAnyASCommDeviceInSimulationMode = ASCommSimulationActiveCheckbox.Checked)
       End If
    End Sub
 
    Private Sub UseQueueRequestDebugTimeoutCheckbox_CheckedChanged(sender As Object, e As EventArgs) Handles UseQueueRequestDebugTimeoutCheckbox.CheckedChanged
       If mIOS Is Nothing Then Return
 
-      CType(mIOS, IOCore.IOSMainCore).UseDebugTimeoutForQueueRequests = UseQueueRequestDebugTimeoutCheckbox.Checked
+      mIOS.UseDebugTimeoutForQueueRequests = UseQueueRequestDebugTimeoutCheckbox.Checked
    End Sub
 
    Private Sub WriteToAllMCChannelsButton_Click(sender As Object, e As EventArgs) Handles WriteToAllMCChannelsButton.Click
@@ -216,13 +216,13 @@ Public Class MainForm
                                         Debug.Assert(TypeOf param Is String)
                                         Dim val1 As String = CStr(param)
 
-                                        For Each channel In CType(mIOS, IOCore.IOSMainCore).ChannelsManager.Channels.Values
+                                        For Each channel In mIOS.ChannelsManager.Channels.Values
                                            Dim HWAddress As String = channel.HWAddress
                                            ' Only channels with a non-empty HWAddress whose
                                            ' suffix is exactly MC60 or MC75 are written.
                                            ' EndsWith here is case-sensitive.
                                            If Not String.IsNullOrEmpty(HWAddress) AndAlso (HWAddress.EndsWith("MC60") OrElse HWAddress.EndsWith("MC75")) Then
-                                              CType(mIOS, IOCore.IOSMainCore).WriteToChannel(My.Application.Info.Title, channel.ChannelID, val1, False)
+                                              mIOS.WriteToChannel(My.Application.Info.Title, channel.ChannelID, val1, False)
                                            End If
                                         Next
                                      End Sub)
@@ -236,11 +236,11 @@ Public Class MainForm
                                         Debug.Assert(TypeOf param Is String)
                                         Dim val As String = CStr(param)
 
-                                        For Each channel In CType(mIOS, IOCore.IOSMainCore).ChannelsManager.Channels.Values
+                                        For Each channel In mIOS.ChannelsManager.Channels.Values
                                            Dim HWAddress As String = channel.HWAddress
                                            ' Channels without a hardware address are skipped.
                                            If Not String.IsNullOrEmpty(HWAddress) Then
-                                              CType(mIOS, IOCore.IOSMainCore).WriteToChannel(My.Application.Info.Title, channel.ChannelID, val, False)
+                                              mIOS.WriteToChannel(My.Application.Info.Title, channel.ChannelID, val, False)
                                            End If
                                         Next
                                      End Sub)
