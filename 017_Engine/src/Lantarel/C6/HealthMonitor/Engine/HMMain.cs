@@ -1759,7 +1759,7 @@ namespace Lantarel.C6.HealthMonitor.Engine
         }
         else if ( state.ClockDeltaAlarm != null && 
                   clockDiffAbs <= 35000 &&
-                  ( (double)clockDiffAbs < state.ClockDeltaAtTimeOfAlarmCreation * 0.9 || 
+                  ( clockDiffAbs < state.ClockDeltaAtTimeOfAlarmCreation * 0.9 || 
                     Math.Abs((state.ClockDeltaAlarm.ActiveDate - System.DateTime.Now).TotalMinutes) >= 120 ) )
         {
           ZZAlarmHelpers.DeactivateAlarm(DBIL, ref state.ClockDeltaAlarm);
