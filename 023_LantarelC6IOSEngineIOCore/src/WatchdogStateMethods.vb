@@ -11,8 +11,8 @@ Public Class WatchdogStateMethods
 
     Public Shared Function IsWatchdogStateKnownOk(ByVal state As WatchdogState) As Boolean
         Select Case state
-            ' Raw values 4 and 5 count as known OK alongside OKSimulationMode.
-            Case WatchdogState.OKSimulationMode, CType(4, WatchdogState), CType(5, WatchdogState)
+            ' OK and OKButMostRecentReadFailed count as known OK alongside OKSimulationMode.
+            Case WatchdogState.OKSimulationMode, WatchdogState.OK, WatchdogState.OKButMostRecentReadFailed
                 Return True
             Case Else
                 Return False
