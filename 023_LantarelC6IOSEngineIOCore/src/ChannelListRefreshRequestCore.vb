@@ -143,13 +143,13 @@ Public Class ChannelListRefreshRequestCore
 
             Dim lstChannelIDsToRefresh As String() = channelList.Split(","c)
 
-            For Each itmChannelIDLessC As String In lstChannelIDsToRefresh
+            For Each channelListEntry As String In lstChannelIDsToRefresh
 
                 Dim channelID As Integer = 0
                 Dim objChannel As IOSChannelCore = Nothing
 
                 ' Remove "C" from the channel ID listing, if it's present
-                Dim channelIDText As String = itmChannelIDLessC
+                Dim channelIDText As String = channelListEntry
 
                 ' Only an uppercase "C" is removed, and entries are not trimmed first, so "
                 ' C12" or "c12" fails to parse. Integer.TryParse itself accepts surrounding

@@ -81,8 +81,8 @@ Public MustInherit Class QueueBase
         mQueue = New Queue(Of IRequest)             ' List of all requests to process
         mSupportedActionTypes = New List(Of RequestActionType)          ' Populate the list from the SupportedActionTypes array
         If supportedActionTypes IsNot Nothing AndAlso supportedActionTypes.Length > 0 Then
-            For Each as1 As RequestActionType In supportedActionTypes
-                mSupportedActionTypes.Add(as1)
+            For Each actionType As RequestActionType In supportedActionTypes
+                mSupportedActionTypes.Add(actionType)
             Next
         End If
         '--- Ensure the Marker action is always supported
