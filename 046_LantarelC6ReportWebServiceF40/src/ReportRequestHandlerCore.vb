@@ -198,12 +198,12 @@ Friend Class ReportRequestHandlerCore
             Dim rawUrl As String = Nothing
             Dim userHostAddress As String = Nothing
             Dim userHostName As String = Nothing
-            Dim forwadedFor As String = Nothing
+            Dim forwardedFor As String = Nothing
             Try
                 rawUrl = HttpContext.Current.Request.RawUrl
                 userHostAddress = HttpContext.Current.Request.UserHostAddress
                 userHostName = HttpContext.Current.Request.UserHostName
-                forwadedFor = HttpContext.Current.Request.ServerVariables("HTTP_X_FORWARDED_FOR") 'this may be null - OK.
+                forwardedFor = HttpContext.Current.Request.ServerVariables("HTTP_X_FORWARDED_FOR") 'this may be null - OK.
             Catch ex As Exception
                 'Ignore
             End Try
@@ -226,8 +226,8 @@ Friend Class ReportRequestHandlerCore
                 If String.CompareOrdinal(userHostName, userHostAddress) <> 0 Then
                     xmlw.WriteComment(String.Format("UserHostName {0}", userHostName))
                 End If
-                If String.IsNullOrEmpty(forwadedFor) = False Then
-                    xmlw.WriteComment(String.Format("Forwarded-For {0}", forwadedFor))
+                If String.IsNullOrEmpty(forwardedFor) = False Then
+                    xmlw.WriteComment(String.Format("Forwarded-For {0}", forwardedFor))
                 End If
                 xmlw.WriteEndElement()
                 xmlw.Close()
