@@ -85,7 +85,7 @@ Public Class MailSender
         End Set
     End Property
 
-    Public Property StmpTLSLevel() As SecurityProtocolType
+    Public Property SmtpTLSLevel() As SecurityProtocolType
         Get
             Return mSmtpTLSLevel
         End Get

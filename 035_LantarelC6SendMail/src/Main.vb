@@ -65,16 +65,16 @@ Module Main
                             ms.SmtpEnableSSL = True
 
                         Case "-ssl3"
-                            ms.StmpTLSLevel = SecurityProtocolType.Ssl3
+                            ms.SmtpTLSLevel = SecurityProtocolType.Ssl3
 
                         Case "-tls10"
-                            ms.StmpTLSLevel = SecurityProtocolType.Tls
+                            ms.SmtpTLSLevel = SecurityProtocolType.Tls
 
                         Case "-tls11"
-                            ms.StmpTLSLevel = SecurityProtocolType.Tls11
+                            ms.SmtpTLSLevel = SecurityProtocolType.Tls11
 
                         Case "-tls12"
-                            ms.StmpTLSLevel = SecurityProtocolType.Tls12
+                            ms.SmtpTLSLevel = SecurityProtocolType.Tls12
 
                         Case "-user"
                             c += 1
