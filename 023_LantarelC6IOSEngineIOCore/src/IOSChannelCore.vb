@@ -323,7 +323,7 @@ Public Class IOSChannelCore
 
         ' Default refresh rate for channels without an HDR attribute
         If Not refreshRate.HasValue AndAlso HDRUsage = ChannelHDRUsageType.None Then
-            mRefreshRate = 10000
+            mRefreshRate = cDefaultChannelRefreshFrequency
         End If
 
 

@@ -244,7 +244,7 @@ Public Class IOSDeviceClock
             If (mCanReadClock = True) OrElse (Me.mCanWriteClock = True) Then
                 ' Without read or write capability no interval is created, so the clock is never
                 ' checked.
-                mCheckClockInterval = mMain.Intervals.AddRepeatingInterval(5, 0, 1150, WhenToFireEnum.FireWhenStarted, 0, String.Format("Check Clock (Device {0})", Me.DeviceID), Nothing, EnabledEnum.ENABLED)
+                mCheckClockInterval = mMain.Intervals.AddRepeatingInterval(clngDeviceClockCheckFrequency, 0, clngIntervalSequence_CheckDeviceClocks, WhenToFireEnum.FireWhenStarted, 0, String.Format("Check Clock (Device {0})", Me.DeviceID), Nothing, EnabledEnum.ENABLED)
             End If
 
             mlngMaxClockDrift = clngMaxClockDrift_CanNotUseSeconds

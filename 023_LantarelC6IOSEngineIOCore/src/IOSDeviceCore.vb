@@ -104,7 +104,7 @@ Partial Public Class IOSDeviceCore
         ' The repeating interval raises IntervalExpired, which re-evaluates the watchdog state
         ' even when no read results arrive. This is how a timeout is detected and how the comm
         ' fault alarm gets renewed.
-        mWatchdogCheckInterval = mParent.Intervals.AddRepeatingInterval(5, _
+        mWatchdogCheckInterval = mParent.Intervals.AddRepeatingInterval(clngWatchdogCheckFrequency, _
                                                                         0, 1000, _
                                                                         WhenToFireEnum.End_of_Every_Interval, _
                                                                         0, _
