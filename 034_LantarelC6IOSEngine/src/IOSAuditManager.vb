@@ -72,7 +72,7 @@ Public Class IOSAuditManager
 
         ' Repeats every 3600 seconds, i.e. once an hour.
         mReadAuditDefinitionsHourlyInterval = mMain.Intervals.AddRepeatingInterval(3600 _
-                                                , 2220 _
+                                                , clngReadAuditDefinitionsOffset _
                                                 , 1000 _
                                                 , WhenToFireEnum.AsSoonAsPossible _
                                                 , 0 _

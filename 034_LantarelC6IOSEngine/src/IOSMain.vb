@@ -653,8 +653,8 @@ Public Class IOSMain
     MessageRaising.RaiseMessage(SeverityLevel.System, "C6IOS-0049", "Setting up intervals...")
     ' The intervals are added only after the managers and DBIL exist, because their handlers use
     ' mAuditManager, DevicesManager and mDBIL.
-    mChannelDumpInterval = MyBase.Intervals.AddRepeatingInterval(5, 0, 1200 + 1, WhenToFireEnum.EndOfInterval, 0, "IOS channel dump", Nothing, EnabledEnum.Enabled)
-    mCheckIOCommandRecordsInterval = MyBase.Intervals.AddFastRepeatingInterval(2000, "Check C6IOCOMMAND messages", Nothing)
+    mChannelDumpInterval = MyBase.Intervals.AddRepeatingInterval(cChannelDumpFrequencySeconds, 0, cIntervalSequence_ChannelDump, WhenToFireEnum.EndOfInterval, 0, "IOS channel dump", Nothing, EnabledEnum.Enabled)
+    mCheckIOCommandRecordsInterval = MyBase.Intervals.AddFastRepeatingInterval(clngCheckIOCommandMsgsFrequency, "Check C6IOCOMMAND messages", Nothing)
 
     'Clean up old message records
     MessageRaising.RaiseMessage(SeverityLevel.System, "C6IOS-0313", String.Format("Deleting old {0} message records...", "C6IOCOMMAND"))
@@ -966,7 +966,7 @@ Public Class IOSMain
 
         ' Health is written whether or not the CurrentIO update succeeded, but never once
         ' shutdown has started.
-        WriteCurrentHealth(healthStatus, "", 21, False)
+        WriteCurrentHealth(healthStatus, "", cWriteCurrentHealthTimeout, False)
       End If
 
     Catch ex As Exception
