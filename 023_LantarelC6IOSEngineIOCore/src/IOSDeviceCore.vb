@@ -349,9 +349,9 @@ Partial Public Class IOSDeviceCore
             Dim defaultTimeoutInMilliseconds As Integer
             Select Case mDriverName
                 Case "ASABTCP"
-                    defaultTimeoutInMilliseconds = 2500
+                    defaultTimeoutInMilliseconds = cABTcpDefaultTimeoutConnection
                 Case "ASGESRTP"
-                    defaultTimeoutInMilliseconds = 2500
+                    defaultTimeoutInMilliseconds = cGESrtpDefaultTimeoutConnection
                 Case Else
                     ' Drivers that do not use ASComm get 0 rather than a default.
                     Return 0
@@ -372,9 +372,9 @@ Partial Public Class IOSDeviceCore
             Dim defaultTimeoutInMilliseconds As Integer
             Select Case mDriverName
                 Case "ASABTCP"
-                    defaultTimeoutInMilliseconds = 2000
+                    defaultTimeoutInMilliseconds = cABTcpDefaultTimeoutTransaction
                 Case "ASGESRTP"
-                    defaultTimeoutInMilliseconds = 2000
+                    defaultTimeoutInMilliseconds = cGESrtpDefaultTimeoutTransaction
                 Case Else
                     Return 0
             End Select

@@ -262,9 +262,9 @@ Public Class IOSMainCore
 
         ' The timeout is fixed when the request is built. Changing
         ' UseDebugTimeoutForQueueRequests later does not affect requests already created.
-        Dim timeoutValue As Integer = 8000
+        Dim timeoutValue As Integer = IOSRequest.DefaultTimeout
         If Me.UseDebugTimeoutForQueueRequests Then
-            timeoutValue = 600001
+            timeoutValue = IOSRequest.DebuggingTimeout
         End If
         Return New IOSRequest(requestor, deviceID, requestType, timeoutValue, finalItems)
 
@@ -295,9 +295,9 @@ Public Class IOSMainCore
             Return Nothing
         End If
 
-        Dim timeoutValue As Integer = 8000
+        Dim timeoutValue As Integer = IOSRequest.DefaultTimeout
         If Me.UseDebugTimeoutForQueueRequests Then
-            timeoutValue = 600001
+            timeoutValue = IOSRequest.DebuggingTimeout
         End If
         Return New IOSRequest(requestor, deviceID, requestType, timeoutValue, items)
 
