@@ -475,7 +475,7 @@ Public Class CedarDBRealtime
                 .AddNewParameter("@siteID", DbType.AnsiString, 10, siteIDForQuery, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceEmptyStringWithNull)
                 ' 120 seconds, four times the 30-second ADO.NET default, to allow for a large
                 ' delete.
-                .CommandTimeout = 120
+                .CommandTimeout = clngQueryTimeoutForBulkDeleteQueries
             End With
 
             Try
@@ -1430,7 +1430,7 @@ Public Class CedarDBRealtime
                 .AddNewParameter("@earliestDateToKeep", DbType.DateTime, earliestDateToKeep, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceMinDateWithNull)
                 .AddNewParameter("@deleteRecordsWithNullState", DbType.Boolean, deleteRecordsWithNullState, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceMinDateWithNull)
                 ' 120 seconds, as in ClearCurrentIO, because a purge can touch many rows.
-                .CommandTimeout = 120
+                .CommandTimeout = clngQueryTimeoutForBulkDeleteQueries
 
             End With
 
