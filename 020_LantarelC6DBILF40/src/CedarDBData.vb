@@ -120,14 +120,14 @@ Public Class CedarDBData
                 .AddNewParameter("@siteID", DbType.AnsiString, 10, siteID, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceEmptyStringWithNull)
                 .AddNewParameter("@tagID", DbType.Int32, lngTagID, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceZeroWithNull)
                 .AddNewParameter("@sourceTagID", DbType.Int32, lngSourceTagID, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceZeroWithNull)
-                .AddNewParameter("@parameter", DbType.AnsiString, 20, strParameter, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceEmptyStringWithNull)
-                .AddNewParameter("@spanScale", DbType.AnsiString, 10, strSpanScale, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceEmptyStringWithNull)
+                .AddNewParameter("@parameter", DbType.AnsiString, clngDBFieldLength_QA_Parameter, strParameter, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceEmptyStringWithNull)
+                .AddNewParameter("@spanScale", DbType.AnsiString, clngDBFieldLength_QA_SpanScale, strSpanScale, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceEmptyStringWithNull)
                 .AddNewParameter("@testTypes", DbType.AnsiString, -1, strTestTypes, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceEmptyStringWithNull)
                 ' DbType.Date carries the date alone, so any time of day on dtmFirst or
                 ' dtmLast is dropped: 5 March 14:30 is sent as 5 March.
                 .AddNewParameter("@firstDate", DbType.Date, dtmFirst, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceMinDateWithNull)
                 .AddNewParameter("@lastDate", DbType.Date, dtmLast, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceMinDateWithNull)
-                .AddNewParameter("@result", DbType.AnsiString, 30, strResult, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceEmptyStringWithNull)
+                .AddNewParameter("@result", DbType.AnsiString, clngDBFieldLength_QA_Result, strResult, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceEmptyStringWithNull)
             End With
 
             ' The connection string is picked per site, so the same call reaches a different
