@@ -1794,18 +1794,18 @@ namespace Lantarel.C6.HealthMonitor.Engine
       if ( localStartOfRead == DateTime.MinValue || localEndOfRead == DateTime.MinValue || remoteServerClock == DateTime.MinValue )
         return;
 
-      double durationAbs = localEndOfRead.Subtract(localStartOfRead).TotalMilliseconds;
-      if ( Math.Abs(durationAbs) >= int.MaxValue )
+      double readDurationMsec = localEndOfRead.Subtract(localStartOfRead).TotalMilliseconds;
+      if ( Math.Abs(readDurationMsec) >= int.MaxValue )
         return;
-      durationOfRead = (int)durationAbs;
+      durationOfRead = (int)readDurationMsec;
 
-      DateTime localMidPoint = localStartOfRead.AddMilliseconds((durationAbs / 2));
+      DateTime localMidPoint = localStartOfRead.AddMilliseconds((readDurationMsec / 2));
 
-      double diffDoubleAbs = localMidPoint.Subtract(remoteServerClock).TotalMilliseconds;
-      if ( Math.Abs(diffDoubleAbs) >= int.MaxValue )
+      double clockDiffMsec = localMidPoint.Subtract(remoteServerClock).TotalMilliseconds;
+      if ( Math.Abs(clockDiffMsec) >= int.MaxValue )
         return;
 
-      timeDiffMsec = (int)diffDoubleAbs;
+      timeDiffMsec = (int)clockDiffMsec;
     }
 
     private void WriteCurrentHealthRecordsToLog ( string dasDescription , IDictionary <string, RealtimeCurrentHealthBasic> records , IDictionary<string, RealtimeCurrentHealthBasic> oldRecords = null)
