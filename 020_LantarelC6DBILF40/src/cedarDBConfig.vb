@@ -692,16 +692,16 @@ Public Class CedarDBConfig
             End If
 
             'Find the record
-            Dim lngItems As IDictionary(Of String, ConfigLookupItem) = Me.GetLookupRecords(siteID, lngTable, strConfigClass, strItemName)
+            Dim foundItems As IDictionary(Of String, ConfigLookupItem) = Me.GetLookupRecords(siteID, lngTable, strConfigClass, strItemName)
             ' A Nothing or empty result falls through to the placeholder below, so this method
             ' returns Nothing only on an exception.
-            If (lngItems Is Nothing = False AndAlso lngItems.Count <> 0) Then
+            If (foundItems Is Nothing = False AndAlso foundItems.Count <> 0) Then
 
                 'Return the item
-                myItem = lngItems.FirstOrDefault().Value
+                myItem = foundItems.FirstOrDefault().Value
                 ' FirstOrDefault on a dictionary gives no defined choice when several items
                 ' match. One of them is returned and the duplicate is reported.
-                If (lngItems.Count > 1) Then
+                If (foundItems.Count > 1) Then
                     MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0080", String.Format("Found multiple '{0}' records for '{1}'", strConfigClass, strItemName))
                 End If
 
