@@ -100,7 +100,7 @@ Public Class ChannelWriterLogixString
             ' ----------------------------------------------------------------------------
             Dim rquItems() As IRequestItem
 
-            Dim rquItem As IRequest
+            Dim writeReq As IRequest
             Try
 
                 Dim itmStringLength As New IOSRequestItem
@@ -143,14 +143,14 @@ Public Class ChannelWriterLogixString
 
 
             ' The requestor and channel ID together form the request's label.
-            rquItem = mChannel.Parent.CreateWriteRequest(String.Format("{0}; Channel {1}", requestor, mChannel.ChannelID), mChannel.DeviceID, rquItems)
+            writeReq = mChannel.Parent.CreateWriteRequest(String.Format("{0}; Channel {1}", requestor, mChannel.ChannelID), mChannel.DeviceID, rquItems)
 
-            If rquItem Is Nothing Then
+            If writeReq Is Nothing Then
                 RaiseMessage(SeverityLevel.Error, "C6IOSCORE-0213", String.Format("Cannot write '{1}' to channel '{0}'. Could not create IOSRequest instance.", mChannel.ChannelID, value))
                 Return False
             End If
 
-            mChannel.Parent.QueuesManager.AddRequest(rquItem)
+            mChannel.Parent.QueuesManager.AddRequest(writeReq)
 
         Catch e As Exception
             RaiseMessage(SeverityLevel.Error, "C6IOSCORE-0214", String.Format("Cannot write '{1}' to channel '{0}'. Exception occurred while initializing IOSRequestItem instance.", mChannel.ChannelID, value), e)

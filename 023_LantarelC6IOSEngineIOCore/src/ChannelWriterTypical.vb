@@ -93,7 +93,7 @@ Public Class ChannelWriterTypical
             End If
 
             'Load information to IOSRequestItem
-            Dim request As IRequestItem()
+            Dim requestItems As IRequestItem()
             Try
 
                 Dim writeRequestItem As IOSRequestItem = New IOSRequestItem
@@ -112,7 +112,7 @@ Public Class ChannelWriterTypical
                 writeRequestItem.Value.Value(0) = writeValue
 
                 'dim array
-                request = New IRequestItem() {writeRequestItem}
+                requestItems = New IRequestItem() {writeRequestItem}
 
             Catch ex As Exception
                 MessageRaising.RaiseMessage(SeverityLevel.Error, "C6IOSCORE-0040", _
@@ -124,7 +124,7 @@ Public Class ChannelWriterTypical
             'Create the Write Request object.
             Dim writeReq As IRequest = mChannel.Parent.CreateWriteRequest(String.Format("{0}; Channel {1} '{2}'", requestor, mChannel.ChannelID, mChannel.ChannelName), _
                                                                           mChannel.DeviceID, _
-                                                                          request)
+                                                                          requestItems)
             ' A Nothing request is refused here; nothing has been queued yet.
             If writeReq Is Nothing Then
                 MessageRaising.RaiseMessage(SeverityLevel.Error, "C6IOSCORE-0041", _
