@@ -146,7 +146,7 @@ Module FontFunctions
                 styleBit = FontStyle.Italic
             Case PDFCommon.PDFType1Fonts.Font_CourierBI
                 masterFont = mGraphicContainer.CourierFontClone
-                styleBit = CType((FontStyle.Bold Or FontStyle.Italic), FontStyle)
+                styleBit = FontStyle.Bold Or FontStyle.Italic
             Case PDFCommon.PDFType1Fonts.Font_HelveticaB
                 masterFont = mGraphicContainer.ArialFontClone
                 styleBit = FontStyle.Bold
@@ -155,7 +155,7 @@ Module FontFunctions
                 styleBit = FontStyle.Italic
             Case PDFCommon.PDFType1Fonts.Font_HelveticaBI
                 masterFont = mGraphicContainer.ArialFontClone
-                styleBit = CType((FontStyle.Bold Or FontStyle.Italic), FontStyle)
+                styleBit = FontStyle.Bold Or FontStyle.Italic
             Case PDFCommon.PDFType1Fonts.Font_TimesB
                 masterFont = mGraphicContainer.TimesFontClone
                 styleBit = FontStyle.Bold
@@ -164,7 +164,7 @@ Module FontFunctions
                 styleBit = FontStyle.Italic
             Case PDFCommon.PDFType1Fonts.Font_TimesBI
                 masterFont = mGraphicContainer.TimesFontClone
-                styleBit = CType((FontStyle.Bold Or FontStyle.Italic), FontStyle)
+                styleBit = FontStyle.Bold Or FontStyle.Italic
             Case PDFCommon.PDFType1Fonts.Font_Symbol
                 masterFont = mGraphicContainer.SymbolFontClone
             Case PDFCommon.PDFType1Fonts.Font_Ding
