@@ -46,9 +46,7 @@ Public Class frmMain
 
     Public ReadOnly Property MFullLogFileNameAndPath() As String
         Get
-            Dim strResult As String
-            strResult = ZZLogFile.BuildLogFilename(MlogFilePath1, MlogFilePrefix, Nothing)
-            Return strResult
+            Return ZZLogFile.BuildLogFilename(MlogFilePath1, MlogFilePrefix, Nothing)
         End Get
     End Property
 
