@@ -429,7 +429,7 @@ Public Module AERConfigDefs
             rtnItem.mVMVCode = CType(rec.ReportVMVCode.Value, AERTable2VMVEnum)
 
             ' VMV code 0 is accepted only on Station Status records.
-            If rtnItem.mVMVCode = 0 AndAlso rtnItem.mRecordType <> TransactionTypeEnum.SS Then
+            If rtnItem.mVMVCode = AERTable2VMVEnum.Unknown AndAlso rtnItem.mRecordType <> TransactionTypeEnum.SS Then
                 RaiseMessage(SeverityLevel.Warning, "AER-0032", String.Format("VMV Code {0} is only allowed for Station Status (SS) records.", CInt(rtnItem.mVMVCode)))
                 Return Nothing
             End If
@@ -769,7 +769,7 @@ Public Module AERConfigDefs
                         ' An AER Edit PID is kept only when the report PID is not DBDataIO and the
                         ' edit PID itself is DBDataIO.
                         If rtnItem.mPIDIsDBIO Then
-                            RaiseMessage(CType(5, SeverityLevel), "AER-0065", String.Format("Report PID {0} is a DBDataIO PID. AER Edit PID {1} will be ignored.", PIDToStr(rtnItem.mPID), PIDToStr(tempParam)))
+                            RaiseMessage(SeverityLevel.InfoOnly, "AER-0065", String.Format("Report PID {0} is a DBDataIO PID. AER Edit PID {1} will be ignored.", PIDToStr(rtnItem.mPID), PIDToStr(tempParam)))
                         ElseIf di.Param_IsDBDataIO(tempParam) Then
                             tAEREditPID = tempParam
                         Else

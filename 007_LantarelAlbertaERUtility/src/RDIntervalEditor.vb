@@ -511,11 +511,11 @@ Public Class RDIntervalEditor
                                             If [Enum].IsDefined(GetType(AERReportDefs.AERTable10Enum), storedFlag) Then
                                                 Dim parsedFlag As AERReportDefs.AERTable10Enum = CType([Enum].Parse(GetType(AERReportDefs.AERTable10Enum), storedFlag), AERReportDefs.AERTable10Enum)
                                                 ' For good, unsubstituted data, a stored MDA and the
-                                                ' flags with values 5 and 6 are ignored. Any other
+                                                ' flags QAA and FPT are ignored. Any other
                                                 ' stored flag is kept. For data that is not good,
                                                 ' any stored flag is kept.
                                                 If Lantarel.Common.General.MCFunctions.IsMCGoodAndNotSubstituted(qualityValue.MC) Then
-                                                    If parsedFlag <> AERReportDefs.AERTable10Enum.MDA AndAlso parsedFlag <> CType(5, AERReportDefs.AERTable10Enum) AndAlso parsedFlag <> CType(6, AERReportDefs.AERTable10Enum) Then
+                                                    If parsedFlag <> AERReportDefs.AERTable10Enum.MDA AndAlso parsedFlag <> AERReportDefs.AERTable10Enum.QAA AndAlso parsedFlag <> AERReportDefs.AERTable10Enum.FPT Then
                                                         qualityFlag = parsedFlag
                                                     End If
                                                 Else
@@ -558,10 +558,10 @@ Public Class RDIntervalEditor
                                                 End If
                                             End If
                                             ' This runs even when the flag came from the data
-                                            ' point. Inside the PCP window, a flag with value 3 is
+                                            ' point. Inside the PCP window, an MDA flag is
                                             ' always replaced by PCP. A blank flag compares as
                                             ' Nothing and is left unchanged.
-                                            If qualityFlag = CType(3, AERReportDefs.AERTable10Enum) AndAlso currentTime >= .PCPStartDateTime.GetValueOrDefault(DateTime.MaxValue) AndAlso currentTime <= .PCPEndDateTime.GetValueOrDefault(DateTime.MaxValue) Then
+                                            If qualityFlag = AERReportDefs.AERTable10Enum.MDA AndAlso currentTime >= .PCPStartDateTime.GetValueOrDefault(DateTime.MaxValue) AndAlso currentTime <= .PCPEndDateTime.GetValueOrDefault(DateTime.MaxValue) Then
                                                 qualityFlag = AERReportDefs.AERTable10Enum.PCP
                                             End If
                                         End With
@@ -624,11 +624,11 @@ Public Class RDIntervalEditor
                                             ' description. Other substituted codes leave the
                                             ' comment empty.
                                             Select Case CInt(commentValue.MC)
-                                                Case 40
+                                                Case Lantarel.Common.General.MCFunctions.MCEnum.MC_Substitute_AvgHBHA
                                                     commentText = "Method 1 Substitution - Average of Hour Before/Hour After"
-                                                Case 41
+                                                Case Lantarel.Common.General.MCFunctions.MCEnum.MC_Substitute_AvgXHrsBA
                                                     commentText = "Method 2 Substitution - Average of 24 Hours Before/24 Hours After"
-                                                Case 45, 52
+                                                Case Lantarel.Common.General.MCFunctions.MCEnum.MC_Substitute_Other, Lantarel.Common.General.MCFunctions.MCEnum.MC_Substitute_Manual
                                                     commentText = "Method 4 Substitution - Department Authorized Substitution"
                                             End Select
                                         End If
