@@ -374,13 +374,13 @@ Namespace Lantarel.Common.General
         End Function
 
         Public Function IsMCGoodAndNotSubstituted(ByVal lngCode As MCEnum) As Boolean
-            ' The literal values are 0 MC_Normal, 35 and 36 the 200% codes, 38 MC_ValidHistData,
+            ' The values are 0 MC_Normal, 35 and 36 the 200% codes, 38 MC_ValidHistData,
             ' 61 MC_DiluentCap, 75 MC_ValidWithCalMaintQuads and 53–57. No substitution code is
             ' included.
             Select Case CInt(lngCode)
-                Case 0, 35, 36, 38, 61, 75
+                Case MCEnum.MC_Normal, MCEnum.MC_200PctValue, MCEnum.MC_200PctValueHistData, MCEnum.MC_ValidHistData, MCEnum.MC_DiluentCap, MCEnum.MC_ValidWithCalMaintQuads
                     Return True
-                Case 53 To 57
+                Case MCEnum.MC_SCAQMDUnitOffline To MCEnum.MC_SCAQMDValidOver95Pct
                     Return True
                 Case Else
                     Return False
@@ -389,7 +389,7 @@ Namespace Lantarel.Common.General
 
         Public Function IsMCOnlineOfflineStatusUncertain(ByVal mc As MCEnum) As Boolean
             Select Case CInt(mc)
-                Case 53, 54 ' SCAQMDUnitOffline and SCAQMDUnitOfflineUnder5Pct
+                Case MCEnum.MC_SCAQMDUnitOffline, MCEnum.MC_SCAQMDUnitOfflineUnder5Pct
                     Return True
                 Case Else
                     Return False
@@ -429,12 +429,12 @@ Namespace Lantarel.Common.General
         End Function
         ''' <summary>
         ''' Takes Long, so raw numeric codes can be passed, and an MCEnum widens to it implicitly.
-        ''' The literals are 14 Calibration, 15 PrevMaint, 20 CorrMaint, 29 CalAndDown, 62
+        ''' The codes are 14 Calibration, 15 PrevMaint, 20 CorrMaint, 29 CalAndDown, 62
         ''' SCAQMDUnitOfflineMaint, 64 ProcessDownMaint and 79 CalMaintHistData.
         ''' </summary>
         Public Function IsMonitorCodeSCAQMDCalOrMaint(ByVal mc As Long) As Boolean
             Select Case mc
-                Case 14, 15, 20, 29, 62, 64, 79
+                Case MCEnum.MC_Calibration, MCEnum.MC_PrevMaint, MCEnum.MC_CorrMaint, MCEnum.MC_CalAndDown, MCEnum.MC_SCAQMDUnitOfflineMaint, MCEnum.MC_ProcessDownMaint, MCEnum.MC_CalMaintHistData
                     Return True
                 Case Else
                     Return False

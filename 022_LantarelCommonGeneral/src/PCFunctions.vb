@@ -107,7 +107,7 @@ Namespace Lantarel.Common.General
         ' knows what the process code is "Most Severe".
         Public Function IsProcessCode(ByVal pc As PCEnum) As Boolean
             ' Zero and unlisted codes, such as 10–12, are not process codes.
-            If (pc >= 1) AndAlso (pc <= 99) Then
+            If (pc >= PCEnum.PC_Smallest) AndAlso (pc <= PCEnum.PC_Largest) Then
                 Return (mPCPriority(CInt(pc)) <> cPriorityForNonexistentPC)
             Else
                 Return False
