@@ -1141,7 +1141,7 @@ Public Class frmMain
                                                         "TStamp= " + lTStamp.ToString())
                             ' An empty or missing custom code is written as "08" so the record
                             ' still has a two-character PC. The run is marked as failed.
-                            customPCCode = "08"
+                            customPCCode = MCPCConversions.CONST_PC_NORMAL
                         ElseIf (pcText.Length > 2) Then
                             'too long
                             success = False
@@ -1167,11 +1167,11 @@ Public Class frmMain
                         modcCodeText = MCPCConversions.CedarMCToPadepMODC(MODCMC.MC, modcDetermination)
                     Else
                         'override by online status
-                        modcCodeText = "P  "
+                        modcCodeText = MCPCConversions.CONST_MODC_PRIMARY
                     End If
                     'Error check process and monitor code
-                    If (customPCCode = "??") OrElse _
-                       (mcCodeText = "??") OrElse _
+                    If (customPCCode = MCPCConversions.CONST_PC_UNKNOWN) OrElse _
+                       (mcCodeText = MCPCConversions.CONST_MC_UNKNOWN) OrElse _
                        (mcCodeText = "???") Then
                         success = False
                         ' These markers do not stop the record. It is still added with the
