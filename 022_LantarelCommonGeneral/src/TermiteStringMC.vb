@@ -96,8 +96,7 @@ Namespace Lantarel.Common.General
                 If Not (TypeOf obj Is TermiteStringMC) Then
                     Throw New System.ArgumentException("Object is not a TermiteStringMC [CGL-0046]")
                 End If
-                Dim Other As TermiteStringMC = CType(obj, TermiteStringMC)
-                Return CompareToOfT(Other)
+                Return CompareToOfT(CType(obj, TermiteStringMC))
             End If
         End Function
 
