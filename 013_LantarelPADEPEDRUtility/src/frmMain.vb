@@ -76,9 +76,7 @@ Public Class frmMain
     Private Sub PopulateUnitComboBox(ByVal units As Dictionary(Of Integer, String))
         cmbUnit.Items.Clear()
         For Each unitNumber As Integer In units.Keys
-            Dim item As UnitComboItem
-            item = New UnitComboItem(unitNumber, units(unitNumber))
-            cmbUnit.Items.Add(item)
+            cmbUnit.Items.Add(New UnitComboItem(unitNumber, units(unitNumber)))
         Next
     End Sub
 
