@@ -590,9 +590,9 @@ Public Class RT888
             Case 30, 35, 48, _
                              53, 66, 71
 
-                Dim junk As Decimal
-                If Decimal.TryParse(value, junk) Then
-                    Return Me.SetFieldValue(fieldID, CType(junk, Nullable(Of Decimal)))
+                Dim dval As Decimal
+                If Decimal.TryParse(value, dval) Then
+                    Return Me.SetFieldValue(fieldID, CType(dval, Nullable(Of Decimal)))
                 Else
                     ' Only fields 30 and 35 accept empty text, becoming Nothing: 30 then stores no
                     ' percentage and 35 stores 999.9. Empty text for 48, 53, 66 or 71 falls
