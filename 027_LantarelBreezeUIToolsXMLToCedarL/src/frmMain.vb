@@ -22,11 +22,11 @@ Public Class frmMain
 
 
     Private Sub CedarDB_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles txtC4UserDB.DragEnter, txtC4DataDB.DragEnter, txtC4ConfigDB.DragEnter
-        Dim somebox As TextBox = CType(sender, TextBox)
+        Dim theTextBox As TextBox = CType(sender, TextBox)
 
         ' A read-only box refuses the drop and leaves Effect at None. Masking with AllowedEffect
         ' gives None when the source doesn't offer Copy.
-        If Not somebox.ReadOnly Then
+        If Not theTextBox.ReadOnly Then
             If e.Data.GetDataPresent(DataFormats.FileDrop, True) Then
                 e.Effect = e.AllowedEffect And DragDropEffects.Copy
             End If
