@@ -652,33 +652,32 @@ Public Class ConversionRoutinesIOS
                 "@hwMin, @hwMax, @dasMin, @dasmax);"
             Using cmd As OleDbCommand = New OleDbCommand(sql, cn)
                 ' OLE DB binds these parameters by position, not by name, so the order of
-                ' these Add calls must follow the VALUES list exactly. The variable numbering
-                ' does not matter.
-                Dim p1 As OleDbParameter = cmd.Parameters.Add("@channelID", OleDbType.Integer)
-                Dim p2 As OleDbParameter = cmd.Parameters.Add("@channelID", OleDbType.VarChar, 100)
-                Dim p3 As OleDbParameter = cmd.Parameters.Add("@deviceID", OleDbType.Integer)
-                Dim p4 As OleDbParameter = cmd.Parameters.Add("@hwAddress", OleDbType.VarChar, 200)
-                Dim p5 As OleDbParameter = cmd.Parameters.Add("@hwQty", OleDbType.Integer)
-                p5.IsNullable = True
-                Dim p6 As OleDbParameter = cmd.Parameters.Add("@hwBit", OleDbType.SmallInt)
-                p6.IsNullable = True
-                Dim p7 As OleDbParameter = cmd.Parameters.Add("@hwDataType", OleDbType.VarChar, 30)
-                Dim p8 As OleDbParameter = cmd.Parameters.Add("@dasDataType", OleDbType.VarChar, 30)
-                Dim p13 As OleDbParameter = cmd.Parameters.Add("@refreshRate", OleDbType.Integer)
-                p13.IsNullable = True
-                Dim p10 As OleDbParameter = cmd.Parameters.Add("@hwRead", OleDbType.Boolean)
-                Dim p11 As OleDbParameter = cmd.Parameters.Add("@hwWrite", OleDbType.Boolean)
-                Dim p9 As OleDbParameter = cmd.Parameters.Add("@attributes", OleDbType.VarChar, 30)
-                Dim p16 As OleDbParameter = cmd.Parameters.Add("@unitID", OleDbType.VarChar, 10)
-                Dim p14 As OleDbParameter = cmd.Parameters.Add("@groupNumber", OleDbType.VarChar, 10)
-                Dim p18 As OleDbParameter = cmd.Parameters.Add("@hwMin", OleDbType.Single)
-                p18.IsNullable = True
-                Dim p19 As OleDbParameter = cmd.Parameters.Add("@hwMax", OleDbType.Single)
-                p19.IsNullable = True
-                Dim p17 As OleDbParameter = cmd.Parameters.Add("@dasMin", OleDbType.Single)
-                p17.IsNullable = True
-                Dim p15 As OleDbParameter = cmd.Parameters.Add("@dasmax", OleDbType.Single)
-                p15.IsNullable = True
+                ' these Add calls must follow the VALUES list exactly.
+                Dim channelIDParam As OleDbParameter = cmd.Parameters.Add("@channelID", OleDbType.Integer)
+                Dim channelNameParam As OleDbParameter = cmd.Parameters.Add("@channelID", OleDbType.VarChar, 100)
+                Dim deviceIDParam As OleDbParameter = cmd.Parameters.Add("@deviceID", OleDbType.Integer)
+                Dim hwAddressParam As OleDbParameter = cmd.Parameters.Add("@hwAddress", OleDbType.VarChar, 200)
+                Dim hwQtyParam As OleDbParameter = cmd.Parameters.Add("@hwQty", OleDbType.Integer)
+                hwQtyParam.IsNullable = True
+                Dim hwBitParam As OleDbParameter = cmd.Parameters.Add("@hwBit", OleDbType.SmallInt)
+                hwBitParam.IsNullable = True
+                Dim hwDataTypeParam As OleDbParameter = cmd.Parameters.Add("@hwDataType", OleDbType.VarChar, 30)
+                Dim dasDataTypeParam As OleDbParameter = cmd.Parameters.Add("@dasDataType", OleDbType.VarChar, 30)
+                Dim refreshRateParam As OleDbParameter = cmd.Parameters.Add("@refreshRate", OleDbType.Integer)
+                refreshRateParam.IsNullable = True
+                Dim hwReadParam As OleDbParameter = cmd.Parameters.Add("@hwRead", OleDbType.Boolean)
+                Dim hwWriteParam As OleDbParameter = cmd.Parameters.Add("@hwWrite", OleDbType.Boolean)
+                Dim attributesParam As OleDbParameter = cmd.Parameters.Add("@attributes", OleDbType.VarChar, 30)
+                Dim unitIDParam As OleDbParameter = cmd.Parameters.Add("@unitID", OleDbType.VarChar, 10)
+                Dim groupNumberParam As OleDbParameter = cmd.Parameters.Add("@groupNumber", OleDbType.VarChar, 10)
+                Dim hwMinParam As OleDbParameter = cmd.Parameters.Add("@hwMin", OleDbType.Single)
+                hwMinParam.IsNullable = True
+                Dim hwMaxParam As OleDbParameter = cmd.Parameters.Add("@hwMax", OleDbType.Single)
+                hwMaxParam.IsNullable = True
+                Dim dasMinParam As OleDbParameter = cmd.Parameters.Add("@dasMin", OleDbType.Single)
+                dasMinParam.IsNullable = True
+                Dim dasMaxParam As OleDbParameter = cmd.Parameters.Add("@dasmax", OleDbType.Single)
+                dasMaxParam.IsNullable = True
 
                 ' insert the records
                 Using en As IEnumerator(Of IOS6ChannelRecord) = ios6Channels.GetEnumerator()
@@ -688,26 +687,26 @@ Public Class ConversionRoutinesIOS
                         ' failed.
                         channelID = ch.ChannelID
 
-                        SetParamValue(p1, ch.ChannelID)
-                        SetParamValue(p2, ch.ChannelName)
-                        SetParamValue(p3, ch.DeviceID)
-                        SetParamValue(p4, ch.HWAddress)
-                        SetParamValue(p5, ch.HWQty)
-                        SetParamValue(p6, ch.HWBit)
-                        SetParamValue(p7, ch.HWDataType)
-                        SetParamValue(p8, ch.DASDataType)
-                        SetParamValue(p13, ch.RefreshRate)
+                        SetParamValue(channelIDParam, ch.ChannelID)
+                        SetParamValue(channelNameParam, ch.ChannelName)
+                        SetParamValue(deviceIDParam, ch.DeviceID)
+                        SetParamValue(hwAddressParam, ch.HWAddress)
+                        SetParamValue(hwQtyParam, ch.HWQty)
+                        SetParamValue(hwBitParam, ch.HWBit)
+                        SetParamValue(hwDataTypeParam, ch.HWDataType)
+                        SetParamValue(dasDataTypeParam, ch.DASDataType)
+                        SetParamValue(refreshRateParam, ch.RefreshRate)
                         ' A missing read or write flag is stored as False.
-                        SetParamValue(p10, ch.HWRead.GetValueOrDefault)
-                        SetParamValue(p11, ch.HWWrite.GetValueOrDefault)
-                        SetParamValue(p9, ch.Attributes)
+                        SetParamValue(hwReadParam, ch.HWRead.GetValueOrDefault)
+                        SetParamValue(hwWriteParam, ch.HWWrite.GetValueOrDefault)
+                        SetParamValue(attributesParam, ch.Attributes)
                         ' The integer unit ID is bound to a VarChar parameter.
-                        SetParamValue(p16, ch.UnitID)
-                        SetParamValue(p14, ch.GroupNumber)
-                        SetParamValue(p18, ch.ScalingHWMin)
-                        SetParamValue(p19, ch.ScalingHWMax)
-                        SetParamValue(p17, ch.ScalingDASMin)
-                        SetParamValue(p15, ch.ScalingDASMax)
+                        SetParamValue(unitIDParam, ch.UnitID)
+                        SetParamValue(groupNumberParam, ch.GroupNumber)
+                        SetParamValue(hwMinParam, ch.ScalingHWMin)
+                        SetParamValue(hwMaxParam, ch.ScalingHWMax)
+                        SetParamValue(dasMinParam, ch.ScalingDASMin)
+                        SetParamValue(dasMaxParam, ch.ScalingDASMax)
 
                         cmd.ExecuteNonQuery()
                     End While
