@@ -84,24 +84,24 @@ Public Class SSEditor
             End If
             Dim pcs As SortedList(Of DateTime, Lantarel.Common.General.PCFunctions.PCEnum) = AERDataImport.SummarizePCRuns(data.StationStatusPCData(pid))
             ' Reset for each station so that each station's first period always gets a row.
-            Dim l_prev As Nullable(Of AERReportDefs.AERTable1Enum) = Nothing
+            Dim prevSSCode As Nullable(Of AERReportDefs.AERTable1Enum) = Nothing
             For Each tstamp As DateTime In pcs.Keys
-                Dim l_e As Nullable(Of AERReportDefs.AERTable1Enum) = PCMCConversions.PCToAERTable1Enum(pcs(tstamp))
+                Dim ssCode As Nullable(Of AERReportDefs.AERTable1Enum) = PCMCConversions.PCToAERTable1Enum(pcs(tstamp))
                 ' Codes with no AER mapping are shown and compared as NOP.
-                If l_e Is Nothing Then
-                    l_e = AERReportDefs.AERTable1Enum.NOP
+                If ssCode Is Nothing Then
+                    ssCode = AERReportDefs.AERTable1Enum.NOP
                 End If
                 ' A row is added only when the AER code differs from the previous run of the same
                 ' station. Consecutive runs that map to the same code collapse into one row that
                 ' keeps the earliest start time, e.g. runs at 08:00 and 08:05 that both map to NOP
                 ' give one row at 08:00.
-                If (l_prev Is Nothing) OrElse (l_prev.Value <> l_e.Value) Then
+                If (prevSSCode Is Nothing) OrElse (prevSSCode.Value <> ssCode.Value) Then
                     Dim r As DataRow = Me.GridControl1.DataRows.AddNew()
                     Dim dbb As AERDataImport.DataPointBasic_AERData = Nothing
                     With r.Cells
                         ' Pads the station ID to eight digits, e.g. 1234 becomes "00001234".
                         .Item(MCONST_SSCOLUMN_ID).Value = String.Format("{0:00000000}", pConfig.StationStatusDefinition.StationID)
-                        .Item(MCONST_SSCOLUMN_SSCODE).Value = l_e.ToString
+                        .Item(MCONST_SSCOLUMN_SSCODE).Value = ssCode.ToString
                         .Item(MCONST_SSCOLUMN_TSTAMP).Value = tstamp.ToString
                         Dim lcomment As String = ""
                         If data.DataPointData.ContainsKey(pid) Then
@@ -123,7 +123,7 @@ Public Class SSEditor
                     AddHandler CType(r, CellRow).BeginningEdit, AddressOf RowBeginningEdit
                     AddHandler CType(r, CellRow).EndingEdit, AddressOf RowEndingEdit
                     AddHandler CType(r, CellRow).EditEnded, AddressOf RowEditEnded
-                    l_prev = l_e
+                    prevSSCode = ssCode
                 End If
 
             Next
