@@ -151,8 +151,7 @@ Public Class SSEditor
         ' Storage is built in two steps: an empty wrapper first, then a data point at the row's
         ' start time if the wrapper holds none.
         If r.DataPointBasic Is Nothing Then
-            Dim dbb As New AERDataImport.DataPointBasic_AERData(Nothing)
-            r.DataPointBasic = dbb
+            r.DataPointBasic = New AERDataImport.DataPointBasic_AERData(Nothing)
         End If
         If r.DataPointBasic.DataPointBasic Is Nothing Then
             ' CDate parses the text written by tstamp.ToString when the grid was filled, so the
