@@ -489,7 +489,6 @@ Public Class frmMain
         dT = Nothing
         If filename.StartsWith(sitename.ToUpper & "_") AndAlso filename.EndsWith(".CSV") Then
             Dim dtck As String
-            Dim intDay As Integer, intMonth As Integer
             dtck = filename.Replace(sitename.ToUpper & "_", "")
             If dtck.Length > 8 Then
                 dtck = dtck.Substring(0, 8)
