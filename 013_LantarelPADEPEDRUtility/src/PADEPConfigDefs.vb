@@ -1023,7 +1023,6 @@ Public Module PADEPConfigDefs
     ''' exists per unit.
     ''' </summary>
     Public Function HourlyEmissionDefinition(unitNumber As Integer, resultCodeID As Integer) As PADEPConfigItem
-      Dim pci As PADEPConfigItem = Nothing
       If m884Defs.ContainsKey(unitNumber) Then
         For Each defn As PADEPConfigItem In m884Defs(unitNumber)
           If resultCodeID = defn.EmissionResultIDCode Then Return defn
@@ -1046,7 +1045,6 @@ Public Module PADEPConfigDefs
     ''' Used during loading to reject a second L record for the same analyzer on a unit.
     ''' </summary>
     Public Function LinearityDefinition(unitNumber As Integer, analyzerID As Long) As PADEPConfigItem
-      Dim pci As PADEPConfigItem = Nothing
       If m888Defs.ContainsKey(unitNumber) Then
         For Each defn As PADEPConfigItem In m888Defs(unitNumber)
           If analyzerID = defn.AnalyzerIDCode Then Return defn
@@ -1069,7 +1067,6 @@ Public Module PADEPConfigDefs
     ''' Used during loading to reject a second O record with the same ID on a unit.
     ''' </summary>
     Public Function OpacityDefinition(unitNumber As Integer, resultCodeID As Integer) As PADEPConfigItem
-      Dim pci As PADEPConfigItem = Nothing
       If m892Defs.ContainsKey(unitNumber) Then
         For Each defn As PADEPConfigItem In m892Defs(unitNumber)
           If resultCodeID = defn.EmissionResultIDCode Then Return defn
