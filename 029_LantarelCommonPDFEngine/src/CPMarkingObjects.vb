@@ -252,9 +252,8 @@ Public Module CPMarkingObjects
             If width < 0 Then
                 width = 0
             End If
-            Dim sz1 As New SizeF(width, height)
 
-            Return New PDFCommon.PDFRectangleF(loc, sz1)
+            Return New PDFCommon.PDFRectangleF(loc, New SizeF(width, height))
         End Function
         ''' <summary>Moves every object in the scratchpad a specified number of units
         ''' on the x-axis, and on the y-axis.</summary>
@@ -478,10 +477,9 @@ Public Module CPMarkingObjects
             If String.IsNullOrEmpty(mText) Then
                 Return SizeF.Empty
             End If
-            Dim df As Font = FontFunctions.GetFont(mFontID, mFontSize)
             ' startPos and endPos are passed through unchanged and are not range-checked here;
             ' both are character indexes into Text.
-            Return FontFunctions.GetSubstringSize(df, mText, startPos, endPos)
+            Return FontFunctions.GetSubstringSize(FontFunctions.GetFont(mFontID, mFontSize), mText, startPos, endPos)
         End Function
         ''' <summary>Sets fields relating to text size and descent. Called when properties
         ''' relating to text are updated.</summary>
