@@ -558,7 +558,7 @@ Public Class ReportCreate
                                             End If
                                         End With
 
-                                        Dim onPCP As Nullable(Of Boolean) = dataQualityFlag = 3 AndAlso timeStamp >= detailDefinition.PCPStartDateTime
+                                        Dim onPCP As Nullable(Of Boolean) = dataQualityFlag = AERReportDefs.AERTable10Enum.MDA AndAlso timeStamp >= detailDefinition.PCPStartDateTime
                                         If onPCP AndAlso timeStamp <= detailDefinition.PCPEndDateTime Then
                                             dataQualityFlag = AERReportDefs.AERTable10Enum.PCP
                                         End If
@@ -594,7 +594,7 @@ Public Class ReportCreate
                                             End If
                                         End If
 
-                                        Dim onRA As Nullable(Of Boolean) = readingType = AERReportDefs.AERTable7Enum.RAV And dataQualityFlag = 3
+                                        Dim onRA As Nullable(Of Boolean) = readingType = AERReportDefs.AERTable7Enum.RAV And dataQualityFlag = AERReportDefs.AERTable10Enum.MDA
                                         ' The 720 hr average qualifier is used only when the
                                         ' selected DAHS site ID equals this literal; for every
                                         ' other site onRA is False. onRA can also be Nothing when
