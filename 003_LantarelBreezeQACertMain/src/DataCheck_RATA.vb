@@ -1369,7 +1369,7 @@ Public Module DataCheck_RATA
          End If
       End If
 
-      '#45310 Changed all checks on protocol gas to be outside this function to allow more straightforward checking.
+      'Changed all checks on protocol gas to be outside this function to allow more straightforward checking.
       '      The current assumption is that protocol gas checks can all be done within one test, but the loops
       '      should be somewhat flexible if that changes in the future.
 
