@@ -410,12 +410,12 @@ Partial Public Class EvaluatorRange
                 ' Find the start of continuous operation by walking back through preceding spans
 
                 Dim earlierbegindate As DateTime = monspandata.BeginDateHour_()
-                Dim earlypas As Lantarel.Breeze.XmlMonPlan.MonitoringSpanData = Nothing
+                Dim earlierSpan As Lantarel.Breeze.XmlMonPlan.MonitoringSpanData = Nothing
 
                 For Each csp As Lantarel.Breeze.XmlMonPlan.MonitoringSpanData In evaldData.USP.MonitoringSpanData()
                     If csp.ComponentTypeCode = monspandata.ComponentTypeCode AndAlso csp.BeginDateHour_() <= earlierbegindate.AddHours(-1) _
                             AndAlso csp.EndDateHour_() >= earlierbegindate.AddHours(-1) Then
-                        earlypas = csp
+                        earlierSpan = csp
                         Exit For
                     End If
                 Next
@@ -427,15 +427,15 @@ Partial Public Class EvaluatorRange
                 ' the loop ends once no span covers the preceding hour. Only the component type is
                 ' matched; the scale, range and override values of the earlier spans are not
                 ' compared.
-                Do While Not earlypas Is Nothing
-                    ' Early PAS found
-                    earlierbegindate = earlypas.BeginDateHour_()
-                    earlypas = Nothing
+                Do While Not earlierSpan Is Nothing
+                    ' Earlier span found
+                    earlierbegindate = earlierSpan.BeginDateHour_()
+                    earlierSpan = Nothing
 
                     For Each csp As Lantarel.Breeze.XmlMonPlan.MonitoringSpanData In evaldData.USP.MonitoringSpanData()
                         If csp.ComponentTypeCode = monspandata.ComponentTypeCode AndAlso csp.BeginDateHour_() <= earlierbegindate.AddHours(-1) _
                                 AndAlso csp.EndDateHour_() >= earlierbegindate.AddHours(-1) Then
-                            earlypas = csp
+                            earlierSpan = csp
                             Exit For
                         End If
                     Next
@@ -446,7 +446,7 @@ Partial Public Class EvaluatorRange
                 ' rows, and the completion handler reports "Error in evaluating range data" for
                 ' them.
                 If earlierbegindate < dtend Then
-                    Dim actualstart As HistoryLoadableHourlyParameter
+                    Dim histParam As HistoryLoadableHourlyParameter
                     Dim mpcval As System.Nullable(Of Decimal) = monspandata.MPCValue_()
                     Dim mecval As System.Nullable(Of Decimal) = monspandata.MECValue_()
                     Dim transval As System.Nullable(Of Decimal) = monspandata.ScaleTransitionPoint_()
@@ -455,35 +455,35 @@ Partial Public Class EvaluatorRange
                     Dim uom As String = Nothing
                     Select Case monspandata.ComponentTypeCode
                         Case XmlMonPlan.SpanComponentTypeCodeType.DILUENT
-                            actualstart = HistoryLoadableHourlyParameter.CO2_ValueWithMC
+                            histParam = HistoryLoadableHourlyParameter.CO2_ValueWithMC
                             uom = "%"
                         Case XmlMonPlan.SpanComponentTypeCodeType.FLOW
-                            actualstart = HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC
+                            histParam = HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC
                             ' Flow spans use the flow full scale range and the MPF in place of the
                             ' MPC. The report labels that count "MPF".
                             fsrnge = monspandata.FlowFullScaleRange_().GetValueOrDefault()
                             uom = "scf/hr"
                             mpcval = monspandata.MPFValue_()
                         Case XmlMonPlan.SpanComponentTypeCodeType.SO2
-                            actualstart = HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC
+                            histParam = HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC
                             uom = "ppm"
                         Case XmlMonPlan.SpanComponentTypeCodeType.CO2
-                            actualstart = HistoryLoadableHourlyParameter.CO2_ValueWithMC
+                            histParam = HistoryLoadableHourlyParameter.CO2_ValueWithMC
                             uom = "ppm"
                         Case XmlMonPlan.SpanComponentTypeCodeType.O2
                             ' BOTH is counted as dry first; anything other than DRY or BOTH is
                             ' counted wet.
                             Select Case mapspan2usebasis.Item(monspandata)
                                 Case XmlMonPlan.BasisCodeType.BOTH, XmlMonPlan.BasisCodeType.DRY
-                                    actualstart = HistoryLoadableHourlyParameter.O2Dry_ValueWithMC 'default of DRY
+                                    histParam = HistoryLoadableHourlyParameter.O2Dry_ValueWithMC 'default of DRY
                                 Case Else 'probably will be WET, but could be NONE if monitoring plan data is marked as nonsense
-                                    actualstart = HistoryLoadableHourlyParameter.O2Wet_ValueWithMC
+                                    histParam = HistoryLoadableHourlyParameter.O2Wet_ValueWithMC
                             End Select
                             uom = "%"
                     End Select
                     ' The window is passed end first: dtend, then earlierbegindate.
                     evaldData.RangeLevelCountData = MonitoringPlanEvaluations.GetRangeIntervalCounts(args.MonitoringPlan.ORISCode_(), evaldData.USP.ID_, _
-                        actualstart, dataloader, _
+                        histParam, dataloader, _
                         mecval, mpcval, _
                         transval, fsrnge, _
                         dtend, earlierbegindate)
