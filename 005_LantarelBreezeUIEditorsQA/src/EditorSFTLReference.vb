@@ -479,20 +479,20 @@ Namespace Lantarel.Breeze.UI.Editors.QA
 #Region "Create Test"
 
         Private Sub tsbCreate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbCreate.Click
-            Dim sedBreezeStartDate As Date?
+            Dim dtLastDateTimeInQuarter As Date?
 
-            sedBreezeStartDate = Nothing
+            dtLastDateTimeInQuarter = Nothing
 
             If memmInputs IsNot Nothing Then
                 ' Flow systems are offered as of the last date of the current quarter. Without
                 ' inputs no date is passed.
-                sedBreezeStartDate = CalendarRoutines.GetLastDateTimeInQuarter(memmInputs.FirstDateInQuarter)
+                dtLastDateTimeInQuarter = CalendarRoutines.GetLastDateTimeInQuarter(memmInputs.FirstDateInQuarter)
             End If
 
-            Dim screatedate As QAUIUtilities.MonSysUSP_Selection = QAUIUtilities.SelectFlowSystem(mmpMonPlan, sedBreezeStartDate, True)
+            Dim monsys As QAUIUtilities.MonSysUSP_Selection = QAUIUtilities.SelectFlowSystem(mmpMonPlan, dtLastDateTimeInQuarter, True)
             ' Nothing means no system was chosen, so no work starts.
-            If screatedate IsNot Nothing Then
-                CreateSFTLReference(screatedate)
+            If monsys IsNot Nothing Then
+                CreateSFTLReference(monsys)
             End If
 
         End Sub
