@@ -646,13 +646,13 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
             ' Each array is looked up by ORIS, unit, fuel code and parameter. Only the Load array
             ' is tested for Nothing, so the other six must exist, with at least as many entries,
             ' whenever Load does.
-            Dim xColumn As Common.General.DPANumeric(Of Common.General.TermiteDecimal) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
+            Dim flowColumn As Common.General.DPANumeric(Of Common.General.TermiteDecimal) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
              QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.FlowValue)), _
              Common.General.DPANumeric(Of Common.General.TermiteDecimal))
-            Dim yColumn As Common.General.DPANumeric(Of Common.General.TermiteDecimal) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
+            Dim ghrColumn As Common.General.DPANumeric(Of Common.General.TermiteDecimal) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
              QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.FlowMODC)), _
              Common.General.DPANumeric(Of Common.General.TermiteDecimal))
-            Dim globalHourColumn As Common.General.DPANumeric(Of Common.General.TermiteDecimal) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
+            Dim loadColumn As Common.General.DPANumeric(Of Common.General.TermiteDecimal) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
              QACertMain.DataPrep_FFTL.AssembleFFTLDataKey(mmpMonPlan.ORISCode_, mFFTLTestToCheck.UnitPipe.ID_, mFFTLTestToCheck.FuelSystem.FuelCode, QACertMain.DataPrep_FFTL.FuelFlowToLoadParamEnum.LoadValue)), _
              Common.General.DPANumeric(Of Common.General.TermiteDecimal))
             Dim errorColumn As Common.General.DPANumeric(Of Common.General.TermiteDecimal) = TryCast(mFFTLTestToCheck.Data.ItemOrNothing( _
@@ -679,31 +679,31 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                 ChangeHourlyColTitles(Nothing)
             End If
 
-            If globalHourColumn IsNot Nothing Then
+            If loadColumn IsNot Nothing Then
                 ' One row is made per Load index, and an hour whose GHR slot has no value is
                 ' skipped entirely.
-                For intX As Integer = 0 To globalHourColumn.Count - 1
-                    Dim strTime As Date = globalHourColumn.TimestampForIndex(intX)
-                    Dim nmdGlobalHour As Common.General.TermiteDecimal = yColumn.GetValue(intX)
-                    If nmdGlobalHour.HasValue Then
+                For intX As Integer = 0 To loadColumn.Count - 1
+                    Dim datTime As Date = loadColumn.TimestampForIndex(intX)
+                    Dim nmdGHR As Common.General.TermiteDecimal = ghrColumn.GetValue(intX)
+                    If nmdGHR.HasValue Then
                         Dim dtaNewRow As Xceed.Grid.DataRow = xgcFFTLHourlyData.DataRows.AddNew
-                        dtaNewRow.Cells(MCONST_XGCFIELD_TSTAMP).Value = strTime
+                        dtaNewRow.Cells(MCONST_XGCFIELD_TSTAMP).Value = datTime
                         ' The fuel value is shown only when GHR is exactly 0; any other GHR value
                         ' shows "NOT QA".
-                        If nmdGlobalHour.GetValueOrDefault = 0 Then
-                            Dim nmdEval As Common.General.TermiteDecimal = xColumn.GetValue(intX)
-                            Dim strEval As String
-                            If nmdEval.HasValue Then
-                                strEval = nmdEval.GetValueOrDefault.ToString
+                        If nmdGHR.GetValueOrDefault = 0 Then
+                            Dim nmdFlow As Common.General.TermiteDecimal = flowColumn.GetValue(intX)
+                            Dim strFlow As String
+                            If nmdFlow.HasValue Then
+                                strFlow = nmdFlow.GetValueOrDefault.ToString
                             Else
-                                strEval = "NOT QA"
+                                strFlow = "NOT QA"
                             End If
-                            dtaNewRow.Cells(MCONST_XGCFIELD_FLOWVALUE).Value = strEval
+                            dtaNewRow.Cells(MCONST_XGCFIELD_FLOWVALUE).Value = strFlow
                         Else
                             dtaNewRow.Cells(MCONST_XGCFIELD_FLOWVALUE).Value = "NOT QA"
                         End If
                         ' A missing load shows as 0, not "NOT QA".
-                        dtaNewRow.Cells(MCONST_XGCFIELD_LOADVALUE).Value = globalHourColumn.GetValue(intX).GetValueOrDefault.ToString
+                        dtaNewRow.Cells(MCONST_XGCFIELD_LOADVALUE).Value = loadColumn.GetValue(intX).GetValueOrDefault.ToString
                         Dim nmdError As Common.General.TermiteDecimal = errorColumn.GetValue(intX)
                         Dim strError As String
                         If nmdError.HasValue Then
@@ -1035,8 +1035,8 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
 
         ' Without a matching monitoring system the result is Nothing, which the completed handler
         ' reports as a general failure.
-        Dim fsMisc As XmlMonPlan.MonitoringSystemData = bgwArgs.UnitPipe.FindMonSystem_(bgwArgs.MonitorID)
-        If fsMisc IsNot Nothing Then
+        Dim fuelSystem As XmlMonPlan.MonitoringSystemData = bgwArgs.UnitPipe.FindMonSystem_(bgwArgs.MonitorID)
+        If fuelSystem IsNot Nothing Then
 
             Dim miqadData As New QAUI_FFTL_RowTagData
 
@@ -1142,13 +1142,13 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                       Common.General.SeverityLevel.s3_Error, _
                       Common.General.UserDisplayLevel.u3_EmployeeError, _
                       "BUIQA-0035", _
-                      String.Format("Unable to create Fuel Flow-to-Load Analysis for system '{0}'.", fsMisc.MonitoringSystemID))
+                      String.Format("Unable to create Fuel Flow-to-Load Analysis for system '{0}'.", fuelSystem.MonitoringSystemID))
                 End If
 
 
                 ' Create new grid row
                 miqadData.UnitPipe = bgwArgs.UnitPipe
-                miqadData.FuelSystem = fsMisc
+                miqadData.FuelSystem = fuelSystem
                 miqadData.CheckSummary = ffftlEval
                 miqadData.BaselineSummary = tsd
                 miqadData.Data = ffftlData
@@ -1268,14 +1268,14 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
         Dim tsdBase As XmlQACert.TestSummaryData = Nothing         ' Baseline to use
         Dim tsdGood As XmlQACert.TestSummaryData = Nothing         ' Baseline passed to form originally
         Dim tsdLast As XmlQACert.TestSummaryData = Nothing         ' Last Baseline found in history file
-        Dim ssqDict As IList(Of XmlQACert.TestSummaryData) = Nothing
+        Dim histBaselines As IList(Of XmlQACert.TestSummaryData) = Nothing
 
         ' Find available data in official data sources
         If hf IsNot Nothing Then
             ' This loads baselines of the fuel flow-to-load type for this unit, up to the end of
             ' the report quarter. The loop below keeps the last match on system ID, so it relies
             ' on this list's order to put the newest last.
-            ssqDict = hf.QACertFiles.GetTestSummarySortedList(mp.ORISCode_, usp.ID_, XmlQACert.TestTypeCodeType.Baseline_Fuel_Flow_to_Load, inputs.LastDateTimeInQuarter, _
+            histBaselines = hf.QACertFiles.GetTestSummarySortedList(mp.ORISCode_, usp.ID_, XmlQACert.TestTypeCodeType.Baseline_Fuel_Flow_to_Load, inputs.LastDateTimeInQuarter, _
              OfficialData.HistoryQACertFileCollection.QATestReturnOptions.AllTests).Values
         End If
 
@@ -1289,8 +1289,8 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
             Next
         End If
 
-        If ssqDict IsNot Nothing Then
-            For Each tsd As XmlQACert.TestSummaryData In ssqDict
+        If histBaselines IsNot Nothing Then
+            For Each tsd As XmlQACert.TestSummaryData In histBaselines
                 ' For FFTL only one type of QA test for Baseline for each fuel on each unit.
                 If tsd.MonitoringSystemID = MID Then tsdLast = tsd
             Next
@@ -2163,9 +2163,9 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                     'Write Fuel: Hide if inexact
                     If nmdGHR.GetValueOrDefault = 0 Then
                         ' Fuel is written only when GHR is exactly 0, as in the grid.
-                        Dim nlsStartVal As Common.General.TermiteDecimal = DPN_dataFlowRate.GetValue(intIndex)
-                        If nlsStartVal.HasValue Then
-                            strFuel = nlsStartVal.GetValueOrDefault.ToString
+                        Dim nmdFlowRate As Common.General.TermiteDecimal = DPN_dataFlowRate.GetValue(intIndex)
+                        If nmdFlowRate.HasValue Then
+                            strFuel = nmdFlowRate.GetValueOrDefault.ToString
                         Else
                             strFuel = "NOT QA"
                         End If
