@@ -590,9 +590,9 @@ Partial Public Class EditorFFTLBase
         If Me.memmInputs IsNot Nothing Then
             cutoffDate = CalendarRoutines.GetLastDateTimeInQuarter(Me.memmInputs.FirstDateInQuarter)
         End If
-        Dim newBase As QAUIUtilities.MonSysUSP_Selection = QAUIUtilities.SelectFuelSystem(Me.mmpMonPlan, cutoffDate, True)
-        If newBase IsNot Nothing Then
-            CreateFFTLBaseline(newBase)
+        Dim monsys As QAUIUtilities.MonSysUSP_Selection = QAUIUtilities.SelectFuelSystem(Me.mmpMonPlan, cutoffDate, True)
+        If monsys IsNot Nothing Then
+            CreateFFTLBaseline(monsys)
         End If
 
     End Sub
@@ -819,12 +819,12 @@ Partial Public Class EditorFFTLBase
                     Dim accuracyTest As TestSummaryData = FindHistoryMeterAccuracyTest(bgwParams.MonitoringPlan, bgwParams.UnitPipe,
                                                             bgwParams.MonitorID, bgwParams.EmissionMainOptions, bgwResults.HistoryData.Loader.Folder)
 
-                    Dim dtatAccuracy? As Date = Nothing
+                    Dim dtAccuracy? As Date = Nothing
                     If accuracyTest IsNot Nothing Then
-                        dtatAccuracy = accuracyTest.EndDateTime_
+                        dtAccuracy = accuracyTest.EndDateTime_
                     End If
                     Dim peiTest As TestSummaryData = FindHistoryMeterPEITest(bgwParams.MonitoringPlan, bgwParams.UnitPipe,
-                                                            bgwParams.MonitorID, bgwParams.EmissionMainOptions, dtatAccuracy, bgwResults.HistoryData.Loader.Folder)
+                                                            bgwParams.MonitorID, bgwParams.EmissionMainOptions, dtAccuracy, bgwResults.HistoryData.Loader.Folder)
 
                     ' This only reports. Creation goes on with both tests Nothing.
                     If accuracyTest Is Nothing AndAlso peiTest Is Nothing Then
@@ -970,8 +970,8 @@ Partial Public Class EditorFFTLBase
                                                   ByVal hf As OfficialData.HistoryFolder) As TestSummaryData
 
         Dim retVal As TestSummaryData = Nothing
-        Dim histSum As IList(Of TestSummaryData) = Nothing
-        Dim histCGAS As IList(Of TestSummaryData) = Nothing
+        Dim histFFACC As IList(Of TestSummaryData) = Nothing
+        Dim histFFACCTT As IList(Of TestSummaryData) = Nothing
         Dim monsys As XmlMonPlan.MonitoringSystemData = usp.FindMonSystem_(MID)
 
         If monsys Is Nothing Then
@@ -980,16 +980,16 @@ Partial Public Class EditorFFTLBase
 
         If hf IsNot Nothing Then
             ' Tests are limited to those up to the last hour of the quarter in the input options.
-            histSum = hf.QACertFiles.GetTestSummarySortedList(mp.ORISCode_, usp.ID_, XmlQACert.TestTypeCodeType.FFACC,
+            histFFACC = hf.QACertFiles.GetTestSummarySortedList(mp.ORISCode_, usp.ID_, XmlQACert.TestTypeCodeType.FFACC,
                                                         inputs.LastDateTimeInQuarter,
                                                         OfficialData.HistoryQACertFileCollection.QATestReturnOptions.AllTests).Values
-            histCGAS = hf.QACertFiles.GetTestSummarySortedList(mp.ORISCode_, usp.ID_, XmlQACert.TestTypeCodeType.FFACCTT,
+            histFFACCTT = hf.QACertFiles.GetTestSummarySortedList(mp.ORISCode_, usp.ID_, XmlQACert.TestTypeCodeType.FFACCTT,
                                                                inputs.LastDateTimeInQuarter,
                                                                OfficialData.HistoryQACertFileCollection.QATestReturnOptions.AllTests).Values
         End If
 
-        If histSum IsNot Nothing Then
-            For Each sumData As XmlQACert.TestSummaryData In histSum
+        If histFFACC IsNot Nothing Then
+            For Each sumData As XmlQACert.TestSummaryData In histFFACC
                 For Each c As XmlMonPlan.MonitoringSystemComponentData In monsys.MonitoringSystemComponentData
                     If sumData.ComponentID = c.ComponentID Then
                         If retVal Is Nothing Then
@@ -1050,8 +1050,8 @@ Partial Public Class EditorFFTLBase
         End If
 
 
-        If histCGAS IsNot Nothing Then
-            For Each sumData As XmlQACert.TestSummaryData In histCGAS
+        If histFFACCTT IsNot Nothing Then
+            For Each sumData As XmlQACert.TestSummaryData In histFFACCTT
                 For Each c As XmlMonPlan.MonitoringSystemComponentData In monsys.MonitoringSystemComponentData
                     If sumData.ComponentID = c.ComponentID Then
                         If retVal Is Nothing Then
