@@ -552,7 +552,7 @@ Public Class SFTLReference
             If Not Decimal.TryParse(txtLoad.Text, eTemp) Then
                 MsgBox(String.Format("{0} is not a valid numeric entry.", txtLoad.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
-            ElseIf CDec(eTemp) < 0 OrElse CDec(eTemp) > 999999 Then
+            ElseIf eTemp < 0 OrElse eTemp > 999999 Then
                 MsgBox(String.Format("{0} is not between 0 and 999999.", txtLoad.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
             End If
@@ -613,7 +613,7 @@ Public Class SFTLReference
             If Not Decimal.TryParse(txtFlow.Text, eTemp) Then
                 MsgBox(String.Format("{0} is not a valid numeric entry.", txtFlow.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
-            ElseIf CDec(eTemp) < 0 OrElse CDec(eTemp) > 9999999999 Then
+            ElseIf eTemp < 0 OrElse eTemp > 9999999999 Then
                 MsgBox(String.Format("{0} is not between 0 and 9999999999.", txtFlow.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
             End If
@@ -673,7 +673,7 @@ Public Class SFTLReference
             If Not Decimal.TryParse(txtHeatRate.Text, eTemp) Then
                 MsgBox(String.Format("{0} is not a valid numeric entry.", txtHeatRate.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
-            ElseIf CDec(eTemp) < 0 OrElse CDbl(eTemp) > 999999.9 Then
+            ElseIf eTemp < 0 OrElse CDbl(eTemp) > 999999.9 Then
                 MsgBox(String.Format("{0} is not between 0 and 999999.9.", txtHeatRate.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
             End If
@@ -731,7 +731,7 @@ Public Class SFTLReference
             If Not Decimal.TryParse(txtRefFTLRatio.Text, eTemp) Then
                 MsgBox(String.Format("{0} is not a valid numeric entry.", txtRefFTLRatio.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
-            ElseIf CDec(eTemp) < 0 OrElse CDbl(eTemp) > 9999.99 Then
+            ElseIf eTemp < 0 OrElse CDbl(eTemp) > 9999.99 Then
                 MsgBox(String.Format("{0} is not between 0 and 9999.99.", txtRefFTLRatio.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
             End If
@@ -789,7 +789,7 @@ Public Class SFTLReference
             If Not Decimal.TryParse(txtRefGHR.Text, eTemp) Then
                 MsgBox(String.Format("{0} is not a valid numeric entry.", txtRefGHR.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
-            ElseIf CDec(eTemp) < 0 OrElse CDec(eTemp) > 999999 Then
+            ElseIf eTemp < 0 OrElse eTemp > 999999 Then
                 MsgBox(String.Format("{0} is not between 0 and 999999.", txtRefGHR.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
             End If
