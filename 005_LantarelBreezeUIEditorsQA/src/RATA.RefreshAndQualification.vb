@@ -411,7 +411,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                         For Each Data As XmlQACert.ProtocolGasData In mtsdTestData.ProtocolGasData
                             keepLooking.Add(Data)
                         Next
-                        Dim deleteList As Xceed.Grid.DataRow
+                        Dim rowToSelect As Xceed.Grid.DataRow
                         Dim keepLookingForThese As New List(Of XmlQACert.ProtocolGasData)
                         ' The selected row index is read before LoadPGVPData runs. After the
                         ' reload it is the only way to put the selection back.
@@ -431,7 +431,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
 
                         Call LoadPGVPData(mtsdTestData.ProtocolGasData)
 
-                        deleteList = Nothing
+                        rowToSelect = Nothing
                         'Using a keeper list here because of data cloning exceptions in Xceed's grid datarows and tags! No need to believe me, just really try it!
                         If keepLooking.Count > 0 Then
                             For Each row As Xceed.Grid.DataRow In Me.xgcPGVP.DataRows
@@ -440,7 +440,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                     ' When several new records are present, the last matching row
                                     ' in grid order is the one selected.
                                     If keepLooking.Contains(tag) Then
-                                        deleteList = row
+                                        rowToSelect = row
                                     End If
                                 End If
                             Next
@@ -451,24 +451,24 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                             If idx >= 0 AndAlso Me.xgcPGVP.DataRows.Count > 0 Then
                                 'This block of code deals with a deleted record from the table...in this situation, the Remove method will not catch this change, so the logic can not be used above
                                 If idx > Me.xgcPGVP.DataRows.Count - 1 Then
-                                    deleteList = Me.xgcPGVP.DataRows(Me.xgcPGVP.DataRows.Count - 1)
+                                    rowToSelect = Me.xgcPGVP.DataRows(Me.xgcPGVP.DataRows.Count - 1)
                                 Else
-                                    deleteList = Me.xgcPGVP.DataRows(idx)
+                                    rowToSelect = Me.xgcPGVP.DataRows(idx)
                                 End If
                             Else
-                                deleteList = Nothing
+                                rowToSelect = Nothing
                             End If
                         End If
                         ' After a selection is chosen, every other row is deselected first and the
                         ' chosen row is scrolled into view.
-                        If deleteList IsNot Nothing Then
+                        If rowToSelect IsNot Nothing Then
                             While Me.xgcPGVP.SelectedRows.Count > 0
                                 Me.xgcPGVP.SelectedRows.Item(0).IsSelected = False
                             End While
-                            If deleteList.CanBeSelected Then
-                                deleteList.IsSelected = True
+                            If rowToSelect.CanBeSelected Then
+                                rowToSelect.IsSelected = True
                             End If
-                            deleteList.BringIntoView()
+                            rowToSelect.BringIntoView()
                         End If
 
 
@@ -478,15 +478,15 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                         For Each Data As AirEmissionTestingData In mtsdTestData.AirEmissionTestingData
                             keepLookingAETB.Add(Data)
                         Next
-                        Dim deleteListAETB As Xceed.Grid.DataRow
+                        Dim rowToSelectAETB As Xceed.Grid.DataRow
                         Dim keepLookingForTheseAETB As New List(Of AirEmissionTestingData)
-                        Dim idxgcAETB As Integer = -1  'used to maintian same selected row in grids when a new record is added or an existing record is deleted
+                        Dim idxAETB As Integer = -1  'used to maintian same selected row in grids when a new record is added or an existing record is deleted
                         For Each row As Xceed.Grid.DataRow In Me.xgcAETB.DataRows
                             Dim tag As AirEmissionTestingData = TryCast(row.Tag, AirEmissionTestingData)
                             If tag IsNot Nothing Then
                                 keepLookingForTheseAETB.Add(tag)
                                 If row.IsSelected Then
-                                    idxgcAETB = Me.xgcAETB.DataRows.IndexOf(row)
+                                    idxAETB = Me.xgcAETB.DataRows.IndexOf(row)
                                 End If
                                 If keepLookingAETB.Contains(tag) Then
                                     keepLookingAETB.Remove(tag)
@@ -498,37 +498,37 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                         ' above, before LoadAETBData runs.
                         Call LoadAETBData(mtsdTestData.AirEmissionTestingData)
 
-                        deleteListAETB = Nothing
+                        rowToSelectAETB = Nothing
                         'Using a keeper list here because of data cloning exceptions in Xceed's grid datarows and tags! No need to believe me, just really try it!
                         If keepLookingAETB.Count > 0 Then
                             For Each row As Xceed.Grid.DataRow In Me.xgcAETB.DataRows
                                 Dim tag As AirEmissionTestingData = TryCast(row.Tag, AirEmissionTestingData)
                                 If tag IsNot Nothing Then
                                     If keepLookingAETB.Contains(tag) Then
-                                        deleteListAETB = row
+                                        rowToSelectAETB = row
                                     End If
                                 End If
                             Next
                         Else
-                            If idxgcAETB >= 0 AndAlso Me.xgcAETB.DataRows.Count > 0 Then
+                            If idxAETB >= 0 AndAlso Me.xgcAETB.DataRows.Count > 0 Then
                                 'This block of code deals with a deleted record from the table...in this situation, the Remove method will not catch this change, so the logic can not be used above
-                                If idxgcAETB > Me.xgcAETB.DataRows.Count - 1 Then
-                                    deleteListAETB = Me.xgcAETB.DataRows(Me.xgcAETB.DataRows.Count - 1)
+                                If idxAETB > Me.xgcAETB.DataRows.Count - 1 Then
+                                    rowToSelectAETB = Me.xgcAETB.DataRows(Me.xgcAETB.DataRows.Count - 1)
                                 Else
-                                    deleteListAETB = Me.xgcAETB.DataRows(idxgcAETB)
+                                    rowToSelectAETB = Me.xgcAETB.DataRows(idxAETB)
                                 End If
                             Else
-                                deleteListAETB = Nothing
+                                rowToSelectAETB = Nothing
                             End If
                         End If
-                        If deleteListAETB IsNot Nothing Then
+                        If rowToSelectAETB IsNot Nothing Then
                             While Me.xgcAETB.SelectedRows.Count > 0
                                 Me.xgcAETB.SelectedRows.Item(0).IsSelected = False
                             End While
-                            If deleteListAETB.CanBeSelected Then
-                                deleteListAETB.IsSelected = True
+                            If rowToSelectAETB.CanBeSelected Then
+                                rowToSelectAETB.IsSelected = True
                             End If
-                            deleteListAETB.BringIntoView()
+                            rowToSelectAETB.BringIntoView()
                         End If
 
                     End If
