@@ -449,18 +449,18 @@ Partial Public Class RATA
                             If objRATARun.RATATraverseData IsNot Nothing Then
                                 If grdApplyRow.DetailGrids.Count > 0 Then
 
-                                    Dim gridOnLow As DetailGrid = grdApplyRow.DetailGrids(0)
-                                    gridOnLow.HeaderRows(0).Height = gridOnLow.HeaderRows(0).GetFittedHeight(AutoHeightMode.Header)
+                                    Dim grdTraverseGrid As DetailGrid = grdApplyRow.DetailGrids(0)
+                                    grdTraverseGrid.HeaderRows(0).Height = grdTraverseGrid.HeaderRows(0).GetFittedHeight(AutoHeightMode.Header)
 
                                     Dim grdRunRow As Xceed.Grid.DataRow
-                                    For Each ocoLowData As RATATraverseData In objRATARun.RATATraverseData
+                                    For Each ocoTraverse As RATATraverseData In objRATARun.RATATraverseData
                                         ' Nothing entries in the traverse list are skipped rather
                                         ' than given an empty row.
-                                        If ocoLowData IsNot Nothing Then
-                                            grdRunRow = gridOnLow.DataRows.AddNew
+                                        If ocoTraverse IsNot Nothing Then
+                                            grdRunRow = grdTraverseGrid.DataRows.AddNew
                                             'Xceed reverse engineer part 2
-                                            grdRunRow.Tag = ocoLowData
-                                            SetDataRowCells(grdRunRow, ocoLowData)
+                                            grdRunRow.Tag = ocoTraverse
+                                            SetDataRowCells(grdRunRow, ocoTraverse)
                                             grdRunRow.IsSelected = False
                                             grdRunRow.EndEdit()
                                         End If
@@ -501,10 +501,10 @@ Partial Public Class RATA
         Dim grdDetailGrid As Xceed.Grid.DetailGrid = e.Grid
         Dim grdDataRow As Xceed.Grid.DataRow
 
-        Dim rataSummary As RATARunData = TryCast(e.Grid.ParentDataRow.Tag, RATARunData)
+        Dim rataRun As RATARunData = TryCast(e.Grid.ParentDataRow.Tag, RATARunData)
         Dim flowRun As FlowRATARunData = Nothing
-        If rataSummary IsNot Nothing Then
-            flowRun = rataSummary.FlowRATARunData
+        If rataRun IsNot Nothing Then
+            flowRun = rataRun.FlowRATARunData
         End If
 
 
