@@ -394,7 +394,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
             End If
 
             If selectedHasHistory = True Then
-                Dim lDFolder As HistoryDataLoader = New HistoryDataLoader(args.EmissionInputs.BreezeOfficialDataFolder)
+                Dim historyLoader As HistoryDataLoader = New HistoryDataLoader(args.EmissionInputs.BreezeOfficialDataFolder)
                 Dim parsedHistory As Boolean = False
                 Try
                     ' History parse events do not know about the worker, so progress is routed
@@ -402,27 +402,27 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                     ' cleared in Finally so later events are dropped.
                     Me.mProgressPassing = AddressOf bgw.ReportProgress
                     If selectedHasCeDAR = True Then
-                        AddHandler lDFolder.Folder.ParseFolderProgressChanged, AddressOf HistoryFolderParseProgress30to80
+                        AddHandler historyLoader.Folder.ParseFolderProgressChanged, AddressOf HistoryFolderParseProgress30to80
                     Else
-                        AddHandler lDFolder.Folder.ParseFolderProgressChanged, AddressOf HistoryFolderParseProgress00to80
+                        AddHandler historyLoader.Folder.ParseFolderProgressChanged, AddressOf HistoryFolderParseProgress00to80
                     End If
-                    parsedHistory = lDFolder.Folder.ParseFiles
+                    parsedHistory = historyLoader.Folder.ParseFiles
                 Catch ex As Exception
                     RaiseMessage(SeverityLevel.VeryHigh, "BUIQA-0111", String.Format("Error in parsing history folder: {0}.", ex.Message))
-                    lDFolder = Nothing
+                    historyLoader = Nothing
                 Finally
                     Me.mProgressPassing = Nothing
-                    If lDFolder IsNot Nothing Then
+                    If historyLoader IsNot Nothing Then
                         ' Only one of these two handlers was added. Removing a handler that is not
                         ' attached does nothing, so both are removed.
-                        RemoveHandler lDFolder.Folder.ParseFolderProgressChanged, AddressOf HistoryFolderParseProgress00to80
-                        RemoveHandler lDFolder.Folder.ParseFolderProgressChanged, AddressOf HistoryFolderParseProgress30to80
+                        RemoveHandler historyLoader.Folder.ParseFolderProgressChanged, AddressOf HistoryFolderParseProgress00to80
+                        RemoveHandler historyLoader.Folder.ParseFolderProgressChanged, AddressOf HistoryFolderParseProgress30to80
                     End If
                 End Try
 
                 ' A parse failure or exception ends the run with no result. Counts from the
                 ' current-quarter part are not returned on their own.
-                If parsedHistory = False OrElse lDFolder Is Nothing Then
+                If parsedHistory = False OrElse historyLoader Is Nothing Then
                     e.Result = Nothing
                     Exit Sub
                 End If
@@ -434,8 +434,8 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 ' lastHistoryDateTime is one hour before the current quarter starts, so no hour is
                 ' counted by both loops.
                 Dim firstDateInQuarter As Date = CalendarRoutines.GetFirstDateInQuarter(beginDateTime)
-                cedUnitData = TryCast(lDFolder.LoadHourlyData(args.MonitoringPlan.ORISCode_, args.UnitStackPipe.ID_, firstDateInQuarter, lastHistoryDateTime, "BUIQA-0112", False, HistoryLoadableHourlyParameter.Unit_Time, Nothing), DPANumeric(Of TermiteDecimal))
-                cedSteamData = TryCast(lDFolder.LoadHourlyData(args.MonitoringPlan.ORISCode_, args.UnitStackPipe.ID_, firstDateInQuarter, lastHistoryDateTime, "BUIQA-0113", False, HistoryLoadableHourlyParameter.Unit_Load, Nothing), DPANumeric(Of TermiteDecimal))
+                cedUnitData = TryCast(historyLoader.LoadHourlyData(args.MonitoringPlan.ORISCode_, args.UnitStackPipe.ID_, firstDateInQuarter, lastHistoryDateTime, "BUIQA-0112", False, HistoryLoadableHourlyParameter.Unit_Time, Nothing), DPANumeric(Of TermiteDecimal))
+                cedSteamData = TryCast(historyLoader.LoadHourlyData(args.MonitoringPlan.ORISCode_, args.UnitStackPipe.ID_, firstDateInQuarter, lastHistoryDateTime, "BUIQA-0113", False, HistoryLoadableHourlyParameter.Unit_Load, Nothing), DPANumeric(Of TermiteDecimal))
                 ' Both the gross load and the steam history series are required.
                 If cedUnitData Is Nothing OrElse cedSteamData Is Nothing Then
                     RaiseMessage(SeverityLevel.Debug, "BUIQA-0114", "Unable to determine historic hourly data to calculate load usage percentages.")
