@@ -160,14 +160,14 @@ Partial Public Class RATA
             txtTestNumber.Text = mtsdTestData.TestNumber
 
             'Handle an empty enum case
-            If mtsdTestData.TestReasonCode = 0 Then
+            If mtsdTestData.TestReasonCode = TestReasonCodeType.Blank Then
                 cmbTestReason.Text = ""
             Else
                 cmbTestReason.Text = Lantarel.Common.General.FirstEnumName(mtsdTestData.TestReasonCode)
             End If
 
             'Handle an empty enum case
-            If mtsdTestData.TestResultCode = 0 Then
+            If mtsdTestData.TestResultCode = TestSummaryTestResultCodeType.Blank Then
                 txtTestResult.Text = ""
             Else
                 txtTestResult.Text = Lantarel.Common.General.FirstEnumName(mtsdTestData.TestResultCode)
@@ -189,7 +189,7 @@ Partial Public Class RATA
 
             ' Only the value 2 ticks the box. A value of 0, 1 or anything else leaves it clear.
             ' chkLoadAPS follows the same rule.
-            chkGracePeriod.Checked = (mtsdTestData.GracePeriodIndicator = 2)
+            chkGracePeriod.Checked = (mtsdTestData.GracePeriodIndicator = IndicatorType.Yes)
             txtComment.Text = mtsdTestData.TestComment
 
             If rataData IsNot Nothing Then
@@ -264,7 +264,7 @@ Partial Public Class RATA
             txtLoadStdDeviation.Text = rataSummary.StandardDeviationDifference
             txtLoadConfidenceCoef.Text = rataSummary.ConfidenceCoefficient
             txtLoadTValue.Text = rataSummary.TValue
-            chkLoadAPS.Checked = (rataSummary.APSIndicator = 2)
+            chkLoadAPS.Checked = (rataSummary.APSIndicator = IndicatorType.Yes)
             txtLoadRelativeAccuracy.Text = rataSummary.RelativeAccuracy
             txtLoadBAF.Text = rataSummary.BiasAdjustmentFactor
 
@@ -287,7 +287,7 @@ Partial Public Class RATA
 
             End Select
 
-            If rataSummary.CO2OrO2ReferenceMethodCode = 0 Then
+            If rataSummary.CO2OrO2ReferenceMethodCode = CO2OrO2ReferenceMethodType.Blank Then
                 cmbLoadCO2O2Ref.Text = ""
             Else
                 cmbLoadCO2O2Ref.Text = QACertMain.QACertMainCommon.UserFriendlyEnumText(rataSummary.CO2OrO2ReferenceMethodCode)
