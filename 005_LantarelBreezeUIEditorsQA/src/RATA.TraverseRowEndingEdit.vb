@@ -70,37 +70,37 @@ Partial Public Class RATA
                             ' Non-numeric text skips the range check instead of rejecting the row.
                             ' A numeric value too large for Decimal throws and lands in the Catch.
                             If IsNumeric(objTrav.Cells(MCONST_TRAVRUNCOL_VELCOEF).Value) = True Then
-                                Dim dblValue As Decimal = _
+                                Dim decValue As Decimal = _
                                     CType(objTrav.Cells(MCONST_TRAVRUNCOL_VELCOEF).Value, Decimal)
                                 ' Limits are inclusive, so -99.999 and 99.999 are both accepted.
                                 ' The same limits apply to the two velocity differential columns
                                 ' below.
-                                e.Cancel = e.Cancel Or (dblValue < -99.999 OrElse dblValue > 99.999)
+                                e.Cancel = e.Cancel Or (decValue < -99.999 OrElse decValue > 99.999)
                             End If
                         End If
 
                         If objTrav.Cells(MCONST_TRAVRUNCOL_VELDIFF).Value Is Nothing = False Then
                             If IsNumeric(objTrav.Cells(MCONST_TRAVRUNCOL_VELDIFF).Value) = True Then
-                                Dim dblValue As Decimal = _
+                                Dim decValue As Decimal = _
                                     CType(objTrav.Cells(MCONST_TRAVRUNCOL_VELDIFF).Value, Decimal)
-                                e.Cancel = e.Cancel Or (dblValue < -99.999 OrElse dblValue > 99.999)
+                                e.Cancel = e.Cancel Or (decValue < -99.999 OrElse decValue > 99.999)
                             End If
                         End If
 
                         If objTrav.Cells(MCONST_TRAVRUNCOL_VELDIFFPRESS2).Value Is Nothing = False Then
                             If IsNumeric(objTrav.Cells(MCONST_TRAVRUNCOL_VELDIFFPRESS2).Value) = True Then
-                                Dim dblValue As Decimal = _
+                                Dim decValue As Decimal = _
                                     CType(objTrav.Cells(MCONST_TRAVRUNCOL_VELDIFFPRESS2).Value, Decimal)
-                                e.Cancel = e.Cancel Or (dblValue < -99.999 OrElse dblValue > 99.999)
+                                e.Cancel = e.Cancel Or (decValue < -99.999 OrElse decValue > 99.999)
                             End If
                         End If
 
                         If objTrav.Cells(MCONST_TRAVRUNCOL_TTEMP).Value Is Nothing = False Then
                             If IsNumeric(objTrav.Cells(MCONST_TRAVRUNCOL_TTEMP).Value) = True Then
-                                Dim dblValue As Decimal = _
+                                Dim decValue As Decimal = _
                                     CType(objTrav.Cells(MCONST_TRAVRUNCOL_TTEMP).Value, Decimal)
                                 ' Temperature allows one decimal place of magnitude up to 9999.9.
-                                e.Cancel = e.Cancel Or (dblValue < -9999.9 OrElse dblValue > 9999.9)
+                                e.Cancel = e.Cancel Or (decValue < -9999.9 OrElse decValue > 9999.9)
                             End If
                         End If
 
@@ -117,33 +117,33 @@ Partial Public Class RATA
 
                         If objTrav.Cells(MCONST_TRAVRUNCOL_YAW).Value Is Nothing = False Then
                             If IsNumeric(objTrav.Cells(MCONST_TRAVRUNCOL_YAW).Value) = True Then
-                                Dim dblValue As Decimal = _
+                                Dim decValue As Decimal = _
                                     CType(objTrav.Cells(MCONST_TRAVRUNCOL_YAW).Value, Decimal)
-                                e.Cancel = e.Cancel Or (dblValue < -99999.9 OrElse dblValue > 99999.9)
+                                e.Cancel = e.Cancel Or (decValue < -99999.9 OrElse decValue > 99999.9)
                             End If
                         End If
 
                         If objTrav.Cells(MCONST_TRAVRUNCOL_PITCH).Value Is Nothing = False Then
                             If IsNumeric(objTrav.Cells(MCONST_TRAVRUNCOL_PITCH).Value) = True Then
-                                Dim dblValue As Decimal = _
+                                Dim decValue As Decimal = _
                                     CType(objTrav.Cells(MCONST_TRAVRUNCOL_PITCH).Value, Decimal)
-                                e.Cancel = e.Cancel Or (dblValue < -99999.9 OrElse dblValue > 99999.9)
+                                e.Cancel = e.Cancel Or (decValue < -99999.9 OrElse decValue > 99999.9)
                             End If
                         End If
 
                         If objTrav.Cells(MCONST_TRAVRUNCOL_CALCVEL).Value Is Nothing = False Then
                             If IsNumeric(objTrav.Cells(MCONST_TRAVRUNCOL_CALCVEL).Value) = True Then
-                                Dim dblValue As Decimal = _
+                                Dim decValue As Decimal = _
                                     CType(objTrav.Cells(MCONST_TRAVRUNCOL_CALCVEL).Value, Decimal)
-                                e.Cancel = e.Cancel Or (dblValue < -9999.99 OrElse dblValue > 9999.99)
+                                e.Cancel = e.Cancel Or (decValue < -9999.99 OrElse decValue > 9999.99)
                             End If
                         End If
 
                         If objTrav.Cells(MCONST_TRAVRUNCOL_REPLACEVEL).Value Is Nothing = False Then
                             If IsNumeric(objTrav.Cells(MCONST_TRAVRUNCOL_REPLACEVEL).Value) = True Then
-                                Dim dblValue As Decimal = _
+                                Dim decValue As Decimal = _
                                     CType(objTrav.Cells(MCONST_TRAVRUNCOL_REPLACEVEL).Value, Decimal)
-                                e.Cancel = e.Cancel Or (dblValue < -9999.99 OrElse dblValue > 9999.99)
+                                e.Cancel = e.Cancel Or (decValue < -9999.99 OrElse decValue > 9999.99)
                             End If
                         End If
 
