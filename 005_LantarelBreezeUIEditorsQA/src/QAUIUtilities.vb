@@ -247,14 +247,14 @@ Module QAUIUtilities
             Dim btn As Control = TryCast(sender, Xceed.Editors.WinButton)
             Dim dataentrybox As Xceed.Editors.WinTextBox = TryCast(btn.Parent, Xceed.Editors.WinTextBox)
             If btn IsNot Nothing AndAlso dataentrybox IsNot Nothing Then
-                Dim singleitemselect As New Lantarel.Breeze.General.frmGasCodeEditor
+                Dim gasCodeEditor As New Lantarel.Breeze.General.frmGasCodeEditor
                 ' The dialog starts from the cell's current text, and the text is replaced only on
                 ' OK, so cancelling leaves the cell unchanged.
-                singleitemselect.GasCode = dataentrybox.TextBoxArea.Text : singleitemselect.ShowDialog()
-                If singleitemselect.DialogResult = DialogResult.OK Then
-                    dataentrybox.TextBoxArea.Text = singleitemselect.GasCode
+                gasCodeEditor.GasCode = dataentrybox.TextBoxArea.Text : gasCodeEditor.ShowDialog()
+                If gasCodeEditor.DialogResult = DialogResult.OK Then
+                    dataentrybox.TextBoxArea.Text = gasCodeEditor.GasCode
                 End If
-                singleitemselect.Dispose() : singleitemselect = Nothing
+                gasCodeEditor.Dispose() : gasCodeEditor = Nothing
             End If
         End Sub
     End Class
