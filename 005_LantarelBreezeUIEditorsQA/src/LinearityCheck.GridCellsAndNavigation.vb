@@ -252,42 +252,42 @@ Partial Public Class LinearityCheck
 
         ' Used as is if the selected tab matches none of the known pages.
         Dim lvl As LinearityNavigationLevelEnum = LinearityNavigationLevelEnum.LinearitySummaryData
-        Dim lstg As Object = Nothing
+        Dim element As Object = Nothing
 
         If tbcLinearity.SelectedTab Is tabSummary Then
             lvl = LinearityNavigationLevelEnum.LinearitySummaryData
-            lstg = mtsdTestData
+            element = mtsdTestData
         ElseIf tbcLinearity.SelectedTab Is tabLow Then
             lvl = LinearityNavigationLevelEnum.LowSummaryData
             If mtsdTestData IsNot Nothing Then
-                lstg = mtsdTestData.GetLinearityGasSummary_(GasLevelCodeType.Low)
+                element = mtsdTestData.GetLinearityGasSummary_(GasLevelCodeType.Low)
             Else
-                lstg = Nothing
+                element = Nothing
             End If
         ElseIf tbcLinearity.SelectedTab Is tabMid Then
             lvl = LinearityNavigationLevelEnum.MidSummaryData
             If mtsdTestData IsNot Nothing Then
-                lstg = mtsdTestData.GetLinearityGasSummary_(GasLevelCodeType.Mid)
+                element = mtsdTestData.GetLinearityGasSummary_(GasLevelCodeType.Mid)
             Else
-                lstg = Nothing
+                element = Nothing
             End If
         ElseIf tbcLinearity.SelectedTab Is tabHigh Then
             lvl = LinearityNavigationLevelEnum.HighSummaryData
             If mtsdTestData IsNot Nothing Then
-                lstg = mtsdTestData.GetLinearityGasSummary_(GasLevelCodeType.High)
+                element = mtsdTestData.GetLinearityGasSummary_(GasLevelCodeType.High)
             Else
-                lstg = Nothing
+                element = Nothing
             End If
         ElseIf tbcLinearity.SelectedTab Is tabCylinders Then
             lvl = LinearityNavigationLevelEnum.PGVPData
             If mtsdTestData IsNot Nothing Then
-                lstg = mtsdTestData.ProtocolGasData
+                element = mtsdTestData.ProtocolGasData
             Else
-                lstg = Nothing
+                element = Nothing
             End If
         End If
 
-        RaiseEvent LinearityElementNavigationChanged(Me, New LinearityElementNavigationArgs(lvl, mtsdTestData, lstg, mmcsComponent))
+        RaiseEvent LinearityElementNavigationChanged(Me, New LinearityElementNavigationArgs(lvl, mtsdTestData, element, mmcsComponent))
     End Sub
 
     Public ReadOnly Property SelectedProtocolGasDataElement() As ProtocolGasData
