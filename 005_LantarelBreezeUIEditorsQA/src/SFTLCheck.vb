@@ -364,24 +364,24 @@ Public Class SFTLCheck
 
             If Not (IsNothing(fltlcdData)) Then
                 Dim blnEdited As Boolean = False
-                Dim trctRCode As TestBasisCodeType = Nothing
+                Dim tbcBasisCode As TestBasisCodeType = Nothing
                 If (Me.cmbBasis.Text <> "" AndAlso _
                     TestBasisCodeType.IsDefined(GetType(TestBasisCodeType), Me.cmbBasis.Text)) Then
-                    trctRCode = CType(System.Enum.Parse(GetType(TestBasisCodeType), Me.cmbBasis.Text), TestBasisCodeType)
+                    tbcBasisCode = CType(System.Enum.Parse(GetType(TestBasisCodeType), Me.cmbBasis.Text), TestBasisCodeType)
 
                     blnEdited = (fltlcdData.TestBasisCode = Nothing OrElse _
-                        fltlcdData.TestBasisCode <> trctRCode)
+                        fltlcdData.TestBasisCode <> tbcBasisCode)
                 Else
                     ' an empty box writes Nothing, the zero value, whenever the stored code
                     ' differs from it.
-                    trctRCode = Nothing
-                    blnEdited = fltlcdData.TestBasisCode <> trctRCode
+                    tbcBasisCode = Nothing
+                    blnEdited = fltlcdData.TestBasisCode <> tbcBasisCode
                 End If
 
                 If (blnEdited) Then
                     'set the value and raise our event
                     'avoid setting the data uness it actully changes, otherwise the test summary data can become dirty
-                    fltlcdData.TestBasisCode = trctRCode
+                    fltlcdData.TestBasisCode = tbcBasisCode
 
                     mblnEdited = True
                     RaiseEvent DataEdited(Me, New EventArgs())
@@ -514,23 +514,23 @@ Public Class SFTLCheck
     Private Sub cmbTestResult_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbTestResult.Validated
         'handles binding the control into the data types
         If Not (IsNothing(mtsdTestData)) Then
-            Dim trctRCode As TestSummaryTestResultCodeType = Nothing
+            Dim ttrcResultCode As TestSummaryTestResultCodeType = Nothing
             Dim blnEdited As Boolean = False
             If (Me.cmbTestResult.Text <> "" AndAlso _
                 TestSummaryTestResultCodeType.IsDefined(GetType(TestSummaryTestResultCodeType), Me.cmbTestResult.Text)) Then
-                trctRCode = CType(System.Enum.Parse(GetType(TestSummaryTestResultCodeType), Me.cmbTestResult.Text), TestSummaryTestResultCodeType)
-                blnEdited = mtsdTestData.TestResultCode = Nothing OrElse mtsdTestData.TestResultCode <> trctRCode
+                ttrcResultCode = CType(System.Enum.Parse(GetType(TestSummaryTestResultCodeType), Me.cmbTestResult.Text), TestSummaryTestResultCodeType)
+                blnEdited = mtsdTestData.TestResultCode = Nothing OrElse mtsdTestData.TestResultCode <> ttrcResultCode
             Else
-                trctRCode = Nothing
+                ttrcResultCode = Nothing
                 ' empty text writes Nothing, the zero value, whenever the stored result differs
                 ' from it.
-                blnEdited = mtsdTestData.TestResultCode <> trctRCode
+                blnEdited = mtsdTestData.TestResultCode <> ttrcResultCode
             End If
 
             If (blnEdited) Then
                 'set the value and raise our events
                 'avoid setting the data uness it actully changes, otherwise the test summary data can become dirty
-                mtsdTestData.TestResultCode = trctRCode
+                mtsdTestData.TestResultCode = ttrcResultCode
 
                 mblnEdited = True
                 RaiseEvent DataEdited(Me, New EventArgs())
