@@ -9,7 +9,7 @@ Partial Public Class RATA
     Inherits System.Windows.Forms.UserControl
     Implements IQATestDataView
 
-    'BZ3101 - validate the CO2OrO2ReferenceMethodType change event.
+    'Validate the CO2OrO2ReferenceMethodType change event.
     Private Sub cmbLoadCO2O2Ref_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbLoadCO2O2Ref.Validated
         If pnlRATASummary.Visible AndAlso mtsdTestData IsNot Nothing Then
             Dim rsdData As RATASummaryData = Nothing
@@ -92,7 +92,7 @@ Partial Public Class RATA
                 ' from SelectedIndexChanged without Validating, the Catch below reports it.
                 Dim mctOpLevelType As OperatingLevelCodeType = [Enum].Parse(GetType(OperatingLevelCodeType), cmbLoadOpLevel.Text)
                 If rsdData.OperatingLevelCode <> mctOpLevelType Then
-                    'BZ827 - change the text of the node in the treeview to correctly update base on the 
+                    'Change the text of the node in the treeview to correctly update base on the 
                     'operating level:  RB, or op level, or RB (1) (user defines RB, high, then adds RB duplicate and changes op level to normal)
                     If tsbSelectedLoad.Text = String.Format(MCONST_LOADSUMM_FORMAT, FirstEnumName(rsdData.OperatingLevelCode)) Then
                         'We are changing the text of both the load node and its child node
@@ -295,7 +295,7 @@ Partial Public Class RATA
                             txtLoadCalcWAF.Text = ""
                             rsdData.CalculatedWAF_ = Nothing
 
-                            'BZ 5748:  Default WAF CALC.
+                            'Default WAF CALC.
                             'NOTE:  decide actual value using the monitoring plan.
                             Dim strDefaultWAF As String = ""
 
@@ -333,7 +333,7 @@ Partial Public Class RATA
                                             If mlaFind IsNot Nothing Then
                                                 dtmTestBegin = mlaFind.BeginDate
                                                 If dtmTestBegin <= dtmTestEndDate Then
-                                                    'BZ 3587 - handle blank EndDates
+                                                    'Handle blank EndDates
                                                     If Date.TryParse(mlaFind.EndDate, dtmThisEnd) Then
                                                         If dtmTestEndDate <= dtmThisEnd Then
                                                             mla = mlaFind
@@ -454,7 +454,7 @@ Partial Public Class RATA
         End If
     End Sub
 
-    'BZ2491 - add validations of test reason
+    'Validations of test reason
     Private Sub cmbTestReason_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles cmbTestReason.Validating
         Try
             ' Empty text is allowed and clears the reason in Validated. Non-empty text must match
