@@ -283,7 +283,7 @@ Partial Public Class EvaluatorRange
         Dim results As New BGW_CreateRangeEvaluationResults
         Dim dataloader As HistoryDataLoader = Nothing
         Dim loaded_history As Boolean = False
-        Dim dtstart As DateTime
+        Dim calcDate As DateTime
         Dim dtend As DateTime
 
         Dim actualmonspandata As IList(Of MonitoringSpanData)
@@ -328,10 +328,10 @@ Partial Public Class EvaluatorRange
             Exit Sub
         End If
 
-        dtstart = CalendarRoutines.CurrentIntegralTime(CalendarRoutines.GetLastDateTimeInQuarter(args.SelectedQuarterStart), 3600, False)
+        calcDate = CalendarRoutines.CurrentIntegralTime(CalendarRoutines.GetLastDateTimeInQuarter(args.SelectedQuarterStart), 3600, False)
         ' dtend is one hour before the selected quarter starts, so the history window always ends
         ' at the last hour of the previous quarter and runs back to the start of continuous
-        ' operation found below. Spans are picked by dtstart instead, which comes from the last
+        ' operation found below. Spans are picked by calcDate instead, which comes from the last
         ' date-time of the selected quarter. A span that begins inside the selected quarter is
         ' therefore picked, but it has no history before dtend.
         dtend = args.SelectedQuarterStart.AddHours(-1)
@@ -346,7 +346,7 @@ Partial Public Class EvaluatorRange
         For Each usp As IUnitStackPipe In args.MonitoringPlan.UnitsStacksPipes_()
             For Each csp As MonitoringSpanData In usp.MonitoringSpanData()
                 'check date
-                If csp.BeginDateHour_() <= dtstart AndAlso csp.EndDateHour_() >= dtstart Then
+                If csp.BeginDateHour_() <= calcDate AndAlso csp.EndDateHour_() >= calcDate Then
                     'this span is effective at that date
                     'check to see if it has no override value
                     If Not csp.DefaultHighRange_().HasValue Then
@@ -357,7 +357,7 @@ Partial Public Class EvaluatorRange
                         mapspan2usp.Add(csp, usp)
                         Select Case csp.ComponentTypeCode
                             Case Lantarel.Breeze.XmlMonPlan.SpanComponentTypeCodeType.O2
-                                Dim o2usage As O2ConcUsage = usp.GetO2Usage_(dtstart)
+                                Dim o2usage As O2ConcUsage = usp.GetO2Usage_(calcDate)
                                 ' Without O2 usage data, the span is treated as dry only.
                                 Dim use_dry_basis As Boolean = True
                                 Dim use_wet_basis As Boolean = False
@@ -390,7 +390,7 @@ Partial Public Class EvaluatorRange
         ' Create evaluations and add to grid
         If actualmonspandata.Count = 0 Then
             'no monitoring plan data for the selected quarter
-            MessageRaising.RaiseMessage(SeverityLevel.Information, "BUIQA-0065", String.Format("Unable to find Monitoring Span Data for {0:yyyy-MM-dd HH:00}.", dtstart))
+            MessageRaising.RaiseMessage(SeverityLevel.Information, "BUIQA-0065", String.Format("Unable to find Monitoring Span Data for {0:yyyy-MM-dd HH:00}.", calcDate))
             ' An empty list is returned here, not Nothing; the completion handler shows the same
             ' message for both.
             results.Evaluations = evaldRanges
