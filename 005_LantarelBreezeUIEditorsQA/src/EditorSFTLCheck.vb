@@ -956,7 +956,7 @@ Public Class EditorSFTLCheck
                 ' so they describe the same point in time.
                 Dim bIsPeaking As Boolean = IsPeakingUnitStack(bgwArg.MonitoringPlan, bgwArg.UnitStack, bgwArg.EmissionMainOptions.LastDateTimeInQuarter)
 
-                Dim olHigh As OperatingLevelCodeType? = Nothing
+                Dim olLevel As OperatingLevelCodeType? = Nothing
                 Dim sftlHigh As New QAUI_SFTL_RowTagData()
 
                 '   *define sftl as the high sftl level for this monsys
@@ -968,20 +968,20 @@ Public Class EditorSFTLCheck
                     ' A peaking qualification at the last hour of the quarter forces the Normal
                     ' level. Otherwise the level comes from the load record.
                     If (bIsPeaking) Then
-                        olHigh = OperatingLevelCodeType.Normal
+                        olLevel = OperatingLevelCodeType.Normal
                     Else
-                        olHigh = FindHighestNormalOperatingLevel(mlRange)
+                        olLevel = FindHighestNormalOperatingLevel(mlRange)
                     End If
 
-                    If Not olHigh.HasValue Then
+                    If Not olLevel.HasValue Then
                         MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Intermediate, "BUIQA-0014", _
                                         String.Format("Unable to determine highest normal operating level for system '{0}'.", msysCurrent.MonitoringSystemID))
                     End If
 
-                    Dim tsdHighSFTLRefSrc As TestSummaryData = FindSFTLReferenceToUse(bgwArg.MonitoringPlan, bgwArg.UnitStack, bgwArg.MonitorID, bgwArg.EmissionMainOptions, ofHistory, olHigh.GetValueOrDefault, bgwArg.References)
+                    Dim tsdHighSFTLRefSrc As TestSummaryData = FindSFTLReferenceToUse(bgwArg.MonitoringPlan, bgwArg.UnitStack, bgwArg.MonitorID, bgwArg.EmissionMainOptions, ofHistory, olLevel.GetValueOrDefault, bgwArg.References)
                     If (tsdHighSFTLRefSrc Is Nothing) Then
                         MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Intermediate, "BUIQA-0015", _
-                                        String.Format("Unable to find any Stack Flow-to-Load Reference data for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olHigh.GetValueOrDefault)))
+                                        String.Format("Unable to find any Stack Flow-to-Load Reference data for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olLevel.GetValueOrDefault)))
                     End If
 
                     Dim dpaTmpData As New DPADictionary()
@@ -992,7 +992,7 @@ Public Class EditorSFTLCheck
                         tsdHighEval.TestReasonCode = TestReasonCodeType.QA
                     Else
                         MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Advanced, "BUIQA-0016", _
-                                        String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olHigh.GetValueOrDefault)))
+                                        String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olLevel.GetValueOrDefault)))
                     End If
 
                     ' high sftl has been created
@@ -1024,17 +1024,17 @@ Public Class EditorSFTLCheck
                             '   *define sftl as the low sftl level for this monsys
                             '   *run sftl test on sftl using standard reference and use default procedure in Breeze to define reference unless reference is defined in XML
                             '   *define slow as sftl
-                            olHigh = FindLowestNormalOperatingLevel(mlRange)
+                            olLevel = FindLowestNormalOperatingLevel(mlRange)
 
-                            If Not olHigh.HasValue Then
+                            If Not olLevel.HasValue Then
                                 MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Intermediate, "BUIQA-0017", _
                                                 String.Format("Unable to determine lowest normal operating level for system '{0}'.", msysCurrent.MonitoringSystemID))
                             End If
 
-                            Dim tsdLowSFTLRefSrc As TestSummaryData = FindSFTLReferenceToUse(bgwArg.MonitoringPlan, bgwArg.UnitStack, bgwArg.MonitorID, bgwArg.EmissionMainOptions, ofHistory, olHigh.GetValueOrDefault, bgwArg.References)
+                            Dim tsdLowSFTLRefSrc As TestSummaryData = FindSFTLReferenceToUse(bgwArg.MonitoringPlan, bgwArg.UnitStack, bgwArg.MonitorID, bgwArg.EmissionMainOptions, ofHistory, olLevel.GetValueOrDefault, bgwArg.References)
                             If tsdLowSFTLRefSrc Is Nothing Then
                                 MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Intermediate, "BUIQA-0018", _
-                                                String.Format("Unable to find any Stack Flow-to-Load Reference data for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olHigh.GetValueOrDefault)))
+                                                String.Format("Unable to find any Stack Flow-to-Load Reference data for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olLevel.GetValueOrDefault)))
                             End If
 
                             Dim dpaTmpData As New DPADictionary()
@@ -1045,7 +1045,7 @@ Public Class EditorSFTLCheck
                                 tsdLowEval.TestReasonCode = TestReasonCodeType.QA
                             Else
                                 MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Advanced, "BUIQA-0019", _
-                                                String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olHigh.GetValueOrDefault)))
+                                                String.Format("Unable to create Stack Flow-to-Load Analysis for system '{0}' level '{1}'.", msysCurrent.MonitoringSystemID, FirstEnumName(olLevel.GetValueOrDefault)))
                             End If
 
                             ' low sftl has been created
@@ -1918,11 +1918,11 @@ Public Class EditorSFTLCheck
             Next
 
             ' now let's store the date info
-            Dim strData As String = String.Format("SFTL Test Data {0}_{1}_{2} Gen{3:yyyy-MM-dd HH.mm.ss}.csv", bgwArgs.ORISID, bgwArgs.USPID, bgwArgs.MonitorID, Date.Now)
+            Dim csvPath As String = String.Format("SFTL Test Data {0}_{1}_{2} Gen{3:yyyy-MM-dd HH.mm.ss}.csv", bgwArgs.ORISID, bgwArgs.USPID, bgwArgs.MonitorID, Date.Now)
             If bgwArgs.WorkingFolder.EndsWith("\") Then
-                strData = bgwArgs.WorkingFolder & strData
+                csvPath = bgwArgs.WorkingFolder & csvPath
             Else
-                strData = bgwArgs.WorkingFolder & "\" & strData
+                csvPath = bgwArgs.WorkingFolder & "\" & csvPath
             End If
 
             ' create or clear the csv file
@@ -1931,7 +1931,7 @@ Public Class EditorSFTLCheck
 
                 ' The False argument overwrites any existing file of the same name instead of
                 ' appending to it.
-                sw = New IO.StreamWriter(strData, False)
+                sw = New IO.StreamWriter(csvPath, False)
 
                 ' add the header
                 sw.WriteLine("Time,Raw Flow,Adjusted Flow,Load,Raw Error,Adjusted Error,At Load,Ramping,Pre-RATA")
@@ -2029,7 +2029,7 @@ Public Class EditorSFTLCheck
             Catch ex As Exception
                 ' Write failures surface as a warning. The writer is still closed in Finally, so a
                 ' partial file may remain.
-                MessageRaising.RaiseMessage(SeverityLevel.Warning, "BUIQA-0137", String.Format("Cannot write file {0}, {1}.", strData, ex.Message))
+                MessageRaising.RaiseMessage(SeverityLevel.Warning, "BUIQA-0137", String.Format("Cannot write file {0}, {1}.", csvPath, ex.Message))
 
             Finally
                 If sw IsNot Nothing Then
