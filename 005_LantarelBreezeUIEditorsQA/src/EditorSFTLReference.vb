@@ -790,10 +790,10 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                             MsgBox("No normal load RATA data found for reference data.", MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
                         Else
                             'add the rata data to the list of new ones
-                            For Each rataData As QAUI_SFRef_RowTagData In createRefResults.ReferenceData
+                            For Each tagData As QAUI_SFRef_RowTagData In createRefResults.ReferenceData
                                 ' New references are kept in msradReportRefs, so they appear first
                                 ' in the grid.
-                                msradReportRefs.Add(rataData)
+                                msradReportRefs.Add(tagData)
                             Next
                         End If
                         ' The parsed history is kept only after a successful run, so the next
@@ -997,10 +997,10 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 Dim currdatrow As Xceed.Grid.DataRow = TryCast(Me.xgcReferences.CurrentRow, Xceed.Grid.DataRow)
                 Dim currTestData As QAUI_SFRef_RowTagData = TryCast(currdatrow.Tag, QAUI_SFRef_RowTagData)
                 If currTestData IsNot Nothing Then
-                    Dim sysData As TestSummaryData = currTestData.ReferenceSummary
-                    If sysData IsNot Nothing Then
-                        currdatrow.Cells(MCONST_XGCFIELD_TESTID).Value = sysData.TestNumber
-                        currdatrow.Cells(MCONST_XGCFIELD_MID).Value = sysData.MonitoringSystemID
+                    Dim refSummary As TestSummaryData = currTestData.ReferenceSummary
+                    If refSummary IsNot Nothing Then
+                        currdatrow.Cells(MCONST_XGCFIELD_TESTID).Value = refSummary.TestNumber
+                        currdatrow.Cells(MCONST_XGCFIELD_MID).Value = refSummary.MonitoringSystemID
                     End If
                 End If
             Else
