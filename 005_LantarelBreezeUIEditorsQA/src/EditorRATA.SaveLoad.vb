@@ -202,9 +202,9 @@ Partial Public Class EditorRATA
 
     Private Sub BGW_SaveRATAsMain(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
         Dim bgw As BackgroundWorker = TryCast(sender, BackgroundWorker)
-        Dim bgwaSavePOCInfoArgs As BGW_SaveRATAsArgs = TryCast(e.Argument, BGW_SaveRATAsArgs)
-        If ((bgw Is Nothing) OrElse (bgwaSavePOCInfoArgs Is Nothing) OrElse (bgwaSavePOCInfoArgs.DIWrapper Is Nothing) OrElse (bgwaSavePOCInfoArgs.MonitoringPlan Is Nothing) OrElse _
-            (bgwaSavePOCInfoArgs.TestTags Is Nothing)) Then
+        Dim bgwaSaveArgs As BGW_SaveRATAsArgs = TryCast(e.Argument, BGW_SaveRATAsArgs)
+        If ((bgw Is Nothing) OrElse (bgwaSaveArgs Is Nothing) OrElse (bgwaSaveArgs.DIWrapper Is Nothing) OrElse (bgwaSaveArgs.MonitoringPlan Is Nothing) OrElse _
+            (bgwaSaveArgs.TestTags Is Nothing)) Then
             e.Result = False
             Return
         End If
@@ -214,7 +214,7 @@ Partial Public Class EditorRATA
         ' Unit numbers are only needed to give new records a location, so the unit lookup runs
         ' only when some test has no record yet.
         Dim loadUnitNumbers As Boolean = False
-        For Each rtd As QAUI_RATA_RowTagData In bgwaSavePOCInfoArgs.TestTags
+        For Each rtd As QAUI_RATA_RowTagData In bgwaSaveArgs.TestTags
             If ((rtd IsNot Nothing) AndAlso (rtd.TestSummary IsNot Nothing) AndAlso _
                 (rtd.TestSummary.Tag Is Nothing)) Then
                 loadUnitNumbers = True
@@ -224,14 +224,14 @@ Partial Public Class EditorRATA
 
         Dim dictEDRUnitToCEDARUnit As New Dictionary(Of String, Integer)
         If (loadUnitNumbers = True) Then
-            Dim listUnitPIDs As Integer() = bgwaSavePOCInfoArgs.DIWrapper.GetListOfTypeXPIDs(ParameterTypeEnum.Unit)
+            Dim listUnitPIDs As Integer() = bgwaSaveArgs.DIWrapper.GetListOfTypeXPIDs(ParameterTypeEnum.Unit)
             For ndx As Integer = 0 To listUnitPIDs.Length - 1
                 Dim intPID As Integer = listUnitPIDs(ndx)
-                Dim strORIS As String = bgwaSavePOCInfoArgs.DIWrapper.Utils_GetORISCodeForCedarUnit(intPID)
+                Dim strORIS As String = bgwaSaveArgs.DIWrapper.Utils_GetORISCodeForCedarUnit(intPID)
                 ' IsNumeric guards CInt, so units with a non-numeric ORIS code are skipped instead
                 ' of throwing.
-                If ((IsNumeric(strORIS) = True) AndAlso (CInt(strORIS) = bgwaSavePOCInfoArgs.MonitoringPlan.ORISCode_)) Then
-                    Dim strEDRUnitID As String = bgwaSavePOCInfoArgs.DIWrapper.Utils_GetEDRUnitIDForCedarUnit(intPID).Trim
+                If ((IsNumeric(strORIS) = True) AndAlso (CInt(strORIS) = bgwaSaveArgs.MonitoringPlan.ORISCode_)) Then
+                    Dim strEDRUnitID As String = bgwaSaveArgs.DIWrapper.Utils_GetEDRUnitIDForCedarUnit(intPID).Trim
                     ' A repeated trimmed unit ID for this ORIS code makes Add throw, which ends
                     ' the whole save.
                     dictEDRUnitToCEDARUnit.Add(strEDRUnitID, intPID)
@@ -239,7 +239,7 @@ Partial Public Class EditorRATA
             Next ndx
         End If
 
-        For Each rtd As QAUI_RATA_RowTagData In bgwaSavePOCInfoArgs.TestTags
+        For Each rtd As QAUI_RATA_RowTagData In bgwaSaveArgs.TestTags
             If ((rtd IsNot Nothing) AndAlso (rtd.TestSummary IsNot Nothing)) Then
                 Dim di As QARecordWrapper = TryCast(rtd.TestSummary.Tag, QARecordWrapper)
                 If (di Is Nothing) Then
@@ -268,7 +268,7 @@ Partial Public Class EditorRATA
                     memData.Seek(0, SeekOrigin.Begin)
                     Dim strTestSummaryXml As String = (New StreamReader(memData)).ReadToEnd()
 
-                    Dim di2 As QARecordWrapper = bgwaSavePOCInfoArgs.DIWrapper.CreateQATest(0, intLocationID, rtd.System.SystemTypeCode.ToString, "", Me.MCONST_DBTESTNAME, rtd.TestSummary.BeginDateTime_, _
+                    Dim di2 As QARecordWrapper = bgwaSaveArgs.DIWrapper.CreateQATest(0, intLocationID, rtd.System.SystemTypeCode.ToString, "", Me.MCONST_DBTESTNAME, rtd.TestSummary.BeginDateTime_, _
                                                                  rtd.TestSummary.EndDateTime_, strTestResult, strTestSummaryXml)
                     If (di2 Is Nothing) Then
                         MessageRaising.RaiseMessage(SeverityLevel.ProcessStop, "BUIQA-0151", String.Format("Unable to save RATA test {0}.", rtd.TestSummary.TestNumber))
@@ -292,7 +292,7 @@ Partial Public Class EditorRATA
                     ' Unlike the create path, a zero code is not turned into an empty string here.
                     di.Result = FirstEnumName(rtd.TestSummary.TestResultCode)
                     di.TestInfo = strTestSummaryXml
-                    If (bgwaSavePOCInfoArgs.DIWrapper.SaveQATest(di) = False) Then
+                    If (bgwaSaveArgs.DIWrapper.SaveQATest(di) = False) Then
                         MessageRaising.RaiseMessage(SeverityLevel.ProcessStop, "BUIQA-0152", String.Format("Unable to save RATA test {0}.", rtd.TestSummary.TestNumber))
                         bwResults = False
                     End If
