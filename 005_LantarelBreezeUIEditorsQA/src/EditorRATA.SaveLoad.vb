@@ -209,7 +209,7 @@ Partial Public Class EditorRATA
             Return
         End If
 
-        Dim bwResults As Boolean = True
+        Dim bolResults As Boolean = True
 
         ' Unit numbers are only needed to give new records a location, so the unit lookup runs
         ' only when some test has no record yet.
@@ -272,7 +272,7 @@ Partial Public Class EditorRATA
                                                                  rtd.TestSummary.EndDateTime_, strTestResult, strTestSummaryXml)
                     If (di2 Is Nothing) Then
                         MessageRaising.RaiseMessage(SeverityLevel.ProcessStop, "BUIQA-0151", String.Format("Unable to save RATA test {0}.", rtd.TestSummary.TestNumber))
-                        bwResults = False
+                        bolResults = False
                     End If
                     ' The result is stored even when it is Nothing, so a test that failed to
                     ' create keeps an empty Tag; the completion handler then leaves it in the
@@ -294,14 +294,14 @@ Partial Public Class EditorRATA
                     di.TestInfo = strTestSummaryXml
                     If (bgwaSaveArgs.DIWrapper.SaveQATest(di) = False) Then
                         MessageRaising.RaiseMessage(SeverityLevel.ProcessStop, "BUIQA-0152", String.Format("Unable to save RATA test {0}.", rtd.TestSummary.TestNumber))
-                        bwResults = False
+                        bolResults = False
                     End If
                 End If
             End If
         Next rtd
 
         ' One failed test makes the result False, but the remaining tests are still attempted.
-        e.Result = bwResults
+        e.Result = bolResults
     End Sub
 
     Private Sub BGW_SaveRATAsComplete(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
