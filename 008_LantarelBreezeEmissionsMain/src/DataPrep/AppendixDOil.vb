@@ -1063,29 +1063,29 @@ Public Class AppendixDOil
                     If monSys Is Nothing Then
                         '...Missing MID ...
                         '--- Try to find an OIL flow system ---
-                        Dim gasSys As MonitoringSystemData = _
+                        Dim oilMassSys As MonitoringSystemData = _
                          usp.FindPrimaryMonSystem_(SystemTypeCodeType.OILM, timestamp, fuelCode)
                         '--- Try to find an OILV flow system ---
-                        Dim voilSys As MonitoringSystemData = _
+                        Dim oilVolSys As MonitoringSystemData = _
                          usp.FindPrimaryMonSystem_(SystemTypeCodeType.OILV, timestamp, fuelCode)
                         ' When the MID is missing, the primary OILM or OILV system found for the
                         ' fuel at that hour is used instead. If both are found, the choice is
                         ' ambiguous and the hour gets no units.
-                        If Not gasSys Is Nothing AndAlso Not voilSys Is Nothing Then
+                        If Not oilMassSys Is Nothing AndAlso Not oilVolSys Is Nothing Then
                             MessageRaising.RaiseMessage(SeverityLevel.Critical, "BEM-0212",
                              String.Format("Can't determine {0} flow units of measure. " & _
                              "Oil MID is missing, and both OILV and OILM monitoring " & _
                              "systems are defined and active.", _
                              fuelCode),
-                             "OILV MID=" & voilSys.MID_,
-                             "OILM MID=" & gasSys.MID_,
+                             "OILV MID=" & oilVolSys.MID_,
+                             "OILM MID=" & oilMassSys.MID_,
                              "Tstamp=" & timestamp.ToString)
                             success = False
                         Else
-                            If Not gasSys Is Nothing Then
-                                monSys = gasSys
-                            ElseIf Not voilSys Is Nothing Then
-                                monSys = voilSys
+                            If Not oilMassSys Is Nothing Then
+                                monSys = oilMassSys
+                            ElseIf Not oilVolSys Is Nothing Then
+                                monSys = oilVolSys
                             End If
                         End If
                     End If

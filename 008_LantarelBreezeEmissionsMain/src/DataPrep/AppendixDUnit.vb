@@ -890,7 +890,7 @@ Public Class AppendixDUnit
 
                         For Each fuel As String In fuelDPAsByFuelList
 
-                            Dim flammableAsMCFCode As Boolean = FuelCodes.IsGas(fuel)
+                            Dim fuelIsGas As Boolean = FuelCodes.IsGas(fuel)
 
                             ' Every fuel in UnitFuelData must have raw data for this unit in
                             ' rawFuelDPAs. USPFuelItem throws for a missing unit or fuel.
@@ -910,7 +910,7 @@ Public Class AppendixDUnit
 
                                     ' Pipe-level report keys. Any non-gas fuel is keyed as oil
                                     ' here.
-                                    If flammableAsMCFCode Then
+                                    If fuelIsGas Then
 
                                         hKey = ReportedHourlyData.AssembleKey(mp.ORISCode_, pipeID, ReportedHourlyDataParameterEnum.Gas_HIRate, fuel)
 
