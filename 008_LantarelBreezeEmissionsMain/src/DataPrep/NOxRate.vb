@@ -1852,7 +1852,7 @@ CheckHourFailed:
 
             Dim retVal As Boolean = True
 
-            Dim stackSwapCount1 As Integer = 0
+            Dim stackSwapCount As Integer = 0
 
             With reportKDNOxRateMain
                 For index As Integer = 0 To .dpaUnitTime.Count - 1
@@ -1879,7 +1879,7 @@ CheckHourFailed:
                             SwapStacksNOxConcAndDiluentData(index, reportKDNOxConcMain, reportKDNOxConcPB, isDiluentO2Dry, reportKDO2Main, reportKDO2PB, isDiluentCO2, reportKDCO2Main, reportKDCO2PB)
                             Dim stackTypeCleaned As String = stackType.Replace("*SWAPNOXCONC*", "")
                             reportKDNOxRateMain.dpaNOxRateStackType.SetValue(index, stackTypeCleaned)
-                            stackSwapCount1 += 1
+                            stackSwapCount += 1
                         End If
 
                         ' This is read after the possible swap, so it is the MODC of the stack
@@ -1890,9 +1890,9 @@ CheckHourFailed:
 
                 Next
 
-                If stackSwapCount1 > 0 Then
+                If stackSwapCount > 0 Then
                     MessageRaising.RaiseMessage(SeverityLevel.Info, "BEM-1299" _
-                        , String.Format("NOx and diluent concentration data was swapped for main vs bypass stack for {0} hours. Post-NOx emission rate data substitution.", stackSwapCount1) _
+                        , String.Format("NOx and diluent concentration data was swapped for main vs bypass stack for {0} hours. Post-NOx emission rate data substitution.", stackSwapCount) _
                         , New String() {"Key=" & .dpaNOxRateValue.Key})
                 End If
 
@@ -1917,16 +1917,16 @@ CheckHourFailed:
             If modc_Sys2 <> MODCFunctions.MODCEnum.X992 Then
 
                 'NOx concentration
-                Dim modcSys34 As MODCFunctions.MODCEnum
+                Dim modc47Or48 As MODCFunctions.MODCEnum
                 If MODCFunctions.IsMODCAvailable(modc_Sys2) Then
-                    modcSys34 = MODCFunctions.MODCEnum.X47
+                    modc47Or48 = MODCFunctions.MODCEnum.X47
                 Else
-                    modcSys34 = MODCFunctions.MODCEnum.X48
+                    modc47Or48 = MODCFunctions.MODCEnum.X48
                 End If
-                reportKDNOxConcPB.dpaNOxppmMODC.SetValue(hourIndex, modcSys34)
+                reportKDNOxConcPB.dpaNOxppmMODC.SetValue(hourIndex, modc47Or48)
                 ' For MODC 48 the value is cleared but the MC part is kept, by writing a null
                 ' TermiteDecimalMC that carries the old MC.
-                If modcSys34 = MODCFunctions.MODCEnum.X48 Then
+                If modc47Or48 = MODCFunctions.MODCEnum.X48 Then
                     Dim dvmc As TermiteDecimalMC = TermiteDecimalMC.Null
                     dvmc.MC = reportKDNOxConcPB.dpaNOxppmValue.GetMC(hourIndex)
                     reportKDNOxConcPB.dpaNOxppmValue.SetValue(hourIndex, dvmc)
@@ -1934,15 +1934,15 @@ CheckHourFailed:
 
                 'Diluent
                 If isDiluentO2Dry Then
-                    reportKDO2PB.dpaDryMODC.SetValue(hourIndex, modcSys34)
-                    If modcSys34 = MODCFunctions.MODCEnum.X48 Then
+                    reportKDO2PB.dpaDryMODC.SetValue(hourIndex, modc47Or48)
+                    If modc47Or48 = MODCFunctions.MODCEnum.X48 Then
                         Dim dvmc As TermiteDecimalMC = TermiteDecimalMC.Null
                         dvmc.MC = reportKDO2PB.dpaDryValue.GetMC(hourIndex)
                         reportKDO2PB.dpaDryValue.SetValue(hourIndex, dvmc)
                     End If
                 ElseIf isDiluentCO2 Then
-                    reportKDCO2PB.dpaMODC.SetValue(hourIndex, modcSys34)
-                    If modcSys34 = MODCFunctions.MODCEnum.X48 Then
+                    reportKDCO2PB.dpaMODC.SetValue(hourIndex, modc47Or48)
+                    If modc47Or48 = MODCFunctions.MODCEnum.X48 Then
                         Dim dvmc As TermiteDecimalMC = TermiteDecimalMC.Null
                         dvmc.MC = reportKDCO2PB.dpaValue.GetMC(hourIndex)
                         reportKDCO2PB.dpaValue.SetValue(hourIndex, dvmc)

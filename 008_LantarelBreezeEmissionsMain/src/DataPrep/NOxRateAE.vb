@@ -247,15 +247,15 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     Dim uspData As UnitData = mp.FindUnit_(unit.ID_)
                     If uspData IsNot Nothing Then 'This is true when unit method is current or historic.
                         'Look for multiple active HI fuels for this unit in this quarter.
-                        Dim cnt1 As Integer = 0
+                        Dim activeFuelCount As Integer = 0
                         For Each fuelData In uspData.UnitFuelData
                             ' Only fuels whose dates overlap the quarter are counted. The
                             ' common-pipe scenario requires exactly one.
                             If fuelData.EndDateHour_ >= firstDateInQuarter AndAlso fuelData.BeginDate <= lastDateInQuarter Then
-                                cnt1 += 1
+                                activeFuelCount += 1
                             End If
                         Next
-                        If cnt1 = 1 Then
+                        If activeFuelCount = 1 Then
                             isCommonPipeScenarioForUnitLevelData = True
                         Else
                             MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-1219", String.Format("Monitor plan specifies that unit-level heat input is calculated from common pipe fuel for unit '{0}'. Software is not prepared to handle multiple active fuels in one quarter for this methodology. Cannot prepare Appendix E NOx emission rate data.", unit.ID_()), "Key=" & keyRawFuelAEParamStatus)

@@ -738,14 +738,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
 					Else
 
-						Dim nxMODC As MODCEnum
+						Dim noxppmMODC As MODCEnum
 						' Called once per hour, so a missing NOx series raises its error for every
 						' such hour.
-						If Not GetNOxppmMODCForHour(mp, usp, reportHourlyData, isO2Dry, noxIsPB, dpaO2MODC.TimestampForIndex(i), nxMODC) Then
+						If Not GetNOxppmMODCForHour(mp, usp, reportHourlyData, isO2Dry, noxIsPB, dpaO2MODC.TimestampForIndex(i), noxppmMODC) Then
 							' already reported error
 							retVal = False
-						ElseIf Not (MODCFunctions.IsMODCQAor200Percent(nxMODC) OrElse _
-						   nxMODC = MODCEnum.PPMTooHigh OrElse nxMODC = MODCEnum.PPMTooLow OrElse nxMODC = MODCEnum.PrimaryBypassPort) Then
+						ElseIf Not (MODCFunctions.IsMODCQAor200Percent(noxppmMODC) OrElse _
+						   noxppmMODC = MODCEnum.PPMTooHigh OrElse noxppmMODC = MODCEnum.PPMTooLow OrElse noxppmMODC = MODCEnum.PrimaryBypassPort) Then
 							' Assign MODC 46 to hours not having valid NOx rate
 							dpaO2MODC.SetValue(i, 46)
 							numInvalidO2NOx += 1
