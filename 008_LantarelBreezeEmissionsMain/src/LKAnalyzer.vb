@@ -140,11 +140,11 @@ Namespace RecordCheck
                 ' GetLastDateTimeInQuarter returns for the previous quarter.
                 Dim lcDateLast As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter.AddMonths(-3))
                 ' get cumul cnt of lk hours in history;  don't put in db (nothing to put in!)
-                Dim dbaLKPriorQuarters As IDPA = GetHistoryMODCs(mp, usp, lcDateFirst, lcDateLast, historyData, historyParam)
-                For i As Integer = 0 To dbaLKPriorQuarters.Count - 1
+                Dim dpaLKPriorQuarters As IDPA = GetHistoryMODCs(mp, usp, lcDateFirst, lcDateLast, historyData, historyParam)
+                For i As Integer = 0 To dpaLKPriorQuarters.Count - 1
                     ' Each entry is read as a nullable MODC. Entries with no value are skipped,
                     ' and each entry equal to LKAnalyzer adds one hour.
-                    Dim modc As Nullable(Of MODCFunctions.MODCEnum) = CType(dbaLKPriorQuarters.GetValue(i), Nullable(Of MODCFunctions.MODCEnum))
+                    Dim modc As Nullable(Of MODCFunctions.MODCEnum) = CType(dpaLKPriorQuarters.GetValue(i), Nullable(Of MODCFunctions.MODCEnum))
                     If modc.HasValue AndAlso modc.Value = MODCFunctions.MODCEnum.LKAnalyzer Then
                         hoursLKPriorQuarters += 1
                     End If

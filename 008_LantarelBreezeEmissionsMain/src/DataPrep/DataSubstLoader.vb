@@ -852,14 +852,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
           'load data
 
-          Dim reportDataMDOC As IDPANumeric = Nothing
+          Dim reportDataMODC As IDPANumeric = Nothing
           ' The MODC DPA is required only when the unit operated in the quarter.
           If (reportDataMODCParam <> ReportedHourlyDataParameterEnum.Unknown) Then
             Dim reportDataMODCItemKey As String = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, reportDataMODCParam, fuelCode)
 
-            reportDataMDOC = CType(reportHourlyData.ItemOrNothing(reportDataMODCItemKey), IDPANumeric)
+            reportDataMODC = CType(reportHourlyData.ItemOrNothing(reportDataMODCItemKey), IDPANumeric)
 
-            If (isOperating AndAlso reportDataMDOC Is Nothing) Then
+            If (isOperating AndAlso reportDataMODC Is Nothing) Then
               MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0233", _
                 "Can't find MODC DPA with current quarter data. Can't perform missing data substitution.", _
                 New String() {"Key=" & reportDataMODCItemKey})
@@ -914,7 +914,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
               If (reportDataMODCParam <> ReportedHourlyDataParameterEnum.Unknown) Then
                 Dim modc As Integer
-                modc = CInt(reportDataMDOC.GetValue_Decimal(i).ValueOrZero)
+                modc = CInt(reportDataMODC.GetValue_Decimal(i).ValueOrZero)
                 ' Internal invalid codes are tested first. A code of 0 is Down, codes 23 to 25
                 ' inclusive are ManualSub, and any other code stays Good.
                 If (MODCFunctions.IsMODCInternalInvalidCode(modc)) Then

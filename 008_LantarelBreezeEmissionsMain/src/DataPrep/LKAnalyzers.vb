@@ -161,7 +161,7 @@ Public Class LKAnalyzers
             If (edtLoop > dva.EndDate) Then edtLoop = dva.EndDate
 
             ' Look for hours in the primary component that is in the like-kind usage range and set it to the parent CID
-            Dim kountChanges = 0
+            Dim countChanges = 0
             Dim checkDate = sdtLoop
             ' Both ends are inclusive, stepping one hour. If the period lies wholly outside the
             ' DPA, the start is past the end and no hour is touched.
@@ -170,7 +170,7 @@ Public Class LKAnalyzers
                 ' CID are left as they are, and only changed hours are counted.
                 If (dva.GetValue(checkDate) = lkp.OriginalCID) Then
                     dva.SetValue(checkDate, lkp.LikeKindCID)
-                    kountChanges += 1
+                    countChanges += 1
                 End If
                 checkDate = checkDate.AddHours(1)
             Loop
@@ -178,7 +178,7 @@ Public Class LKAnalyzers
             ' Raised even when zero hours changed, with the clamped range.
             MessageRaising.RaiseMessage(SeverityLevel.Info, UserDisplayLevel.User, "BEM-0931", _
                 String.Format("Replaced CID '{0}' with CID '{1}' for {2} hours from {3} thru {4}.", _
-                              lkp.OriginalCID, lkp.LikeKindCID, kountChanges, sdtLoop.ToString("yyyy/MM/dd HH"), edtLoop.ToString("yyyy/MM/dd HH")), _
+                              lkp.OriginalCID, lkp.LikeKindCID, countChanges, sdtLoop.ToString("yyyy/MM/dd HH"), edtLoop.ToString("yyyy/MM/dd HH")), _
                 New String() {"Key=" & dvaKey})
         End If
 

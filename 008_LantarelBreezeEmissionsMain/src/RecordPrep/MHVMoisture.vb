@@ -85,12 +85,12 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
 
 
           ' Need to have appropriate method defined.
-          Dim moistreMethodDefined As Boolean
+          Dim moistureMethodDefined As Boolean
           ' The method is checked per hour, so it can start or stop within the quarter.
-          moistreMethodDefined = usp.IsMonMethodDefined_(MonMethodCategory.Moisture, dtHour)
+          moistureMethodDefined = usp.IsMonMethodDefined_(MonMethodCategory.Moisture, dtHour)
 
           Dim found As Boolean = False
-          If moistreMethodDefined Then
+          If moistureMethodDefined Then
             found = True
           End If
 
