@@ -129,7 +129,7 @@ Public Class UnitHIRateFromCEM
                           ByVal reportKD As ReportKeysAndDPAs, _
                           ByVal tstamp As Date) _
                           As Boolean
-    Dim pDiluentID As Integer
+    Dim diluentMODC As Integer
 
     ' Decide which diluent parameter to use to calculate heat input, CO2 or O2 Dry.
     Dim midKeyDil As String = ""
@@ -151,7 +151,7 @@ Public Class UnitHIRateFromCEM
       dpaMODCDil = reportKD.dpaO2DryMODC
     End If
 
-    ' Use CO2 or O2 Dry to get pDiluentID
+    ' Use CO2 or O2 Dry to get diluentMODC
     If dpaMIDDil Is Nothing OrElse dpaMODCDil Is Nothing Then
       If Not String.IsNullOrEmpty(midKeyDil) Then
         MessageRaising.RaiseMessage(SeverityLevel.Fatal, _
@@ -168,7 +168,7 @@ Public Class UnitHIRateFromCEM
 
       Return False
     Else
-      pDiluentID = CInt(dpaMODCDil.GetValue_Decimal(tstamp).Value)
+      diluentMODC = CInt(dpaMODCDil.GetValue_Decimal(tstamp).Value)
     End If
 
     ' The unit heat input MID for the hour is copied from the chosen diluent's MID.

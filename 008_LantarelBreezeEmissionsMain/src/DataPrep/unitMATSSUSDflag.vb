@@ -157,7 +157,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
         Const BEMMsgNotValidStartup = BEMMsgBase & "9"
 
         Dim invalidStartupCount As Integer = 0
-        Dim validMissedShutdown As Integer = 0
+        Dim offlineFlaggedHours As Integer = 0
         Dim firstBadTime As Date = Nothing
 
         For i As Integer = 0 To reportDPA.Count - 1
@@ -169,10 +169,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             ' flag in that hour is counted.
             If currentOpHrVal.IsNullOrZero Then
                 If currentStartupShutdownType <> MATSStartupShutdownFlagType.None Then
-                    If validMissedShutdown = 0 Then
+                    If offlineFlaggedHours = 0 Then
                         firstBadTime = reportUnitOpTime.TimestampForIndex(i)
                     End If
-                    validMissedShutdown += 1
+                    offlineFlaggedHours += 1
                 End If
             End If
 
@@ -180,8 +180,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
         Next
 
         ' Offline-hour flags produce only an info message and do not change the return value.
-        If validMissedShutdown > 0 Then
-            MessageRaising.RaiseMessage(SeverityLevel.Info, BEMMsgNotUp, "MATS operating code specified for " & validMissedShutdown & " hour(s) while the unit was offline. First occurrence at " & firstBadTime.ToString & ".", "Key=" + reportDPA.Key)
+        If offlineFlaggedHours > 0 Then
+            MessageRaising.RaiseMessage(SeverityLevel.Info, BEMMsgNotUp, "MATS operating code specified for " & offlineFlaggedHours & " hour(s) while the unit was offline. First occurrence at " & firstBadTime.ToString & ".", "Key=" + reportDPA.Key)
         End If
 
         If invalidStartupCount > 0 Then

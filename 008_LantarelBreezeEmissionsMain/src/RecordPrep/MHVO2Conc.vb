@@ -46,11 +46,11 @@ Public Class MHVO2Conc
       Dim lastDateInQuarter As DateTime
       lastDateInQuarter = Common.General.CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
       ' The primary bypass NOXR system is looked up only at the quarter's first and last dates.
-      Dim pmbNoxRateDefined As Boolean = usp.FindPrimaryBypassMonSystem_(Breeze.XmlMonPlan.SystemTypeCodeType.NOX, firstDateInQuarter) IsNot Nothing OrElse _
+      Dim hasPrimaryBypassNOxSystem As Boolean = usp.FindPrimaryBypassMonSystem_(Breeze.XmlMonPlan.SystemTypeCodeType.NOX, firstDateInQuarter) IsNot Nothing OrElse _
                                          usp.FindPrimaryBypassMonSystem_(Breeze.XmlMonPlan.SystemTypeCodeType.NOX, lastDateInQuarter) IsNot Nothing
       ' A missing bypass system ends the bypass pass with an INFO message and does not mark a
       ' failure.
-      If (usePBData = True) AndAlso (pmbNoxRateDefined = False) Then
+      If (usePBData = True) AndAlso (hasPrimaryBypassNOxSystem = False) Then
          Common.General.MessageRaising.RaiseMessage(Common.General.SeverityLevel.INFO, _
             "BEM-1192", _
             "Primary Bypass NOX rate system not defined.")
