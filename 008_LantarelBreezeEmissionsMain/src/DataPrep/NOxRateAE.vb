@@ -834,7 +834,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             ' Get the raw data param status.
             isOK = isOK And GetRawParamStatusCode(hourIndex, kdFuel.dpaRawFuelAEParamStatus, paramStatus)
 
-            Dim usedCurve As Char = " "c
+            Dim reportedParamStatus As Char = " "c
             Dim curveNOxRate As Decimal? = Nothing
             Dim curveSegment As Decimal? = Nothing
             Dim curveMID As String = ""
@@ -869,16 +869,16 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     'No NOxCorrelationCurve.
                     MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0688", String.Format("No Appendix E NOx correlation curve is in effect for unit {0} for fuel '{1}' at {2}. Will report NOx MER.", usp_Unit.ID_, kdFuel.FuelType, hourTimestamp.ToString("yyyy/MM/dd HH:mm")))
                     kdFuel.HourCount_NoCurveInEffect += 1
-                    usedCurve = "W"c
+                    reportedParamStatus = "W"c
                 Else
                     'Report status "E" for this hour.
-                    usedCurve = "E"c
+                    reportedParamStatus = "E"c
                 End If
             ElseIf hourTimestamp >= curveFunctions.ExprirationDateTime OrElse paramStatus = "M"c Then
                 'Expired NOxCorrelationCurve.
                 'Result - Report "M" and MER.
                 doUseMER = True
-                usedCurve = "M"c
+                reportedParamStatus = "M"c
 
                 'Get the correct MID.
                 Static msd As Lantarel.Breeze.XmlMonPlan.MonitoringSystemData = Nothing
@@ -905,15 +905,15 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 If paramStatus = "U"c Then
                     'Result - Report "U" and MER.
                     doUseMER = True
-                    usedCurve = paramStatus
+                    reportedParamStatus = paramStatus
                 ElseIf hiRate.GetValueOrDefault = 0 OrElse curveFunctions.IsHIRateBelowLowestTestPoint(hiRate.Value) Then
                     'Result - Report "Z", NOx Rate and segment from the curve.
-                    usedCurve = "Z"c
+                    reportedParamStatus = "Z"c
                     isOK = isOK And curveFunctions.GetNOxRate(hiRate.GetValueOrDefault, curveNOxRate, curveSegment)
 
                 ElseIf curveFunctions.IsHIRateAboveHighestTestPoint(hiRate.GetValueOrDefault) Then
                     'Result - Report "W" and 125% of the highest NOx rate, or the MER if it is lower.
-                    usedCurve = "W"c
+                    reportedParamStatus = "W"c
                     Dim noxRateMER As Decimal? = Nothing
                     noxRateMER = kdFuel.dpaNOxRateMER.GetValue_Decimal(hourIndex)
                     curveNOxRate = 1.25D * curveFunctions.HighestNOxRate
@@ -927,17 +927,17 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     ' reported as "N" with an error.
                     Select Case paramStatus
                         Case "N"c, "X"c
-                            usedCurve = paramStatus
+                            reportedParamStatus = paramStatus
                         Case "Y"c
                             'These hours are always in reportable interval.
                             isOK = isOK And curveFunctions.GetNOxRate(hiRate.GetValueOrDefault, curveNOxRate, curveSegment)
-                            usedCurve = paramStatus
+                            reportedParamStatus = paramStatus
                         Case Else
-                            usedCurve = "N"c
+                            reportedParamStatus = "N"c
                             MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0689", String.Format("Appendix E operational parameters status '{0}' does not match what this software calculated. Software will report 'N' instead.", paramStatus), "TStamp=" & hourTimestamp.ToString, "Key=" & kdFuel.dpaNOxParamStatus.Key)
                     End Select
 
-                    If usedCurve = "N"c OrElse usedCurve = "X"c Then
+                    If reportedParamStatus = "N"c OrElse reportedParamStatus = "X"c Then
                         ' Report the highest tested NOx rate and its segment.
                         curveNOxRate = curveFunctions.HighestNOxRate
                         curveSegment = curveFunctions.HighestNOxRateSegment
@@ -955,7 +955,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             End If
 
             'Increment counts for each param status report.
-            Select Case usedCurve
+            Select Case reportedParamStatus
                 Case "Y"c
                     kdFuel.HourCount_Y += 1
                 Case "N"c
@@ -979,7 +979,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             If curveNOxRate IsNot Nothing Then curveNOxRate = Math.Round(curveNOxRate.Value, cPrecision_NOxRate, MidpointRounding.AwayFromZero)
             kdFuel.dpaNOxRate.SetValue(hourIndex, curveNOxRate)
             kdFuel.dpaNOxSegmentID.SetValue(hourIndex, curveSegment)
-            kdFuel.dpaNOxParamStatus.SetValue(hourIndex, usedCurve)
+            kdFuel.dpaNOxParamStatus.SetValue(hourIndex, reportedParamStatus)
             kdFuel.dpaNOxMID.SetValue(hourIndex, curveMID)
 
             Return isOK

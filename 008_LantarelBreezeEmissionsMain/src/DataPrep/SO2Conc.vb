@@ -866,17 +866,17 @@ Public Class SO2Conc
         End If
 
         Dim substRoutine As SubstituteDataCodeType = SubstituteDataCodeType.NotSet
-        Dim dateMDPStart As MonitoringMethodData = Nothing
+        Dim so2Method As MonitoringMethodData = Nothing
         ' The first SO2 CEM or CEMF23 method overlapping the substitution window is used. Later matches are
         ' only reported when substitution is actually needed, and then the step fails.
         For Each mmd As MonitoringMethodData In usp.MonitoringMethodData
             If mmd.ParameterCode = MethodParameterCodeType.SO2 Then
                 If mmd.MonitoringMethodCode = MethodCodeType.CEM OrElse mmd.MonitoringMethodCode = MethodCodeType.CEMF23 Then
                     If mmd.BeginDateHour_ <= lastDateInQuarter AndAlso mmd.EndDateHour_ >= firstSubstMODCTimestamp Then
-                        If dateMDPStart Is Nothing Then
-                            dateMDPStart = mmd
+                        If so2Method Is Nothing Then
+                            so2Method = mmd
                         ElseIf substMODCsExist Then
-                            MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-1101", String.Format("Multiple CEM-based monitoring methods are defined for SO2 in the monitoring plan.  Software is not prepared to handle multiple SO2 monitoring methods in one quarter.  Software will use the methodology with start date {0}, and will ignore the methodology with start date {1}.  This may cause SO2 concentration missing data substitution to be incorrect.", dateMDPStart.BeginDateHour_, mmd.BeginDateHour_))
+                            MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-1101", String.Format("Multiple CEM-based monitoring methods are defined for SO2 in the monitoring plan.  Software is not prepared to handle multiple SO2 monitoring methods in one quarter.  Software will use the methodology with start date {0}, and will ignore the methodology with start date {1}.  This may cause SO2 concentration missing data substitution to be incorrect.", so2Method.BeginDateHour_, mmd.BeginDateHour_))
                             isOK = False
                         End If
                     End If
@@ -884,13 +884,13 @@ Public Class SO2Conc
             End If
         Next
 
-        If dateMDPStart IsNot Nothing Then
+        If so2Method IsNot Nothing Then
             ' A method without a substitute data code is treated as Standard 75.
-            If dateMDPStart.SubstituteDataCode = SubstituteDataCodeType.NotSet Then
+            If so2Method.SubstituteDataCode = SubstituteDataCodeType.NotSet Then
                 MessageRaising.RaiseMessage(SeverityLevel.Minor, "BEM-1102", "No substitute data code is defined for the SO2 monitoring method in the monitoring plan.  Software will assume that the stardard 75 MDS routines should be used to substitue missing SO2 concentration data.")
                 substRoutine = SubstituteDataCodeType.Standard_75
             Else
-                substRoutine = dateMDPStart.SubstituteDataCode
+                substRoutine = so2Method.SubstituteDataCode
             End If
         Else
             ' When no method overlaps the window, the unit/stack/pipe must carry this custom
@@ -910,16 +910,16 @@ Public Class SO2Conc
                                 ' first match is kept unless a later match begins after it and has
                                 ' a substitute data code set.
                                 If mmd.EndDateHour_ <= firstDateInQuarter Then
-                                    If dateMDPStart Is Nothing Then
-                                        dateMDPStart = mmd
-                                    ElseIf mmd.BeginDateHour_ > dateMDPStart.BeginDateHour_ AndAlso mmd.SubstituteDataCode <> SubstituteDataCodeType.NotSet Then
-                                        dateMDPStart = mmd
+                                    If so2Method Is Nothing Then
+                                        so2Method = mmd
+                                    ElseIf mmd.BeginDateHour_ > so2Method.BeginDateHour_ AndAlso mmd.SubstituteDataCode <> SubstituteDataCodeType.NotSet Then
+                                        so2Method = mmd
                                     End If
                                 End If
                             End If
                         End If
                     Next
-                    If dateMDPStart Is Nothing Then
+                    If so2Method Is Nothing Then
                         ' This configuration makes the absence of any prior method an error. Any
                         ' other configuration falls back to Standard 75.
                         If subRtSpec = USPCustomConfiguration_Data.ExitWhenNoAnnualConcDataSubstitutionRoutineDefined Then
@@ -929,11 +929,11 @@ Public Class SO2Conc
                             MessageRaising.RaiseMessage(SeverityLevel.Moderate, "BEM-1105", "Defaulting to standard data substitution method for SO2 concentration.")
                             substRoutine = SubstituteDataCodeType.Standard_75
                         End If
-                    ElseIf dateMDPStart.SubstituteDataCode = SubstituteDataCodeType.NotSet Then
+                    ElseIf so2Method.SubstituteDataCode = SubstituteDataCodeType.NotSet Then
                         MessageRaising.RaiseMessage(SeverityLevel.Minor, "BEM-1106", "No substitute data code is defined for the SO2 monitoring method in the monitoring plan.  Software will assume that the stardard 75 MDS routines should be used to substitue missing SO2 concentration data.")
                         substRoutine = SubstituteDataCodeType.Standard_75
                     Else
-                        substRoutine = dateMDPStart.SubstituteDataCode
+                        substRoutine = so2Method.SubstituteDataCode
                     End If
                 End If
             End If
