@@ -167,10 +167,10 @@ Public Class StackFlow
 
         ' Load any errors or missing-ness to raise 1 warning for the key
         Dim iDown As Integer
-        Dim iFirstHourDown As DateTime
+        Dim firstHourDown As DateTime
         Dim iMissing As Integer
         Dim iNull As Integer
-        Dim iFirstHourNull As DateTime
+        Dim firstHourNull As DateTime
 
         Dim iLowFlow As Integer
         Dim iHighFlow As Integer
@@ -191,7 +191,7 @@ Public Class StackFlow
                 ' kept for the message.
                 If MCFunctions.IsMonitorCodeDown(mc) Then
                     iDown += 1
-                    If iDown = 1 Then iFirstHourDown = reportKD.dpaUnitTime.TimestampForIndex(hourIndex)
+                    If iDown = 1 Then firstHourDown = reportKD.dpaUnitTime.TimestampForIndex(hourIndex)
                     iMissing += 1
                 ElseIf Not MCFunctions.IsMonitorCodeGood(mc) Then
                     iMissing += 1
@@ -224,7 +224,7 @@ Public Class StackFlow
                         Dim rawFlowRate As TermiteDecimal = dpaValue.GetValue_Decimal(hourIndex)
                         If rawFlowRate.IsNull Then
                             iNull += 1
-                            If iNull = 1 Then iFirstHourNull = reportKD.dpaUnitTime.TimestampForIndex(hourIndex)
+                            If iNull = 1 Then firstHourNull = reportKD.dpaUnitTime.TimestampForIndex(hourIndex)
                             modc = MODCFunctions.MODCEnum.MissingDefault
                             iMissing += 1
                             handled = True
@@ -279,7 +279,7 @@ Public Class StackFlow
         If iDown > 0 Then
             MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-0593", String.Format( _
               "Stack flow monitor code is down for {0} hours, but the unit/stack operating time is > 0. Data will be substituted for these hours. First occurrence at {1}.", _
-              iDown, iFirstHourDown), "Key=" & dpaRawVMC.Key)
+              iDown, firstHourDown), "Key=" & dpaRawVMC.Key)
             ' Down, MID-not-found, unknown-system and Null-value hours fail the step. Missing, low
             ' and high counts are informational only.
             resultSoFar = False
@@ -313,7 +313,7 @@ Public Class StackFlow
         End If
         If iNull > 0 Then
             MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-0599", _
-              String.Format("Stack flow is Null for {0} hours, but the monitor code is valid. Data will be substituted for these hours. First occurrence at {1}.", iNull, iFirstHourNull), _
+              String.Format("Stack flow is Null for {0} hours, but the monitor code is valid. Data will be substituted for these hours. First occurrence at {1}.", iNull, firstHourNull), _
               "Key=" & dpaRawVMC.Key)
             resultSoFar = False
         End If

@@ -97,8 +97,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                reportDPA = CType(rawValueDPA.Clone(rawValueKey), IDPANumeric)
             Else
                reportDPA = New DPANumeric(Of TermiteDecimal)(reportValueKey, firstDateInQuarter, reportValueKey)
-               Dim dpaValue As TermiteDecimal
-               Dim dpaHIRate As TermiteDecimal
+               Dim opTimeValue As TermiteDecimal
+               Dim hiRateValue As TermiteDecimal
 
                Dim mwReportBegin As Date
                Dim mwReportEnd As Date
@@ -112,16 +112,16 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                Dim hrTimeStamp As Date = mwReportBegin
                Do While hrIDX < opHrsDPA.Count
-                  dpaValue = opHrsDPA.GetValue_Decimal(hrIDX)
+                  opTimeValue = opHrsDPA.GetValue_Decimal(hrIDX)
                   ' Only hours with operating time above zero get a value; offline hours stay
                   ' null.
-                  If dpaValue.GetValueOrDefault() > 0 Then
-                     dpaHIRate = heatRateDPA.GetValue_Decimal(hrIDX)
-                     If Not (dpaHIRate.IsNull) Then
+                  If opTimeValue.GetValueOrDefault() > 0 Then
+                     hiRateValue = heatRateDPA.GetValue_Decimal(hrIDX)
+                     If Not (hiRateValue.IsNull) Then
                         ' Load is the heat rate times 0.293, rounded to a whole number with halves
                         ' away from zero. For example, a rate of 1705 gives 499.565, which is
                         ' reported as 500.
-                        reportDPA.SetValue(hrIDX, CDec(Math.Round(Convert.ToDouble(dpaHIRate.ValueOrZero) * 0.293, 0, MidpointRounding.AwayFromZero)))
+                        reportDPA.SetValue(hrIDX, CDec(Math.Round(Convert.ToDouble(hiRateValue.ValueOrZero) * 0.293, 0, MidpointRounding.AwayFromZero)))
                      Else
                         MessageRaising.RaiseMessage(SeverityLevel.Info, BEMMsgStart, "Unable to determine MATS load from heat rate.", "TStamp=" & opHrsDPA.TimestampForIndex(hrIDX).ToString)
                      End If

@@ -50,15 +50,15 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     ' no flag series is produced here.
                     If rawCodeDPA IsNot Nothing Then
                         reportDPA = New DPA(Of MATSStartupShutdownFlagType)(reportCodeKey, firstDateInQuarter, reportCodeKey)
-                        Dim dpaValue As New TermiteDecimal
+                        Dim rawCodeValue As New TermiteDecimal
                         For i As Integer = 0 To rawCodeDPA.Count - 1
-                            dpaValue = rawCodeDPA.GetValue_Decimal(i)
-                            If dpaValue.HasValue Then
+                            rawCodeValue = rawCodeDPA.GetValue_Decimal(i)
+                            If rawCodeValue.HasValue Then
                                 ' Startup codes are checked before shutdown codes, so a code that
                                 ' appears in both lists is reported as a startup.
-                                If di.Utils_MATSStartupCodes.Contains(CInt(dpaValue)) Then
+                                If di.Utils_MATSStartupCodes.Contains(CInt(rawCodeValue)) Then
                                     reportDPA.SetValue(i, MATSStartupShutdownFlagType.Startup)
-                                ElseIf di.Utils_MATSShutdownCodes.Contains(CInt(dpaValue)) Then
+                                ElseIf di.Utils_MATSShutdownCodes.Contains(CInt(rawCodeValue)) Then
                                     reportDPA.SetValue(i, MATSStartupShutdownFlagType.Shutdown)
                                 Else
                                     reportDPA.SetValue(i, MATSStartupShutdownFlagType.None)
