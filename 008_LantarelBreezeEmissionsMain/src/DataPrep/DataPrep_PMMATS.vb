@@ -361,9 +361,9 @@ CheckFormula:
                 ' Code 39 for zero load, 38 when any input failed its checks, 36 when the rate was
                 ' computed.
                 If validSample AndAlso loadWork = 0 Then
-                    reportDPAs.dpaMODC.SetValue(Index, CType(39, Decimal))
+                    reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_ZeroLoadInvalid39, Decimal))
                 ElseIf validSample = False Then
-                    reportDPAs.dpaMODC.SetValue(Index, CType(38, Decimal))
+                    reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_MissingInputInvalid38, Decimal))
                 Else
                     Mh = Formula_PM1(Cw, Qh)
                     Mh = Formula_PM3(Mh, loadWork)
@@ -374,7 +374,7 @@ CheckFormula:
                     ' 0.000457.
                     Mh = Decimal.Parse(Mh.ToString("0.00E+0"), Globalization.NumberStyles.Float)
                     reportDPAs.dpaValue.SetValue(Index, Mh)
-                    reportDPAs.dpaMODC.SetValue(Index, CType(36, Decimal))
+                    reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_ValidCalculation36, Decimal))
                 End If
 
                 ' Written for every operating hour, including those with code 38 or 39.
@@ -508,16 +508,16 @@ CheckFormula:
                 End If
 
                 If validSample AndAlso loadWork = 0 Then
-                    reportDPAs.dpaMODC.SetValue(Index, CType(39, Decimal))
+                    reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_ZeroLoadInvalid39, Decimal))
                 ElseIf validSample = False Then
-                    reportDPAs.dpaMODC.SetValue(Index, CType(38, Decimal))
+                    reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_MissingInputInvalid38, Decimal))
                 Else
                     Mh = Formula_PM2(Cd, Qh, Bws)
                     Mh = Formula_PM3(Mh, loadWork)
 
                     Mh = Decimal.Parse(Mh.ToString("0.00E+0"), Globalization.NumberStyles.Float)
                     reportDPAs.dpaValue.SetValue(Index, Mh)
-                    reportDPAs.dpaMODC.SetValue(Index, CType(36, Decimal))
+                    reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_ValidCalculation36, Decimal))
                 End If
 
                 reportDPAs.dpaFormulaID.SetValue(Index, formulaID)
@@ -644,7 +644,7 @@ CheckFormula:
 
 
                 If validSample = False Then
-                    reportDPAs.dpaMODC.SetValue(Index, CType(38, Decimal))
+                    reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_MissingInputInvalid38, Decimal))
                 Else
                     Er = Formula_19_6(Cd, Fc, CO2d)
 
@@ -653,9 +653,9 @@ CheckFormula:
                     ' Code 37 marks hours computed with the CO2 cap, 36 those with measured CO2
                     ' only.
                     If Not useDefaultCO2 Then
-                        reportDPAs.dpaMODC.SetValue(Index, CType(36, Decimal))
+                        reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_ValidCalculation36, Decimal))
                     Else
-                        reportDPAs.dpaMODC.SetValue(Index, CType(37, Decimal))
+                        reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_ValidSUSDCapCalculation37, Decimal))
                     End If
                 End If
 
@@ -767,16 +767,16 @@ CheckFormula:
                 End If
 
                 If validSample = False Then
-                    reportDPAs.dpaMODC.SetValue(Index, CType(38, Decimal))
+                    reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_MissingInputInvalid38, Decimal))
                 Else
                     Er = Formula_19_7(Cw, Fc, CO2w)
 
                     Er = Decimal.Parse(Er.ToString("0.00E+0"), Globalization.NumberStyles.Float)
                     reportDPAs.dpaValue.SetValue(Index, Er)
                     If Not useDefaultCO2 Then
-                        reportDPAs.dpaMODC.SetValue(Index, CType(36, Decimal))
+                        reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_ValidCalculation36, Decimal))
                     Else
-                        reportDPAs.dpaMODC.SetValue(Index, CType(37, Decimal))
+                        reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_ValidSUSDCapCalculation37, Decimal))
                     End If
                 End If
 
@@ -921,7 +921,7 @@ CheckFormula:
                 End If
 
                 If validSample = False Then
-                    reportDPAs.dpaMODC.SetValue(Index, CType(38, Decimal))
+                    reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_MissingInputInvalid38, Decimal))
                 Else
                     ' Cd holds the PM value read from dpaPMmgscm above and is passed as
                     ' Formula_19_8's Cw.
@@ -930,9 +930,9 @@ CheckFormula:
                     Er = Decimal.Parse(Er.ToString("0.00E+0"), Globalization.NumberStyles.Float)
                     reportDPAs.dpaValue.SetValue(Index, Er)
                     If Not useDefaultCO2 Then
-                        reportDPAs.dpaMODC.SetValue(Index, CType(36, Decimal))
+                        reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_ValidCalculation36, Decimal))
                     Else
-                        reportDPAs.dpaMODC.SetValue(Index, CType(37, Decimal))
+                        reportDPAs.dpaMODC.SetValue(Index, CType(MODCFunctions.MODCEnum.MATS_ValidSUSDCapCalculation37, Decimal))
                     End If
                 End If
 

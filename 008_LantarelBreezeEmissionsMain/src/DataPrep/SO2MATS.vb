@@ -837,10 +837,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 If dataOK AndAlso Load = 0 Then
                     ' Load zero is tested first, for an hour whose load was read. A zero-load operating hour gets MODC 39
                     ' and no value, even though no other inputs were read for it.
-                    reportDPAs.dpaMODC.SetValue(i, CType(39D, TermiteDecimal))
+                    reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_ZeroLoadInvalid39, TermiteDecimal))
                 ElseIf Not dataOK Then
                     'No, we don't.  Does data allow us to calc a value?
-                    reportDPAs.dpaMODC.SetValue(i, CType(38D, TermiteDecimal))
+                    reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_MissingInputInvalid38, TermiteDecimal))
                 Else
                     E = Formula_S2(Cw, Qh)
                     ' The rate is S-2 mass divided by load, then rounded to three significant
@@ -854,7 +854,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                     'Apply the value and MODC to the report DPAs
                     reportDPAs.dpaValue.SetValue(i, CType(E, TermiteDecimal))
-                    reportDPAs.dpaMODC.SetValue(i, CType(36D, TermiteDecimal))
+                    reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_ValidCalculation36, TermiteDecimal))
                 End If
 
                 'Always remember to set the formula ID
@@ -987,10 +987,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' '' '' '' '' '' '' '' '' '' '' ''
                 'Do we exit the routine?
                 If dataOK AndAlso Load = 0 Then
-                    reportDPAs.dpaMODC.SetValue(i, CType(39D, TermiteDecimal))
+                    reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_ZeroLoadInvalid39, TermiteDecimal))
                 ElseIf Not dataOK Then
                     'No, we don't.  Does data allow us to calc a value?
-                    reportDPAs.dpaMODC.SetValue(i, CType(38D, TermiteDecimal))
+                    reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_MissingInputInvalid38, TermiteDecimal))
                 Else
                     E = Formula_S3(Cd, Qh, Bws)
                     ' Same as S-2: divide by load, then round to three significant figures.
@@ -1002,7 +1002,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                     'Apply the value and MODC to the report DPAs
                     reportDPAs.dpaValue.SetValue(i, CType(E, TermiteDecimal))
-                    reportDPAs.dpaMODC.SetValue(i, CType(36D, TermiteDecimal))
+                    reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_ValidCalculation36, TermiteDecimal))
                 End If
 
                 'Always remember to set the formula ID
@@ -1145,7 +1145,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                 If Not dataOK Then
                     'No, we don't.  Does data allow us to calc a value?
-                    reportDPAs.dpaMODC.SetValue(i, CType(38D, TermiteDecimal))
+                    reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_MissingInputInvalid38, TermiteDecimal))
                 Else
                     Mh = Formula_19_6(Cd, Fc, CO2d)
 
@@ -1155,10 +1155,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     'Apply the value and MODC to the report DPAs
                     reportDPAs.dpaValue.SetValue(i, CType(Mh, TermiteDecimal))
                     If Not capApplied Then
-                        reportDPAs.dpaMODC.SetValue(i, CType(36D, TermiteDecimal))
+                        reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_ValidCalculation36, TermiteDecimal))
                     Else
                         ' MODC 37 marks a value calculated with the capped diluent.
-                        reportDPAs.dpaMODC.SetValue(i, CType(37D, TermiteDecimal))
+                        reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_ValidSUSDCapCalculation37, TermiteDecimal))
                     End If
                 End If
 
@@ -1289,7 +1289,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 'Process the value
                 If Not dataOK Then
                     'No, but does data allow us to calc a value?
-                    reportDPAs.dpaMODC.SetValue(i, CType(38D, TermiteDecimal))
+                    reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_MissingInputInvalid38, TermiteDecimal))
                 Else
                     Mh = Formula_19_7(Cw, Fc, CO2w)
 
@@ -1300,9 +1300,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     'Apply the value and MODC to the report DPAs
                     reportDPAs.dpaValue.SetValue(i, CType(Mh, TermiteDecimal))
                     If Not capApplied Then
-                        reportDPAs.dpaMODC.SetValue(i, CType(36D, TermiteDecimal))
+                        reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_ValidCalculation36, TermiteDecimal))
                     Else
-                        reportDPAs.dpaMODC.SetValue(i, CType(37D, TermiteDecimal))
+                        reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_ValidSUSDCapCalculation37, TermiteDecimal))
                     End If
                 End If
 
@@ -1459,7 +1459,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                 If Not dataOK Then
                     'No, but does data allow us to calc a value?
-                    reportDPAs.dpaMODC.SetValue(i, CType(38D, TermiteDecimal))
+                    reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_MissingInputInvalid38, TermiteDecimal))
                 Else
                     Mh = Formula_19_8(Cw, Fc, CO2d, Bws)
 
@@ -1469,9 +1469,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     'Apply the value and MODC to the report DPAs
                     reportDPAs.dpaValue.SetValue(i, CType(Mh, TermiteDecimal))
                     If Not capApplied Then
-                        reportDPAs.dpaMODC.SetValue(i, CType(36D, TermiteDecimal))
+                        reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_ValidCalculation36, TermiteDecimal))
                     Else
-                        reportDPAs.dpaMODC.SetValue(i, CType(37D, TermiteDecimal))
+                        reportDPAs.dpaMODC.SetValue(i, CType(MODCEnum.MATS_ValidSUSDCapCalculation37, TermiteDecimal))
                     End If
                 End If
 
