@@ -111,7 +111,7 @@ Public Module MATSDailySummaries
                 currentSummary.Count_of_OpHours += 1
 
                 'Add to HrAvg and ExcHours
-                If opCode = MATSStartupShutdownFlagType.Operating AndAlso val.HasValue AndAlso modcval.GetValueOrDefault = 36 Then
+                If opCode = MATSStartupShutdownFlagType.Operating AndAlso val.HasValue AndAlso modcval.GetValueOrDefault = Lantarel.Breeze.General.MODCFunctions.MODCEnum.MATS_ValidCalculation36 Then
                     currentSummary.Count_of_HourlyAverages += 1
                     If Not currentSummary.Total_of_HourlyAverages.HasValue Then
                         currentSummary.Total_of_HourlyAverages = val.Value

@@ -147,7 +147,7 @@ Public Class Main
         Dim startdate As Date = usps.Item(p)
 
         Dim historyLoadFlag As HistoryLoadableHourlyParameter = HistoryLoadableHourlyParameter.Unit_MATSOpCode
-        Dim historyLoadData As HistoryLoadableHourlyParameter = 0
+        Dim historyLoadData As HistoryLoadableHourlyParameter = HistoryLoadableHourlyParameter.Unknown
 
         Select Case p
           Case MethodParameterCodeType.SO2RH
@@ -278,8 +278,8 @@ Public Class Main
         Dim statusKey As ReportedHourlyDataParameterEnum = ReportedHourlyDataParameterEnum.Unit_MATSSUSDFlag
         Dim dataKey As ReportedHourlyDataParameterEnum = ReportedHourlyDataParameterEnum.Unit_Time
 
-        Dim Ref1Key As ReportedHourlyDataParameterEnum = 0
-        Dim Ref2Key As ReportedHourlyDataParameterEnum = 0
+        Dim Ref1Key As ReportedHourlyDataParameterEnum = ReportedHourlyDataParameterEnum.Unknown
+        Dim Ref2Key As ReportedHourlyDataParameterEnum = ReportedHourlyDataParameterEnum.Unknown
 
         Select Case mpc
           Case MethodParameterCodeType.SO2RH, MethodParameterCodeType.SO2RE
