@@ -6,7 +6,7 @@ Imports System.ComponentModel
 ''' </summary>
 Public Class XMLGridEditor
 
-	Private ReadOnly cDefaultTitleRowBackolor As Color = Color.PaleGreen
+	Private ReadOnly cDefaultTitleRowBackcolor As Color = Color.PaleGreen
 	Private ReadOnly cDefaultInsertionRowBackcolor As Color = Color.Azure
 
 	Public Sub New()
@@ -22,7 +22,7 @@ Public Class XMLGridEditor
 		Dim i As Integer
 		' Assign default backcolor for titlerows
 		For i = 0 To TitleRowBackcolors.Length - 1
-			TitleRowBackcolors(i) = cDefaultTitleRowBackolor
+			TitleRowBackcolors(i) = cDefaultTitleRowBackcolor
 		Next
 		' Assign default backcolor for insertion rows
 		For i = 0 To InsertionRowBackcolors.Length - 1
