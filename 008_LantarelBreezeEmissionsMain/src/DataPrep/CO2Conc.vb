@@ -831,15 +831,15 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             Dim usePBData As Boolean = False
             Dim firstDateInQuarter As Date = reportKD.dpaUnitTime.BeginDate
             Dim lastDateInQuarter As Date = reportKD.dpaUnitTime.EndDate
-            Dim co2ForDow As Integer = 0
-            Dim noxppmForDow As Integer = 0
+            Dim numInvalidCO2 As Integer = 0
+            Dim numInvalidCO2NOx As Integer = 0
             For ndx As Integer = 0 To reportKD.dpaUnitTime.Count - 1
                 If reportKD.IsOpHour(ndx) Then
                     Dim modcCO2 As MODCFunctions.MODCEnum
                     ' A MODC 99 left by step 1 becomes 46 with a Null value.
                     If Convert.ToInt32(dpaCO2MODC.GetValue_Decimal(ndx).GetValueOrDefault) = MODCFunctions.MODCEnum.Invalid99 Then
                         dpaCO2MODC.SetValue(ndx, 46)
-                        co2ForDow += 1
+                        numInvalidCO2 += 1
                         dpaCO2Value.SetValue(ndx, TermiteDecimal.Null)
                     ElseIf Not GetNOxppmMODCForHour(mp, usp, reportHourlyData, usePBData, dpaCO2MODC.TimestampForIndex(ndx), modcCO2) Then
                         ok = False
@@ -848,16 +848,16 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                 modcCO2 = MODCFunctions.MODCEnum.MAFlowRateUnavailable OrElse
                                 modcCO2 = MODCFunctions.MODCEnum.PrimaryBypass) Then
                         dpaCO2MODC.SetValue(ndx, 46)
-                        noxppmForDow += 1
+                        numInvalidCO2NOx += 1
                         dpaCO2Value.SetValue(ndx, TermiteDecimal.Null)
                     End If
                 End If
             Next
 
             'BEM-1216
-            MessageRaising.RaiseMessage(SeverityLevel.Debug, "BEM-1216", String.Format("Reported CO2 MODC 46 for {0} hours due to invalid CO2.", co2ForDow), New String() {"Key=" & dpaCO2MODC.Key})
+            MessageRaising.RaiseMessage(SeverityLevel.Debug, "BEM-1216", String.Format("Reported CO2 MODC 46 for {0} hours due to invalid CO2.", numInvalidCO2), New String() {"Key=" & dpaCO2MODC.Key})
             'BEM-1217
-            MessageRaising.RaiseMessage(SeverityLevel.Debug, "BEM-1217", String.Format("Reported CO2 MODC 46 for {0} hours due to invalid NOx ppm.", noxppmForDow), New String() {"Key=" & dpaCO2MODC.Key})
+            MessageRaising.RaiseMessage(SeverityLevel.Debug, "BEM-1217", String.Format("Reported CO2 MODC 46 for {0} hours due to invalid NOx ppm.", numInvalidCO2NOx), New String() {"Key=" & dpaCO2MODC.Key})
 
             Return ok
         End Function

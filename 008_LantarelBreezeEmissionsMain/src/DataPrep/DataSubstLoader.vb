@@ -1138,7 +1138,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
       Dim mon As MonitoringSystemData = Nothing
       For i As Integer = 0 To lastIdx
 
-        Dim opTime As String = CStr(mdaNOxRateStackType.RetrieveByIndex(i).Value)
+        Dim stackType As String = CStr(mdaNOxRateStackType.RetrieveByIndex(i).Value)
 
         Dim mid As String = CStr(mdaNOxRateMID.RetrieveByIndex(i).Value)
 
