@@ -228,14 +228,14 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
           ' Prepare2AssignMODC46ForMissingDataHours turns 99 into 46. Every hour that fails a
           ' check below keeps 99.
           Dim assignMODC As MODCFunctions.MODCEnum = MODCFunctions.MODCEnum.Invalid99
-          Dim monMethCode As MCFunctions.MCEnum = dpaRawVMC.GetMC(i)
+          Dim rawVMCMC As MCFunctions.MCEnum = dpaRawVMC.GetMC(i)
 
           ' Check for primary bypass during the hour - if so then we need to do the primary bypass VMC checks
           If usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, tstamp) IsNot Nothing Then
             If dpaRawVMCOtherStack Is Nothing Then
               MessageRaising.RaiseMessage(SeverityLevel.SoftwareException, "BEM-1180", "NOx Primary Bypass monitoring system is defined, but raw data for 'other stack' is not available.", New String() {"Key=" & dpaRawVMC.Key})
               success = False
-            ElseIf MCFunctions.IsMonitorCodeDown(monMethCode) Then
+            ElseIf MCFunctions.IsMonitorCodeDown(rawVMCMC) Then
               If MCFunctions.IsMonitorCodeDown(dpaRawVMCOtherStack.GetMC(i)) Then
                 MessageRaising.RaiseMessage(SeverityLevel.SoftwareException, "BEM-1181", String.Format("NOx Primary Bypass monitoring system is defined, but data for both stacks is offline for {0:yyyy/MM/dd HH:mm}.", tstamp), New String() {"Key1=" & dpaRawVMC.Key, "Key2=" & dpaRawVMCOtherStack.Key})
                 success = False
@@ -251,12 +251,12 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             ' Checks run in this order: monitor down, any other non-good code, bad MID or system
             ' designation, then Null value. The first one that fails leaves 99 and counts the hour
             ' in nInvalidVMCs.
-            If MCFunctions.IsMonitorCodeDown(monMethCode) Then
+            If MCFunctions.IsMonitorCodeDown(rawVMCMC) Then
               ' Monitor code is down
               nDownMICs += 1
               If (nDownMICs = 1) Then dtFirstDownMIC = reportKD.dpaUnitTime.TimestampForIndex(i)
               nInvalidVMCs += 1
-            ElseIf Not MCFunctions.IsMonitorCodeGood(monMethCode) Then
+            ElseIf Not MCFunctions.IsMonitorCodeGood(rawVMCMC) Then
               'Other monitor code
               nInvalidVMCs += 1
             Else
@@ -358,7 +358,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' This branch always replaces the MODC with 20 or 19, whatever was assigned above.
                 ' It caps only the adjusted value and leaves dpaValue unchanged. Example: a full
                 ' scale of 500 gives a cap of 1000.
-                If (monMethCode = MCFunctions.MCEnum.LikeKindAnalyzers) OrElse (monMethCode = MCFunctions.MCEnum.LikeKindAnalyzersNV) Then
+                If (rawVMCMC = MCFunctions.MCEnum.LikeKindAnalyzers) OrElse (rawVMCMC = MCFunctions.MCEnum.LikeKindAnalyzersNV) Then
                   ' for LKAs, simulate high range.
                   If Not nExpectNullFullScaleRange.IsNullOrZero Then
                     assignMODC = MODCFunctions.MODCEnum.FullScaleRange200Pct20

@@ -1437,7 +1437,7 @@ CheckHourFailed:
             End With
 
             Dim mdpStartDatesNOxRate As MDPStartDateList = usp.MDPStartDates_().NOxRate
-            Dim mdpNOxRateMax As DateTime = mdpStartDatesNOxRate.EarliestDate
+            Dim mdpStartDate As DateTime = mdpStartDatesNOxRate.EarliestDate
             ' More than one MDP start date is reported, but processing continues with the earliest
             ' date.
             If mdpStartDatesNOxRate.Count <> 1 Then
@@ -1449,12 +1449,12 @@ CheckHourFailed:
             ' A missing hour before the MDP start date cannot be substituted. The search start
             ' moves to the MDP start, which only affects the method lookup below. Without a
             ' missing hour the comparison is true but does nothing.
-            If mdpNOxRateMax > missingHourTS Then
+            If mdpStartDate > missingHourTS Then
                 If hasMissingHour Then
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Lab, "BEM-0370" _
-                        , String.Format("Cannot substitute missing NOx emission rate data prior to the MDP start date ({0}). However, the first hour of missing data is {1}. No data prior to the MDP start date will be substituted.", mdpNOxRateMax.ToString, missingHourTS.ToString) _
+                        , String.Format("Cannot substitute missing NOx emission rate data prior to the MDP start date ({0}). However, the first hour of missing data is {1}. No data prior to the MDP start date will be substituted.", mdpStartDate.ToString, missingHourTS.ToString) _
                         , New String() {"Key=" & reportKD.dpaNOxRateValueAdj.Key})
-                    missingHourTS = mdpNOxRateMax
+                    missingHourTS = mdpStartDate
                 End If
             End If
 
@@ -1517,7 +1517,7 @@ CheckHourFailed:
                                                                                              , rawKD.dpaNOxAddonControlStatus _
                                                                                              , history _
                                                                                              , HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC _
-                                                                                             , mdpNOxRateMax _
+                                                                                             , mdpStartDate _
                                                                                              , False _
                                                                                              , hasMissingHour)
                     Case SubstituteDataCodeType.MS
@@ -1531,7 +1531,7 @@ CheckHourFailed:
                                                                                                       , reportKD.dpaNOxRateMODC _
                                                                                                       , rawKD.dpaNOxAddonControlStatus _
                                                                                                       , history _
-                                                                                                      , mdpNOxRateMax _
+                                                                                                      , mdpStartDate _
                                                                                                       , hasMissingHour)
                         Else
                             retVal = retVal And DataSubst.PreparePMAAndSubstituteData_NOxFlow_Standard75(mp, usp _
@@ -1542,7 +1542,7 @@ CheckHourFailed:
                                                                                                , rawKD.dpaNOxAddonControlStatus _
                                                                                                , history _
                                                                                                , HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC _
-                                                                                               , mdpNOxRateMax _
+                                                                                               , mdpStartDate _
                                                                                                , hasMissingHour)
                         End If
                     Case Else

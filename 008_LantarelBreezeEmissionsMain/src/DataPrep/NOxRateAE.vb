@@ -669,7 +669,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             Next
             If isCurveMissing Then Return False
 
-            Dim analyzer As MonitoringFormulaData = Nothing
+            Dim formulaE2 As MonitoringFormulaData = Nothing
             Dim traceID As String = ""
 
             For hourIndex As Integer = 0 To reportKDUnit.dpaUnitTime.Count - 1
@@ -733,11 +733,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                         Dim tHour As Date = reportKDUnit.dpaUnitTime.TimestampForIndex(hourIndex)
                         ' The E-2 formula found is kept across hours of this unit. It is looked up
                         ' again only when the hour falls outside the cached formula's dates.
-                        If analyzer Is Nothing OrElse (tHour < analyzer.BeginDateHour_ AndAlso tHour < analyzer.EndDateHour_) OrElse tHour > analyzer.EndDateHour_ Then
-                            analyzer = unit.FindFormula_(EquationCodeType.E2, tHour)
+                        If formulaE2 Is Nothing OrElse (tHour < formulaE2.BeginDateHour_ AndAlso tHour < formulaE2.EndDateHour_) OrElse tHour > formulaE2.EndDateHour_ Then
+                            formulaE2 = unit.FindFormula_(EquationCodeType.E2, tHour)
                         End If
-                        If analyzer IsNot Nothing Then
-                            traceID = analyzer.FormulaID
+                        If formulaE2 IsNot Nothing Then
+                            traceID = formulaE2.FormulaID
                         Else
                             traceID = ""
                             MessageRaising.RaiseMessage(SeverityLevel.Critical, "BEM-1107", "Unable to find formulaID for equation E-2.", "Hour=" & tHour.ToString)
@@ -765,7 +765,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 End If
             Next
 
-            Dim OperationMonitorUnitFuel As KeysAndDPAsForOneFuel = Nothing
+            Dim pngFuel As KeysAndDPAsForOneFuel = Nothing
             For Each kdFuel As KeysAndDPAsForOneFuel In kdFuels.Values
                 'Set internal data for PNG fuel.
                 If kdFuel.FuelType = "PNG" Then
@@ -777,7 +777,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                             MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-1305", "Error while calculating Appendix E NOx emission rates. Should be one fuel (PNG) but found multiple fuels.")
                             isOK = False
                         End If
-                        OperationMonitorUnitFuel = kdFuel
+                        pngFuel = kdFuel
                     End If
                 End If
                 'Round fuel RateAE values.
@@ -785,11 +785,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             Next
 
             'Copy the PNG fuel's MID, segment ID and parameter status to the unit.
-            If doUseMonSysMonTime AndAlso OperationMonitorUnitFuel IsNot Nothing Then
+            If doUseMonSysMonTime AndAlso pngFuel IsNot Nothing Then
                 ' Only non-empty fuel MIDs are copied. Hours where the PNG fuel has no MID keep
                 ' whatever the unit MID series already holds.
                 For hourIndex As Integer = 0 To reportKDUnit.dpaNOxRateMID.Count - 1
-                    Dim mid As String = CStr(OperationMonitorUnitFuel.dpaNOxMID.GetValue(hourIndex))
+                    Dim mid As String = CStr(pngFuel.dpaNOxMID.GetValue(hourIndex))
                     If Not String.IsNullOrEmpty(mid) Then
                         reportKDUnit.dpaNOxRateMID.SetValue(hourIndex, mid)
                     End If
@@ -798,8 +798,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' InitNOxRateSummaryDVAs. Under the PNG single-fuel configuration, the unit
                 ' therefore saves the fuel's values under the unit keys. This must happen before
                 ' SaveNewReportDVAs runs.
-                reportKDUnit.dpaNOxRateAESegmentID = TryCast(OperationMonitorUnitFuel.dpaNOxSegmentID.Clone(reportKDUnit.keyNOxRateAESegmentID), IDPANumeric)
-                reportKDUnit.dpaNOxRateAEParamStatus = OperationMonitorUnitFuel.dpaNOxParamStatus.Clone(reportKDUnit.keyNOxRateAEParamStatus)
+                reportKDUnit.dpaNOxRateAESegmentID = TryCast(pngFuel.dpaNOxSegmentID.Clone(reportKDUnit.keyNOxRateAESegmentID), IDPANumeric)
+                reportKDUnit.dpaNOxRateAEParamStatus = pngFuel.dpaNOxParamStatus.Clone(reportKDUnit.keyNOxRateAEParamStatus)
             End If
 
             'Round all values.
