@@ -234,10 +234,9 @@ Namespace RecordCheck
             Dim key As String = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, historyParam, Nothing)
             ' Both the key and the load get Nothing for fuel type, and both use the same ORIS code
             ' and location ID.
-            Dim modc As IDPA = historyData.Loader.LoadHourlyData(mp.ORISCode_, usp.ID_, _
+            Return historyData.Loader.LoadHourlyData(mp.ORISCode_, usp.ID_, _
                                                                 firstHistoryTStamp, lastHistoryTstamp, _
                                                                 key, False, historyParam, Nothing)
-            Return modc
         End Function
     End Class
 
