@@ -19,23 +19,23 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
       Dim result As Boolean = True 'initialize assuming success
       ' This is the last date-time of the quarter. It is used as the inclusive upper bound for
       ' every quarter-range check below.
-      Dim sodDate As Date = GetLastDateTimeInQuarter(firstDateInQuarter)
+      Dim lastDateTimeInQuarter As Date = GetLastDateTimeInQuarter(firstDateInQuarter)
       ' Only locations with an hourly fuel flow method defined at some point in the quarter get
       ' fuel flow records.
       For Each usp As IUnitStackPipe In mp.UnitsStacksPipes_()
-        If usp.IsMonMethodDefined_(MonMethodCategory.HourlyFuelFlow, firstDateInQuarter, sodDate) Then
+        If usp.IsMonMethodDefined_(MonMethodCategory.HourlyFuelFlow, firstDateInQuarter, lastDateTimeInQuarter) Then
           'go through each gas and oil system and create FFF records
           Dim gasFuels As String = "" 'dash-fuel-dash fuel codes used in this function
           For Each msd As MonitoringSystemData In usp.MonitoringSystemData
             If msd.IsGasFlowSystem_ OrElse msd.IsOilFlowSystem_ Then
               ' The system counts when its active period overlaps the quarter. That means it
               ' begins on or before the last hour and ends on or after the first day.
-              If msd.BeginDateHour_ <= sodDate AndAlso msd.EndDateHour_ >= firstDateInQuarter Then
-                Dim test As String = "-" & msd.FuelCode_ & "-"
+              If msd.BeginDateHour_ <= lastDateTimeInQuarter AndAlso msd.EndDateHour_ >= firstDateInQuarter Then
+                Dim delimitedFuel As String = "-" & msd.FuelCode_ & "-"
                 ' The dashes make each fuel code match only as a whole entry. With "-AB-" already
                 ' listed, IndexOf("-A-") is -1, whereas a bare "A" would match inside "AB". So
                 ' each fuel gets one set of records even when several flow systems use it.
-                If gasFuels.IndexOf(test) < 0 Then
+                If gasFuels.IndexOf(delimitedFuel) < 0 Then
                   If msd.IsGasFlowSystem_ Then
                     ' VB's And evaluates both sides, so every fuel is still processed after an
                     ' earlier one fails. The method returns True only if every call succeeded.
@@ -43,7 +43,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                   ElseIf msd.IsOilFlowSystem_ Then
                     result = result And CreateRecords_OneUnitOil(mp, usp, msd.FuelCode_, firstDateInQuarter, reportHourlyData, hodRecords)
                   End If
-                  gasFuels &= test
+                  gasFuels &= delimitedFuel
                 End If
               End If
             End If
@@ -54,16 +54,16 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             Dim unit As UnitData = CType(usp, UnitData)
             'now go through each ignition oil fuel (the non-ignition fuels were done above) and make FFF records
             For Each ufd As UnitFuelData In unit.UnitFuelData
-              Dim test As String = "-" & ufd.FuelCode_ & "-"
+              Dim delimitedFuel As String = "-" & ufd.FuelCode_ & "-"
               ' Only oil fuels not already handled by a flow system are added here. Appending to
               ' gasFuels also stops a duplicate fuel entry from making records twice.
-              If FuelCodes.IsOil(ufd.FuelCode_) AndAlso gasFuels.IndexOf(test) = -1 Then 'then these fuels were not included above
+              If FuelCodes.IsOil(ufd.FuelCode_) AndAlso gasFuels.IndexOf(delimitedFuel) = -1 Then 'then these fuels were not included above
                 ' Ignition-only status is tested at both the first and last date of the quarter. A
                 ' fuel that qualifies at either end gets records.
                 If unit.IsFuelForIgnitionOnly_(ufd.FuelCode_, firstDateInQuarter) OrElse _
-                    unit.IsFuelForIgnitionOnly_(ufd.FuelCode_, sodDate) Then
+                    unit.IsFuelForIgnitionOnly_(ufd.FuelCode_, lastDateTimeInQuarter) Then
                   result = result And CreateRecords_OneUnitOil(mp, usp, ufd.FuelCode_, firstDateInQuarter, reportHourlyData, hodRecords)
-                  gasFuels &= test
+                  gasFuels &= delimitedFuel
                 End If
               End If
             Next
@@ -81,14 +81,14 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                                              , ByVal firstDateInQuarter As Date, ByVal reportHourlyData As Common.General.DPADictionary _
                                              , ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData)) As Boolean
       Dim result As Boolean = True 'initialize assuming success
-      Dim sodDate As Date = GetLastDateTimeInQuarter(firstDateInQuarter)
+      Dim lastDateTimeInQuarter As Date = GetLastDateTimeInQuarter(firstDateInQuarter)
       Dim rk As New DataPrep.AppendixDGas.ReportKeysAndDPAs
       Dim aekf As New AEReportKeysAndDPAsForFuel
       ' The SO2, CO2 and NOx flags are decided once for the whole quarter. The NOx record itself
       ' is also checked hour by hour further down.
-      Dim findSO2mass As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.LMEAppE, firstDateInQuarter, sodDate)
-      Dim findCO2mass As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.EqP19, firstDateInQuarter, sodDate)
-      Dim findNOx As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.LMEAppEEndOfPipe, firstDateInQuarter, sodDate)
+      Dim findSO2mass As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.LMEAppE, firstDateInQuarter, lastDateTimeInQuarter)
+      Dim findCO2mass As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.EqP19, firstDateInQuarter, lastDateTimeInQuarter)
+      Dim findNOx As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.LMEAppEEndOfPipe, firstDateInQuarter, lastDateTimeInQuarter)
 
       result = result And rk.Setup(mp, usp, fuelCode, firstDateInQuarter, reportHourlyData, KDStep.Step4_RecordPrep)
       If findNOx Then
@@ -253,16 +253,16 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                                              , ByVal firstDateInQuarter As Date, ByVal reportHourlyData As Common.General.DPADictionary _
                                              , ByVal hodRecords As IList(Of XmlEmissions.HourlyOperatingData)) As Boolean
       Dim result As Boolean = True 'initialize assuming success
-      Dim sodDate As Date = GetLastDateTimeInQuarter(firstDateInQuarter)
+      Dim lastDateTimeInQuarter As Date = GetLastDateTimeInQuarter(firstDateInQuarter)
       Dim rk As New DataPrep.AppendixDOil.ReportKeysAndDPAs
       Dim aekf As New AEReportKeysAndDPAsForFuel
-      Dim findVF As Boolean = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.OILV, fuelCode, firstDateInQuarter, sodDate)
+      Dim findVF As Boolean = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.OILV, fuelCode, firstDateInQuarter, lastDateTimeInQuarter)
       ' An ignition-only fuel may have no oil flow system. Its volumetric data then counts as
       ' present if the reported data holds its volumetric flow rate code key.
       If findVF = False Then
         'may be using a HourlyFuelFlow method and the volumetric data is saved under the general system
         If usp.IsFuelForIgnitionOnly_(fuelCode, firstDateInQuarter) OrElse _
-            usp.IsFuelForIgnitionOnly_(fuelCode, sodDate) Then
+            usp.IsFuelForIgnitionOnly_(fuelCode, lastDateTimeInQuarter) Then
           ' The key is built from the ORIS code, location ID, parameter and fuel, in the same way
           ' as the other reported hourly data keys.
           Dim key As String = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.Oil_VolFlowRateCode, fuelCode)
@@ -271,10 +271,10 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
           End If
         End If
       End If
-      Dim findMF As Boolean = usp.IsOilMassFlowReported_(fuelCode, firstDateInQuarter, sodDate)
-      Dim findNOx As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.LMEAppEEndOfPipe, firstDateInQuarter, sodDate)
-      Dim findSO2mass As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.LMEAppE, firstDateInQuarter, sodDate)
-      Dim findCO2mass As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.EqP19, firstDateInQuarter, sodDate)
+      Dim findMF As Boolean = usp.IsOilMassFlowReported_(fuelCode, firstDateInQuarter, lastDateTimeInQuarter)
+      Dim findNOx As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.LMEAppEEndOfPipe, firstDateInQuarter, lastDateTimeInQuarter)
+      Dim findSO2mass As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.LMEAppE, firstDateInQuarter, lastDateTimeInQuarter)
+      Dim findCO2mass As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.EqP19, firstDateInQuarter, lastDateTimeInQuarter)
 
       ' The flags tell Setup which arrays to load. The volumetric, mass and density fields below
       ' are read only under the same flags.
