@@ -64,14 +64,14 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
       Dim lastDateInQuarter As DateTime = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
 
       ' Find the existence of a primary bypass rate system.
-      Dim pbNOxMonSys As Boolean = (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOx, firstDateInQuarter) IsNot Nothing OrElse _
+      Dim hasPrimaryBypassNOxSystem As Boolean = (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOx, firstDateInQuarter) IsNot Nothing OrElse _
                                     usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOx, lastDateInQuarter) IsNot Nothing)
 
 
 
       ' A bypass system is looked for only at the quarter's first and last instants. Without one,
       ' the bypass pass ends here with success, while the regular pass continues.
-      If usePBData AndAlso Not pbNOxMonSys Then
+      If usePBData AndAlso Not hasPrimaryBypassNOxSystem Then
         RaiseMessage(SeverityLevel.Information, "BEM-1190", String.Format("{0} Primary Bypass NOX rate system not defined.", usp.ID_))
         Return success
       End If
@@ -81,7 +81,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
       Dim kad As New DataPrep.NOxConc.ReportKeysAndDPAs
 
       ' Returns false if any data is missing.
-      success = success And kad.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step4_RecordPrep, pbNOxMonSys, usePBData)
+      success = success And kad.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step4_RecordPrep, hasPrimaryBypassNOxSystem, usePBData)
 
       ' A failed Setup still lets the loop run. With no non-zero unit time, nothing is added.
       If (kad.dpaUnitTime Is Nothing) OrElse (kad.dpaUnitTime.IsAnyValueNonZero = False) Then
@@ -116,11 +116,11 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             found = True
           End If
 
-          Dim modc99Test As TermiteDecimal
+          Dim noxppmMODC As TermiteDecimal
           If found Then
-            modc99Test = kad.dpaNOxppmMODC.GetValue_Decimal(indx)
+            noxppmMODC = kad.dpaNOxppmMODC.GetValue_Decimal(indx)
             ' With MODC 992 the hour gets no NOX value at all.
-            If CInt(modc99Test.ValueOrZero) = 992 Then ' Test whether the MODC is 992 (which proxies for missing).
+            If CInt(noxppmMODC.ValueOrZero) = MODCEnum.DoNotReport_StackNotInUse992 Then ' Test whether the MODC is 992 (which proxies for missing).
               found = False
             End If
           End If
@@ -129,10 +129,10 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
           If found Then
 
             ' Set MODC and Component based on MODC.
-            modc99Test = kad.dpaNOxppmMODC.GetValue_Decimal(indx)
+            noxppmMODC = kad.dpaNOxppmMODC.GetValue_Decimal(indx)
 
             ' A missing MODC reads as zero before the cast.
-            Dim modc As MODCEnum = CType(CInt(modc99Test.ValueOrZero), MODCEnum)
+            Dim modc As MODCEnum = CType(CInt(noxppmMODC.ValueOrZero), MODCEnum)
 
             Dim mhv As New MonitorHourlyValueData
 
