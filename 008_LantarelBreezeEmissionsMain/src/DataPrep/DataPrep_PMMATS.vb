@@ -616,12 +616,12 @@ CheckFormula:
                     If [Enum].IsDefined(GetType(MATSStartupShutdownFlagType), reportDPAs.dpaUnitOpCode.GetValue(Index)) Then
                         suSdStatus = reportDPAs.dpaUnitOpCode.GetValue(Index)
                     Else
-                        suSdStatus = 0
+                        suSdStatus = MATSStartupShutdownFlagType.novalue
                     End If
 
                     ' In flagged hours that have a cap default, CO2 below the default is raised to
                     ' it. CO2 is never lowered.
-                    If suSdStatus <> 0 AndAlso reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso reportDPAs.dpaCO2DiliuentCap.GetValue(Index) IsNot Nothing Then
+                    If suSdStatus <> MATSStartupShutdownFlagType.novalue AndAlso reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso reportDPAs.dpaCO2DiliuentCap.GetValue(Index) IsNot Nothing Then
                         Dim defData As MonitoringDefaultData
                         defData = reportDPAs.dpaCO2DiliuentCap.GetValue(Index)
                         If CO2d < defData.DefaultValue Then
@@ -743,10 +743,10 @@ CheckFormula:
                     If [Enum].IsDefined(GetType(MATSStartupShutdownFlagType), reportDPAs.dpaUnitOpCode.GetValue(Index)) Then
                         suSdStatus = reportDPAs.dpaUnitOpCode.GetValue(Index)
                     Else
-                        suSdStatus = 0
+                        suSdStatus = MATSStartupShutdownFlagType.novalue
                     End If
 
-                    If suSdStatus <> 0 AndAlso reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso reportDPAs.dpaCO2DiliuentCap.GetValue(Index) IsNot Nothing Then
+                    If suSdStatus <> MATSStartupShutdownFlagType.novalue AndAlso reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso reportDPAs.dpaCO2DiliuentCap.GetValue(Index) IsNot Nothing Then
                         Dim defData As MonitoringDefaultData
                         defData = reportDPAs.dpaCO2DiliuentCap.GetValue(Index)
                         If CO2w < defData.DefaultValue Then
@@ -868,10 +868,10 @@ CheckFormula:
                     If [Enum].IsDefined(GetType(MATSStartupShutdownFlagType), reportDPAs.dpaUnitOpCode.GetValue(Index)) Then
                         suSdStatus = reportDPAs.dpaUnitOpCode.GetValue(Index)
                     Else
-                        suSdStatus = 0
+                        suSdStatus = MATSStartupShutdownFlagType.novalue
                     End If
 
-                    If suSdStatus <> 0 AndAlso reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso reportDPAs.dpaCO2DiliuentCap.GetValue(Index) IsNot Nothing Then
+                    If suSdStatus <> MATSStartupShutdownFlagType.novalue AndAlso reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso reportDPAs.dpaCO2DiliuentCap.GetValue(Index) IsNot Nothing Then
                         Dim defData As MonitoringDefaultData
                         defData = reportDPAs.dpaCO2DiliuentCap.GetValue(Index)
                         If CO2d < defData.DefaultValue Then

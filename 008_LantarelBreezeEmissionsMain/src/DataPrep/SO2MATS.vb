@@ -1112,9 +1112,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     If System.Enum.IsDefined(GetType(MATSStartupShutdownFlagType), reportDPAs.dpaUnitOpCode.GetValue(i)) Then
                         suSdStatus = reportDPAs.dpaUnitOpCode.GetValue(i)
                     Else
-                        suSdStatus = CType(0, MATSStartupShutdownFlagType)
+                        suSdStatus = MATSStartupShutdownFlagType.novalue
                     End If
-                    If suSdStatus <> CType(0, MATSStartupShutdownFlagType) AndAlso _
+                    If suSdStatus <> MATSStartupShutdownFlagType.novalue AndAlso _
                             reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso _
                                 reportDPAs.dpaCO2DiliuentCap.GetValue(i) IsNot Nothing Then
                         'Get the minimum diluent cap
@@ -1258,9 +1258,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     If System.Enum.IsDefined(GetType(MATSStartupShutdownFlagType), reportDPAs.dpaUnitOpCode.GetValue(i)) Then
                         suSdStatus = reportDPAs.dpaUnitOpCode.GetValue(i)
                     Else
-                        suSdStatus = CType(0, MATSStartupShutdownFlagType)
+                        suSdStatus = MATSStartupShutdownFlagType.novalue
                     End If
-                    If suSdStatus <> CType(0, MATSStartupShutdownFlagType) AndAlso _
+                    If suSdStatus <> MATSStartupShutdownFlagType.novalue AndAlso _
                             reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso _
                                 reportDPAs.dpaCO2DiliuentCap.GetValue(i) IsNot Nothing Then
                         'Get the minimum diluent cap
@@ -1403,9 +1403,9 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     If System.Enum.IsDefined(GetType(MATSStartupShutdownFlagType), reportDPAs.dpaUnitOpCode.GetValue(i)) Then
                         suSdStatus = reportDPAs.dpaUnitOpCode.GetValue(i)
                     Else
-                        suSdStatus = CType(0, MATSStartupShutdownFlagType)
+                        suSdStatus = MATSStartupShutdownFlagType.novalue
                     End If
-                    If suSdStatus <> CType(0, MATSStartupShutdownFlagType) AndAlso _
+                    If suSdStatus <> MATSStartupShutdownFlagType.novalue AndAlso _
                             reportDPAs.dpaCO2DiliuentCap IsNot Nothing AndAlso _
                                 reportDPAs.dpaCO2DiliuentCap.GetValue(i) IsNot Nothing Then
                         'Get the minimum diluent cap
