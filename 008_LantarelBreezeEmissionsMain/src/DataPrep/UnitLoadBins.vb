@@ -200,8 +200,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 ' Missing operating time data was already reported above, so the LME check cannot run.
 
                 ' If LM, make sure that raw unit op bin data DOES exist and report unit load data does not
-            ElseIf (usp.IsMonMethodDefined_(MonMethodCategory.LME, CType(reportUnitOpTimeDPA, IDPA).BeginDate)) _
-                  OrElse (usp.IsMonMethodDefined_(MonMethodCategory.LME, CType(reportUnitOpTimeDPA, IDPA).EndDate)) Then
+            ElseIf (usp.IsMonMethodDefined_(MonMethodCategory.LME, reportUnitOpTimeDPA.BeginDate)) _
+                  OrElse (usp.IsMonMethodDefined_(MonMethodCategory.LME, reportUnitOpTimeDPA.EndDate)) Then
                 ' LME units take their bins from the raw op bins, so reported load must not exist.
                 If reportUnitLoadDPA IsNot Nothing Then
                     MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-0024", "Unit load data exists.", _

@@ -102,8 +102,8 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
 
       ' Index t walks the hours of the time array, and every other array is read at the same
       ' index.
-      For t As Integer = 0 To CType(rk.dpaTime, Common.General.IDPA).Count - 1
-        Dim timestamp As Date = CType(rk.dpaTime, Common.General.IDPA).TimestampForIndex(t)
+      For t As Integer = 0 To rk.dpaTime.Count - 1
+        Dim timestamp As Date = rk.dpaTime.TimestampForIndex(t)
         If rk.IsFuelUsageHour(t) Then
           'NOTE: requirement says this record only needed when fuel was reported in quarter
           Dim hod As XmlEmissions.HourlyOperatingData = FindHODRecord(usp.ID_, timestamp, t, hodRecords)
@@ -224,7 +224,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
               If result Then
                 parm.ParameterValueForFuel = aekf.dpaNOxRate.GetValue_Decimal(t)
                 parm.MonitoringSystemID = aekf.dpaNOxMID.GetValue(t).ToString()
-                parm.SegmentNumber = CType(aekf.dpaNOxSegmentID, Common.General.IDPA).GetValue(t).ToString()
+                parm.SegmentNumber = aekf.dpaNOxSegmentID.GetValue(t).ToString()
                 parm.ParameterUOMCode = XmlEmissions.HourlyParameterFuelFlowUnitsOfMeasureCodeType.LBMMBTU
                 Dim status As XmlEmissions.OperatingConditionCodeType
                 Try
@@ -288,8 +288,8 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
       ' unchanged.
       If rk.dpaTime.IsAnyValueNonZero = False Then Return result 'returns if there are no time values (because there is no FFF data to create records from)
 
-      For t As Integer = 0 To CType(rk.dpaTime, Common.General.IDPA).Count - 1
-        Dim timestamp As Date = CType(rk.dpaTime, Common.General.IDPA).TimestampForIndex(t)
+      For t As Integer = 0 To rk.dpaTime.Count - 1
+        Dim timestamp As Date = rk.dpaTime.TimestampForIndex(t)
         If rk.IsFuelUsageHour(t) Then
           'NOTE: requirement says this record only needed when fuel was reported in quarter
           Dim hod As XmlEmissions.HourlyOperatingData = FindHODRecord(usp.ID_, timestamp, t, hodRecords)
@@ -401,7 +401,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
               If result Then
                 parm.ParameterValueForFuel = aekf.dpaNOxRate.GetValue_Decimal(t)
                 parm.MonitoringSystemID = aekf.dpaNOxMID.GetValue(t).ToString()
-                parm.SegmentNumber = CType(aekf.dpaNOxSegmentID, Common.General.IDPA).GetValue(t).ToString()
+                parm.SegmentNumber = aekf.dpaNOxSegmentID.GetValue(t).ToString()
                 parm.ParameterUOMCode = XmlEmissions.HourlyParameterFuelFlowUnitsOfMeasureCodeType.LBMMBTU
                 Dim status As XmlEmissions.OperatingConditionCodeType
                 Try
