@@ -1737,7 +1737,7 @@ Friend Class DataSubst
                             ' A replaced hour takes the maximum value and MODC 12. These hours are
                             ' the only ones counted in the BEM-0953 summary.
                             dpaValueAdj.SetValue(i, maxValue)
-                            dpaMODC.SetValue(i, CType(12D, TermiteDecimal))
+                            dpaMODC.SetValue(i, CType(MODCEnum.MPCMERMPF12, TermiteDecimal))
                         End If
 
                 End Select

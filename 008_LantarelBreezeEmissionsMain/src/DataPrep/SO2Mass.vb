@@ -502,7 +502,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             ' fuelsUsed this hour. With a single F-23 fuel, the MODC value for the hour is left
             ' unset.
             If rawKD.dpasSO2RateF23Time.Count > 1 Then
-                reportKD.dpaSO2F23EmissionRateMODC.SetValue(hourIndex, CType(40D, TermiteDecimal))
+                reportKD.dpaSO2F23EmissionRateMODC.SetValue(hourIndex, CType(Breeze.General.MODCFunctions.MODCEnum.FuelSpecificOrProratedDefaultValue40, TermiteDecimal))
             End If
 
             Return success

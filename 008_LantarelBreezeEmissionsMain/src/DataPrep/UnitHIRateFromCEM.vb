@@ -349,7 +349,7 @@ Public Class UnitHIRateFromCEM
 
             ' MODC 26 marks the hour as carrying the substituted 1.0 value instead of the
             ' calculated one.
-            reportKD.dpaUnitHIRateMODC.SetValue(i, CType(26D, TermiteDecimal))
+            reportKD.dpaUnitHIRateMODC.SetValue(i, CType(MODCFunctions.MODCEnum.LowHeatInputReplacedWith1Mmbtu26, TermiteDecimal))
 
             numberOfValuesBelow1Mmbtu += 1
           End If
