@@ -686,7 +686,7 @@ Public Class AppendixDCommon
         ' The quarter end is derived from the first date, so firstDateInQuarter must fall in the
         ' quarter being reported.
         Dim lastDateInQuarter As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
-        Dim usUnitHourly As CDSMonitorDataArray = Nothing      ' Unit Load bins
+        Dim unitLoadBinHourly As CDSMonitorDataArray = Nothing      ' Unit Load bins
         Dim fuelFlowHourly As CDSMonitorDataArray = Nothing    ' Fuel Flow per hour
         Dim fuelFlowMaxhourly As CDSMonitorDataArray = Nothing ' Fuel Flow Max per hour
         ' Starts with one empty slot; the array is resized only from the second fuel level on.
@@ -851,7 +851,7 @@ Public Class AppendixDCommon
         If isBinDataNeeded Then
             Dim keyForDataWeWantUnitLoadBin As String
             keyForDataWeWantUnitLoadBin = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, HistoryLoadableHourlyParameter.Unit_LoadBin, Nothing)
-            usUnitHourly = history.MDAHistoryHourlyData.ItemOrNothing(keyForDataWeWantUnitLoadBin)
+            unitLoadBinHourly = history.MDAHistoryHourlyData.ItemOrNothing(keyForDataWeWantUnitLoadBin)
         End If
         ' The checks run in order: hourly fuel flow, then max fuel flow, then load bins when
         ' needed, then each fuel level. Whichever fails first ends the load with False.
@@ -859,7 +859,7 @@ Public Class AppendixDCommon
             If fuelFlowMaxhourly Is Nothing Then
                 RaiseMessage(SeverityLevel.Critical, "BEM-0157", String.Format("MDA missing for max fuel flow data. Cannot substitute missing {0} fuel flow data.", fuelCode))
                 Return False
-            ElseIf isBinDataNeeded AndAlso usUnitHourly Is Nothing Then
+            ElseIf isBinDataNeeded AndAlso unitLoadBinHourly Is Nothing Then
                 ' Note: Load data only needs to be available when required.
                 RaiseMessage(SeverityLevel.Critical, "BEM-0158", String.Format("MDA missing for unit load bins. Cannot substitute missing {0} fuel flow data.", fuelCode))
                 Return False
@@ -877,7 +877,7 @@ Public Class AppendixDCommon
 
                 Dim LoadData As Boolean
                 ' The AddData result is returned as the load result.
-                LoadData = mds.AddData(fuelFlowHourly, fuelFlowMaxhourly, usUnitHourly, ffPerHourByPipe)
+                LoadData = mds.AddData(fuelFlowHourly, fuelFlowMaxhourly, unitLoadBinHourly, ffPerHourByPipe)
                 If Not LoadData Then
                     RaiseMessage(SeverityLevel.Error, "BEM-0160", String.Format("Unable to load fuel flow and unit load bin data. Can't substitute missing {0} fuel flow data.", fuelCode))
                 End If

@@ -217,13 +217,13 @@ Public Class AppendixDGas
         For i As Integer = 0 To reportKD.dpaGasFlowCode.Count - 1
             ' Only hours whose gas flow code is exactly 1 mark the fuel as used here, and a null
             ' code reads as 0. The first such hour is the start point passed to substitution.
-            Dim V As Decimal = reportKD.dpaGasFlowCode.GetValue_Decimal(i).ValueOrZero
+            Dim gasFlowCode As Decimal = reportKD.dpaGasFlowCode.GetValue_Decimal(i).ValueOrZero
 
-            If V = 1 Then
+            If gasFlowCode = 1 Then
                 fuelIsUsedInThisQuarter = True
                 firstHourOfFuelInQuarter = reportKD.dpaGasFlowCode.TimestampForIndex(i)
                 Exit For
-            End If 'V = 1
+            End If 'gasFlowCode = 1
         Next
 
         If fuelIsUsedInThisQuarter Then
