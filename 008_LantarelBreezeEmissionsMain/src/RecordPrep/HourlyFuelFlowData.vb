@@ -431,7 +431,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
       ''' Builds the keys first and then looks up each array in the reported hourly data.
       ''' </summary>
       Public Function Setup(ByVal mp As MonitoringPlan, ByVal unit As IUnitStackPipe _
-                           , ByVal fuel As String, ByVal isGas As Boolean, ByVal firstdatainquarter As Date _
+                           , ByVal fuel As String, ByVal isGas As Boolean, ByVal firstDateInQuarter As Date _
                            , ByVal reportHourlyData As Common.General.DPADictionary) As Boolean
         Dim result As Boolean = True 'initialize assuming success
         If isGas Then
