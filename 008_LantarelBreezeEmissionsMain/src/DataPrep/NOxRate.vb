@@ -1499,9 +1499,9 @@ CheckHourFailed:
                     substCode = mmd.SubstituteDataCode
                 End If
 
-                Dim lastMonSysNOXMain As MonitoringSystemData = usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, qtrFirstHourTS)
-                Dim lastMonSysNOXPB As MonitoringSystemData = usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, qtrLastHourTS)
-                Dim isMultiStackPipe As Boolean = lastMonSysNOXMain IsNot Nothing OrElse lastMonSysNOXPB IsNot Nothing
+                Dim pbNOxSysFirstHour As MonitoringSystemData = usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, qtrFirstHourTS)
+                Dim pbNOxSysLastHour As MonitoringSystemData = usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, qtrLastHourTS)
+                Dim isMultiStackPipe As Boolean = pbNOxSysFirstHour IsNot Nothing OrElse pbNOxSysLastHour IsNot Nothing
 
                 ' AV uses the fuel-specific substitution. MS uses the primary-bypass routine when
                 ' a bypass NOx system exists at either end of the quarter, and the single-stack
