@@ -650,16 +650,16 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
         End If
         If extrapMethod_SubstDataCode = SubstituteDataCodeType.CEM Then
 
-          Dim dpaDCB As IDPANumeric = rawKDMain.dpaNOxAddonControlStatus
+          Dim dpaAddOnControlStatus As IDPANumeric = rawKDMain.dpaNOxAddonControlStatus
           If usePBData Then
             ' The bypass pass treats add-on controls as not in use for every hour, instead of
             ' reading the main stack's status.
-            dpaDCB = New DPANumeric(Of TermiteDecimal)("BEM-1183", quarterBeginDT, "NOxAddonControlStatus: All Zeros")
-            dpaDCB.SetAllValues(New TermiteDecimal(0D), True)
+            dpaAddOnControlStatus = New DPANumeric(Of TermiteDecimal)("BEM-1183", quarterBeginDT, "NOxAddonControlStatus: All Zeros")
+            dpaAddOnControlStatus.SetAllValues(New TermiteDecimal(0D), True)
           End If
 
           ' Receives the PMA, adjusted value and MODC DPAs to fill in for the missing hours.
-          success = success And DataSubst.PreparePMAAndSubstituteData_NOxFlow_Standard75(mp, usp, reportKD.dpaUnitTime, reportKD.dpaNOxppmPMA, reportKD.dpaNOxppmValueAdj, reportKD.dpaNOxppmMODC, dpaDCB, history, HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC, mdp_BeginDT, firstMissingHour)
+          success = success And DataSubst.PreparePMAAndSubstituteData_NOxFlow_Standard75(mp, usp, reportKD.dpaUnitTime, reportKD.dpaNOxppmPMA, reportKD.dpaNOxppmValueAdj, reportKD.dpaNOxppmMODC, dpaAddOnControlStatus, history, HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC, mdp_BeginDT, firstMissingHour)
         Else
           MessageRaising.RaiseMessage(SeverityLevel.SoftwareException, "BEM-0324", "Can't substitute missing NOx concentration data because the specified missing data procedure is not implemented or recognized.", New String() {"SubstituteDataCode=" & FirstEnumName(extrapMethod_SubstDataCode), "Key=" & reportKD.dpaNOxppmValueAdj.Key})
           success = False
