@@ -917,7 +917,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     Dim noxRateMER As Decimal? = Nothing
                     noxRateMER = kdFuel.dpaNOxRateMER.GetValue_Decimal(hourIndex)
                     curveNOxRate = 1.25D * curveFunctions.HighestNOxRate
-                    curveNOxRate = Decimal.Round(curveNOxRate.GetValueOrDefault, 3, MidpointRounding.AwayFromZero)
+                    curveNOxRate = Decimal.Round(curveNOxRate.GetValueOrDefault, cPrecision_NOxRate, MidpointRounding.AwayFromZero)
                     If noxRateMER.HasValue AndAlso noxRateMER.Value < curveNOxRate.Value Then
                         doUseMER = True
                     End If
