@@ -1532,7 +1532,7 @@ Friend Class DataSubst
                     End Select
 
                     ' If the hour now has MODC 10, alert the user
-                    If CInt(dpaMODC.GetValue_Decimal(i).ValueOrZero) = 10 Then
+                    If CInt(dpaMODC.GetValue_Decimal(i).ValueOrZero) = MODCEnum.LookbackMax10 Then
 
                         ' Calling a simple private function to display the message to the user
                         If stacktype = "MAIN" AndAlso mainstackdata_subst.Availability >= 90 Then

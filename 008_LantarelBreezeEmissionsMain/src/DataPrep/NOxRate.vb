@@ -1585,7 +1585,7 @@ CheckHourFailed:
                 ' Find Missing MDS Hour criteria
                 If reportKD.dpaNOxRatePMA.GetValue_Decimal(i).ValueOrZero >= 80 Then Continue For
 
-                If reportKD.dpaNOxRateMODC.GetValue_Decimal(i).ValueOrZero <> 12 Then Continue For
+                If reportKD.dpaNOxRateMODC.GetValue_Decimal(i).ValueOrZero <> MODCFunctions.MODCEnum.MPCMERMPF12 Then Continue For
 
                 Dim loadBin As Decimal = dpaUnitLoadBin.GetValue_Decimal(i).ValueOrZero
                 If loadBin = 1 Then
@@ -1642,7 +1642,7 @@ CheckHourFailed:
                 ' Find Missing MDS Hour criteria
                 If reportKD.dpaNOxRatePMA.GetValue_Decimal(i).ValueOrZero >= 80 Then Continue For
 
-                If reportKD.dpaNOxRateMODC.GetValue_Decimal(i).ValueOrZero <> 12 Then Continue For
+                If reportKD.dpaNOxRateMODC.GetValue_Decimal(i).ValueOrZero <> MODCFunctions.MODCEnum.MPCMERMPF12 Then Continue For
 
                 Dim loadBin As Decimal = dpaUnitLoadBin.GetValue_Decimal(i).ValueOrZero
                 If loadBin = 1 Then
@@ -1733,7 +1733,7 @@ CheckHourFailed:
                 If pma = 0 Then
                     'Activate only if MLE was used (first hour of plan)
                     If dpaNOxAddonControlStatus.GetValue_Decimal(i).GetValueOrDefault() Then
-                        If modc = 7 OrElse modc = 12 Then
+                        If modc = MODCFunctions.MODCEnum.InitialAvg07 OrElse modc = MODCFunctions.MODCEnum.MPCMERMPF12 Then
                             Dim loadBin As Decimal = dpaUnitLoadBin.GetValue_Decimal(i).ValueOrZero
                             If loadBin = 1 Then
                                 reportKD.dpaNOxRateValueAdj.SetValue(i, New TermiteDecimal(0.104D))

@@ -844,7 +844,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 						Dim wetMODC As MODCEnum = CType(CInt(dpaMODCWet.GetValue_Decimal(i).GetValueOrDefault), MODCEnum)
 
 						If Not o2Usage.IsO2DryUsedForCO2Conc AndAlso Not o2Usage.IsO2DryUsedForHeatInput AndAlso Not o2Usage.IsO2DryUsedForNOxRate AndAlso Not o2Usage.IsO2DryUsedForSO2Rate AndAlso _
-						  wetMODC = 46 Then
+						  wetMODC = MODCEnum.MissingConcentrationData46 Then
 
 							' Assign MODC 46 to dry O2 hour
 							dpaMODCDry.SetValue(i, 46)
@@ -852,7 +852,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 							numInvalidDry += 1
 						End If
 						If Not o2Usage.IsO2WetUsedForCO2Conc AndAlso Not o2Usage.IsO2WetUsedForHeatInput AndAlso Not o2Usage.IsO2WetUsedForNOxRate AndAlso Not o2Usage.IsO2WetUsedForSO2Rate AndAlso _
-						  dryMODC = 46 Then
+						  dryMODC = MODCEnum.MissingConcentrationData46 Then
 
 							' Assign MODC 46 to wet O2 hour
 							dpaMODCWet.SetValue(i, 46)

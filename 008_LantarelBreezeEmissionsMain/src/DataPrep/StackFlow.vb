@@ -436,7 +436,7 @@ Public Class StackFlow
             If reportKD.IsOpHour(hourIndex) Then
                 ' A Null MODC reads as 0 here, so only an explicit 99 marks missing data. The loop
                 ' stops at the first such operating hour.
-                If refMODC.GetValue_Decimal(hourIndex).ValueOrZero = 99 Then
+                If refMODC.GetValue_Decimal(hourIndex).ValueOrZero = MODCFunctions.MODCEnum.Invalid99 Then
                     hasMissingData = True
                     firstMissingDataHr = refMODC.TimestampForIndex(hourIndex)
                     Exit For

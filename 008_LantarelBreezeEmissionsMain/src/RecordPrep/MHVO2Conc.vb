@@ -106,7 +106,7 @@ Public Class MHVO2Conc
              (o2ConcUsage.IsO2DryUsedForSO2Rate = False)) AndAlso _
              (keysAndDPAs.dpaNOxRateMODC IsNot Nothing) Then
             tdModc = keysAndDPAs.dpaNOxRateMODC.GetValue_Decimal(i)
-            If (Convert.ToInt32(tdModc.ValueOrZero) = 23) Then
+            If (Convert.ToInt32(tdModc.ValueOrZero) = Breeze.General.MODCFunctions.MODCEnum.MPCMERBypass23) Then
                dryO2 = False
             End If
          End If
@@ -118,7 +118,7 @@ Public Class MHVO2Conc
              (o2ConcUsage.IsO2WetUsedForSO2Rate = False)) AndAlso _
              (keysAndDPAs.dpaNOxRateMODC IsNot Nothing) Then
             tdModc = keysAndDPAs.dpaNOxRateMODC.GetValue_Decimal(i)
-            If (Convert.ToInt32(tdModc.ValueOrZero) = 23) Then
+            If (Convert.ToInt32(tdModc.ValueOrZero) = Breeze.General.MODCFunctions.MODCEnum.MPCMERBypass23) Then
                wetO2 = False
             End If
          End If
@@ -126,13 +126,13 @@ Public Class MHVO2Conc
          ''check for PMB
          If (usePBData = True) And (dryO2 = True) Then
             tdModc = keysAndDPAs.dpaDryMODC.GetValue_Decimal(i)
-            If (Convert.ToInt32(tdModc.ValueOrZero) = 992) Then
+            If (Convert.ToInt32(tdModc.ValueOrZero) = Breeze.General.MODCFunctions.MODCEnum.DoNotReport_StackNotInUse992) Then
                dryO2 = False
             End If
          End If
          If (usePBData = True) And (wetO2 = True) Then
             tdModc = keysAndDPAs.dpaWetMODC.GetValue_Decimal(i)
-            If (Convert.ToInt32(tdModc.ValueOrZero) = 992) Then
+            If (Convert.ToInt32(tdModc.ValueOrZero) = Breeze.General.MODCFunctions.MODCEnum.DoNotReport_StackNotInUse992) Then
                wetO2 = False
             End If
          End If
