@@ -58,7 +58,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                         Dim dhv As New DerivedHourlyValueData
                         dhv.ParameterCode = DerivedHourlyParameterCodeType.CO2_MASS
                         ' The MODC is always written as zero.
-                        dhv.MODCCode = 0
+                        dhv.MODCCode = MODCCodeType.novalue
                         dhv.FormulaID_ = CType(rkd.dpaFormulaID.GetValue(index), String)
                         ' The value comes from the CO2 mass rate array and the formula ID from
                         ' dpaFormulaID, at the same index.
