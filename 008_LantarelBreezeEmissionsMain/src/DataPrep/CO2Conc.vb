@@ -768,7 +768,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     End If
                 Next
 
-                Dim subCode As SubstituteDataCodeType = 0
+                Dim subCode As SubstituteDataCodeType = SubstituteDataCodeType.NotSet
 
                 'BEM-0521: If no methodology is defined, raise a warning and return false to indicate an error.
                 If co2Sub Is Nothing AndAlso hiSub Is Nothing Then
@@ -777,7 +777,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 End If
 
                 If co2Sub IsNot Nothing Then
-                    If co2Sub.SubstituteDataCode = 0 Then
+                    If co2Sub.SubstituteDataCode = SubstituteDataCodeType.NotSet Then
                         'BEM-0522
                         subCode = SubstituteDataCodeType.STANDARD75ROUTINES
                         MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-0522", "No substitute data code is defined for the CO2 monitoring method in the monitoring plan. Will assume that the standard 75 MDS routines should be used to substitute missing CO2 concentration data.")
@@ -787,12 +787,12 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 End If
 
                 If hiSub IsNot Nothing Then
-                    Dim hiSubCode As SubstituteDataCodeType = 0
-                    If hiSub.SubstituteDataCode = 0 Then
+                    Dim hiSubCode As SubstituteDataCodeType = SubstituteDataCodeType.NotSet
+                    If hiSub.SubstituteDataCode = SubstituteDataCodeType.NotSet Then
                         'BEM-0650
                         hiSubCode = SubstituteDataCodeType.STANDARD75ROUTINES
                         ' The HI warning is raised only when no CO2 method supplied a code.
-                        If subCode = 0 Then
+                        If subCode = SubstituteDataCodeType.NotSet Then
                             MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-0650", "No substitute data code is defined for the HI monitoring method in the monitoring plan. Will assume that the standard 75 MDS routines should be used to substitute missing CO2 concentration data.")
                         End If
                     Else
@@ -800,7 +800,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     End If
                     ' The CO2 method's substitute code wins on a conflict. The HI code is used
                     ' only when there is no CO2 method or both codes agree.
-                    If subCode = 0 OrElse hiSubCode = subCode Then
+                    If subCode = SubstituteDataCodeType.NotSet OrElse hiSubCode = subCode Then
                         subCode = hiSubCode
                     Else
                         'BEM-0606
