@@ -201,7 +201,7 @@ Public Class StackFlow
                     Dim ms As MonitoringSystemData = dpaMonitoringSys.GetValue(hourIndex)
                     ' A system designation code of 0 is treated the same as a system that was not
                     ' found.
-                    If ms Is Nothing OrElse ms.SystemDesignationCode = 0 Then
+                    If ms Is Nothing OrElse ms.SystemDesignationCode = SystemDesignationCodeType.NONE Then
                         iMIDNotFound += 1
                         iMissing += 1
                         handled = True
