@@ -756,10 +756,10 @@ Public Class AppendixDCommon
                                         Continue For
                                     End If
                                     ' store data into a separate array for processing 
-                                    Dim syncTestData As New CDSMonitorDataArray(sourceTDA.StartTime, 3600, sourceTDA.DataCount, sourceTDA.Key)
+                                    Dim fuelFlowCopy As New CDSMonitorDataArray(sourceTDA.StartTime, 3600, sourceTDA.DataCount, sourceTDA.Key)
                                     ' Assign value by Value from the original Array into our working Array.
                                     For iHourNow As Integer = 0 To sourceTDA.DataCount - 1
-                                        syncTestData.StoreByIndex(iHourNow, sourceTDA.RetrieveByIndex(iHourNow).Clone)
+                                        fuelFlowCopy.StoreByIndex(iHourNow, sourceTDA.RetrieveByIndex(iHourNow).Clone)
                                     Next
 
                                     ' When the fuel flow is tracked in a common
@@ -772,7 +772,7 @@ Public Class AppendixDCommon
                                             Array.Resize(ffPerHourByPipe, fuelLevelCount + 1)
                                         End If
                                         mdaIndexOF_FuelCode_DictionaryByFuelCode.Add(monsystemdata.FuelCode_, fuelLevelCount)
-                                        ffPerHourByPipe(fuelLevelCount) = syncTestData
+                                        ffPerHourByPipe(fuelLevelCount) = fuelFlowCopy
                                         ' Increment the level index here.
                                         fuelLevelCount += 1
                                     ElseIf monsystemdata.FuelCode_ <> fuelCode Then
@@ -785,14 +785,14 @@ Public Class AppendixDCommon
                                         x1 = Nothing ' initialize NullableTypes
                                         Dim xvt1 As CDSDefs.CDSValidityTags = CDSDefs.CDSValidityTags.IsValid_Normal_1
                                         Dim arithRes As CDSMonitorData
-                                        ' Walks A1's length and reads syncTestData by the same
+                                        ' Walks A1's length and reads fuelFlowCopy by the same
                                         ' index, so both arrays must start at the same hour and
-                                        ' syncTestData must be at least as long.
+                                        ' fuelFlowCopy must be at least as long.
                                         For iHour As Integer = 0 To A1.DataCount - 1
                                             ' Combine numerically if possible two CDSMonitorData
                                             x1 = Nothing
                                             o1 = A1.RetrieveByIndex(iHour)
-                                            o2 = syncTestData.RetrieveByIndex(iHour)
+                                            o2 = fuelFlowCopy.RetrieveByIndex(iHour)
                                             'DataValidCheck: Is DownTime really the only reason to invalidate an hour and not count it in our total
                                             'i.e. if one of the two is invalid , wouldn't that Hour of data also be invalid?
 
@@ -832,7 +832,7 @@ Public Class AppendixDCommon
                                     ' and retrieve the fuelflowMax data.
                                     If uspnext.ID_ = usp.ID_ AndAlso monsystemdata.FuelCode_ = fuelCode Then
                                         ' Use the copy of the array that we already hold.
-                                        fuelFlowHourly = syncTestData
+                                        fuelFlowHourly = fuelFlowCopy
 
                                         Dim keyForDataWeWantMaxFF As String
                                         keyForDataWeWantMaxFF = HistoryData.AssembleHourlyDataKey(mp.ORISCode_, usp.ID_, knownMaxFuelFlowHourlyID, fuelCode)
