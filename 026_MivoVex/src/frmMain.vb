@@ -628,16 +628,16 @@ Public Class frmMain
                     If cpp.DowntimePID IsNot Nothing Then
                         ' A missing operating time or a missing downtime list marks the run
                         ' failed, and no operating-time cells are set from the list.
-                        Dim tmEmission As Nullable(Of Single) = mREWrapper.GetOpTime(cpp.DowntimePID.Value, CType(qtrStrt, DateTime))
+                        Dim tmOperating As Nullable(Of Single) = mREWrapper.GetOpTime(cpp.DowntimePID.Value, CType(qtrStrt, DateTime))
                         Dim lstOcc As RGEngWrapper.OccList = mREWrapper.GetOccurrences(cpp.DowntimePID.Value, RGEngWrapper.OccurrenceTypeEnum.Downtime, qtrStrt.Value)
-                        If tmEmission IsNot Nothing Then
-                            pdata.CellData(PerformanceReportData.CellsToPopulate.TotalSourceOperatingTime) = tmEmission.Value
+                        If tmOperating IsNot Nothing Then
+                            pdata.CellData(PerformanceReportData.CellsToPopulate.TotalSourceOperatingTime) = tmOperating.Value
                             If lstOcc IsNot Nothing Then
                                 ' Monitoring time is operating hours minus the hours lost to
                                 ' downtime occurrences, rounded to two places. For example, 2184 h
                                 ' with 12 occurrences at a 900 s interval gives 2184 - 12 * 0.25 =
                                 ' 2181.00.
-                                pdata.CellData(PerformanceReportData.CellsToPopulate.MonitoringSystemOperatingTime) = Math.Round(tmEmission.Value - (lstOcc.Count * (lstOcc.SecondsInterval / 3600)), 2, MidpointRounding.AwayFromZero)
+                                pdata.CellData(PerformanceReportData.CellsToPopulate.MonitoringSystemOperatingTime) = Math.Round(tmOperating.Value - (lstOcc.Count * (lstOcc.SecondsInterval / 3600)), 2, MidpointRounding.AwayFromZero)
                             Else
                                 rtn = False
                             End If
