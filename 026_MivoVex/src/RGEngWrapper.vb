@@ -358,7 +358,7 @@ Friend Class RGEngWrapper
         Dim reportIntervalOption As Integer = 1
         ' Only the single PID string is passed to the engine, and the report type option stays
         ' 0 for any other occurrence type.
-        Dim reportPeriodicity As Integer = (qstart.AddMonths(3) - qstart).Days
+        Dim reportDayCount As Integer = (qstart.AddMonths(3) - qstart).Days
         Dim PIDList(0) As Integer
         Dim reportTypeOption As Integer
 
@@ -373,7 +373,7 @@ Friend Class RGEngWrapper
 
         Try
             If mSetupOK Then
-                retVal = mREWrapper.Report_Export_ByStartCountOptionsPIDList(reportID, reportIntervalOption, fname, qstart, reportPeriodicity, reportTypeOption, occPID.ToString())
+                retVal = mREWrapper.Report_Export_ByStartCountOptionsPIDList(reportID, reportIntervalOption, fname, qstart, reportDayCount, reportTypeOption, occPID.ToString())
             End If
             If retVal = False Then
                 RaiseMessage(SeverityLevel.Error, "LANNELIA-xxxx", String.Format("Error generating occurrence report for PID '{0}'.", occPID))
