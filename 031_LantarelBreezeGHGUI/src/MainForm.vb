@@ -639,11 +639,11 @@ Public Class MainForm
             End If
 
             'Remove the unit from SubpartC
-            Dim ct = mGHGWrapper.GHG.FacilitySiteInformation(0).FacilitySiteDetails.SubPartInformation.SubPartC
-            If ct IsNot Nothing Then
+            Dim subPartCObj = mGHGWrapper.GHG.FacilitySiteInformation(0).FacilitySiteDetails.SubPartInformation.SubPartC
+            If subPartCObj IsNot Nothing Then
                 ' Remove returns False when the unit is not in the list, which makes the result
                 ' False. If SubPartC is Nothing, nothing is removed and rc stays True.
-                rc = rc And ct.UnitsCDetails.Remove(u)
+                rc = rc And subPartCObj.UnitsCDetails.Remove(u)
             End If
 
             'Remove the name from the unit list
@@ -667,11 +667,11 @@ Public Class MainForm
             If u Is Nothing Then Return False
 
             'Remove the unit from SubpartD
-            Dim d = mGHGWrapper.GHG.FacilitySiteInformation(0).FacilitySiteDetails.SubPartInformation.SubPartD
-            If d IsNot Nothing Then
+            Dim subPartDObj = mGHGWrapper.GHG.FacilitySiteInformation(0).FacilitySiteDetails.SubPartInformation.SubPartD
+            If subPartDObj IsNot Nothing Then
                 ' Same rule as for Subpart C: False if the unit was not listed, True if there is
                 ' no SubPartD section.
-                rc = rc And d.UnitDDetails.Remove(u)
+                rc = rc And subPartDObj.UnitDDetails.Remove(u)
             End If
 
             'Remove the name from the unit list
