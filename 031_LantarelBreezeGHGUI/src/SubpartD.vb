@@ -420,16 +420,16 @@ Public Class SubpartD
                 Return
             End If
             ' Keys 1 to 4 are quarters. Any other key is ignored.
-            For Each li As Integer In result.Keys
-                Select Case li
+            For Each qtr As Integer In result.Keys
+                Select Case qtr
                     Case 1
-                        Part75ImportQ1XmlFileTextbox.Text = result.Item(li)
+                        Part75ImportQ1XmlFileTextbox.Text = result.Item(qtr)
                     Case 2
-                        Part75ImportQ2XmlFileTextbox.Text = result.Item(li)
+                        Part75ImportQ2XmlFileTextbox.Text = result.Item(qtr)
                     Case 3
-                        Part75ImportQ3XmlFileTextbox.Text = result.Item(li)
+                        Part75ImportQ3XmlFileTextbox.Text = result.Item(qtr)
                     Case 4
-                        Part75ImportQ4XmlFileTextbox.Text = result.Item(li)
+                        Part75ImportQ4XmlFileTextbox.Text = result.Item(qtr)
                 End Select
             Next
         Catch ex As Exception
@@ -500,19 +500,19 @@ Public Class SubpartD
             Dim foundCO2 As Boolean = False
             Dim foundCO2Bio As Boolean = False
             Dim foundHeatInput As Boolean = False
-            For Each ty As SummaryValueParameterCodeType In summaryValue.Keys
-                Select Case ty
+            For Each code As SummaryValueParameterCodeType In summaryValue.Keys
+                Select Case code
                     Case SummaryValueParameterCodeType.co2
                         foundCO2 = True
                         ' Decimal.Round uses banker's rounding, so 1234.56 becomes 1234.6 and 0.25
                         ' becomes 0.2. A key with no value imports as 0.
-                        mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationShortTons.CalculatedValue = Decimal.Round(summaryValue.Item(ty).GetValueOrDefault(), 1)
+                        mSubpartDUnit.AnnualCO2EmissionsMonitoredLocationShortTons.CalculatedValue = Decimal.Round(summaryValue.Item(code).GetValueOrDefault(), 1)
                     Case SummaryValueParameterCodeType.co2bio
                         foundCO2Bio = True
-                        mSubpartDUnit.AnnualCO2EmissionsAllBiomassFuelsCombined.CalculatedValue = Decimal.Round(summaryValue.Item(ty).GetValueOrDefault(), 1)
+                        mSubpartDUnit.AnnualCO2EmissionsAllBiomassFuelsCombined.CalculatedValue = Decimal.Round(summaryValue.Item(code).GetValueOrDefault(), 1)
                     Case SummaryValueParameterCodeType.hi
                         foundHeatInput = True
-                        mSubpartDUnit.UITotalAnnualHeatInput_ = Decimal.Round(summaryValue.Item(ty).GetValueOrDefault(), 1)
+                        mSubpartDUnit.UITotalAnnualHeatInput_ = Decimal.Round(summaryValue.Item(code).GetValueOrDefault(), 1)
                 End Select
             Next
             ' Without a CO2 summary the import ends here, and no fuel or CEMS data is read.
