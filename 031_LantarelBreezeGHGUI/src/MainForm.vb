@@ -109,7 +109,7 @@ Public Class MainForm
 
         With e
             ' Severity values of 3 and below are shown in red. All others use the default colour.
-            If .Severity <= 3 Then
+            If .Severity <= Common.General.SeverityLevel.Error Then
                 RaiseMsg(.TextAndSeverity, Color.Red)
             Else
                 RaiseMsg(.TextAndSeverity)
