@@ -155,7 +155,7 @@ Partial Public Class SubpartCType6FuelDetails
                 mFuelDetails.FuelType_NotNothing_.Value = CType(CType(Me.FuelTypeCombobox.SelectedItem, SimpleComboboxItem).Value, SPCFuelList)
             Else
                 ' With no selection, the enum's zero value is stored.
-                mFuelDetails.FuelType_NotNothing_.Value = CType(0, SPCFuelList)
+                mFuelDetails.FuelType_NotNothing_.Value = SPCFuelList.blank
             End If
 
             ' An empty box leaves any existing OtherFuelName unchanged rather than clearing it.

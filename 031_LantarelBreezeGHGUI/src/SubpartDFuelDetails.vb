@@ -129,7 +129,7 @@ Public Class SubpartDFuelDetails
                 mFuelDetails.FuelType.Value = CType(CType(FuelTypeCombobox.SelectedItem, SimpleComboboxItem).Value, XmlEggrt.SPCFuelList)
             Else
                 ' With no selection, 0 is stored as the fuel type.
-                mFuelDetails.FuelType.Value = 0
+                mFuelDetails.FuelType.Value = XmlEggrt.SPCFuelList.blank
             End If
             ' Empty text is stored as Nothing, which matches LoadDataIntoControls: it shows a
             ' missing or empty name as empty text.
