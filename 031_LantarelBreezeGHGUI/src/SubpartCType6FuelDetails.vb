@@ -49,9 +49,9 @@ Partial Public Class SubpartCType6FuelDetails
     ''' <remarks></remarks>
     Private Sub SubpartCType6FuelDetails_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         ' Certain controls and labels should only be visible for RY2012
-        Dim LabelsAreVisibile As Boolean = (Date.Now.Year <= 2013)
-        Me.RY2012Asterisk.Visible = LabelsAreVisibile
-        Me.RY2012Note.Visible = LabelsAreVisibile
+        Dim isRY2012RelatedLabelsVisible As Boolean = (Date.Now.Year <= 2013)
+        Me.RY2012Asterisk.Visible = isRY2012RelatedLabelsVisible
+        Me.RY2012Note.Visible = isRY2012RelatedLabelsVisible
 
         ' These defaults are overwritten by LoadDataIntoControls. If Setup runs before Load, these
         ' lines wipe out the loaded multipliers.
