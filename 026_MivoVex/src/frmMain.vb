@@ -235,17 +235,13 @@ Public Class frmMain
         Dim qtr As String = cmbQTR.Text.ToUpper()
         If Integer.TryParse(cmbYYYY.Text, yr) AndAlso yr > 0 Then
             If qtr = "QTR 1" Then
-                Dim dtIn As New DateTime(yr, 1, 1)
-                rtn = dtIn
+                rtn = New DateTime(yr, 1, 1)
             ElseIf qtr = "QTR 2" Then
-                Dim dtIn As New DateTime(yr, 4, 1)
-                rtn = dtIn
+                rtn = New DateTime(yr, 4, 1)
             ElseIf qtr = "QTR 3" Then
-                Dim dtIn As New DateTime(yr, 7, 1)
-                rtn = dtIn
+                rtn = New DateTime(yr, 7, 1)
             ElseIf qtr = "QTR 4" Then
-                Dim dtIn As New DateTime(yr, 10, 1)
-                rtn = dtIn
+                rtn = New DateTime(yr, 10, 1)
             End If
         End If
 
