@@ -445,18 +445,18 @@ Friend Class RGEngWrapper
     Public Function GetOpTime(ByVal occPID As Integer, ByVal qstart As DateTime) As Single?
         ' Same inclusive quarter range as in GetOccurrences.
         Dim qend As DateTime = qstart.AddMonths(3).AddSeconds(-1)
-        Dim SecondsOp As Integer
+        Dim MinutesOp As Integer
         Dim RetVal As Single? = Nothing
         Dim PID_SPECFUNC_GETDATEARGS_HOURSOPERATING_LONG As Integer = &H120
 
         Try
             If mSetupOK Then
-                SecondsOp = mREWrapper.Param_SpecialFunction_Long_ArgsBeginEndTime(occPID, PID_SPECFUNC_GETDATEARGS_HOURSOPERATING_LONG, qstart, qend)
-                If SecondsOp <> -1 Then
+                MinutesOp = mREWrapper.Param_SpecialFunction_Long_ArgsBeginEndTime(occPID, PID_SPECFUNC_GETDATEARGS_HOURSOPERATING_LONG, qstart, qend)
+                If MinutesOp <> -1 Then
                     ' Division here is floating point before rounding to two places, away from
                     ' zero. For example, 125 gives 2.0833, which becomes 2.08. A result of -1
                     ' from the engine leaves the return value as Nothing.
-                    RetVal = Math.Round(SecondsOp / 60, 2, MidpointRounding.AwayFromZero)
+                    RetVal = Math.Round(MinutesOp / 60, 2, MidpointRounding.AwayFromZero)
                 End If
             End If
         Catch ex As Exception
