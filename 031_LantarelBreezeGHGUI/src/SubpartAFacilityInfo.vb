@@ -17,15 +17,10 @@ Public Class SubpartAFacilityInfo
     ''' <param name="fsid">FacilitySiteInfoDetails class from the XmlEGGRT routine.</param>
     ''' <returns>True/False if successful.</returns>
     Public Function Setup(ByVal fsid As FacilitySiteInfoDetails) As Boolean
-        Dim bRetVal As Boolean
-
         ' Save later writes the control values back into this same object.
         mFSID = fsid
 
-        bRetVal = LoadDataIntoControls()
-
-
-        Return bRetVal
+        Return LoadDataIntoControls()
     End Function
 
     ''' <summary>
