@@ -31,11 +31,11 @@ Partial Public Class BreezeHourlyConfigLoader
         ' period. Hours in between are not probed.
         Dim isO2DryMonitoredAtPrimaryBypass As Boolean = usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstTStamp) IsNot Nothing OrElse _
             usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastTStamp) IsNot Nothing
-        Dim isO2DryUsage As O2ConcUsage = usp.GetO2Usage_(firstTStamp, lastTStamp)
+        Dim o2Usage As O2ConcUsage = usp.GetO2Usage_(firstTStamp, lastTStamp)
         ' Both conditions must hold. Dry O2 for NOx rate without a bypass system, or a bypass
         ' system without dry O2 use, makes these records unneeded.
         Dim isAtPrimaryBypassUsingDryO2ForUsage As Boolean = _
-            isO2DryUsage.IsO2DryUsedForNOxRate AndAlso isO2DryMonitoredAtPrimaryBypass
+            o2Usage.IsO2DryUsedForNOxRate AndAlso isO2DryMonitoredAtPrimaryBypass
 
 
         Dim rec As BreezeHourlyConfigRecord
@@ -115,7 +115,7 @@ Partial Public Class BreezeHourlyConfigLoader
         ByVal usp As IUnitStackPipe) As Boolean
         Dim success As Boolean = True
 
-        Dim isO2WetUsage As O2ConcUsage = usp.GetO2Usage_(firstTStamp, lastTStamp)
+        Dim o2Usage As O2ConcUsage = usp.GetO2Usage_(firstTStamp, lastTStamp)
 
         Dim isEnough As Boolean = False
         Dim isEnoughMid As Boolean = False
@@ -125,10 +125,10 @@ Partial Public Class BreezeHourlyConfigLoader
         ' VMC and CID are needed for any wet O2 use, but MID only for heat input or CO2
         ' concentration. Example: wet O2 used only for NOx rate requires VMC and CID, and a MID
         ' record is reported and demoted.
-        isEnough = isO2WetUsage.IsO2WetUsedForNOxRate OrElse isO2WetUsage.IsO2WetUsedForCO2Conc OrElse _
-            isO2WetUsage.IsO2WetUsedForHeatInput OrElse isO2WetUsage.IsO2WetUsedForSO2Rate OrElse _
-            isO2WetUsage.IsUsedForMoisture
-        isEnoughMid = isO2WetUsage.IsO2WetUsedForHeatInput OrElse isO2WetUsage.IsO2WetUsedForCO2Conc
+        isEnough = o2Usage.IsO2WetUsedForNOxRate OrElse o2Usage.IsO2WetUsedForCO2Conc OrElse _
+            o2Usage.IsO2WetUsedForHeatInput OrElse o2Usage.IsO2WetUsedForSO2Rate OrElse _
+            o2Usage.IsUsedForMoisture
+        isEnoughMid = o2Usage.IsO2WetUsedForHeatInput OrElse o2Usage.IsO2WetUsedForCO2Conc
 
         ' *** VMC 
         ' BdiValidationNote 
@@ -295,11 +295,11 @@ Partial Public Class BreezeHourlyConfigLoader
         ' When heat input is the only wet O2 use, a primary O2 system is required. Any use for NOx
         ' rate instead requires a wet O2 component. Other mixes, such as CO2 concentration without
         ' NOx rate, get neither check.
-        If isO2WetUsage.IsO2WetUsedForHeatInput AndAlso Not _
-           isO2WetUsage.IsO2WetUsedForCO2Conc AndAlso Not _
-           isO2WetUsage.IsO2WetUsedForNOxRate AndAlso Not _
-           isO2WetUsage.IsO2WetUsedForSO2Rate AndAlso Not _
-           isO2WetUsage.IsUsedForMoisture Then
+        If o2Usage.IsO2WetUsedForHeatInput AndAlso Not _
+           o2Usage.IsO2WetUsedForCO2Conc AndAlso Not _
+           o2Usage.IsO2WetUsedForNOxRate AndAlso Not _
+           o2Usage.IsO2WetUsedForSO2Rate AndAlso Not _
+           o2Usage.IsUsedForMoisture Then
             ' Note: call FindPrimaryMonSystem_ for O2 to determine if a measured (not component only)
             '   O2 system for wet basis exists. 
             If usp.FindPrimaryMonSystem_(SystemTypeCodeType.O2, firstTStamp) Is Nothing AndAlso
@@ -310,7 +310,7 @@ Partial Public Class BreezeHourlyConfigLoader
                              "Unit/stack ID=" & usp.ID_)
                 success = False
             End If
-        ElseIf isO2WetUsage.IsO2WetUsedForNOxRate Then
+        ElseIf o2Usage.IsO2WetUsedForNOxRate Then
             ' BdiValidationNote 
             ' GROUP: Configuration file consistency
             ' ID: Note3N6
@@ -353,9 +353,9 @@ Partial Public Class BreezeHourlyConfigLoader
 
         Dim isO2WetMonitoredAtPrimaryBypass As Boolean = usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstTStamp) IsNot Nothing OrElse _
             usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastTStamp) IsNot Nothing
-        Dim isO2WetUsage As O2ConcUsage = usp.GetO2Usage_(firstTStamp, lastTStamp)
+        Dim o2Usage As O2ConcUsage = usp.GetO2Usage_(firstTStamp, lastTStamp)
         Dim isAtPrimaryBypassUsingWetO2ForUsage As Boolean = _
-            isO2WetUsage.IsO2WetUsedForNOxRate AndAlso isO2WetMonitoredAtPrimaryBypass
+            o2Usage.IsO2WetUsedForNOxRate AndAlso isO2WetMonitoredAtPrimaryBypass
 
 
         Dim rec As BreezeHourlyConfigRecord

@@ -291,21 +291,21 @@ Namespace Lantarel.Breeze.DataImport
 
             ' Usage is taken over the whole period, and every need flag below is derived from this
             ' one object.
-            Dim co2Useage As CO2ConcUsage = usp.GetCO2Usage_(firstTStamp, lastTStamp)
-            Dim co2Used As Boolean = co2Useage.IsUsedForCO2Mass OrElse co2Useage.IsUsedForHeatInput OrElse _
-                                     co2Useage.IsUsedForNOxRate OrElse co2Useage.IsUsedForSO2Rate
+            Dim co2Usage As CO2ConcUsage = usp.GetCO2Usage_(firstTStamp, lastTStamp)
+            Dim co2Used As Boolean = co2Usage.IsUsedForCO2Mass OrElse co2Usage.IsUsedForHeatInput OrElse _
+                                     co2Usage.IsUsedForNOxRate OrElse co2Usage.IsUsedForSO2Rate
             ' MID is needed for CO2 mass, or for heat input only when CO2 is not also used for NOx
             ' rate. Example: heat input True with NOx rate True gives False; heat input True with
             ' NOx rate False gives True.
-            Dim co2MIDNeeded As Boolean = co2Useage.IsUsedForCO2Mass OrElse (Not co2Useage.IsUsedForNOxRate AndAlso co2Useage.IsUsedForHeatInput)
+            Dim co2MIDNeeded As Boolean = co2Usage.IsUsedForCO2Mass OrElse (Not co2Usage.IsUsedForNOxRate AndAlso co2Usage.IsUsedForHeatInput)
             ' CID is needed for every CO2 use except CO2 mass computed from O2 for the entire
             ' period. Example: CO2 mass only, with IsCO2ConcFromO2ConcEntirePeriod True, gives
             ' co2CIDNeeded False: there is no CO2 analyzer, so no VMC record either.
-            Dim co2CIDNeeded As Boolean = (co2Useage.IsUsedForCO2Mass AndAlso Not co2Useage.IsCO2ConcFromO2ConcEntirePeriod) OrElse _
-                                          (co2Useage.IsUsedForHeatInput OrElse co2Useage.IsUsedForNOxRate OrElse co2Useage.IsUsedForSO2Rate)
+            Dim co2CIDNeeded As Boolean = (co2Usage.IsUsedForCO2Mass AndAlso Not co2Usage.IsCO2ConcFromO2ConcEntirePeriod) OrElse _
+                                          (co2Usage.IsUsedForHeatInput OrElse co2Usage.IsUsedForNOxRate OrElse co2Usage.IsUsedForSO2Rate)
             ' NOx rate alone does not require a CO2 MDPSTART record; CO2 mass, heat input or SO2
             ' rate each do.
-            Dim co2MDPStartNeeded As Boolean = co2Useage.IsUsedForCO2Mass OrElse co2Useage.IsUsedForHeatInput OrElse co2Useage.IsUsedForSO2Rate
+            Dim co2MDPStartNeeded As Boolean = co2Usage.IsUsedForCO2Mass OrElse co2Usage.IsUsedForHeatInput OrElse co2Usage.IsUsedForSO2Rate
 
             'CO2 VMC: 
             Dim found As Boolean = False
@@ -429,11 +429,11 @@ Namespace Lantarel.Breeze.DataImport
             ' at either the first or the last timestamp counts.
             Dim pbSystemDefined As Boolean = (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstTStamp) IsNot Nothing) OrElse _
                                              (usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastTStamp) IsNot Nothing)
-            Dim co2Useage As CO2ConcUsage = usp.GetCO2Usage_(firstTStamp, lastTStamp)
+            Dim co2Usage As CO2ConcUsage = usp.GetCO2Usage_(firstTStamp, lastTStamp)
             ' Both conditions must hold: CO2 used for NOx rate and a primary bypass NOX system
             ' present. With no such system, any CO2_PB record is warned about and ignored even
             ' when CO2 feeds NOx rate.
-            Dim pbNeeded As Boolean = co2Useage.IsUsedForNOxRate AndAlso pbSystemDefined
+            Dim pbNeeded As Boolean = co2Usage.IsUsedForNOxRate AndAlso pbSystemDefined
 
             'CO2_PB VMC: 
             Dim found As Boolean = False
@@ -556,7 +556,7 @@ Namespace Lantarel.Breeze.DataImport
             Dim o2Usage As O2ConcUsage = usp.GetO2Usage_(firstTStamp, lastTStamp)
             ' Moisture use counts toward needing the O2DRY VMC and CID records even though it is
             ' not one of the O2Dry flags.
-            Dim o2DryUseds As Boolean = o2Usage.IsO2DryUsedForNOxRate OrElse o2Usage.IsO2DryUsedForCO2Conc OrElse _
+            Dim o2DryUsed As Boolean = o2Usage.IsO2DryUsedForNOxRate OrElse o2Usage.IsO2DryUsedForCO2Conc OrElse _
                                         o2Usage.IsO2DryUsedForHeatInput OrElse o2Usage.IsO2DryUsedForSO2Rate OrElse _
                                         o2Usage.IsUsedForMoisture
             ' MID is needed only for heat input or CO2 conc. NOx rate, SO2 rate and moisture need
@@ -567,14 +567,14 @@ Namespace Lantarel.Breeze.DataImport
             Dim found As Boolean = False
             Dim rec As BreezeHourlyConfigRecord = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.O2Dry_VMC)
             found = rec IsNot Nothing
-            If Not found And o2DryUseds Then
+            If Not found And o2DryUsed Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0110", _
                     "The monitor plan indicates that dry O2 is monitored, but Breeze O2DRY.VMC record is missing.", _
                     "ORIS=" & mp.ORISCode_, _
                     "Unit/stack ID=" & usp.ID_)
                 result = False
 
-            ElseIf found And Not o2DryUseds Then
+            ElseIf found And Not o2DryUsed Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0111", _
                     "A Breeze O2DRY.VMC record is defined, but the monitoring plan does not indicate that dry O2 is monitored; record will be ignored.", _
                     "ItemName=" & rec.ItemName)
@@ -584,14 +584,14 @@ Namespace Lantarel.Breeze.DataImport
             'O2DRY CID: 
             rec = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.O2Dry_CID)
             found = rec IsNot Nothing
-            If Not found And o2DryUseds Then
+            If Not found And o2DryUsed Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0112", _
                     "The monitor plan indicates that dry O2 is monitored, but Breeze O2DRY.CID record is missing.", _
                     "ORIS=" & mp.ORISCode_, _
                     "Unit/stack ID=" & usp.ID_)
                 result = False
 
-            ElseIf found And Not o2DryUseds Then
+            ElseIf found And Not o2DryUsed Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0113", _
                     "A Breeze O2DRY.CID record is defined, but the monitoring plan does not indicate that dry O2 is monitored; record will be ignored.", _
                     "ItemName=" & rec.ItemName)
