@@ -31,7 +31,7 @@ Partial Public Class BreezeHourlyConfigLoader
 		Dim reportingNeedsSO2Control As Boolean = False
 
 		Dim usp As XmlMp.IUnitStackPipe
-		Dim unconditional As Boolean
+		Dim isLoadBased As Boolean
 		Dim noxBypassExpected As Boolean
 		' Every usp in the plan is checked, including ones the plant reports no data for.
 		For Each usp In mp.UnitsStacksPipes_
@@ -39,13 +39,13 @@ Partial Public Class BreezeHourlyConfigLoader
 			' from the previous usp would leak in otherwise.
 			reportingNeedsNOxControl = False
 			reportingNeedsSO2Control = False
-			unconditional = False
+			isLoadBased = False
 			' Stays Nothing for stacks and pipes until the loop over their reporting units assigns
 			' it.
 			Dim unit As XmlMp.UnitData = Nothing
 			If (usp.IsUnit_) Then
 				unit = CType(usp, XmlMp.UnitData)
-				unconditional = unit.IsLoadBased_
+				isLoadBased = unit.IsLoadBased_
 				If mp.IsSimplex_ Then
 					reportingNeedsNOxControl = unit.HasAddOnNOxControls_(firstTStamp, lastTStamp)
 					reportingNeedsSO2Control = unit.HasAddOnSO2Controls_(firstTStamp, lastTStamp)
@@ -89,7 +89,7 @@ Partial Public Class BreezeHourlyConfigLoader
 					For Each unitID As String In unitIDs
 						unit = mp.FindUnit_(unitID)
 						If (unit IsNot Nothing) Then
-							unconditional = unconditional OrElse unit.IsLoadBased_
+							isLoadBased = isLoadBased OrElse unit.IsLoadBased_
 							' Only stack IDs pick up control requirements from their units. For
 							' other IDs in this branch both control flags stay False, so any
 							' control status record there is ignored.
@@ -121,7 +121,7 @@ Partial Public Class BreezeHourlyConfigLoader
 			'------------------------------------------
 			record = records.ItemOrNothing(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Unit_Load)
 			found = (record IsNot Nothing)
-			expected = unconditional	'needed for load-based units
+			expected = isLoadBased	'needed for load-based units
 			If (Not found AndAlso expected) Then
 				MessageRaising.RaiseMessage(SeverityLevel.Error, "BDI-0189", "The monitor plan indicates that unit is load-based but UNIT.LOAD is missing from the Breeze hourly config records.", _
 					 String.Concat("ORIS=", mp.ORISCode_), String.Concat("USP ID=", usp.ID_))
@@ -215,7 +215,7 @@ Partial Public Class BreezeHourlyConfigLoader
 			' The load-based test comes first, so a UNIT.BIN record on a load-based unit is always
 			' ignored, even when OP_BINS is defined. A missing record is still an error whenever
 			' OP_BINS is defined, load-based or not.
-			If (found AndAlso unconditional) Then
+			If (found AndAlso isLoadBased) Then
 				'---------------------------------------------------------
 				' don't bother with record.MarkParamAsBad - data will just be skipped
 				' - other record content *might* be usefull (demand to gross megawatts conversion)
@@ -264,13 +264,13 @@ Partial Public Class BreezeHourlyConfigLoader
 				' if no gas/oil (fuel flow) then spec stuff from view 
 				'	but there would be no MPC/MER or fuel-specific data substitution
 				'-------------------------------------------------------------------------
-				Dim gasOilOnly As Boolean = usp.IsNonGasOilFuelMissingDataDefaultDefined_(firstTStamp, lastTStamp)
-				If (gasOilOnly AndAlso (record.DataSourceConstant = DataSourceConstantEnum.FromFuel)) Then
+				Dim hasNonGasOilFuel As Boolean = usp.IsNonGasOilFuelMissingDataDefaultDefined_(firstTStamp, lastTStamp)
+				If (hasNonGasOilFuel AndAlso (record.DataSourceConstant = DataSourceConstantEnum.FromFuel)) Then
 					MessageRaising.RaiseMessage(SeverityLevel.Error, "BDI-0203", _
 							"The monitor plan indicates that the unit combusts a non-gas/oil fuel, but UNIT.FUEL is FROMFUEL.", _
 							"ItemName=" & record.ItemName)
 					success = False
-				ElseIf (Not gasOilOnly AndAlso (record.DataSourceConstant <> DataSourceConstantEnum.FromFuel)) Then
+				ElseIf (Not hasNonGasOilFuel AndAlso (record.DataSourceConstant <> DataSourceConstantEnum.FromFuel)) Then
 					' A warning only, shown at High display level. The record is kept and success
 					' is unchanged.
 					MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.High, "BDI-0204", _
