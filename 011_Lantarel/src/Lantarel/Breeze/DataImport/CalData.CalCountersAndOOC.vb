@@ -614,19 +614,19 @@ Namespace Lantarel.Breeze.DataImport
          End If
 
 #Region "get the currentRange and partnerRange DPAs"
-         Dim currentRangePartnerRangeDPA As IDPANumeric = Nothing
+         Dim optimeDPA As IDPANumeric = Nothing
          Dim componentIDDPA As DPA(Of String) = Nothing
          Dim currentRangeCalStatusDPA As DPA(Of String) = Nothing
          Dim partnerRangeCalStatusDPA As DPA(Of String) = Nothing
 
 
          If Not CalcDualRangeOOC_GetDPAs(mp, breezeRecord, rawHourlyData, _
-                                         currentRangePartnerRangeDPA, componentIDDPA, currentRangeCalStatusDPA, partnerRangeCalStatusDPA) Then
+                                         optimeDPA, componentIDDPA, currentRangeCalStatusDPA, partnerRangeCalStatusDPA) Then
             'error already detected and reported
             Continue For
          End If
 
-         If currentRangePartnerRangeDPA Is Nothing OrElse componentIDDPA Is Nothing OrElse currentRangeCalStatusDPA Is Nothing OrElse partnerRangeCalStatusDPA Is Nothing Then
+         If optimeDPA Is Nothing OrElse componentIDDPA Is Nothing OrElse currentRangeCalStatusDPA Is Nothing OrElse partnerRangeCalStatusDPA Is Nothing Then
             Continue For
          End If
 #End Region 'get the currentRange and partnerRange DPAs
@@ -643,10 +643,10 @@ Namespace Lantarel.Breeze.DataImport
          Dim prevCasePPartnerSuccessOfflineCalEndTime As Date = Nothing
 
          For i As Integer = 0 To componentIDDPA.Count - 1
-            Dim did As TermiteDecimal = currentRangePartnerRangeDPA.GetValue_Decimal(i)
+            Dim opTime As TermiteDecimal = optimeDPA.GetValue_Decimal(i)
             ' Cal times are tracked for every hour, but marks are written only when this value is
             ' above zero.
-            Dim operational As Boolean = (did.GetValueOrDefault > Decimal.Zero)
+            Dim operational As Boolean = (opTime.GetValueOrDefault > Decimal.Zero)
 
             Dim componentID As String = componentIDDPA.GetValue(i)
             Dim unProcessedCurrentRangeCalStatus As String = currentRangeCalStatusDPA.GetValue(i)

@@ -477,14 +477,14 @@ Partial Public Class CalData
         Dim allCalsCids() As String = GetCalsForQuarter_GetCIDs(mp, firstDateOfQuarter,
                                                                 lastDateOfQuarter)
 
-        Dim cid As New List(Of String)
+        Dim cids As New List(Of String)
         ' Having no CIDs gives an empty list here, while missing cal PIDs below give Nothing.
         If allCalsCids Is Nothing OrElse allCalsCids.Length = 0 Then
             Return New List(Of IDailyQAData)
         End If
 
         For Each value As String In allCalsCids
-            cid.Add(value)
+            cids.Add(value)
         Next
 
         Dim allCalsCalPIDs() As Integer = GetCalsForQuarter_GetCalPIDs(mp, di, breezeConfig)
@@ -507,7 +507,7 @@ Partial Public Class CalData
 
         ' Only cal PIDs are passed, so interference checks are not read here.
         Dim dailyQAData As List(Of IDailyQAData) = GetRawDailyQAByTimePIDCID(mp, di, breezeConfig, firstDateOfQuarter,
-                                                                         lastDateOfQuarter, calPIDs, cid)
+                                                                         lastDateOfQuarter, calPIDs, cids)
 
         Return dailyQAData
 
@@ -535,13 +535,13 @@ Partial Public Class CalData
         Dim allCalsCids() As String = GetCalsForQuarter_GetCIDs(mp, firstDateOfQuarter, lastDateOfQuarter)
 
         ' The CID list is the same one used for cals.
-        Dim cid As New List(Of String)
+        Dim cids As New List(Of String)
         If allCalsCids Is Nothing OrElse allCalsCids.Length = 0 Then
             Return New List(Of IDailyQAData)
         End If
 
         For Each value As String In allCalsCids
-            cid.Add(value)
+            cids.Add(value)
         Next
 
         'BUILDING PIDs
@@ -572,7 +572,7 @@ Partial Public Class CalData
 
         'CALLING GetRawDailyQAByTimePIDCID
         Dim dailyQAData As List(Of IDailyQAData) = GetRawDailyQAByTimePIDCID(mp, di, breezeConfig, firstDateOfQuarter,
-                                                                         lastDateOfQuarter, calPIDs, cid)
+                                                                         lastDateOfQuarter, calPIDs, cids)
 
         Return dailyQAData
 
