@@ -1008,14 +1008,14 @@ Namespace Lantarel.Breeze.QACertMain
                                 ' DateTime.TryParse here uses the current culture.
                                 If Not String.IsNullOrEmpty(accuracyData.ReinstallationDate) OrElse Not String.IsNullOrEmpty(accuracyData.ReinstallationHour) Then
 
-                                    Dim crossTime As DateTime
-                                    Dim crossData As Integer
-                                    If DateTime.TryParse(accuracyData.ReinstallationDate, crossTime) AndAlso Integer.TryParse(accuracyData.ReinstallationHour, crossData) Then
-                                        crossTime = crossTime.AddHours(crossData)
+                                    Dim dtmReinstallTime As DateTime
+                                    Dim intReinstallHour As Integer
+                                    If DateTime.TryParse(accuracyData.ReinstallationDate, dtmReinstallTime) AndAlso Integer.TryParse(accuracyData.ReinstallationHour, intReinstallHour) Then
+                                        dtmReinstallTime = dtmReinstallTime.AddHours(intReinstallHour)
 
                                         ' could change to equality with some comparison of the dates to make sure baseline is greater than "or equal too" the last component qa or Nothing
-                                        If dtmLastQADateCheck IsNot Nothing AndAlso crossTime > dtmLastQADateCheck.Value Then
-                                            dtmLastQADateCheck = crossTime
+                                        If dtmLastQADateCheck IsNot Nothing AndAlso dtmReinstallTime > dtmLastQADateCheck.Value Then
+                                            dtmLastQADateCheck = dtmReinstallTime
                                         End If
 
                                     End If
