@@ -506,14 +506,14 @@ Namespace Lantarel.Breeze.QACertMain
                         End If
                     Next
 
-                    Dim decOsValueDPAKey As IList(Of String)
+                    Dim lsRateKeys As IList(Of String)
                     If Not blnIsGrossHeatRate Then
-                        decOsValueDPAKey = dxDataAndKeys.sameFuelRateKeys.GetValue(intIndex)
+                        lsRateKeys = dxDataAndKeys.sameFuelRateKeys.GetValue(intIndex)
                     Else
-                        decOsValueDPAKey = dxDataAndKeys.sameHeatRateKeys.GetValue(intIndex)
+                        lsRateKeys = dxDataAndKeys.sameHeatRateKeys.GetValue(intIndex)
                     End If
 
-                    For Each strDataKey As String In decOsValueDPAKey
+                    For Each strDataKey As String In lsRateKeys
                         If Not blnIsGrossHeatRate Then
                             decCurMODC = dxDataAndKeys.FuelRateDPAs(strDataKey).GetValue_Decimal(intIndex)
                         Else
