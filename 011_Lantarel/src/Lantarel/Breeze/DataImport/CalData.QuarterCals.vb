@@ -275,9 +275,7 @@ Partial Public Class CalData
     Next
 
     ' Convert to an array of strings
-    Dim rArray As String() = cidList.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
-
-    Return rArray
+    Return cidList.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
 
   End Function
 
@@ -334,9 +332,7 @@ Partial Public Class CalData
     Next
 
     ' Convert to an array of strings
-    Dim rArray As String() = midList.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
-
-    Return rArray
+    Return midList.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
 
   End Function
 
