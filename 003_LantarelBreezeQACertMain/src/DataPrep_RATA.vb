@@ -1168,22 +1168,22 @@ Public Module DataPrep_RATA
             qualBAF = qualBAF AndAlso (rsd.BiasAdjustmentFactor_.HasValue OrElse rsd.APSIndicator = XmlQACert.IndicatorType.Failed)
 
             'Convert the Operating Level of the RATASummaryData to the Level Code of the Monitoring Load
-            Dim loadRate As LevelCodeType = Nothing
-            ' An operating level other than Low, High or Mid leaves loadRate at the enum's zero
+            Dim loadLevel As LevelCodeType = Nothing
+            ' An operating level other than Low, High or Mid leaves loadLevel at the enum's zero
             ' value, because it was assigned Nothing. That zero is then compared with the load
             ' codes as is.
             Select Case rsd.OperatingLevelCode
                 Case OperatingLevelCodeType.Low
-                    loadRate = LevelCodeType.Low
+                    loadLevel = LevelCodeType.Low
                 Case OperatingLevelCodeType.High
-                    loadRate = LevelCodeType.High
+                    loadLevel = LevelCodeType.High
                 Case OperatingLevelCodeType.Mid
-                    loadRate = LevelCodeType.Mid
+                    loadLevel = LevelCodeType.Mid
             End Select
 
             ' With no MonitoringLoadData, every level counts toward the overall BAF. Otherwise
             ' only the normal level counts, plus the second normal level when it is marked Used.
-            If mld Is Nothing OrElse mld.NormalLevelCode = loadRate OrElse (mld.SecondNormalIndicator = XmlMonPlan.IndicatorType.Used AndAlso mld.SecondLevelCode = loadRate) Then
+            If mld Is Nothing OrElse mld.NormalLevelCode = loadLevel OrElse (mld.SecondNormalIndicator = XmlMonPlan.IndicatorType.Used AndAlso mld.SecondLevelCode = loadLevel) Then
                 'Normal and 2nd Normal Level OR no Load data.
 
                 'Keep the highest BAF of these levels
