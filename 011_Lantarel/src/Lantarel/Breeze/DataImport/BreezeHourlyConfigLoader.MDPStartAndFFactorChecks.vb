@@ -246,7 +246,7 @@ Namespace Lantarel.Breeze.DataImport
     ''' or "c": lowercase in "Fd-factor", uppercased in "UNIT.FDFACTOR". Returns False only when the
     ''' unit record is FROMFUEL but the fuel record is missing.
     ''' </summary>
-    Private Shared Function CheckRecords_FFactorsFromFuels_One(ByVal records As BreezeHourlyConfigDictionary, ByVal mp As MonitoringPlan, ByVal firstTStamp As DateTime, ByVal lastTStamp As Date, ByVal usp As IUnitStackPipe, ByVal param As BreezeHourlyParameterEnum, ByVal fuelCode As String, ByVal isUnitFFactorFROMFUEL As FFactorFromFuelEnum, ByVal isFuelSpecificFFactorNeeded As Boolean, ByVal FSubscriptLetter As String) As Boolean
+    Private Shared Function CheckRecords_FFactorsFromFuels_One(ByVal records As BreezeHourlyConfigDictionary, ByVal mp As MonitoringPlan, ByVal firstTStamp As DateTime, ByVal lastTStamp As Date, ByVal usp As IUnitStackPipe, ByVal param As BreezeHourlyParameterEnum, ByVal fuelCode As String, ByVal unitFFactorFromFuel As FFactorFromFuelEnum, ByVal isFuelSpecificFFactorNeeded As Boolean, ByVal FSubscriptLetter As String) As Boolean
       Dim retVal As Boolean = True
       Dim foundRecord As BreezeHourlyConfigRecord = records.ItemOrNothing(mp.ORISCode_, usp.ID_, param, fuelCode)
       Dim foundFuelSpecificFFactorRecord As Boolean = foundRecord IsNot Nothing
@@ -260,14 +260,14 @@ Namespace Lantarel.Breeze.DataImport
         ' warning. A common pipe with a non-FROMFUEL record, or any other element without
         ' FROMFUEL, still triggers it. This check and the one above can both fire for the same
         ' record.
-        If isUnitFFactorFROMFUEL <> FFactorFromFuelEnum.FFactorIsFROMFUEL _
-                AndAlso (IsCommonPipeID(usp.ID_) = False OrElse isUnitFFactorFROMFUEL <> FFactorFromFuelEnum.FFactorNotDefined) _
+        If unitFFactorFromFuel <> FFactorFromFuelEnum.FFactorIsFROMFUEL _
+                AndAlso (IsCommonPipeID(usp.ID_) = False OrElse unitFFactorFromFuel <> FFactorFromFuelEnum.FFactorNotDefined) _
                 Then : MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0237", String.Format("A Breeze hourly {0} record exists, but UNIT.F{1}FACTOR is not FROMFUEL; record will be ignored.", itemShortName, FSubscriptLetter.ToUpper), "ItemName=" & foundRecord.ItemName) : foundRecord.SetParameterToUnknown() : End If
       Else
         ' A missing fuel-specific record that is needed only warns and leaves retVal True. Only
         ' the FROMFUEL case below fails the check.
         If isFuelSpecificFFactorNeeded Then : MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0238", String.Format("A Breeze hourly {0} record is needed for Appendix D units that use F{1}-factor; but record is missing from the Breeze hourly config records.", itemShortName, FSubscriptLetter), "ORIS=" & mp.ORISCode_, "Unit ID=" & usp.ID_) : End If
-        If isUnitFFactorFROMFUEL = FFactorFromFuelEnum.FFactorIsFROMFUEL Then : MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0239", String.Format("The UNIT.F{1}FACTOR record is FROMFUEL, but {0} record is missing from the Breeze hourly config records.", itemShortName, FSubscriptLetter.ToUpper), "ORIS=" & mp.ORISCode_, "Unit ID=" & usp.ID_) : retVal = False : End If
+        If unitFFactorFromFuel = FFactorFromFuelEnum.FFactorIsFROMFUEL Then : MessageRaising.RaiseMessage(SeverityLevel.Warning, "BDI-0239", String.Format("The UNIT.F{1}FACTOR record is FROMFUEL, but {0} record is missing from the Breeze hourly config records.", itemShortName, FSubscriptLetter.ToUpper), "ORIS=" & mp.ORISCode_, "Unit ID=" & usp.ID_) : retVal = False : End If
       End If
 
       Return retVal
