@@ -60,12 +60,12 @@ Public Module LinearityFunctions
         Dim minT As Date = Date.MaxValue
         Dim maxT As Date = Date.MinValue
 
-        Dim res1, res2 As Nullable(Of Decimal) 'initial null
-        res1 = Nothing
-        res2 = Nothing
-        Dim res3, res4 As Nullable(Of DateTime) 'initial null
-        res3 = Nothing
-        res4 = Nothing
+        Dim refMean, measMean As Nullable(Of Decimal) 'initial null
+        refMean = Nothing
+        measMean = Nothing
+        Dim minTime, maxTime As Nullable(Of DateTime) 'initial null
+        minTime = Nothing
+        maxTime = Nothing
 
         If Not (injs Is Nothing) Then
 
@@ -97,25 +97,25 @@ Public Module LinearityFunctions
 
             ' A nonzero Integer converts to True, so this guards against dividing by zero.
             If measVals Then
-                res2 = measVal / measVals
+                measMean = measVal / measVals
             End If
 
             If refVals Then
-                res1 = refVal / refVals
+                refMean = refVal / refVals
             End If
 
             ' The sentinel survives only if no injection had a time. In that case both times stay
             ' Nothing.
             If (minT <> Date.MaxValue) Then
-                res3 = minT
+                minTime = minT
             End If
 
             If (maxT <> Date.MinValue) Then
-                res4 = maxT
+                maxTime = maxT
             End If
         End If
 
-        Return New LinearityInjectionSummaryResult(res1, res2, res3, res4)
+        Return New LinearityInjectionSummaryResult(refMean, measMean, minTime, maxTime)
     End Function
 
     Public Class LinearityInjectionErrorResult
