@@ -286,7 +286,7 @@ Partial Public Class CalData
 
          'Don't report as online if not online
          Dim uo As IDPANumeric = Nothing
-         Dim isUnitOfflineAtTestTime As Nullable(Of Decimal) = Nothing
+         Dim unitOpTimeAtTestTime As Nullable(Of Decimal) = Nothing
          ' Op-time series are cached per USPID, including a Nothing result. The lookup and the
          ' BDI-0458 warning therefore happen once per unit, not once per test.
          If usd.ContainsKey(rawTest.USPID) Then
@@ -299,11 +299,11 @@ Partial Public Class CalData
             End If
          End If
          ' Op-time is read only when RecordTime lies within the series' own dates. Otherwise
-         ' isUnitOfflineAtTestTime stays Nothing and the test keeps its own online/offline flag.
+         ' unitOpTimeAtTestTime stays Nothing and the test keeps its own online/offline flag.
          If uo IsNot Nothing AndAlso rawTest.RecordTime >= uo.BeginDate AndAlso rawTest.RecordTime <= uo.EndDate Then
             Dim thisValue As Common.General.TermiteDecimal = uo.GetValue_Decimal(rawTest.RecordTime)
             If thisValue.HasValue Then
-               isUnitOfflineAtTestTime = thisValue.GetValueOrDefault
+               unitOpTimeAtTestTime = thisValue.GetValueOrDefault
             End If
          End If
 
@@ -312,7 +312,7 @@ Partial Public Class CalData
          ' offline on rawTest. It is counted in both notReportedCount and offlineCount and then
          ' follows the same reportOffline rule as tests already marked offline.
          If (Not rawTest.IsTestOffline) Then
-            If (isUnitOfflineAtTestTime IsNot Nothing) AndAlso (isUnitOfflineAtTestTime.GetValueOrDefault = 0D) Then
+            If (unitOpTimeAtTestTime IsNot Nothing) AndAlso (unitOpTimeAtTestTime.GetValueOrDefault = 0D) Then
                rawTest.IsTestOffline = True
                notReportedCount += 1
                offlineCount += 1
