@@ -389,7 +389,7 @@ Namespace Lantarel.Breeze.QACertMain
                 Dim decUnadjustedFlowSum As New TermiteDecimal(0)
                 Dim intValues As Integer = 0
                 Dim decUsedMODC As TermiteDecimal = New TermiteDecimal
-                Dim decWeight As TermiteDecimal
+                Dim decStackMODC As TermiteDecimal
                 Dim decTotalTime As TermiteDecimal
                 ' The location operating time gates the whole hour. When it is zero or missing, no
                 ' stack is read, the MODC and both values are Nothing, and the load is 0.
@@ -405,25 +405,25 @@ Namespace Lantarel.Breeze.QACertMain
                     ' Among codes that are both available or both unavailable, the larger wins. An
                     ' available code replaces an unavailable one only when it is larger.
                     For inxStack As Integer = 0 To dpaMODs.Count - 1
-                        decWeight = New Decimal(dpaMODs.Item(inxStack).GetValue(inxElement))
+                        decStackMODC = New Decimal(dpaMODs.Item(inxStack).GetValue(inxElement))
                         ' decTotalTime is reused here for the stack's own operating time. The
                         ' hour-level gate above has already been evaluated.
                         decTotalTime = dpaStackOpTimes.Item(inxStack).GetValue(inxElement)
-                        If decTotalTime.GetValueOrDefault <> 0 AndAlso decWeight.HasValue Then
+                        If decTotalTime.GetValueOrDefault <> 0 AndAlso decStackMODC.HasValue Then
                             If Not decUsedMODC.HasValue Then
-                                decUsedMODC.Value = decWeight.Value
+                                decUsedMODC.Value = decStackMODC.Value
                             Else
-                                If MODCFunctions.IsMODCAvailable(CType(decWeight.Value, Integer)) AndAlso _
+                                If MODCFunctions.IsMODCAvailable(CType(decStackMODC.Value, Integer)) AndAlso _
                                    MODCFunctions.IsMODCAvailable(CType(decUsedMODC.Value, Integer)) AndAlso _
-                                   decWeight.Value > decUsedMODC.Value Then
-                                    decUsedMODC.Value = decWeight.Value
-                                ElseIf Not MODCFunctions.IsMODCAvailable(CType(decWeight.Value, Integer)) Then
+                                   decStackMODC.Value > decUsedMODC.Value Then
+                                    decUsedMODC.Value = decStackMODC.Value
+                                ElseIf Not MODCFunctions.IsMODCAvailable(CType(decStackMODC.Value, Integer)) Then
                                     If MODCFunctions.IsMODCAvailable(CType(decUsedMODC.Value, Integer)) OrElse _
-                                       decWeight.Value > decUsedMODC.Value Then
-                                        decUsedMODC.Value = decWeight.Value
+                                       decStackMODC.Value > decUsedMODC.Value Then
+                                        decUsedMODC.Value = decStackMODC.Value
                                     End If
-                                ElseIf decWeight.Value > decUsedMODC.Value Then
-                                    decUsedMODC.Value = decWeight.Value
+                                ElseIf decStackMODC.Value > decUsedMODC.Value Then
+                                    decUsedMODC.Value = decStackMODC.Value
                                 End If
                             End If
 
