@@ -494,15 +494,15 @@ Namespace Lantarel.Breeze.QACertMain
                 ' Hours with no usage time for this fuel get an empty flow and MODC and a load of
                 ' 0. The summaries skip them because the MODC is empty.
                 If dblFuelTime > 0 Then
-                    Dim decHour As TermiteDecimal = Nothing
+                    Dim decHourMODC As TermiteDecimal = Nothing
                     ' The first present code is kept, even 0, and is then replaced only by a
                     ' larger positive code. Example: codes 0 then 3 give 3, and a lone 0 stays 0.
                     For Each strDataKey As String In dxDataAndKeys.sameMODCKeys.GetValue(intIndex)
                         decCurMODC = dxDataAndKeys.FuelMODCDPAs(strDataKey).GetValue_Decimal(intIndex)
-                        If Not decHour.HasValue Then
-                            If decCurMODC.HasValue Then decHour = decCurMODC.ValueOrZero
+                        If Not decHourMODC.HasValue Then
+                            If decCurMODC.HasValue Then decHourMODC = decCurMODC.ValueOrZero
                         Else
-                            If decCurMODC.HasValue AndAlso decCurMODC.GetValueOrDefault > 0 AndAlso decCurMODC.GetValueOrDefault > decHour.GetValueOrDefault Then decHour = decCurMODC.GetValueOrDefault
+                            If decCurMODC.HasValue AndAlso decCurMODC.GetValueOrDefault > 0 AndAlso decCurMODC.GetValueOrDefault > decHourMODC.GetValueOrDefault Then decHourMODC = decCurMODC.GetValueOrDefault
                         End If
                     Next
 
@@ -526,7 +526,7 @@ Namespace Lantarel.Breeze.QACertMain
                     Dim decCurLoad As TermiteDecimal = dxDataAndKeys.LoadDPA.GetValue_Decimal(intIndex)
                     decLoad = decCurLoad.GetValueOrDefault
 
-                    calcMODCDPA.SetValue(intIndex, decHour)
+                    calcMODCDPA.SetValue(intIndex, decHourMODC)
                     calcFuelFlowDPA.SetValue(intIndex, decTotalFacility)
                     calcLoadDPA.SetValue(intIndex, decLoad)
                 Else
@@ -675,15 +675,15 @@ Namespace Lantarel.Breeze.QACertMain
 
                 'Add up data if we have time for it
                 If dblFuelTime > 0 Then
-                    Dim decHour As TermiteDecimal = Nothing
+                    Dim decHourMODC As TermiteDecimal = Nothing
                     For Each strDataKey As String In dxDataKeys.sameMODCKeys.GetValue(intIndex)
                         decCurMODC = dxDataKeys.FuelMODCDPAs(strDataKey).GetValue_Decimal(intIndex)
-                        If Not decHour.HasValue Then
-                            If decCurMODC.HasValue Then decHour = decCurMODC.ValueOrZero
+                        If Not decHourMODC.HasValue Then
+                            If decCurMODC.HasValue Then decHourMODC = decCurMODC.ValueOrZero
                         Else
                             ' This follows the same rule as the ratio path: keep the first present
                             ' code, then only take larger positive codes.
-                            If decCurMODC.HasValue AndAlso decCurMODC.GetValueOrDefault > 0 AndAlso decCurMODC.GetValueOrDefault > decHour.GetValueOrDefault Then decHour = decCurMODC.GetValueOrDefault
+                            If decCurMODC.HasValue AndAlso decCurMODC.GetValueOrDefault > 0 AndAlso decCurMODC.GetValueOrDefault > decHourMODC.GetValueOrDefault Then decHourMODC = decCurMODC.GetValueOrDefault
                         End If
                     Next
 
@@ -703,7 +703,7 @@ Namespace Lantarel.Breeze.QACertMain
                     decLoad = decCurLoad.GetValueOrDefault
 
                     'Assign all the values
-                    calcMODCDPA.SetValue(intIndex, decHour)
+                    calcMODCDPA.SetValue(intIndex, decHourMODC)
                     calcFuelFlowDPA.SetValue(intIndex, decTotalFacility)
                     calcHeatRateDPA.SetValue(intIndex, decTotalOS)
                     calcLoadDPA.SetValue(intIndex, decLoad)
