@@ -95,7 +95,7 @@ Namespace Lantarel.Breeze.DataImport
             ' removal exits the loop and the scan restarts until a full pass removes nothing.
             For Each config As BreezeHourlyConfigRecord In Me.Values
                'Parameter type of Unknown (0) is not welcome.
-               If config.Parameter = 0 Then
+               If config.Parameter = BreezeHourlyParameterEnum.Unknown Then
                   Remove(config.ItemName)
                   [continue] = True
                   Exit For
