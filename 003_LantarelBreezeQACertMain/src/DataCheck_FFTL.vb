@@ -471,7 +471,7 @@ Namespace Lantarel.Breeze.QACertMain
             End If
 
             ' grace period indicator should be blank, but it is OK if not.
-            If tsdAnalysis.GracePeriodIndicator <> 0 Then
+            If tsdAnalysis.GracePeriodIndicator <> XmlQACert.IndicatorType.Blank Then
                 strMsg = String.Format("Grace Period Indicator must be blank for test '{0}' system '{1}'.", tsdAnalysis.TestNumber, tsdAnalysis.MonitoringSystemID)
                 RaiseMessage(MessageType.Warnings, "BQAM-0173", strMsg)
 
@@ -1189,7 +1189,7 @@ Namespace Lantarel.Breeze.QACertMain
                 bRetVal = False
             End If
 
-            If tsdBaseline.GracePeriodIndicator <> 0 Then
+            If tsdBaseline.GracePeriodIndicator <> XmlQACert.IndicatorType.Blank Then
                 ' grace period indicator should be blank
                 strMsg = String.Format("Grace Period Indicator must be blank for test '{0}' system '{1}'.", tsdBaseline.TestNumber, tsdBaseline.MonitoringSystemID)
                 RaiseMessage(MessageType.Warnings, "BQAM-0363", strMsg)

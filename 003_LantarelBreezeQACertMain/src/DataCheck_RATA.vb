@@ -644,7 +644,7 @@ Public Module DataCheck_RATA
       End If
 
       ' A reason code of zero is taken as unset.
-      If tsd.TestReasonCode = 0 Then
+      If tsd.TestReasonCode = TestReasonCodeType.Blank Then
          sErr = String.Format("Test reason code cannot be blank for test '{0}' system '{1}'.", tsd.TestNumber, tsd.MonitoringSystemID)
          RaiseMessage(SeverityLevel.Warning, "BQAM-0476", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Warning, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
