@@ -236,7 +236,7 @@ Namespace Lantarel.Breeze.QACertMain
         Public Function CheckForMissingOrExtraneousSFTLAnalysis(mpMonPlan As MonitoringPlan, tsdSFTLChecks As List(Of TestSummaryData), dpasRawData As DPADictionary, Optional errors As List(Of SFTLConflicts) = Nothing) As Boolean
             Dim bSuccess As Boolean = True
             Dim strMsg As String
-            Dim cd As DateTime, ced As DateTime
+            Dim dtmBegin As DateTime, dtmEnd As DateTime
             Dim bStackNeedsSFTL, bSecondaryPresent, bPrimaryPresent, bSecondaryNeedsSFTL As Boolean
             Dim nllldOperatingLevel1, nllldOperatingLevel2 As LevelCodeType?
             Dim lstReqSFTL As List(Of RequiredSFTLCheck)
@@ -258,8 +258,8 @@ Namespace Lantarel.Breeze.QACertMain
 
             ' The reporting period is taken from the first raw data item. Checks are counted only
             ' if their quarter start falls within these inclusive bounds.
-            cd = dpasRawData.FirstItem.BeginDate
-            ced = dpasRawData.FirstItem.EndDate
+            dtmBegin = dpasRawData.FirstItem.BeginDate
+            dtmEnd = dpasRawData.FirstItem.EndDate
             'First check for systems that need measurements
             '***************************************************************************
             For Each reqItem In lstReqSFTL
@@ -278,7 +278,7 @@ Namespace Lantarel.Breeze.QACertMain
                 ' The monitoring load in effect at the end of the period decides the levels. A
                 ' USPID not found in the plan leaves both levels empty, so only OVER_SCR checks
                 ' can cover it.
-                If stack IsNot Nothing Then mlData = stack.FindMonitorLoad_(ced)
+                If stack IsNot Nothing Then mlData = stack.FindMonitorLoad_(dtmEnd)
                 If mlData IsNot Nothing Then
                     'determine primary level
                     nllldOperatingLevel1 = mlData.NormalLevelCode
@@ -315,7 +315,7 @@ Namespace Lantarel.Breeze.QACertMain
                     If (tsdCheck.TestTypeCode = TestTypeCodeType.C06_STACK_FLOW_TO_LOAD_CHECK) AndAlso _
                        (tsdCheck.USPID = reqItem.USPID) AndAlso _
                        (tsdCheck.MonitoringSystemID = reqItem.MID) AndAlso _
-                       (tsdCheck.FirstDateInQuarter_.GetValueOrDefault >= cd) AndAlso (tsdCheck.FirstDateInQuarter_.GetValueOrDefault <= ced) Then
+                       (tsdCheck.FirstDateInQuarter_.GetValueOrDefault >= dtmBegin) AndAlso (tsdCheck.FirstDateInQuarter_.GetValueOrDefault <= dtmEnd) Then
                         Dim flc As FlowToLoadCheckData = Nothing
                         If tsdCheck.Items.Count > 0 Then flc = TryCast(tsdCheck.Items(0), FlowToLoadCheckData)
                         If flc IsNot Nothing Then
@@ -372,7 +372,7 @@ Namespace Lantarel.Breeze.QACertMain
                     If (tsdCheck.TestTypeCode = TestTypeCodeType.C06_STACK_FLOW_TO_LOAD_CHECK) AndAlso _
                        (tsdCheck.USPID = reqItem.USPID) AndAlso _
                        (tsdCheck.MonitoringSystemID = reqItem.MID) AndAlso _
-                       (tsdCheck.FirstDateInQuarter_.GetValueOrDefault >= cd) AndAlso (tsdCheck.FirstDateInQuarter_.GetValueOrDefault <= ced) Then
+                       (tsdCheck.FirstDateInQuarter_.GetValueOrDefault >= dtmBegin) AndAlso (tsdCheck.FirstDateInQuarter_.GetValueOrDefault <= dtmEnd) Then
 
                         bTestPresent = True
                     End If
