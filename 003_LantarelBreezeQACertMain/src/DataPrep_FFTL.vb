@@ -1299,18 +1299,18 @@ Namespace Lantarel.Breeze.QACertMain
             Dim dblDiffSum As Decimal = 0
             Dim dblLoadSum As Decimal = 0
 
-            Dim datCount As Integer
+            Dim intStartIndex As Integer
             ' A start before the data evaluates every hour. A start after the last hour leaves the
             ' loop empty, so all counts stay 0 and both averages are Nothing.
             If startTime < dataDictionary.FirstItem.BeginDate Then
-                datCount = 0
+                intStartIndex = 0
             ElseIf startTime > dataDictionary.FirstItem.EndDate Then
-                datCount = dataDictionary.FirstItem.Count
+                intStartIndex = dataDictionary.FirstItem.Count
             Else
-                datCount = dataDictionary.FirstItem.IndexForTimestamp(startTime)
+                intStartIndex = dataDictionary.FirstItem.IndexForTimestamp(startTime)
             End If
 
-            For intCount As Integer = datCount To dataDictionary.FirstItem.Count - 1
+            For intCount As Integer = intStartIndex To dataDictionary.FirstItem.Count - 1
                 If dxDPAMODC.GetValue(intCount).HasValue Then
                     ' Only hours whose MODC value is exactly 0 feed the ratio. An hour with any
                     ' other code is skipped and enters no exclusion tally.
