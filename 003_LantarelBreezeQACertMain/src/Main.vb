@@ -863,7 +863,7 @@ Namespace Lantarel.Breeze.QACertMain
             Dim success As Boolean = True    ' true if things worked as expected
             Dim firstDate As Date
             Dim lastDate As Date
-            Dim requiredTime As Boolean
+            Dim hasRequiredTime As Boolean
             Dim insideTheQuarter As Boolean
 
             '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
@@ -880,7 +880,7 @@ Namespace Lantarel.Breeze.QACertMain
             For Each test In mTestSummaryData
 
                 'reset
-                requiredTime = True
+                hasRequiredTime = True
                 insideTheQuarter = True
 
                 Select Case test.TestTypeCode
@@ -888,7 +888,7 @@ Namespace Lantarel.Breeze.QACertMain
                         '2.2.3 Quality Assurance and Quality Control Requirements
                         'check for missing/wrong dates
                         If (Not (test.BeginDateTime_.HasValue AndAlso test.EndDateTime_.HasValue)) Then
-                            requiredTime = False
+                            hasRequiredTime = False
                         Else
                             If (test.BeginDateTime_.Value < firstDate) OrElse (test.EndDateTime_.Value > lastDate) Then
                                 insideTheQuarter = False
@@ -898,7 +898,7 @@ Namespace Lantarel.Breeze.QACertMain
                         '2.2.5 Stack Flow-to-Load Check for Heat Input Rate.
                         If Not test.FirstDateInQuarter_.HasValue Then
                             'Stack Flow-to-Load checks have a first date in quarter requirement for DPaDV
-                            requiredTime = False
+                            hasRequiredTime = False
                         Else
 
                             ' Only a first date earlier than the quarter is flagged. A later date
@@ -910,7 +910,7 @@ Namespace Lantarel.Breeze.QACertMain
                     Case TestTypeCodeType.FuelFlow2LoadCheck
                         If Not test.FirstDateInQuarter_.HasValue Then
                             'F-T-L checks have a first date in quarter requirement for DPaDV
-                            requiredTime = False
+                            hasRequiredTime = False
                         Else
                             If test.FirstDateInQuarter_.Value < firstDate Then
                                 insideTheQuarter = False
@@ -919,7 +919,7 @@ Namespace Lantarel.Breeze.QACertMain
                     Case TestTypeCodeType.FuelFlow2LoadAnalysis
                         '2.1.7.4 Certification Tests and On-Going QC Testing. 
                         If Not test.EndDateHour_.HasValue Then
-                            requiredTime = False
+                            hasRequiredTime = False
                         ElseIf test.EndDateHour_.Value > lastDate Then
                             insideTheQuarter = False
                         End If
@@ -933,7 +933,7 @@ Namespace Lantarel.Breeze.QACertMain
                         '2.3.2 Required RATAs
                         'check for missing/wrong dates
                         If (Not (test.BeginDateTime_.HasValue AndAlso test.EndDateTime_.HasValue)) Then
-                            requiredTime = False
+                            hasRequiredTime = False
                         Else
                             If (test.BeginDateTime_.Value < firstDate) OrElse (test.EndDateTime_.Value > lastDate) Then
                                 insideTheQuarter = False
@@ -944,7 +944,7 @@ Namespace Lantarel.Breeze.QACertMain
                 End Select
 
                 '   issue an error as necessary
-                If (Not requiredTime) Then
+                If (Not hasRequiredTime) Then
                     success = False
                     ' why is this error not required by efds?   does this need to be an error?
                     MessageRaising.RaiseMessage(SeverityLevel.ReallyBadError, UserDisplayLevel.Normal, "BQAM-0143", String.Format("Test '{0}' is missing a required time entry.", test.TestNumber))
