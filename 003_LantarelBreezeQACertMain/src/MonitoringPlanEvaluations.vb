@@ -1293,22 +1293,22 @@ Namespace Lantarel.Breeze.QACertMain
                     Dim curTestDate As Date = CalendarRoutines.CurrentIntegralTime(myRateF.EndDate, 3600, False)
                     Do While curTestDate >= myRateF.BeginDate
 
-                        Dim corVMC As TermiteDecimalMC = myRateF.GetVMC_DecimalMC(curTestDate)
+                        Dim curVMC As TermiteDecimalMC = myRateF.GetVMC_DecimalMC(curTestDate)
                         ' Hours with a down monitor code, or outside the window, are skipped
                         ' entirely. Every other hour marks the quarter as having data, even if the
                         ' hour is then counted as invalid.
-                        If Not MCFunctions.IsMonitorCodeDown(corVMC.MC) AndAlso curTestDate >= historyStartTime AndAlso curTestDate <= historyEndTime Then
+                        If Not MCFunctions.IsMonitorCodeDown(curVMC.MC) AndAlso curTestDate >= historyStartTime AndAlso curTestDate <= historyEndTime Then
 
                             isGoodData = True
 
                             'We have a VMC we must check for an ok value
-                            If Not MCFunctions.IsMonitorCodeGood(corVMC.MC) OrElse MCFunctions.IsMonitorCodeSubstitutedData(corVMC.MC) Then
+                            If Not MCFunctions.IsMonitorCodeGood(curVMC.MC) OrElse MCFunctions.IsMonitorCodeSubstitutedData(curVMC.MC) Then
                                 'Tag as invalid VMC
                                 rangeCountSummary.mInvalidCount += 1
 
                             Else
 
-                                Dim thePct As Decimal? = corVMC.GetValueOrDefault()
+                                Dim thePct As Decimal? = curVMC.GetValueOrDefault()
 
                                 ' Each threshold is counted only when it is given, and the
                                 ' comparisons are strict.
@@ -1324,8 +1324,8 @@ Namespace Lantarel.Breeze.QACertMain
                                     rangeCountSummary.mUnderTransitionCount += 1
                                 End If
 
-                                If corVMC.MC = MCFunctions.MCEnum.Missing2xSubstitutionUsed OrElse _
-                                    corVMC.MC = MCFunctions.MCEnum.MissingNormalized2XSubUsed Then
+                                If curVMC.MC = MCFunctions.MCEnum.Missing2xSubstitutionUsed OrElse _
+                                    curVMC.MC = MCFunctions.MCEnum.MissingNormalized2XSubUsed Then
                                     rangeCountSummary.m200PercentSubstitutionCount += 1
                                 End If
 
