@@ -379,17 +379,17 @@ Partial Public Class CalData
         ' This cedar unit ID matches a unit stack pipe ID in the mon plan
 
         ' Check for calibration_exclude
-        Dim calExclType As BreezeHourlyConfigRecord = Nothing
+        Dim calExclRecord As BreezeHourlyConfigRecord = Nothing
         ' The exclusion is looked up per plant, unit and PID, with the PID string in square
         ' brackets as the last key part.
-        calExclType = breezeConfig.ItemOrNothing(plantIDNum, unitID, _
+        calExclRecord = breezeConfig.ItemOrNothing(plantIDNum, unitID, _
           BreezeHourlyParameterEnum.Calibration_Exclude, _
           String.Format("[{0}]", PIDFunctions.PIDToStr(mid)))
         ' A PID is excluded only when its record is of Number type and its value converts to True.
         ' A record of any other type leaves the PID included.
-        If Not calExclType Is Nothing _
-        AndAlso calExclType.DataSourceType = DataSourceTypeEnum.Number _
-        AndAlso Convert.ToBoolean(calExclType.DataSourceNumber) Then
+        If Not calExclRecord Is Nothing _
+        AndAlso calExclRecord.DataSourceType = DataSourceTypeEnum.Number _
+        AndAlso Convert.ToBoolean(calExclRecord.DataSourceNumber) Then
           IDOK = False
         End If
 
