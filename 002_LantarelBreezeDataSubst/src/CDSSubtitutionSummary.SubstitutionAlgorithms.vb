@@ -18,7 +18,7 @@ Partial Public Class CDSSubtitutionSummary
         Dim blHaveBeforeHourAverage As Boolean
         Dim blHaveAfterHourAverage As Boolean
         Dim intStatCount As Integer
-        Dim hapCurr As CDSSubstitutionData
+        Dim sdCurr As CDSSubstitutionData
         Dim mdPrevHour As CDSMonitorData
         Dim mdCurrHour As CDSMonitorData
         Dim intCurrIndex As Integer
@@ -518,9 +518,9 @@ Partial Public Class CDSSubtitutionSummary
                                             mdPrevHour.Tag = CInt(mdPrevHour.ReplaceMethod)
                                         End If
                                     End If
-                                    hapCurr = New CDSSubstitutionData
-                                    hapCurr.PreviousData = mdCurrHour
-                                    hapCurr.ReplacedData = mdPrevHour
+                                    sdCurr = New CDSSubstitutionData
+                                    sdCurr.PreviousData = mdCurrHour
+                                    sdCurr.ReplacedData = mdPrevHour
 
                                     'set availability status based on last hour... using hourly or more specific availability
                                     If _blnUseHourlyAvail = True Then
@@ -545,22 +545,22 @@ Partial Public Class CDSSubtitutionSummary
                                         End If
 
                                         If mdPrevAvail IsNot Nothing AndAlso IsNumeric(mdPrevAvail.Value) Then
-                                            hapCurr.Availability = CDbl(mdPrevAvail.Value)
+                                            sdCurr.Availability = CDbl(mdPrevAvail.Value)
                                         Else
-                                            hapCurr.Availability = 0.0#
+                                            sdCurr.Availability = 0.0#
                                         End If
                                     Else
-                                        hapCurr.Availability = dblPreviousAvail
+                                        sdCurr.Availability = dblPreviousAvail
                                     End If
 
                                     If dblAvailabilityOverride.HasValue = True Then
-                                        hapCurr.Availability = dblAvailabilityOverride.Value
+                                        sdCurr.Availability = dblAvailabilityOverride.Value
                                     End If
 
                                     'set the substuted value
-                                    hapCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
-                                    hapCurr.IsCoFire = blnIsCoFire
-                                    hapCurr.FuelID = intReportedFuelID
+                                    sdCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
+                                    sdCurr.IsCoFire = blnIsCoFire
+                                    sdCurr.FuelID = intReportedFuelID
 
                                     ' Every hour of the block is computed, including hours before
                                     ' intStatCount. Only hours inside the window whose raw tag is
@@ -570,11 +570,11 @@ Partial Public Class CDSSubtitutionSummary
                                     ' hours.
                                     If intCurrIndex < intStatCount + intDataCount AndAlso _
                                     intCurrIndex >= intStatCount AndAlso _
-                                    hapCurr.PreviousData.IsTagNonReplaceable = False Then
+                                    sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                         ' The count is raised first, so StoreByIndex writes into
                                         ' the new last slot.
                                         sdaSubbedData.DataCount += 1
-                                        sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, hapCurr)
+                                        sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
                                     End If
                                 Next
 
@@ -655,7 +655,7 @@ Partial Public Class CDSSubtitutionSummary
                                             intReportedFuelID = -1
                                             blnIsCoFire = False
                                     End Select
-                                    hapCurr = New CDSSubstitutionData
+                                    sdCurr = New CDSSubstitutionData
                                     mdCurrHour = _mdaRawData.RetrieveByIndex(intCurrIndex)
                                     If mdCurrHour Is Nothing Then mdCurrHour = New CDSMonitorData
 
@@ -684,16 +684,16 @@ Partial Public Class CDSSubtitutionSummary
                                         End If
 
                                         If mdPrevAvail IsNot Nothing AndAlso IsNumeric(mdPrevAvail.Value) Then
-                                            hapCurr.Availability = CDbl(mdPrevAvail.Value)
+                                            sdCurr.Availability = CDbl(mdPrevAvail.Value)
                                         Else
-                                            hapCurr.Availability = 0.0#
+                                            sdCurr.Availability = 0.0#
                                         End If
 
                                         ' The override is applied before the band test. Because
                                         ' dblPreviousAvail was overridden to the same value, no
                                         ' band change can fire while an override is set.
                                         If dblAvailabilityOverride.HasValue = True Then
-                                            hapCurr.Availability = dblAvailabilityOverride.Value
+                                            sdCurr.Availability = dblAvailabilityOverride.Value
                                         End If
 
                                         'if availability is increased make sure that if we get below 100, 90, 80% that 
@@ -711,24 +711,24 @@ Partial Public Class CDSSubtitutionSummary
                                                 dblTestVal2 = 80.0#
                                                 dblTestVal3 = 70.0#
                                             End If
-                                            If hapCurr.Availability >= dblTestVal1 AndAlso dblPreviousAvail < dblTestVal1 Then
-                                                dblPreviousAvail = hapCurr.Availability
+                                            If sdCurr.Availability >= dblTestVal1 AndAlso dblPreviousAvail < dblTestVal1 Then
+                                                dblPreviousAvail = sdCurr.Availability
                                                 SetSubstitutionArray(dblPreviousAvail, intAvailCount, 9999)
-                                            ElseIf hapCurr.Availability >= dblTestVal2 AndAlso hapCurr.Availability < dblTestVal1 AndAlso _
+                                            ElseIf sdCurr.Availability >= dblTestVal2 AndAlso sdCurr.Availability < dblTestVal1 AndAlso _
                                             (dblPreviousAvail >= dblTestVal1 OrElse dblPreviousAvail < dblTestVal2) Then
-                                                dblPreviousAvail = hapCurr.Availability
+                                                dblPreviousAvail = sdCurr.Availability
                                                 SetSubstitutionArray(dblPreviousAvail, intAvailCount, 9999)
-                                            ElseIf hapCurr.Availability >= dblTestVal3 AndAlso hapCurr.Availability < dblTestVal2 AndAlso _
+                                            ElseIf sdCurr.Availability >= dblTestVal3 AndAlso sdCurr.Availability < dblTestVal2 AndAlso _
                                             (dblPreviousAvail >= dblTestVal2 OrElse dblPreviousAvail < dblTestVal3) Then
-                                                dblPreviousAvail = hapCurr.Availability
+                                                dblPreviousAvail = sdCurr.Availability
                                                 SetSubstitutionArray(dblPreviousAvail, intAvailCount, 9999)
-                                            ElseIf dblPreviousAvail >= dblTestVal3 AndAlso hapCurr.Availability < dblTestVal3 Then
-                                                dblPreviousAvail = hapCurr.Availability
+                                            ElseIf dblPreviousAvail >= dblTestVal3 AndAlso sdCurr.Availability < dblTestVal3 Then
+                                                dblPreviousAvail = sdCurr.Availability
                                                 SetSubstitutionArray(dblPreviousAvail, intAvailCount, 9999)
                                             End If
                                         End If
                                     Else
-                                        hapCurr.Availability = dblPreviousAvail
+                                        sdCurr.Availability = dblPreviousAvail
                                     End If
 
                                     'get the data into a freshly made monitor data point
@@ -780,17 +780,17 @@ Partial Public Class CDSSubtitutionSummary
                                     End If
 
                                     'set the substuted value
-                                    hapCurr.PreviousData = mdCurrHour
-                                    hapCurr.ReplacedData = mdPrevHour
-                                    hapCurr.IsCoFire = blnIsCoFire
-                                    hapCurr.FuelID = intReportedFuelID
-                                    hapCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
+                                    sdCurr.PreviousData = mdCurrHour
+                                    sdCurr.ReplacedData = mdPrevHour
+                                    sdCurr.IsCoFire = blnIsCoFire
+                                    sdCurr.FuelID = intReportedFuelID
+                                    sdCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
 
                                     If intCurrIndex < intStatCount + intDataCount AndAlso _
                                     intCurrIndex >= intStatCount AndAlso _
-                                    hapCurr.PreviousData.IsTagNonReplaceable = False Then
+                                    sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                         sdaSubbedData.DataCount += 1
-                                        sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, hapCurr)
+                                        sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
                                     End If
                                 Next
                             Case CDSSubstitutionRules.StandardNOx, CDSSubstitutionRules.CoFireNOx, _
@@ -952,9 +952,9 @@ Partial Public Class CDSSubtitutionSummary
                                             mdPrevHour.Tag = CInt(mdPrevHour.ReplaceMethod)
                                         End If
                                     End If
-                                    hapCurr = New CDSSubstitutionData
-                                    hapCurr.PreviousData = mdCurrHour
-                                    hapCurr.ReplacedData = mdPrevHour
+                                    sdCurr = New CDSSubstitutionData
+                                    sdCurr.PreviousData = mdCurrHour
+                                    sdCurr.ReplacedData = mdPrevHour
 
                                     'set availability status based on last hour... using hourly or more specific availability
                                     If _blnUseHourlyAvail = True Then
@@ -979,16 +979,16 @@ Partial Public Class CDSSubtitutionSummary
                                         End If
 
                                         If mdPrevAvail IsNot Nothing AndAlso IsNumeric(mdPrevAvail.Value) Then
-                                            hapCurr.Availability = CDbl(mdPrevAvail.Value)
+                                            sdCurr.Availability = CDbl(mdPrevAvail.Value)
                                         Else
-                                            hapCurr.Availability = 0.0#
+                                            sdCurr.Availability = 0.0#
                                         End If
                                     Else
-                                        hapCurr.Availability = dblPreviousAvail
+                                        sdCurr.Availability = dblPreviousAvail
                                     End If
 
                                     If dblAvailabilityOverride.HasValue = True Then
-                                        hapCurr.Availability = dblAvailabilityOverride.Value
+                                        sdCurr.Availability = dblAvailabilityOverride.Value
                                     End If
 
                                     ' Add-on control adjustments apply only when both the
@@ -1005,8 +1005,8 @@ Partial Public Class CDSSubtitutionSummary
                                             If GetAddOnControlsStatus(intCurrIndex).GetValueOrDefault() = True Then
                                                 Dim mdMaxControlled As CDSMonitorData = _mdaMaxControlledValues.RetrieveByIndex(intCurrIndex)
                                                 If mdMaxControlled IsNot Nothing AndAlso IsNumeric(mdMaxControlled.Value) Then
-                                                    hapCurr.ReplacedData.Value = mdMaxControlled.Value
-                                                    hapCurr.ReplacedData.Tag = CDSReplaceTags.MaxControlledValueInitial
+                                                    sdCurr.ReplacedData.Value = mdMaxControlled.Value
+                                                    sdCurr.ReplacedData.Tag = CDSReplaceTags.MaxControlledValueInitial
                                                 End If
                                             End If
                                         End If
@@ -1017,24 +1017,24 @@ Partial Public Class CDSSubtitutionSummary
                                            mdPrevHour.ReplaceMethod <> CDSReplaceTags.MaxValueInitial Then
                                             If GetAddOnControlsStatus(intCurrIndex).GetValueOrDefault() = False Then
                                                 'controls off, not an initial sub MOD
-                                                hapCurr.ReplacedData.Value = _mdaaFuelMaxes(0).RetrieveByIndex(intCurrIndex).Value
-                                                hapCurr.ReplacedData.Tag = CDSReplaceTags.MaxValueAddOnControlsNotOperating
+                                                sdCurr.ReplacedData.Value = _mdaaFuelMaxes(0).RetrieveByIndex(intCurrIndex).Value
+                                                sdCurr.ReplacedData.Tag = CDSReplaceTags.MaxValueAddOnControlsNotOperating
                                             End If
                                         End If
                                     End If
 
                                     ' Load holds the bin used, or -1 for an OpBin hour without a
                                     ' usable bin.
-                                    hapCurr.Load = intBin
-                                    hapCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
-                                    hapCurr.IsCoFire = blnIsCoFire
-                                    hapCurr.FuelID = intReportedFuelID
+                                    sdCurr.Load = intBin
+                                    sdCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
+                                    sdCurr.IsCoFire = blnIsCoFire
+                                    sdCurr.FuelID = intReportedFuelID
 
                                     If intCurrIndex < intStatCount + intDataCount AndAlso _
                                     intCurrIndex >= intStatCount AndAlso _
-                                    hapCurr.PreviousData.IsTagNonReplaceable = False Then
+                                    sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                         sdaSubbedData.DataCount += 1
-                                        sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, hapCurr)
+                                        sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
                                     End If
                                 Next
 
@@ -1147,7 +1147,7 @@ Partial Public Class CDSSubtitutionSummary
                                             blnIsCoFire = False
                                     End Select
 
-                                    hapCurr = New CDSSubstitutionData
+                                    sdCurr = New CDSSubstitutionData
                                     mdCurrHour = _mdaRawData.RetrieveByIndex(intCurrIndex)
                                     If mdCurrHour Is Nothing Then mdCurrHour = New CDSMonitorData
 
@@ -1174,13 +1174,13 @@ Partial Public Class CDSSubtitutionSummary
                                         End If
 
                                         If mdPrevAvail IsNot Nothing AndAlso IsNumeric(mdPrevAvail.Value) Then
-                                            hapCurr.Availability = CDbl(mdPrevAvail.Value)
+                                            sdCurr.Availability = CDbl(mdPrevAvail.Value)
                                         Else
-                                            hapCurr.Availability = 0.0#
+                                            sdCurr.Availability = 0.0#
                                         End If
 
                                         If dblAvailabilityOverride.HasValue = True Then
-                                            hapCurr.Availability = dblAvailabilityOverride.Value
+                                            sdCurr.Availability = dblAvailabilityOverride.Value
                                         End If
 
                                         'if availability is increased make sure that if we get below 100, 90, 80% that 
@@ -1189,24 +1189,24 @@ Partial Public Class CDSSubtitutionSummary
                                             Dim dblTestVal1 As Double = 95.0#
                                             Dim dblTestVal2 As Double = 90.0#
                                             Dim dblTestVal3 As Double = 80.0#
-                                            If hapCurr.Availability >= dblTestVal1 AndAlso dblPreviousAvail < dblTestVal1 Then
-                                                dblPreviousAvail = hapCurr.Availability
+                                            If sdCurr.Availability >= dblTestVal1 AndAlso dblPreviousAvail < dblTestVal1 Then
+                                                dblPreviousAvail = sdCurr.Availability
                                                 SetSubstitutionArray(dblPreviousAvail, intAvailCount, 9999)
-                                            ElseIf hapCurr.Availability >= dblTestVal2 AndAlso hapCurr.Availability < dblTestVal1 AndAlso _
+                                            ElseIf sdCurr.Availability >= dblTestVal2 AndAlso sdCurr.Availability < dblTestVal1 AndAlso _
                                             (dblPreviousAvail >= dblTestVal1 OrElse dblPreviousAvail < dblTestVal2) Then
-                                                dblPreviousAvail = hapCurr.Availability
+                                                dblPreviousAvail = sdCurr.Availability
                                                 SetSubstitutionArray(dblPreviousAvail, intAvailCount, 9999)
-                                            ElseIf hapCurr.Availability >= dblTestVal3 AndAlso hapCurr.Availability < dblTestVal2 AndAlso _
+                                            ElseIf sdCurr.Availability >= dblTestVal3 AndAlso sdCurr.Availability < dblTestVal2 AndAlso _
                                             (dblPreviousAvail >= dblTestVal2 OrElse dblPreviousAvail < dblTestVal3) Then
-                                                dblPreviousAvail = hapCurr.Availability
+                                                dblPreviousAvail = sdCurr.Availability
                                                 SetSubstitutionArray(dblPreviousAvail, intAvailCount, 9999)
-                                            ElseIf dblPreviousAvail >= dblTestVal3 AndAlso hapCurr.Availability < dblTestVal3 Then
-                                                dblPreviousAvail = hapCurr.Availability
+                                            ElseIf dblPreviousAvail >= dblTestVal3 AndAlso sdCurr.Availability < dblTestVal3 Then
+                                                dblPreviousAvail = sdCurr.Availability
                                                 SetSubstitutionArray(dblPreviousAvail, intAvailCount, 9999)
                                             End If
                                         End If
                                     Else
-                                        hapCurr.Availability = dblPreviousAvail
+                                        sdCurr.Availability = dblPreviousAvail
                                     End If
 
                                     mdPrevHour = New CDSMonitorData
@@ -1328,7 +1328,7 @@ Partial Public Class CDSSubtitutionSummary
                                     End If
 
                                     'Re-code the look back max as a MODC22 (Lookback Max * 1.25) depending on the Add-on controls status.
-                                    If mdPrevHour.ReplaceMethod = CDSReplaceTags.LookBackMax AndAlso hapCurr.Availability >= 80 AndAlso hapCurr.Availability < 90 Then
+                                    If mdPrevHour.ReplaceMethod = CDSReplaceTags.LookBackMax AndAlso sdCurr.Availability >= 80 AndAlso sdCurr.Availability < 90 Then
                                         If _mdaMaxControlledValues IsNot Nothing AndAlso _mdaAddOnControlsStatus IsNot Nothing Then
                                             If GetAddOnControlsStatus(intCurrIndex).GetValueOrDefault() = True Then
                                                 mdPrevHour.Tag = CDSReplaceTags.LookBackMaxControlledOff
@@ -1339,7 +1339,7 @@ Partial Public Class CDSSubtitutionSummary
                                     'For availabilty < 80%, if control occured and it was off in this hour,
                                     'determine if the Max value controlled should be used instead of the above 
                                     'substitite value.
-                                    If mdPrevHour.ReplaceMethod = CDSReplaceTags.MaxValue AndAlso hapCurr.Availability < 80 Then
+                                    If mdPrevHour.ReplaceMethod = CDSReplaceTags.MaxValue AndAlso sdCurr.Availability < 80 Then
                                         If _mdaMaxControlledValues IsNot Nothing AndAlso _mdaAddOnControlsStatus IsNot Nothing Then
                                             If GetAddOnControlsStatus(intCurrIndex).GetValueOrDefault() = True Then
                                                 mdCurrAvail = _mdaMaxControlledValues.RetrieveByIndex(intCurrIndex)
@@ -1359,18 +1359,18 @@ Partial Public Class CDSSubtitutionSummary
                                                     ' stops after one level. Every hour that reaches
                                                     ' this point pays for a full substitution pass.
                                                     Dim sdaProcessedDataArray2 As CDSSubstitutionDataArray = cdsProcessLookback.GetSubstitutedValuesCore(_mdaRawData.IndexToDate(intCurrIndex), 1, False, 80)
-                                                    Dim hapProcessedDataPoint As CDSSubstitutionData = sdaProcessedDataArray2.RetrieveByIndex(0)
+                                                    Dim sdProcessedDataPoint As CDSSubstitutionData = sdaProcessedDataArray2.RetrieveByIndex(0)
                                                     ' Only a lookback-max result from the inner pass is
                                                     ' used; any other outcome leaves the maximum in
                                                     ' place.
-                                                    If hapProcessedDataPoint IsNot Nothing AndAlso _
-                                                    (hapProcessedDataPoint.ReplacedData.ReplaceMethod = CDSReplaceTags.LookBackMax OrElse _
-                                                    hapProcessedDataPoint.ReplacedData.ReplaceMethod = CDSReplaceTags.LookBackMaxControlled_ImplementedAsLookbackMax) Then
-                                                        If IsNumeric(hapProcessedDataPoint.ReplacedData.Value) AndAlso IsNumeric(mdPrevHour.Value) Then
+                                                    If sdProcessedDataPoint IsNot Nothing AndAlso _
+                                                    (sdProcessedDataPoint.ReplacedData.ReplaceMethod = CDSReplaceTags.LookBackMax OrElse _
+                                                    sdProcessedDataPoint.ReplacedData.ReplaceMethod = CDSReplaceTags.LookBackMaxControlled_ImplementedAsLookbackMax) Then
+                                                        If IsNumeric(sdProcessedDataPoint.ReplacedData.Value) AndAlso IsNumeric(mdPrevHour.Value) Then
                                                             Dim dblMaxNotControlledValue As Double = CDbl(mdPrevHour.Value)
                                                             ' Example: an inner lookback maximum of 200 gives
                                                             ' 250.
-                                                            Dim dblMaxValueFor22 As Double = CDbl(hapProcessedDataPoint.ReplacedData.Value) * 1.25
+                                                            Dim dblMaxValueFor22 As Double = CDbl(sdProcessedDataPoint.ReplacedData.Value) * 1.25
                                                             Dim dblMaxValueControlled As Double = CDbl(mdCurrAvail.Value)
                                                             ' The maximum is replaced only when both candidates
                                                             ' are below the uncontrolled maximum, and the higher
@@ -1401,18 +1401,18 @@ Partial Public Class CDSSubtitutionSummary
                                     End If
 
                                     'set the substuted value
-                                    hapCurr.PreviousData = mdCurrHour
-                                    hapCurr.ReplacedData = mdPrevHour
-                                    hapCurr.Load = intBin
-                                    hapCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
-                                    hapCurr.IsCoFire = blnIsCoFire
-                                    hapCurr.FuelID = intReportedFuelID
+                                    sdCurr.PreviousData = mdCurrHour
+                                    sdCurr.ReplacedData = mdPrevHour
+                                    sdCurr.Load = intBin
+                                    sdCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
+                                    sdCurr.IsCoFire = blnIsCoFire
+                                    sdCurr.FuelID = intReportedFuelID
 
                                     If intCurrIndex < intStatCount + intDataCount AndAlso _
                                     intCurrIndex >= intStatCount AndAlso _
-                                    hapCurr.PreviousData.IsTagNonReplaceable = False Then
+                                    sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                         sdaSubbedData.DataCount += 1
-                                        sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, hapCurr)
+                                        sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
                                     End If
                                 Next
                         End Select
@@ -1529,27 +1529,27 @@ Partial Public Class CDSSubtitutionSummary
                                 End If
 
                                 'set the substuted value
-                                hapCurr = New CDSSubstitutionData
-                                hapCurr.PreviousData = mdCurrHour
-                                hapCurr.ReplacedData = mdPrevHour
-                                hapCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
-                                hapCurr.Load = intBin
+                                sdCurr = New CDSSubstitutionData
+                                sdCurr.PreviousData = mdCurrHour
+                                sdCurr.ReplacedData = mdPrevHour
+                                sdCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
+                                sdCurr.Load = intBin
                                 ' The raw path reports no fuel; only IsCoFire distinguishes the
                                 ' hours.
-                                hapCurr.FuelID = -1
+                                sdCurr.FuelID = -1
 
                                 If intFuelIndex = 0 Then
                                     'non cofired fuel
-                                    hapCurr.IsCoFire = False
+                                    sdCurr.IsCoFire = False
                                 Else
-                                    hapCurr.IsCoFire = True
+                                    sdCurr.IsCoFire = True
                                 End If
 
                                 If intCurrIndex < intStatCount + intDataCount AndAlso _
                                 intCurrIndex >= intStatCount AndAlso _
-                                hapCurr.PreviousData.IsTagNonReplaceable = False Then
+                                sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                     sdaSubbedData.DataCount += 1
-                                    sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, hapCurr)
+                                    sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
                                 End If
                             Next
                         End If
@@ -1672,25 +1672,25 @@ Partial Public Class CDSSubtitutionSummary
                                     End If
 
                                     'set the substuted value
-                                    hapCurr = New CDSSubstitutionData
-                                    hapCurr.PreviousData = mdCurrHour
-                                    hapCurr.ReplacedData = mdPrevHour
-                                    hapCurr.TimeStamp = _mdaaFuelData(intFuelIndex).IndexToDate(intCurrIndex)
-                                    hapCurr.Load = intBin
-                                    hapCurr.FuelID = intFuelIndex
+                                    sdCurr = New CDSSubstitutionData
+                                    sdCurr.PreviousData = mdCurrHour
+                                    sdCurr.ReplacedData = mdPrevHour
+                                    sdCurr.TimeStamp = _mdaaFuelData(intFuelIndex).IndexToDate(intCurrIndex)
+                                    sdCurr.Load = intBin
+                                    sdCurr.FuelID = intFuelIndex
 
                                     If intFuelID = 0 Then
                                         'non cofired fuel
-                                        hapCurr.IsCoFire = False
+                                        sdCurr.IsCoFire = False
                                     Else
-                                        hapCurr.IsCoFire = True
+                                        sdCurr.IsCoFire = True
                                     End If
 
                                     If intCurrIndex < intStatCount + intDataCount AndAlso _
                                     intCurrIndex >= intStatCount AndAlso _
-                                    hapCurr.PreviousData.IsTagNonReplaceable = False Then
+                                    sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                         sdaSubbedData.DataCount += 1
-                                        sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, hapCurr)
+                                        sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
                                     End If
                                 Next
                             End If
@@ -1737,16 +1737,16 @@ Partial Public Class CDSSubtitutionSummary
                             End If
                             mdPrevHour.Tag = CDSReplaceTags.MaxValue
 
-                            hapCurr = New CDSSubstitutionData
-                            hapCurr.PreviousData = mdCurrHour
-                            hapCurr.ReplacedData = mdPrevHour
-                            hapCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
+                            sdCurr = New CDSSubstitutionData
+                            sdCurr.PreviousData = mdCurrHour
+                            sdCurr.ReplacedData = mdPrevHour
+                            sdCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
 
                             If intCurrIndex < intStatCount + intDataCount AndAlso _
                             intCurrIndex >= intStatCount AndAlso _
-                            hapCurr.PreviousData.IsTagNonReplaceable = False Then
+                            sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                 sdaSubbedData.DataCount += 1
-                                sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, hapCurr)
+                                sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
                             End If
                         Next
                     End If
