@@ -438,7 +438,7 @@ Public Class CDSAvailabilitySummary
     ''' <returns>CDSMonitorDataArray</returns>
     Public Function GetAvailabilities(ByVal dtmTargetDate As DateTime, ByVal intDataCount As Integer) As CDSMonitorDataArray Implements IGetAvailabilities.GetAvailabilities
         'Initialize results value for availabilities and data count calculations.
-        Dim madResults As New CDSMonitorDataArray("")
+        Dim mdaResults As New CDSMonitorDataArray("")
         Dim intGoodHours As Integer = 0
         Dim intInvalidHours As Integer = 0
 
@@ -456,7 +456,7 @@ Public Class CDSAvailabilitySummary
             CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Error, "AvailSumm: GetAvailabilities", _
                                               "CDS-A003", "No data supplied.")
             ' Every refusal below also returns this same unfilled result array.
-            Return madResults
+            Return mdaResults
         End If
 
         'Now we need to test to see if the certification date is present.  If it isn't and we don't recalculate existing average data
@@ -470,7 +470,7 @@ Public Class CDSAvailabilitySummary
             CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Warning, "AvailSumm: GetAvailabilities", _
                                               "CDS-A004", "Requested index is prior to certification.  Certification: " _
                                               & dtmCertDate & " Request: " & dtmTargetDate & ".")
-            Return madResults
+            Return mdaResults
         End If
 
         'Now we need to test the index range to make sure that it fits within the indexes of the data set.  We'll throw an error and
@@ -478,17 +478,17 @@ Public Class CDSAvailabilitySummary
         If intTargetIndex < 0 Then
             CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Error, "AvailSumm: GetAvailabilities", _
                                               "CDS-A005", "Index below range.  " & dtmTargetDate & " < " & mdaMonitorArray.StartTime & ".")
-            Return madResults
+            Return mdaResults
         ElseIf intTargetIndex >= mdaMonitorArray.DataCount Then
             CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Error, "AvailSumm: GetAvailabilities", _
                                               "CDS-A006", "Index above range.  " & dtmTargetDate & " > " & mdaMonitorArray.EndTime & ".")
-            Return madResults
+            Return mdaResults
         ElseIf intTargetIndex + intDataCount - 1 >= mdaMonitorArray.DataCount Then
             CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Error, "AvailSumm: GetAvailabilities", _
                                               "CDS-A007", "Index & Count above range.  " & dtmTargetDate & " to " _
                                               & dtmTargetDate.AddSeconds((intDataCount - 1) * mdaMonitorArray.SecondsInterval) _
                                               & " > " & mdaMonitorArray.EndTime & ".")
-            Return madResults
+            Return mdaResults
         End If
 
         'Here we check to see whether we have enough data to calculate percentages.
@@ -867,9 +867,9 @@ Public Class CDSAvailabilitySummary
 
 
         'Now that we have good and 
-        madResults.StartTime() = mdaMonitorArray.IndexToDate(intTargetIndex)
-        madResults.SecondsInterval() = mdaMonitorArray.SecondsInterval
-        madResults.DataCount = intDataCount
+        mdaResults.StartTime() = mdaMonitorArray.IndexToDate(intTargetIndex)
+        mdaResults.SecondsInterval() = mdaMonitorArray.SecondsInterval
+        mdaResults.DataCount = intDataCount
 
         Dim dtmResult As New CDSMonitorData
         Dim dblResult As Double                  'Hold the double percent value here.
@@ -901,7 +901,7 @@ Public Class CDSAvailabilitySummary
                     dtmResult.Validity = CDSDefs.CDSValidityTags.Good
 
                     'Store the value.
-                    madResults.StoreByIndex(intDataHour, dtmResult)
+                    mdaResults.StoreByIndex(intDataHour, dtmResult)
                     ' Moves the head one hour. At the end of the last block the head stays on that
                     ' block's last hour. Because the requested range lies inside the data, this
                     ' can only happen after the final data hour has been stored.
@@ -1153,7 +1153,7 @@ Public Class CDSAvailabilitySummary
                     dtmResult.Validity = CDSDefs.CDSValidityTags.Good
 
                     'Store the value.
-                    madResults.StoreByIndex(intDataHour, dtmResult)
+                    mdaResults.StoreByIndex(intDataHour, dtmResult)
                     lngStartBlockCount += 1
 
                     'Test to see if we've reached the end of the block.  Go to the next item.  Test to see if we've reached the end of the array
@@ -1407,7 +1407,7 @@ Public Class CDSAvailabilitySummary
                 Next
         End Select
 
-        Return madResults
+        Return mdaResults
     End Function
 
     ''' <summary>

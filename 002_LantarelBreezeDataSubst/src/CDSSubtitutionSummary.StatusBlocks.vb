@@ -10,7 +10,7 @@ Partial Public Class CDSSubtitutionSummary
     ''' blocks (start 0, size 2, Good), (2, 2, Down) and (4, 1, Invalid).
     ''' </summary>
     Private Sub RecalculateStatusBlocks(Optional ByVal intArrayIndex As Integer = -1)
-        Dim intIndex As Integer = 0, intCurrentStatusBlockIndex As Integer = 0, mdtmSample As CDSMonitorData
+        Dim intIndex As Integer = 0, intCurrentStatusBlockIndex As Integer = 0, mdSample As CDSMonitorData
         Dim mmdaArray As CDSMonitorDataArray, mblnStopInnerLoop As Boolean
         Dim dtmTemp As Date, intRawMonth As Integer, intRawDay As Integer
         'deal with the first case where we need a default array
@@ -34,10 +34,10 @@ Partial Public Class CDSSubtitutionSummary
         ' With no samples the result is one Invalid block of size zero, not an empty array.
         If mmdaArray.DataCount > 0 Then
             'now get a data sample
-            mdtmSample = mmdaArray.RetrieveByIndex(intIndex)
+            mdSample = mmdaArray.RetrieveByIndex(intIndex)
             ' A missing sample is replaced by a default object, so the Validity tests below
             ' never read Nothing.
-            If mdtmSample Is Nothing Then mdtmSample = New CDSMonitorData()
+            If mdSample Is Nothing Then mdSample = New CDSMonitorData()
         Else
             'this cannot happen with this case, we have no data we will 
             'assume everything is invalid... because if there is no data than cdc will not substitute
@@ -61,9 +61,9 @@ Partial Public Class CDSSubtitutionSummary
             ' of blocks found so far.
             _sbaStatusBlocks(intCurrentStatusBlockIndex).intStartIndex = intIndex
             _sbaStatusBlocks(intCurrentStatusBlockIndex).intBlockSize = 1
-            Select Case mdtmSample.Validity
+            Select Case mdSample.Validity
                 Case CDSValidityTags.Good
-                    If mdtmSample.IsTagGoodWithNumber = True Then
+                    If mdSample.IsTagGoodWithNumber = True Then
                         _sbaStatusBlocks(intCurrentStatusBlockIndex).intValidity = CDSValidityTags.Good
                     Else
                         _sbaStatusBlocks(intCurrentStatusBlockIndex).intValidity = CDSValidityTags.Invalid
@@ -73,7 +73,7 @@ Partial Public Class CDSSubtitutionSummary
                 Case CDSValidityTags.Invalid, CDSValidityTags.NonReplacable
                     _sbaStatusBlocks(intCurrentStatusBlockIndex).intValidity = CDSValidityTags.Invalid
             End Select
-            ' The sample that ends the inner loop stays in mdtmSample, with intIndex pointing
+            ' The sample that ends the inner loop stays in mdSample, with intIndex pointing
             ' at it. The outer loop opens the next block from that same sample, so no hour is
             ' skipped or counted twice.
             mblnStopInnerLoop = False
@@ -89,17 +89,17 @@ Partial Public Class CDSSubtitutionSummary
                     'get the next month for comparision
                     intRawMonth = mmdaArray.IndexToDate(intIndex).Month
                     'get the next data sample
-                    mdtmSample = mmdaArray.RetrieveByIndex(intIndex)
-                    If mdtmSample Is Nothing Then mdtmSample = New CDSMonitorData()
+                    mdSample = mmdaArray.RetrieveByIndex(intIndex)
+                    If mdSample Is Nothing Then mdSample = New CDSMonitorData()
                     ' A block keeps growing only while the next sample matches its class. The
                     ' first mismatch ends it.
                     Select Case _sbaStatusBlocks(intCurrentStatusBlockIndex).intValidity
                         Case CDSValidityTags.Good
-                            If mdtmSample.IsTagGoodWithNumber = False Then mblnStopInnerLoop = True
+                            If mdSample.IsTagGoodWithNumber = False Then mblnStopInnerLoop = True
                         Case CDSValidityTags.Down
-                            If mdtmSample.IsTagDown = False Then mblnStopInnerLoop = True
+                            If mdSample.IsTagDown = False Then mblnStopInnerLoop = True
                         Case CDSValidityTags.Invalid
-                            If mdtmSample.IsTagInvalid = False Then mblnStopInnerLoop = True
+                            If mdSample.IsTagInvalid = False Then mblnStopInnerLoop = True
                     End Select
                     ' Only rules 1 to 6 split a block at a quarter start. Under any other
                     ' rule, a run of the same class can span quarters.

@@ -690,8 +690,8 @@ Public Class CDSSubstitutionData
         ' A Nothing or foreign object compares as smaller, so this object sorts after it.
         If obj Is Nothing Or Not (TypeOf obj Is CDSSubstitutionData) Then Return 1
 
-        Dim stnToCompare As CDSSubstitutionData = CType(obj, CDSSubstitutionData)
-        Dim tsDiff As TimeSpan = Me.dtmTimeStamp.Subtract(stnToCompare.dtmTimeStamp)
+        Dim sdToCompare As CDSSubstitutionData = CType(obj, CDSSubstitutionData)
+        Dim tsDiff As TimeSpan = Me.dtmTimeStamp.Subtract(sdToCompare.dtmTimeStamp)
 
         ' Timestamps within 3 seconds of each other count as the same time, and FuelID then
         ' decides the order. Example: 10:00:00 with FuelID 2 and 10:00:02 with FuelID 1 sort with
@@ -701,9 +701,9 @@ Public Class CDSSubstitutionData
         ElseIf tsDiff.TotalSeconds < -3 Then
             Return -1
         Else
-            If Me.intFuelID > stnToCompare.intFuelID Then
+            If Me.intFuelID > sdToCompare.intFuelID Then
                 Return 1
-            ElseIf Me.intFuelID < stnToCompare.intFuelID Then
+            ElseIf Me.intFuelID < sdToCompare.intFuelID Then
                 Return -1
             Else
                 Return 0
