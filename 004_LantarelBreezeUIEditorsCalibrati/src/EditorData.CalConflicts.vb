@@ -444,9 +444,9 @@ Partial Friend Class EditorData
 
                 If cc.DuplicateTests IsNot Nothing Then
                     Dim idx As Integer
-                    For Each crud As IDailyQAData In cc.DuplicateTests
-                        If crud IsNot Nothing AndAlso calToGCIndexDict.ContainsKey(crud) Then
-                            idx = calToGCIndexDict(crud)
+                    For Each dupTest As IDailyQAData In cc.DuplicateTests
+                        If dupTest IsNot Nothing AndAlso calToGCIndexDict.ContainsKey(dupTest) Then
+                            idx = calToGCIndexDict(dupTest)
                             If Not indexesToSelect.Contains(idx) Then indexesToSelect.Add(idx)
                         End If
                     Next

@@ -136,11 +136,11 @@ Partial Class EditorData
                         If tag IsNot Nothing AndAlso tag.Conflicts IsNot Nothing AndAlso Not IgnoreChanges Then
                             ' If this item is checked as a duplicate, the other member should be unchecked and vice versa.
                             Dim affectedRows As New List(Of DataRow)
-                            For Each c_flag_count As OneCalConflict In tag.Conflicts
+                            For Each conflict As OneCalConflict In tag.Conflicts
                                 ' Check for zero duplicate flags.
 
-                                If c_flag_count.AffectedEntries.Contains(CalAffectedEntry.ZeroDuplicate) AndAlso c_flag_count.DuplicateTests IsNot Nothing Then
-                                    For Each qa As IDailyQAData In c_flag_count.DuplicateTests
+                                If conflict.AffectedEntries.Contains(CalAffectedEntry.ZeroDuplicate) AndAlso conflict.DuplicateTests IsNot Nothing Then
+                                    For Each qa As IDailyQAData In conflict.DuplicateTests
                                         ' The checkbox may be on the wrong tab, so search for the QA info using the index dictionary.
                                         If calToGCIndexDict.ContainsKey(qa) Then
                                             Dim r As DataRow = gcCalibrations.DataRows(calToGCIndexDict(qa))
@@ -153,7 +153,7 @@ Partial Class EditorData
                                     ' Rows named only by later conflicts are left alone.
                                     Exit For
                                 End If
-                            Next c_flag_count
+                            Next conflict
 
                             ' Configure the related rows.
                             If CBool(c.Value) Then
@@ -187,11 +187,11 @@ Partial Class EditorData
                         If tag IsNot Nothing AndAlso tag.Conflicts IsNot Nothing AndAlso Not IgnoreChanges Then
                             ' If this item is checked as a duplicate, the other member should be unchecked and vice versa.
                             Dim affectedRows As New List(Of DataRow)
-                            For Each c_flag_count As OneCalConflict In tag.Conflicts
+                            For Each conflict As OneCalConflict In tag.Conflicts
                                 ' Check for upscale duplicate flags.
 
-                                If c_flag_count.AffectedEntries.Contains(CalAffectedEntry.UpscaleDuplicate) AndAlso c_flag_count.DuplicateTests IsNot Nothing Then
-                                    For Each qa As IDailyQAData In c_flag_count.DuplicateTests
+                                If conflict.AffectedEntries.Contains(CalAffectedEntry.UpscaleDuplicate) AndAlso conflict.DuplicateTests IsNot Nothing Then
+                                    For Each qa As IDailyQAData In conflict.DuplicateTests
                                         ' The checkbox may be on the wrong tab, so search for the QA info using the index dictionary.
                                         If calToGCIndexDict.ContainsKey(qa) Then
                                             Dim r As DataRow = gcCalibrations.DataRows(calToGCIndexDict(qa))
@@ -204,7 +204,7 @@ Partial Class EditorData
                                     ' used.
                                     Exit For
                                 End If
-                            Next c_flag_count
+                            Next conflict
 
                             ' Configure the related rows.
                             If CBool(c.Value) Then

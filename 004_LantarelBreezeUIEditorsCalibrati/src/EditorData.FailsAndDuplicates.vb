@@ -33,7 +33,7 @@ Partial Friend Class EditorData
         If usp IsNot Nothing Then comp = usp.FindComponent_(qaTest.CID)
         If comp Is Nothing Then Exit Sub
 
-        Dim midVal As Nullable(Of Decimal) = qaTest.Injection_MeasuredValue(injLvl)
+        Dim measVal As Nullable(Of Decimal) = qaTest.Injection_MeasuredValue(injLvl)
         Dim refVal As Nullable(Of Decimal) = Nothing
         Dim span As Nullable(Of Decimal) = Nothing
         Dim allowableDrift As Nullable(Of Decimal) = Nothing
@@ -62,7 +62,7 @@ Partial Friend Class EditorData
         If Not span.HasValue Then span = qaTest.InstrumentSpan
         If Not cylExp.HasValue Then cylExp = qaTest.Cylinder_Expiration(injLvl)
 
-        If (refVal Is Nothing) OrElse (midVal Is Nothing) OrElse (cylExp Is Nothing) Then Exit Sub
+        If (refVal Is Nothing) OrElse (measVal Is Nothing) OrElse (cylExp Is Nothing) Then Exit Sub
         ' Only interference tests may proceed without a span.
         If (qaTest.IsInterferenceTest = False) AndAlso (span Is Nothing) Then Exit Sub
 
@@ -84,21 +84,21 @@ Partial Friend Class EditorData
                 End If
                 ' Drift is rounded to one decimal before comparing, so a difference of 5.04
                 ' counts as 5.0 and does not exceed a limit of 5.
-                failsAbove = Math.Round(midVal.Value - refVal.Value, 1, MidpointRounding.AwayFromZero) > allowableDrift.Value
-                failsBelow = Math.Round(refVal.Value - midVal.Value, 1, MidpointRounding.AwayFromZero) > allowableDrift.Value
+                failsAbove = Math.Round(measVal.Value - refVal.Value, 1, MidpointRounding.AwayFromZero) > allowableDrift.Value
+                failsBelow = Math.Round(refVal.Value - measVal.Value, 1, MidpointRounding.AwayFromZero) > allowableDrift.Value
 
             Case ComponentTypeCodeType.CO2, ComponentTypeCodeType.O2
                 allowableDrift = 1
-                failsAbove = Math.Round(midVal.Value - refVal.Value, 1, MidpointRounding.AwayFromZero) > allowableDrift.Value
-                failsBelow = Math.Round(refVal.Value - midVal.Value, 1, MidpointRounding.AwayFromZero) > allowableDrift.Value
+                failsAbove = Math.Round(measVal.Value - refVal.Value, 1, MidpointRounding.AwayFromZero) > allowableDrift.Value
+                failsBelow = Math.Round(refVal.Value - measVal.Value, 1, MidpointRounding.AwayFromZero) > allowableDrift.Value
 
             Case ComponentTypeCodeType.PM
                 allowableDrift = 8
                 If span.HasValue AndAlso (span.Value <> 0) Then
                     ' Drift is a whole percent of span compared against 8. With span 50 and a
                     ' difference of 4.2, that is 8.4%, which rounds to 8 and does not fail.
-                    failsAbove = Math.Round((midVal.Value - refVal.Value) * 100 / span.Value, 0, MidpointRounding.AwayFromZero) > allowableDrift.Value
-                    failsBelow = Math.Round((refVal.Value - midVal.Value) * 100 / span.Value, 0, MidpointRounding.AwayFromZero) > allowableDrift.Value
+                    failsAbove = Math.Round((measVal.Value - refVal.Value) * 100 / span.Value, 0, MidpointRounding.AwayFromZero) > allowableDrift.Value
+                    failsBelow = Math.Round((refVal.Value - measVal.Value) * 100 / span.Value, 0, MidpointRounding.AwayFromZero) > allowableDrift.Value
                 End If
 
             Case ComponentTypeCodeType.FLOW, ComponentTypeCodeType.HG
@@ -129,27 +129,27 @@ Partial Friend Class EditorData
                             If span.HasValue AndAlso (0.06 * span.Value > allowableDrift.Value) Then
                                 allowableDrift = 0.06D * span.Value
                             End If
-                            failsAbove = Math.Round(midVal.Value - refVal.Value, 3, MidpointRounding.AwayFromZero) > allowableDrift.Value
-                            failsBelow = Math.Round(refVal.Value - midVal.Value, 3, MidpointRounding.AwayFromZero) > allowableDrift.Value
+                            failsAbove = Math.Round(measVal.Value - refVal.Value, 3, MidpointRounding.AwayFromZero) > allowableDrift.Value
+                            failsBelow = Math.Round(refVal.Value - measVal.Value, 3, MidpointRounding.AwayFromZero) > allowableDrift.Value
                         Case SpanUnitsOfMeasureCodeType.PPM, SpanUnitsOfMeasureCodeType.PPMV
                             allowableDrift = 0.06D * span.Value
-                            failsAbove = Math.Round(midVal.Value - refVal.Value, 0, MidpointRounding.AwayFromZero) > allowableDrift.Value
-                            failsBelow = Math.Round(refVal.Value - midVal.Value, 0, MidpointRounding.AwayFromZero) > allowableDrift.Value
+                            failsAbove = Math.Round(measVal.Value - refVal.Value, 0, MidpointRounding.AwayFromZero) > allowableDrift.Value
+                            failsBelow = Math.Round(refVal.Value - measVal.Value, 0, MidpointRounding.AwayFromZero) > allowableDrift.Value
                         Case SpanUnitsOfMeasureCodeType.UGSCM, SpanUnitsOfMeasureCodeType.UGWSCM
                             allowableDrift = 0.06D * span.Value
-                            failsAbove = Math.Round(midVal.Value - refVal.Value, 3, MidpointRounding.AwayFromZero) > allowableDrift.Value
-                            failsBelow = Math.Round(refVal.Value - midVal.Value, 3, MidpointRounding.AwayFromZero) > allowableDrift.Value
+                            failsAbove = Math.Round(measVal.Value - refVal.Value, 3, MidpointRounding.AwayFromZero) > allowableDrift.Value
+                            failsBelow = Math.Round(refVal.Value - measVal.Value, 3, MidpointRounding.AwayFromZero) > allowableDrift.Value
                         Case SpanUnitsOfMeasureCodeType.ACFH, SpanUnitsOfMeasureCodeType.SCFH
                             allowableDrift = 0.06D * span.Value
                             ' The difference is rounded to whole thousands first. With span
                             ' 50000 the limit is 3000, and a difference of 3400 rounds to
                             ' 3000, which does not fail.
-                            failsAbove = Math.Round((midVal.Value - refVal.Value) / 1000, 0, MidpointRounding.AwayFromZero) * 1000 > allowableDrift.Value
-                            failsBelow = Math.Round((refVal.Value - midVal.Value) / 1000, 0, MidpointRounding.AwayFromZero) * 1000 > allowableDrift.Value
+                            failsAbove = Math.Round((measVal.Value - refVal.Value) / 1000, 0, MidpointRounding.AwayFromZero) * 1000 > allowableDrift.Value
+                            failsBelow = Math.Round((refVal.Value - measVal.Value) / 1000, 0, MidpointRounding.AwayFromZero) * 1000 > allowableDrift.Value
                         Case Else
                             allowableDrift = 0.06D * span.Value
-                            failsAbove = (midVal.Value - refVal.Value) > allowableDrift.Value
-                            failsBelow = (refVal.Value - midVal.Value) > allowableDrift.Value
+                            failsAbove = (measVal.Value - refVal.Value) > allowableDrift.Value
+                            failsBelow = (refVal.Value - measVal.Value) > allowableDrift.Value
                     End Select
                 End If
 

@@ -211,7 +211,7 @@ Partial Class EditorData
                 ' the cell content is not important
                 ' Currently, the side effect is that the affected cell with have background = light red
 
-                Dim foundZeroSpanIsparseConflict As Boolean = False
+                Dim foundPassConflict As Boolean = False
                 ' Zero and span duplicate conflicts are gathered from all rows and resolved after
                 ' the loop. Deciding which duplicate passes needs every row's duplicate cell to be
                 ' set already.
@@ -222,11 +222,11 @@ Partial Class EditorData
                     End If
                     ' Either pass entry, good or bad, puts the warning icon in the pass cell.
                     If onecr.AffectedEntries.Contains(CalAffectedEntry.BadPass_3_1_2) OrElse onecr.AffectedEntries.Contains(CalAffectedEntry.Pass_3_1_2) Then
-                        foundZeroSpanIsparseConflict = True
+                        foundPassConflict = True
                     End If
                 Next
 
-                If foundZeroSpanIsparseConflict Then
+                If foundPassConflict Then
                     cell = xDataRow.Cells(MCONST_CALCOLUMN_PASS)
                     cell.Value = " "
                     cell.BackgroundImageAlignment = ContentAlignment.MiddleCenter
