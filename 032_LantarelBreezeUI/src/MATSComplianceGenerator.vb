@@ -603,7 +603,7 @@ Namespace Lantarel.Breeze.UI
             Dim s(4) As String
             Dim info As WindowsInstallerInfo
             Dim i, largest As Integer
-            Dim lineLength As String
+            Dim starLine As String
 
             info = New WindowsInstallerInfo(WindowsInstallerInfo.ProductEnum.CEMSBreeze)
             If info.IsInstalled = True Then
@@ -643,8 +643,8 @@ Namespace Lantarel.Breeze.UI
             ' Each framed line is "** " plus the text padded to largest plus " **", six characters
             ' more than the text, so the border matches. For a longest entry of 40 characters the
             ' border is 46 stars.
-            lineLength = New String("*"c, largest + 6)
-            mLogFileStreamWriter.WriteLine(lineLength)
+            starLine = New String("*"c, largest + 6)
+            mLogFileStreamWriter.WriteLine(starLine)
             For i = 0 To s.GetUpperBound(0)
                 mLogFileStreamWriter.Write("*"c)
                 mLogFileStreamWriter.Write("*"c)
@@ -654,7 +654,7 @@ Namespace Lantarel.Breeze.UI
                 mLogFileStreamWriter.Write("*"c)
                 mLogFileStreamWriter.WriteLine("*"c)
             Next
-            mLogFileStreamWriter.WriteLine(lineLength)
+            mLogFileStreamWriter.WriteLine(starLine)
             ' Pushes the header to the file now instead of waiting for Close.
             mLogFileStreamWriter.Flush()
         End Sub
