@@ -1480,24 +1480,24 @@ Public Class frmMain
 
             'Validate input data
             If (opacData IsNot Nothing) AndAlso opacData.ContainsKey(pid) Then
-                ' Days come from a SortedDictionary, so records are written in date order. A pid
+                ' Hours come from a SortedDictionary, so records are written in date order. A pid
                 ' with no data gives no records and no message.
-                For Each ly As DateTime In opacData(pid).Keys
-                    Dim dayData As DataImport.OpacityExcessEmissionData = opacData(pid)(ly)
-                    If (dayData Is Nothing) Then
+                For Each occDate As DateTime In opacData(pid).Keys
+                    Dim hourData As DataImport.OpacityExcessEmissionData = opacData(pid)(occDate)
+                    If (hourData Is Nothing) Then
                         success = False
                         MessageRaising.RaiseMessage(SeverityLevel.Warning, "PADEP-0063", _
-                                                    String.Format("Error processing opacity data for pid {0} on {1}.", PIDFunctions.PIDToStr(pid), ly))
+                                                    String.Format("Error processing opacity data for pid {0} on {1}.", PIDFunctions.PIDToStr(pid), occDate))
                         Continue For
                     End If
                     'Construct record from data             
                     Dim rt892 As New RT892()
                     rt892.EmissionResultID = emissionDefinition
-                    rt892.TStamp = ly
-                    rt892.NumIncidentsAbove2 = dayData.IncidentCountAboveStandard2
-                    rt892.NumIncidentsBetween1And2 = dayData.IncidentCountAboveStandard1BelowStandard2
-                    rt892.HighestOneMinAvg = dayData.Highest1MinAverage
-                    rt892.FourthHighestOneMinAvg = dayData.FourthHighest1MinAverage
+                    rt892.TStamp = occDate
+                    rt892.NumIncidentsAbove2 = hourData.IncidentCountAboveStandard2
+                    rt892.NumIncidentsBetween1And2 = hourData.IncidentCountAboveStandard1BelowStandard2
+                    rt892.HighestOneMinAvg = hourData.Highest1MinAverage
+                    rt892.FourthHighestOneMinAvg = hourData.FourthHighest1MinAverage
                     'add record
                     paRecordCollection.Add(rt892)
                 Next
