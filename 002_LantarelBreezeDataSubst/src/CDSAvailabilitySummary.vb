@@ -871,7 +871,7 @@ Public Class CDSAvailabilitySummary
         mdaResults.SecondsInterval() = mdaMonitorArray.SecondsInterval
         mdaResults.DataCount = intDataCount
 
-        Dim dtmResult As New CDSMonitorData
+        Dim mdResult As New CDSMonitorData
         Dim dblResult As Double                  'Hold the double percent value here.
 
         'Make a For-Next Loop for iterating through the number of hours.
@@ -892,16 +892,16 @@ Public Class CDSAvailabilitySummary
                         dblResult = 100
                         'NOTE: If this is the case, we may have a problem.
                     End If
-                    dtmResult = New CDSMonitorData
+                    mdResult = New CDSMonitorData
                     ' Formatting and then parsing back rounds the stored value to the precision of
                     ' strAvailFormat. Both steps use the current culture.
-                    dtmResult.Value = CDbl(Format(dblResult, strAvailFormat))
+                    mdResult.Value = CDbl(Format(dblResult, strAvailFormat))
                     ' Every output value is tagged Good, whatever the status of the hour it
                     ' describes.
-                    dtmResult.Validity = CDSDefs.CDSValidityTags.Good
+                    mdResult.Validity = CDSDefs.CDSValidityTags.Good
 
                     'Store the value.
-                    mdaResults.StoreByIndex(intDataHour, dtmResult)
+                    mdaResults.StoreByIndex(intDataHour, mdResult)
                     ' Moves the head one hour. At the end of the last block the head stays on that
                     ' block's last hour. Because the requested range lies inside the data, this
                     ' can only happen after the final data hour has been stored.
@@ -1148,12 +1148,12 @@ Public Class CDSAvailabilitySummary
                         dblResult = 100
                         'NOTE: If this is the case, we may have a problem.
                     End If
-                    dtmResult = New CDSMonitorData
-                    dtmResult.Value = CDbl(Format(dblResult, strAvailFormat))
-                    dtmResult.Validity = CDSDefs.CDSValidityTags.Good
+                    mdResult = New CDSMonitorData
+                    mdResult.Value = CDbl(Format(dblResult, strAvailFormat))
+                    mdResult.Validity = CDSDefs.CDSValidityTags.Good
 
                     'Store the value.
-                    mdaResults.StoreByIndex(intDataHour, dtmResult)
+                    mdaResults.StoreByIndex(intDataHour, mdResult)
                     lngStartBlockCount += 1
 
                     'Test to see if we've reached the end of the block.  Go to the next item.  Test to see if we've reached the end of the array
@@ -1425,18 +1425,18 @@ Public Class CDSAvailabilitySummary
         If intDataHoursIndex < 0 Then intDataHoursIndex = 0
 
         'Initialize counters for status array
-        Dim dtmDataHours As CDSMonitorData = Nothing
+        Dim mdDataHours As CDSMonitorData = Nothing
         Dim intStatusBlockIndex = 0
 
         'Begin the first parsing loop.
         While intDataHoursIndex < mdaMonitorArray.DataCount
             'Retrieve the data for the current hour.
             If mdaMonitorArray.DataCount > 0 Then
-                dtmDataHours = mdaMonitorArray.RetrieveByIndex(intDataHoursIndex)
+                mdDataHours = mdaMonitorArray.RetrieveByIndex(intDataHoursIndex)
                 ' An empty slot is replaced with a new CDSMonitorData, so the status test always
                 ' has an object to read.
-                If dtmDataHours Is Nothing Then
-                    dtmDataHours = New CDSMonitorData
+                If mdDataHours Is Nothing Then
+                    mdDataHours = New CDSMonitorData
                 End If
             End If
 
@@ -1448,11 +1448,11 @@ Public Class CDSAvailabilitySummary
             sbaStatusBlocks(intStatusBlockIndex).intBlockSize = 1
 
             'Determine the validity of the initial data point and set the validity status.
-            Select Case dtmDataHours.Validity
+            Select Case mdDataHours.Validity
                 Case CDSDefs.CDSValidityTags.Good
                     ' A Good hour that fails IsTagGoodWithNumber opens an Invalid block, so it
                     ' counts against availability rather than for it.
-                    If dtmDataHours.IsTagGoodWithNumber = True Then
+                    If mdDataHours.IsTagGoodWithNumber = True Then
                         sbaStatusBlocks(intStatusBlockIndex).intValidity = CDSDefs.CDSValidityTags.Good
                     Else
                         sbaStatusBlocks(intStatusBlockIndex).intValidity = CDSDefs.CDSValidityTags.Invalid
@@ -1481,24 +1481,24 @@ Public Class CDSAvailabilitySummary
 
                     'If we aren't at the end of the data hours, then we can add more
                     '   entries and assign a total for those entries.  
-                    dtmDataHours = mdaMonitorArray.RetrieveByIndex(intDataHoursIndex)
-                    If dtmDataHours Is Nothing Then
-                        dtmDataHours = New CDSMonitorData
+                    mdDataHours = mdaMonitorArray.RetrieveByIndex(intDataHoursIndex)
+                    If mdDataHours Is Nothing Then
+                        mdDataHours = New CDSMonitorData
                     End If
 
                     'Here we break the block if it doesn't fit into the format of the 
                     '   control block.
                     Select Case sbaStatusBlocks(intStatusBlockIndex).intValidity
                         Case CDSDefs.CDSValidityTags.Good
-                            If dtmDataHours.IsTagGoodWithNumber = False Then
+                            If mdDataHours.IsTagGoodWithNumber = False Then
                                 blnBreakBlock = True
                             End If
                         Case CDSDefs.CDSValidityTags.Down
-                            If dtmDataHours.IsTagDown = False Then
+                            If mdDataHours.IsTagDown = False Then
                                 blnBreakBlock = True
                             End If
                         Case CDSDefs.CDSValidityTags.Invalid
-                            If dtmDataHours.IsTagInvalid = False Then
+                            If mdDataHours.IsTagInvalid = False Then
                                 blnBreakBlock = True
                             End If
                     End Select
