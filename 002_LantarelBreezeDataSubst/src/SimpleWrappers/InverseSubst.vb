@@ -473,7 +473,7 @@ Namespace SimpleWrappers
 
       'Need to create a series of clean mdas, one for each type of fuel found on the unit.
 
-      Dim intX As Integer
+      Dim intFuelIndex As Integer
       ' Both arrays are sized from fuelTypeList, so position i in each refers to fuelTypeList(i).
       ' With an empty list they are zero-length, no hour matches a fuel, and no fuel-specific data
       ' is passed on.
@@ -511,40 +511,40 @@ Namespace SimpleWrappers
       ' Each hour goes to at most one fuel. Example: with three listed fuels and hour 5 burning
       ' the second one, only index 1 of both arrays gets hour 5, and indexes 0 and 2 keep what
       ' they were built with.
-      For intSuperAll As Integer = 0 To mdaFuelType.DataCount - 1
+      For intHourIndex As Integer = 0 To mdaFuelType.DataCount - 1
 
         'bring in the value of the fueltype data, we'll need to see if it matches one of
         'the fuel types the unit burns
         Dim strFuelType As String
-        strFuelType = CStr(mdaFuelType.RetrieveByIndex(intSuperAll).Value)
+        strFuelType = CStr(mdaFuelType.RetrieveByIndex(intHourIndex).Value)
 
         'Look up data that is not tagged down. (If it's tagged down we don't want it in this op day, for any fuel.)
-        If Not mdaRawEmissionValues.RetrieveByIndex(intSuperAll).IsTagDown Then
+        If Not mdaRawEmissionValues.RetrieveByIndex(intHourIndex).IsTagDown Then
 
           ' IndexOf returns the first exact, case-sensitive match. If a fuel name is listed twice,
           ' only its first position ever receives data.
-          intX = fuelTypeList.IndexOf(strFuelType)
+          intFuelIndex = fuelTypeList.IndexOf(strFuelType)
 
           'It's possible that null and bad tags will have values for the fuel type.
           ' Throw an error only if the date is beyond the cert date and the value is in error.
-          If intX < 0 AndAlso mdaFuelType.IndexToDate(intSuperAll) >= CertificationDate Then
+          If intFuelIndex < 0 AndAlso mdaFuelType.IndexToDate(intHourIndex) >= CertificationDate Then
 
             Dim strError As String = String.Format( _
               "{0} is not a defined fuel type - hour {1}", _
-              strFuelType, mdaRawEmissionValues.IndexToDate(intSuperAll).ToString())
+              strFuelType, mdaRawEmissionValues.IndexToDate(intHourIndex).ToString())
 
             CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Error, _
               "CDSSimpleWrapper.NOxCofireSubst.AddData", _
               "CDS-SWxxx", strError)
           End If
 
-          If intX >= 0 Then
+          If intFuelIndex >= 0 Then
             ' The per-fuel emission array carries only a good-or-down mark for each hour. The raw
             ' emission values reach the summary separately as mdaRawEmissionValues.
-            mdaFuelSpecificEmissions(intX).StoreByIndex(intSuperAll, mdRealDataItem)
+            mdaFuelSpecificEmissions(intFuelIndex).StoreByIndex(intHourIndex, mdRealDataItem)
             ' The MPC or MER is copied only into the array of the fuel burned in that hour, so
             ' each fuel's MPC array holds values only for its own hours.
-            mdaFuelSpecificMPCs(intX).StoreByIndex(intSuperAll, mdaFuelSpecificMPCorMER.RetrieveByIndex(intSuperAll))
+            mdaFuelSpecificMPCs(intFuelIndex).StoreByIndex(intHourIndex, mdaFuelSpecificMPCorMER.RetrieveByIndex(intHourIndex))
           End If
         End If
       Next
