@@ -277,7 +277,7 @@ Public Class RT892
             Case 44
                 Return mFourthHighestOneMinAvg
             Case 4
-                Return CDec(EDRVersion)
+                Return EDRVersion
             Case Else
                 RaiseMessage(SeverityLevel.levError, "PADEP-0221", "Field '" & fieldID & "' is not a Real field.", cRTCString)
                 Return Nothing
@@ -359,7 +359,7 @@ Public Class RT892
             Case 44
                 r = mFourthHighestOneMinAvg.ToString
             Case 4
-                r = CDec(mEDRVersion).ToString()
+                r = mEDRVersion.ToString()
             Case Else
                 RaiseMessage(SeverityLevel.levError, "PADEP-0227", "Field '" & fieldID & "' does not exist.", cRTCString)
                 r = ""

@@ -1383,7 +1383,7 @@ Public Class frmMain
                                 ' the reference, rounded to one decimal. Example: reference 50 and
                                 ' response 51.3 give 1.3 units and 2.6 percent. Math.Round on
                                 ' Decimal rounds midpoints to even, so 2.65 becomes 2.6.
-                                rt888.LowResultPercentage = New Decimal?(Math.Round(CType(delta * 100 / lowReference.Value, Decimal), 1))
+                                rt888.LowResultPercentage = New Decimal?(Math.Round(delta * 100 / lowReference.Value, 1))
                             End If
                         Else
                             rt888.LowResultPercentage = Nothing
@@ -1393,14 +1393,14 @@ Public Class frmMain
                         If (FAIL_FLAG <> 0) Then
                             ' Mid and high references were checked above to be greater than zero,
                             ' so these divisions cannot divide by zero.
-                            rt888.MidResultPercentage = New Decimal?(Math.Round(CType(delta * 100 / midReference.Value, Decimal), 1))
+                            rt888.MidResultPercentage = New Decimal?(Math.Round(delta * 100 / midReference.Value, 1))
                         Else
                             rt888.MidResultPercentage = Nothing
                         End If
                         delta = Math.Abs(highReference.Value - highResponse.Value)
                         rt888.HighResultUnits = delta
                         If (FAIL_FLAG <> 0) Then
-                            rt888.HighResultPercentage = New Decimal?(Math.Round(CType(delta * 100 / highReference.Value, Decimal), 1))
+                            rt888.HighResultPercentage = New Decimal?(Math.Round(delta * 100 / highReference.Value, 1))
                         Else
                             rt888.HighResultPercentage = Nothing
                         End If
