@@ -255,8 +255,8 @@ Public Class AutoGenEM
         Dim copyList As New List(Of FileScanResults)
         For Each f As FileScanResults In results
             If f.FileType <> ScannedFileType.EMData Then Continue For
-            If f.EmYear.GetValueOrDefault <> CInt(year) Then Continue For
-            If f.EmQuarter.GetValueOrDefault <> CInt(quarter) Then Continue For
+            If f.EmYear.GetValueOrDefault <> year Then Continue For
+            If f.EmQuarter.GetValueOrDefault <> quarter Then Continue For
             If f.Oris <> oris Then Continue For
             If f.USPIDs.Contains(uspid) = False Then Continue For
             copyList.Add(f)
