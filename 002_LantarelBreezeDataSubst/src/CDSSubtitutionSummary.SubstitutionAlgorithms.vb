@@ -28,7 +28,7 @@ Partial Public Class CDSSubtitutionSummary
         Dim intLatestValidIndex As Integer
         Dim intFuelID As Integer
         Dim intReportedFuelID As Integer
-        Dim intMonitorControlStartIndex As Integer
+        Dim intUnitsAveraged As Integer
         Dim dblPreviousAvail As Double
         Dim intAvailCount As Integer
         Dim intAvailIndex As Integer
@@ -316,9 +316,9 @@ Partial Public Class CDSSubtitutionSummary
                         ' Its return value drives the branch below and the controls check in the
                         ' first NOx loop.
                         If _sbaStatusBlocks(intStartInvalidBlock).intStartIndex <= 0 Then
-                            intMonitorControlStartIndex = SetDataToAverage(0, -1)
+                            intUnitsAveraged = SetDataToAverage(0, -1)
                         Else
-                            intMonitorControlStartIndex = SetDataToAverage( _
+                            intUnitsAveraged = SetDataToAverage( _
                              _sbaStatusBlocks(intStartInvalidBlock).intStartIndex - 1, -1)
                         End If
 
@@ -339,7 +339,7 @@ Partial Public Class CDSSubtitutionSummary
                                 ' For a block from 100 to 109, a value of 104 gives initial values
                                 ' for 100 to 104 and lookback values for 105 to 109; 120 clamps to
                                 ' 109, and 95 becomes 99.
-                                If intMonitorControlStartIndex >= 720 Then
+                                If intUnitsAveraged >= 720 Then
                                     'all invalid data, data not uniform start time
                                     SetSubstitutionArray(dblPreviousAvail, intAvailCount, 9999)
                                     intStateStartIndex = _sbaStatusBlocks(intCurrBlockIndex).intStartIndex - 1
@@ -364,7 +364,7 @@ Partial Public Class CDSSubtitutionSummary
                                 CDSSubstitutionRules.NonCoFireNOx, CDSSubstitutionRules.OzoneOnlyNOx, _
                                 CDSSubstitutionRules.OzoneNonOzoneNOx, CDSSubstitutionRules.OpBinNOx, _
                                 CDSSubstitutionRules.NonOpBinNOx
-                                If intMonitorControlStartIndex >= 2160 Then
+                                If intUnitsAveraged >= 2160 Then
                                     'all invalid data, data not uniform start time
                                     SetSubstitutionArray(dblPreviousAvail, intAvailCount, 9999)
                                     intStateStartIndex = _sbaStatusBlocks(intCurrBlockIndex).intStartIndex - 1
@@ -1001,7 +1001,7 @@ Partial Public Class CDSSubtitutionSummary
                                         ' controlled maximum then replaces the value with tag 18.
                                         ' The test that follows reads mdPrevHour, so the order of
                                         ' the two checks decides which tag it sees.
-                                        If mdPrevHour.ReplaceMethod = CDSReplaceTags.MaxValueInitial AndAlso intMonitorControlStartIndex = 0 Then
+                                        If mdPrevHour.ReplaceMethod = CDSReplaceTags.MaxValueInitial AndAlso intUnitsAveraged = 0 Then
                                             If GetAddOnControlsStatus(intCurrIndex).GetValueOrDefault() = True Then
                                                 Dim mdMaxControlled As CDSMonitorData = _mdaMaxControlledValues.RetrieveByIndex(intCurrIndex)
                                                 If mdMaxControlled IsNot Nothing AndAlso IsNumeric(mdMaxControlled.Value) Then
@@ -1438,9 +1438,9 @@ Partial Public Class CDSSubtitutionSummary
 
                             ' Fuel -1 because the raw series is not split by fuel.
                             If _sbaStatusBlocks(intStartInvalidBlock).intStartIndex <= 0 Then
-                                intMonitorControlStartIndex = SetDataToAverage(0, -1)
+                                intUnitsAveraged = SetDataToAverage(0, -1)
                             Else
-                                intMonitorControlStartIndex = SetDataToAverage( _
+                                intUnitsAveraged = SetDataToAverage( _
                                  _sbaStatusBlocks(intStartInvalidBlock).intStartIndex - 1, -1)
                             End If
 
@@ -1582,9 +1582,9 @@ Partial Public Class CDSSubtitutionSummary
                                 If _sbaStatusBlocks(intStartInvalidBlock).intStartIndex <= 0 Then
                                     ' SetDataToAverage is given the fuel index here rather than
                                     ' -1.
-                                    intMonitorControlStartIndex = SetDataToAverage(0, intFuelIndex)
+                                    intUnitsAveraged = SetDataToAverage(0, intFuelIndex)
                                 Else
-                                    intMonitorControlStartIndex = SetDataToAverage( _
+                                    intUnitsAveraged = SetDataToAverage( _
                                      _sbaStatusBlocks(intStartInvalidBlock).intStartIndex - 1, intFuelIndex)
                                 End If
 
