@@ -620,55 +620,55 @@ Public Class EmissionsGenerator
     End Sub
     Private Sub WriteLogFileHeader()
         Dim version As Common.General.WindowsInstallerInfo
-        ' topic(4) declares five elements, indexes 0 to 4, one for each header line.
-        Dim topic(4) As String
+        ' details(4) declares five elements, indexes 0 to 4, one for each header line.
+        Dim details(4) As String
 
         version = New Common.General.WindowsInstallerInfo(Common.General.WindowsInstallerInfo.ProductEnum.Breeze)
         If Not version.IsInstalled Then
-            topic(0) = String.Format("{0}: not installed", Application.ProductName)
+            details(0) = String.Format("{0}: not installed", Application.ProductName)
         Else
-            topic(0) = version.InstalledProductName
+            details(0) = version.InstalledProductName
         End If
         version = Nothing
 
         version = New Common.General.WindowsInstallerInfo(Common.General.WindowsInstallerInfo.ProductEnum.CommonFiles)
         If Not version.IsInstalled Then
-            topic(1) = "Common Files: not installed"
+            details(1) = "Common Files: not installed"
         Else
-            topic(1) = version.InstalledProductName
+            details(1) = version.InstalledProductName
         End If
         version = Nothing
 
         version = New Common.General.WindowsInstallerInfo(Common.General.WindowsInstallerInfo.ProductEnum.CeDAR)
         If Not version.IsInstalled Then
-            topic(2) = "CeDAR: not installed"
+            details(2) = "CeDAR: not installed"
         Else
-            topic(2) = version.InstalledProductName
+            details(2) = version.InstalledProductName
         End If
         version = Nothing
 
-        topic(3) = "XML Emissions File: " & InputOptions.EmissionsFile
-        topic(4) = "Log File          : " & InputOptions.LogFile
+        details(3) = "XML Emissions File: " & InputOptions.EmissionsFile
+        details(4) = "Log File          : " & InputOptions.LogFile
 
         Dim MaxLen As Integer
-        For I As Integer = 0 To topic.GetUpperBound(0)
-            If topic(I) IsNot Nothing AndAlso topic(I).Length > MaxLen Then
-                MaxLen = topic(I).Length
+        For I As Integer = 0 To details.GetUpperBound(0)
+            If details(I) IsNot Nothing AndAlso details(I).Length > MaxLen Then
+                MaxLen = details(I).Length
             End If
         Next
 
-        ' The border width is the longest topic plus 6, matching "** " + padded text + " **". For
-        ' a 40-character topic the border is 46 asterisks.
+        ' The border width is the longest details plus 6, matching "** " + padded text + " **". For
+        ' a 40-character details the border is 46 asterisks.
         Dim border As String = New String("*"c, MaxLen + 6)
 
         ' The header writes straight to the writer. It is called only after the writer has been
         ' created.
         mLogFileStreamWriter.WriteLine(border)
-        For I As Integer = 0 To topic.GetUpperBound(0)
+        For I As Integer = 0 To details.GetUpperBound(0)
             mLogFileStreamWriter.Write("*"c)
             mLogFileStreamWriter.Write("*"c)
             mLogFileStreamWriter.Write(" "c)
-            mLogFileStreamWriter.Write(topic(I).PadRight(MaxLen))
+            mLogFileStreamWriter.Write(details(I).PadRight(MaxLen))
             mLogFileStreamWriter.Write(" "c)
             mLogFileStreamWriter.Write("*"c)
             mLogFileStreamWriter.WriteLine("*"c)
