@@ -339,7 +339,7 @@ Partial Public Class CDSSubtitutionSummary
                                 ' For a block from 100 to 109, a value of 104 gives initial values
                                 ' for 100 to 104 and lookback values for 105 to 109; 120 clamps to
                                 ' 109, and 95 becomes 99.
-                                If intUnitsAveraged >= 720 Then
+                                If intUnitsAveraged >= CDSDefs.CDSSO2_NeededValidHours Then
                                     'all invalid data, data not uniform start time
                                     SetSubstitutionArray(dblPreviousAvail, intAvailCount, 9999)
                                     intStateStartIndex = _sbaStatusBlocks(intCurrBlockIndex).intStartIndex - 1
@@ -364,7 +364,7 @@ Partial Public Class CDSSubtitutionSummary
                                 CDSSubstitutionRules.NonCoFireNOx, CDSSubstitutionRules.OzoneOnlyNOx, _
                                 CDSSubstitutionRules.OzoneNonOzoneNOx, CDSSubstitutionRules.OpBinNOx, _
                                 CDSSubstitutionRules.NonOpBinNOx
-                                If intUnitsAveraged >= 2160 Then
+                                If intUnitsAveraged >= CDSDefs.CDSNOx_NeededValidHours Then
                                     'all invalid data, data not uniform start time
                                     SetSubstitutionArray(dblPreviousAvail, intAvailCount, 9999)
                                     intStateStartIndex = _sbaStatusBlocks(intCurrBlockIndex).intStartIndex - 1
