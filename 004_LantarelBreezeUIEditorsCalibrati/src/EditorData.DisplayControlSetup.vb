@@ -194,10 +194,10 @@ Partial Friend Class EditorData
     Dim compIDColumn As New Xceed.Grid.Column(MCONST_CALCOLUMN_CID, GetType(String))
     compIDColumn.CellViewerManager = textViewer
     gcCalibrations.Columns.Add(compIDColumn)
-    Dim ciparams As Xceed.Grid.Cell = mainHeaderRow.Cells(compIDColumn.Index)
+    Dim cidCell As Xceed.Grid.Cell = mainHeaderRow.Cells(compIDColumn.Index)
     ' The header title here is the column's field-name constant itself.
-    ciparams.Value = MCONST_CALCOLUMN_CID
-    ciparams.HorizontalAlignment = Xceed.Grid.HorizontalAlignment.Center
+    cidCell.Value = MCONST_CALCOLUMN_CID
+    cidCell.HorizontalAlignment = Xceed.Grid.HorizontalAlignment.Center
 
     'passfail
     Dim colPass As New Xceed.Grid.Column(MCONST_CALCOLUMN_PASS, GetType(String))
