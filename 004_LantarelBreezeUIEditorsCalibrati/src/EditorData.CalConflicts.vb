@@ -164,7 +164,7 @@ Partial Friend Class EditorData
         ShowOrHideConflictRows()
     End Sub
 
-    Private Sub ButtonShowOfflineWarningConflicts_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonShowWarningConflicts.CheckedChanged
+    Private Sub ButtonShowWarningConflicts_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonShowWarningConflicts.CheckedChanged
         ShowOrHideConflictRows()
     End Sub
 
