@@ -21,12 +21,12 @@ Partial Public Class HourlyDataEditor
 
     End Sub
 
-    Private Sub ConflictEditor_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub HourlyDataEditor_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The progress view covers the empty grid until LoadData runs.
         InitProgressBar("Loading...")
     End Sub
 
-    Private Sub ConflictEditor_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+    Private Sub HourlyDataEditor_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
         mDI = Nothing
         mMP = Nothing
         mUnitID = Nothing
