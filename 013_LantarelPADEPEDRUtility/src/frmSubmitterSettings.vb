@@ -354,7 +354,7 @@ Public Class frmSubmitterSettings
 
     End Function
 
-    Private Sub frmGeneralSettings_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frmSubmitterSettings_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
         ' When there are no unsaved edits, the form closes without a prompt.
         If Not mHasEdits Then Return
