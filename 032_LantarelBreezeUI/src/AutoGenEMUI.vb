@@ -276,7 +276,7 @@ Public Class AutoGenEMUI
     Me.buttonCancel.Visible = Me.buttonCancel.Enabled
   End Sub
 
-  Private Sub AutoGenUI_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+  Private Sub AutoGenEMUI_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
     Call UpdateTitles()
   End Sub
 

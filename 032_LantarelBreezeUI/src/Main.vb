@@ -789,7 +789,7 @@ Public Class Main
         SplashScreenFunctions.HideSplashScreen()
     End Sub
 
-    Private Sub TTTTAnnualOutputEditor_SaveConfigChanges(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubpartTTTTUnitsEditor.SaveConfigChanges
+    Private Sub SubpartTTTTUnitsEditor_SaveConfigChanges(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubpartTTTTUnitsEditor.SaveConfigChanges
         ' Saves only the Subpart TTTT unit settings of the current selection.
         ConfigUpdateMethods.SaveConfigChanges(mSelectedQFU, ConfigUpdateMethods.ConfigSaveOptions.SubpartTTTTUnits)
     End Sub
