@@ -989,8 +989,8 @@ Public Class frmMain
         'Function to add the HCDE Emission Summary Information (884) record.
 
         Dim success As Boolean = True
-        Dim hourM As Decimal
-        Dim currentHour As Decimal
+        Dim totalDays As Decimal
+        Dim currentDay As Decimal
         Dim reportStart As DateTime
 
         If (paRecordCollection Is Nothing) OrElse _
@@ -1026,23 +1026,23 @@ Public Class frmMain
         End If
 
         'Update Progress.
-        hourM = New Decimal(configItems.Count)
-        currentHour = Decimal.Zero
+        totalDays = New Decimal(configItems.Count)
+        currentDay = Decimal.Zero
         ' Nothing here is DateTime.MinValue. When the DPAs have no first item, the denominator
         ' stays at the item count.
         reportStart = Nothing
         If (dpas.FirstItem IsNot Nothing) Then
             reportStart = dpas.FirstItem.BeginDate
             'hours in period is hours in report quater divided by days in quarter
-            Dim hdiv As Decimal = CType(CalendarRoutines.GetHoursInQuarter(reportStart) / 24.0, Decimal)
-            hourM = hourM * hdiv
+            Dim daysInQuarter As Decimal = CType(CalendarRoutines.GetHoursInQuarter(reportStart) / 24.0, Decimal)
+            totalDays = totalDays * daysInQuarter
         End If
 
         'Generate records, iterate over configItems, add a record for each DPA data, configItems Count corresponds to result code
         'emission count
         For recIDX As Integer = 0 To configItems.Count - 1
             'Display progress record
-            prog.UpdateProgress(CInt((currentHour * 100) / hourM), 100)
+            prog.UpdateProgress(CInt((currentDay * 100) / totalDays), 100)
             Dim item As PADEPConfigDefs.PADEPConfigItem = configItems(recIDX)
 
             'Get emission specific values
@@ -1221,11 +1221,11 @@ Public Class frmMain
                     'Control for new day
                     If lTStamp.Date <> reportStart.Date Then
                         reportStart = lTStamp
-                        currentHour = currentHour + Decimal.One
-                        If (currentHour > hourM) Then
-                            currentHour = hourM
+                        currentDay = currentDay + Decimal.One
+                        If (currentDay > totalDays) Then
+                            currentDay = totalDays
                         End If
-                        prog.UpdateProgress(CInt((currentHour * 100) / hourM), 100)
+                        prog.UpdateProgress(CInt((currentDay * 100) / totalDays), 100)
                     End If
 
                 Next
@@ -1465,16 +1465,16 @@ Public Class frmMain
             Dim item As PADEPConfigDefs.PADEPConfigItem = configItems(recIDX)
 
             'local variables for processing
-            Dim emissionDefinition As Integer = item.EmissionResultIDCode
+            Dim resultIDCode As Integer = item.EmissionResultIDCode
             ' Opacity data is keyed by the occurrence PID, not the emission PID.
             Dim pid As Integer = item.OccPID
 
             'Emission ID Code: Required, Integer: 1 to 999999999
-            If (emissionDefinition < 0) OrElse _
-               (emissionDefinition > 999999999) Then
+            If (resultIDCode < 0) OrElse _
+               (resultIDCode > 999999999) Then
                 success = False
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "PADEP-0062", _
-                                            String.Format("Emission Result ID Code {0} out of range.", emissionDefinition))
+                                            String.Format("Emission Result ID Code {0} out of range.", resultIDCode))
                 Continue For
             End If
 
@@ -1492,7 +1492,7 @@ Public Class frmMain
                     End If
                     'Construct record from data             
                     Dim rt892 As New RT892()
-                    rt892.EmissionResultID = emissionDefinition
+                    rt892.EmissionResultID = resultIDCode
                     rt892.TStamp = occDate
                     rt892.NumIncidentsAbove2 = hourData.IncidentCountAboveStandard2
                     rt892.NumIncidentsBetween1And2 = hourData.IncidentCountAboveStandard1BelowStandard2
