@@ -225,7 +225,7 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 
                 Dim currentItem As ProcessCodeGridComboBoxItem = TryCast(MyBase.Items(e.Index), ProcessCodeGridComboBoxItem)
                 If currentItem IsNot Nothing Then
-                    Dim mc As PCFunctions.PCEnum = currentItem.PC
+                    Dim pc As PCFunctions.PCEnum = currentItem.PC
                     Dim foreColor As Color = e.ForeColor
                     Dim font As Font = e.Font
                     ' Headers are drawn bold when the font family supports it. The base OnDrawItem
@@ -261,7 +261,7 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
                 If e.Index < 0 Then Return
                 Dim currentItem As ProcessCodeGridComboBoxItem = TryCast(MyBase.Items(e.Index), ProcessCodeGridComboBoxItem)
                 If currentItem IsNot Nothing Then
-                    Dim mc As PCFunctions.PCEnum = currentItem.PC
+                    Dim pc As PCFunctions.PCEnum = currentItem.PC
                     e.DrawBackground()
                     Dim foreBrush As Brush = New SolidBrush(e.ForeColor)
                     e.Graphics.DrawString(currentItem.LongName, e.Font, foreBrush, _
