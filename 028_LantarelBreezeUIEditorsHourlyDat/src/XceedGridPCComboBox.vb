@@ -376,7 +376,7 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 
                 ' Cells that are empty or hold anything other than a TermiteDecimal open on code
                 ' 8.
-                Dim pc As Integer = 8
+                Dim pc As Integer = PCFunctions.PCEnum.PC_Normal
                 If cell.Value IsNot Nothing Then
                     If (TypeOf (cell.Value) Is TermiteDecimal) Then
                         Dim td As TermiteDecimal = CType(cell.Value, TermiteDecimal)
