@@ -125,9 +125,8 @@ Public Class AutoGenEM
                     ' There is no Exit For, so if several unit IDs match ignoring case, the last
                     ' one is used.
                     For Each aUnit As BreezeConfigFacilityUnit In facility.Units
-                        Dim u As BreezeConfigFacilityUnit = aUnit
-                        If String.Compare(u.UnitID, opts.USPID, True) = 0 Then
-                            unit = u
+                        If String.Compare(aUnit.UnitID, opts.USPID, True) = 0 Then
+                            unit = aUnit
                         End If
                     Next
                     If unit Is Nothing Then
