@@ -246,8 +246,8 @@ Public Class EmissionsGeneratorUI
         inputs.LKAnalyzerUsagePeriods = LKAnalyzerUsagePeriods
 
         Dim DataImportOverridePeriods As New List(Of Lantarel.Breeze.General.IDataImportOverridePeriod)
-        For Each lkUse As BreezeConfigFacilityUnitDataImportOverridePeriod In Me.mSelectedQFU.DataImportOverridePeriods
-            DataImportOverridePeriods.Add(lkUse.Clone2)
+        For Each period As BreezeConfigFacilityUnitDataImportOverridePeriod In Me.mSelectedQFU.DataImportOverridePeriods
+            DataImportOverridePeriods.Add(period.Clone2)
         Next
         inputs.DataImportOverridePeriods = DataImportOverridePeriods
 

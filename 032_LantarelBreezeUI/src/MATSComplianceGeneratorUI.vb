@@ -138,14 +138,14 @@ Public Class MATSComplianceGeneratorUI
             .UnitID = mSelectedQFU.UnitID
 
             Dim lkPeriods As New List(Of ILKAnalyzerUsagePeriod)
-            For Each kvp As BreezeConfigFacilityUnitLKAnalyzerUsagePeriod In mSelectedQFU.LKAnalyzerUsagePeriods
-                lkPeriods.Add(kvp.Clone2())
+            For Each period As BreezeConfigFacilityUnitLKAnalyzerUsagePeriod In mSelectedQFU.LKAnalyzerUsagePeriods
+                lkPeriods.Add(period.Clone2())
             Next
             .LKAnalyzerUsagePeriods = lkPeriods
 
             Dim overridePeriods As New List(Of IDataImportOverridePeriod)
-            For Each kvp As BreezeConfigFacilityUnitDataImportOverridePeriod In mSelectedQFU.DataImportOverridePeriods
-                overridePeriods.Add(kvp.Clone2)
+            For Each period As BreezeConfigFacilityUnitDataImportOverridePeriod In mSelectedQFU.DataImportOverridePeriods
+                overridePeriods.Add(period.Clone2)
             Next
             .DataImportOverridePeriods = overridePeriods
         End With
