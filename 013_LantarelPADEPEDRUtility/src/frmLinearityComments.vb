@@ -56,12 +56,12 @@ Public Class frmLinearityComments
 
         If Not linearities Is Nothing AndAlso linearities.Count > 0 Then
             For Each pid As Integer In linearities.Keys
-                For Each testTime As Date In linearities(pid).Keys
-                    For Each qaDate As Date In linearities(pid)(testTime).Keys
-                        Dim qa As QARecordWrapper = linearities(pid)(testTime)(qaDate)
-                        ' Items are timed by the QA record date, not the outer test time. Every
+                For Each qaDate As Date In linearities(pid).Keys
+                    For Each testTime As Date In linearities(pid)(qaDate).Keys
+                        Dim qa As QARecordWrapper = linearities(pid)(qaDate)(testTime)
+                        ' Items are timed by the inner test time, not the outer QA date. Every
                         ' imported pid must be a key of linPIDs.
-                        Dim comboItem As New LinearityComboItem(pid, qaDate, linPIDs(pid), qa)
+                        Dim comboItem As New LinearityComboItem(pid, testTime, linPIDs(pid), qa)
                         cboLinearities.Items.Add(comboItem)
                     Next
                 Next
