@@ -29,7 +29,7 @@ Friend Class Cedar5CalRecord
         Dim sb As New Text.StringBuilder()
 
         Dim IsDailyLevelCal = (TestType = "C5CAL")
-        Dim IsLinearityLevel1 = (TestType = "C5INTFCHK")
+        Dim IsInterferenceCheck = (TestType = "C5INTFCHK")
 
         '    <BasisTStamp>2003/07/15 12:00:00</BasisTStamp>
         sb.AppendLine(String.Format("<BasisTStamp>{0:yyyy/MM/dd HH:mm:00}</BasisTStamp>", EcmpsDailyTestSummary.DateHourMinute_.AddMinutes(CalConfigInfo.C5MinutesToAdd)))
