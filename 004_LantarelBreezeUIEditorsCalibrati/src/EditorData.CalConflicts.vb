@@ -23,20 +23,20 @@ Partial Friend Class EditorData
             gcCalibrations.Columns(MCONST_CALCOLUMN_USP).Visible = False
             gcCalibrations.Columns(MCONST_CALCOLUMN_CALTYPE).Visible = False
         Else
-            Dim usp_visible As Boolean = False
+            Dim caltype_visible As Boolean = False
             gcCalibrations.Columns(MCONST_CALCOLUMN_USP).Visible = Not mMP.IsSimplex_
             For Each uspt As Lantarel.Breeze.XmlMonPlan.IUnitStackPipe In mMP.UnitsStacksPipes_
                 For Each c As Lantarel.Breeze.XmlMonPlan.ComponentData In uspt.ComponentData
                     If c.ComponentTypeCode = XmlMonPlan.ComponentTypeCodeType.FLOW Or c.ComponentTypeCode = XmlMonPlan.ComponentTypeCodeType.GFFM Or c.ComponentTypeCode = XmlMonPlan.ComponentTypeCodeType.OFFM Then
-                        usp_visible = True
+                        caltype_visible = True
                         Exit For
                     End If
                 Next
                 ' Exit For inside the inner loop leaves only the component loop, so the outer loop
                 ' needs its own exit once a match is found.
-                If usp_visible Then Exit For
+                If caltype_visible Then Exit For
             Next
-            gcCalibrations.Columns(MCONST_CALCOLUMN_CALTYPE).Visible = usp_visible
+            gcCalibrations.Columns(MCONST_CALCOLUMN_CALTYPE).Visible = caltype_visible
         End If
 
         ' A duplicate column is shown only if at least one row holds True in it. Empty (Nothing)
