@@ -26,7 +26,7 @@ Public Class RT880
     ''' <summary>
     ''' SetFieldValue rejects incoming version text that differs from CStr of this value.
     ''' </summary>
-    Private Const mEDRVersion As Decimal = 2D
+    Private Const cEDRVersion As Decimal = 2D
 
     Private Shared mFieldDefs As RecordFieldUtilities.RTFieldDefs
 
@@ -56,7 +56,7 @@ Public Class RT880
 
     Public ReadOnly Property EDRVersion() As Decimal Implements RecordsBase.IRT.EDRVersion
         Get
-            Return mEDRVersion
+            Return cEDRVersion
         End Get
     End Property
 
@@ -192,7 +192,7 @@ Public Class RT880
                 Case mFieldDefs.RTCFieldID
                     val = cRTC880.ToString
                 Case mFieldDefs.EDRVersionFieldID
-                    val = mEDRVersion.ToString
+                    val = cEDRVersion.ToString
 
                 Case -1000
                     val = mTStamp
@@ -238,7 +238,7 @@ Public Class RT880
                 ' All income records must therefore be in the same version so throw an error
                 ' if this conditions is not met.
                 Dim versionValue As Decimal
-                If Decimal.TryParse(value, versionValue) AndAlso versionValue = mEDRVersion Then Return True
+                If Decimal.TryParse(value, versionValue) AndAlso versionValue = cEDRVersion Then Return True
 
                 RaiseMessage(SeverityLevel.FatalError, "PADEP-0166", "Version must be changed in code")
                 Return False
@@ -337,7 +337,7 @@ Public Class RT880
         Dim sb As New StringBuilder(cRTLength)
 
         sb.Append(RecordFieldUtilities.FormatEDRValue(cRTC880, FieldDefs(mFieldDefs.RTCFieldID).FormatFTN))
-        sb.Append(RecordFieldUtilities.FormatEDRValue(mEDRVersion, FieldDefs(mFieldDefs.EDRVersionFieldID).FormatFTN))
+        sb.Append(RecordFieldUtilities.FormatEDRValue(cEDRVersion, FieldDefs(mFieldDefs.EDRVersionFieldID).FormatFTN))
         sb.Append(RecordFieldUtilities.FormatEDRValue(mEmissionResultID, FieldDefs(mFieldDefs.EmissionResultIDFieldID).FormatFTN))
         ' Only the date part of the timestamp is written. The hour that is kept in the key never
         ' reaches the output line.

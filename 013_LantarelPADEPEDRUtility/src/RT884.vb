@@ -19,7 +19,7 @@ Public Class RT884
 
     Private Const cRTCString As String = "RT884"
     Private Const cRTLength As Integer = 46
-    Private Const mEDRVersion As Decimal = 2D
+    Private Const cEDRVersion As Decimal = 2D
 
     Private Shared mFieldDefs As RecordFieldUtilities.RTFieldDefs
 
@@ -59,7 +59,7 @@ Public Class RT884
 
     Public ReadOnly Property EDRVersion() As Decimal Implements RecordsBase.IRT.EDRVersion
         Get
-            Return mEDRVersion
+            Return cEDRVersion
         End Get
     End Property
 
@@ -223,7 +223,7 @@ Public Class RT884
             Select Case fieldID
                 ' Unlike in RT880, the version can also be read here as a decimal.
                 Case mFieldDefs.EDRVersionFieldID
-                    Return mEDRVersion
+                    Return cEDRVersion
                 Case mFieldDefs.HourValueFieldID
                     Return mHourValue
                 Case Else
@@ -261,7 +261,7 @@ Public Class RT884
                 Case mFieldDefs.RTCFieldID
                     val = cRTC884.ToString
                 Case mFieldDefs.EDRVersionFieldID
-                    val = mEDRVersion.ToString
+                    val = cEDRVersion.ToString
 
                 Case -1000
                     val = mTStamp
@@ -317,7 +317,7 @@ Public Class RT884
                 ' All income records must therefore be in the same version so throw an error
                 ' if this conditions is not met.
                 Dim versionValue As Decimal
-                If Decimal.TryParse(value, versionValue) AndAlso versionValue = mEDRVersion Then Return True
+                If Decimal.TryParse(value, versionValue) AndAlso versionValue = cEDRVersion Then Return True
 
                 RaiseMessage(SeverityLevel.FatalError, "PADEP-0181", "Version must be changed in code")
                 Return False
@@ -437,7 +437,7 @@ Public Class RT884
         Dim sb As New StringBuilder(cRTLength)
 
         sb.Append(RecordFieldUtilities.FormatEDRValue(cRTC884, FieldDefs(mFieldDefs.RTCFieldID).FormatFTN))
-        sb.Append(RecordFieldUtilities.FormatEDRValue(mEDRVersion, FieldDefs(mFieldDefs.EDRVersionFieldID).FormatFTN))
+        sb.Append(RecordFieldUtilities.FormatEDRValue(cEDRVersion, FieldDefs(mFieldDefs.EDRVersionFieldID).FormatFTN))
         sb.Append(RecordFieldUtilities.FormatEDRValue(mEmissionResultID, FieldDefs(mFieldDefs.EmissionResultIDFieldID).FormatFTN))
         sb.Append(RecordFieldUtilities.FormatEDRValue(mTStamp, FieldDefs(mFieldDefs.DateFieldID).FormatFTN, RecordFieldUtilities.EDRDateFieldFormatEnum.YYYYMMDD))
         ' The date and the hour both come from the same TStamp, formatted as YYYYMMDD and HH.

@@ -27,7 +27,7 @@ Public Class RT888
     Private Const cRTCString As String = "RT888"
     Private Const cRTLength As Integer = 133
 
-    Private Const mEDRVersion As Decimal = 2D
+    Private Const cEDRVersion As Decimal = 2D
 
     ''' <summary>
     ''' Shared, so all instances read the same definitions, filled once by the shared constructor.
@@ -68,7 +68,7 @@ Public Class RT888
     ''' </summary>
     Public ReadOnly Property EDRVersion() As Decimal Implements RecordsBase.IRT.EDRVersion
         Get
-            Return RT888.mEDRVersion
+            Return RT888.cEDRVersion
         End Get
     End Property
 
@@ -551,10 +551,10 @@ Public Class RT888
                 End If
 
             Case 4
-                ' The text must parse to the value of mEDRVersion ("2.00" passes). The version can
-                ' be changed only by editing mEDRVersion.
+                ' The text must parse to the value of cEDRVersion ("2.00" passes). The version can
+                ' be changed only by editing cEDRVersion.
                 Dim versionValue As Decimal
-                If Decimal.TryParse(value, versionValue) AndAlso versionValue = RT888.mEDRVersion Then
+                If Decimal.TryParse(value, versionValue) AndAlso versionValue = RT888.cEDRVersion Then
                     Return True
                 Else
                     RaiseMessage(SeverityLevel.Error, "PADEP-0205", "Version must be changed in code")

@@ -33,7 +33,7 @@ Public Class RT892
     ''' The version cannot be changed from input. The string setter for field 4 only accepts text
     ''' equal to this value.
     ''' </summary>
-    Private Const mEDRVersion As Decimal = 2D
+    Private Const cEDRVersion As Decimal = 2D
 
 #End Region
 
@@ -86,7 +86,7 @@ Public Class RT892
 
     Public ReadOnly Property EDRVersion() As Decimal Implements IRT.EDRVersion
         Get
-            Return mEDRVersion
+            Return cEDRVersion
         End Get
     End Property
 
@@ -359,7 +359,7 @@ Public Class RT892
             Case 44
                 r = mFourthHighestOneMinAvg.ToString
             Case 4
-                r = mEDRVersion.ToString()
+                r = cEDRVersion.ToString()
             Case Else
                 RaiseMessage(SeverityLevel.levError, "PADEP-0227", "Field '" & fieldID & "' does not exist.", cRTCString)
                 r = ""
@@ -394,7 +394,7 @@ Public Class RT892
         Case 4
             ' Version text is only compared by value, never stored.
             Dim versionValue As Decimal
-            If Decimal.TryParse(value, versionValue) AndAlso versionValue = mEDRVersion Then
+            If Decimal.TryParse(value, versionValue) AndAlso versionValue = cEDRVersion Then
                 Return True
             Else
                 RaiseMessage(SeverityLevel.levError, "PADEP-0229", "Version must be changed in code")

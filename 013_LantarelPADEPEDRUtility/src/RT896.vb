@@ -29,7 +29,7 @@ Public Class RT896
 
 #Region "Version"
 
-    Private Const mEDRVersion As Decimal = 2D
+    Private Const cEDRVersion As Decimal = 2D
 
 #End Region
 
@@ -83,7 +83,7 @@ Public Class RT896
 
     Public ReadOnly Property EDRVersion() As Decimal Implements IRT.EDRVersion
         Get
-            Return mEDRVersion
+            Return cEDRVersion
         End Get
     End Property
 
