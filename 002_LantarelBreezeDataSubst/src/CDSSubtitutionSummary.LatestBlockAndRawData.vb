@@ -28,8 +28,8 @@ Partial Public Class CDSSubtitutionSummary
 
         ' Never changes, so every path that reaches a return of this value reports the last
         ' block as incomplete (True).
-        Dim g_BlockIsComplete As Boolean
-        g_BlockIsComplete = True
+        Dim blnIsIncomplete As Boolean
+        blnIsIncomplete = True
 
 
         ' When this is False, intLast stays 0 and the empty-array check is skipped, so block 0
@@ -135,12 +135,12 @@ Partial Public Class CDSSubtitutionSummary
             ' Any rule not listed above is reported as incomplete.
             Case Else
                 'Should not execute.
-                Return g_BlockIsComplete
+                Return blnIsIncomplete
 
         End Select
 
         ' Reached only when the validity value is none of Good, Down or Invalid.
-        Return g_BlockIsComplete
+        Return blnIsIncomplete
 
     End Function
 
