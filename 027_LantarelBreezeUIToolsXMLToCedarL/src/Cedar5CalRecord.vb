@@ -137,9 +137,9 @@ Friend Class Cedar5CalRecord
         ' Without calibration data, Online is written with an empty value.
         If EcmpsDailyTestSummary.DailyCalibrationData_ IsNot Nothing Then
             If EcmpsDailyTestSummary.DailyCalibrationData_.IsOnlineCal_ Then
-                onlineString = "14"
+                onlineString = CInt(CalOnlineStatus.Online).ToString()
             Else
-                onlineString = "29"
+                onlineString = CInt(CalOnlineStatus.Offline).ToString()
             End If
         End If
         sb.AppendLine(String.Format("<Online>{0}</Online>", onlineString))
