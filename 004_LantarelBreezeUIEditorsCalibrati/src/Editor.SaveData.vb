@@ -364,9 +364,9 @@ Partial Friend Class EditorData : Inherits UserControl
 					If IsNumeric(edit.NewValue) Then
 						' Online is stored as the code 14 when true and 29 when false.
 						If CBool(edit.NewValue) Then
-							updateSubString &= "Online" & " = " & 14
+							updateSubString &= "Online" & " = " & CInt(CalOnlineStatus.Online)
 						ElseIf Not CBool(edit.NewValue) Then
-							updateSubString &= "Online" & " = " & 29
+							updateSubString &= "Online" & " = " & CInt(CalOnlineStatus.Offline)
 						Else
 							updateSubString &= "Online" & " = NULL"
 						End If
