@@ -203,7 +203,7 @@ Public Class ConfigureQFU
 
         ' Created before the Try and disposed after it. The catch swallows load errors, so Dispose
         ' is still reached.
-        Dim dw As Common.CedarAxBridge.DIWrapper = New Common.CedarAxBridge.DIWrapper(0, My.Application.Info.ProductName, CType(1, Common.CedarAxBridge.COMWrapperVersion))
+        Dim dw As Common.CedarAxBridge.DIWrapper = New Common.CedarAxBridge.DIWrapper(0, My.Application.Info.ProductName, Common.CedarAxBridge.COMWrapperVersion.Cedar4Wrapper)
         Try
             Dim configdbname As String = ""
             Dim datadbname As String = ""
