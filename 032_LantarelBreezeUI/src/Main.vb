@@ -720,7 +720,7 @@ Public Class Main
     Private Sub LantarelMessageEventHandler(ByVal sender As Object, ByVal e As Common.General.MessageEventArgs)
         With e
             ' Severity 3 or below is shown in red. Anything higher uses the default color.
-            If .Severity <= 3 Then
+            If .Severity <= SeverityLevel.Error Then
                 RaiseMsg(.TextAndSeverity, Color.Red)
             Else
                 RaiseMsg(.TextAndSeverity)
