@@ -173,10 +173,10 @@ Partial Public Class CDSSubtitutionSummary
 						' nearest higher bin that has data; the top bin keeps its own, which may
 						' be the maximum. Example: with _intMaxBinLoad 9, data in bin 9 averaging
 						' 50 and bins 8 and 7 empty, bins 8 and 7 both get 50.
-						Dim intaTemp As Integer
+						Dim intLoadMOD As Integer
 
 						dblLoadAvg = _dblaInitialSubValues(0)(_intMaxBinLoad)
-						intaTemp = _intaInitialSubMODs(0)(_intMaxBinLoad)
+						intLoadMOD = _intaInitialSubMODs(0)(_intMaxBinLoad)
 						For intHourOfLoad As Integer = _intMaxBinLoad - 1 To 0 Step -1
 							Dim intCountOfLoads As Integer = 0
 
@@ -186,11 +186,11 @@ Partial Public Class CDSSubtitutionSummary
 
 							If intCountOfLoads > 0 Then
 								dblLoadAvg = _dblaInitialSubValues(0)(intHourOfLoad)
-								intaTemp = _intaInitialSubMODs(0)(intHourOfLoad)
+								intLoadMOD = _intaInitialSubMODs(0)(intHourOfLoad)
 							Else
 								For intFuelIndex As Integer = 0 To 0
 									_dblaInitialSubValues(intFuelIndex)(intHourOfLoad) = dblLoadAvg
-									_intaInitialSubMODs(0)(intHourOfLoad) = CType(intaTemp, CDSDefs.CDSReplaceTags)
+									_intaInitialSubMODs(0)(intHourOfLoad) = CType(intLoadMOD, CDSDefs.CDSReplaceTags)
 								Next
 							End If
 						Next
