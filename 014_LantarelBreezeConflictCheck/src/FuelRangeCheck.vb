@@ -611,13 +611,13 @@ Module FuelRangeCheck
             End If
 
             ' for all combinations where oil is reported
-            Dim lastOilFound As Integer = dpaFuelMID.Count - 1
+            Dim lastIndex As Integer = dpaFuelMID.Count - 1
             If dpaFuelMID.AreAllValuesTheSame Then
                 If dpaFuelMID.AreAllValuesTheSame Then
-                    lastOilFound = 0
+                    lastIndex = 0
                 End If
             End If
-            For i As Integer = 0 To lastOilFound
+            For i As Integer = 0 To lastIndex
 
                 Dim mid As String = dpaFuelMID.GetValue(i)
                 If Not String.IsNullOrEmpty(mid) Then
@@ -669,34 +669,34 @@ Module FuelRangeCheck
                     If USP.IsOilMassFlowReported_(gcvBreezeRec.FuelType, dpaFuelMID.BeginDate, dpaFuelMID.EndDate) Then
                         gcvUOM = SystemFuelFlowUOMCodeType.Lb_hr
                     End If
-                    Dim oilFuelFlowMin As Decimal
-                    Dim oilFuelFlowMax As Decimal
+                    Dim oilGCVMin As Decimal
+                    Dim oilGCVMax As Decimal
                     Select Case gcvUOM
                         Case SystemFuelFlowUOMCodeType.Lb_hr
-                            oilFuelFlowMin = MinValue_OilGCV_BtuLB
-                            oilFuelFlowMax = MaxValue_OilGCV_BtuLB
+                            oilGCVMin = MinValue_OilGCV_BtuLB
+                            oilGCVMax = MaxValue_OilGCV_BtuLB
                             dpaUOM = "btu/lb"
                         Case SystemFuelFlowUOMCodeType.Gal_hr
-                            oilFuelFlowMin = MinValue_OilGCV_BtuGAL
-                            oilFuelFlowMax = MaxValue_OilGCV_BtuGAL
+                            oilGCVMin = MinValue_OilGCV_BtuGAL
+                            oilGCVMax = MaxValue_OilGCV_BtuGAL
                             dpaUOM = "btu/gal"
                         Case SystemFuelFlowUOMCodeType.Bbl_hr
                             ' The barrel limits are the gal/hr limits times 42. For example,
                             ' 125000 × 42 = 5250000 and 160000 × 42 = 6720000.
-                            oilFuelFlowMin = MinValue_OilGCV_BtuBBL
-                            oilFuelFlowMax = MaxValue_OilGCV_BtuBBL
+                            oilGCVMin = MinValue_OilGCV_BtuBBL
+                            oilGCVMax = MaxValue_OilGCV_BtuBBL
                             dpaUOM = "btu/bbl"
                         Case SystemFuelFlowUOMCodeType.Scf_hr
                             ' The scf limits are the gal/hr limits times 7.481. For example,
                             ' 125000 × 7.481 = 935125 and 160000 × 7.481 = 1196960.
-                            oilFuelFlowMin = MinValue_OilGCV_BtuSCF
-                            oilFuelFlowMax = MaxValue_OilGCV_BtuSCF
+                            oilGCVMin = MinValue_OilGCV_BtuSCF
+                            oilGCVMax = MaxValue_OilGCV_BtuSCF
                             dpaUOM = "btu/scf"
                         Case SystemFuelFlowUOMCodeType.M3_hr
                             ' The m^3 limits are the gal/hr limits times 264.172. For example,
                             ' 125000 × 264.172 = 33021500 and 160000 × 264.172 = 42267520.
-                            oilFuelFlowMin = MinValue_OilGCV_BtuM3
-                            oilFuelFlowMax = MaxValue_OilGCV_BtuM3
+                            oilGCVMin = MinValue_OilGCV_BtuM3
+                            oilGCVMax = MaxValue_OilGCV_BtuM3
                             dpaUOM = "btu/m^3"
                         ' An unrecognised fuel flow UOM marks the method as failed and leaves that
                         ' hour's limits null, so the hour is not range-checked.
@@ -709,13 +709,13 @@ Module FuelRangeCheck
                         ' In a collapsed quarter, the limits found at index 0 are written to every
                         ' hour. Otherwise only hour i is filled, and hours with an empty MID keep
                         ' null limits.
-                        If lastOilFound = 0 Then
-                            dpaMinExpected.SetAllValues(oilFuelFlowMin, False)
-                            dpaMaxExpected.SetAllValues(oilFuelFlowMax, False)
+                        If lastIndex = 0 Then
+                            dpaMinExpected.SetAllValues(oilGCVMin, False)
+                            dpaMaxExpected.SetAllValues(oilGCVMax, False)
                             dpaMeasUnits.SetAllValues(dpaUOM, False)
                         Else
-                            dpaMinExpected.SetValue(i, oilFuelFlowMin)
-                            dpaMaxExpected.SetValue(i, oilFuelFlowMax)
+                            dpaMinExpected.SetValue(i, oilGCVMin)
+                            dpaMaxExpected.SetValue(i, oilGCVMax)
                             dpaMeasUnits.SetValue(i, dpaUOM)
                         End If
                     End If
@@ -781,18 +781,18 @@ Module FuelRangeCheck
                     {New OneConflict.OneConflictItemName(gcvSODCodeBreezeRec.ItemName, True, False)}
         ' When every hour holds the same code, only index 0 is checked. Any conflict is raised
         ' once for the whole quarter instead of once per hour.
-        Dim lastOilFound As Integer = dpaSODCode.Count - 1
+        Dim lastIndex As Integer = dpaSODCode.Count - 1
         If dpaSODCode.AreAllValuesTheSame Then
-            lastOilFound = 0
+            lastIndex = 0
         End If
-        For i As Integer = 0 To lastOilFound
+        For i As Integer = 0 To lastIndex
             ' determine if fuel was used this hour
             ' if there IS no op-time DPA, then assume op-time was called for
             Dim fuelNotUsed As Boolean
             fuelNotUsed = (dpaFuelTime.GetValue_Decimal(i).ValueOrZero <= 0)
             ' Hours without fuel are skipped only in the hour-by-hour mode. A collapsed quarter is
             ' checked even if no fuel was burned at index 0.
-            If fuelNotUsed AndAlso lastOilFound <> 0 Then
+            If fuelNotUsed AndAlso lastIndex <> 0 Then
                 Continue For
             End If
 
@@ -802,7 +802,7 @@ Module FuelRangeCheck
             If Not IsGCVSODCodeValid(gcvSODcode, isGas) Then
                 Dim tstamp As DateTime
                 tstamp = dpaSODCode.TimestampForIndex(i)
-                If lastOilFound = 0 Then
+                If lastIndex = 0 Then
                     tstamp = Nothing
                 End If
                 ' A code that is not allowed is Serious regardless of fuel use. A Nothing
@@ -1117,21 +1117,21 @@ Module FuelRangeCheck
         ' for all combinations where gas is reported
         Dim ItemNames() As OneConflict.OneConflictItemName = _
             {New OneConflict.OneConflictItemName(gcvsrcBreezeRec.ItemName, True, False)}
-        Dim lastOilFound As Integer = dpaGCVSrc.Count - 1
+        Dim lastIndex As Integer = dpaGCVSrc.Count - 1
         ' The quarter is collapsed to index 0 only when both the SOD codes and the MIDs are
         ' constant. A MID change alone keeps the hour-by-hour check, because the chromatograph is
         ' looked up per system.
         If dpaGCVSrc.AreAllValuesTheSame AndAlso dpaGasMID.AreAllValuesTheSame() Then
-            lastOilFound = 0
+            lastIndex = 0
         End If
-        For i As Integer = 0 To lastOilFound
+        For i As Integer = 0 To lastIndex
             ' check for GC system
             Dim gcvCode As TermiteDecimal = dpaGCVSrc.GetValue_Decimal(i)
             Dim mid As String = dpaGasMID.GetValue(i)
             Dim tstamp As DateTime = dpaGCVSrc.TimestampForIndex(i)
             ' A Nothing timestamp makes the conflict apply to the whole quarter instead of one
             ' hour.
-            If lastOilFound = 0 Then
+            If lastIndex = 0 Then
                 tstamp = Nothing
             End If
             ' determine if fuel was used this hour
@@ -1139,7 +1139,7 @@ Module FuelRangeCheck
             Dim fuelUsed As Boolean
             ' In a collapsed quarter, the single check is treated as a fuel-burning hour, so any
             ' conflict is an OnlineWarning.
-            fuelUsed = (dpaFuelTime.GetValue_Decimal(i).ValueOrZero > 0) OrElse lastOilFound = 0
+            fuelUsed = (dpaFuelTime.GetValue_Decimal(i).ValueOrZero > 0) OrElse lastIndex = 0
             success = success And CheckConsistency_GCVGasChromatograph_OneHour(mp, USP, gcvsrcBreezeRec, ItemNames, _
                                          fuelUsed, dpaGCVSrc.TimestampForIndex(i), tstamp, gcvCode, mid, conflicts)
         Next
@@ -1424,18 +1424,18 @@ Module FuelRangeCheck
                     {New OneConflict.OneConflictItemName(sulfurSODCodeBreezeRec.ItemName, True, False)}
         ' A constant code collapses the check to index 0 with a quarter-wide timestamp, the same
         ' as the GCV SOD check.
-        Dim lastOilFound As Integer = dpaSODCode.Count - 1
+        Dim lastIndex As Integer = dpaSODCode.Count - 1
         If dpaSODCode.AreAllValuesTheSame Then
-            lastOilFound = 0
+            lastIndex = 0
         End If
-        For i As Integer = 0 To lastOilFound
+        For i As Integer = 0 To lastIndex
             ' determine if fuel was used this hour
             ' if there IS no op-time DPA, then assume op-time was called for
             Dim fuelNotUsed As Boolean
             ' Unused hours are skipped only in the hour-by-hour mode. A collapsed quarter is
             ' checked once regardless of use.
             fuelNotUsed = (dpaFuelTime.GetValue_Decimal(i).ValueOrZero <= 0)
-            If fuelNotUsed AndAlso lastOilFound <> 0 Then
+            If fuelNotUsed AndAlso lastIndex <> 0 Then
                 Continue For
             End If
 
@@ -1444,7 +1444,7 @@ Module FuelRangeCheck
             If Not IsSulfurContentSODCodeValid(sulfurSODcode, isGas) Then
                 Dim tstamp As DateTime
                 tstamp = dpaSODCode.TimestampForIndex(i)
-                If lastOilFound = 0 Then
+                If lastIndex = 0 Then
                     tstamp = Nothing
                 End If
                 conflicts.Add("BCC-0213",
@@ -1670,19 +1670,19 @@ Module FuelRangeCheck
                     {New OneConflict.OneConflictItemName(densitySODCodeBreezeRec.ItemName, True, False)}
         ' A constant code collapses the check to index 0, and that single check runs whether or
         ' not fuel was burned.
-        Dim lastOilFound As Integer = dpaSODCode.Count - 1
+        Dim lastIndex As Integer = dpaSODCode.Count - 1
         If dpaSODCode.AreAllValuesTheSame Then
-            lastOilFound = 0
+            lastIndex = 0
         End If
-        For i As Integer = 0 To lastOilFound
+        For i As Integer = 0 To lastIndex
             ' determine if fuel was used this hour
             ' if there IS no op-time DPA, then assume op-time was called for
             Dim fuelUsed As Boolean
             fuelUsed = (dpaFuelTime.GetValue_Decimal(i).ValueOrZero > 0)
-            If (fuelUsed OrElse lastOilFound = 0) AndAlso Not IsOilDensitySODCodeValid(dpaSODCode.GetValue_Decimal(i)) Then
+            If (fuelUsed OrElse lastIndex = 0) AndAlso Not IsOilDensitySODCodeValid(dpaSODCode.GetValue_Decimal(i)) Then
                 Dim tstamp As DateTime
                 tstamp = dpaSODCode.TimestampForIndex(i)
-                If lastOilFound = 0 Then
+                If lastIndex = 0 Then
                     tstamp = Nothing
                 End If
                 ' The message carries only the item name, not the code that was found.
@@ -1764,16 +1764,16 @@ Module FuelRangeCheck
         Dim itemNames() As OneConflict.OneConflictItemName = _
                     {New OneConflict.OneConflictItemName(paramStatusBreezeRec.ItemName, True, False)}
         ' A constant status collapses the check to index 0 with a quarter-wide timestamp.
-        Dim lastOilFound As Integer = dpaParamStatus.Count - 1
+        Dim lastIndex As Integer = dpaParamStatus.Count - 1
         If dpaParamStatus.AreAllValuesTheSame Then
-            lastOilFound = 0
+            lastIndex = 0
         End If
-        For i As Integer = 0 To lastOilFound
+        For i As Integer = 0 To lastIndex
             ' determine if fuel was used this hour
             ' if there IS no op-time DPA, then assume op-time was called for
             Dim fuelNotUsed As Boolean
             fuelNotUsed = (dpaFuelTime.GetValue_Decimal(i).ValueOrZero <= 0)
-            If fuelNotUsed AndAlso lastOilFound <> 0 Then
+            If fuelNotUsed AndAlso lastIndex <> 0 Then
                 Continue For
             End If
 
@@ -1783,7 +1783,7 @@ Module FuelRangeCheck
             If Not IsAEParamStatusValid(paramStatus) Then
                 Dim tstamp As DateTime
                 tstamp = dpaParamStatus.TimestampForIndex(i)
-                If lastOilFound = 0 Then
+                If lastIndex = 0 Then
                     tstamp = Nothing
                 End If
                 ' A status that is not allowed is an OnlineWarning, not Serious like the SOD code
