@@ -66,13 +66,13 @@ Module MIDandCIDCheck
         Dim missingMIDs As New BreezeHourlyConfigDictionary
         Dim missingCIDs As New BreezeHourlyConfigDictionary
 
-        For Each brChdc In breezeRecords.Values()
-            If brChdc.ORIS = mp.ORISCode_ Then
-                If brChdc.IsMID = True OrElse brChdc.IsCID = True Then
+        For Each breezeRec In breezeRecords.Values()
+            If breezeRec.ORIS = mp.ORISCode_ Then
+                If breezeRec.IsMID = True OrElse breezeRec.IsCID = True Then
                     ' The op-time key is built from the record's own plant and unit, so records of
                     ' different units read different op-time series.
                     Dim currentOpTimeValue As String = HourlyParameterFunctions.AssembleItemName( _
-                        brChdc.ORIS, brChdc.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)
+                        breezeRec.ORIS, breezeRec.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)
 
                     ' 38863 - I noticed we were using a little too much memory.  There's no need to
                     '   load up the optime DPA for every record, one DPA will do.
@@ -83,7 +83,7 @@ Module MIDandCIDCheck
                         ' again even for the same key.
                         If dpaOpTime Is Nothing Then
                             MessageRaising.RaiseMessage(SeverityLevel.Error, "BCC-0124", "Can't check MIDs/CIDs because unit op-time DPA is missing.", _
-                                String.Format("Key={0}", brChdc.ItemName), _
+                                String.Format("Key={0}", breezeRec.ItemName), _
                                 String.Format("OpTimeKey={0}", currentOpTimeValue))
                             ' A missing op-time series fails the run but lets the loop go on with
                             ' the remaining records.
@@ -94,20 +94,20 @@ Module MIDandCIDCheck
                     ' Records without an op-time series are neither checked nor added to the
                     ' dictionaries, so they take no part in the pair checks.
                     If dpaOpTime IsNot Nothing Then
-                        If brChdc.IsMID Then
+                        If breezeRec.IsMID Then
                             Dim missingMid As Boolean = False
                             ' And, not AndAlso, so every check runs even after an earlier one
                             ' failed, and a False result sticks.
-                            retval = RunMIDCheck(mp, rawHourlyData, dpaOpTime, brChdc, conflicts, missingMid) And retval
+                            retval = RunMIDCheck(mp, rawHourlyData, dpaOpTime, breezeRec, conflicts, missingMid) And retval
                             ' A record goes in only when its own check logged no conflict, so a
                             ' value already reported is not flagged again as a bad pair. The flag
                             ' also stays False when the check stopped early because its series or
                             ' unit was missing, so such records are added too.
-                            If missingMid = False Then missingMIDs.Add(brChdc.ItemName, brChdc)
-                        ElseIf brChdc.IsCID Then
+                            If missingMid = False Then missingMIDs.Add(breezeRec.ItemName, breezeRec)
+                        ElseIf breezeRec.IsCID Then
                             Dim missingCid As Boolean = False
-                            retval = RunCIDCheck(mp, rawHourlyData, dpaOpTime, brChdc, conflicts, missingCid) And retval
-                            If missingCid = False Then missingCIDs.Add(brChdc.ItemName, brChdc)
+                            retval = RunCIDCheck(mp, rawHourlyData, dpaOpTime, breezeRec, conflicts, missingCid) And retval
+                            If missingCid = False Then missingCIDs.Add(breezeRec.ItemName, breezeRec)
                         End If
                     End If
                 End If
