@@ -39,7 +39,7 @@ Module UnitRangeCheck
         ' Run turns False when a record, DPA or plan entry needed for a check is missing. Range
         ' findings go into conflicts and do not change it.
         Run = True
-        Dim timeIsNoneZero As Boolean
+        Dim unitOpDuringQuarter As Boolean
         For Each unitStartTimeBreezeRec As DataImport.BreezeHourlyConfigRecord In breezeRecords.Values
             Dim recOK As Boolean = True
 
@@ -57,8 +57,8 @@ Module UnitRangeCheck
                     recOK = False
                     Run = False
                 Else
-                    'get the unit's timeIsNoneZero flag
-                    timeIsNoneZero = Not dpaOpTime.AreAllValuesNullOrZero()
+                    'get the unit's unitOpDuringQuarter flag
+                    unitOpDuringQuarter = Not dpaOpTime.AreAllValuesNullOrZero()
                 End If
 
                 Dim usp As IUnitStackPipe = mp.FindUnitStackPipe_(unitStartTimeBreezeRec.UnitStackPipeID)
@@ -80,8 +80,8 @@ Module UnitRangeCheck
                     Run = Run And RangeCheck.CheckOpTime(mp, unitStartTimeBreezeRec, dpaOpTime, conflicts, "BCC-0172")
                     Run = Run And CheckRange_Load(mp, breezeRecords, unitStartTimeBreezeRec, usp, rawHourlyData, dpaOpTime, conflicts)
                     Run = Run And CheckRange_MATSLoad(mp, breezeRecords, unitStartTimeBreezeRec, dpaOpTime, rawHourlyData, conflicts)
-                    Run = Run And CheckRange_HIRate(mp, breezeRecords, unitStartTimeBreezeRec, usp, rawHourlyData, dpaOpTime, timeIsNoneZero, conflicts)
-                    Run = Run And CheckRange_HIRateFormulaID(mp, breezeRecords, unitStartTimeBreezeRec, usp, rawHourlyData, dpaOpTime, timeIsNoneZero, conflicts)
+                    Run = Run And CheckRange_HIRate(mp, breezeRecords, unitStartTimeBreezeRec, usp, rawHourlyData, dpaOpTime, unitOpDuringQuarter, conflicts)
+                    Run = Run And CheckRange_HIRateFormulaID(mp, breezeRecords, unitStartTimeBreezeRec, usp, rawHourlyData, dpaOpTime, unitOpDuringQuarter, conflicts)
                     Run = Run And RangeCheck.CheckFFactorValue(DataImport.BreezeHourlyParameterEnum.Unit_FdFactor, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0173")
                     Run = Run And RangeCheck.CheckFFactorValue(DataImport.BreezeHourlyParameterEnum.Unit_FwFactor, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0174")
                     Run = Run And RangeCheck.CheckFFactorValue(DataImport.BreezeHourlyParameterEnum.Unit_FcFactor, mp, breezeRecords, unitStartTimeBreezeRec, rawHourlyData, dpaOpTime, conflicts, "BCC-0175")
