@@ -105,7 +105,6 @@ Public Class PIDFunctions
     Private Shared Function ExtractPIDPartFromStr(ByRef pidString As String, ByVal maxDigits As Integer) As Integer
         Dim found As Boolean
         Dim foundDigit As Boolean
-        Dim NumeratorValue As Integer
         Dim realVal As Integer
         Dim counter As Integer
         Dim curChar As Char
@@ -131,8 +130,7 @@ Public Class PIDFunctions
         Loop Until found
 
         If Not foundDigit Then realVal = -1
-        NumeratorValue = realVal
-        ExtractPIDPartFromStr = NumeratorValue
+        ExtractPIDPartFromStr = realVal
     End Function
 
     <DebuggerStepThrough()> Public Shared Function PIDToStr(ByVal pid As Integer) As String
