@@ -105,7 +105,7 @@ Public Class PIDFunctions
     Private Shared Function ExtractPIDPartFromStr(ByRef pidString As String, ByVal maxDigits As Integer) As Integer
         Dim found As Boolean
         Dim foundDigit As Boolean
-        Dim realVal As Integer
+        Dim partValue As Integer
         Dim counter As Integer
         Dim curChar As Char
 
@@ -116,7 +116,7 @@ Public Class PIDFunctions
             If Char.IsDigit(curChar) Then
                 ' Reading runs right to left, so a digit's weight depends on how many digits were
                 ' already taken: in "88" the right 8 counts 8 and the left one 80.
-                realVal = realVal + (AscW(curChar) - AscW("0"c)) * CInt(Math.Pow(10, counter))
+                partValue = partValue + (AscW(curChar) - AscW("0"c)) * CInt(Math.Pow(10, counter))
                 foundDigit = True
                 counter = counter + 1
                 If counter = maxDigits Then found = True
@@ -129,8 +129,8 @@ Public Class PIDFunctions
             If pidString = "" Then found = True
         Loop Until found
 
-        If Not foundDigit Then realVal = -1
-        ExtractPIDPartFromStr = realVal
+        If Not foundDigit Then partValue = -1
+        ExtractPIDPartFromStr = partValue
     End Function
 
     <DebuggerStepThrough()> Public Shared Function PIDToStr(ByVal pid As Integer) As String
