@@ -2202,9 +2202,9 @@ Public Class DIWrapper
             ' A Nothing, non-array or zero-length result becomes an empty list; UBound is below
             ' LBound for zero length. Nothing elements are skipped.
             If RecHolderObject IsNot Nothing AndAlso IsArray(RecHolderObject) AndAlso UBound(RecHolderObject) >= LBound(RecHolderObject) Then
-                For Each cgaLinObj In CType(RecHolderObject, IEnumerable)
-                    If cgaLinObj IsNot Nothing Then
-                        BreezeRecords.Add(New BreezeECMPSRecordWrapper(cgaLinObj))
+                For Each breezeRecObj In CType(RecHolderObject, IEnumerable)
+                    If breezeRecObj IsNot Nothing Then
+                        BreezeRecords.Add(New BreezeECMPSRecordWrapper(breezeRecObj))
                     End If
                 Next 'Load
             End If
@@ -2302,9 +2302,9 @@ Public Class DIWrapper
 
             'Load up the collection with the returned records
             If TestObject IsNot Nothing AndAlso IsArray(TestObject) AndAlso UBound(TestObject) >= LBound(TestObject) Then
-                For Each cgaLinObj In CType(TestObject, IEnumerable)
-                    If cgaLinObj IsNot Nothing Then
-                        tests.Add(New DailyQARecordWrapper(cgaLinObj))
+                For Each dailyQAObj In CType(TestObject, IEnumerable)
+                    If dailyQAObj IsNot Nothing Then
+                        tests.Add(New DailyQARecordWrapper(dailyQAObj))
                     End If
                 Next 'Load
             End If
@@ -2742,9 +2742,9 @@ Public Class DIWrapper
 
             'Load up the collection with the returned occurrences
             If OccObject IsNot Nothing AndAlso IsArray(OccObject) AndAlso UBound(OccObject) >= LBound(OccObject) Then
-                For Each qaLinObj In CType(OccObject, IEnumerable)
-                    If qaLinObj IsNot Nothing Then
-                        occ.Add(New OccurrenceRecordWrapper(qaLinObj))
+                For Each occObj In CType(OccObject, IEnumerable)
+                    If occObj IsNot Nothing Then
+                        occ.Add(New OccurrenceRecordWrapper(occObj))
                     End If
                 Next 'Load
             End If
@@ -2810,9 +2810,9 @@ Public Class DIWrapper
             RecHolderObject = mDIWrapperCOM.GetAER2Records
 
             If RecHolderObject IsNot Nothing AndAlso IsArray(RecHolderObject) AndAlso UBound(RecHolderObject) >= LBound(RecHolderObject) Then
-                For Each cgaLinObj In CType(RecHolderObject, IEnumerable)
-                    If cgaLinObj IsNot Nothing Then
-                        AERList.Add(New AER2RecordWrapper(cgaLinObj))
+                For Each aerObj In CType(RecHolderObject, IEnumerable)
+                    If aerObj IsNot Nothing Then
+                        AERList.Add(New AER2RecordWrapper(aerObj))
                     End If
                 Next 'Load
             End If
@@ -2858,9 +2858,9 @@ Public Class DIWrapper
             End Select
 
             If RecHolderObject IsNot Nothing AndAlso IsArray(RecHolderObject) AndAlso UBound(RecHolderObject) >= LBound(RecHolderObject) Then
-                For Each cgaLinObj In CType(RecHolderObject, IEnumerable)
-                    If cgaLinObj IsNot Nothing Then
-                        DPList.Add(New DataPointBasicWrapper(cgaLinObj))
+                For Each dataPointObj In CType(RecHolderObject, IEnumerable)
+                    If dataPointObj IsNot Nothing Then
+                        DPList.Add(New DataPointBasicWrapper(dataPointObj))
                     End If
                 Next 'Load
             End If
@@ -2945,9 +2945,9 @@ Public Class DIWrapper
             RecHolderObject = mDIWrapperCOM.GetPADEPRecords
 
             If RecHolderObject IsNot Nothing AndAlso IsArray(RecHolderObject) AndAlso UBound(RecHolderObject) >= LBound(RecHolderObject) Then
-                For Each cgaLinObj In CType(RecHolderObject, IEnumerable)
-                    If cgaLinObj IsNot Nothing Then
-                        PADEPList.Add(New PADEPRecordWrapper(cgaLinObj))
+                For Each padepObj In CType(RecHolderObject, IEnumerable)
+                    If padepObj IsNot Nothing Then
+                        PADEPList.Add(New PADEPRecordWrapper(padepObj))
                     End If
                 Next 'Load
             End If
