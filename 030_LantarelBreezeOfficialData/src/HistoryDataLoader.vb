@@ -21,10 +21,10 @@ Namespace Lantarel.Breeze.OfficialData
 
 #Region "Constructors"
 
-        Public Sub New(ByVal officalDataFolder As String)
+        Public Sub New(ByVal officialDataFolder As String)
 
             ' Every load goes through this one folder object.
-            Me.mHistoryFolder = New HistoryFolder(officalDataFolder)
+            Me.mHistoryFolder = New HistoryFolder(officialDataFolder)
 
         End Sub
 
