@@ -275,25 +275,21 @@ Friend Class UnitStackPipeSharedMethods
     ''' </summary>
     Public Shared Function GetCO2Usage_(usp As IUnitStackPipe, tstamp As Date) As CO2ConcUsage
         'Copied to BreezeTracker Pipe
-        Dim u As New CO2ConcUsage(usp, tstamp)
-        Return u
+        Return New CO2ConcUsage(usp, tstamp)
     End Function
 
     Public Shared Function GetCO2Usage_(usp As IUnitStackPipe, firstTStamp As Date, lastTStamp As Date) As CO2ConcUsage
         'Copied to BreezeTracker Pipe
-        Dim u As New CO2ConcUsage(usp, firstTStamp, lastTStamp)
-        Return u
+        Return New CO2ConcUsage(usp, firstTStamp, lastTStamp)
     End Function
     Public Shared Function GetO2Usage_(usp As IUnitStackPipe, tstamp As Date) As O2ConcUsage
         'Copied to BreezeTracker Pipe
-        Dim u As New O2ConcUsage(usp, tstamp)
-        Return u
+        Return New O2ConcUsage(usp, tstamp)
     End Function
 
     Public Shared Function GetO2Usage_(usp As IUnitStackPipe, firstTStamp As Date, lastTStamp As Date) As O2ConcUsage
         'Copied to BreezeTracker Pipe
-        Dim u As New O2ConcUsage(usp, firstTStamp, lastTStamp)
-        Return u
+        Return New O2ConcUsage(usp, firstTStamp, lastTStamp)
     End Function
 
     Public Shared Function FindSpan_(usp As IUnitStackPipe, componentTypeCode As SpanComponentTypeCodeType, spanScaleCode As SpanScaleCodeType, tstamp As Date) As MonitoringSpanData
