@@ -147,7 +147,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 If value IsNot Nothing Then
                     ' No range check here, unlike the Flow RATA readings. The value is only
                     ' rounded to one decimal, e.g. 12.35 becomes "12.4".
-                    Me.OilMass = String.Format(CultureInfo.InvariantCulture, "{0:F1}", CDec(value.Value))
+                    Me.OilMass = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
                 Else
                     ' Clearing stores an empty string, so the element is still written, but empty.
                     Me.OilMass = String.Empty
@@ -174,7 +174,7 @@ Namespace Lantarel.Breeze.XmlQACert
             Set(value As Decimal?)
                 If value IsNot Nothing Then
                     ' One decimal place, e.g. 19500.04 becomes "19500.0".
-                    Me.OilGCV = String.Format(CultureInfo.InvariantCulture, "{0:F1}", CDec(value.Value))
+                    Me.OilGCV = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
                 Else
                     Me.OilGCV = String.Empty
                 End If
@@ -199,7 +199,7 @@ Namespace Lantarel.Breeze.XmlQACert
             Set(value As Decimal?)
                 If value IsNot Nothing Then
                     ' One decimal place, e.g. 3.14159 becomes "3.1".
-                    Me.OilHeatInput = String.Format(CultureInfo.InvariantCulture, "{0:F1}", CDec(value.Value))
+                    Me.OilHeatInput = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
                 Else
                     Me.OilHeatInput = String.Empty
                 End If
@@ -225,7 +225,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 If value IsNot Nothing Then
                     ' One decimal place. The reading should stay blank when the volume units are
                     ' Not_Used; AreEnumValuesOK_ warns otherwise.
-                    Me.OilVolume = String.Format(CultureInfo.InvariantCulture, "{0:F1}", CDec(value.Value))
+                    Me.OilVolume = String.Format(CultureInfo.InvariantCulture, "{0:F1}", value.Value)
                 Else
                     Me.OilVolume = String.Empty
                 End If
@@ -252,7 +252,7 @@ Namespace Lantarel.Breeze.XmlQACert
                 If value IsNot Nothing Then
                     ' Density keeps six decimal places, e.g. 7.1234567 becomes "7.123457". It
                     ' should stay blank when the density units are Not_Used.
-                    Me.OilDensity = String.Format(CultureInfo.InvariantCulture, "{0:F6}", CDec(value.Value))
+                    Me.OilDensity = String.Format(CultureInfo.InvariantCulture, "{0:F6}", value.Value)
                 Else
                     Me.OilDensity = String.Empty
                 End If
