@@ -2444,10 +2444,10 @@ Public Module CalibrationChecks
             ' including those using the common one. Records A:x, A:x and A:y give three conflicts.
             If upscaleIdList.Keys.Count > 1 Then
                 For Each upscaleInfo As String In upscaleIdList.Keys
-                    For Each detect As IDailyQAData In upscaleIdList(upscaleInfo)
+                    For Each dailyQACal As IDailyQAData In upscaleIdList(upscaleInfo)
                         conflicts.Add("BCC-0425", _
-                            String.Format("Daily cals show different expiration dates or gas type codes for cylinder {0} from vendor {1}. All daily cals using this cylinder should have the same expiration date and gas type code.", detect.Cylinder_ID(IDailyQAData.InjectionLevelEnum.Upscale), detect.Cylinder_VendorID(IDailyQAData.InjectionLevelEnum.Upscale)), _
-                                         CalConflictSeverity.Warning, detect, affectedEntries, Nothing)
+                            String.Format("Daily cals show different expiration dates or gas type codes for cylinder {0} from vendor {1}. All daily cals using this cylinder should have the same expiration date and gas type code.", dailyQACal.Cylinder_ID(IDailyQAData.InjectionLevelEnum.Upscale), dailyQACal.Cylinder_VendorID(IDailyQAData.InjectionLevelEnum.Upscale)), _
+                                         CalConflictSeverity.Warning, dailyQACal, affectedEntries, Nothing)
                     Next
                 Next
             End If
