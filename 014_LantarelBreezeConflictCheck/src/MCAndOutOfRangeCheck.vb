@@ -288,7 +288,7 @@ Module MCAndOutOfRangeCheck
         Dim oneItemArray As OneConflict.OneConflictItemName() = _
             {New OneConflict.OneConflictItemName(breezeRecord.ItemName, True, False)}
 
-        Dim oneDInfoArray As OneConflict.OneConflictItemName() = _
+        Dim oneItemArrayWithMC As OneConflict.OneConflictItemName() = _
             {New OneConflict.OneConflictItemName(breezeRecord.ItemName, True, True)}
 
         ' Offline conflicts are held here and moved to conflicts only if their count passes the
@@ -392,7 +392,7 @@ Module MCAndOutOfRangeCheck
                                   String.Format(cValueIsNull, breezeRecord.UserFriendlyItemName, CInt(hourlyMC)), _
                                   ConflictSeverity.Serious, _
                                   dpaValues.TimestampForIndex(index), _
-                                  oneDInfoArray)
+                                  oneItemArrayWithMC)
                 ElseIf vmcValue.Value = 0 Then
                     If breezeRecord.Parameter = BreezeHourlyParameterEnum.Flow_VMC Then
                         conflicts.Add("BCC-0447", _
@@ -479,7 +479,7 @@ Module MCAndOutOfRangeCheck
                                                      String.Format(cDownWithHighValue, breezeRecord.UserFriendlyItemName, vmcValue.Value.ToString(), CInt(hourlyMC)), _
                                                      ConflictSeverity.OfflineWarning, _
                                                      dpaValues.TimestampForIndex(index), _
-                                                     oneDInfoArray)
+                                                     oneItemArrayWithMC)
                             End If
 
                         Case BreezeHourlyParameterEnum.Flow_VMC
@@ -491,7 +491,7 @@ Module MCAndOutOfRangeCheck
                                                      String.Format(cDownWithHighValue, breezeRecord.UserFriendlyItemName, vmcValue.Value.ToString(), CInt(hourlyMC)), _
                                                      ConflictSeverity.OfflineWarning, _
                                                      dpaValues.TimestampForIndex(index), _
-                                                     oneDInfoArray)
+                                                     oneItemArrayWithMC)
                             End If
 
                         ' NOx uses the low-range full scale, falling back to the high range, and
@@ -508,7 +508,7 @@ Module MCAndOutOfRangeCheck
                                                      String.Format(cDownWithHighValue, breezeRecord.UserFriendlyItemName, vmcValue.Value.ToString(), CInt(hourlyMC)), _
                                                      ConflictSeverity.OfflineWarning, _
                                                      dpaValues.TimestampForIndex(index), _
-                                                     oneDInfoArray)
+                                                     oneItemArrayWithMC)
                             End If
 
                         Case BreezeHourlyParameterEnum.O2Dry_VMC, BreezeHourlyParameterEnum.O2Dry_PB_VMC, BreezeHourlyParameterEnum.O2Wet_VMC, BreezeHourlyParameterEnum.O2Wet_PB_VMC
@@ -519,7 +519,7 @@ Module MCAndOutOfRangeCheck
                                                      String.Format(cO2DownWithLowValue, breezeRecord.UserFriendlyItemName, vmcValue.Value.ToString(), CInt(hourlyMC)), _
                                                      ConflictSeverity.OfflineWarning, _
                                                      dpaValues.TimestampForIndex(index), _
-                                                     oneDInfoArray)
+                                                     oneItemArrayWithMC)
                             End If
 
                         ' Same rule as NOx, with a floor of 10: a full scale of 500 needs a value
@@ -535,7 +535,7 @@ Module MCAndOutOfRangeCheck
                                                      String.Format(cDownWithHighValue, breezeRecord.UserFriendlyItemName, vmcValue.Value.ToString(), CInt(hourlyMC)), _
                                                      ConflictSeverity.OfflineWarning, _
                                                      dpaValues.TimestampForIndex(index), _
-                                                     oneDInfoArray)
+                                                     oneItemArrayWithMC)
                             End If
 
                         ' Head pressure is flagged above 10% of the full-scale high range only,
@@ -546,7 +546,7 @@ Module MCAndOutOfRangeCheck
                                                      String.Format(cDownWithHighValue, breezeRecord.UserFriendlyItemName, vmcValue.Value.ToString(), CInt(hourlyMC)), _
                                                      ConflictSeverity.OfflineWarning, _
                                                      dpaValues.TimestampForIndex(index), _
-                                                     oneDInfoArray)
+                                                     oneItemArrayWithMC)
                             End If
 
                         Case Else
