@@ -474,7 +474,7 @@ Module MCAndOutOfRangeCheck
                 Else
                     Select Case breezeRecord.Parameter
                         Case BreezeHourlyParameterEnum.CO2_VMC
-                            If vmcValue.ValueOrZero > 1 Then
+                            If vmcValue.ValueOrZero > cDownCO2Limit Then
                                 offlineConflicts.Add("BCC-0114", _
                                                      String.Format(cDownWithHighValue, breezeRecord.UserFriendlyItemName, vmcValue.Value.ToString(), CInt(hourlyMC)), _
                                                      ConflictSeverity.OfflineWarning, _
@@ -503,7 +503,7 @@ Module MCAndOutOfRangeCheck
                                 fullScale = fullScaleHighRange
                             End If
                             If Not fullScale.IsNullOrZero AndAlso Convert.ToDouble(vmcValue.ValueOrZero) > Convert.ToDouble(fullScale.Value) * 0.1 _
-                            AndAlso vmcValue.ValueOrZero > 5 Then
+                            AndAlso vmcValue.ValueOrZero > cDownNOxLimitPPM Then
                                 offlineConflicts.Add("BCC-0116", _
                                                      String.Format(cDownWithHighValue, breezeRecord.UserFriendlyItemName, vmcValue.Value.ToString(), CInt(hourlyMC)), _
                                                      ConflictSeverity.OfflineWarning, _
@@ -514,7 +514,7 @@ Module MCAndOutOfRangeCheck
                         Case BreezeHourlyParameterEnum.O2Dry_VMC, BreezeHourlyParameterEnum.O2Dry_PB_VMC, BreezeHourlyParameterEnum.O2Wet_VMC, BreezeHourlyParameterEnum.O2Wet_PB_VMC
                             ' Wet O2 shares the dry O2 rule. The IsNull guard is needed because
                             ' ValueOrZero would turn a null reading into 0, which is below 19.
-                            If Not vmcValue.IsNull AndAlso vmcValue.ValueOrZero < 19 Then
+                            If Not vmcValue.IsNull AndAlso vmcValue.ValueOrZero < cDownO2Limit Then
                                 offlineConflicts.Add("BCC-0117", _
                                                      String.Format(cO2DownWithLowValue, breezeRecord.UserFriendlyItemName, vmcValue.Value.ToString(), CInt(hourlyMC)), _
                                                      ConflictSeverity.OfflineWarning, _
@@ -530,7 +530,7 @@ Module MCAndOutOfRangeCheck
                                 fullScale = fullScaleHighRange
                             End If
                             If Not fullScale.IsNullOrZero AndAlso Convert.ToDouble(vmcValue.ValueOrZero) > Convert.ToDouble(fullScale.Value) * 0.1 _
-                            AndAlso vmcValue.ValueOrZero > 10 Then
+                            AndAlso vmcValue.ValueOrZero > cDownSO2LimitPPM Then
                                 offlineConflicts.Add("BCC-0118", _
                                                      String.Format(cDownWithHighValue, breezeRecord.UserFriendlyItemName, vmcValue.Value.ToString(), CInt(hourlyMC)), _
                                                      ConflictSeverity.OfflineWarning, _
