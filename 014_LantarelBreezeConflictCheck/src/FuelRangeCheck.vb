@@ -906,7 +906,7 @@ Module FuelRangeCheck
         If Not IsGCVSODCodeValid(gcvSODCode, True) Then Return True
         ' Only monthly sampling (3) and continuous sampling (0) have an expected number of
         ' changes. Every other valid code is accepted without counting.
-        If gcvSODCode <> 3 AndAlso gcvSODCode <> 0 Then Return True
+        If gcvSODCode <> cGasGCVSampleCode_MonthlySampling AndAlso gcvSODCode <> cGasGCVSampleCode_Continuous Then Return True
 
         ' GCV is reported for all gas monitoring systems
         ' get data from 1 of them (all should be the same because they are using it off the same pipe)
