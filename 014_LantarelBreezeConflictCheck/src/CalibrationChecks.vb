@@ -178,7 +178,7 @@ Public Module CalibrationChecks
                 ' Only components that can be calibrated daily contribute a component series. A
                 ' parameterCode of 0 means the type, or the O2 basis, has no mapping here.
                 If comp.CanBeCalibratedDaily_ Then
-                    Dim parameterCode As BreezeHourlyParameterEnum = 0
+                    Dim parameterCode As BreezeHourlyParameterEnum = BreezeHourlyParameterEnum.Unknown
 
                     Select Case comp.ComponentTypeCode
                         Case ComponentTypeCodeType.NOX
@@ -205,7 +205,7 @@ Public Module CalibrationChecks
                     ' The key is built even when parameterCode is 0; the test on the next line
                     ' keeps it from being used.
                     key = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), parameterCode, Nothing)
-                    If parameterCode <> 0 AndAlso _
+                    If parameterCode <> BreezeHourlyParameterEnum.Unknown AndAlso _
                         rawHourlyData.ContainsKey(key) AndAlso Not rawHourlyData.ItemOrNothing(key) Is Nothing Then
 
                         ' Each string series holds one component ID per hour. A QA record is
@@ -443,7 +443,7 @@ Public Module CalibrationChecks
 
             ' 2. Now find and check the correct analyzer code.
 
-            Dim parameterCode As BreezeHourlyParameterEnum = 0
+            Dim parameterCode As BreezeHourlyParameterEnum = BreezeHourlyParameterEnum.Unknown
 
             ' Determine the parameter code to check.
             Dim comp As ComponentData = usp.FindComponent_(ct.CID)
@@ -475,7 +475,7 @@ Public Module CalibrationChecks
                 End Select
             End If
 
-            If parameterCode <> 0 Then
+            If parameterCode <> BreezeHourlyParameterEnum.Unknown Then
 
                 Dim mc As MCFunctions.MCEnum = MCFunctions.MCEnum.missing
                 Dim opKey As String = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, parameterCode, Nothing)
