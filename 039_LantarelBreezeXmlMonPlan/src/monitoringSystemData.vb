@@ -230,7 +230,7 @@ Public Class MonitoringSystemData
 	Public Function FuelCode_() As String
 		' 0 is the enum's default value and maps to "NFS". Any other value returns the member
 		' name.
-		If (Me.FuelCode = 0) Then
+		If (Me.FuelCode = SystemFuelCodeType.NFS) Then
 			Return "NFS"
 		Else
 			Return (Me.FuelCode.ToString)
