@@ -206,7 +206,7 @@ Namespace Lantarel.Breeze.XmlQACert
 			End If
 			' Zero counts as blank and has its own check. If zero is also undefined, one field
 			' raises both messages.
-			If (Me.RunStatusCode = CType(0, RunStatusCodeType)) Then
+			If (Me.RunStatusCode = RunStatusCodeType.Blank) Then
 				MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0097", _
 					String.Format("RunStatusCode cannot be blank."), MyClass.GetType.Name, errorDesc)
 				result = False
@@ -961,12 +961,12 @@ Namespace Lantarel.Breeze.XmlQACert
 			End If
 			' Only the probe type and pressure measure codes are checked for blank. A zero
 			' PointUsedIndicator passes whenever the enum defines zero.
-			If (Me.ProbeTypeCode = CType(0, ProbeTypeCodeType)) Then
+			If (Me.ProbeTypeCode = ProbeTypeCodeType.Blank) Then
 				MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0121", _
 					String.Format("ProbeTypeCode cannot be blank."), MyClass.GetType.Name, errorDesc)
 				result = False
 			End If
-			If (Me.PressureMeasureCode = CType(0, PressureMeasureCodeType)) Then
+			If (Me.PressureMeasureCode = PressureMeasureCodeType.Blank) Then
 				MessageRaising.RaiseMessage(SeverityLevel.Error, "BXQA-0122", _
 					String.Format("PressureMeasureCode cannot be blank."), MyClass.GetType.Name, errorDesc)
 				result = False
