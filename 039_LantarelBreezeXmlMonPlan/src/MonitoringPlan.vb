@@ -885,7 +885,7 @@ Public Class MonitoringPlan
         ' components. Each component's association with that system must also cover the whole
         ' period.
         If Not errorDetected Then
-            Dim mySys As Boolean = False
+            Dim systemFound As Boolean = False
             For Each ms As MonitoringSystemData In uspi.MonitoringSystemData()
                 ' Both bounds are inclusive. A system that starts or ends partway through the
                 ' period is skipped without a message.
@@ -909,7 +909,7 @@ Public Class MonitoringPlan
                         Dim lkCheck As Boolean = (lkmsc.BeginDateHour_() <= lkPeriod.FirstDateHour) AndAlso Not (lkmsc.EndDateHour_() < lkPeriod.LastDateHour)
                         Dim primaryCheck As Boolean = (primsc.BeginDateHour_() <= lkPeriod.FirstDateHour) AndAlso Not (primsc.EndDateHour_() < lkPeriod.LastDateHour)
                         If lkCheck AndAlso primaryCheck Then
-                            mySys = True
+                            systemFound = True
                             Exit For
                         End If
 
@@ -932,7 +932,7 @@ Public Class MonitoringPlan
                 End If
             Next
             ' errorDetected is set only when no system passed both coverage checks.
-            If Not mySys Then
+            If Not systemFound Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning_A, "BXMP-0032", _
                              String.Format("Can't find a monitoring system that contains both primary component '{0}' and like-kind component '{1}'. Can't validate like-kind analyzer usage.", _
                                            lkPeriod.OriginalCID, lkPeriod.LikeKindCID))
