@@ -362,17 +362,17 @@ namespace Lantarel.Breeze.OfficialData
         public List<Lantarel.Breeze.JsonQA.TestSummary> GetTestSummaryData(int oris, string uspID)
         {
             List<Lantarel.Breeze.JsonQA.TestSummary> results = new List<Lantarel.Breeze.JsonQA.TestSummary>();
-            QualityAssuranceAndCert qarq = this.QACertData;
-            if (qarq == null)
+            QualityAssuranceAndCert qaCert = this.QACertData;
+            if (qaCert == null)
             {
                 return results;
             }
             // A document for another facility yields an empty list rather than an error.
-            if (qarq.OrisCode != oris)
+            if (qaCert.OrisCode != oris)
             {
                 return results;
             }
-            foreach (TestSummary tSummary in qarq.TestSummaryData)
+            foreach (TestSummary tSummary in qaCert.TestSummaryData)
             {
                 // Null and empty unit ids are treated as equal. Otherwise the comparison is exact
                 // and case-sensitive.
