@@ -130,11 +130,11 @@ Friend Module UnitStackPipeTimeCheck
 
         Dim pipeIDList As IList(Of String) = Nothing
         Dim stackIDList As IList(Of String) = Nothing
-        Dim commonPipeID As IList(Of String) = Nothing
+        Dim unitIDList As IList(Of String) = Nothing
 
         If pipeListDPA IsNot Nothing Then pipeIDList = pipeListDPA.GetValue(timestamp)
         If stackListDPA IsNot Nothing Then stackIDList = stackListDPA.GetValue(timestamp)
-        If unitListDPA IsNot Nothing Then commonPipeID = unitListDPA.GetValue(timestamp)
+        If unitListDPA IsNot Nothing Then unitIDList = unitListDPA.GetValue(timestamp)
 
         ' pipeIDList is set only for unit entries. Here the unit's fuel time is compared with the
         ' summed fuel times of its pipes for the same fuel.
@@ -192,9 +192,9 @@ Friend Module UnitStackPipeTimeCheck
           Next
         End If
 
-        ' commonPipeID holds the unit list from unitListDPA, so it is set only for stack or pipe
+        ' unitIDList holds the unit list from unitListDPA, so it is set only for stack or pipe
         ' entries.
-        If UnitStackPipeIDFunctions.IsCommonPipeID(optimeInfo.USPID) AndAlso commonPipeID IsNot Nothing AndAlso commonPipeID.Count > 0 Then
+        If UnitStackPipeIDFunctions.IsCommonPipeID(optimeInfo.USPID) AndAlso unitIDList IsNot Nothing AndAlso unitIDList.Count > 0 Then
           '----------------------------------------------------------------------------------------------------
           ' This section checks that every pipe fuel is used in a unit, for the common pipe
           '----------------------------------------------------------------------------------------------------
@@ -211,7 +211,7 @@ Friend Module UnitStackPipeTimeCheck
               checkSum = 0
               For Each testFuelOtherInfo In optimeDPAInfoList
                 ' Expecting a commonPipeID, use this logic
-                If commonPipeID.Contains(testFuelOtherInfo.USPID) AndAlso
+                If unitIDList.Contains(testFuelOtherInfo.USPID) AndAlso
                    testFuelOtherInfo.FuelOpTimeDPAs.ContainsKey(key) Then
                   Dim addValDec = testFuelOtherInfo.FuelOpTimeDPAs(key).GetValue_Decimal(ndx)
                   If Not addValDec.IsNull AndAlso addValDec.Value <> 0 Then
@@ -231,7 +231,7 @@ Friend Module UnitStackPipeTimeCheck
                 suppressKeys.Add(New OneConflict.OneConflictItemName(optimeInfo.FuelOpTimeDPAs(key).Key, True, False))
 
                 For Each checkSumInfo In optimeDPAInfoList
-                  If commonPipeID.Contains(checkSumInfo.USPID) AndAlso
+                  If unitIDList.Contains(checkSumInfo.USPID) AndAlso
                      checkSumInfo.FuelOpTimeDPAs.ContainsKey(key) Then
                     suppressKeys.Add(New OneConflict.OneConflictItemName(checkSumInfo.FuelOpTimeDPAs(key).Key, True, False))
                   End If
@@ -249,14 +249,14 @@ Friend Module UnitStackPipeTimeCheck
           Next
         End If
 
-        If UnitStackPipeIDFunctions.IsCommonStackID(optimeInfo.USPID) AndAlso commonPipeID IsNot Nothing AndAlso commonPipeID.Count > 0 Then
+        If UnitStackPipeIDFunctions.IsCommonStackID(optimeInfo.USPID) AndAlso unitIDList IsNot Nothing AndAlso unitIDList.Count > 0 Then
           '----------------------------------------------------------------------------------------------------
           ' This section checks for stack time exceeding unit time, for each unit
           '----------------------------------------------------------------------------------------------------
           ' Sum unit op-time
           checkSum = 0
           For Each otherInfo In optimeDPAInfoList
-            If commonPipeID.Contains(otherInfo.USPID) Then
+            If unitIDList.Contains(otherInfo.USPID) Then
               ' Expecting a commonPipeID, use this logic
               checkSum += otherInfo.UnitOpTimeDPA.GetValue_Decimal(ndx).GetValueOrDefault
             End If
@@ -271,7 +271,7 @@ Friend Module UnitStackPipeTimeCheck
             suppressKeys.Add(New OneConflict.OneConflictItemName(optimeInfo.UnitOpTimeDPA.Key, True, False))
 
             For Each checkSumInfo In optimeDPAInfoList
-              If commonPipeID.Contains(checkSumInfo.USPID) Then
+              If unitIDList.Contains(checkSumInfo.USPID) Then
                 suppressKeys.Add(New OneConflict.OneConflictItemName(checkSumInfo.UnitOpTimeDPA.Key, True, False))
               End If
             Next
