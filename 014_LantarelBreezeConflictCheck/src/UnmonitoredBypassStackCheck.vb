@@ -65,12 +65,12 @@ Friend Class UnmonitoredBypassStackCheck
             keyVmcPpm = HourlyParameterFunctions.AssembleItemName(record.ORIS, record.UnitStackPipeID, BreezeHourlyParameterEnum.VolumetricFlow_HeatInputBasedSpan, Nothing)
           End If
 
-          Dim breezeRecsBypassVmc As BreezeHourlyConfigRecord = Nothing
+          Dim breezeRecBypassVmc As BreezeHourlyConfigRecord = Nothing
           If requirementOK Then
             ' if we make it to here then we have a Unit-Op-Time DPA and a UnmonitoredBypassStackStatus 
             ' DPA to compare.
-            breezeRecsBypassVmc = breezeRecords.ItemOrNothing(keyVmcPpm)
-            If breezeRecsBypassVmc Is Nothing Then
+            breezeRecBypassVmc = breezeRecords.ItemOrNothing(keyVmcPpm)
+            If breezeRecBypassVmc Is Nothing Then
               MessageRaising.RaiseMessage(SeverityLevel.Warning, "BCC-0483", "Can't check unmonitored bypass stack status because span record is missing.",
                                           {"Key=" & record.ItemName, "SpanKey=" & keyVmcPpm})
               requirementOK = False
@@ -79,7 +79,7 @@ Friend Class UnmonitoredBypassStackCheck
           End If
 
           If requirementOK Then
-            CheckForConflicts(mp, record, breezeRecsBypassVmc, dpaEligibleOpTime, dpaBypassStackStatus, conflicts)
+            CheckForConflicts(mp, record, breezeRecBypassVmc, dpaEligibleOpTime, dpaBypassStackStatus, conflicts)
           End If
         End If
       End If
