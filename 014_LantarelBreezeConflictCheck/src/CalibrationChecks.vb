@@ -211,16 +211,16 @@ Public Module CalibrationChecks
                         ' Each string series holds one component ID per hour. A QA record is
                         ' associated when its CID equals the value of any of the unit's series at
                         ' the chosen hour.
-                        Dim zeroUpscaleKeyList As DPA(Of String) = TryCast(rawHourlyData(key), DPA(Of String))
+                        Dim dpaCID As DPA(Of String) = TryCast(rawHourlyData(key), DPA(Of String))
                         Dim listOfDPAs As List(Of DPA(Of String)) = Nothing
-                        If Not zeroUpscaleKeyList Is Nothing Then
+                        If Not dpaCID Is Nothing Then
                             If pollutantDict.ContainsKey(usp.ID_()) Then
                                 listOfDPAs = pollutantDict.Item(usp.ID_())
                             Else
                                 listOfDPAs = New List(Of DPA(Of String))
                                 pollutantDict.Add(usp.ID_(), listOfDPAs)
                             End If
-                            listOfDPAs.Add(zeroUpscaleKeyList)
+                            listOfDPAs.Add(dpaCID)
                         End If
 
                         ' Add second (wet) parameter if basis was wet/dry.
@@ -228,16 +228,16 @@ Public Module CalibrationChecks
                             key = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_(), usp.ID_(), BreezeHourlyParameterEnum.O2WCNC, Nothing)
                             If rawHourlyData.ContainsKey(key) AndAlso Not rawHourlyData.ItemOrNothing(key) Is Nothing Then
 
-                                zeroUpscaleKeyList = TryCast(rawHourlyData(key), DPA(Of String))
-                                If Not zeroUpscaleKeyList Is Nothing Then
+                                dpaCID = TryCast(rawHourlyData(key), DPA(Of String))
+                                If Not dpaCID Is Nothing Then
                                     ' listOfDPAs is still Nothing here when the first series above
                                     ' was missing or was not a string series.
                                     If Not listOfDPAs Is Nothing Then
-                                        listOfDPAs.Add(zeroUpscaleKeyList)
+                                        listOfDPAs.Add(dpaCID)
                                     Else
                                         listOfDPAs = New List(Of DPA(Of String))
                                         pollutantDict.Add(usp.ID_(), listOfDPAs)
-                                        listOfDPAs.Add(zeroUpscaleKeyList)
+                                        listOfDPAs.Add(dpaCID)
                                     End If
                                 End If
                             End If
@@ -332,8 +332,8 @@ Public Module CalibrationChecks
                     componentIsAssociated = False ' Change default to false to check components versus operating time.
                     ' The component series are read at backwardIndex, the hour whose operating
                     ' time was kept above.
-                    For Each uspOpTime As DPA(Of String) In pollutantDict.Item(rawQACal.USPID)
-                        Dim uspComponentCode As String = uspOpTime.GetValue(backwardIndex)
+                    For Each dpaCID As DPA(Of String) In pollutantDict.Item(rawQACal.USPID)
+                        Dim uspComponentCode As String = dpaCID.GetValue(backwardIndex)
                         ' Both sides are trimmed, and an empty hourly value never matches.
                         If Not String.IsNullOrEmpty(uspComponentCode) AndAlso rawQACal.CID.Trim = uspComponentCode.Trim Then
                             componentIsAssociated = True
