@@ -549,18 +549,18 @@ Module UnitRangeCheck
         End If
 
         Dim comboItems() As OneConflict.OneConflictItemName = {New OneConflict.OneConflictItemName(heatInputBreezeRec.ItemName, True)}
-        Dim opTimeIndexDelta As Integer = dpaUnitTime.Count - 1
+        Dim lastIndex As Integer = dpaUnitTime.Count - 1
         ' When all formula IDs are the same, conflicts carry DateTime.MinValue, and a formula must
         ' be active for the whole op time period, not just for each hour.
         If dpaFormulaIDs.AreAllValuesTheSame Then
-            opTimeIndexDelta = 0
+            lastIndex = 0
         End If
         For i As Integer = 0 To dpaFormulaIDs.Count - 1
             Dim operating As Boolean = (dpaUnitTime.GetValue_Decimal(i).ValueOrZero > 0)
             Dim formulaID As String = dpaFormulaIDs.GetValue(i)
             Dim cDefTStamp As DateTime = dpaUnitTime.TimestampForIndex(i)
             Dim cUseTStamp As DateTime = cDefTStamp
-            If opTimeIndexDelta = 0 Then cUseTStamp = DateTime.MinValue
+            If lastIndex = 0 Then cUseTStamp = DateTime.MinValue
 
             ' The first branch reports the ID as null only for operating hours. Non-operating
             ' hours pass silently.
@@ -585,7 +585,7 @@ Module UnitRangeCheck
                     conflicts.Add("BCC-0199", String.Format(cNotHIFormula, formulaID), _
                      cConflictSeverity, cUseTStamp, comboItems)
                     'check for being active within a quarter ONLY if the time range is within a quarter (either every-hour or quarterly)
-                ElseIf (opTimeIndexDelta = 0 AndAlso (ff.BeginDateHour_ > dpaUnitTime.BeginDate OrElse ff.EndDateHour_ < dpaUnitTime.EndDate)) OrElse (cDefTStamp < ff.BeginDateHour_ OrElse cDefTStamp > ff.EndDateHour_) Then
+                ElseIf (lastIndex = 0 AndAlso (ff.BeginDateHour_ > dpaUnitTime.BeginDate OrElse ff.EndDateHour_ < dpaUnitTime.EndDate)) OrElse (cDefTStamp < ff.BeginDateHour_ OrElse cDefTStamp > ff.EndDateHour_) Then
                     conflicts.Add("BCC-0200", String.Format(cFormulaNotActive, formulaID), _
                      cConflictSeverity, cUseTStamp, comboItems)
                 End If
