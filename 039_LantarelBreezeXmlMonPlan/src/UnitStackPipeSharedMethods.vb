@@ -995,10 +995,10 @@ Friend Class UnitStackPipeSharedMethods
                 If moistureBasis = BasisCodeType.none OrElse _
                         c.BasisCode = moistureBasis OrElse c.BasisCode = BasisCodeType.B Then
                     Dim CID As String = c.CID_
-                    For Each msnd As MonitoringSystemData In usp.MonitoringSystemData
-                        If msnd.BeginDateHour_ <= endTStamp AndAlso _
-                            msnd.EndDateHour_ >= beginTStamp Then
-                            For Each mscd As MonitoringSystemComponentData In msnd.MonitoringSystemComponentData
+                    For Each monsys As MonitoringSystemData In usp.MonitoringSystemData
+                        If monsys.BeginDateHour_ <= endTStamp AndAlso _
+                            monsys.EndDateHour_ >= beginTStamp Then
+                            For Each mscd As MonitoringSystemComponentData In monsys.MonitoringSystemComponentData
                                 ' The component counts only through a link whose dates overlap
                                 ' the range, and that link must sit inside a system that also
                                 ' overlaps the range. A component that is never linked is
@@ -1114,11 +1114,11 @@ Friend Class UnitStackPipeSharedMethods
             If sys.FuelCode_ <> fuelCode Then Continue For
             If sys.BeginDateHour_ > qtrEndDate Then Continue For
             If sys.EndDateHour_ < qtrBeginDate Then Continue For
-            For Each fs As MonitoringSystemFuelFlowData In sys.MonitoringSystemFuelFlowData
-                If fs.BeginDateHour_ > qtrEndDate Then Continue For
-                If fs.EndDateHour_ < qtrBeginDate Then Continue For
+            For Each msfd As MonitoringSystemFuelFlowData In sys.MonitoringSystemFuelFlowData
+                If msfd.BeginDateHour_ > qtrEndDate Then Continue For
+                If msfd.EndDateHour_ < qtrBeginDate Then Continue For
                 ' Each flow record is written over its own begin and end hours, in list order.
-                d.SetValues(fs.BeginDateHour_(), fs.EndDateHour_(), fs, False)
+                d.SetValues(msfd.BeginDateHour_(), msfd.EndDateHour_(), msfd, False)
             Next
         Next
         Return d
