@@ -300,9 +300,9 @@ Namespace Lantarel.Breeze.OfficialData
                     RaiseMessage(SeverityLevel.MinorFeature, UserDisplayLevel.None, "BOD-0087", "Software is not prepared to parse times for qa event data.")
                 Next
 
-                For Each text As TestExtensionExemptionData In myQACert.TestExtensionExemptionData
-                    If uspIDs.Contains(text.USPID) = False Then
-                        uspIDs.Add(text.USPID)
+                For Each testExtension As TestExtensionExemptionData In myQACert.TestExtensionExemptionData
+                    If uspIDs.Contains(testExtension.USPID) = False Then
+                        uspIDs.Add(testExtension.USPID)
                     End If
                     RaiseMessage(SeverityLevel.MinorFeature, UserDisplayLevel.None, "BOD-0088", "Software is not prepared to parse times for test exemption data.")
                 Next
