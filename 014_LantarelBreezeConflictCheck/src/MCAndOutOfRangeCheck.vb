@@ -359,7 +359,7 @@ Module MCAndOutOfRangeCheck
                         If Not maximumCase1Limit.IsNullOrZero Then
                             outOfRangeLimit.Value = 2 * maximumCase1Limit.Value
                             If breezeRecord.Parameter = BreezeHourlyParameterEnum.Flow_VMC Then
-                                outOfRangeMsg = cOver200PctMPF '1/29/2014 Redef 4226
+                                outOfRangeMsg = cOver200PctMPF
                             Else
                                 outOfRangeMsg = cOver200PctMPC
                             End If
