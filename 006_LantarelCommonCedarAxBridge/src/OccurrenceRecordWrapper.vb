@@ -121,11 +121,11 @@ Public Class OccurrenceRecordWrapper
          Dim decVal As New Nullable(Of Decimal)
 
          Try
-            Dim dtVal = mcomOccWrapper.NValue
+            Dim obj = mcomOccWrapper.NValue
             ' A non-numeric or missing value stays Nothing rather than 0, so callers can tell
             ' "no value" from zero.
-            If IsNumeric(dtVal) Then
-               decVal = CDec(dtVal)
+            If IsNumeric(obj) Then
+               decVal = CDec(obj)
             End If
          Catch ex As Exception
             MessageRaising.RaiseMessage(SeverityLevel.Critical, "CCAXB-0218", "Failed late bound call.", ex.Message)
@@ -155,11 +155,11 @@ Public Class OccurrenceRecordWrapper
          Dim mcVal As New Nullable(Of Integer)
 
          Try
-            Dim dtVal = mcomOccWrapper.MC
-            If IsNumeric(dtVal) Then
+            Dim obj = mcomOccWrapper.MC
+            If IsNumeric(obj) Then
                ' CInt rounds halves to the nearest even number, for example 2.5 gives 2 and 3.5
                ' gives 4.
-               mcVal = CInt(dtVal)
+               mcVal = CInt(obj)
             End If
          Catch ex As Exception
             MessageRaising.RaiseMessage(SeverityLevel.Critical, "CCAXB-0220", "Failed late bound call.", ex.Message)
