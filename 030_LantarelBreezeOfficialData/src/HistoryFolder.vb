@@ -73,8 +73,8 @@ Namespace Lantarel.Breeze.OfficialData
             End Try
 
             'Parse each file
-            Dim longNumberOfFiles As Integer = strFileList.Length
-            Dim longFilesParsed As Integer = 0
+            Dim intNumberOfFiles As Integer = strFileList.Length
+            Dim intFilesParsed As Integer = 0
 
             For Each strFileName As String In strFileList
                 ' Each file is tried first as an emission file. It is read as a QA cert file only
@@ -100,11 +100,11 @@ Namespace Lantarel.Breeze.OfficialData
                     End If
                 End If
 
-                longFilesParsed = longFilesParsed + 1
+                intFilesParsed = intFilesParsed + 1
                 ' The percentage is a Double rounded by CInt. With three files the events report
                 ' 33, 67 and 100. The division only runs inside the loop, so an empty folder
                 ' raises no event and never divides by zero.
-                RaiseEvent ParseFolderProgressChanged(Me, New HistoryFileParsedEvent(CInt((100 * longFilesParsed) / longNumberOfFiles), strFileName))
+                RaiseEvent ParseFolderProgressChanged(Me, New HistoryFileParsedEvent(CInt((100 * intFilesParsed) / intNumberOfFiles), strFileName))
             Next
 
             'Make sure we don't have 2 emission files for same quarter, ORIS, unit stack pipe.
