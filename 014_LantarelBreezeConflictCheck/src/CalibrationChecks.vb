@@ -2439,12 +2439,12 @@ Public Module CalibrationChecks
         Next
 
         For Each upscaleID As String In resultDict1.Keys
-            Dim upscaleIdList As Dictionary(Of String, List(Of IDailyQAData)) = resultDict1(upscaleID)
+            Dim combinations As Dictionary(Of String, List(Of IDailyQAData)) = resultDict1(upscaleID)
             ' When a cylinder has more than one combination, every record for it is flagged,
             ' including those using the common one. Records A:x, A:x and A:y give three conflicts.
-            If upscaleIdList.Keys.Count > 1 Then
-                For Each upscaleInfo As String In upscaleIdList.Keys
-                    For Each dailyQACal As IDailyQAData In upscaleIdList(upscaleInfo)
+            If combinations.Keys.Count > 1 Then
+                For Each upscaleInfo As String In combinations.Keys
+                    For Each dailyQACal As IDailyQAData In combinations(upscaleInfo)
                         conflicts.Add("BCC-0425", _
                             String.Format("Daily cals show different expiration dates or gas type codes for cylinder {0} from vendor {1}. All daily cals using this cylinder should have the same expiration date and gas type code.", dailyQACal.Cylinder_ID(IDailyQAData.InjectionLevelEnum.Upscale), dailyQACal.Cylinder_VendorID(IDailyQAData.InjectionLevelEnum.Upscale)), _
                                          CalConflictSeverity.Warning, dailyQACal, affectedEntries, Nothing)
