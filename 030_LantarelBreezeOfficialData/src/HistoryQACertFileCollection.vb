@@ -473,13 +473,13 @@ Namespace Lantarel.Breeze.OfficialData
                                                                                                           CalendarRoutines.GetLastDateTimeInQuarter(anyDateInQtr),
                                                                                                           QATestReturnOptions.ReturnAll)
 
-            Dim fuelCodeType As SystemFuelCodeType
+            Dim systemFuelCode As SystemFuelCodeType
             ' The fuel must equal an enum name exactly. Checking first keeps Parse from throwing
             ' on an unknown name.
             If Array.IndexOf([Enum].GetNames(GetType(SystemFuelCodeType)), fuel) >= 0 Then
-                fuelCodeType = SystemFuelCodeType.Parse(GetType(SystemFuelCodeType), fuel)
+                systemFuelCode = SystemFuelCodeType.Parse(GetType(SystemFuelCodeType), fuel)
                 ' MIX is refused and the empty DPA is returned.
-                If fuelCodeType = SystemFuelCodeType.MIX Then
+                If systemFuelCode = SystemFuelCodeType.MIX Then
                     RaiseMessage(SeverityLevel.Severe, UserDisplayLevel.Developer, "BOD-0094", "Software is not prepared to handle mixed Appendix E correlation curves.")
                     Return myDPA
                 End If
@@ -511,7 +511,7 @@ Namespace Lantarel.Breeze.OfficialData
                             ' other fuel code reads the gas record. The first MID found is kept
                             ' for the whole test, and a different MID in a later run is reported
                             ' and ignored.
-                            If (fuelCodeType = SystemFuelCodeType.DSL) Or (fuelCodeType = SystemFuelCodeType.OOL) Or (fuelCodeType = SystemFuelCodeType.OIL) Then
+                            If (systemFuelCode = SystemFuelCodeType.DSL) Or (systemFuelCode = SystemFuelCodeType.OOL) Or (systemFuelCode = SystemFuelCodeType.OIL) Then
 
                                 If appecr.AppendixEHeatInputFromOilData IsNot Nothing Then
                                     If flowMonSysID = "" Then
@@ -540,7 +540,7 @@ Namespace Lantarel.Breeze.OfficialData
                     Dim monSys As MonitoringSystemData = usp.FindMonSystem_(flowMonSysID)
                     ' A system is valid only when it exists on this USP, burns the requested fuel
                     ' and is of type GAS, OILM or OILV.
-                    If (monSys IsNot Nothing) AndAlso (monSys.FuelCode = fuelCodeType) Then
+                    If (monSys IsNot Nothing) AndAlso (monSys.FuelCode = systemFuelCode) Then
                         Select Case monSys.SystemTypeCode
                             Case SystemTypeCodeType.GAS, SystemTypeCodeType.OILM, SystemTypeCodeType.OILV
                                 validFlowMonSystem = True
@@ -562,7 +562,7 @@ Namespace Lantarel.Breeze.OfficialData
                                     ' common pipe is not searched.
                                     If (stack IsNot Nothing) AndAlso (UnitStackPipeIDFunctions.IsCommonPipeID(unitConfig.StackPipeID)) Then
                                         monSys = stack.FindMonSystem_(flowMonSysID)
-                                        If (monSys IsNot Nothing) AndAlso (monSys.FuelCode = fuelCodeType) Then
+                                        If (monSys IsNot Nothing) AndAlso (monSys.FuelCode = systemFuelCode) Then
 
                                             Select Case monSys.SystemTypeCode
                                                 Case SystemTypeCodeType.GAS, SystemTypeCodeType.OILM, SystemTypeCodeType.OILV
