@@ -621,9 +621,9 @@ Module UnitRangeCheck
         End If
 
         Dim comboItems() As OneConflict.OneConflictItemName = {New OneConflict.OneConflictItemName(binBreezeRec.ItemName, True)}
-        Dim minAcceptible As Integer = 1
+        Dim minAcceptable As Integer = 1
         ' Valid load bins run from 1 to 10 inclusive.
-        Dim maxAcceptible As Integer = 10 'magic number!
+        Dim maxAcceptable As Integer = 10 'magic number!
         For i As Integer = 0 To dpaBins.Count - 1
             Dim bin As TermiteDecimal = dpaBins.GetValue_Decimal(i)
             Dim operating As Boolean = (dpaUnitTime.GetValue_Decimal(i).ValueOrZero > 0)
@@ -632,12 +632,12 @@ Module UnitRangeCheck
                     conflicts.Add("BCC-0202", String.Format(cValueIsNull, binBreezeRec.UserFriendlyItemName), _
                      ConflictSeverity.Serious, dpaBins.TimestampForIndex(i), comboItems)
                 End If
-            ElseIf bin.Value < minAcceptible OrElse bin.Value > maxAcceptible Then
+            ElseIf bin.Value < minAcceptable OrElse bin.Value > maxAcceptable Then
                 Dim cs As ConflictSeverity = ConflictSeverity.OfflineWarning
                 If operating Then
                     cs = ConflictSeverity.Serious
                 End If
-                conflicts.Add("BCC-0203", String.Format(cBinOutsideRange, binBreezeRec.UserFriendlyItemName, bin.Value, minAcceptible, maxAcceptible), _
+                conflicts.Add("BCC-0203", String.Format(cBinOutsideRange, binBreezeRec.UserFriendlyItemName, bin.Value, minAcceptable, maxAcceptable), _
                  cs, dpaBins.TimestampForIndex(i), comboItems)
             ElseIf bin.Value > 1 AndAlso Not operating Then
                 conflicts.Add("BCC-0204", String.Format(cBinNotOffline, binBreezeRec.UserFriendlyItemName, bin.Value), _
