@@ -138,10 +138,10 @@ Public Class DIWrapper
     ''' <param name="configDBConnection">The connection string for the master config database.</param>
     ''' <param name="dataDBConnection">The connection string for the data database.</param>
     ''' <param name="shortTermDataDBConnection">The connection string for the short term data database.</param>
-    ''' <param name="realTimeDataDBConneciton">The connection string for the real time data database.</param>
+    ''' <param name="realTimeDataDBConnection">The connection string for the real time data database.</param>
     ''' <param name="clientAppName">The name of the client application that will make this connection.  Used for debugging.</param>
     ''' <remarks></remarks>
-    Public Sub New(ByVal siteID As String, ByVal alarmDBConnection As String, ByVal configDBConnection As String, ByVal dataDBConnection As String, ByVal shortTermDataDBConnection As String, ByVal realTimeDataDBConneciton As String, ByVal clientAppName As String)
+    Public Sub New(ByVal siteID As String, ByVal alarmDBConnection As String, ByVal configDBConnection As String, ByVal dataDBConnection As String, ByVal shortTermDataDBConnection As String, ByVal realTimeDataDBConnection As String, ByVal clientAppName As String)
         If (clientAppName = Nothing) Then
             clientAppName = My.Application.Info.AssemblyName
         End If
@@ -153,7 +153,7 @@ Public Class DIWrapper
         If mDIWrapperCOM IsNot Nothing Then
             Dim bolSetupIsOK As Boolean
             Try
-                bolSetupIsOK = mDIWrapperCOM.Setup4(siteID, alarmDBConnection, configDBConnection, dataDBConnection, shortTermDataDBConnection, realTimeDataDBConneciton, clientAppName)
+                bolSetupIsOK = mDIWrapperCOM.Setup4(siteID, alarmDBConnection, configDBConnection, dataDBConnection, shortTermDataDBConnection, realTimeDataDBConnection, clientAppName)
             Catch ex As Exception
                 MessageRaising.RaiseMessage(SeverityLevel.FatalError, "CCAXB-0182", "Can't setup DI.", ex.Message)
                 bolSetupIsOK = False
