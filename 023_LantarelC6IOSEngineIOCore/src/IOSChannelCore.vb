@@ -1055,7 +1055,7 @@ Public Class IOSChannelCore
 
         ElseIf Not Me.Value.IsUDT Then
             ' Multiple-element channel that is not a UDT channel
-            Dim nTotalCrxsWritten As Int32 = 0
+            Dim elementsOnLine As Int32 = 0
 
             Dim oStringBuilder As New System.Text.StringBuilder
             oStringBuilder.AppendLine(String.Format("<CSV ioid=""{0}"" separator="";"">", mChannelID.ToString))
@@ -1063,12 +1063,12 @@ Public Class IOSChannelCore
             For ctr As Integer = 0 To Me.Value.ArrayLength - 1
                 ' 12 elements per line. This was selected as line length convenient for wrapping when areas
                 ' that show the xml file exist
-                If nTotalCrxsWritten = 12 Then
+                If elementsOnLine = 12 Then
                     oStringBuilder.AppendLine()
-                    nTotalCrxsWritten = 0
+                    elementsOnLine = 0
                 End If
 
-                nTotalCrxsWritten += 1
+                elementsOnLine += 1
 
                 Dim strArrayElement As String = Nothing
 
