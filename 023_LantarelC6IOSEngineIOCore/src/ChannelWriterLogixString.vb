@@ -98,7 +98,7 @@ Public Class ChannelWriterLogixString
             ' Item 1: Data length byte(s)
             ' Item 2: Actual data
             ' ----------------------------------------------------------------------------
-            Dim rquItems() As IRequestItem
+            Dim requestItems() As IRequestItem
 
             Dim writeReq As IRequest
             Try
@@ -134,7 +134,7 @@ Public Class ChannelWriterLogixString
                         End If
                     Next
                 End With
-                rquItems = New IRequestItem() {itmStringLength, itmData}
+                requestItems = New IRequestItem() {itmStringLength, itmData}
 
             Catch e As Exception
                 RaiseMessage(SeverityLevel.Error, "C6IOSCORE-0212", String.Format("Cannot write '{1}' to channel '{0}'. Exception occurred while initializing IOSRequestItem instance.", mChannel.ChannelID, value), e)
@@ -143,7 +143,7 @@ Public Class ChannelWriterLogixString
 
 
             ' The requestor and channel ID together form the request's label.
-            writeReq = mChannel.Parent.CreateWriteRequest(String.Format("{0}; Channel {1}", requestor, mChannel.ChannelID), mChannel.DeviceID, rquItems)
+            writeReq = mChannel.Parent.CreateWriteRequest(String.Format("{0}; Channel {1}", requestor, mChannel.ChannelID), mChannel.DeviceID, requestItems)
 
             If writeReq Is Nothing Then
                 RaiseMessage(SeverityLevel.Error, "C6IOSCORE-0213", String.Format("Cannot write '{1}' to channel '{0}'. Could not create IOSRequest instance.", mChannel.ChannelID, value))
