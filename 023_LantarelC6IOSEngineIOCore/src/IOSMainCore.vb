@@ -114,8 +114,8 @@ Public Class IOSMainCore
         RaiseMessage(SeverityLevel.INFO_TRACE_DETAIL, "C6IOSCORE-0030", "Setting up ASComm...")
 
         'Setup ASCommManager, but only if devices that use ASComm are defined.
-        For Each iosDeviceCores As IOSDeviceCore In Me.mDevicesManager.Devices.Values
-            If iosDeviceCores.UsesASComm Then
+        For Each iosDeviceCore As IOSDeviceCore In Me.mDevicesManager.Devices.Values
+            If iosDeviceCore.UsesASComm Then
                 commManagerRequired = True
                 Exit For
             End If
