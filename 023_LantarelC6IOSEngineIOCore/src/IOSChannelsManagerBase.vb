@@ -303,9 +303,9 @@ Public MustInherit Class IOSChannelsManagerBase
     End Function
 
     Public Function GetChannelValueNumeric(ByVal channelID As Integer) As Decimal?
-        Dim thisCHannel As IOSChannelCore = Nothing
-        If mChannels.TryGetValue(channelID, thisCHannel) Then
-            Return thisCHannel.GetNumericValue()
+        Dim thisChannel As IOSChannelCore = Nothing
+        If mChannels.TryGetValue(channelID, thisChannel) Then
+            Return thisChannel.GetNumericValue()
         Else
             MessageRaising.RaiseMessage(SeverityLevel.Error, "C6IOSCORE-0256", String.Format("Cannot find channel {0}. Cannot GetChannelValue.", channelID))
             Return Nothing
@@ -334,9 +334,9 @@ Public MustInherit Class IOSChannelsManagerBase
     End Function
 
     Public Function GetChannelValueBoolean(ByVal channelID As Integer) As Boolean?
-        Dim thisCHannel As IOSChannelCore = Nothing
-        If mChannels.TryGetValue(channelID, thisCHannel) Then
-            Return thisCHannel.GetBooleanValue()
+        Dim thisChannel As IOSChannelCore = Nothing
+        If mChannels.TryGetValue(channelID, thisChannel) Then
+            Return thisChannel.GetBooleanValue()
         Else
             MessageRaising.RaiseMessage(SeverityLevel.Error, "C6IOSCORE-0259", String.Format("Cannot find channel {0}. Cannot GetChannelValue.", channelID))
             Return Nothing
