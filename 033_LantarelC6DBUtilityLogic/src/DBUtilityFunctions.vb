@@ -225,12 +225,12 @@ Public Module DBUtilityFunctions
     Public Sub SystemDelay(ByVal seconds As Integer)
 
         Dim i As Integer = 0
-        Dim pp As Integer = 0
+        Dim milliseconds As Integer = 0
 
-        pp = seconds * 1000
+        milliseconds = seconds * 1000
 
-        If pp > 0 Then
-            System.Threading.Thread.Sleep(pp)
+        If milliseconds > 0 Then
+            System.Threading.Thread.Sleep(milliseconds)
         End If
 
     End Sub
