@@ -127,10 +127,10 @@ Public Class Extract
                 Return False
             End If
 
-            Dim mInputValidation As String = ""
+            Dim validationMessage As String = ""
             ' Verify the inputs
             Dim extractedTableName As String = ""
-            If DBUtilityFunctions.AllInputsAreValidated(directory, fileName, startDate, endDate, tableNameCollection, ForOneDayBackup, mInputValidation, extractedTableName) Then
+            If DBUtilityFunctions.AllInputsAreValidated(directory, fileName, startDate, endDate, tableNameCollection, ForOneDayBackup, validationMessage, extractedTableName) Then
                 If extractedTableName.Length > 0 Then
                     If Not ForOneDayBackup Then
                         WriteToLogFile("Tables from which data is extracted: " & extractedTableName)
@@ -253,7 +253,7 @@ Public Class Extract
                     dataSuccess = ExecuteCmdLinesAndFinalizeExtractData(extractFolderPath, batchFilePath, directory, fileName)
                 End If
             Else
-                WriteToLogFile("Uable to validate all inputs: " & mInputValidation)
+                WriteToLogFile("Uable to validate all inputs: " & validationMessage)
                 Return False
             End If
         Catch ex As Exception
@@ -406,11 +406,11 @@ Public Class Extract
             WriteToLogFile("[DBUTILS-025]: start executing cmdline for extracting data: cmdline - '" & batchFileFullPath & "'.")
 
             description = "Execute the cmdlines to generate the files for extraction "
-            Dim errLog As New ShellOps
+            Dim shellOps As New ShellOps
             ' ShellandWait closes and reopens mLogFile, so from here the log settings are the
             ' StartLog defaults.
-            dataSuccess = errLog.ShellandWait(batchFileFullPath, mLogFile)
-            errLog = Nothing
+            dataSuccess = shellOps.ShellandWait(batchFileFullPath, mLogFile)
+            shellOps = Nothing
 
             WriteToLogFile(" ")
             If dataSuccess Then
