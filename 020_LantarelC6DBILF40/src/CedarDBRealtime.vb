@@ -1354,16 +1354,16 @@ Public Class CedarDBRealtime
         Dim record As RealtimeSyncLogRecord
 
         ' Column 0 is not read; the record is built from columns 1 to 8 only.
-        Dim siteId As String = dr.GetStringSafe(1)
-        Dim DBVersion As String = dr.GetStringSafe(2)
-        Dim DBBuild As String = dr.GetStringSafe(3)
-        Dim ServiceVersion As String = dr.GetStringSafe(4)
-        Dim ServiceBuild As String = dr.GetStringSafe(5)
-        Dim InstallerVersion As String = dr.GetStringSafe(6)
-        Dim InstallerBuild As String = dr.GetStringSafe(7)
-        Dim UtilitiesBuild As String = dr.GetStringSafe(8)
+        Dim tStamp As String = dr.GetStringSafe(1)
+        Dim process As String = dr.GetStringSafe(2)
+        Dim jobID As String = dr.GetStringSafe(3)
+        Dim procID As String = dr.GetStringSafe(4)
+        Dim jobTime As String = dr.GetStringSafe(5)
+        Dim timeDelta As String = dr.GetStringSafe(6)
+        Dim severity As String = dr.GetStringSafe(7)
+        Dim logEntry As String = dr.GetStringSafe(8)
 
-        record = New RealtimeSyncLogRecord(siteId, DBVersion, DBBuild, ServiceVersion, ServiceBuild, InstallerVersion, InstallerBuild, UtilitiesBuild)
+        record = New RealtimeSyncLogRecord(tStamp, process, jobID, procID, jobTime, timeDelta, severity, logEntry)
         Return record
     End Function
 

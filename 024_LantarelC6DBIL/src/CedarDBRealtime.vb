@@ -1035,16 +1035,16 @@ Public Class CedarDBRealtime
     Private Function LoadSyncLogRecordObjectFromCurrentRecord(ByVal dr As IDataReader) As RealtimeSyncLogRecord
         ' Column 0 is not read. Columns 1 to 8 are all taken as strings and passed in this order
         ' to the constructor, so any change in the procedure's column order shifts every field.
-        Dim tstampGMT As String = dr.GetStringSafe(1)
-        Dim tstamp As String = dr.GetStringSafe(2)
-        Dim cdtGMT As String = dr.GetStringSafe(3)
-        Dim cdt As String = dr.GetStringSafe(4)
-        Dim syncStreams As String = dr.GetStringSafe(5)
-        Dim scheduleMsgStatus As String = dr.GetStringSafe(6)
-        Dim ioMsgStatus As String = dr.GetStringSafe(7)
-        Dim offsetScheduleDate As String = dr.GetStringSafe(8)
+        Dim tStamp As String = dr.GetStringSafe(1)
+        Dim process As String = dr.GetStringSafe(2)
+        Dim jobID As String = dr.GetStringSafe(3)
+        Dim procID As String = dr.GetStringSafe(4)
+        Dim jobTime As String = dr.GetStringSafe(5)
+        Dim timeDelta As String = dr.GetStringSafe(6)
+        Dim severity As String = dr.GetStringSafe(7)
+        Dim logEntry As String = dr.GetStringSafe(8)
 
-        Dim thisObj As New RealtimeSyncLogRecord(tstampGMT, tstamp, cdtGMT, cdt, syncStreams, scheduleMsgStatus, ioMsgStatus, offsetScheduleDate)
+        Dim thisObj As New RealtimeSyncLogRecord(tStamp, process, jobID, procID, jobTime, timeDelta, severity, logEntry)
 
         Return thisObj
     End Function
