@@ -198,7 +198,7 @@ Public Class CedarDBData
         Dim objDataReader As System.Data.IDataReader = Nothing
         ' The status object is returned on every path and is never Nothing. Its state tells
         ' apart a connection failure, a stored-procedure failure and any other exception.
-        Dim objDbBsSg As New DbBackupStatusSingle
+        Dim dbBackupStatus As New DbBackupStatusSingle
 
         Try
             ' This uses a read-write connection with the caller's connect timeout, not the
@@ -206,24 +206,24 @@ Public Class CedarDBData
             objConnection = Me.GetNewReadWriteConnection(siteID, overrideConnectTimeout)
             If objConnection Is Nothing Then
                 RaiseMessage(SeverityLevel.ErrorMessage, "C6DBIL-0000", "Cannot get database backup status; Cannot open connection")
-                objDbBsSg.SetBackupState(DbBackupStateEnum.ErrorConnectingToDB, Nothing)
-                Return objDbBsSg
+                dbBackupStatus.SetBackupState(DbBackupStateEnum.ErrorConnectingToDB, Nothing)
+                Return dbBackupStatus
             End If
 
             Dim cmd As IDbCommand = GetNewCommandForStoredProcedure(objConnection, "csp_GetDBBackupStatus")
             blnSuccess = ExecuteCommandAndReturnDataReader(cmd, objConnection, objDataReader, CommandBehavior.Default)
 
             If blnSuccess = False Then
-                objDbBsSg.SetBackupState(DbBackupStateEnum.ErrorCallingStoredProc, Nothing)
+                dbBackupStatus.SetBackupState(DbBackupStateEnum.ErrorCallingStoredProc, Nothing)
             Else
-                objDbBsSg.LoadObjectFromCurrentRecord(objDataReader)
+                dbBackupStatus.LoadObjectFromCurrentRecord(objDataReader)
             End If
 
-            Return objDbBsSg
+            Return dbBackupStatus
         Catch ex As Exception
             RaiseMessage(SeverityLevel.ErrorMessage, "C6DBIL-0000", "Cannot get database backup status", ex)
-            objDbBsSg.SetBackupState(DbBackupStateEnum.ErrorOther, Nothing)
-            Return objDbBsSg
+            dbBackupStatus.SetBackupState(DbBackupStateEnum.ErrorOther, Nothing)
+            Return dbBackupStatus
         Finally
             If objDataReader IsNot Nothing Then
                 objDataReader.Close()
@@ -381,31 +381,31 @@ Public Class CedarDBDataShortTerm
         Dim objDataReader As System.Data.IDataReader = Nothing
         ' Same contract as the DataDB version: a status object comes back on every path, built
         ' against the short-term database.
-        Dim objDbBsSg As New DbBackupStatusSingle
+        Dim dbBackupStatus As New DbBackupStatusSingle
 
         Try
             ' This uses a read-write connection with the caller's connect timeout.
             objConnection = Me.GetNewReadWriteConnection(siteID, overrideConnectTimeout)
             If objConnection Is Nothing Then
                 RaiseMessage(SeverityLevel.ErrorMessage, "C6DBIL-0000", "Cannot get database backup status; Cannot open connection")
-                objDbBsSg.SetBackupState(DbBackupStateEnum.ErrorConnectingToDB, Nothing)
-                Return objDbBsSg
+                dbBackupStatus.SetBackupState(DbBackupStateEnum.ErrorConnectingToDB, Nothing)
+                Return dbBackupStatus
             End If
 
             Dim cmd As IDbCommand = GetNewCommandForStoredProcedure(objConnection, "csp_GetDBBackupStatus")
             blnSuccess = ExecuteCommandAndReturnDataReader(cmd, objConnection, objDataReader, CommandBehavior.Default)
 
             If blnSuccess = False Then
-                objDbBsSg.SetBackupState(DbBackupStateEnum.ErrorCallingStoredProc, Nothing)
+                dbBackupStatus.SetBackupState(DbBackupStateEnum.ErrorCallingStoredProc, Nothing)
             Else
-                objDbBsSg.LoadObjectFromCurrentRecord(objDataReader)
+                dbBackupStatus.LoadObjectFromCurrentRecord(objDataReader)
             End If
 
-            Return objDbBsSg
+            Return dbBackupStatus
         Catch ex As Exception
             RaiseMessage(SeverityLevel.ErrorMessage, "C6DBIL-0000", "Cannot get database backup status", ex)
-            objDbBsSg.SetBackupState(DbBackupStateEnum.ErrorOther, Nothing)
-            Return objDbBsSg
+            dbBackupStatus.SetBackupState(DbBackupStateEnum.ErrorOther, Nothing)
+            Return dbBackupStatus
         Finally
             If objDataReader IsNot Nothing Then
                 objDataReader.Close()
