@@ -113,7 +113,7 @@ Public Class ConfigIO6Channel
               Case "ScalingDASMin".ToUpperInvariant() : ScalingDASMin = ZZStringConversion.ConvertStringToDecimal(xmlReader.ReadString(), defaultValue:=Nothing)
               Case "ScalingDASMax".ToUpperInvariant() : ScalingDASMax = ZZStringConversion.ConvertStringToDecimal(xmlReader.ReadString(), defaultValue:=Nothing)
               Case Else
-                MessageRaising.RaiseMessage(SeverityLevel.NotExpected, "C6DBIL-0062", String.Format("Unknown node '{0}' while parsing '{1}' XML; {2}", xmlReader.Name, "C6IOCHANNEL", ZZStringMethods.ExtractFirstFewCharsFromStringAndAddEllipsis(xvalueXmlString, 40)))
+                MessageRaising.RaiseMessage(SeverityLevel.NotExpected, "C6DBIL-0062", String.Format("Unknown node '{0}' while parsing '{1}' XML; {2}", xmlReader.Name, "C6IOCHANNEL", ZZStringMethods.ExtractFirstFewCharsFromStringAndAddEllipsis(xvalueXmlString, clngXmlCharsToShowInMsg)))
             End Select
           Case Else
             ' -- ignore
@@ -122,7 +122,7 @@ Public Class ConfigIO6Channel
       Return True
     Catch ex As Exception
       ' there was an error
-      MessageRaising.RaiseMessage(SeverityLevel.Impact, "C6DBIL-0063", String.Format("Error reading {0} XML; {1}", "C6IOCHANNEL", ZZStringMethods.ExtractFirstFewCharsFromStringAndAddEllipsis(xvalueXmlString, 40)), ex)
+      MessageRaising.RaiseMessage(SeverityLevel.Impact, "C6DBIL-0063", String.Format("Error reading {0} XML; {1}", "C6IOCHANNEL", ZZStringMethods.ExtractFirstFewCharsFromStringAndAddEllipsis(xvalueXmlString, clngXmlCharsToShowInMsg)), ex)
       Return False
     End Try
 

@@ -79,7 +79,7 @@ Public Class ConfigIO6Device
               Case "WatchdogTimeout".ToUpperInvariant() : WatchdogTimeout = ZZStringConversion.ConvertStringToInteger(xmlReader.ReadString(), defaultValue:=0).GetValueOrDefault()
               Case "Failover".ToUpperInvariant() : Failover = xmlReader.ReadString()
               Case Else
-                MessageRaising.RaiseMessage(SeverityLevel.NotExpected, "C6DBIL-0061", String.Format("Unknown node '{0}' while parsing '{1}' XML; {2}", xmlReader.Name, "C6IODEVICE", ZZStringMethods.ExtractFirstFewCharsFromStringAndAddEllipsis(xvalueXmlString, 40)))
+                MessageRaising.RaiseMessage(SeverityLevel.NotExpected, "C6DBIL-0061", String.Format("Unknown node '{0}' while parsing '{1}' XML; {2}", xmlReader.Name, "C6IODEVICE", ZZStringMethods.ExtractFirstFewCharsFromStringAndAddEllipsis(xvalueXmlString, clngXmlCharsToShowInMsg)))
             End Select
           Case Else
             ' -- ignore
@@ -88,7 +88,7 @@ Public Class ConfigIO6Device
       Return True
     Catch ex As Exception
       ' there was an error
-      MessageRaising.RaiseMessage(SeverityLevel.Impact, "C6DBIL-0062", String.Format("Error reading {0} XML; {1}", "C6IODEVICE", ZZStringMethods.ExtractFirstFewCharsFromStringAndAddEllipsis(xvalueXmlString, 40)), ex)
+      MessageRaising.RaiseMessage(SeverityLevel.Impact, "C6DBIL-0062", String.Format("Error reading {0} XML; {1}", "C6IODEVICE", ZZStringMethods.ExtractFirstFewCharsFromStringAndAddEllipsis(xvalueXmlString, clngXmlCharsToShowInMsg)), ex)
       Return False
     End Try
 

@@ -91,7 +91,7 @@ Public Class ConfigNJEEMPR
                                             xmlReader.Name,
                                             "NJEEMPR",
                                             ZZStringMethods.
-                                             ExtractFirstFewCharsFromStringAndAddEllipsis(xvalueXmlString, 40)
+                                             ExtractFirstFewCharsFromStringAndAddEllipsis(xvalueXmlString, clngXmlCharsToShowInMsg)
                               )
                            )
                      End Select
@@ -108,7 +108,7 @@ Public Class ConfigNJEEMPR
              "C6DBIL-0169",
              String.Format("Error reading {0} XML; {1}",
                            "NJEEMPR",
-                           ZZStringMethods.ExtractFirstFewCharsFromStringAndAddEllipsis(xvalueXmlString, 40)
+                           ZZStringMethods.ExtractFirstFewCharsFromStringAndAddEllipsis(xvalueXmlString, clngXmlCharsToShowInMsg)
                            ),
              ex
             )
