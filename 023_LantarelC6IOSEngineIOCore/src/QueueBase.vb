@@ -584,7 +584,7 @@ Public MustInherit Class QueueBase
             '--- Has the request timed out?
             If .ElapsedScanTime > mActiveRequest.Timeout Then
                 '--- This request has timed out.
-                If mActiveRequest.Timeout = 600001 Then
+                If mActiveRequest.Timeout = IOSRequest.DebuggingTimeout Then
                     RaiseMessage(SeverityLevel.Diagnostic_Detail5, "C6IOSCORE-0189-B",
                                  "Request is being cancelled because it timed out. Debugging took too long.",
                                  "Requestor=" & mActiveRequest.Requestor)
