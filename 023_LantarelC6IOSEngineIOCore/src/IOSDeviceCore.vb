@@ -222,7 +222,7 @@ Partial Public Class IOSDeviceCore
     Public Sub SetSimulate(ByVal simulate As Boolean)
         ' Acts only when the setting actually changes. Setting the same value again does not log,
         ' recompute the state or cancel requests.
-        If CBool(simulate) Xor mSimulateValues Then
+        If simulate Xor mSimulateValues Then
             mSimulateValues = simulate
             ' The read history is cleared, so after leaving simulation the device is treated as if
             ' no read had been seen yet.
