@@ -387,7 +387,7 @@ Public Class Merge
                 ' Only the first three lines are read, so SiteID, StartDate and EndDate must be
                 ' among them. Each line gets a trailing comma as its end marker, e.g.
                 ' "SiteID=A,StartDate=...,EndDate=...,". A missing line adds just a comma.
-                For i = 1 To 3
+                For i = 1 To cLookupFile_NumberOfLines
                     aLine = lookUpFileStreamReader.ReadLine()
 
                     lookUpFileContent = lookUpFileContent & aLine & ","
