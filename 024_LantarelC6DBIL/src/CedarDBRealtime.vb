@@ -147,14 +147,14 @@ Public Class CedarDBRealtime
             End If
 
             Dim cmd As IDbCommand = GetNewCommandForStoredProcedure(cn, "csp_GetCurrentHealth_Basic")
-            Dim par2 As SqlParameter
+            Dim pClockOut As SqlParameter
             With cmd
                 .AddNewParameter("@siteID", DbType.AnsiString, 10, siteID, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceEmptyStringWithNull)
                 .AddNewParameter("@clock", DbType.DateTime, Date.MinValue, ParameterDirection.Output, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceMinDateWithNull)
             End With
             ' The cast to SqlParameter ties this method to SqlClient. A parameter from any other
             ' provider fails the cast, and the outer catch returns Nothing.
-            par2 = CType(cmd.Parameters("@clock"), SqlParameter)
+            pClockOut = CType(cmd.Parameters("@clock"), SqlParameter)
 
             ' records is created inside the helper before the procedure runs. After a failed load
             ' this method still returns a dictionary, either empty or partly filled. Nothing comes
@@ -169,7 +169,7 @@ Public Class CedarDBRealtime
                 ' read must therefore follow LoadCurrentHealthRecordsIntoList, whose Finally
                 ' closes the reader. If the value cannot be converted, CDate throws and the clock
                 ' stays at its default.
-                serverClock = CDate(par2.Value)
+                serverClock = CDate(pClockOut.Value)
             Catch ex As Exception
                 MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0165", "Cannot get server clock from csp_GetCurrentHealth_Basic stored proc", ex)
                 serverClock = Nothing
