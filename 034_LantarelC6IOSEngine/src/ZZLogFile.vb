@@ -143,25 +143,25 @@ Friend Class ZZLogFile : Implements IDisposable
   ''' of waiting, and 0 allows a single attempt. ASCII encoding writes non-ASCII characters as "?".
   ''' </summary>
   Private Shared Function WriteToLog_GetStreamWriter(ByVal logPathAndFilename As String, ByVal maxRetryAttempts As Integer) As StreamWriter
-    Dim sr As StreamWriter
-    Dim intAttemptedWrites As Integer = 0
+    Dim sw As StreamWriter
+    Dim intRetryCount As Integer = 0
 
     Do
       Try
-        sr = New StreamWriter(logPathAndFilename, True, System.Text.Encoding.ASCII)
+        sw = New StreamWriter(logPathAndFilename, True, System.Text.Encoding.ASCII)
       Catch ex As Exception
-        sr = Nothing
+        sw = Nothing
 
-        intAttemptedWrites += 1
+        intRetryCount += 1
         Thread.Sleep(50)
       End Try
 
-      If intAttemptedWrites > maxRetryAttempts Then
+      If intRetryCount > maxRetryAttempts Then
         Return Nothing
       End If
-    Loop While sr Is Nothing
+    Loop While sw Is Nothing
 
-    Return sr
+    Return sw
   End Function
 
 #Region " Instance methods and properties "
