@@ -1350,9 +1350,6 @@ Public Class CedarDBRealtime
     '''--------------------------------------------------------------------------
     Private Function LoadSyncLogRecordObjectFromCurrentRecord(ByVal dr As IDataReader) As RealtimeSyncLogRecord
 
-        ' Local variables
-        Dim record As RealtimeSyncLogRecord
-
         ' Column 0 is not read; the record is built from columns 1 to 8 only.
         Dim tStamp As String = dr.GetStringSafe(1)
         Dim process As String = dr.GetStringSafe(2)
@@ -1363,8 +1360,7 @@ Public Class CedarDBRealtime
         Dim severity As String = dr.GetStringSafe(7)
         Dim logEntry As String = dr.GetStringSafe(8)
 
-        record = New RealtimeSyncLogRecord(tStamp, process, jobID, procID, jobTime, timeDelta, severity, logEntry)
-        Return record
+        Return New RealtimeSyncLogRecord(tStamp, process, jobID, procID, jobTime, timeDelta, severity, logEntry)
     End Function
 
 #End Region

@@ -1044,9 +1044,7 @@ Public Class CedarDBRealtime
         Dim severity As String = dr.GetStringSafe(7)
         Dim logEntry As String = dr.GetStringSafe(8)
 
-        Dim thisObj As New RealtimeSyncLogRecord(tStamp, process, jobID, procID, jobTime, timeDelta, severity, logEntry)
-
-        Return thisObj
+        Return New RealtimeSyncLogRecord(tStamp, process, jobID, procID, jobTime, timeDelta, severity, logEntry)
     End Function
 
 #End Region 'SyncLog
