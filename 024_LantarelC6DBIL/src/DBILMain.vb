@@ -473,7 +473,6 @@ Public Class DBILMain
 
     Public Function TestConfigDBReadOnlyConnection(ByVal siteID As String) As Boolean
         Dim blnConfigDBIsAvailable As Boolean
-        Dim result As Boolean
 
         Try
             blnConfigDBIsAvailable = TestOneConnection(siteID, mobjCedarDBConfig, False)
@@ -488,9 +487,7 @@ Public Class DBILMain
             ClearLogonMemory(siteID)
         End If
 
-        result = blnConfigDBIsAvailable
-
-        Return result
+        Return blnConfigDBIsAvailable
     End Function
 
     Private Function TestOneConnection(ByVal siteID As String, ByVal cedarDB As ICedarDB,
