@@ -524,7 +524,7 @@ Public Class IOSDeviceClock
     ''' since startup or since an incomplete reading reset it to 0. Both automatic clock sets wait
     ''' for that.
     ''' </summary>
-    Private m24HourCounter As Integer
+    Private mCheckTickCount As Integer
     ''' <summary>
     ''' Each tick reads the device first, so both compare steps use this tick's reading. The DAS
     ''' clock is considered before the device clock.
@@ -536,7 +536,7 @@ Public Class IOSDeviceClock
         Try
 
             'Avoid integer overflow by not counting to high.
-            If m24HourCounter <= 24 Then m24HourCounter = m24HourCounter + 1
+            If mCheckTickCount <= 24 Then mCheckTickCount = mCheckTickCount + 1
 
             If Me.mCanReadClock = True Then
 
@@ -549,9 +549,9 @@ Public Class IOSDeviceClock
                     If blnAnyDataMissing = True Then
                         ' An incomplete reading restarts the 25-tick wait; this reset happens only
                         ' when DAS clock setting is enabled.
-                        m24HourCounter = 0
+                        mCheckTickCount = 0
 
-                    ElseIf (m24HourCounter > 24) AndAlso (DeviceClockIsFrozen = False) Then
+                    ElseIf (mCheckTickCount > 24) AndAlso (DeviceClockIsFrozen = False) Then
                         'After we check to make sure the device clock is fresh (and changing appropriately)
                         'we check the local clock to see if we should set it
                         Me.CompareAndSetDASClock()
@@ -564,7 +564,7 @@ Public Class IOSDeviceClock
 
             ' Device setting also needs the devices manager to allow it, the 25-tick wait to be
             ' done and, when the clock can be read, a fresh device reading.
-            If (Me.mCanWriteClock = True) And (Me.mMain.DevicesManager.IsClockSetAllowed = True) AndAlso (m24HourCounter > 24) AndAlso ((Me.mCanReadClock = False) OrElse (DeviceClockIsFrozen = False)) Then
+            If (Me.mCanWriteClock = True) And (Me.mMain.DevicesManager.IsClockSetAllowed = True) AndAlso (mCheckTickCount > 24) AndAlso ((Me.mCanReadClock = False) OrElse (DeviceClockIsFrozen = False)) Then
                 If Me.mCanReadClock = True Then Me.CompareAndSetDeviceClock()
 
                 ' After a duel, automatic setting falls back to once a day at
