@@ -456,7 +456,7 @@ Public Module AERConfigDefs
         'sampling codes
         Dim table3Dur As Nullable(Of AERTable3Enum) = AERTable3Enum.HR_1
         Dim table3Int As Nullable(Of AERTable3Enum) = AERTable3Enum.HR_1
-        Dim table5ReadType As Nullable(Of AERTable7Enum) = AERTable7Enum.AVG
+        Dim table7ReadType As Nullable(Of AERTable7Enum) = AERTable7Enum.AVG
         Dim table4Unit As Nullable(Of AERTable4Enum) = Nothing
         ' SS records get fixed sampling values (1 minute, percent, CEM, parameter 0) instead of
         ' values derived from the VMV code.
@@ -476,16 +476,16 @@ Public Module AERConfigDefs
             ' Mass units (kg, g, t) change the default reading type from AVG to TOT.
             Select Case table4Unit.Value
                 Case AERTable4Enum.kg, AERTable4Enum.g, AERTable4Enum.t
-                    table5ReadType = AERTable7Enum.TOT
+                    table7ReadType = AERTable7Enum.TOT
             End Select
         End If
-        Dim table3Method As Nullable(Of AERTable5Enum) = Nothing
+        Dim table5Method As Nullable(Of AERTable5Enum) = Nothing
         If rtnItem.mRecordType = TransactionTypeEnum.SS Then
-            table3Method = AERTable5Enum.CEM
+            table5Method = AERTable5Enum.CEM
         Else
-            table3Method = MethodCodeFromTable2VMVCode(rtnItem.mVMVCode)
+            table5Method = MethodCodeFromTable2VMVCode(rtnItem.mVMVCode)
         End If
-        If Not table3Method.HasValue Then
+        If Not table5Method.HasValue Then
             RaiseMessage(SeverityLevel.Warning, "AER-0037", String.Format("Unable to determine method code for VMV code {0}.", CInt(rtnItem.mVMVCode)))
             Return Nothing
         End If
@@ -529,7 +529,7 @@ Public Module AERConfigDefs
                     If Not System.Enum.IsDefined(GetType(AERReportDefs.AERTable7Enum), temp) Then
                         RaiseMessage(SeverityLevel.Comment, "AER-0041", String.Format("{0} is not a recognized interval code.", temp))
                     Else
-                        table5ReadType = CType([Enum].Parse(GetType(AERReportDefs.AERTable7Enum), temp), AERReportDefs.AERTable7Enum)
+                        table7ReadType = CType([Enum].Parse(GetType(AERReportDefs.AERTable7Enum), temp), AERReportDefs.AERTable7Enum)
                     End If
                 End If
             Next Lp
@@ -540,8 +540,8 @@ Public Module AERConfigDefs
         rtnItem.mDuration = table3Dur.Value
         rtnItem.mInterval = table3Int.Value
         rtnItem.mUnit = table4Unit.Value
-        rtnItem.mReadingType = table5ReadType.Value
-        rtnItem.mMethod = table3Method.Value
+        rtnItem.mReadingType = table7ReadType.Value
+        rtnItem.mMethod = table5Method.Value
         rtnItem.mParameter = table3Var.Value
 
         ' The CeDAR interval string comes from the interval code, not the duration. It may be
@@ -583,10 +583,10 @@ Public Module AERConfigDefs
             table3Dur = AERTable3Enum.MON_1
             table3Int = AERTable3Enum.MON_1
             table4Unit = AERTable4Enum.percent
-            table5ReadType = AERTable7Enum.CML
+            table7ReadType = AERTable7Enum.CML
 
-            table3Method = MethodCodeFromTable2VMVCode(rtnItem.mAvailVMVCode.GetValueOrDefault)
-            If Not table3Method.HasValue Then
+            table5Method = MethodCodeFromTable2VMVCode(rtnItem.mAvailVMVCode.GetValueOrDefault)
+            If Not table5Method.HasValue Then
                 RaiseMessage(SeverityLevel.Warning, "AER-0045", String.Format("Unable to determine method code for VMV code {0}.", CInt(rtnItem.mAvailVMVCode.GetValueOrDefault)))
                 Return Nothing
             End If
@@ -619,7 +619,7 @@ Public Module AERConfigDefs
                         If Not System.Enum.IsDefined(GetType(AERReportDefs.AERTable7Enum), temp) Then
                             RaiseMessage(SeverityLevel.Comment, "AER-0049", String.Format("{0} is not a recognized interval code.", temp))
                         Else
-                            table5ReadType = CType([Enum].Parse(GetType(AERReportDefs.AERTable7Enum), temp), AERReportDefs.AERTable7Enum)
+                            table7ReadType = CType([Enum].Parse(GetType(AERReportDefs.AERTable7Enum), temp), AERReportDefs.AERTable7Enum)
                         End If
                     End If
                 Next Lp
@@ -628,8 +628,8 @@ Public Module AERConfigDefs
             rtnItem.mAvailDuration = table3Dur.Value
             rtnItem.mAvailInterval = table3Int.Value
             rtnItem.mAvailUnit = table4Unit.Value
-            rtnItem.mAvailReadingType = table5ReadType.Value
-            rtnItem.mAvailMethod = table3Method.Value
+            rtnItem.mAvailReadingType = table7ReadType.Value
+            rtnItem.mAvailMethod = table5Method.Value
             rtnItem.mAvailParameter = table3Var.Value
             rtnItem.mAvailCedarIntervalDef = Table3EnumToCeDARInterval(table3Int.Value)
             If rtnItem.mAvailPIDIsDBIO AndAlso String.IsNullOrEmpty(rtnItem.mAvailCedarIntervalDef) Then
