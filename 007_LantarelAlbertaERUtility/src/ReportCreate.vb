@@ -319,7 +319,7 @@ Public Class ReportCreate
                 Return False
             End Try
 
-            Dim intervalValuesRE As Boolean = chkReportInvalidValues.Checked
+            Dim reportInvalidValues As Boolean = chkReportInvalidValues.Checked
             'report all data's status.
             Try
                 ' Station status pass: an SS record is written at the first timestamp and then
@@ -327,7 +327,7 @@ Public Class ReportCreate
                 ' NOP, so consecutive unmapped statuses collapse into one NOP record.
                 For Each stationConfig As AERConfigDefs.AERStationConfiguration In mConfiguration(mApprovalID).Stations
                     If Not stationConfig.StationStatusDefinition Is Nothing Then
-                        Dim statusID As Integer = stationConfig.StationStatusDefinition.StationID
+                        Dim stationID As Integer = stationConfig.StationStatusDefinition.StationID
                         Dim statusPID As Integer = stationConfig.StationStatusDefinition.PID(AERConfigDefs.AERConfigItem.ReportingTypeEnum.IntervalReporting)
                         ' A status PID of 0 means none is configured; such stations and stations
                         ' with no loaded status data produce no SS records.
@@ -346,7 +346,7 @@ Public Class ReportCreate
                                         aerStatus = AERReportDefs.AERTable1Enum.NOP
                                     End If
                                     If Not currentDescription.HasValue OrElse currentDescription.Value <> aerStatus.Value Then
-                                        With TryCast(report.AddNew(AERReportDefs.TransactionTypeEnum.SS, statusID, Nothing, Nothing, Nothing, Nothing, dt), AERReportDefs.SSRecord)
+                                        With TryCast(report.AddNew(AERReportDefs.TransactionTypeEnum.SS, stationID, Nothing, Nothing, Nothing, Nothing, dt), AERReportDefs.SSRecord)
                                             .StationStatusCode = aerStatus.Value
                                         End With
                                         currentDescription = aerStatus
@@ -361,7 +361,7 @@ Public Class ReportCreate
                                     End If
                                     If Not currentDescription.HasValue OrElse currentDescription.Value <> aerStatus.Value Then
                                         Try
-                                            With TryCast(report.AddNew(AERReportDefs.TransactionTypeEnum.SS, statusID, Nothing, Nothing, Nothing, Nothing, dt), AERReportDefs.SSRecord)
+                                            With TryCast(report.AddNew(AERReportDefs.TransactionTypeEnum.SS, stationID, Nothing, Nothing, Nothing, Nothing, dt), AERReportDefs.SSRecord)
                                                 .StationStatusCode = aerStatus.Value
                                                 Dim usrComment As String = ""
                                                 Dim aerValue As AERDataImport.DataPointBasic_AERData = CType(aerData.DataPointData(statusPID), Common.General.DPACyclicBase(Of AERDataImport.DataPointBasic_AERData)).GetValue(dt)
@@ -465,7 +465,7 @@ Public Class ReportCreate
                                         ' reported only when the "Report values of invalid data"
                                         ' box is checked. Otherwise SampleValue is left empty but
                                         ' the record is still written.
-                                        If dataMC.HasValue AndAlso (intervalValuesRE OrElse Common.General.MCFunctions.IsMonitorCodeGood(dataMC.MC)) Then
+                                        If dataMC.HasValue AndAlso (reportInvalidValues OrElse Common.General.MCFunctions.IsMonitorCodeGood(dataMC.MC)) Then
                                             summaryValue = dataMC.Value
                                         Else
                                             summaryValue = Nothing
