@@ -746,7 +746,7 @@ Public Class RDIntervalEditor
             stid = CInt(ToolStripComboBox1.Text)
         End If
         GridControl1.SuspendLayout()
-        Dim downStations As New List(Of Xceed.Grid.Column)
+        Dim statusColumns As New List(Of Xceed.Grid.Column)
         ' The timestamp column is never hidden. Status and data columns are shown only for the
         ' selected station. The status columns left visible are collected for the online filter.
         For Each column As Xceed.Grid.Column In GridControl1.Columns
@@ -754,7 +754,7 @@ Public Class RDIntervalEditor
                 If stid Is Nothing OrElse CType(CType(column, Xceed.Grid.Column).Tag, ColumnTag).StatusConfig.StationID = stid.Value Then
                     CType(column, Xceed.Grid.Column).Visible = True
                     If CType(CType(column, Xceed.Grid.Column).Tag, ColumnTag).ColumnType = ColumnCategoryEnum.OpStatus Then
-                        downStations.Add(CType(column, Xceed.Grid.Column))
+                        statusColumns.Add(CType(column, Xceed.Grid.Column))
                     End If
                 Else
                     CType(column, Xceed.Grid.Column).Visible = False
@@ -773,7 +773,7 @@ Public Class RDIntervalEditor
         If ToolStripComboBox2.Text = mFilter_OnlineIntervals Then
             For Each row As Xceed.Grid.DataRow In GridControl1.DataRows
                 Dim isonline As Boolean = False
-                For Each column As Xceed.Grid.Column In downStations
+                For Each column As Xceed.Grid.Column In statusColumns
                     If ((CType(row, Xceed.Grid.CellRow).Cells(column.Index).Value)).ToString <> "Down" Then
                         isonline = True
                         Exit For
@@ -786,7 +786,7 @@ Public Class RDIntervalEditor
                 CType(row, Xceed.Grid.Row).Visible = True
             Next
         End If
-        downStations.Clear()
+        statusColumns.Clear()
         GridControl1.ResumeLayout()
     End Sub
 
