@@ -507,34 +507,34 @@ Public Class frmMain
     End Function
 
     Private Sub lstvFiles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstvFiles.Click
-        Dim subiarryfile As String
+        Dim strfile As String
         If lstvFiles.SelectedItems.Count > 0 Then
-            subiarryfile = lstvFiles.SelectedItems(0).SubItems(0).Text
+            strfile = lstvFiles.SelectedItems(0).SubItems(0).Text
             cmdView.Enabled = True
         Else
             cmdView.Enabled = False
             Exit Sub
         End If
-        dtmPicker.Value = DateForSYBENOData(subiarryfile.ToUpper, mFileNamePrefix).Value
+        dtmPicker.Value = DateForSYBENOData(strfile.ToUpper, mFileNamePrefix).Value
     End Sub
 
     Private Sub lstvFiles_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstvFiles.DoubleClick
         Dim strfilecontents As String
-        Dim subiarryfile As String
+        Dim strfile As String
         If lstvFiles.SelectedItems.Count > 0 Then
-            subiarryfile = lstvFiles.SelectedItems(0).SubItems(0).Text
+            strfile = lstvFiles.SelectedItems(0).SubItems(0).Text
             cmdView.Enabled = True
         Else
             cmdView.Enabled = False
             Exit Sub
         End If
-        strfilecontents = ReadFTPFile(mftpSite, mftpDir, subiarryfile, mUserName, mUserPassword)
-        dtmPicker.Value = DateForSYBENOData(subiarryfile.ToUpper, mFileNamePrefix).Value
+        strfilecontents = ReadFTPFile(mftpSite, mftpDir, strfile, mUserName, mUserPassword)
+        dtmPicker.Value = DateForSYBENOData(strfile.ToUpper, mFileNamePrefix).Value
         If strfilecontents Is Nothing Then
-            LogAndMessage(String.Format("Error reading file '{0}'. [SYBENOFTP-0020]", subiarryfile))
-            MsgBox(String.Format("Error reading file '{0}'. [SYBENOFTP-0021]", subiarryfile))
+            LogAndMessage(String.Format("Error reading file '{0}'. [SYBENOFTP-0020]", strfile))
+            MsgBox(String.Format("Error reading file '{0}'. [SYBENOFTP-0021]", strfile))
         Else
-            ShowViewer(subiarryfile, strfilecontents)
+            ShowViewer(strfile, strfilecontents)
         End If
     End Sub
 
