@@ -267,11 +267,11 @@ Public Class StringRoutines
 			'	then one newline character is removed everytime we delete this xml comment and the next "-->"
 			'	code fails.
 
-			Dim newLineEndgame As String = xmlText.Substring(commentEndPoint, Math.Min(vbCrLf.Length, xmlText.Length - commentEndPoint))
+			Dim newLineChars As String = xmlText.Substring(commentEndPoint, Math.Min(vbCrLf.Length, xmlText.Length - commentEndPoint))
 			' The Math.Min above keeps the Substring inside the string when the comment ends less
 			' than two characters from the end. Only a full CR LF pair is removed along with the
 			' comment.
-			If newLineEndgame.StartsWith(vbCrLf) Then
+			If newLineChars.StartsWith(vbCrLf) Then
 				commentEndPoint += vbCrLf.Length
 			End If
 
