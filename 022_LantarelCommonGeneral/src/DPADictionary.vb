@@ -154,7 +154,7 @@ Namespace Lantarel.Common.General
                     ' An empty key list, as opposed to Nothing, never skips a row because no zero
                     ' can be seen.
                     If onlyShowHoursWithNonzeroDataForTheseKeys IsNot Nothing Then
-                        Dim atLeastOneMCIsZero As Boolean = False
+                        Dim atLeastOneValueIsZero As Boolean = False
                         Dim atLeastOneValueIsNonzero As Boolean = False
                         Dim dpa As IDPA = Nothing
                         For Each key As String In onlyShowHoursWithNonzeroDataForTheseKeys
@@ -165,12 +165,12 @@ Namespace Lantarel.Common.General
                                     ' DBNull and empty text count as zero only when the flag is
                                     ' set. Otherwise they neither skip nor keep the row.
                                     If TypeOf value Is System.DBNull Then
-                                        If treatNullOrEmptyStringAsZero Then atLeastOneMCIsZero = True
+                                        If treatNullOrEmptyStringAsZero Then atLeastOneValueIsZero = True
                                     Else
                                         ' This could be either numeric (e.g. 17.6) or text (e.g. "JY35").
                                         Dim valueText As String = value.ToString
                                         If String.IsNullOrEmpty(valueText) Then
-                                            If treatNullOrEmptyStringAsZero Then atLeastOneMCIsZero = True
+                                            If treatNullOrEmptyStringAsZero Then atLeastOneValueIsZero = True
                                         Else
                                             ' Numeric or text.
                                             Dim valueDecimal As Decimal
@@ -183,7 +183,7 @@ Namespace Lantarel.Common.General
                                                     ' the remaining keys are not checked.
                                                     Exit For
                                                 ElseIf valueDecimal = 0 Then
-                                                    atLeastOneMCIsZero = True
+                                                    atLeastOneValueIsZero = True
                                                 End If ' If valueDecimal <> 0 Then
                                             End If ' If Decimal.TryParse(valueText, valueDecimal) Then
                                         End If ' If String.IsNullOrEmpty(valueText) Then
@@ -194,7 +194,7 @@ Namespace Lantarel.Common.General
                         ' The row is skipped only when some key was zero and none was nonzero.
                         ' Example: A = 0 with B non-numeric skips the row, while A = 0 with B = 5
                         ' keeps it. If every key is missing or non-numeric, the row is written.
-                        If atLeastOneMCIsZero AndAlso Not atLeastOneValueIsNonzero Then WriteLine1Row = False
+                        If atLeastOneValueIsZero AndAlso Not atLeastOneValueIsNonzero Then WriteLine1Row = False
                     End If ' If onlyShowHoursWithNonzeroDataForTheseKeys IsNot Nothing Then
 
                     ' Write the current datastring and advance to next date.
