@@ -764,16 +764,16 @@ Public Module CPMarkingObjects
         Public Function FontsUsed() As List(Of PDFCommon.PDFType1Fonts)
             ' Each font appears once, in the order it is first used. An empty list, or one holding
             ' only Nothing entries, returns an empty list rather than Nothing.
-            Dim mFonts As New List(Of PDFCommon.PDFType1Fonts)()
+            Dim usedFonts As New List(Of PDFCommon.PDFType1Fonts)()
             For Each t In Me
                 ' List(Of CPText) accepts Nothing entries, so they are skipped here.
                 If t IsNot Nothing Then
-                    If Not mFonts.Contains(t.FontID) Then
-                        mFonts.Add(t.FontID)
+                    If Not usedFonts.Contains(t.FontID) Then
+                        usedFonts.Add(t.FontID)
                     End If
                 End If
             Next t
-            Return mFonts
+            Return usedFonts
         End Function
     End Class
 
