@@ -124,7 +124,7 @@ Public Class ImportCedarDataSqlScriptCreator
                     sb.AppendLine(GetScript_BackupDB(longTermSqlDbName, folderForTempDBFiles))
                 End If
             Else
-                If (importCalData = True) Then '#Networking_PR_1769 - separated calibration db from daily data db
+                If (importCalData = True) Then 'separated calibration db from daily data db
                     sb.AppendLine(GetScript_BackupDB(calDataSqlDbName, folderForTempDBFiles))
                 End If
                 If (importLongAvgData = True) Or importCgaLinearityData Then
@@ -426,7 +426,7 @@ Public Class ImportCedarDataSqlScriptCreator
 
         If importLongAvgData Then
 
-            '#Networking_PR_1587 - Making the import of any of the LongAvg tables conditional based on the source Cedar database 
+            'Making the import of any of the LongAvg tables conditional based on the source Cedar database 
             isTable = TableNameInfoLoader.IsTable(datadbConnection, "LongAvg")
             If (isTable) Then
                 sb.AppendLine("RAISERROR('Importing LongAvg Table into Temporary SQL Database',0,1) WITH NOWAIT")
@@ -498,7 +498,7 @@ Public Class ImportCedarDataSqlScriptCreator
 
         If importShortAvgData Then
 
-            '#Networking_PR_1587 - Making the import of any of the ShortAvg tables conditional based on the source Cedar database 
+            'Making the import of any of the ShortAvg tables conditional based on the source Cedar database 
             isTable = TableNameInfoLoader.IsTable(datadbConnection, "ShortAvg")
             If (isTable) Then
                 sb.AppendLine("RAISERROR('Importing ShortAvg Table into Temporary SQL Database',0,1) WITH NOWAIT")
@@ -826,7 +826,7 @@ Public Class ImportCedarDataSqlScriptCreator
         Return sb.ToString()
     End Function
 
-    '#Networking_PR_1587 - Added code to import Calibration data from Temp SQL DB 
+    'Added code to import Calibration data from Temp SQL DB 
     Private Shared Function GetScript_CalData_FromSQL(ByVal sqlDbName As String, ByVal fromDate As Date?, ByVal toDate As Date?, ByVal siteID As String, ByVal ImportAllData As Boolean) As String
         Dim sb As New System.Text.StringBuilder()
 
@@ -1073,7 +1073,7 @@ Public Class ImportCedarDataSqlScriptCreator
 
     End Function
 
-    '#Networking_PR_1664 - Added code to delete the records in SQL DB, that overlap with what is being imported from Access DB 
+    'Added code to delete the records in SQL DB, that overlap with what is being imported from Access DB 
     Private Shared Function GetScript_DeleteRecords(ByVal siteID As String, ByVal sqlDbName As String, ByVal sqlTableName As String, ByVal sqlTempTableName As String, ByVal isCalibration As Boolean, ByVal isLongAvg As Boolean) As String
         Dim sb As New System.Text.StringBuilder()
         Dim TimeStampString As String = "StartDate"
