@@ -38,13 +38,13 @@ Public Class SummaryData
     End Sub
 
     Public Sub AddSummaryItem(ByVal ConfigField As XDP_ConfigField)
-        Dim mTempSummaryItem As New SummaryItem(ConfigField)
-        mSummaryItemDictionary.Add(ConfigField.TagName, mTempSummaryItem)
+        Dim newSummaryItem As New SummaryItem(ConfigField)
+        mSummaryItemDictionary.Add(ConfigField.TagName, newSummaryItem)
     End Sub
 
     Public Sub LoadData(ByVal dtmStart As Date, ByVal dtmEnd As Date)
         Dim aryFullData As New Lantarel.Common.CedarAxBridge.RG2OccRptDataWrapper.OccInfoCollection
-        Dim aryOccInfo As New Lantarel.Common.CedarAxBridge.RG2OccRptDataWrapper.OccInfo
+        Dim occInfo As New Lantarel.Common.CedarAxBridge.RG2OccRptDataWrapper.OccInfo
         Dim intDays As Integer
         Dim tempSummaryItem As New SummaryItem
         Dim blnMatch As Boolean
@@ -59,7 +59,7 @@ Public Class SummaryData
         mOccRptData.GetDetailData(mPID, dtmStart, intDays, mDiscreteOptions, aryFullData)
         CR_Main.WriteConsoleMsg(String.Format("Processing data for PID {0}...", PIDFunctions.PIDToStr(mPID)))
 
-        For Each aryOccInfo In aryFullData
+        For Each occInfo In aryFullData
             'Compare reason text with text in each summary item to find a match
             For Each tempSummaryItem In Me.mSummaryItemDictionary.Values
                 ' Reset for every category so a match from the previous item is not carried over.
@@ -68,7 +68,7 @@ Public Class SummaryData
                     For intItem As Integer = 0 To tempSummaryItem.SearchArray.GetUpperBound(0)
                         ' This is a case-insensitive substring test, so a search word found
                         ' anywhere in the reason text counts as a match.
-                        If aryOccInfo.ReasonText.ToUpper.IndexOf(tempSummaryItem.SearchArray(intItem).ToUpper) >= 0 Then
+                        If occInfo.ReasonText.ToUpper.IndexOf(tempSummaryItem.SearchArray(intItem).ToUpper) >= 0 Then
                             blnMatch = True
                             Exit For
                         End If
@@ -84,11 +84,11 @@ Public Class SummaryData
             If blnMatch Then
                 ' This relies on the loop variable still holding the matched item after the early
                 ' exit.
-                tempSummaryItem.Add(aryOccInfo.Duration)
+                tempSummaryItem.Add(occInfo.Duration)
             Else
                 ' mUnknown is never reset here, so calling LoadData again adds to the existing
                 ' total.
-                mUnknown += aryOccInfo.Duration
+                mUnknown += occInfo.Duration
             End If
 
         Next
