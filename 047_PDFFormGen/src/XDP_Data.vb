@@ -579,7 +579,7 @@ Public Class XDP_Data
     Private Sub LoadDowntimeSummaries(ByVal ConfigField As XDP_ConfigField)
 
         Dim strParts() As String
-        Dim intWritePID As Integer
+        Dim intPID As Integer
 
         Try
 
@@ -593,27 +593,27 @@ Public Class XDP_Data
             End If
 
             'store args
-            intWritePID = PIDFunctions.StrToPID(strParts(0), True)
+            intPID = PIDFunctions.StrToPID(strParts(0), True)
 
             ' A PID already seen gets another item, and the existing summary object is reused.
-            If mDTDataDictionary.Contains(intWritePID.ToString) Then
+            If mDTDataDictionary.Contains(intPID.ToString) Then
                 'add new calculation
-                mDTDataDictionary(intWritePID.ToString).AddSummaryItem(ConfigField)
+                mDTDataDictionary(intPID.ToString).AddSummaryItem(ConfigField)
 
             Else
                 'create new summary object for the data source
 
                 If mblnExcExcludables = False Then
                     'Initialize a SummaryData object that StrictlyProhibits Unknown, Bad, NotPresent and NotFound return values
-                    Dim dtd As New SummaryData(intWritePID, RG2OccRptDataWrapper.DiscreteOptionsEnum.dtXNot_Performing_Scheduled_Service_Diagnostic_Audit_Calibration_Calibration_Before_Calibration_Zer, Me.mDAHSID)
+                    Dim dtd As New SummaryData(intPID, RG2OccRptDataWrapper.DiscreteOptionsEnum.dtXNot_Performing_Scheduled_Service_Diagnostic_Audit_Calibration_Calibration_Before_Calibration_Zer, Me.mDAHSID)
                     dtd.AddSummaryItem(ConfigField)
-                    mDTDataDictionary.Add(intWritePID.ToString, dtd)
+                    mDTDataDictionary.Add(intPID.ToString, dtd)
 
                 Else
                     'Initialize a SummaryData object that does not care about states
-                    Dim dtd As New SummaryData(intWritePID, RG2OccRptDataWrapper.DiscreteOptionsEnum.dtAllDiscreteStates_Before_Calibration_Zer, Me.mDAHSID)
+                    Dim dtd As New SummaryData(intPID, RG2OccRptDataWrapper.DiscreteOptionsEnum.dtAllDiscreteStates_Before_Calibration_Zer, Me.mDAHSID)
                     dtd.AddSummaryItem(ConfigField)
-                    mDTDataDictionary.Add(intWritePID.ToString, dtd)
+                    mDTDataDictionary.Add(intPID.ToString, dtd)
 
                 End If
 
@@ -634,7 +634,7 @@ Public Class XDP_Data
     Private Sub LoadExceedenceSummaries(ByVal ConfigField As XDP_ConfigField)
 
         Dim strParts() As String
-        Dim intTestPID As Integer
+        Dim intPID As Integer
 
         Try
 
@@ -648,27 +648,27 @@ Public Class XDP_Data
             End If
 
             'store args
-            intTestPID = PIDFunctions.StrToPID(strParts(0), True)
+            intPID = PIDFunctions.StrToPID(strParts(0), True)
 
-            If mEXDataDictionary.Contains(intTestPID.ToString) Then
+            If mEXDataDictionary.Contains(intPID.ToString) Then
 
                 'add new calculation
-                mEXDataDictionary(intTestPID.ToString).AddSummaryItem(ConfigField)
+                mEXDataDictionary(intPID.ToString).AddSummaryItem(ConfigField)
 
             Else
 
                 'create new summary object for the data source
                 If mblnExcExcludables = False Then
                     'Initialize a SummaryData object for EXCEEDANCES that StrictlyProhibits Unknown, Bad, NotPresent and NotFound return values
-                    Dim exd As New SummaryData(intTestPID, RG2OccRptDataWrapper.DiscreteOptionsEnum.dtXNot_Performing_Scheduled_Service_Diagnostic_Audit_Calibration_Calibration, Me.mDAHSID)
+                    Dim exd As New SummaryData(intPID, RG2OccRptDataWrapper.DiscreteOptionsEnum.dtXNot_Performing_Scheduled_Service_Diagnostic_Audit_Calibration_Calibration, Me.mDAHSID)
                     exd.AddSummaryItem(ConfigField)
-                    mEXDataDictionary.Add(intTestPID.ToString, exd)
+                    mEXDataDictionary.Add(intPID.ToString, exd)
 
                 Else
                     'Initialize a SummaryData object for EXCEEDANCES that does not care about states
-                    Dim exd As New SummaryData(intTestPID, RG2OccRptDataWrapper.DiscreteOptionsEnum.dtAllDiscreteStates, Me.mDAHSID)
+                    Dim exd As New SummaryData(intPID, RG2OccRptDataWrapper.DiscreteOptionsEnum.dtAllDiscreteStates, Me.mDAHSID)
                     exd.AddSummaryItem(ConfigField)
-                    mEXDataDictionary.Add(intTestPID.ToString, exd)
+                    mEXDataDictionary.Add(intPID.ToString, exd)
 
                 End If
             End If
