@@ -750,20 +750,20 @@ Public Class RDIntervalEditor
         ' The timestamp column is never hidden. Status and data columns are shown only for the
         ' selected station. The status columns left visible are collected for the online filter.
         For Each column As Xceed.Grid.Column In GridControl1.Columns
-            If CType(CType(column, Xceed.Grid.Column).Tag, ColumnTag).ColumnType = ColumnCategoryEnum.OpStatus Then
-                If stid Is Nothing OrElse CType(CType(column, Xceed.Grid.Column).Tag, ColumnTag).StatusConfig.StationID = stid.Value Then
-                    CType(column, Xceed.Grid.Column).Visible = True
-                    If CType(CType(column, Xceed.Grid.Column).Tag, ColumnTag).ColumnType = ColumnCategoryEnum.OpStatus Then
-                        statusColumns.Add(CType(column, Xceed.Grid.Column))
+            If CType(column.Tag, ColumnTag).ColumnType = ColumnCategoryEnum.OpStatus Then
+                If stid Is Nothing OrElse CType(column.Tag, ColumnTag).StatusConfig.StationID = stid.Value Then
+                    column.Visible = True
+                    If CType(column.Tag, ColumnTag).ColumnType = ColumnCategoryEnum.OpStatus Then
+                        statusColumns.Add(column)
                     End If
                 Else
-                    CType(column, Xceed.Grid.Column).Visible = False
+                    column.Visible = False
                 End If
-            ElseIf CType(CType(column, Xceed.Grid.Column).Tag, ColumnTag).ColumnType = ColumnCategoryEnum.VMVData Then
-                If stid Is Nothing OrElse CType(CType(column, Xceed.Grid.Column).Tag, ColumnTag).StatusConfig.StationID = stid.Value Then
-                    CType(column, Xceed.Grid.Column).Visible = True
+            ElseIf CType(column.Tag, ColumnTag).ColumnType = ColumnCategoryEnum.VMVData Then
+                If stid Is Nothing OrElse CType(column.Tag, ColumnTag).StatusConfig.StationID = stid.Value Then
+                    column.Visible = True
                 Else
-                    CType(column, Xceed.Grid.Column).Visible = False
+                    column.Visible = False
                 End If
             End If
         Next
