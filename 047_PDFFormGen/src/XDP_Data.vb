@@ -459,8 +459,7 @@ Public Class XDP_Data
 
                 'make sure calcDictionary contains search key
                 If mCalcDictionary.Contains(ConfigField.TagName) Then
-                    dblVal = mCalcDictionary(ConfigField.TagName).Value
-                    Return dblVal
+                    Return mCalcDictionary(ConfigField.TagName).Value
                 Else
                     Return 0
                 End If
