@@ -72,7 +72,7 @@ Public Class SummaryItem
             'Return Searchstring assigned to this summaryitem
             Dim parts() As String = Split(mConfigField.SourceArgs, ";")
             ' With no second ";" part there is no search string, and "" is returned.
-            If parts.GetUpperBound(0) < 1 Then Return "" Else Return parts(1)
+            If parts.GetUpperBound(0) < 1 Then Return "" Else Return parts(SrcArg_SearchString)
         End Get
     End Property
 

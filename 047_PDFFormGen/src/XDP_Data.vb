@@ -182,7 +182,7 @@ Public Class XDP_Data
                 End If
 
                 'store args
-                intPID = PIDFunctions.StrToPID(strParts(0), True)
+                intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), True)
 
                 'make sure Datadictionary.Contains(PID.ToString)
                 If mDTDataDictionary.Contains(intPID.ToString) Then
@@ -210,7 +210,7 @@ Public Class XDP_Data
                 End If
 
                 'store args
-                intPID = PIDFunctions.StrToPID(strParts(0), True)
+                intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), True)
 
                 'Return raw string
                 If mDTDataDictionary.Contains(intPID.ToString) Then
@@ -233,7 +233,7 @@ Public Class XDP_Data
                 End If
 
                 'store args
-                intPID = PIDFunctions.StrToPID(strParts(0), True)
+                intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), True)
 
                 'make sure Datadictionary.Contains(PID.ToString)
                 If mEXDataDictionary.Contains(intPID.ToString) Then
@@ -260,7 +260,7 @@ Public Class XDP_Data
                 End If
 
                 'store args
-                intPID = PIDFunctions.StrToPID(strParts(0), True)
+                intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), True)
 
                 'make sure Datadictionary.Contains(PID.ToString)
                 If mEXDataDictionary.Contains(intPID.ToString) Then
@@ -284,7 +284,7 @@ Public Class XDP_Data
 
                     ' The call result is divided by 60 and rounded to a whole number. For example,
                     ' 135 gives 2.25, shown as "2".
-                    Return (mDI.Param_CallSpecialFunction_CalcOpTime(PIDFunctions.StrToPID(strParts(0), False), mdtmStart, mdtmEnd) / 60).ToString("0")
+                    Return (mDI.Param_CallSpecialFunction_CalcOpTime(PIDFunctions.StrToPID(strParts(SrcArg_PID), False), mdtmStart, mdtmEnd) / 60).ToString("0")
 
                 Catch ex As Exception
 
@@ -319,12 +319,12 @@ Public Class XDP_Data
                     End If
 
                     'get PID
-                    If IsNumeric(strParts(0)) Then
+                    If IsNumeric(strParts(SrcArg_PID)) Then
                         ' A plain number is taken as the PID directly. Any other text must pass
                         ' IsPID.
-                        intPID = CInt(strParts(0))
-                    ElseIf PIDFunctions.IsPID(strParts(0), True) Then
-                        intPID = PIDFunctions.StrToPID(strParts(0), False)
+                        intPID = CInt(strParts(SrcArg_PID))
+                    ElseIf PIDFunctions.IsPID(strParts(SrcArg_PID), True) Then
+                        intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), False)
                     Else
                         Return ConfigField.DefaultValue
                     End If
@@ -414,7 +414,7 @@ Public Class XDP_Data
                 End If
 
                 'store args
-                intPID = PIDFunctions.StrToPID(strParts(0), True)
+                intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), True)
 
                 'make sure Datadictionary.Contains(PID.ToString)
                 If mDTDataDictionary.Contains(intPID.ToString) Then
@@ -443,7 +443,7 @@ Public Class XDP_Data
                 End If
 
                 'store args
-                intPID = PIDFunctions.StrToPID(strParts(0), True)
+                intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), True)
 
                 'make sure Datadictionary.Contains(PID.ToString)
                 If mDTDataDictionary.Contains(intPID.ToString) Then
@@ -476,7 +476,7 @@ Public Class XDP_Data
                 End If
 
                 'store args
-                intPID = PIDFunctions.StrToPID(strParts(0), True)
+                intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), True)
 
                 'make sure Datadictionary.Contains(PID.ToString)
                 If mEXDataDictionary.Contains(intPID.ToString) Then
@@ -503,7 +503,7 @@ Public Class XDP_Data
                 End If
 
                 'store args
-                intPID = PIDFunctions.StrToPID(strParts(0), True)
+                intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), True)
 
                 'make sure Datadictionary.Contains(PID.ToString)
                 If mEXDataDictionary.Contains(intPID.ToString) Then
@@ -526,7 +526,7 @@ Public Class XDP_Data
                 End If
 
                 'store args
-                intPID = PIDFunctions.StrToPID(strParts(0), True)
+                intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), True)
 
                 'calculate...this returns total minutes
                 dblVal = mDI.Param_CallSpecialFunction_CalcOpTime(intPID, mdtmStart, mdtmEnd)
@@ -546,7 +546,7 @@ Public Class XDP_Data
                 End If
 
                 'get PID
-                intPID = PIDFunctions.StrToPID(strParts(0), True)
+                intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), True)
 
                 'set DPA
                 Dim dpa As New Lantarel.Common.CedarAxBridge.DPAFromPID(Of String)(intPID, mdtmStart, "")
@@ -592,7 +592,7 @@ Public Class XDP_Data
             End If
 
             'store args
-            intPID = PIDFunctions.StrToPID(strParts(0), True)
+            intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), True)
 
             ' A PID already seen gets another item, and the existing summary object is reused.
             If mDTDataDictionary.Contains(intPID.ToString) Then
@@ -647,7 +647,7 @@ Public Class XDP_Data
             End If
 
             'store args
-            intPID = PIDFunctions.StrToPID(strParts(0), True)
+            intPID = PIDFunctions.StrToPID(strParts(SrcArg_PID), True)
 
             If mEXDataDictionary.Contains(intPID.ToString) Then
 
