@@ -484,12 +484,12 @@ Public Class frmMain
         cmdView.Enabled = (lstvFiles.SelectedItems.Count > 0)
     End Sub
 
-    Private Function DateForSYBENOData(ByVal filename As String, ByVal sitename As String) As Nullable(Of Date)
+    Private Function DateForSYBENOData(ByVal filename As String, ByVal fileNamePrefix As String) As Nullable(Of Date)
         Dim dT As Nullable(Of Date)
         dT = Nothing
-        If filename.StartsWith(sitename.ToUpper & "_") AndAlso filename.EndsWith(".CSV") Then
+        If filename.StartsWith(fileNamePrefix.ToUpper & "_") AndAlso filename.EndsWith(".CSV") Then
             Dim dtck As String
-            dtck = filename.Replace(sitename.ToUpper & "_", "")
+            dtck = filename.Replace(fileNamePrefix.ToUpper & "_", "")
             If dtck.Length > 8 Then
                 dtck = dtck.Substring(0, 8)
             End If
@@ -502,8 +502,8 @@ Public Class frmMain
         Return dT
     End Function
 
-    Private Function FileNameForSYBENO(ByVal sitename As String, ByVal datadate As Date) As String
-        Return String.Format("{0}_{1:0000}{2:00}{3:00}.csv", sitename, datadate.Year, datadate.Month, datadate.Day)
+    Private Function FileNameForSYBENO(ByVal fileNamePrefix As String, ByVal datadate As Date) As String
+        Return String.Format("{0}_{1:0000}{2:00}{3:00}.csv", fileNamePrefix, datadate.Year, datadate.Month, datadate.Day)
     End Function
 
     Private Sub lstvFiles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstvFiles.Click
