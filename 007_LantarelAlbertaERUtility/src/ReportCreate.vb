@@ -826,7 +826,7 @@ Public Class ReportCreate
     ''' could not be obtained. ftpSite must address the target directory.
     ''' </summary>
     Private Function DoesFileExist_FTP(ByVal filename As String, ByVal ftpSite As String, ByVal ftpUser As String, ByVal ftpPassword As String) As Nullable(Of Boolean)
-        Dim recOK As Nullable(Of Boolean) = False
+        Dim fileFound As Nullable(Of Boolean) = False
         Dim fileUC As String = filename.ToUpper
 
         Dim ftpReq As Net.FtpWebRequest = Nothing 'this is the whole connection
@@ -845,28 +845,28 @@ Public Class ReportCreate
                     respReader = New IO.StreamReader(respStream)
 
                     'loop through the files in the directory and try and find one named 'filename'
-                    Do While respReader.EndOfStream = False AndAlso Not recOK.Value
+                    Do While respReader.EndOfStream = False AndAlso Not fileFound.Value
                         Dim currentFile As String = respReader.ReadLine
                         ' Names are compared case-insensitively; the loop stops at the first
                         ' match.
-                        If currentFile.ToUpper = fileUC Then recOK = True
+                        If currentFile.ToUpper = fileUC Then fileFound = True
                     Loop
                 Else
-                    recOK = Nothing
+                    fileFound = Nothing
                 End If
             Else
-                recOK = Nothing
+                fileFound = Nothing
             End If
         Catch ex As Exception
             Common.General.MessageRaising.RaiseMessage(Common.General.SeverityLevel.Critical, "AER-0025", ex.Message)
-            recOK = Nothing
+            fileFound = Nothing
         Finally
             'clean up
             If Not respReader Is Nothing Then respReader.Close()
             If Not respStream Is Nothing Then respStream.Close()
             If Not ftpResp Is Nothing Then ftpResp.Close()
         End Try
-        Return recOK
+        Return fileFound
     End Function
 
     Private Function UploadFile(ByVal filepathname As String, ByVal ftpSite As String, ByVal ftpUser As String, ByVal ftpPassword As String) As Boolean
@@ -877,7 +877,7 @@ Public Class ReportCreate
         Dim ftpReq As Net.FtpWebRequest = Nothing 'this is the whole connection
         Dim ftpResp As Net.FtpWebResponse = Nothing 'this is the response from the requested connection
         Dim reader As IO.StreamReader = Nothing
-        Dim respStream As IO.Stream = Nothing 'this holds the request stream
+        Dim reqStream As IO.Stream = Nothing 'this holds the request stream
         Dim fileName As String = ""
 
         If IO.File.Exists(filepathname) = True Then
@@ -904,11 +904,11 @@ Public Class ReportCreate
                 Dim data() As Byte = New System.Text.UTF8Encoding().GetBytes(reader.ReadToEnd)
                 reader.Close()
 
-                respStream = ftpReq.GetRequestStream
-                respStream.Write(data, 0, data.Length)
+                reqStream = ftpReq.GetRequestStream
+                reqStream.Write(data, 0, data.Length)
                 ' The request stream must be closed before GetResponse, or the upload does not
                 ' complete.
-                respStream.Close()
+                reqStream.Close()
 
                 ' An FTP error raises an exception here, which is reported as AER-0027 and makes
                 ' the result False.
@@ -922,7 +922,7 @@ Public Class ReportCreate
         Finally
             'clean up
             If Not reader Is Nothing Then reader.Close()
-            If Not respStream Is Nothing Then respStream.Close()
+            If Not reqStream Is Nothing Then reqStream.Close()
             If Not ftpResp Is Nothing Then ftpResp.Close()
         End Try
 
