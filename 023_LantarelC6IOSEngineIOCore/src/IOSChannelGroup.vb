@@ -63,9 +63,7 @@ Public Class IOSChannelGroup
             If lCurrChannel.HWReadAllowed AndAlso _
                 (lCurrChannel.UpdateType = IOSChannelCore.ChannelUpdateType.ReadSingleValueFromDevice OrElse _
                     lCurrChannel.UpdateType = IOSChannelCore.ChannelUpdateType.ReadMultipleValuesFromDevice) Then
-                ' DirectCast throws InvalidCastException if a channel does not implement
-                ' IRequestItem.
-                readReqChannels.Add(DirectCast(lCurrChannel, IRequestItem))
+                readReqChannels.Add(lCurrChannel)
             End If
         Next
 
