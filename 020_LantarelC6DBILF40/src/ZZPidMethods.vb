@@ -98,7 +98,7 @@ Friend Class ZZPidMethods
     ''' </summary>
     Private Shared Function ExtractPIDPartFromStr(ByRef pidString As String, ByVal maxDigits As Integer) As Integer
         If String.IsNullOrEmpty(pidString) Then Return -1
-        Dim bContinue As Boolean
+        Dim bDone As Boolean
         Dim returnValue As Integer
         Dim nDigitIdx As Integer
         Dim bFoundDigit As Boolean
@@ -109,13 +109,13 @@ Friend Class ZZPidMethods
                 returnValue = returnValue + (AscW(ch) - Asc("0"c)) * CInt(Math.Pow(10, nDigitIdx))
                 bFoundDigit = True
                 nDigitIdx = nDigitIdx + 1
-                If nDigitIdx = maxDigits Then bContinue = True
+                If nDigitIdx = maxDigits Then bDone = True
             ElseIf nDigitIdx > 0 Then
-                bContinue = True
+                bDone = True
             End If
             pidString = pidString.Substring(0, pidString.Length - 1)
-            If pidString = "" Then bContinue = True
-        Loop While Not bContinue
+            If pidString = "" Then bDone = True
+        Loop While Not bDone
         If Not bFoundDigit Then returnValue = -1
         Return returnValue
     End Function
