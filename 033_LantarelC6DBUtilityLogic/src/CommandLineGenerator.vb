@@ -22,17 +22,17 @@ Public Class CommandLineGenerator
     End Sub
 
     Public Function Setup() As Boolean
-        Dim haveAnyErrors As Boolean = True
+        Dim success As Boolean = True
 
         Try
             'Get the names of the C5 databases
-            If Not GetTheNamesOfCedar5Databases() Then haveAnyErrors = False
+            If Not GetTheNamesOfCedar5Databases() Then success = False
         Catch ex As System.Exception
             mLog.WriteToLog("Unable to set up CommandLineGenerator; " & ex.Message & " [DBUTILS-010].")
             Return False
         End Try
 
-        Return haveAnyErrors
+        Return success
 
     End Function
 
