@@ -74,7 +74,7 @@ Public Class DataRequestHandler
 
         Dim siteID As String = ""
         Dim requested_operation As String = ""
-        Dim requested_resultContent As String = ""
+        Dim requested_dateText As String = ""
         Dim requested_dahsInfo As ZZDahsIniMain = Nothing   ' dahsInfo of instance that should be responding.
 
         responseContentType = Nothing
@@ -166,17 +166,17 @@ Public Class DataRequestHandler
                     ' Without firstdate or lastdate, the range runs from this fixed early default
                     ' up to tomorrow on the server's local clock.
                     Dim firstDate As New DateTime(1900, 1, 1)
-                    If queryKeyValues.TryGetValue("firstdate", requested_resultContent) Then
+                    If queryKeyValues.TryGetValue("firstdate", requested_dateText) Then
                         ' TryParse uses the server's culture. An unparsable value is rejected
                         ' and no query is made.
-                        If Not Date.TryParse(requested_resultContent, firstDate) Then
+                        If Not Date.TryParse(requested_dateText, firstDate) Then
                             GetDataToShow = False
                             context.AddError(New ArgumentException("Invalid query string; invalid firstdate in query string [C6RWS-0000]"))
                         End If
                     End If
                     Dim lastDate As Date = Date.Today.AddDays(1)
-                    If queryKeyValues.TryGetValue("lastdate", requested_resultContent) Then
-                        If Not Date.TryParse(requested_resultContent, lastDate) Then
+                    If queryKeyValues.TryGetValue("lastdate", requested_dateText) Then
+                        If Not Date.TryParse(requested_dateText, lastDate) Then
                             GetDataToShow = False
                             context.AddError(New ArgumentException("Invalid query string; invalid lastdate in query string [C6RWS-0000]"))
                         End If
