@@ -64,8 +64,8 @@ Public Class QueueManager
     Public Sub AddRequest(ByVal requests As IEnumerable(Of IRequest))
         ' Each element is cast to IOSRequest. An element of any other IRequest type throws here,
         ' outside the per-request Try.
-        For Each s As IOSRequest In requests
-            AddRequest(s)
+        For Each request As IOSRequest In requests
+            AddRequest(request)
         Next
     End Sub
 
