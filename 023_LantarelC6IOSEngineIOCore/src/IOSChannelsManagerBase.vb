@@ -87,18 +87,18 @@ Public MustInherit Class IOSChannelsManagerBase
             fFirstPartComplete = True
         End If
         '
-        Dim lstBadChannels As New List(Of IOSChannelCore)
+        Dim channelsThatReadMultipleValues As New List(Of IOSChannelCore)
         For Each channel As IOSChannelCore In mChannels.Values
             channel.DetermineUpdateTypePhase1()
             If channel.UpdateType = IOSChannelCore.ChannelUpdateType.ReadMultipleValuesFromDevice Then
-                lstBadChannels.Add(channel)
+                channelsThatReadMultipleValues.Add(channel)
             End If
         Next
         ' Phase 2 runs as a separate pass because every channel gets the complete list of
         ' channels that phase 1 marked ReadMultipleValuesFromDevice. Merging the loops would
         ' hand early channels a partial list.
         For Each channel As IOSChannelCore In mChannels.Values
-            channel.DetermineUpdateTypePhase2(lstBadChannels)
+            channel.DetermineUpdateTypePhase2(channelsThatReadMultipleValues)
         Next
     End Sub
 
