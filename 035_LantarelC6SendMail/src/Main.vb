@@ -44,16 +44,16 @@ Module Main
                         Case "-port"
                             c += 1
                             If c < args.Length Then
-                                Dim k As Integer = 0
-                                If Not Integer.TryParse(args(c), k) Then
+                                Dim port As Integer = 0
+                                If Not Integer.TryParse(args(c), port) Then
                                     Console.WriteLine($"Illegal port value '{args(c)}'  [C6SM-0002]")
                                     valid = False
                                 Else
-                                    If k <= 0 OrElse k > 65535 Then
+                                    If port <= 0 OrElse port > 65535 Then
                                         Console.WriteLine($"Illegal port value '{args(c)}' [C6SM-0003]")
                                         valid = False
                                     Else
-                                        ms.SmtpPort = k
+                                        ms.SmtpPort = port
                                     End If
                                 End If
                             Else
