@@ -124,12 +124,12 @@ Module Main
 
                         Case "-fbody", "-bodyfile"
                             Dim s As String = ""
-                            Dim t As String = ""
+                            Dim fileContents As String = ""
                             c += 1
                             If c < args.Length Then
                                 s = args(c)
-                                If ReadTextFile(s, t) Then
-                                    ms.Body = t
+                                If ReadTextFile(s, fileContents) Then
+                                    ms.Body = fileContents
                                 Else
                                     Console.WriteLine($"Cannot read '{s}' [C6SM-0010]")
                                     valid = False
