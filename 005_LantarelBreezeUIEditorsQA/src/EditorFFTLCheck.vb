@@ -204,7 +204,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
     ''' everything cleared and reloaded.
     ''' </summary>
     Public Sub ChangeEmissionInputs(ByVal emmInputs As EmissionsMain.InputOptions, ByVal tsdBaselines As List(Of XmlQACert.TestSummaryData))
-        Dim DKP_Changed As Boolean = False
+        Dim bChanged As Boolean = False
         mdpaReportData = Nothing
         tsbEvaluate.CheckState = CheckState.Unchecked
         tsbData.CheckState = CheckState.Unchecked
@@ -229,9 +229,9 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
              memmInputs.CedarUserDB <> emmInputs.CedarUserDB Then
                 ' A change in ORIS, UnitID, FirstDateInQuarter or any of the three Cedar database
                 ' settings invalidates every check.
-                DKP_Changed = True
+                bChanged = True
             Else
-                DKP_Changed = False
+                bChanged = False
             End If
             ' memmInputs was read above before being replaced, so Setup must have set it first.
             memmInputs = emmInputs
@@ -240,13 +240,13 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
         ' Check for change in baselines
         If tsdBaselines Is Nothing Xor mtsdBaselines Is Nothing Then
             ' only 1 is nothing, need a recalc
-            DKP_Changed = True
+            bChanged = True
         ElseIf tsdBaselines IsNot Nothing AndAlso mtsdBaselines IsNot Nothing Then
             ' A baseline absent from the previous list counts as a change, using the list's
             ' Contains. Removing baselines without adding a new one does not count. Exactly one of
             ' the two lists being Nothing also counts as a change.
             For Each tsd As XmlQACert.TestSummaryData In tsdBaselines
-                If Not mtsdBaselines.Contains(tsd) Then DKP_Changed = True
+                If Not mtsdBaselines.Contains(tsd) Then bChanged = True
             Next
         End If
         mtsdBaselines = tsdBaselines
@@ -262,7 +262,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
             Me.Enabled = False
         Else
             ' Reload grid if needed
-            If DKP_Changed Then
+            If bChanged Then
                 mfqadImportedFFTLChecks.Clear()
                 mfqadReportFFTLChecks.Clear()
                 mfqadCreatedFFTLChecks.Clear()
@@ -1587,47 +1587,47 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
 
 
     Private Sub tsbNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbNext.Click
-        Dim MISD_rowCurrent As Xceed.Grid.DataRow = TryCast(xgcFFTLChecks.CurrentRow, Xceed.Grid.DataRow)
+        Dim currentRow As Xceed.Grid.DataRow = TryCast(xgcFFTLChecks.CurrentRow, Xceed.Grid.DataRow)
         ' A move is blocked while FftlCheck has invalid input. ValidateChildren runs only when
         ' there is a current data row.
-        If MISD_rowCurrent IsNot Nothing AndAlso FftlCheck.ValidateChildren Then
-            Dim MISD_intRowIndex As Integer = xgcFFTLChecks.DataRows.IndexOf(MISD_rowCurrent)
+        If currentRow IsNot Nothing AndAlso FftlCheck.ValidateChildren Then
+            Dim rowIndex As Integer = xgcFFTLChecks.DataRows.IndexOf(currentRow)
 
             ' increment if it will not push to the next cell
-            If MISD_intRowIndex < xgcFFTLChecks.DataRows.Count - 1 Then
-                MISD_rowCurrent.IsSelected = False
-                MISD_rowCurrent = xgcFFTLChecks.DataRows(MISD_intRowIndex + 1)
-                If MISD_rowCurrent.CanBeSelected Then MISD_rowCurrent.IsSelected = True
-                If MISD_rowCurrent.CanBeCurrent Then xgcFFTLChecks.CurrentRow = MISD_rowCurrent
-                MISD_rowCurrent.BringIntoView()
+            If rowIndex < xgcFFTLChecks.DataRows.Count - 1 Then
+                currentRow.IsSelected = False
+                currentRow = xgcFFTLChecks.DataRows(rowIndex + 1)
+                If currentRow.CanBeSelected Then currentRow.IsSelected = True
+                If currentRow.CanBeCurrent Then xgcFFTLChecks.CurrentRow = currentRow
+                currentRow.BringIntoView()
             End If
         End If
     End Sub
 
     Private Sub tsbPrevious_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbPrevious.Click
-        Dim MISD_rowCurrent As Xceed.Grid.DataRow = TryCast(xgcFFTLChecks.CurrentRow, Xceed.Grid.DataRow)
-        If MISD_rowCurrent IsNot Nothing AndAlso FftlCheck.ValidateChildren Then
-            Dim MISD_intRowIndex As Integer = xgcFFTLChecks.DataRows.IndexOf(MISD_rowCurrent)
+        Dim currentRow As Xceed.Grid.DataRow = TryCast(xgcFFTLChecks.CurrentRow, Xceed.Grid.DataRow)
+        If currentRow IsNot Nothing AndAlso FftlCheck.ValidateChildren Then
+            Dim rowIndex As Integer = xgcFFTLChecks.DataRows.IndexOf(currentRow)
 
             ' decrement if it will not push past the first cell
-            If MISD_intRowIndex > 0 Then
-                MISD_rowCurrent.IsSelected = False
-                MISD_rowCurrent = xgcFFTLChecks.DataRows(MISD_intRowIndex - 1)
-                If MISD_rowCurrent.CanBeSelected Then MISD_rowCurrent.IsSelected = True
-                If MISD_rowCurrent.CanBeCurrent Then xgcFFTLChecks.CurrentRow = MISD_rowCurrent
-                MISD_rowCurrent.BringIntoView()
+            If rowIndex > 0 Then
+                currentRow.IsSelected = False
+                currentRow = xgcFFTLChecks.DataRows(rowIndex - 1)
+                If currentRow.CanBeSelected Then currentRow.IsSelected = True
+                If currentRow.CanBeCurrent Then xgcFFTLChecks.CurrentRow = currentRow
+                currentRow.BringIntoView()
             End If
         End If
     End Sub
 
     Private Sub tsbDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbDelete.Click
-        Dim MISD_rowCurrent As Xceed.Grid.DataRow = TryCast(xgcFFTLChecks.CurrentRow, Xceed.Grid.DataRow)
-        If MISD_rowCurrent IsNot Nothing Then
+        Dim currentRow As Xceed.Grid.DataRow = TryCast(xgcFFTLChecks.CurrentRow, Xceed.Grid.DataRow)
+        If currentRow IsNot Nothing Then
             ' The index is kept so that the row now at that position, the one after the deleted
             ' row, becomes current. Example: deleting the last of five rows (index 4) leaves four
             ' rows and selects index 3.
-            Dim index As Integer = xgcFFTLChecks.DataRows.IndexOf(MISD_rowCurrent)
-            Dim qaData As QAUI_FFTL_RowTagData = TryCast(MISD_rowCurrent.Tag, QAUI_FFTL_RowTagData)
+            Dim index As Integer = xgcFFTLChecks.DataRows.IndexOf(currentRow)
+            Dim qaData As QAUI_FFTL_RowTagData = TryCast(currentRow.Tag, QAUI_FFTL_RowTagData)
 
             ' Remove selected FFTL
             If mfqadImportedFFTLChecks.Contains(qaData) Then mfqadImportedFFTLChecks.Remove(qaData)
@@ -1635,7 +1635,7 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
             If mfqadReportFFTLChecks.Contains(qaData) Then mfqadReportFFTLChecks.Remove(qaData)
 
             ' Remove data row from grid.
-            xgcFFTLChecks.DataRows.Remove(MISD_rowCurrent)
+            xgcFFTLChecks.DataRows.Remove(currentRow)
 
             ' An empty grid is rebuilt so that the "no checks" row appears and the buttons are
             ' disabled.
@@ -1646,15 +1646,15 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
                 ' When the index reaches past the remaining rows, the deleted row was last, and
                 ' the new last row is chosen.
                 If index < xgcFFTLChecks.DataRows.Count - 1 Then
-                    MISD_rowCurrent = xgcFFTLChecks.DataRows(index)
-                    If MISD_rowCurrent.CanBeSelected Then MISD_rowCurrent.IsSelected = True
-                    If MISD_rowCurrent.CanBeCurrent Then xgcFFTLChecks.CurrentRow = MISD_rowCurrent
-                    MISD_rowCurrent.BringIntoView()
+                    currentRow = xgcFFTLChecks.DataRows(index)
+                    If currentRow.CanBeSelected Then currentRow.IsSelected = True
+                    If currentRow.CanBeCurrent Then xgcFFTLChecks.CurrentRow = currentRow
+                    currentRow.BringIntoView()
                 Else
-                    MISD_rowCurrent = xgcFFTLChecks.DataRows(xgcFFTLChecks.DataRows.Count - 1)
-                    If MISD_rowCurrent.CanBeSelected Then MISD_rowCurrent.IsSelected = True
-                    If MISD_rowCurrent.CanBeCurrent Then xgcFFTLChecks.CurrentRow = MISD_rowCurrent
-                    MISD_rowCurrent.BringIntoView()
+                    currentRow = xgcFFTLChecks.DataRows(xgcFFTLChecks.DataRows.Count - 1)
+                    If currentRow.CanBeSelected Then currentRow.IsSelected = True
+                    If currentRow.CanBeCurrent Then xgcFFTLChecks.CurrentRow = currentRow
+                    currentRow.BringIntoView()
                 End If
             End If
         End If
