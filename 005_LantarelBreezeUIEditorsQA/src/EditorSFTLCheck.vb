@@ -1693,13 +1693,13 @@ Public Class EditorSFTLCheck
 
                 Dim rowtag As QAUI_SFTL_RowTagData = TryCast(dr.Tag, QAUI_SFTL_RowTagData)
                 If (Not (rowtag Is Nothing)) Then
-                    Dim df As TestSummaryData = rowtag.CheckSummary
-                    If (Not (df Is Nothing)) Then
+                    Dim qaData As TestSummaryData = rowtag.CheckSummary
+                    If (Not (qaData Is Nothing)) Then
                         ' Set the values
-                        dr.Cells(MCONST_XGCFIELD_TESTID).Value = df.TestNumber
-                        dr.Cells(MCONST_XGCFIELD_MID).Value = df.MonitoringSystemID
-                        If (Not (df.TestResultCode = Nothing)) Then
-                            dr.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(df.TestResultCode)
+                        dr.Cells(MCONST_XGCFIELD_TESTID).Value = qaData.TestNumber
+                        dr.Cells(MCONST_XGCFIELD_MID).Value = qaData.MonitoringSystemID
+                        If (Not (qaData.TestResultCode = Nothing)) Then
+                            dr.Cells(MCONST_XGCFIELD_TESTRESULT).Value = FirstEnumName(qaData.TestResultCode)
                         Else
                             dr.Cells(MCONST_XGCFIELD_TESTRESULT).Value = ""
                         End If
