@@ -327,21 +327,21 @@ Partial Public Class RATA
 
                         Dim rdtRataData As RATAData = Nothing
                         Dim rdtRataSummary As RATASummaryData = Nothing
-                        Dim ctlLoad As MonitoringLoadData = Nothing
+                        Dim mldMonLoad As MonitoringLoadData = Nothing
                         ' The first RATAData whose summary holds the edited run wins, and both
                         ' loops stop there.
-                        For Each tpdGroup As Object In mtsdTestData.Items
+                        For Each objItem As Object In mtsdTestData.Items
                             ' rata test summary data
-                            Dim tsdTest As RATAData = TryCast(tpdGroup, RATAData)
-                            If tsdTest IsNot Nothing Then
+                            Dim ratTemp As RATAData = TryCast(objItem, RATAData)
+                            If ratTemp IsNot Nothing Then
                                 ' rata summary data
-                                For Each rdtSummary As RATASummaryData In tsdTest.RATASummaryData
+                                For Each rdtSummary As RATASummaryData In ratTemp.RATASummaryData
                                     ' skip summary if it is nothing or there are no run data objects
                                     If rdtSummary IsNot Nothing AndAlso rdtSummary.RATARunData IsNot Nothing Then
                                         ' check if contains rata run data object we just messed with
                                         If rdtSummary.RATARunData.Contains(rdtRunData) Then
                                             rdtRataSummary = rdtSummary
-                                            rdtRataData = tsdTest
+                                            rdtRataData = ratTemp
                                             ' found one, so find MonitoringLoadData
                                             Dim dtNewestRunEndTime As System.Nullable(Of System.DateTime) = Nothing
                                             For Each rdtRun As RATARunData In rdtSummary.RATARunData
@@ -363,10 +363,10 @@ Partial Public Class RATA
                                             Next
                                             Dim mpsUnitStackPipe As IUnitStackPipe = mmpMonPlan.FindUnitStackPipe_(mtsdTestData.USPID)
                                             ' When the unit or stack is not found or no run has an
-                                            ' end time, ctlLoad stays Nothing and is passed on as
+                                            ' end time, mldMonLoad stays Nothing and is passed on as
                                             ' such.
                                             If mpsUnitStackPipe IsNot Nothing AndAlso dtNewestRunEndTime IsNot Nothing Then
-                                                ctlLoad = mpsUnitStackPipe.FindMonitorLoad_(dtNewestRunEndTime.Value)
+                                                mldMonLoad = mpsUnitStackPipe.FindMonitorLoad_(dtNewestRunEndTime.Value)
                                             End If
 
                                             Exit For
@@ -438,8 +438,8 @@ Partial Public Class RATA
                                 ' other systems the flag stays False.
                                 If mmsdSystem.SystemTypeCode = SystemTypeCodeType.FLOW Then
                                     If Not mtsdTestData.TestQualificationData Is Nothing Then
-                                        For Each rdtCert As TestQualificationData In mtsdTestData.TestQualificationData
-                                            blnRunsAssociatedWithAHour = (blnRunsAssociatedWithAHour OrElse (rdtCert.TestClaimCode = TestClaimCodeType.NLE))
+                                        For Each rdtQual As TestQualificationData In mtsdTestData.TestQualificationData
+                                            blnRunsAssociatedWithAHour = (blnRunsAssociatedWithAHour OrElse (rdtQual.TestClaimCode = TestClaimCodeType.NLE))
                                         Next
                                     End If
                                 End If
@@ -450,7 +450,7 @@ Partial Public Class RATA
                             ' recomputed.
                             DataPrep_RATA.OrderRATARunDataList(rdtRataSummary.RATARunData)
                             DataPrep_RATA.RecalculateRATASummaryData(mmsdSystem, rdtRataSummary)
-                            DataPrep_RATA.RecalculateRATAData(mmsdSystem, ctlLoad, rdtRataData, mmpMonPlan.ReportsOzoneSeasonOnly_, blnRunsAssociatedWithAHour)
+                            DataPrep_RATA.RecalculateRATAData(mmsdSystem, mldMonLoad, rdtRataData, mmpMonPlan.ReportsOzoneSeasonOnly_, blnRunsAssociatedWithAHour)
                             DataPrep_RATA.RecalulateTestSummaryForRATA(mtsdTestData)
                         End If
 
