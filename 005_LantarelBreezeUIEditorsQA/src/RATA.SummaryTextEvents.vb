@@ -52,7 +52,7 @@ Partial Public Class RATA
         Handles cmbClaim.Validated
 
         If pnlTestQualificationData.Visible AndAlso Not mtsdTestData Is Nothing Then
-            Dim tdq As TestQualificationData = Nothing
+            Dim tqd As TestQualificationData = Nothing
             Dim tccNew As TestClaimCodeType
 
             Try
@@ -62,10 +62,10 @@ Partial Public Class RATA
                     ' checked, the last checked button's tag would be the one edited.
                     Dim ti As ToolStripButton = TryCast(tsi, ToolStripButton)
                     If Not ti Is Nothing AndAlso ti.Checked Then
-                        tdq = TryCast(ti.Tag, TestQualificationData)
+                        tqd = TryCast(ti.Tag, TestQualificationData)
                     End If
                 Next
-                If tdq Is Nothing Then
+                If tqd Is Nothing Then
                     MessageRaising.RaiseMessage(SeverityLevel.Error, "BUIQA-0084", String.Format("Unable to determine Test Qualification element for claim edit, TestNumber '{0}'.", mtsdTestData.TestNumber))
                     Return
                 End If
@@ -76,8 +76,8 @@ Partial Public Class RATA
                 tccNew = CType([Enum].Parse(GetType(TestClaimCodeType), cmbClaim.Text), TestClaimCodeType)
 
                 'If the claim code selection has been edited then update the display
-                If tdq.TestClaimCode <> tccNew Then
-                    tdq.TestClaimCode = tccNew
+                If tqd.TestClaimCode <> tccNew Then
+                    tqd.TestClaimCode = tccNew
                     ' The error provider is used here to show claim-specific text, not to flag an
                     ' error.
                     errErrorProvider.SetError(cmbClaim, InfoProviderText(tccNew))
@@ -89,19 +89,19 @@ Partial Public Class RATA
                         'Disable the fields that aren't used in this test qualification type
                         txtBeginHistoryDate.ReadOnly = True
                         txtBeginHistoryDate.Text = ""
-                        tdq.BeginDate = ""
+                        tqd.BeginDate = ""
                         txtEndHistoryDate.ReadOnly = True
                         txtEndHistoryDate.Text = ""
-                        tdq.EndDate = ""
+                        tqd.EndDate = ""
                         txtHighPercent.ReadOnly = True
                         txtHighPercent.Text = ""
-                        tdq.HighLoadPercentage = ""
+                        tqd.HighLoadPercentage = ""
                         txtMidPercent.ReadOnly = True
                         txtMidPercent.Text = ""
-                        tdq.MidLoadPercentage = ""
+                        tqd.MidLoadPercentage = ""
                         txtLowPercent.ReadOnly = True
                         txtLowPercent.Text = ""
-                        tdq.LowLoadPercentage = ""
+                        tqd.LowLoadPercentage = ""
                     Else
                         'Editing range is determined by the read-only state of the displayed data, which is set externally
                         txtBeginHistoryDate.ReadOnly = mblnReadOnly
@@ -502,7 +502,7 @@ Partial Public Class RATA
 
         If pnlTestQualificationData.Visible AndAlso Not mtsdTestData Is Nothing Then
             Try
-                Dim tdq As TestQualificationData = Nothing
+                Dim tqd As TestQualificationData = Nothing
                 Dim dtNew As Date
                 Dim nd As Nullable(Of Date)
                 Dim blnChanged As Boolean
@@ -511,12 +511,12 @@ Partial Public Class RATA
                 For Each tsi As Object In tsNodeNavigation.Items
                     Dim ti As ToolStripButton = TryCast(tsi, ToolStripButton)
                     If Not ti Is Nothing AndAlso ti.Checked Then
-                        tdq = TryCast(ti.Tag, TestQualificationData)
+                        tqd = TryCast(ti.Tag, TestQualificationData)
                     End If
                 Next
 
                 'Bail if we don't have our active data selected
-                If tdq Is Nothing Then Return
+                If tqd Is Nothing Then Return
 
                 'See if the begin history date has been changed
                 nd = Nothing
@@ -525,18 +525,18 @@ Partial Public Class RATA
                     ' Unlike the numeric fields, text that does not parse, such as an empty box,
                     ' counts as a change whenever a date was stored. The stored date is then
                     ' cleared.
-                    blnChanged = (Not tdq.BeginDate_.HasValue OrElse tdq.BeginDate_.Value <> dtNew)
+                    blnChanged = (Not tqd.BeginDate_.HasValue OrElse tqd.BeginDate_.Value <> dtNew)
                     nd = dtNew
                 Else
-                    blnChanged = tdq.BeginDate_.HasValue
+                    blnChanged = tqd.BeginDate_.HasValue
                     nd = Nothing
                 End If
 
                 If blnChanged Then
-                    tdq.BeginDate_ = nd
+                    tqd.BeginDate_ = nd
                     ' The text is reloaded from the stored date so the box shows the data's date
                     ' format rather than what was typed.
-                    txtBeginHistoryDate.Text = tdq.BeginDate
+                    txtBeginHistoryDate.Text = tqd.BeginDate
                     mblnEdited = True
                     RaiseEvent DataEdited(Me, New System.EventArgs)
                 End If
@@ -590,7 +590,7 @@ Partial Public Class RATA
 
         If pnlTestQualificationData.Visible AndAlso Not mtsdTestData Is Nothing Then
             Try
-                Dim tdq As TestQualificationData = Nothing
+                Dim tqd As TestQualificationData = Nothing
                 Dim dtNew As Date
                 Dim nd As Nullable(Of Date)
                 Dim blnChanged As Boolean
@@ -599,12 +599,12 @@ Partial Public Class RATA
                 For Each tsi As Object In tsNodeNavigation.Items
                     Dim ti As ToolStripButton = TryCast(tsi, ToolStripButton)
                     If Not ti Is Nothing AndAlso ti.Checked Then
-                        tdq = TryCast(ti.Tag, TestQualificationData)
+                        tqd = TryCast(ti.Tag, TestQualificationData)
                     End If
                 Next
 
                 'Bail if we don't have our active data selected
-                If tdq Is Nothing Then Return
+                If tqd Is Nothing Then Return
 
                 'See if the end history date has been changed
                 nd = Nothing
@@ -612,18 +612,18 @@ Partial Public Class RATA
                 If Date.TryParse(txtEndHistoryDate.Text, dtNew) Then
                     ' A date is a change if none was stored before or if it differs. Empty or
                     ' unparseable text clears a stored date.
-                    blnChanged = (Not tdq.EndDate_.HasValue OrElse tdq.EndDate_.Value <> dtNew)
+                    blnChanged = (Not tqd.EndDate_.HasValue OrElse tqd.EndDate_.Value <> dtNew)
                     nd = dtNew
                 Else
-                    blnChanged = tdq.EndDate_.HasValue
+                    blnChanged = tqd.EndDate_.HasValue
                     nd = Nothing
                 End If
 
                 If blnChanged Then
-                    tdq.EndDate_ = nd
+                    tqd.EndDate_ = nd
                     ' The text is reloaded from the stored date so the box shows the data's date
                     ' format rather than what was typed.
-                    txtEndHistoryDate.Text = tdq.EndDate
+                    txtEndHistoryDate.Text = tqd.EndDate
                     mblnEdited = True
                     RaiseEvent DataEdited(Me, New System.EventArgs)
                 End If
