@@ -254,7 +254,7 @@ Partial Public Class EditorRATA
                     ' A zero result code is saved as an empty string; any other code is saved as
                     ' its enum name.
                     Dim strTestResult As String = ""
-                    If (rtd.TestSummary.TestResultCode <> 0) Then
+                    If (rtd.TestSummary.TestResultCode <> TestSummaryTestResultCodeType.Blank) Then
                         strTestResult = FirstEnumName(rtd.TestSummary.TestResultCode)
                     End If
 

@@ -405,7 +405,7 @@ Partial Public Class RATA
         For Each enumNext As String In System.Enum.GetNames(GetType(TestReasonCodeType))
             If FirstEnumName(System.Enum.Parse(GetType(TestReasonCodeType), enumNext)) <> enumNext Then Continue For
             ' Enum members whose value is 0 are left out of the list.
-            If CType(System.Enum.Parse(GetType(TestReasonCodeType), enumNext), TestReasonCodeType) <> 0 Then
+            If CType(System.Enum.Parse(GetType(TestReasonCodeType), enumNext), TestReasonCodeType) <> TestReasonCodeType.Blank Then
                 Me.cmbTestReason.Items.Add(enumNext)
             End If
         Next
@@ -413,7 +413,7 @@ Partial Public Class RATA
         Me.cmbFrequency.Items.Clear()
         For Each enumNext As String In System.Enum.GetNames(GetType(RATAFrequencyCodeType))
             If FirstEnumName(System.Enum.Parse(GetType(RATAFrequencyCodeType), enumNext)) <> enumNext Then Continue For
-            If CType(System.Enum.Parse(GetType(RATAFrequencyCodeType), enumNext), RATAFrequencyCodeType) <> 0 Then
+            If CType(System.Enum.Parse(GetType(RATAFrequencyCodeType), enumNext), RATAFrequencyCodeType) <> RATAFrequencyCodeType.Blank Then
                 ' The check ignores case. A name such as "Item12" is shown as "12" after its first
                 ' four characters are removed.
                 If enumNext.ToUpper.StartsWith("ITEM") Then

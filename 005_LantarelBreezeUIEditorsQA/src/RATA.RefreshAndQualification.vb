@@ -670,7 +670,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                             blnExecuteChange = rataData.RATAFrequencyCode <> rtFrequency
                         Else
                             'If the combo box had a fake value in it, set it explicitly to zero
-                            blnExecuteChange = CType(rataData.RATAFrequencyCode, Integer) <> 0
+                            blnExecuteChange = rataData.RATAFrequencyCode <> RATAFrequencyCodeType.Blank
                         End If
 
 

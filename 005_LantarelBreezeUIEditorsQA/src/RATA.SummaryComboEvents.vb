@@ -33,7 +33,7 @@ Partial Public Class RATA
                 If mctCO2O2Method <> CO2OrO2ReferenceMethodType.NOTSET Then
                     blnChanged = (rsdData.CO2OrO2ReferenceMethodCode <> mctCO2O2Method)
                 Else
-                    blnChanged = CInt(rsdData.CO2OrO2ReferenceMethodCode) <> 0
+                    blnChanged = rsdData.CO2OrO2ReferenceMethodCode <> CO2OrO2ReferenceMethodType.Blank
                     mctCO2O2Method = CO2OrO2ReferenceMethodType.NOTSET
                 End If
                 If blnChanged Then
@@ -483,7 +483,7 @@ Partial Public Class RATA
                     blnChanged = (mtsdTestData.TestReasonCode <> mctTestReason)
                 Else
                     mctTestReason = TestReasonCodeType.NOTSET
-                    blnChanged = CInt(mtsdTestData.TestReasonCode) <> 0
+                    blnChanged = mtsdTestData.TestReasonCode <> TestReasonCodeType.Blank
                 End If
                 If blnChanged Then
                     mtsdTestData.TestReasonCode = mctTestReason

@@ -63,7 +63,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 If drRunRow.Cells(Me.MCONST_TRAVRUNCOL_PROBETYPE).Value Is Nothing Then
                     ' An enum compared with or set to Nothing means its zero value, so 0 stands
                     ' for no code in both the check and the clear.
-                    blnEdited = blnEdited OrElse qataRun.ProbeTypeCode <> 0
+                    blnEdited = blnEdited OrElse qataRun.ProbeTypeCode <> XmlQACert.ProbeTypeCodeType.Blank
                     qataRun.ProbeTypeCode = Nothing
                 Else
                     strTemp = CType(drRunRow.Cells(Me.MCONST_TRAVRUNCOL_PROBETYPE).Value, String)
@@ -78,13 +78,13 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                 'Pressure Code
                 Dim ePressureCode As XmlQACert.PressureMeasureCodeType
                 If drRunRow.Cells(Me.MCONST_TRAVRUNCOL_PRESSCODE).Value Is Nothing Then
-                    blnEdited = blnEdited OrElse qataRun.PressureMeasureCode <> 0
+                    blnEdited = blnEdited OrElse qataRun.PressureMeasureCode <> XmlQACert.PressureMeasureCodeType.Blank
                     qataRun.PressureMeasureCode = Nothing
                 Else
                     strTemp = CType(drRunRow.Cells(Me.MCONST_TRAVRUNCOL_PRESSCODE).Value, String)
                     ' Text that is not exactly the name of a member, compared case-sensitively,
                     ' leaves the code at 0.
-                    ePressureCode = 0
+                    ePressureCode = XmlQACert.PressureMeasureCodeType.Blank
                     If System.Enum.IsDefined(GetType(XmlQACert.PressureMeasureCodeType), strTemp) = True Then
                         ePressureCode = System.Enum.Parse(GetType(XmlQACert.PressureMeasureCodeType), strTemp)
                     End If
@@ -93,7 +93,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
 
                     ' A zero code clears the cell instead of showing the name of the enum's zero
                     ' member.
-                    If ePressureCode = 0 Then
+                    If ePressureCode = XmlQACert.PressureMeasureCodeType.Blank Then
                         drRunRow.Cells(Me.MCONST_TRAVRUNCOL_PRESSCODE).Value = ""
                     Else
                         drRunRow.Cells(Me.MCONST_TRAVRUNCOL_PRESSCODE).Value = FirstEnumName(ePressureCode)
@@ -183,10 +183,10 @@ Namespace Lantarel.Breeze.UI.Editors.QA
 
                 'Used Point Indicator
                 If drRunRow.Cells(Me.MCONST_TRAVRUNCOL_USED).Value Is Nothing Then
-                    blnEdited = blnEdited OrElse qataRun.PointUsedIndicator <> 0
+                    blnEdited = blnEdited OrElse qataRun.PointUsedIndicator <> XmlQACert.IndicatorType.Blank
                     qataRun.PointUsedIndicator = Nothing
                 Else
-                    Dim eUsed As XmlQACert.IndicatorType = 0
+                    Dim eUsed As XmlQACert.IndicatorType = XmlQACert.IndicatorType.Blank
                     ' A checked cell maps to X1 and an unchecked cell to X0. An empty cell clears
                     ' the indicator to 0.
                     If CBool(drRunRow.Cells(Me.MCONST_TRAVRUNCOL_USED).Value) = True Then
