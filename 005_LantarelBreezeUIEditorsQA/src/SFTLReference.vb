@@ -344,14 +344,14 @@ Public Class SFTLReference
             If ifltrReferenceData IsNot Nothing Then
                 ' 0 is the "no value" indicator, matching the Indeterminate state shown by
                 ' DisplayTestData.
-                Dim inSeperate As XmlQACert.IndicatorType = 0
+                Dim inSeperate As XmlQACert.IndicatorType = XmlQACert.IndicatorType.Blank
                 Select Case chkMSSeperate.CheckState
                     Case CheckState.Checked
                         inSeperate = XmlQACert.IndicatorType.Yes
                     Case CheckState.Unchecked
                         inSeperate = XmlQACert.IndicatorType.No
                     Case CheckState.Indeterminate
-                        inSeperate = 0
+                        inSeperate = XmlQACert.IndicatorType.Blank
                 End Select
                 ' The indicator is written and DataEdited raised only when the state differs
                 ' from the stored value, so displaying a record marks nothing as edited.
