@@ -50,7 +50,7 @@ Partial Public Class RATA
                     Next
                     If tqdTestQual Is Nothing Then Exit Sub
 
-                    Dim swchHighLoad As Nullable(Of Decimal) = Nothing
+                    Dim newHighPercent As Nullable(Of Decimal) = Nothing
                     Dim dataChanged As Boolean = False
 
                     Dim decPercent As Decimal
@@ -59,16 +59,16 @@ Partial Public Class RATA
                         ' different one. For example, stored 75 and typed "75.0" compare equal as
                         ' decimals, so nothing is raised.
                         dataChanged = (Not tqdTestQual.HighLoadPercentage_.HasValue OrElse tqdTestQual.HighLoadPercentage_.Value <> decPercent)
-                        swchHighLoad = decPercent
+                        newHighPercent = decPercent
                     Else
                         ' Empty text reaches here, since Validating lets it through. It clears the
                         ' stored value, but counts as a change only if one was set.
                         dataChanged = tqdTestQual.HighLoadPercentage_.HasValue
-                        swchHighLoad = Nothing
+                        newHighPercent = Nothing
 
                     End If
                     If dataChanged Then
-                        tqdTestQual.HighLoadPercentage_ = swchHighLoad
+                        tqdTestQual.HighLoadPercentage_ = newHighPercent
                         ' The box is refilled from the record after storing, so it shows the
                         ' record's form of the value rather than the raw typed text.
                         txtHighPercent.Text = tqdTestQual.HighLoadPercentage
@@ -130,20 +130,20 @@ Partial Public Class RATA
                     Next
                     If tqdTestQual Is Nothing Then Exit Sub
 
-                    Dim swchMidLoad As Nullable(Of Decimal) = Nothing
+                    Dim newMidPercent As Nullable(Of Decimal) = Nothing
                     Dim dataChanged As Boolean = False
 
                     Dim decPercent As Decimal
                     If Decimal.TryParse(txtMidPercent.Text, decPercent) Then
                         dataChanged = (Not tqdTestQual.MidLoadPercentage_.HasValue OrElse tqdTestQual.MidLoadPercentage_.Value <> decPercent)
-                        swchMidLoad = decPercent
+                        newMidPercent = decPercent
                     Else
                         dataChanged = tqdTestQual.MidLoadPercentage_.HasValue
-                        swchMidLoad = Nothing
+                        newMidPercent = Nothing
 
                     End If
                     If dataChanged Then
-                        tqdTestQual.MidLoadPercentage_ = swchMidLoad
+                        tqdTestQual.MidLoadPercentage_ = newMidPercent
                         txtMidPercent.Text = tqdTestQual.MidLoadPercentage
                         mblnEdited = True
                         RaiseEvent DataEdited(Me, New EventArgs)
@@ -198,20 +198,20 @@ Partial Public Class RATA
                     Next
                     If tqdTestQual Is Nothing Then Exit Sub
 
-                    Dim swchLowLoad As Nullable(Of Decimal) = Nothing
+                    Dim newLowPercent As Nullable(Of Decimal) = Nothing
                     Dim dataChanged As Boolean = False
 
                     Dim decPercent As Decimal
                     If Decimal.TryParse(txtLowPercent.Text, decPercent) Then
                         dataChanged = (Not tqdTestQual.LowLoadPercentage_.HasValue OrElse tqdTestQual.LowLoadPercentage_.Value <> decPercent)
-                        swchLowLoad = decPercent
+                        newLowPercent = decPercent
                     Else
                         dataChanged = tqdTestQual.LowLoadPercentage_.HasValue
-                        swchLowLoad = Nothing
+                        newLowPercent = Nothing
 
                     End If
                     If dataChanged Then
-                        tqdTestQual.LowLoadPercentage_ = swchLowLoad
+                        tqdTestQual.LowLoadPercentage_ = newLowPercent
                         txtLowPercent.Text = tqdTestQual.LowLoadPercentage
                         mblnEdited = True
                         RaiseEvent DataEdited(Me, New EventArgs)
