@@ -300,7 +300,7 @@ Partial Public Class LinearityCheck
     End Property
 
     Private Sub RecalculateLinearitySummary()
-        Dim chvalue As Object
+        Dim objItem As Object
         Dim liData As LinearitySummaryData
         Dim fi As LinearityInjectionSummaryResult
         Dim fe As LinearityInjectionErrorResult
@@ -308,8 +308,8 @@ Partial Public Class LinearityCheck
         Cursor = Cursors.WaitCursor
 
         If mtsdTestData.Items IsNot Nothing AndAlso mmcsComponent IsNot Nothing Then
-            For Each chvalue In mtsdTestData.Items
-                liData = TryCast(chvalue, LinearitySummaryData)
+            For Each objItem In mtsdTestData.Items
+                liData = TryCast(objItem, LinearitySummaryData)
                 If liData IsNot Nothing Then
 
                     ' Only an alert is raised. The summary is still calculated and stored from the
