@@ -546,13 +546,13 @@ Public Class SFTLReference
     End Sub
 
     Private Sub txtLoad_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtLoad.Validating
-        Dim eTemp As Decimal = Decimal.MinValue
+        Dim decTemp As Decimal = Decimal.MinValue
         ' Validate it is a valid number, can be blank
         If txtLoad.Text <> "" Then
-            If Not Decimal.TryParse(txtLoad.Text, eTemp) Then
+            If Not Decimal.TryParse(txtLoad.Text, decTemp) Then
                 MsgBox(String.Format("{0} is not a valid numeric entry.", txtLoad.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
-            ElseIf eTemp < 0 OrElse eTemp > 999999 Then
+            ElseIf decTemp < 0 OrElse decTemp > 999999 Then
                 MsgBox(String.Format("{0} is not between 0 and 999999.", txtLoad.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
             End If
@@ -569,22 +569,22 @@ Public Class SFTLReference
             End If
             If flrdData IsNot Nothing Then
                 Dim blnEdited As Boolean = False
-                Dim eTmpDec As Decimal
-                Dim eNDec As New Nullable(Of Decimal)
+                Dim decValue As Decimal
+                Dim ndecValue As New Nullable(Of Decimal)
                 ' Validate it is a valid number, can be blank
-                If Decimal.TryParse(txtLoad.Text, eTmpDec) Then
+                If Decimal.TryParse(txtLoad.Text, decValue) Then
                     ' HasValue is tested first, so the lifted comparison never sees a stored
                     ' Nothing. Blank text reaches the Else branch and clears the value.
                     blnEdited = Not flrdData.AverageGrossUnitLoad_.HasValue OrElse _
-                                    flrdData.AverageGrossUnitLoad_ <> eTmpDec
+                                    flrdData.AverageGrossUnitLoad_ <> decValue
 
-                    eNDec = eTmpDec
+                    ndecValue = decValue
                 Else
                     blnEdited = flrdData.AverageGrossUnitLoad_.HasValue
-                    eNDec = Nothing
+                    ndecValue = Nothing
                 End If
                 If blnEdited Then
-                    flrdData.AverageGrossUnitLoad_ = eNDec
+                    flrdData.AverageGrossUnitLoad_ = ndecValue
                     ' The box is rewritten from the stored property, so it shows what was kept
                     ' rather than what was typed.
                     txtLoad.Text = flrdData.AverageGrossUnitLoad
@@ -607,13 +607,13 @@ Public Class SFTLReference
     End Sub
 
     Private Sub txtFlow_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtFlow.Validating
-        Dim eTemp As Decimal = Decimal.MinValue
+        Dim decTemp As Decimal = Decimal.MinValue
         ' Validate it is a valid number, can be blank
         If txtFlow.Text <> "" Then
-            If Not Decimal.TryParse(txtFlow.Text, eTemp) Then
+            If Not Decimal.TryParse(txtFlow.Text, decTemp) Then
                 MsgBox(String.Format("{0} is not a valid numeric entry.", txtFlow.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
-            ElseIf eTemp < 0 OrElse eTemp > 9999999999 Then
+            ElseIf decTemp < 0 OrElse decTemp > 9999999999 Then
                 MsgBox(String.Format("{0} is not between 0 and 9999999999.", txtFlow.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
             End If
@@ -630,22 +630,22 @@ Public Class SFTLReference
             End If
             If flrdData IsNot Nothing Then
                 Dim blnEdited As Boolean = False
-                Dim eTmpDec As Decimal
-                Dim eNDec As New Nullable(Of Decimal)
+                Dim decValue As Decimal
+                Dim ndecValue As New Nullable(Of Decimal)
                 ' Validate it is a valid number, can be blank
-                If Decimal.TryParse(txtFlow.Text, eTmpDec) Then
+                If Decimal.TryParse(txtFlow.Text, decValue) Then
                     ' Same pattern as the load field: HasValue is checked before the comparison,
                     ' and blank text clears the stored flow.
                     blnEdited = Not flrdData.AverageReferenceMethodFlow_.HasValue OrElse _
-                                    flrdData.AverageReferenceMethodFlow_ <> eTmpDec
+                                    flrdData.AverageReferenceMethodFlow_ <> decValue
 
-                    eNDec = eTmpDec
+                    ndecValue = decValue
                 Else
                     blnEdited = flrdData.AverageReferenceMethodFlow_.HasValue
-                    eNDec = Nothing
+                    ndecValue = Nothing
                 End If
                 If blnEdited Then
-                    flrdData.AverageReferenceMethodFlow_ = eNDec
+                    flrdData.AverageReferenceMethodFlow_ = ndecValue
                     ' The box is rewritten from the stored value, so it matches the saved data.
                     txtFlow.Text = flrdData.AverageReferenceMethodFlow
                     mblnEdited = True
@@ -667,13 +667,13 @@ Public Class SFTLReference
     End Sub
 
     Private Sub txtHeatRate_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtHeatRate.Validating
-        Dim eTemp As Decimal = Decimal.MinValue
+        Dim decTemp As Decimal = Decimal.MinValue
         ' Validate it is a valid data, can be blank
         If txtHeatRate.Text <> "" Then
-            If Not Decimal.TryParse(txtHeatRate.Text, eTemp) Then
+            If Not Decimal.TryParse(txtHeatRate.Text, decTemp) Then
                 MsgBox(String.Format("{0} is not a valid numeric entry.", txtHeatRate.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
-            ElseIf eTemp < 0 OrElse CDbl(eTemp) > 999999.9 Then
+            ElseIf decTemp < 0 OrElse CDbl(decTemp) > 999999.9 Then
                 MsgBox(String.Format("{0} is not between 0 and 999999.9.", txtHeatRate.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
             End If
@@ -690,20 +690,20 @@ Public Class SFTLReference
             End If
             If flrdData IsNot Nothing Then
                 Dim blnEdited As Boolean = False
-                Dim eTmpDec As Decimal
-                Dim eNDec As New Nullable(Of Decimal)
+                Dim decValue As Decimal
+                Dim ndecValue As New Nullable(Of Decimal)
                 ' Validate it is a valid number, can be blank
-                If Decimal.TryParse(txtHeatRate.Text, eTmpDec) Then
+                If Decimal.TryParse(txtHeatRate.Text, decValue) Then
                     blnEdited = Not flrdData.AverageHourlyHeatInputRate_.HasValue OrElse _
-                                    flrdData.AverageHourlyHeatInputRate_ <> eTmpDec
+                                    flrdData.AverageHourlyHeatInputRate_ <> decValue
 
-                    eNDec = eTmpDec
+                    ndecValue = decValue
                 Else
                     blnEdited = flrdData.AverageHourlyHeatInputRate_.HasValue
-                    eNDec = Nothing
+                    ndecValue = Nothing
                 End If
                 If blnEdited Then
-                    flrdData.AverageHourlyHeatInputRate_ = eNDec
+                    flrdData.AverageHourlyHeatInputRate_ = ndecValue
                     ' The box is rewritten from the stored value, so it matches the saved data.
                     txtHeatRate.Text = flrdData.AverageHourlyHeatInputRate
                     mblnEdited = True
@@ -725,13 +725,13 @@ Public Class SFTLReference
     End Sub
 
     Private Sub txtRefFTLRatio_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtRefFTLRatio.Validating
-        Dim eTemp As Decimal = Decimal.MinValue
+        Dim decTemp As Decimal = Decimal.MinValue
         ' Validate it is a valid data, can be blank
         If txtRefFTLRatio.Text <> "" Then
-            If Not Decimal.TryParse(txtRefFTLRatio.Text, eTemp) Then
+            If Not Decimal.TryParse(txtRefFTLRatio.Text, decTemp) Then
                 MsgBox(String.Format("{0} is not a valid numeric entry.", txtRefFTLRatio.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
-            ElseIf eTemp < 0 OrElse CDbl(eTemp) > 9999.99 Then
+            ElseIf decTemp < 0 OrElse CDbl(decTemp) > 9999.99 Then
                 MsgBox(String.Format("{0} is not between 0 and 9999.99.", txtRefFTLRatio.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
             End If
@@ -748,20 +748,20 @@ Public Class SFTLReference
             End If
             If flrdData IsNot Nothing Then
                 Dim blnEdited As Boolean = False
-                Dim eTmpDec As Decimal
-                Dim eNDec As New Nullable(Of Decimal)
+                Dim decValue As Decimal
+                Dim ndecValue As New Nullable(Of Decimal)
                 ' Validate it is a valid number, can be blank
-                If Decimal.TryParse(txtRefFTLRatio.Text, eTmpDec) Then
+                If Decimal.TryParse(txtRefFTLRatio.Text, decValue) Then
                     blnEdited = Not flrdData.ReferenceFlowLoadRatio_.HasValue OrElse _
-                                    flrdData.ReferenceFlowLoadRatio_ <> eTmpDec
+                                    flrdData.ReferenceFlowLoadRatio_ <> decValue
 
-                    eNDec = eTmpDec
+                    ndecValue = decValue
                 Else
                     blnEdited = flrdData.ReferenceFlowLoadRatio_.HasValue
-                    eNDec = Nothing
+                    ndecValue = Nothing
                 End If
                 If blnEdited Then
-                    flrdData.ReferenceFlowLoadRatio_ = eNDec
+                    flrdData.ReferenceFlowLoadRatio_ = ndecValue
                     ' The box is rewritten from the stored value, so it matches the saved data.
                     txtRefFTLRatio.Text = flrdData.ReferenceFlowLoadRatio
                     mblnEdited = True
@@ -783,13 +783,13 @@ Public Class SFTLReference
     End Sub
 
     Private Sub txtRefGHR_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtRefGHR.Validating
-        Dim eTemp As Decimal = Decimal.MinValue
+        Dim decTemp As Decimal = Decimal.MinValue
         ' Validate it is a valid number, can be blank
         If txtRefGHR.Text <> "" Then
-            If Not Decimal.TryParse(txtRefGHR.Text, eTemp) Then
+            If Not Decimal.TryParse(txtRefGHR.Text, decTemp) Then
                 MsgBox(String.Format("{0} is not a valid numeric entry.", txtRefGHR.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
-            ElseIf eTemp < 0 OrElse eTemp > 999999 Then
+            ElseIf decTemp < 0 OrElse decTemp > 999999 Then
                 MsgBox(String.Format("{0} is not between 0 and 999999.", txtRefGHR.Text), , My.Application.Info.ProductName)
                 e.Cancel = True
             End If
@@ -806,20 +806,20 @@ Public Class SFTLReference
             End If
             If flrdData IsNot Nothing Then
                 Dim blnEdited As Boolean = False
-                Dim eTmpDec As Decimal
-                Dim eNDec As New Nullable(Of Decimal)
+                Dim decValue As Decimal
+                Dim ndecValue As New Nullable(Of Decimal)
                 ' Validate it is a valid number, can be blank
-                If Decimal.TryParse(txtRefGHR.Text, eTmpDec) Then
+                If Decimal.TryParse(txtRefGHR.Text, decValue) Then
                     blnEdited = Not flrdData.ReferenceGrossHeatRate_.HasValue OrElse _
-                                    flrdData.ReferenceGrossHeatRate_ <> eTmpDec
+                                    flrdData.ReferenceGrossHeatRate_ <> decValue
 
-                    eNDec = eTmpDec
+                    ndecValue = decValue
                 Else
                     blnEdited = flrdData.ReferenceGrossHeatRate_.HasValue
-                    eNDec = Nothing
+                    ndecValue = Nothing
                 End If
                 If blnEdited Then
-                    flrdData.ReferenceGrossHeatRate_ = eNDec
+                    flrdData.ReferenceGrossHeatRate_ = ndecValue
                     ' The box is rewritten from the stored value, so it matches the saved data.
                     txtRefGHR.Text = flrdData.ReferenceGrossHeatRate
                     mblnEdited = True
