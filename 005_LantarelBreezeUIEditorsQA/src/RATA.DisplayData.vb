@@ -332,7 +332,7 @@ Partial Public Class RATA
     ''' </summary>
     Private Sub DisplayRATARunData(ByVal rataData As List(Of XmlQACert.RATARunData))
         Dim grdRow As Xceed.Grid.DataRow = Nothing
-        Dim grdApplyRow As Xceed.Grid.DataRow
+        Dim grdFlowRow As Xceed.Grid.DataRow
 
 
         'Xceed Reverse engineer
@@ -345,20 +345,20 @@ Partial Public Class RATA
             grdRow.Tag = Nothing
             'For the flow detail grid
             If grdRow.DetailGrids IsNot Nothing AndAlso grdRow.DetailGrids.Count > 0 Then
-                For Each grdApplyRow In grdRow.DetailGrids(0).DataRows
-                    grdApplyRow.Tag = Nothing
+                For Each grdFlowRow In grdRow.DetailGrids(0).DataRows
+                    grdFlowRow.Tag = Nothing
                     'For the Over Grid
-                    If grdApplyRow.DetailGrids IsNot Nothing AndAlso grdApplyRow.DetailGrids.Count > 0 Then
-                        For Each grdLowRow As Xceed.Grid.DataRow In grdApplyRow.DetailGrids(0).DataRows
-                            grdLowRow.Tag = Nothing
+                    If grdFlowRow.DetailGrids IsNot Nothing AndAlso grdFlowRow.DetailGrids.Count > 0 Then
+                        For Each grdTraverseRow As Xceed.Grid.DataRow In grdFlowRow.DetailGrids(0).DataRows
+                            grdTraverseRow.Tag = Nothing
                         Next
-                        grdApplyRow.DetailGrids(0).DetailGridTemplates.Clear()
-                        grdApplyRow.DetailGrids(0).UpdateDetailGrids()
+                        grdFlowRow.DetailGrids(0).DetailGridTemplates.Clear()
+                        grdFlowRow.DetailGrids(0).UpdateDetailGrids()
                     End If
 
                     'For the Under Grid
-                    If grdApplyRow.DetailGrids.Count > 0 Then
-                        grdApplyRow.DetailGrids(0).DataRows.Clear()
+                    If grdFlowRow.DetailGrids.Count > 0 Then
+                        grdFlowRow.DetailGrids(0).DataRows.Clear()
                     End If
 
                 Next
@@ -438,31 +438,31 @@ Partial Public Class RATA
                             ' header height is fitted to its text.
                             grdRataGrid.HeaderRows(0).Height = grdRataGrid.HeaderRows(0).GetFittedHeight(AutoHeightMode.Header)
 
-                            grdApplyRow = grdRataGrid.DataRows.AddNew()
+                            grdFlowRow = grdRataGrid.DataRows.AddNew()
 
                             'Xceed reverse engineer line
-                            grdApplyRow.Tag = objRATARun
-                            SetDataRowCells(grdApplyRow, objRATARun)
-                            grdApplyRow.IsSelected = False
-                            grdApplyRow.EndEdit()
+                            grdFlowRow.Tag = objRATARun
+                            SetDataRowCells(grdFlowRow, objRATARun)
+                            grdFlowRow.IsSelected = False
+                            grdFlowRow.EndEdit()
 
                             If objRATARun.RATATraverseData IsNot Nothing Then
-                                If grdApplyRow.DetailGrids.Count > 0 Then
+                                If grdFlowRow.DetailGrids.Count > 0 Then
 
-                                    Dim grdTraverseGrid As DetailGrid = grdApplyRow.DetailGrids(0)
+                                    Dim grdTraverseGrid As DetailGrid = grdFlowRow.DetailGrids(0)
                                     grdTraverseGrid.HeaderRows(0).Height = grdTraverseGrid.HeaderRows(0).GetFittedHeight(AutoHeightMode.Header)
 
-                                    Dim grdRunRow As Xceed.Grid.DataRow
+                                    Dim grdTraverseRow As Xceed.Grid.DataRow
                                     For Each ocoTraverse As RATATraverseData In objRATARun.RATATraverseData
                                         ' Nothing entries in the traverse list are skipped rather
                                         ' than given an empty row.
                                         If ocoTraverse IsNot Nothing Then
-                                            grdRunRow = grdTraverseGrid.DataRows.AddNew
+                                            grdTraverseRow = grdTraverseGrid.DataRows.AddNew
                                             'Xceed reverse engineer part 2
-                                            grdRunRow.Tag = ocoTraverse
-                                            SetDataRowCells(grdRunRow, ocoTraverse)
-                                            grdRunRow.IsSelected = False
-                                            grdRunRow.EndEdit()
+                                            grdTraverseRow.Tag = ocoTraverse
+                                            SetDataRowCells(grdTraverseRow, ocoTraverse)
+                                            grdTraverseRow.IsSelected = False
+                                            grdTraverseRow.EndEdit()
                                         End If
                                     Next
                                 End If
