@@ -261,29 +261,29 @@ Public Class SFTLReference
             End If
             txtComment.Text = mtsdTestData.TestComment
 
-            Dim ifltrReferenceData As FlowToLoadReferenceData = Nothing
+            Dim flrdData As FlowToLoadReferenceData = Nothing
             ' Get the SFTL Reference Data out of the Items Collection
             If mtsdTestData.Items.Count > 0 Then
                 ' Only the first item is read as the reference record. Every edit handler uses the
                 ' same item, and any later items are never shown or changed.
-                ifltrReferenceData = TryCast(mtsdTestData.Items.Item(0), FlowToLoadReferenceData)
+                flrdData = TryCast(mtsdTestData.Items.Item(0), FlowToLoadReferenceData)
             End If
 
-            If ifltrReferenceData IsNot Nothing Then
+            If flrdData IsNot Nothing Then
                 ' Populate Summary Fields
-                txtRATAID.Text = ifltrReferenceData.RATATestNumber
-                txtLoad.Text = ifltrReferenceData.AverageGrossUnitLoad
+                txtRATAID.Text = flrdData.RATATestNumber
+                txtLoad.Text = flrdData.AverageGrossUnitLoad
                 ' When the text matches a list item, the combo selects it and
                 ' cmbLoadLevel_SelectedIndexChanged runs. The stored level already equals the
                 ' parsed text, so nothing is flagged.
-                cmbLoadLevel.Text = FirstEnumName(ifltrReferenceData.OperatingLevelCode)
+                cmbLoadLevel.Text = FirstEnumName(flrdData.OperatingLevelCode)
                 ' Populate Reference Data Fields
-                txtFlow.Text = ifltrReferenceData.AverageReferenceMethodFlow
-                txtRefFTLRatio.Text = ifltrReferenceData.ReferenceFlowLoadRatio
-                txtHeatRate.Text = ifltrReferenceData.AverageHourlyHeatInputRate
-                txtRefGHR.Text = ifltrReferenceData.ReferenceGrossHeatRate
+                txtFlow.Text = flrdData.AverageReferenceMethodFlow
+                txtRefFTLRatio.Text = flrdData.ReferenceFlowLoadRatio
+                txtHeatRate.Text = flrdData.AverageHourlyHeatInputRate
+                txtRefGHR.Text = flrdData.ReferenceGrossHeatRate
                 chkMSSeperate.Enabled = Not mblnReadOnly
-                Select Case ifltrReferenceData.CalcSeparateReferenceIndicator
+                Select Case flrdData.CalcSeparateReferenceIndicator
                     ' A 0 indicator means no value is stored, so the checkbox shows Indeterminate.
                     ' The handler then sees 0 against 0 and records no edit.
                     Case 0
@@ -336,12 +336,12 @@ Public Class SFTLReference
     Private Sub chkMSSeperate_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkMSSeperate.CheckStateChanged
         ' Make sure data has been initialized
         If mtsdTestData IsNot Nothing Then
-            Dim ifltrReferenceData As FlowToLoadReferenceData = Nothing
+            Dim flrdData As FlowToLoadReferenceData = Nothing
             ' Get the SFTL Reference Data out of the Items Collection
             If mtsdTestData.Items.Count > 0 Then
-                ifltrReferenceData = TryCast(mtsdTestData.Items.Item(0), FlowToLoadReferenceData)
+                flrdData = TryCast(mtsdTestData.Items.Item(0), FlowToLoadReferenceData)
             End If
-            If ifltrReferenceData IsNot Nothing Then
+            If flrdData IsNot Nothing Then
                 ' 0 is the "no value" indicator, matching the Indeterminate state shown by
                 ' DisplayTestData.
                 Dim inSeperate As XmlQACert.IndicatorType = XmlQACert.IndicatorType.Blank
@@ -355,8 +355,8 @@ Public Class SFTLReference
                 End Select
                 ' The indicator is written and DataEdited raised only when the state differs
                 ' from the stored value, so displaying a record marks nothing as edited.
-                If ifltrReferenceData.CalcSeparateReferenceIndicator <> inSeperate Then
-                    ifltrReferenceData.CalcSeparateReferenceIndicator = inSeperate
+                If flrdData.CalcSeparateReferenceIndicator <> inSeperate Then
+                    flrdData.CalcSeparateReferenceIndicator = inSeperate
                     mblnEdited = True
                     RaiseEvent DataEdited(Me, New EventArgs)
                 End If
