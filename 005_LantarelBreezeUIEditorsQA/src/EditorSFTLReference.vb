@@ -707,7 +707,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                 End If
 
                                 newSFTLReference.EndDateTime_ = tsLastRunDateTime
-                                newSFTLReference.GracePeriodIndicator = 0
+                                newSFTLReference.GracePeriodIndicator = XmlQACert.IndicatorType.Blank
                                 newSFTLReference.Year = ""
                                 newSFTLReference.Quarter = ""
                                 newSFTLReference.TestComment = ""
