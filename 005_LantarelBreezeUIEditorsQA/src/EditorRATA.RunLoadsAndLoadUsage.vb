@@ -521,16 +521,14 @@ Namespace Lantarel.Breeze.UI.Editors.QA
             If Me.mProgressPassing IsNot Nothing Then
                 ' History parsing fills 0 to 80% when there is no current-quarter part. For
                 ' example, 50% parsed reports 40.
-                Dim amountRatio As Integer = CInt(e.PercentDone * 0.8)
-                Me.mProgressPassing(amountRatio)
+                Me.mProgressPassing(CInt(e.PercentDone * 0.8))
             End If
         End Sub
         Private Sub HistoryFolderParseProgress30to80(ByVal sender As Object, ByVal e As HistoryFileParsedEvent)
             If Me.mProgressPassing IsNot Nothing Then
                 ' History parsing fills 30 to 80% after the current-quarter part has used 0 to 30.
                 ' For example, 50% parsed reports 55.
-                Dim amountRatio As Integer = CInt(30 + (e.PercentDone * 0.5))
-                Me.mProgressPassing(amountRatio)
+                Me.mProgressPassing(CInt(30 + (e.PercentDone * 0.5)))
             End If
         End Sub
         Private Sub BGW_CalculateLoadUsagePercentComplete(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)

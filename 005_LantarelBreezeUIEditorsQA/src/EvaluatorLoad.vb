@@ -498,8 +498,7 @@ Public Class EvaluatorLoad
         If mProgressPassing IsNot Nothing Then
 
             'just to provide a buffer to keep the progress bar from prematurely extending
-            Dim percentDone As Integer = CInt(e.PercentDone * 0.8)
-            mProgressPassing.Invoke(percentDone)
+            mProgressPassing.Invoke(CInt(e.PercentDone * 0.8))
         Else
             'we could raise a message here, but if we get called here from another thread when 
             'unhandling, we could potentially hang up the process, which is bad because we may be 

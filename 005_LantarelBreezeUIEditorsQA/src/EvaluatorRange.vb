@@ -536,8 +536,7 @@ Partial Public Class EvaluatorRange
         If mProgressPassing IsNot Nothing Then
             ' Parse progress is scaled by 0.8, so a PercentDone of 50 shows 40 and parsing never
             ' fills more than 80% of the bar. The jump to 100 comes when evaluation finishes.
-            Dim percent As Integer = CInt(e.PercentDone * 0.8)
-            mProgressPassing.Invoke(percent)
+            mProgressPassing.Invoke(CInt(e.PercentDone * 0.8))
         End If
     End Sub
 
