@@ -138,14 +138,14 @@ Partial Public Class RATA
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub SetSystemData()
-        Dim ustpComponent As XmlMonPlan.IUnitStackPipe = Nothing
+        Dim uspStackPipe As XmlMonPlan.IUnitStackPipe = Nothing
 
         If mtsdTestData IsNot Nothing AndAlso mmpMonPlan IsNot Nothing Then
-            ustpComponent = mmpMonPlan.FindUnitStackPipe_(mtsdTestData.USPID)
+            uspStackPipe = mmpMonPlan.FindUnitStackPipe_(mtsdTestData.USPID)
         End If
 
-        If ustpComponent IsNot Nothing Then
-            mmsdSystem = ustpComponent.FindMonSystem_(mtsdTestData.MonitoringSystemID)
+        If uspStackPipe IsNot Nothing Then
+            mmsdSystem = uspStackPipe.FindMonSystem_(mtsdTestData.MonitoringSystemID)
         Else
             mmsdSystem = Nothing
         End If
