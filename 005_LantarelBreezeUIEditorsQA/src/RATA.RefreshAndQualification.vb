@@ -112,8 +112,8 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                         'listing is accounted for, now remove it from the loaded list so we have an easy count of "unused"
                                         lstLoadedRATAList.Remove(RATARun)
 
-                                        Dim dg1 As Xceed.Grid.DetailGrid = Nothing
-                                        Dim dg2 As Xceed.Grid.DetailGrid = Nothing
+                                        Dim dgdFlowGrid As Xceed.Grid.DetailGrid = Nothing
+                                        Dim dgdTraverseGrid As Xceed.Grid.DetailGrid = Nothing
 
                                         Dim FlowRATARun As FlowRATARunData
                                         Dim rowFlowSearch As Xceed.Grid.DataRow = Nothing
@@ -124,18 +124,18 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                         ' only its first row is compared. This code keeps at most
                                         ' one flow row per run.
                                         If rowSearch.DetailGrids.Count > 0 Then
-                                            dg1 = rowSearch.DetailGrids(0)
+                                            dgdFlowGrid = rowSearch.DetailGrids(0)
                                         End If
 
-                                        If dg1 IsNot Nothing Then
-                                            If dg1.DataRows.Count > 0 Then
-                                                rowFlowSearch = dg1.DataRows(0)
+                                        If dgdFlowGrid IsNot Nothing Then
+                                            If dgdFlowGrid.DataRows.Count > 0 Then
+                                                rowFlowSearch = dgdFlowGrid.DataRows(0)
                                             End If
 
                                             If FlowRATARun Is Nothing AndAlso rowFlowSearch IsNot Nothing Then
                                                 'There is no Flow run information, but there is an empty detail level node here on the grid, and it needs to be removed.
                                                 rowFlowSearch.Tag = Nothing
-                                                dg1.DataRows.Remove(rowFlowSearch)
+                                                dgdFlowGrid.DataRows.Remove(rowFlowSearch)
 
                                             ElseIf FlowRATARun IsNot Nothing Then
                                                 'Flow RATA run data is present in XML for this level...
@@ -144,7 +144,7 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                                 If rowFlowSearch Is Nothing Then
                                                     ' A newly added flow row moves focus to its parent
                                                     ' run row rather than to the new detail row.
-                                                    rowFlowSearch = dg1.DataRows.AddNew
+                                                    rowFlowSearch = dgdFlowGrid.DataRows.AddNew
                                                     rowFocus = rowSearch
                                                     blnRunWasSelected = False
                                                 Else
@@ -159,15 +159,15 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                                 rowFlowSearch.EndEdit()
 
                                                 If rowFlowSearch.DetailGrids.Count > 0 Then
-                                                    dg2 = rowFlowSearch.DetailGrids(0)
+                                                    dgdTraverseGrid = rowFlowSearch.DetailGrids(0)
                                                 End If
                                             End If
                                         End If
 
                                         'The Flow's detail grid, if "set", contains information from the FlowRataTraverseDataType.
-                                        If FlowRATARun IsNot Nothing AndAlso dg2 IsNot Nothing Then
+                                        If FlowRATARun IsNot Nothing AndAlso dgdTraverseGrid IsNot Nothing Then
                                             Dim TraverseData As RATATraverseData = Nothing
-                                            Dim rowSearch2 As Xceed.Grid.DataRow = Nothing
+                                            Dim rowTraverseSearch As Xceed.Grid.DataRow = Nothing
                                             Dim lstNonMatchesTraverse As New List(Of Xceed.Grid.DataRow)
                                             Dim lstLoadedRATATraverseList As New List(Of RATATraverseData)
 
@@ -177,10 +177,10 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                                 Next
                                             End If
 
-                                            For Each rowSearch2 In dg2.DataRows
+                                            For Each rowTraverseSearch In dgdTraverseGrid.DataRows
 
                                                 'NOTE: DirectCast will fail if the underlying tag object is not set!
-                                                TraverseData = TryCast(rowSearch2.Tag, RATATraverseData)
+                                                TraverseData = TryCast(rowTraverseSearch.Tag, RATATraverseData)
 
                                                 If TraverseData IsNot Nothing Then
                                                     ' A traverse row is kept only while its data is
@@ -189,29 +189,29 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                                     ' removal.
                                                     If FlowRATARun.RATATraverseData IsNot Nothing AndAlso FlowRATARun.RATATraverseData.Contains(TraverseData) Then
                                                         'We have a match, update the data row in the Grid.
-                                                        SetDataRowCells(rowSearch2, TraverseData)
-                                                        rowSearch2.EndEdit()
+                                                        SetDataRowCells(rowTraverseSearch, TraverseData)
+                                                        rowTraverseSearch.EndEdit()
 
                                                         'listing is accounted for, now remove it from the loaded list so we have an easy count of "unused"
                                                         lstLoadedRATATraverseList.Remove(TraverseData)
                                                     Else
                                                         'Not a match, but there is data present.  The row should be safe to remove now.
-                                                        lstNonMatchesTraverse.Add(rowSearch2)
+                                                        lstNonMatchesTraverse.Add(rowTraverseSearch)
                                                     End If
                                                 Else
                                                     'Tag object was empty...this row should be ok to be removed now.
-                                                    lstNonMatchesTraverse.Add(rowSearch2)
+                                                    lstNonMatchesTraverse.Add(rowTraverseSearch)
                                                 End If
 
                                             Next
 
-                                            For Each rowSearch2 In lstNonMatchesTraverse
-                                                rowSearch2.Tag = Nothing
+                                            For Each rowTraverseSearch In lstNonMatchesTraverse
+                                                rowTraverseSearch.Tag = Nothing
                                                 ' When the last traverse row goes, the grid is
                                                 ' cleared instead of removing one row, and focus
                                                 ' moves up to the parent run row.
-                                                If dg2.DataRows.Count = 1 AndAlso dg2.DataRows(0) Is rowSearch2 Then
-                                                    dg2.DataRows.Clear()
+                                                If dgdTraverseGrid.DataRows.Count = 1 AndAlso dgdTraverseGrid.DataRows(0) Is rowTraverseSearch Then
+                                                    dgdTraverseGrid.DataRows.Clear()
                                                     rowFocus = rowSearch
                                                     blnRunWasSelected = False
                                                 Else
@@ -223,24 +223,24 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                                     ' clamped to 2.
                                                     Dim intRunIndex As Integer? = Nothing
 
-                                                    If rowSearch2.IsSelected Then
-                                                        intRunIndex = dg2.DataRows.IndexOf(rowSearch2)
+                                                    If rowTraverseSearch.IsSelected Then
+                                                        intRunIndex = dgdTraverseGrid.DataRows.IndexOf(rowTraverseSearch)
 
                                                     End If
 
-                                                    dg2.DataRows.Remove(rowSearch2)
+                                                    dgdTraverseGrid.DataRows.Remove(rowTraverseSearch)
 
-                                                    dg2.EndInit()                                               'Repaint grid
+                                                    dgdTraverseGrid.EndInit()                                               'Repaint grid
 
 
                                                     ' A negative or missing index means no traverse row
                                                     ' was selected, so focus is left as it was.
                                                     If intRunIndex IsNot Nothing AndAlso intRunIndex.Value >= 0 Then
-                                                        If intRunIndex.Value >= dg2.DataRows.Count Then
+                                                        If intRunIndex.Value >= dgdTraverseGrid.DataRows.Count Then
                                                             'again, the one that was selected was too far, so select the last row.
-                                                            intRunIndex = dg2.DataRows.Count - 1
+                                                            intRunIndex = dgdTraverseGrid.DataRows.Count - 1
                                                         End If
-                                                        rowFocus = dg2.DataRows(intRunIndex.Value)
+                                                        rowFocus = dgdTraverseGrid.DataRows(intRunIndex.Value)
                                                         blnRunWasSelected = True
                                                     End If
 
@@ -253,11 +253,11 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                             For Each TraverseData In lstLoadedRATATraverseList
                                                 'Add Traverse prRowID...but straight up, since these are not "edited" and can only be added via the "importer".
 
-                                                rowSearch2 = dg2.DataRows.AddNew
-                                                rowSearch2.Tag = TraverseData
-                                                SetDataRowCells(rowSearch2, TraverseData)
-                                                rowSearch2.EndEdit()
-                                                rowFocus = rowSearch2
+                                                rowTraverseSearch = dgdTraverseGrid.DataRows.AddNew
+                                                rowTraverseSearch.Tag = TraverseData
+                                                SetDataRowCells(rowTraverseSearch, TraverseData)
+                                                rowTraverseSearch.EndEdit()
+                                                rowFocus = rowTraverseSearch
                                                 blnRunWasSelected = True
                                             Next
                                         End If
@@ -317,11 +317,11 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                     'Check for detail grid
                                     If rowSearch.DetailGrids.Count > 0 Then
 
-                                        Dim dg1 As Xceed.Grid.DetailGrid = rowSearch.DetailGrids(0)
+                                        Dim dgdFlowGrid As Xceed.Grid.DetailGrid = rowSearch.DetailGrids(0)
                                         Dim FlowRATARun As FlowRATARunData = RATARun.FlowRATARunData
 
                                         'There is no tag object set here...BUT, there should be!
-                                        rowSearch = dg1.DataRows.AddNew
+                                        rowSearch = dgdFlowGrid.DataRows.AddNew
 
                                         rowSearch.Tag = FlowRATARun
 
@@ -339,12 +339,12 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                                         If FlowRATARun.RATATraverseData IsNot Nothing Then
 
                                             If rowSearch.DetailGrids.Count > 0 Then
-                                                Dim dg2 As Xceed.Grid.DetailGrid = rowSearch.DetailGrids(0)
+                                                Dim dgdTraverseGrid As Xceed.Grid.DetailGrid = rowSearch.DetailGrids(0)
 
                                                 For Each TraverseData As RATATraverseData In FlowRATARun.RATATraverseData
                                                     If TraverseData IsNot Nothing Then
 
-                                                        rowSearch = dg2.DataRows.AddNew
+                                                        rowSearch = dgdTraverseGrid.DataRows.AddNew
 
                                                         'Set the item tag to contain our TraverseData object
                                                         rowSearch.Tag = TraverseData
