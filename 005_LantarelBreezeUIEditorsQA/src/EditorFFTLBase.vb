@@ -501,16 +501,16 @@ Partial Public Class EditorFFTLBase
                 ' All series are read with dataLoad's index, so they must share its start hour and
                 ' length.
                 Dim dtStamp As DateTime = dataLoad.TimestampForIndex(lcv)
-                Dim dtFtL As TermiteDecimal = dataFtL.GetValue(lcv)
+                Dim ftlVal As TermiteDecimal = dataFtL.GetValue(lcv)
 
                 ' Hours with no value in dataFtL are skipped entirely.
-                If dtFtL.HasValue Then
+                If ftlVal.HasValue Then
                     Dim rowData As Xceed.Grid.DataRow = xgcFFTLHourlyData.DataRows.AddNew()
 
                     rowData.Cells(MCONST_XGCFIELD_TSTAMP).Value = dtStamp
                     ' A zero in this series shows the hour's flow and heat values. Any other value
                     ' shows NOT QA for both.
-                    If dtFtL.GetValueOrDefault = 0D Then
+                    If ftlVal.GetValueOrDefault = 0D Then
                         Dim ffVal As TermiteDecimal = dataFlow.GetValue(lcv)
                         Dim dispVal As String
                         If ffVal.HasValue Then
