@@ -150,21 +150,21 @@ Partial Public Class EditorRATA
                         If Not lsImportedRunData Is Nothing AndAlso Not lsNewRunData Is Nothing Then
                             For Each rrdImported As RATARunData In lsImportedRunData
                                 If Not rrdImported Is Nothing Then
-                                    Dim rtdTemp As New RATARunData
-                                    rtdTemp.BeginDate = rrdImported.BeginDate
-                                    rtdTemp.BeginHour = rrdImported.BeginHour
-                                    rtdTemp.BeginMinute = rrdImported.BeginMinute
-                                    rtdTemp.EndDate = rrdImported.EndDate
-                                    rtdTemp.EndHour = rrdImported.EndHour
-                                    rtdTemp.EndMinute = rrdImported.EndMinute
-                                    rtdTemp.GrossUnitLoad = rrdImported.GrossUnitLoad
-                                    rtdTemp.CEMValue = ""
-                                    rtdTemp.RATAReferenceValue = ""
-                                    rtdTemp.RunNumber = rrdImported.RunNumber
+                                    Dim rrdNew As New RATARunData
+                                    rrdNew.BeginDate = rrdImported.BeginDate
+                                    rrdNew.BeginHour = rrdImported.BeginHour
+                                    rrdNew.BeginMinute = rrdImported.BeginMinute
+                                    rrdNew.EndDate = rrdImported.EndDate
+                                    rrdNew.EndHour = rrdImported.EndHour
+                                    rrdNew.EndMinute = rrdImported.EndMinute
+                                    rrdNew.GrossUnitLoad = rrdImported.GrossUnitLoad
+                                    rrdNew.CEMValue = ""
+                                    rrdNew.RATAReferenceValue = ""
+                                    rrdNew.RunNumber = rrdImported.RunNumber
 
-                                    rtdTemp.RunStatusCode = RunStatusCodeType.RUNUSED
+                                    rrdNew.RunStatusCode = RunStatusCodeType.RUNUSED
 
-                                    lsNewRunData.Add(rtdTemp)
+                                    lsNewRunData.Add(rrdNew)
                                 End If
                             Next
                         End If
