@@ -1176,13 +1176,13 @@ Namespace Lantarel.Breeze.UI.Editors.QA
                            ByVal MID As String,
                            ByVal inputs As EmissionsMain.InputOptions, _
                            ByVal ratalist As List(Of TestSummaryData), _
-                           ByVal his As OfficialData.HistoryFolder)
+                           ByVal hf As OfficialData.HistoryFolder)
                 MonitoringPlan = mp
                 UnitStack = us
                 MonitorID = MID
                 EmissionMainOptions = inputs
                 RATAs = ratalist
-                History = his
+                History = hf
             End Sub
         End Class
 
