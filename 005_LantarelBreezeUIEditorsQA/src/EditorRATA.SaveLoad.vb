@@ -268,16 +268,16 @@ Partial Public Class EditorRATA
                     memData.Seek(0, SeekOrigin.Begin)
                     Dim strTestSummaryXml As String = (New StreamReader(memData)).ReadToEnd()
 
-                    Dim di2 As QARecordWrapper = bgwaSaveArgs.DIWrapper.CreateQATest(0, intLocationID, rtd.System.SystemTypeCode.ToString, "", Me.MCONST_DBTESTNAME, rtd.TestSummary.BeginDateTime_, _
+                    Dim qarw As QARecordWrapper = bgwaSaveArgs.DIWrapper.CreateQATest(0, intLocationID, rtd.System.SystemTypeCode.ToString, "", Me.MCONST_DBTESTNAME, rtd.TestSummary.BeginDateTime_, _
                                                                  rtd.TestSummary.EndDateTime_, strTestResult, strTestSummaryXml)
-                    If (di2 Is Nothing) Then
+                    If (qarw Is Nothing) Then
                         MessageRaising.RaiseMessage(SeverityLevel.ProcessStop, "BUIQA-0151", String.Format("Unable to save RATA test {0}.", rtd.TestSummary.TestNumber))
                         bolResults = False
                     End If
                     ' The result is stored even when it is Nothing, so a test that failed to
                     ' create keeps an empty Tag; the completion handler then leaves it in the
                     ' created list and the next save tries to create it again.
-                    rtd.TestSummary.Tag = di2
+                    rtd.TestSummary.Tag = qarw
                 Else
                     Dim xsTestSerializer As New XmlSerializer(GetType(TestSummaryData))
                     Dim memData As New MemoryStream
