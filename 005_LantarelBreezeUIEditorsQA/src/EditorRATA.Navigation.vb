@@ -104,8 +104,8 @@ Partial Public Class EditorRATA
                     Dim tsdTestSummaryData As TestSummaryData = e.TestSummaryData
                     If tsdTestSummaryData IsNot Nothing Then
                         If tsdTestSummaryData.Items IsNot Nothing Then
-                            For Each lviItem In tsdTestSummaryData.Items
-                                ratdRATAData = TryCast(lviItem, RATAData)
+                            For Each objItem In tsdTestSummaryData.Items
+                                ratdRATAData = TryCast(objItem, RATAData)
                                 If ratdRATAData IsNot Nothing Then
                                     If ratdRATAData.RATASummaryData IsNot Nothing Then
                                         ' Counts the summaries of the RATAData that owns the
@@ -143,17 +143,17 @@ Partial Public Class EditorRATA
                             Dim tsdData As TestSummaryData = e.TestSummaryData
                             If tsdData IsNot Nothing Then
                                 If tsdData.Items IsNot Nothing Then
-                                    For Each lviItem In tsdData.Items
-                                        Dim ratdRATAData As RATAData = TryCast(lviItem, RATAData)
+                                    For Each objItem In tsdData.Items
+                                        Dim ratdRATAData As RATAData = TryCast(objItem, RATAData)
                                         If ratdRATAData IsNot Nothing Then
                                             If ratdRATAData.RATASummaryData IsNot Nothing Then
-                                                For Each ratdd In ratdRATAData.RATASummaryData
+                                                For Each ratsdSummary In ratdRATAData.RATASummaryData
                                                     ' The run data list is matched by reference, not by
                                                     ' content. e.RATAElement must be the same list
                                                     ' instance that the summary holds, or no summary is
                                                     ' found and the traverse buttons stay disabled.
-                                                    If ratdd.RATARunData Is e.RATAElement Then
-                                                        ratsdRATASummaryData = ratdd
+                                                    If ratsdSummary.RATARunData Is e.RATAElement Then
+                                                        ratsdRATASummaryData = ratsdSummary
                                                         Exit For
                                                     End If
                                                 Next
