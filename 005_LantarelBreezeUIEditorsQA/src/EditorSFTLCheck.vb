@@ -462,7 +462,7 @@ Public Class EditorSFTLCheck
     ''' next creation reruns Emissions Main.
     ''' </summary>
     Public Sub ChangeEmissionInputs(ByVal emmInputs As Lantarel.Breeze.EmissionsMain.InputOptions, ByVal tsdReferences As List(Of TestSummaryData))
-        Dim bEvaluate As Boolean = False
+        Dim bChanged As Boolean = False
 
         mdpaReportData = Nothing
 
@@ -494,10 +494,10 @@ Public Class EditorSFTLCheck
                memmInputs.CedarConfigDB <> emmInputs.CedarConfigDB OrElse _
                memmInputs.CedarUserDB <> emmInputs.CedarUserDB Then
 
-                bEvaluate = True
+                bChanged = True
 
             Else
-                bEvaluate = False
+                bChanged = False
             End If
 
             memmInputs = emmInputs
@@ -521,11 +521,11 @@ Public Class EditorSFTLCheck
         ' A reference set is treated as changed when one list is Nothing and the other is not, or
         ' when a supplied reference is not already held.
         If (tsdReferences Is Nothing) <> (mtsdReferences Is Nothing) Then
-            bEvaluate = True
+            bChanged = True
         ElseIf Not tsdReferences Is Nothing AndAlso Not mtsdReferences Is Nothing Then
             For Each tsd As TestSummaryData In tsdReferences
                 If Not mtsdReferences.Contains(tsd) Then
-                    bEvaluate = True
+                    bChanged = True
                 End If
             Next
         End If
@@ -533,7 +533,7 @@ Public Class EditorSFTLCheck
         mtsdReferences = tsdReferences
 
         ' re-initialize the object
-        If bEvaluate Then
+        If bChanged Then
 
             ' Remove all previous non-report items
             msqadImportedSFTLChecks.Clear()
