@@ -199,13 +199,13 @@ Public Class Main
             If MonPlan.IsSimplex_ Then
                 monitorLocIDs.Add(MonPlan.SimplexUnit_.ID_)
             Else
-                For Each t As UnitStackConfigurationData In MonPlan.UnitStackConfigurationData
-                    If t.IsConfigurationActive_(mInputOptions.FirstDateInQuarter, mInputOptions.LastDateTimeInQuarter) Then
-                        If Not monitorLocIDs.Contains(t.StackPipeID) AndAlso Not String.IsNullOrEmpty(t.StackPipeID) Then
-                            monitorLocIDs.Add(t.StackPipeID)
+                For Each usc As UnitStackConfigurationData In MonPlan.UnitStackConfigurationData
+                    If usc.IsConfigurationActive_(mInputOptions.FirstDateInQuarter, mInputOptions.LastDateTimeInQuarter) Then
+                        If Not monitorLocIDs.Contains(usc.StackPipeID) AndAlso Not String.IsNullOrEmpty(usc.StackPipeID) Then
+                            monitorLocIDs.Add(usc.StackPipeID)
                         End If
-                        If Not monitorLocIDs.Contains(t.UnitID) AndAlso Not String.IsNullOrEmpty(t.UnitID) Then
-                            monitorLocIDs.Add(t.UnitID)
+                        If Not monitorLocIDs.Contains(usc.UnitID) AndAlso Not String.IsNullOrEmpty(usc.UnitID) Then
+                            monitorLocIDs.Add(usc.UnitID)
                         End If
                     End If
                 Next
@@ -1108,9 +1108,9 @@ Public Class Main
             ' History is keyed by unit and first date of the month. A month without
             ' FirstDateOfMonth_ is left out of history but is still in the current-quarter data
             ' copied above.
-            For Each t In mCustomMonthlyTTTTData_CurrentQtr.Values
-                If t.FirstDateOfMonth_.HasValue Then
-                    mCustomMonthlyTTTTData_History.Add(t.USPID, t.FirstDateOfMonth_.Value, t)
+            For Each monthlyData In mCustomMonthlyTTTTData_CurrentQtr.Values
+                If monthlyData.FirstDateOfMonth_.HasValue Then
+                    mCustomMonthlyTTTTData_History.Add(monthlyData.USPID, monthlyData.FirstDateOfMonth_.Value, monthlyData)
                 End If
             Next
 
@@ -1320,9 +1320,9 @@ Public Class Main
     ''' </summary>
     Private Function GetKeysForOnlineIndicatorDPAs1(ByVal dpaDict As DPADictionary, ByVal keyPrefixToIgnore As String) As IList(Of String)
         Dim keys As New List(Of String)
-        For Each t As IDPA In dpaDict.Values
-            If HourlyParameterFunctions.ParseItemName(Replace(t.Key, keyPrefixToIgnore, "")) = BreezeHourlyParameterEnum.Unit_Time Then
-                keys.Add(t.Key)
+        For Each dpa As IDPA In dpaDict.Values
+            If HourlyParameterFunctions.ParseItemName(Replace(dpa.Key, keyPrefixToIgnore, "")) = BreezeHourlyParameterEnum.Unit_Time Then
+                keys.Add(dpa.Key)
             End If
         Next
         Return keys
@@ -1333,9 +1333,9 @@ Public Class Main
     ''' </summary>
     Private Function GetKeysForOnlineIndicatorDPAs2(ByVal dpaDict As DPADictionary) As IList(Of String)
         Dim keys As New List(Of String)
-        For Each t As IDPA In dpaDict.Values
-            If t.Key.EndsWith(".TIME") OrElse t.Key.EndsWith(".LOADBIN") Then
-                keys.Add(t.Key)
+        For Each dpa As IDPA In dpaDict.Values
+            If dpa.Key.EndsWith(".TIME") OrElse dpa.Key.EndsWith(".LOADBIN") Then
+                keys.Add(dpa.Key)
             End If
         Next
         Return keys
