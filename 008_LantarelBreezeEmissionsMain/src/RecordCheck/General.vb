@@ -64,7 +64,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordCheck
     ''' raised only after all hours have been scanned, so each group reports once.
     ''' </summary>
     Friend Shared Function CheckValuesAgainstMP(ByVal mp As XmlMonPlan.MonitoringPlan, ByVal emissionsData As XmlEmissions.Emissions) As Boolean
-      Dim isOK As Boolean
+      Dim anyOverage As Boolean
       Dim summDict As New Dictionary(Of String, OverageSummary)
 
       For Each hod As XmlEmissions.HourlyOperatingData In emissionsData.HourlyOperatingData
@@ -93,9 +93,9 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordCheck
         ' string.
         If (Not mp.IsSimplex_()) Then prefix = String.Format("Unit '{0}': ", summ.USPID)
         If (summ.CountOfOverageHours <> 0) Then
-          ' isOK means at least one overage message was raised. It is what triggers the single
+          ' anyOverage means at least one overage message was raised. It is what triggers the single
           ' BEM-0916 advice after the loop.
-          isOK = True
+          anyOverage = True
           RaiseMessage(SeverityLevel.Error, UserDisplayLevel.TechnicalCustomerSupport, "BEM-0915", _
                        String.Format("{0}{1} exceeds the {2} ({3} {4}) for {5} hours. (Highest value: {6} {4} at {7:MM/dd} hr {7:HH}.)", _
                                      prefix, summ.Parameter, summ.MPMaxDesc, summ.MPMax, summ.UOM, summ.CountOfOverageHours, _
@@ -103,7 +103,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordCheck
         End If
       Next
 
-      If (isOK) Then RaiseMessage(SeverityLevel.Info, UserDisplayLevel.Operator, "BEM-0916", _
+      If (anyOverage) Then RaiseMessage(SeverityLevel.Info, UserDisplayLevel.Operator, "BEM-0916", _
           "Adjust maximum values in the monitor plan and CEMS as needed.")
 
       Return True
@@ -234,23 +234,23 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordCheck
       Dim mhvSpanCal As XmlMonPlan.SpanComponentTypeCodeType   ' Rather than have the MHParamCd causing messy logic, map it to the Span CompTypeCd
       Dim uom As String = Nothing
       Dim summParam As String = Nothing
-      Dim param As String = Nothing
+      Dim mpMaxDesc As String = Nothing
       Select Case mhv.ParameterCode
         Case XmlEmissions.MonitorHourlyParameterCodeType.NOX
           mhvSpanCal = NOX
           summParam = "NOx"
           uom = "ppm"
-          param = "NOx MPC"
+          mpMaxDesc = "NOx MPC"
         Case XmlEmissions.MonitorHourlyParameterCodeType.SO2
           mhvSpanCal = SO2
           summParam = "SO2"
           uom = "ppm"
-          param = "SO2 MPC"
+          mpMaxDesc = "SO2 MPC"
         Case XmlEmissions.MonitorHourlyParameterCodeType.FLOW
           mhvSpanCal = FLOW
           summParam = "Stack flow"
           uom = "scfh"
-          param = "MPF"
+          mpMaxDesc = "MPF"
         Case Else
           Return
       End Select
@@ -264,7 +264,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordCheck
         Dim monSpan As XmlMonPlan.MonitoringSpanData = mp.FindUnitStackPipe_(hod.UnitStackPipeID_).FindSpan_(mhvSpanCal, XmlQACert.SpanScaleCodeType.LOW, hod.DateHour_)
         If (monSpan IsNot Nothing) Then mhvMpcMax = monSpan.MPCValue_
       Catch
-        RaiseMessage(SeverityLevel.Warning, "BEM-0920", String.Format("Can't find {2} in monitor plan for unit '{0}' for {1:yyyy/MM/dd HH}.", hod.USPID, hod.DateHour_, param))
+        RaiseMessage(SeverityLevel.Warning, "BEM-0920", String.Format("Can't find {2} in monitor plan for unit '{0}' for {1:yyyy/MM/dd HH}.", hod.USPID, hod.DateHour_, mpMaxDesc))
       End Try
       If (mhvMpcMax.HasValue) Then
         ' Only NOx values are accumulated. SO2 and flow still look up their low-scale span, so a
@@ -275,7 +275,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordCheck
             Dim summKey As String = OverageSummary.AssembleKey(hod.UnitStackPipeID_, summParam, mhvMpcMax, uom)
             Dim summ As OverageSummary
             If (Not summDict.ContainsKey(summKey)) Then
-              summ = New OverageSummary(hod.USPID, summParam, uom, mhvMpcMax, param)
+              summ = New OverageSummary(hod.USPID, summParam, uom, mhvMpcMax, mpMaxDesc)
               summDict.Add(summKey, summ)
             Else
               summ = summDict.Item(summKey)
@@ -336,7 +336,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordCheck
 
     Friend Shared Function CheckForMODC20(ByVal mp As XmlMonPlan.MonitoringPlan, ByVal emissionsData As XmlEmissions.Emissions) As Boolean
       Const MODC As XmlEmissions.MODCCodeType = XmlEmissions.MODCCodeType.MOD20
-      Dim isOK As Boolean = False
+      Dim anyMODC20Hours As Boolean = False
       Dim modcDict As New Dictionary(Of String, MODCSummary)
 
       For Each hod As XmlEmissions.HourlyOperatingData In emissionsData.HourlyOperatingData
@@ -351,15 +351,15 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordCheck
         Dim prefix As String = Nothing
         If (Not mp.IsSimplex_()) Then prefix = String.Format("Unit '{0}': ", summ.USPID)
         If (summ.CountOfHoursWithMODC <> 0) Then
-          ' isOK becomes True only after at least one BEM-0922, so the two follow-up messages
+          ' anyMODC20Hours becomes True only after at least one BEM-0922, so the two follow-up messages
           ' appear once at most.
-          isOK = True
+          anyMODC20Hours = True
           RaiseMessage(SeverityLevel.Info, UserDisplayLevel.TechnicalCustomerSupport, "BEM-0922", _
                        String.Format("{0}{1} has MODC 20 (200% of full scale range) for {2} hours.", prefix, summ.Parameter, summ.CountOfHoursWithMODC))
         End If
       Next
 
-      If (isOK) Then
+      If (anyMODC20Hours) Then
         RaiseMessage(SeverityLevel.Info, UserDisplayLevel.Operator, "BEM-0923", _
                    "If ""too many"" hours have MODC 20, the monitor spans and/or ranges may need to be adjusted.")
         RaiseMessage(SeverityLevel.Info, UserDisplayLevel.Operator, "BEM-0933", _
