@@ -287,7 +287,7 @@ Public Class UnitLoad
         Dim reportOpTimeDPAs As Dictionary(Of String, IDPANumeric) = Nothing
         Dim rawLoadDPAs As Dictionary(Of String, IDPANumeric) = Nothing
         Dim unitKey As String = Nothing
-        Dim reportPreviousUnitLoadDPA As IDPANumeric = Nothing
+        Dim reportUnitLoadDPA As IDPANumeric = Nothing
         Dim loadOpTimeKey As String = Nothing
         Dim reportLoadOpTimeDPA As IDPANumeric = Nothing
 
@@ -305,7 +305,7 @@ Public Class UnitLoad
                     ' units.
                     If rawLoadDPAs.Keys.Count = 1 Then
                         'Single unit, no averaging/unit combining is needed.
-                        reportPreviousUnitLoadDPA = rawLoadDPAs(usp.ID_).Clone(unitKey)
+                        reportUnitLoadDPA = rawLoadDPAs(usp.ID_).Clone(unitKey)
                     Else
                         'Multiple units attached to a common pipe/stack
                         Dim unitIDListDPA As DPA(Of List(Of String)) = Nothing
@@ -326,16 +326,16 @@ Public Class UnitLoad
 
                             'This unit is tied to a complex common pipe or stack.
                             'Create a new Dpa for this pipe/stack key
-                            reportPreviousUnitLoadDPA = New DPANumeric(Of TermiteDecimal)("BEM-0817", firstDateInQuarter, unitKey)
+                            reportUnitLoadDPA = New DPANumeric(Of TermiteDecimal)("BEM-0817", firstDateInQuarter, unitKey)
 
                             'Set all values to 0 (off-line)
-                            reportPreviousUnitLoadDPA.SetAllValues(0, False)
+                            reportUnitLoadDPA.SetAllValues(0, False)
 
                             'Loop over each hour in the quarter and get the list of active units, op-time values, and turn on/off status
-                            For i As Integer = 0 To reportPreviousUnitLoadDPA.Count - 1
+                            For i As Integer = 0 To reportUnitLoadDPA.Count - 1
 
                                 'Reset the unit-averaged value for this hour
-                                Dim averaged_Value_MaxAvailHeatInput As TermiteDecimal = Nothing
+                                Dim averagedLoad As TermiteDecimal = Nothing
 
                                 'If the Common Pipe/Stack was operating this hour
                                 If reportLoadOpTimeDPA.GetValue_Decimal(i) > 0 Then
@@ -353,34 +353,34 @@ Public Class UnitLoad
                                                 ' and unit B at 60 MW with op-time 0.50 give 100 +
                                                 ' 30 = 130. With a stack op-time of 1.00, the stack
                                                 ' load is 130.
-                                                averaged_Value_MaxAvailHeatInput += (rawLoadDPAs(unit).GetValue_Decimal(i) * reportOpTimeDPAs(unit).GetValue_Decimal(i))
+                                                averagedLoad += (rawLoadDPAs(unit).GetValue_Decimal(i) * reportOpTimeDPAs(unit).GetValue_Decimal(i))
                                             End If
                                         Next
 
-                                        'To calculate the average hourly-value_MaxAvailHeatInput, Divide the op-time-weighted value (MWh) by the op-time of the unit-connector. 
+                                        'To calculate the average hourly load, Divide the op-time-weighted value (MWh) by the op-time of the unit-connector. 
                                         'This operation is done with the decimal version of the values, so they are not rounded more than once.
                                         Dim curCommonStackPipeOpTime As TermiteDecimal = commonPipeStack_OpTimeDPA.GetValue_Decimal(i)
                                         If curCommonStackPipeOpTime <> 0 Then
                                             ' Example: one unit at 80 MW with op-time 0.50, on a
                                             ' stack with op-time 0.50, gives 40 / 0.50 = 80.
-                                            averaged_Value_MaxAvailHeatInput = averaged_Value_MaxAvailHeatInput / CType(curCommonStackPipeOpTime, Decimal)
+                                            averagedLoad = averagedLoad / CType(curCommonStackPipeOpTime, Decimal)
                                         Else
                                             'No division by zero, the value is set to null
-                                            averaged_Value_MaxAvailHeatInput = TermiteDecimal.Null
+                                            averagedLoad = TermiteDecimal.Null
                                         End If
                                     End If
                                 End If
 
                                 'Round the final value, if non-null
-                                If averaged_Value_MaxAvailHeatInput.HasValue Then
+                                If averagedLoad.HasValue Then
                                     ' Math.Round on a Decimal with no MidpointRounding argument
                                     ' rounds halves to even, so 130.5 becomes 130 and 131.5
                                     ' becomes 132.
-                                    averaged_Value_MaxAvailHeatInput = Math.Round(averaged_Value_MaxAvailHeatInput.Value, cRoundingDigits_UnitLoad)
+                                    averagedLoad = Math.Round(averagedLoad.Value, cRoundingDigits_UnitLoad)
                                 End If
 
                                 'Set the averaged value in the DPA
-                                reportPreviousUnitLoadDPA.SetValue(i, averaged_Value_MaxAvailHeatInput)
+                                reportUnitLoadDPA.SetValue(i, averagedLoad)
 
                             Next i
 
@@ -394,12 +394,12 @@ Public Class UnitLoad
 
                     ' Applies to both the single-unit and combined paths; load is kept as whole
                     ' numbers.
-                    reportPreviousUnitLoadDPA.RoundingDigits = cRoundingDigits_UnitLoad
-                    reportPreviousUnitLoadDPA.RoundAllValues()
-                    reportHourlyData.Add(reportPreviousUnitLoadDPA.Key, reportPreviousUnitLoadDPA)
+                    reportUnitLoadDPA.RoundingDigits = cRoundingDigits_UnitLoad
+                    reportUnitLoadDPA.RoundAllValues()
+                    reportHourlyData.Add(reportUnitLoadDPA.Key, reportUnitLoadDPA)
                     ' And rather than AndAlso, so missing-load warnings are still raised after an
                     ' earlier failure.
-                    success = success And EvaluateReportData(reportPreviousUnitLoadDPA, reportLoadOpTimeDPA, usp)
+                    success = success And EvaluateReportData(reportUnitLoadDPA, reportLoadOpTimeDPA, usp)
                 Else
                     success = False
                 End If
