@@ -119,7 +119,7 @@ Public Class UnitOpTime
                     Next
 
                     If hoursAffected > 0 Then
-                        MessageRaising.RaiseMessage(SeverityLevel.Info, 1, "BEM-0002", _
+                        MessageRaising.RaiseMessage(SeverityLevel.Info, UserDisplayLevel.Yes, "BEM-0002", _
                         String.Format("The earliest MDPSTART date defined in the {0} configuration table is {1}. {0} will not report any hourly data prior to this date.", _
                         My.Application.Info.ProductName, _
                         earliestMDPStartDate.ToString), _
