@@ -192,8 +192,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
            ByVal reportDPA As IDPANumeric, ByVal reportUnitOpTimeDPA As IDPANumeric) As Boolean
 
             ' Letter placed into the message as F{2}, giving "Fc" or "Fd".
-            Dim tstampString As String = "d"
-            If useFcFactor Then tstampString = "c"
+            Dim fNumeral As String = "d"
+            If useFcFactor Then fNumeral = "c"
 
             ' Find the nulls
             Dim invalidHours As Integer
@@ -219,7 +219,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             If invalidHours > 0 Then
                 MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-0034", _
                      String.Format("Unit F{2}-factor data is bad for {0} hours. Hourly values must be > 0. First problem at {1}.", _
-                                   invalidHours, firstProblemTStamp.ToString, tstampString), _
+                                   invalidHours, firstProblemTStamp.ToString, fNumeral), _
                      New String() {"Key=" & reportDPA.Key})
             End If
 
