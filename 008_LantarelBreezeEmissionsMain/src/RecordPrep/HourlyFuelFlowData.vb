@@ -128,7 +128,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
             pfff.ParameterUOMCode = XmlEmissions.HourlyParameterFuelFlowUnitsOfMeasureCodeType.MMBTUPHR
             pfff.ParameterValueForFuel = Common.General.Conversion.LateCType(Of Decimal?)(rk.dpaHIRate.GetValue_Decimal(t).Value)
             pfff.FormulaIdentifier = rk.dpaHIRateFormulaID.GetValue(t).ToString()
-            pfff.SampleTypeCode = -1    'NA
+            pfff.SampleTypeCode = XmlEmissions.SulfurSampleTypeCodeType.novalue    'NA
             fff.HourlyParameterFuelFlowData.Add(pfff)
 
             pfff = New XmlEmissions.HourlyParameterFuelFlowData
@@ -150,7 +150,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                   pfff.ParameterUOMCode = XmlEmissions.HourlyParameterFuelFlowUnitsOfMeasureCodeType.LBPHR
                   pfff.ParameterValueForFuel = Common.General.Conversion.LateCType(Of Decimal?)(d)
                   pfff.FormulaIdentifier = rk.dpaSO2MassRateFormulaID.GetValue(t).ToString()
-                  pfff.SampleTypeCode = -1    'NA
+                  pfff.SampleTypeCode = XmlEmissions.SulfurSampleTypeCodeType.novalue    'NA
                   fff.HourlyParameterFuelFlowData.Add(pfff)
                 End If
               End If
@@ -161,7 +161,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                   pfff.ParameterCode = XmlEmissions.HourlyParameterFuelFlowParameterCodeType.SO2_DEFAULT_RATE
                   pfff.ParameterUOMCode = XmlEmissions.HourlyParameterFuelFlowUnitsOfMeasureCodeType.LBMMBTU
                   pfff.ParameterValueForFuel = Common.General.Conversion.LateCType(Of Decimal?)(d)
-                  pfff.SampleTypeCode = -1    'NA
+                  pfff.SampleTypeCode = XmlEmissions.SulfurSampleTypeCodeType.novalue    'NA
                   ' The formula ID is set only when the text is non-empty. This differs from the
                   ' SO2 and CO2 mass rates, which always assign the text.
                   Dim s As String = CStr(rk.dpaSO2DefaultRateFormulaID.GetValue(t))
@@ -194,7 +194,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                   pfff.ParameterUOMCode = XmlEmissions.HourlyParameterFuelFlowUnitsOfMeasureCodeType.TONPHR
                   pfff.ParameterValueForFuel = Common.General.Conversion.LateCType(Of Decimal?)(d)
                   pfff.FormulaIdentifier = rk.dpaCO2MassRateFormulaID.GetValue(t).ToString()
-                  pfff.SampleTypeCode = -1    'NA
+                  pfff.SampleTypeCode = XmlEmissions.SulfurSampleTypeCodeType.novalue    'NA
                   fff.HourlyParameterFuelFlowData.Add(pfff)
                 End If
               End If
@@ -355,7 +355,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                 pfff.ParameterUOMCode = XmlEmissions.HourlyParameterFuelFlowUnitsOfMeasureCodeType.LBPHR
                 pfff.ParameterValueForFuel = Common.General.Conversion.LateCType(Of Decimal?)(d)
                 pfff.FormulaIdentifier = rk.dpaSO2MassRateFormulaID.GetValue(t).ToString()
-                pfff.SampleTypeCode = -1    'NA
+                pfff.SampleTypeCode = XmlEmissions.SulfurSampleTypeCodeType.novalue    'NA
                 fff.HourlyParameterFuelFlowData.Add(pfff)
               End If
               d = rk.dpaSulfurContent.GetValue_Decimal(t)
