@@ -56,24 +56,24 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             Dim co2Usage As New CO2ConcUsage(usp, firstDateInQuarter, lastDateInQuarter)
             ' CO2 concentration is prepared only when it feeds CO2 mass, heat input or NOx rate.
             If co2Usage.IsUsedForCO2Mass OrElse co2Usage.IsUsedForHeatInput OrElse co2Usage.IsUsedForNOxRate Then
-                Dim r As New RawKeysAndDPAs
-                Dim t As New ReportKeysAndDPAs
-                ok = ok And r.Setup(mp, usp, firstDateInQuarter, rawHourlyData, usePBData)
-                ok = ok And t.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step1_PreMDS, usePBData)
+                Dim rawKD As New RawKeysAndDPAs
+                Dim reportKD As New ReportKeysAndDPAs
+                ok = ok And rawKD.Setup(mp, usp, firstDateInQuarter, rawHourlyData, usePBData)
+                ok = ok And reportKD.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step1_PreMDS, usePBData)
                 If ok = True Then
                     ' A quarter with no operating time returns before anything is created or
                     ' saved.
-                    If t.dpaUnitTime.IsAnyValueNonZero = False Then
+                    If reportKD.dpaUnitTime.IsAnyValueNonZero = False Then
                         Return ok
                     End If
-                    ok = ok And Prepare1_CIDAndMID(r, t, co2Usage)
+                    ok = ok And Prepare1_CIDAndMID(rawKD, reportKD, co2Usage)
                     If co2Usage.IsCO2ConcMeasured Then
-                        ok = ok And Prepare1_ValueAndMODC(mp, usp, r, t)
+                        ok = ok And Prepare1_ValueAndMODC(mp, usp, rawKD, reportKD)
                     End If
                     If co2Usage.IsCO2ConcFromO2Conc Then
-                        ok = ok And Prepare1_InitializeValueAndMODCFromO2(mp, usp, r, t, co2Usage.IsCO2ConcFromO2ConcEntirePeriod)
+                        ok = ok And Prepare1_InitializeValueAndMODCFromO2(mp, usp, rawKD, reportKD, co2Usage.IsCO2ConcFromO2ConcEntirePeriod)
                     End If
-                    t.SaveNewReportDPAs()
+                    reportKD.SaveNewReportDPAs()
                 End If
             End If
             Return ok
@@ -415,20 +415,20 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     MessageRaising.RaiseMessage(SeverityLevel.Error, "BEM-1166", "Primary Bypass NOX rate system is defined, and CO2 is calculated from O2. The software is not prepared to handle this combination.")
                     Return False
                 End If
-                Dim r As New RawKeysAndDPAs
-                Dim t As New ReportKeysAndDPAs
-                ok = ok And r.Setup(mp, usp, firstDateInQuarter, rawHourlyData, False)
-                ok = ok And t.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step2_MDS, False)
+                Dim rawKD As New RawKeysAndDPAs
+                Dim reportKD As New ReportKeysAndDPAs
+                ok = ok And rawKD.Setup(mp, usp, firstDateInQuarter, rawHourlyData, False)
+                ok = ok And reportKD.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step2_MDS, False)
                 If ok = True Then
-                    If t.dpaUnitTime.IsAnyValueNonZero = False Then
+                    If reportKD.dpaUnitTime.IsAnyValueNonZero = False Then
                         Return ok
                     End If
-                    ok = ok And Prepare2CO2ConcFromO2(mp, usp, firstDateInQuarter, r, t)
+                    ok = ok And Prepare2CO2ConcFromO2(mp, usp, firstDateInQuarter, rawKD, reportKD)
 
                     ' Value, MODC, MID and IsFromO2 already sit in the dictionary from step 1 and
                     ' were changed in place. Setup rejects an existing PMA at this step, so only
                     ' the new formula ID can be added here.
-                    t.SaveNewReportDPAs()
+                    reportKD.SaveNewReportDPAs()
                 End If
             End If
             Return ok
@@ -664,24 +664,24 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             Dim lastDateTimeInQuarter As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
             Dim co2Usage As New CO2ConcUsage(usp, firstDateInQuarter, lastDateTimeInQuarter)
             Dim isUsedForMassOrHeatInput As Boolean = co2Usage.IsUsedForCO2Mass OrElse co2Usage.IsUsedForHeatInput
-            Dim t As New ReportKeysAndDPAs
-            ok = ok And t.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step2_MDS, False)
+            Dim reportKD As New ReportKeysAndDPAs
+            ok = ok And reportKD.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step2_MDS, False)
             If ok = True Then
-                If t.dpaUnitTime.IsAnyValueNonZero = False Then
+                If reportKD.dpaUnitTime.IsAnyValueNonZero = False Then
                     Return ok
                 End If
                 ' Setup fails if PMA already exists, so this never replaces a stored PMA. On the
                 ' MODC 46 branch it stays empty but is still saved.
-                t.dpaPMA = New DPANumeric(Of TermiteDecimal)("BEM-0517", t.dpaUnitTime.BeginDate, t.keyPMA)
-                t.dpaPMA.RoundingDigits = 1
+                reportKD.dpaPMA = New DPANumeric(Of TermiteDecimal)("BEM-0517", reportKD.dpaUnitTime.BeginDate, reportKD.keyPMA)
+                reportKD.dpaPMA.RoundingDigits = 1
                 ' PMA and substitution apply only when CO2 feeds mass or heat input. For other
                 ' uses, missing hours get MODC 46, provided a MODC DPA exists.
                 If isUsedForMassOrHeatInput Then
-                    ok = ok And Prepare2PMAAndSubstituteData(mp, usp, t, history)
-                ElseIf t.dpaMODC IsNot Nothing Then
-                    ok = ok And Prepare2AssignMODC46ForMissingDataHours(mp, usp, reportHourlyData, t, t.dpaMODC, t.dpaValue)
+                    ok = ok And Prepare2PMAAndSubstituteData(mp, usp, reportKD, history)
+                ElseIf reportKD.dpaMODC IsNot Nothing Then
+                    ok = ok And Prepare2AssignMODC46ForMissingDataHours(mp, usp, reportHourlyData, reportKD, reportKD.dpaMODC, reportKD.dpaValue)
                 End If
-                t.SaveNewReportDPAs()
+                reportKD.SaveNewReportDPAs()
             End If
             Return ok
         End Function
@@ -914,18 +914,18 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             Dim lastDateTimeInQuarter As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
             Dim co2Usage As New CO2ConcUsage(usp, firstDateInQuarter, lastDateTimeInQuarter)
             Dim isUsedForMassOrHeatInput As Boolean = co2Usage.IsUsedForCO2Mass OrElse co2Usage.IsUsedForHeatInput
-            Dim t As New ReportKeysAndDPAs
-            ok = ok And t.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step3_NOxRatePrep, False)
+            Dim reportKD As New ReportKeysAndDPAs
+            ok = ok And reportKD.Setup(mp, usp, firstDateInQuarter, reportHourlyData, KDStep.Step3_NOxRatePrep, False)
             If ok = True Then
-                If t.dpaUnitTime.IsAnyValueNonZero = False Then
+                If reportKD.dpaUnitTime.IsAnyValueNonZero = False Then
                     Return ok
                 End If
                 ' The pass repeats here. Hours set to 46 in step 2B are no longer 99, so they go
                 ' through the NOx ppm test, and changes are made in place because step 3 saves
                 ' nothing.
-                If Not isUsedForMassOrHeatInput AndAlso t.dpaMODC IsNot Nothing Then
+                If Not isUsedForMassOrHeatInput AndAlso reportKD.dpaMODC IsNot Nothing Then
                     'BEM-0611
-                    ok = ok And Prepare2AssignMODC46ForMissingDataHours(mp, usp, reportHourlyData, t, t.dpaMODC, t.dpaValue)
+                    ok = ok And Prepare2AssignMODC46ForMissingDataHours(mp, usp, reportHourlyData, reportKD, reportKD.dpaMODC, reportKD.dpaValue)
                 End If
             End If
             Return ok
