@@ -153,13 +153,13 @@ Namespace RecordCheck
 
             ' get lkEAHs used in this quarter
             ' emissionsData was loaded with no MODC so we have to cherry pick the lk modcs for the desired param.
-            For Each uho As HourlyOperatingData In emissionsData.HourlyOperatingData
+            For Each hod As HourlyOperatingData In emissionsData.HourlyOperatingData
                 ' Records for other units, stacks or pipes in the same file are ignored.
-                If uho.UnitStackPipeID_ = usp.ID_ Then
+                If hod.UnitStackPipeID_ = usp.ID_ Then
                     ' Hours with zero or unset OperatingTime_ (GetValueOrDefault gives 0) are not
                     ' counted.
-                    If uho.OperatingTime_.GetValueOrDefault() > 0 Then
-                        For Each mhv As MonitorHourlyValueData In uho.MonitorHourlyValueData
+                    If hod.OperatingTime_.GetValueOrDefault() > 0 Then
+                        For Each mhv As MonitorHourlyValueData In hod.MonitorHourlyValueData
                             ' The first value matching both parameter and moisture basis decides
                             ' the hour. Item17 counts it and any other code does not, and either
                             ' way the loop stops. An hour therefore counts at most once, even if
