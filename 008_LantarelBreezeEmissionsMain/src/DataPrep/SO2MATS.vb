@@ -1030,11 +1030,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                              ByVal Cd As Decimal, _
                                              ByVal Fc As Decimal, _
                                              ByVal CO2d As Decimal) As Decimal
-            Dim Mh As Decimal
+            Dim er As Decimal
 
             'Calculate hourly hourly SO2 emissions in lb/mmBtu
-            Mh = 0.000000166D * Cd * Fc * (100.0D / CO2d)
-            Return Mh
+            er = 0.000000166D * Cd * Fc * (100.0D / CO2d)
+            Return er
         End Function
 
         ''' <summary>
@@ -1180,11 +1180,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                              ByVal Cw As Decimal, _
                                              ByVal Fc As Decimal, _
                                              ByVal CO2w As Decimal) As Decimal
-            Dim Mh As Decimal
+            Dim er As Decimal
 
             'Calculate hourly hourly SO2 emissions in lb/mmBtu
-            Mh = 0.000000166D * Cw * Fc * (100.0D / CO2w)
-            Return Mh
+            er = 0.000000166D * Cw * Fc * (100.0D / CO2w)
+            Return er
         End Function
 
         ''' <summary>
@@ -1325,11 +1325,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                              ByVal Fc As Decimal, _
                                              ByVal CO2d As Decimal, _
                                              ByVal Bws As Decimal) As Decimal
-            Dim Mh As Decimal
+            Dim er As Decimal
 
             'Calculate hourly SO2 emissions in lb/mmBtu
-            Mh = (0.000000166D * Cw * Fc * 100.0D) / ((1 - Bws) * CO2d)
-            Return Mh
+            er = (0.000000166D * Cw * Fc * 100.0D) / ((1 - Bws) * CO2d)
+            Return er
         End Function
 
         ''' <summary>
