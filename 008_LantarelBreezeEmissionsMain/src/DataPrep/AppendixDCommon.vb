@@ -930,7 +930,7 @@ Public Class AppendixDCommon
                 myIndex = dpaFuelFlowRate.IndexForTimestamp(sdv.TimeStamp)
                 Dim replaceData As TermiteDecimal = New TermiteDecimal(CType(sdv.ReplacedData.Value, Decimal))
                 ' Prevent the hard coded substitute value of 9999 from becoming the reporting value by error.
-                If replaceData = 9999D Then
+                If replaceData = DataSubst.CDSWronglySubstitutedValue Then
                     RaiseMessage(SeverityLevel.Critical, "BEM-0637", String.Format("{0} fuel flow missing data substitution failed. Value was not substituted.", fuelCode), "Value=" & replaceData, "TStamp=" & sdv.TimeStamp, "Key=" & dpaFuelFlowRate.Key)
                     allTests = False
                     Continue For
