@@ -146,15 +146,15 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                 End If
 
                 Dim isDHVReqd As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.SO2Mass, thisTimestamp)
-                Dim isF23Used As Boolean = False
+                Dim isSO2MassUsed As Boolean = False
 
                 'Create the SO2 record if the SO2 mass method applies in the hour.
                 If isDHVReqd Then
-                    isF23Used = True
+                    isSO2MassUsed = True
                 End If
 
                 'create the DHV record for SO2
-                If isF23Used Then
+                If isSO2MassUsed Then
                     Dim dhv As New DerivedHourlyValueData
                     dhv.ParameterCode = DerivedHourlyParameterCodeType.SO2
                     dhv.FormulaID_ = CStr(reportKeysAndDPAs.dpaSO2MassFormulaID.GetValue(n))
@@ -163,7 +163,7 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                 End If
 
                 'create the DHV record for SO2R (the F-23 emission rate) when F23 was used in the hour.
-                If isF23Used AndAlso reportKeysAndDPAs.dpaSO2F23Used IsNot Nothing AndAlso CBool(reportKeysAndDPAs.dpaSO2F23Used.GetValue_Decimal(n).ValueOrZero) Then
+                If isSO2MassUsed AndAlso reportKeysAndDPAs.dpaSO2F23Used IsNot Nothing AndAlso CBool(reportKeysAndDPAs.dpaSO2F23Used.GetValue_Decimal(n).ValueOrZero) Then
                     Dim tdr As TermiteDecimal = Nothing : Dim tdrMODC As TermiteDecimal = Nothing
                     If reportKeysAndDPAs.dpaSO2F23EmissionRate IsNot Nothing Then
                         tdr = reportKeysAndDPAs.dpaSO2F23EmissionRate.GetValue_Decimal(n)
