@@ -94,15 +94,15 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
                             ' feeds CO2 mass or heat input.
                             Dim addDerivedValue As Boolean = co2Conc.IsUsedForCO2Mass OrElse co2Conc.IsUsedForHeatInput
                             Dim tmpValue2 As TermiteDecimal = rkd.dpaMODC.GetValue_Decimal(index)
-                            Dim overRangeModc As MODCFunctions.MODCEnum = Convert.ToInt32(tmpValue2.ValueOrZero)
+                            Dim modc As MODCFunctions.MODCEnum = Convert.ToInt32(tmpValue2.ValueOrZero)
 
                             Dim mhv As New MonitorHourlyValueData
                             mhv.ParameterCode = MonitorHourlyParameterCodeType.CO2_PCT
-                            mhv.MODCCode = overRangeModc
+                            mhv.MODCCode = modc
                             Dim tmpValue_Decimal As TermiteDecimal = rkd.dpaValue.GetValue_Decimal(index)
                             ' The value is left out when it is absent or the MODC is OverRange,
                             ' but the MODC is still written.
-                            If tmpValue_Decimal.HasValue AndAlso overRangeModc <> MODCFunctions.MODCEnum.OverRange Then
+                            If tmpValue_Decimal.HasValue AndAlso modc <> MODCFunctions.MODCEnum.OverRange Then
                                 mhv.UnadjustedHourlyValue_ = tmpValue_Decimal.Value
                             End If
                             ' dpaMID and dpaPMA can be Nothing, so they are tested first.
