@@ -51,7 +51,7 @@ Namespace Lantarel.Breeze.DataImport
          ' Starts at 8 and previousHourOP starts at 1, so hour 0 is never a new op hour. A unit
          ' already running at the quarter start counts 9, 10, ... and is treated as past the first
          ' 8 operating hours.
-         Dim previousTimeSinceOpeCal As Integer = 8
+         Dim opHoursSinceStartup As Integer = 8
          Dim previousOOC As OOCStatus = OOCStatus.IC
          Dim previousHourOP As Decimal = 1
 
@@ -66,8 +66,8 @@ Namespace Lantarel.Breeze.DataImport
             Dim newOpHour As Boolean = (previousHourOP = Decimal.Zero AndAlso operating)
             ' Counts operating hours in the current run. On a startup it resets to 0 and the next
             ' line makes it 1. For op times 0, 1, 1 the counter reads 1 then 2.
-            If newOpHour Then previousTimeSinceOpeCal = 0
-            If operating Then previousTimeSinceOpeCal += 1
+            If newOpHour Then opHoursSinceStartup = 0
+            If operating Then opHoursSinceStartup += 1
 
             Dim unprocessedHourlyCalStatus As String = calStatusDPA.GetValue(i)
             Dim currentHour As HourlyCalStatusInfo = ParseCalStatusString(unprocessedHourlyCalStatus)
@@ -380,7 +380,7 @@ Namespace Lantarel.Breeze.DataImport
                If currentHourOOC = OOCStatus.OOC_Expired AndAlso Not previousOOCOpHrs Then
                   ' An expired status within the first 8 operating hours of a run becomes the
                   ' no-startup-grace-period variant.
-                  If previousTimeSinceOpeCal > 0 AndAlso previousTimeSinceOpeCal <= 8 Then
+                  If opHoursSinceStartup > 0 AndAlso opHoursSinceStartup <= 8 Then
                      ' set OOC-expired-nosgp variation
                      currentHourOOC = OOCStatus.OOC_Expired_NoSGP
                   End If
