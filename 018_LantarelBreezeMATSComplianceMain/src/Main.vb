@@ -142,9 +142,9 @@ Public Class Main
     If Step02_LoadHistoryData = False Then Exit Function
 
     For Each uspID As String In mUSPMethodStarts.Keys
-      Dim usps As Dictionary(Of MethodParameterCodeType, Date) = mUSPMethodStarts.Item(uspID)
-      For Each p As MethodParameterCodeType In usps.Keys
-        Dim startdate As Date = usps.Item(p)
+      Dim uspMeths As Dictionary(Of MethodParameterCodeType, Date) = mUSPMethodStarts.Item(uspID)
+      For Each p As MethodParameterCodeType In uspMeths.Keys
+        Dim startdate As Date = uspMeths.Item(p)
 
         Dim historyLoadFlag As HistoryLoadableHourlyParameter = HistoryLoadableHourlyParameter.Unit_MATSOpCode
         Dim historyLoadData As HistoryLoadableHourlyParameter = HistoryLoadableHourlyParameter.Unknown
