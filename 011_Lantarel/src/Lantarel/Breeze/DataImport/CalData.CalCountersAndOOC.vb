@@ -650,14 +650,14 @@ Namespace Lantarel.Breeze.DataImport
 
             Dim componentID As String = componentIDDPA.GetValue(i)
             Dim unProcessedCurrentRangeCalStatus As String = currentRangeCalStatusDPA.GetValue(i)
-            Dim unProcessedPatnerRangeCalStatus As String = partnerRangeCalStatusDPA.GetValue(i)
+            Dim unProcessedPartnerRangeCalStatus As String = partnerRangeCalStatusDPA.GetValue(i)
             ' A missing status becomes "" so the empty-string branches below write a bare
             ' "OOC-dual".
             If unProcessedCurrentRangeCalStatus Is Nothing Then unProcessedCurrentRangeCalStatus = ""
-            If unProcessedPatnerRangeCalStatus Is Nothing Then unProcessedPatnerRangeCalStatus = ""
+            If unProcessedPartnerRangeCalStatus Is Nothing Then unProcessedPartnerRangeCalStatus = ""
 
             Dim currentRangeCalStatus As HourlyCalStatusInfo = ParseCalStatusString(unProcessedCurrentRangeCalStatus)
-            Dim partnerRangeCalStatus As HourlyCalStatusInfo = ParseCalStatusString(unProcessedPatnerRangeCalStatus)
+            Dim partnerRangeCalStatus As HourlyCalStatusInfo = ParseCalStatusString(unProcessedPartnerRangeCalStatus)
 
             'get the cals in the current hour for the current range and determine their end times.
             For Each aCal As OneCalResult In currentRangeCalStatus.CalsInHour()
@@ -777,14 +777,14 @@ Namespace Lantarel.Breeze.DataImport
                If partnerRangeIsDual Then
                   'Case P; mark the partner range hour OOC-dual
                   If operational Then
-                     If String.IsNullOrEmpty(unProcessedPatnerRangeCalStatus) Then
-                        unProcessedPatnerRangeCalStatus = "OOC-dual"
+                     If String.IsNullOrEmpty(unProcessedPartnerRangeCalStatus) Then
+                        unProcessedPartnerRangeCalStatus = "OOC-dual"
                      ElseIf partnerRangeCalStatus.OOCStatus = OOCStatus.OOC_ProbableNSD Then
-                        unProcessedPatnerRangeCalStatus = unProcessedPatnerRangeCalStatus.Replace("OOC?-nsd", "OOC-dual")
+                        unProcessedPartnerRangeCalStatus = unProcessedPartnerRangeCalStatus.Replace("OOC?-nsd", "OOC-dual")
                      ElseIf partnerRangeCalStatus.OOCStatus = OOCStatus.IC Then
-                        unProcessedPatnerRangeCalStatus &= ", OOC-dual"
+                        unProcessedPartnerRangeCalStatus &= ", OOC-dual"
                      End If
-                     partnerRangeCalStatusDPA.SetValue(i, unProcessedPatnerRangeCalStatus)
+                     partnerRangeCalStatusDPA.SetValue(i, unProcessedPartnerRangeCalStatus)
                   End If '(operational)
                End If '(partnerRangeIsDual)
             End If '(currentRangeIsDual OrElse partnerRangeIsDual)
