@@ -267,7 +267,7 @@ Partial Public Class CalData
       Dim reportOffline As Boolean = mp.ReportsOfflineCals_
 
       'Retrieve unit online data in advance quickly for speed.
-      Dim usd As New Dictionary(Of String, IDPANumeric)
+      Dim unitOpTimes As New Dictionary(Of String, IDPANumeric)
 
       'Retrieve lists of monitoring spans applicable.
       Dim monitoringSpans As New Dictionary(Of String, List(Of MonitoringSpanData))
@@ -285,23 +285,23 @@ Partial Public Class CalData
          End If
 
          'Don't report as online if not online
-         Dim uo As IDPANumeric = Nothing
+         Dim unitOpTime As IDPANumeric = Nothing
          Dim unitOpTimeAtTestTime As Nullable(Of Decimal) = Nothing
          ' Op-time series are cached per USPID, including a Nothing result. The lookup and the
          ' BDI-0458 warning therefore happen once per unit, not once per test.
-         If usd.ContainsKey(rawTest.USPID) Then
-            uo = usd.Item(rawTest.USPID)
+         If unitOpTimes.ContainsKey(rawTest.USPID) Then
+            unitOpTime = unitOpTimes.Item(rawTest.USPID)
          Else
-            uo = TryCast(rawHourlyData.ItemOrNothing(HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, rawTest.USPID, BreezeHourlyParameterEnum.Unit_Time, Nothing)), IDPANumeric)
-            usd.Add(rawTest.USPID, uo)
-            If uo Is Nothing Then
+            unitOpTime = TryCast(rawHourlyData.ItemOrNothing(HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, rawTest.USPID, BreezeHourlyParameterEnum.Unit_Time, Nothing)), IDPANumeric)
+            unitOpTimes.Add(rawTest.USPID, unitOpTime)
+            If unitOpTime Is Nothing Then
                MessageRaising.RaiseMessage(SeverityLevel.Warn, UserDisplayLevel.Technical, "BDI-0458", "Can't compare cal online/offline status to unit op-time.  Can't find unit op-time.", "USPID=" & rawTest.USPID)
             End If
          End If
          ' Op-time is read only when RecordTime lies within the series' own dates. Otherwise
          ' unitOpTimeAtTestTime stays Nothing and the test keeps its own online/offline flag.
-         If uo IsNot Nothing AndAlso rawTest.RecordTime >= uo.BeginDate AndAlso rawTest.RecordTime <= uo.EndDate Then
-            Dim thisValue As Common.General.TermiteDecimal = uo.GetValue_Decimal(rawTest.RecordTime)
+         If unitOpTime IsNot Nothing AndAlso rawTest.RecordTime >= unitOpTime.BeginDate AndAlso rawTest.RecordTime <= unitOpTime.EndDate Then
+            Dim thisValue As Common.General.TermiteDecimal = unitOpTime.GetValue_Decimal(rawTest.RecordTime)
             If thisValue.HasValue Then
                unitOpTimeAtTestTime = thisValue.GetValueOrDefault
             End If
@@ -344,13 +344,13 @@ Partial Public Class CalData
                ' The cached list is reused only if every span in it covers RecordTime, from
                ' BeginDateHour_ through the end of its last hour. One span that doesn't cover it
                ' triggers a fresh lookup for the whole key.
-               For Each masTest As MonitoringSpanData In currentMonSpans
+               For Each cachedSpan As MonitoringSpanData In currentMonSpans
                   ' The MaxValue test must come first: OrElse short-circuits, and AddMinutes(59)
                   ' on DateTime.MaxValue would throw. The 59 minutes let a span whose end hour is
                   ' 14:00 still cover a test recorded at 14:45.
-                  If masTest.EndDateHour_ >= DateTime.MaxValue OrElse rawTest.RecordTime <= masTest.EndDateHour_.AddMinutes(59) Then
+                  If cachedSpan.EndDateHour_ >= DateTime.MaxValue OrElse rawTest.RecordTime <= cachedSpan.EndDateHour_.AddMinutes(59) Then
                      'If the timespan on this record is within the update we did... no need to keep looking up entries.
-                     If (rawTest.RecordTime >= masTest.BeginDateHour_) Then
+                     If (rawTest.RecordTime >= cachedSpan.BeginDateHour_) Then
                         Continue For
                      End If
                   End If
