@@ -953,10 +953,10 @@ Public Module DataPrep_RATA
         Dim meanRefValue As Nullable(Of Decimal) = Nothing
         Dim meanDiffValue As Nullable(Of Decimal) = Nothing
         Dim lowEmitter As Boolean = False
-        Dim cEMvR As Boolean = False
+        Dim rataPasses As Boolean = False
         Dim apsV As Boolean = False
         Dim rataV As Boolean = False
-        Dim dIFFV As Boolean = False
+        Dim apsMeetsFreqLimit As Boolean = False
         Dim rataAPS As Nullable(Of Decimal) = Nothing
         Dim BAFact As Nullable(Of Decimal) = Nothing
         Dim CC As Nullable(Of Decimal) = Nothing
@@ -965,7 +965,7 @@ Public Module DataPrep_RATA
         With rrdDSS
 
             ' The Relative Accuracy and its flags must be set before the system-type Select,
-            ' because the Flow case reads cEMvR.
+            ' because the Flow case reads rataPasses.
             If .MeanDifference.HasValue AndAlso .ConfidenceCoefficient.HasValue AndAlso .MeanRefValue.HasValue Then
                 rataAPS = DataPrep_RATA.RelativeAccuracy(.MeanDifference.Value, .ConfidenceCoefficient.Value, .MeanRefValue.Value)
 
@@ -975,7 +975,7 @@ Public Module DataPrep_RATA
                     ' Both limits are inclusive: an RA of exactly 10.00 passes, and exactly 7.50
                     ' meets the frequency limit. The value is rounded to 2 places first with
                     ' Decimal Math.Round, which rounds halves to even, so 7.505 becomes 7.50.
-                    cEMvR = rataAPS.Value <= CONST_PassLimit_RA
+                    rataPasses = rataAPS.Value <= CONST_PassLimit_RA
                     rataV = rataAPS.Value <= CONST_FreqLimit_RA
                 End If
             End If
@@ -989,7 +989,7 @@ Public Module DataPrep_RATA
 
             If .MeanDifference.HasValue Then meanDiffValue = Math.Round(.MeanDifference.Value * 1000) / 1000
 
-            ' GAS, NOXE and NOXP have no alternate specification, so apsV and dIFFV stay False for
+            ' GAS, NOXE and NOXP have no alternate specification, so apsV and apsMeetsFreqLimit stay False for
             ' them.
             Select Case msd.SystemTypeCode
                 Case SystemTypeCodeType.NOX
@@ -998,7 +998,7 @@ Public Module DataPrep_RATA
                         lowEmitter = True
 
                         apsV = If(.MeanDifference.HasValue, Math.Abs(.MeanDifference.Value) <= CONST_PassLimit_APS_lbmmBtu, False)
-                        dIFFV = If(.MeanDifference.HasValue, Math.Abs(.MeanDifference.Value) <= CONST_FreqLimit_APS_lbmmBtu, False)
+                        apsMeetsFreqLimit = If(.MeanDifference.HasValue, Math.Abs(.MeanDifference.Value) <= CONST_FreqLimit_APS_lbmmBtu, False)
                     End If
                 Case SystemTypeCodeType.NOXC, SystemTypeCodeType.SO2
                     'Low emitter rules in ppm
@@ -1006,31 +1006,31 @@ Public Module DataPrep_RATA
                         lowEmitter = True
 
                         apsV = If(.MeanDifference.HasValue, Math.Abs(.MeanDifference.Value) <= CONST_PassLimit_APS_ppm, False)
-                        dIFFV = If(.MeanDifference.HasValue, Math.Abs(.MeanDifference.Value) <= CONST_FreqLimit_APS_ppm, False)
+                        apsMeetsFreqLimit = If(.MeanDifference.HasValue, Math.Abs(.MeanDifference.Value) <= CONST_FreqLimit_APS_ppm, False)
                     End If
                 Case SystemTypeCodeType.CO2, SystemTypeCodeType.O2
                     'RATA CO2, RATA O2
                     apsV = If(.MeanDifference.HasValue, Math.Abs(.MeanDifference.Value) <= CONST_PassLimit_APS_CO2O2, False)
-                    dIFFV = If(.MeanDifference.HasValue, Math.Abs(.MeanDifference.Value) <= CONST_FreqLimit_APS_CO2O2, False)
+                    apsMeetsFreqLimit = If(.MeanDifference.HasValue, Math.Abs(.MeanDifference.Value) <= CONST_FreqLimit_APS_CO2O2, False)
                 Case SystemTypeCodeType.H2O, SystemTypeCodeType.H2OM
                     'RATA H2O, RATA H2O Manual
                     apsV = If(.MeanDifference.HasValue, Math.Abs(.MeanDifference.Value) <= CONST_PassLimit_APS_H2O, False)
-                    dIFFV = If(.MeanDifference.HasValue, Math.Abs(.MeanDifference.Value) <= CONST_FreqLimit_APS_H2O, False)
+                    apsMeetsFreqLimit = If(.MeanDifference.HasValue, Math.Abs(.MeanDifference.Value) <= CONST_FreqLimit_APS_H2O, False)
                 Case SystemTypeCodeType.Flow
                     'Flow Runs have a shorter minimum run time
                     minLng = CONST_RunTime_Min_Flow
                     'Low flow rules in fps when the Relative Accuracy does not pass
-                    If Not cEMvR Then
+                    If Not rataPasses Then
                         If .MeanRefValue.HasValue AndAlso .MeanDifference.HasValue AndAlso rsd.StackArea_.HasValue Then
                             ' The reference and difference are divided by 3600 times the stack
                             ' area before being compared with the fps limits. A missing
-                            ' StackArea_ leaves apsV and dIFFV False, and a zero StackArea_ throws
+                            ' StackArea_ leaves apsV and apsMeetsFreqLimit False, and a zero StackArea_ throws
                             ' DivideByZeroException.
                             Dim refFps As Decimal = .MeanRefValue.Value / (3600D * rsd.StackArea_.Value)
                             Dim diffFps As Decimal = .MeanDifference.Value / (3600D * rsd.StackArea_.Value)
                             If refFps <= CONST_LowEmitter_fps Then
                                 apsV = Math.Abs(diffFps) <= CONST_PassLimit_APS_Flow
-                                dIFFV = Math.Abs(diffFps) <= CONST_FreqLimit_APS_Flow
+                                apsMeetsFreqLimit = Math.Abs(diffFps) <= CONST_FreqLimit_APS_Flow
                             End If
                         End If
                     End If
@@ -1077,8 +1077,8 @@ Public Module DataPrep_RATA
             '"Cannot mark as successful RATA if less than 9 Operating Level runs are used in calculations or if any one Run is not at least the minimum duration."
             If .UsedRunCount < 9 Then
                 'Force them to be false in those non-ready instances
-                cEMvR = False
-                ' rataV and dIFFV are left as they are, because they are read only when cEMvR is
+                rataPasses = False
+                ' rataV and apsMeetsFreqLimit are left as they are, because they are read only when rataPasses is
                 ' True, and this branch rules that out.
                 apsV = False
             Else
@@ -1088,7 +1088,7 @@ Public Module DataPrep_RATA
                     ' one. A single run shorter than 21 minutes (5 for Flow) clears both pass
                     ' flags, so the loop stops at the first.
                     If rrd.RunDuration.Value.TotalMinutes < minLng Then
-                        cEMvR = False
+                        rataPasses = False
                         apsV = False
                         Exit For
                     End If
@@ -1104,16 +1104,16 @@ Public Module DataPrep_RATA
         rsd.StandardDeviationDifference_ = rrdDSS.StandardDeviation 'Numeric(26,2)
         rsd.ConfidenceCoefficient_ = CC 'Numeric(26,2)
         rsd.TValue_ = rrdDSS.TValue 'Numeric(6,3)
-        If cEMvR AndAlso rataAPS.HasValue Then
+        If rataPasses AndAlso rataAPS.HasValue Then
             'The Relative Accuracy passes
             If rataV Then
                 rsd.APSIndicator = XmlQACert.IndicatorType.Passed
-            ElseIf dIFFV Then
+            ElseIf apsMeetsFreqLimit Then
                 rsd.APSIndicator = XmlQACert.IndicatorType.Failed
             Else
                 rsd.APSIndicator = XmlQACert.IndicatorType.Passed
             End If
-        ElseIf apsV AndAlso Not cEMvR Then
+        ElseIf apsV AndAlso Not rataPasses Then
             'Only the alternate specification passes
             rsd.APSIndicator = XmlQACert.IndicatorType.Failed
         Else
@@ -1123,7 +1123,7 @@ Public Module DataPrep_RATA
         ' A BAF is stored only when the RA or the alternate specification still passes after the
         ' run count and duration checks. RecalculateRATAData accepts a level without a BAF only if
         ' its APSIndicator is Failed.
-        If cEMvR OrElse apsV Then
+        If rataPasses OrElse apsV Then
             rsd.BiasAdjustmentFactor_ = BAFact 'Numeric(4,3)
         Else
             rsd.BiasAdjustmentFactor_ = Nothing 'Numeric(4,3)
@@ -1143,7 +1143,7 @@ Public Module DataPrep_RATA
 
         'Frequency checks for Relative Accuracy and the alternate specification
         Dim fRA As Nullable(Of Boolean) = Nothing
-        Dim fRCC As Nullable(Of Boolean) = Nothing
+        Dim fAPS As Nullable(Of Boolean) = Nothing
 
         ' Seeding from the only level means a single-level RATA reports that level's BAF even when
         ' its operating level is not a normal level of mld.
@@ -1215,37 +1215,37 @@ Public Module DataPrep_RATA
                 ' takes part.
                 Case SystemTypeCodeType.NOX
                     If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanDifference_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= CONST_LowEmitter_lbmmBtu Then
-                        If fRCC.HasValue Then
-                            fRCC = fRCC.Value AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_lbmmBtu
+                        If fAPS.HasValue Then
+                            fAPS = fAPS.Value AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_lbmmBtu
                         Else
-                            fRCC = Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_lbmmBtu
+                            fAPS = Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_lbmmBtu
                         End If
                     End If
 
                 Case SystemTypeCodeType.NOXC, SystemTypeCodeType.SO2
                     If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanDifference_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= CONST_LowEmitter_ppm Then
-                        If fRCC.HasValue Then
-                            fRCC = fRCC.Value AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_ppm
+                        If fAPS.HasValue Then
+                            fAPS = fAPS.Value AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_ppm
                         Else
-                            fRCC = Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_ppm
+                            fAPS = Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_ppm
                         End If
                     End If
 
                 Case SystemTypeCodeType.CO2, SystemTypeCodeType.O2
                     If rsd.MeanDifference_.HasValue Then
-                        If fRCC.HasValue Then
-                            fRCC = fRCC.Value AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_CO2O2
+                        If fAPS.HasValue Then
+                            fAPS = fAPS.Value AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_CO2O2
                         Else
-                            fRCC = Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_CO2O2
+                            fAPS = Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_CO2O2
                         End If
                     End If
 
                 Case SystemTypeCodeType.H2O, SystemTypeCodeType.H2OM
                     If rsd.MeanDifference_.HasValue Then
-                        If fRCC.HasValue Then
-                            fRCC = fRCC.Value AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_H2O
+                        If fAPS.HasValue Then
+                            fAPS = fAPS.Value AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_H2O
                         Else
-                            fRCC = Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_H2O
+                            fAPS = Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_H2O
                         End If
                     End If
 
@@ -1258,11 +1258,11 @@ Public Module DataPrep_RATA
                         ' The low-flow threshold is strict here, so a level at exactly 10 fps is
                         ' left out of the alternate frequency check.
                         If refFps < CONST_LowEmitter_fps Then
-                            If fRCC.HasValue Then
+                            If fAPS.HasValue Then
                                 'The value must be true for all levels in this data set
-                                fRCC = fRCC.Value AndAlso (Math.Abs(diffFps) <= CONST_FreqLimit_APS_Flow)
+                                fAPS = fAPS.Value AndAlso (Math.Abs(diffFps) <= CONST_FreqLimit_APS_Flow)
                             Else
-                                fRCC = Math.Abs(diffFps) <= CONST_FreqLimit_APS_Flow
+                                fAPS = Math.Abs(diffFps) <= CONST_FreqLimit_APS_Flow
                             End If
                         End If
                     End If
@@ -1289,10 +1289,10 @@ Public Module DataPrep_RATA
                 rd.RATAFrequencyCode = RATAFrequencyCodeType.OzoneSeasonOnlyRATA
             ElseIf msd.SystemDesignationCode = SystemDesignationCodeType.ReservePrimaryGasFlowMoni Then
                 rd.RATAFrequencyCode = RATAFrequencyCodeType.Biennial
-            ElseIf (fRA.HasValue AndAlso fRA.Value) OrElse (fRCC.HasValue AndAlso fRCC.Value) Then
+            ElseIf (fRA.HasValue AndAlso fRA.Value) OrElse (fAPS.HasValue AndAlso fAPS.Value) Then
                 'The frequency limits are met
                 rd.RATAFrequencyCode = RATAFrequencyCodeType.Quarterly
-            ElseIf Not fRA.HasValue AndAlso Not fRCC.HasValue Then
+            ElseIf Not fRA.HasValue AndAlso Not fAPS.HasValue Then
                 'No level could be evaluated - RATAFreq is None
                 rd.RATAFrequencyCode = RATAFrequencyCodeType.None
             Else
