@@ -729,11 +729,11 @@ Namespace Lantarel.Breeze.QACertMain
             If (flrd IsNot Nothing) AndAlso (flcd IsNot Nothing) Then
                 'Following based on the load level, the RATA alternative and the 2:1 load ratio in the given month
                 Dim knRatio As Nullable(Of Decimal) = flcd.AvgAbsolutePercentDiff_
-                Dim ms As IUnitStackPipe = mp.FindUnitStackPipe_(tsdReference.USPID)
+                Dim usp As IUnitStackPipe = mp.FindUnitStackPipe_(tsdReference.USPID)
                 Dim mlData As MonitoringLoadData = Nothing
                 ' The monitoring load is looked up at the reference end time. A reference with no
                 ' end time is looked up at DateTime.MinValue.
-                If ms IsNot Nothing Then mlData = ms.FindMonitorLoad_(tsdReference.EndDateTime_.GetValueOrDefault)
+                If usp IsNot Nothing Then mlData = usp.FindMonitorLoad_(tsdReference.EndDateTime_.GetValueOrDefault)
                 Dim knLoad As Nullable(Of Decimal) = flrd.AverageGrossUnitLoad_
                 Dim enulmUnits As MaximumLoadUnitsOfMeasureCodeType = MaximumLoadUnitsOfMeasureCodeType.novalue
                 If mlData IsNot Nothing Then enulmUnits = mlData.MaximumLoadUnitsOfMeasureCode
