@@ -161,7 +161,7 @@ Namespace Lantarel.Breeze.QACertMain
                 sftlSummary = sftlSummaries.DefaultSummaryData()
             ElseIf sftlSummary.HoursUsed >= 168 Then
                 tsdReportData.TestResultCode = TestSummaryTestResultCodeType.PASSED
-            ElseIf (sftlSummary.FuelExcCount + sftlSummary.RampExcCount + sftlSummary.BypassExcCount + sftlSummary.PreRATAExcCount + sftlSummary.MaintainceExcCount + sftlSummary.MainBypassExcCount + sftlSummary.HoursUsed) >= 168 Then
+            ElseIf (sftlSummary.FuelExcCount + sftlSummary.RampExcCount + sftlSummary.BypassExcCount + sftlSummary.PreRATAExcCount + sftlSummary.MaintenanceExcCount + sftlSummary.MainBypassExcCount + sftlSummary.HoursUsed) >= 168 Then
                 tsdReportData.TestResultCode = TestSummaryTestResultCodeType.FAILED
             Else
                 tsdReportData.TestResultCode = TestSummaryTestResultCodeType.ABORT
@@ -223,8 +223,8 @@ Namespace Lantarel.Breeze.QACertMain
                     Else
                         sftlCheck.NumberOfHoursExcludedPreRATA_ = Nothing
                     End If
-                    If sftlSummary.MaintainceExcCount > 0 Then
-                        sftlCheck.NumberOfHoursExcludedTest_ = New Decimal(sftlSummary.MaintainceExcCount)
+                    If sftlSummary.MaintenanceExcCount > 0 Then
+                        sftlCheck.NumberOfHoursExcludedTest_ = New Decimal(sftlSummary.MaintenanceExcCount)
                     Else
                         sftlCheck.NumberOfHoursExcludedTest_ = Nothing
                     End If
@@ -276,8 +276,8 @@ Namespace Lantarel.Breeze.QACertMain
                     Else
                         sftlCheck.NumberOfHoursExcludedPreRATA_ = Nothing
                     End If
-                    If sftlSummary.MaintainceExcCount > 0 Then
-                        sftlCheck.NumberOfHoursExcludedTest_ = New Decimal(sftlSummary.MaintainceExcCount)
+                    If sftlSummary.MaintenanceExcCount > 0 Then
+                        sftlCheck.NumberOfHoursExcludedTest_ = New Decimal(sftlSummary.MaintenanceExcCount)
                     Else
                         sftlCheck.NumberOfHoursExcludedTest_ = Nothing
                     End If
@@ -1254,7 +1254,7 @@ Namespace Lantarel.Breeze.QACertMain
             Public RampExcCount As Integer = 0
             Public BypassExcCount As Integer = 0
             Public PreRATAExcCount As Integer = 0
-            Public MaintainceExcCount As Integer = 0
+            Public MaintenanceExcCount As Integer = 0
             Public MainBypassExcCount As Integer = 0
         End Class
 
