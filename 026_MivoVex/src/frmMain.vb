@@ -397,24 +397,24 @@ Public Class frmMain
             mSourceTemplateFileName = txtTemplate.Text
 
             Dim tc As Object
-            For unit As Integer = 0 To tbcUnits.TabPages.Count - 1
-                tc = tbcUnits.TabPages(unit).Controls.Item(0)
+            For tabIndex As Integer = 0 To tbcUnits.TabPages.Count - 1
+                tc = tbcUnits.TabPages(tabIndex).Controls.Item(0)
                 If TypeOf (tc) Is ctrlParameterPerfomance Then
                     Dim cpp As ctrlParameterPerfomance = TryCast(tc, ctrlParameterPerfomance)
                     If cpp IsNot Nothing Then
-                        Dim unitOffset As Integer = 0
+                        Dim sheetIndex As Integer = 0
                         cpp.SetReportSheets(mWorkSheetNames)
                         ' Unit tab n defaults to sheet 2n for its report and 2n + 1 for its
                         ' attachments; for example, tab 1 gets sheets 2 and 3. A sheet is only set
                         ' when the workbook has that many sheets.
-                        unitOffset = unit * 2
-                        If mWorkSheetNames.Count > unitOffset Then
-                            cpp.ReportSheet = mWorkSheetNames(unitOffset)
+                        sheetIndex = tabIndex * 2
+                        If mWorkSheetNames.Count > sheetIndex Then
+                            cpp.ReportSheet = mWorkSheetNames(sheetIndex)
                         End If
                         cpp.SetAttachementSheets(mWorkSheetNames)
-                        unitOffset = unit * 2 + 1
-                        If mWorkSheetNames.Count > unitOffset Then
-                            cpp.AttachmentSheet = mWorkSheetNames(unitOffset)
+                        sheetIndex = tabIndex * 2 + 1
+                        If mWorkSheetNames.Count > sheetIndex Then
+                            cpp.AttachmentSheet = mWorkSheetNames(sheetIndex)
                         End If
                     End If
                 ElseIf TypeOf (tc) Is ctrlReportImports Then
@@ -459,7 +459,6 @@ Public Class frmMain
     End Sub
 
     Private Sub cmdCreate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCreate.Click
-        Dim msg As String = ""
         Dim prgrss As New frmProgress
         prgrss.UpdateProgress(0, 100, "")
         prgrss.Visible = True
@@ -470,9 +469,7 @@ Public Class frmMain
 
         prgrss.Close()
         If Not reportCreated Then
-            msg = "Error in creating report"
-
-            MsgBox(msg)
+            MsgBox("Error in creating report")
         End If
     End Sub
 
@@ -557,8 +554,8 @@ Public Class frmMain
         ' The loop stops one short of the last tab because the last tab is the facility tab, which
         ' holds a ctrlReportImports and is handled after the loop. Every earlier tab must hold a
         ' ctrlParameterPerfomance, or the run is marked failed.
-        For unit As Integer = 0 To tbcUnits.TabPages.Count - 2
-            currTab = tbcUnits.TabPages.Item(unit)
+        For tabIndex As Integer = 0 To tbcUnits.TabPages.Count - 2
+            currTab = tbcUnits.TabPages.Item(tabIndex)
             cpp = TryCast(currTab.Controls(0), ctrlParameterPerfomance)
             If cpp IsNot Nothing Then
                 currAttchSheet = cpp.AttachmentSheet
