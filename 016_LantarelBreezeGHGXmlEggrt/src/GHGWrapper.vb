@@ -231,7 +231,7 @@ Public Class GHGWrapper
             ' closes tempStream. Reading from position 0 picks up the comment and the serialized
             ' report as one string.
             tempStream.Seek(0, SeekOrigin.Begin)
-            Dim s1 = New StreamReader(tempStream).ReadToEnd
+            Dim xmlText = New StreamReader(tempStream).ReadToEnd
             xw.Close()
             xw = Nothing
 
@@ -241,16 +241,16 @@ Public Class GHGWrapper
 
             ' LantarelComment nodes are written out as XML comments so that
             ' the extra information they hold does not make the XML format invalid.
-            s1 = s1.Replace("<LantarelComment>", "<!--<LantarelComment>")
-            s1 = s1.Replace("</LantarelComment>", "</LantarelComment>-->")
+            xmlText = xmlText.Replace("<LantarelComment>", "<!--<LantarelComment>")
+            xmlText = xmlText.Replace("</LantarelComment>", "</LantarelComment>-->")
             ' The serialization process comes up with a <LantarelComment /> node
             ' even if the node is not used. Simply replacing with nothing keeps
             ' the XML clean.
-            s1 = s1.Replace("<LantarelComment/>", "")
-            s1 = s1.Replace("<LantarelComment />", "")
+            xmlText = xmlText.Replace("<LantarelComment/>", "")
+            xmlText = xmlText.Replace("<LantarelComment />", "")
 
             Dim sw As New StreamWriter(s, New System.Text.UTF8Encoding(False))
-            sw.Write(s1)
+            sw.Write(xmlText)
             sw.Flush()
             ' If the caller keeps the stream open, the writer is only flushed and not closed,
             ' because closing it would also close s.
@@ -736,8 +736,8 @@ Public Class GHGWrapper
                 Next
                 ' Gas totals are cleared, but the gas entries themselves are kept.
                 ' SetupGHGasInfoDetails will therefore not add them again.
-                For Each ghg As GHGasInfoDetailsDataType In site.FacilitySiteDetails.SubPartInformation.SubPartC.GHGasInfoDetails
-                    ghg.GHGasQuantity.CalculatedValue_ = Nothing
+                For Each gas As GHGasInfoDetailsDataType In site.FacilitySiteDetails.SubPartInformation.SubPartC.GHGasInfoDetails
+                    gas.GHGasQuantity.CalculatedValue_ = Nothing
                 Next
             End If
 
@@ -774,8 +774,8 @@ Public Class GHGWrapper
                         Next
                     End If
                 Next
-                For Each ghg As GHGasInfoDetailsDataType In site.FacilitySiteDetails.SubPartInformation.SubPartD.GHGasInfoDetails
-                    ghg.GHGasQuantity.CalculatedValue_ = Nothing
+                For Each gas As GHGasInfoDetailsDataType In site.FacilitySiteDetails.SubPartInformation.SubPartD.GHGasInfoDetails
+                    gas.GHGasQuantity.CalculatedValue_ = Nothing
                 Next
             End If
 
