@@ -120,7 +120,7 @@ Public Class MessageWindow
         '   the clipboard, separated with tabs and line feeds.
         For Each aRow In Me.listviewMessages.Items
             ' Every row built by AddEntry has a message sub-item, so index 1 exists.
-            sb.AppendLine(String.Format("{0}{1}{2}", aRow.Text, Chr(&H9), aRow.SubItems(1).Text))
+            sb.AppendLine(String.Format("{0}{1}{2}", aRow.Text, ControlChars.Tab, aRow.SubItems(1).Text))
         Next
 
         ' Place the string in the clipboard
