@@ -291,13 +291,13 @@ Public Module CPMarkingObjects
         Public Sub MoveToXAxis()
             ' Bounds are taken without descent, so the text baseline, not the descender, is what
             ' lands on y = 0.
-            Dim rx As PDFCommon.PDFRectangleF = GetDimensions()
+            Dim dimensions As PDFCommon.PDFRectangleF = GetDimensions()
             ' An empty pad has nothing to move. When the bottom is already exactly zero, the pad
             ' is left untouched.
-            If Not rx.IsEmpty AndAlso rx.Y <> 0F Then
+            If Not dimensions.IsEmpty AndAlso dimensions.Y <> 0F Then
                 ' Only Y changes. For example, a bottom edge at 7.5 moves down by 7.5, and one at
                 ' -2 moves up by 2.
-                TranslatePad(New SizeF(0, -rx.Y))
+                TranslatePad(New SizeF(0, -dimensions.Y))
             End If
         End Sub
         ''' <summary>Clears the scratchpad of all objects and collections.</summary>
