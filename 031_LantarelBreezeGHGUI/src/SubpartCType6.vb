@@ -606,7 +606,7 @@ Public Class SubpartCType6
                 End If
             End If
 
-            Dim gemcemsGhgSummary As Part75XmlImportFunctions.GHGCEMSSummary = Nothing
+            Dim cemsSummary As Part75XmlImportFunctions.GHGCEMSSummary = Nothing
             Dim ghgFuelSummaries As Part75XmlImportFunctions.GHGFuelSummaryDictionary = Nothing
 
             ' The CEMS totals replace the CO2 and heat input values set from the summary loop
@@ -614,21 +614,21 @@ Public Class SubpartCType6
             If mSubpartCUnit.Part75Details.Part75HeatInputMethod.Value = XmlEggrt.Part75HeatInputMethodList.CEM _
               Or mSubpartCUnit.Part75Details.PartCO2Method.Value = XmlEggrt.PartCO2MethodList.CEMS_ Then
                 'Get the summary values (CO2, CO2M, HIT) for the specified ORIS, unit/stack/pipe ID, year, and quarter.
-                gemcemsGhgSummary = Part75XmlImportFunctions.GetGHGCEMSSummary(oris, uspid, _
+                cemsSummary = Part75XmlImportFunctions.GetGHGCEMSSummary(oris, uspid, _
                     Part75ImportQ1XmlFileTextbox.Text, Part75ImportQ2XmlFileTextbox.Text, Part75ImportQ3XmlFileTextbox.Text, Part75ImportQ4XmlFileTextbox.Text)
 
                 ' Stopping here adds no fuels and skips the reload.
-                If gemcemsGhgSummary Is Nothing Then
+                If cemsSummary Is Nothing Then
                     General.MessageRaising.RaiseMessage(General.SeverityLevel.Impact, _
                          Reflection.Assembly.GetExecutingAssembly.GetName.Name & "-0119", String.Format("Did not find CEMS data for ORIS {0}, unit/stack/pipe ID {1}", oris, uspid))
                     Exit Sub
                 End If
 
                 'Get the fuel summary values from the GHG summary (so it's the same as other methods)
-                ghgFuelSummaries = gemcemsGhgSummary.UnitFuelSummary
+                ghgFuelSummaries = cemsSummary.UnitFuelSummary
 
-                mSubpartCUnit.Part75Details.UIAnnualCO2EmissionsMonitoredLocationShortTons_ = CStr(System.Decimal.Round(gemcemsGhgSummary.CO2Total, 1))
-                mSubpartCUnit.Part75Details.UITotalAnnualHeatInput_ = CStr(System.Decimal.Round(gemcemsGhgSummary.HITotal, 1))
+                mSubpartCUnit.Part75Details.UIAnnualCO2EmissionsMonitoredLocationShortTons_ = CStr(System.Decimal.Round(cemsSummary.CO2Total, 1))
+                mSubpartCUnit.Part75Details.UITotalAnnualHeatInput_ = CStr(System.Decimal.Round(cemsSummary.HITotal, 1))
             Else
                 'Get the fuel-by-fuel summary values (HITOP, CO2OP and CO2MULTIOP) for the specified ORIS, unit/stack/pipe ID, year, and quarter.
                 ghgFuelSummaries = Part75XmlImportFunctions.GetGHGFuelSummaries(oris, uspid, _
@@ -653,8 +653,8 @@ Public Class SubpartCType6
                     Dim ghgData As Part75XmlImportFunctions.GHGFuelSummaryDictionary.GHGFuelData = ghgFuelSummaries(p75FuelCode)
 
                     fuel.Part75FuelDetails.P75FuelCode_ = p75FuelCode
-                    Dim ghgFuelCode = XmlEggrt.Part75FuelCodeTranslator.GetGhgFuelTypeForP75FuelCode(p75FuelCode)
-                    fuel.FuelType.Value = ghgFuelCode
+                    Dim ghgFuelType = XmlEggrt.Part75FuelCodeTranslator.GetGhgFuelTypeForP75FuelCode(p75FuelCode)
+                    fuel.FuelType.Value = ghgFuelType
 
                     fuel.Part75FuelDetails.AnnualHeatCombustionInput = CStr(ghgData.HITotal)
                     fuel.Part75FuelDetails.P75AnnualCO2Tons_ = CStr(ghgData.CO2RecalculationTotal)
@@ -665,8 +665,8 @@ Public Class SubpartCType6
                     End If
 
                     'Look up the default emission factors.
-                    fuel.Part75FuelDetails.UICH4EmissionFactor_ = CStr(XmlEggrt.DefaultEmissionFactors.GetDefaultCH4EmissionFactor(ghgFuelCode, True).GetValueOrDefault())
-                    fuel.Part75FuelDetails.UIN2OEmissionFactor_ = CStr(XmlEggrt.DefaultEmissionFactors.GetDefaultN2OEmissionFactor(ghgFuelCode).GetValueOrDefault())
+                    fuel.Part75FuelDetails.UICH4EmissionFactor_ = CStr(XmlEggrt.DefaultEmissionFactors.GetDefaultCH4EmissionFactor(ghgFuelType, True).GetValueOrDefault())
+                    fuel.Part75FuelDetails.UIN2OEmissionFactor_ = CStr(XmlEggrt.DefaultEmissionFactors.GetDefaultN2OEmissionFactor(ghgFuelType).GetValueOrDefault())
 
                 Next
 
@@ -687,12 +687,12 @@ Public Class SubpartCType6
                     If mSubpartCUnit.Part75Details.CEMSDetails Is Nothing Then
                         mSubpartCUnit.Part75Details.CEMSDetails = New XmlEggrt.OperatingHoursDetailsDataType()
                     End If
-                    ' gemcemsGhgSummary is set here, because the same method test at the CEMS
+                    ' cemsSummary is set here, because the same method test at the CEMS
                     ' branch above exits when it is Nothing.
-                    mSubpartCUnit.Part75Details.CEMSDetails.OperatingHoursCO2ConcentrationSubstituted.Value = gemcemsGhgSummary.InvalidCO2Count
-                    mSubpartCUnit.Part75Details.CEMSDetails.OperatingHoursStackGasFlowRateSubstituted.Value = gemcemsGhgSummary.InvalidStackFlowCount
-                    If gemcemsGhgSummary.FoundH2OData Then
-                        mSubpartCUnit.Part75Details.CEMSDetails.OperatingHoursStackGasMoistureContentSubstituted.Value = gemcemsGhgSummary.InvalidH2OCount
+                    mSubpartCUnit.Part75Details.CEMSDetails.OperatingHoursCO2ConcentrationSubstituted.Value = cemsSummary.InvalidCO2Count
+                    mSubpartCUnit.Part75Details.CEMSDetails.OperatingHoursStackGasFlowRateSubstituted.Value = cemsSummary.InvalidStackFlowCount
+                    If cemsSummary.FoundH2OData Then
+                        mSubpartCUnit.Part75Details.CEMSDetails.OperatingHoursStackGasMoistureContentSubstituted.Value = cemsSummary.InvalidH2OCount
                     Else
                         ' With no moisture data the count is left empty rather than 0.
                         mSubpartCUnit.Part75Details.CEMSDetails.OperatingHoursStackGasMoistureContentSubstituted.Value = Nothing
