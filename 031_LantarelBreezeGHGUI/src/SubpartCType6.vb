@@ -391,9 +391,9 @@ Public Class SubpartCType6
     ''' <summary>
     ''' Open a file picker to allow the user to find the selected file. 
     ''' </summary>
-    ''' <param name="filenameTexbox"></param>
+    ''' <param name="filenameTextbox"></param>
     ''' <remarks></remarks>
-    Private Sub BrowseForPart75XmlEmissionFile(ByVal filenameTexbox As TextBox, ByVal quarter As Integer)
+    Private Sub BrowseForPart75XmlEmissionFile(ByVal filenameTextbox As TextBox, ByVal quarter As Integer)
 
         ' 0 means the start date is invalid and the user has already been told. The year is used
         ' only in the dialog title.
@@ -405,7 +405,7 @@ Public Class SubpartCType6
 
         ' Cancel leaves the textbox unchanged.
         If OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            filenameTexbox.Text = OpenFileDialog1.FileName
+            filenameTextbox.Text = OpenFileDialog1.FileName
         End If
 
     End Sub

@@ -333,14 +333,14 @@ Public Class SubpartD
     ''' Does nothing when the start date is invalid. The year only shapes the dialog title, for
     ''' example "Select 2011 Q3 Part 75 XML emission file". Cancel leaves the text box unchanged.
     ''' </summary>
-    Private Sub BrowseForPart75XmlEmissionFile(ByVal filenameTexbox As TextBox, ByVal quarter As Integer)
+    Private Sub BrowseForPart75XmlEmissionFile(ByVal filenameTextbox As TextBox, ByVal quarter As Integer)
         Dim year As String = GetSelectedYear()
         If year = 0 Then
             Return
         End If
         OpenFileDialog1.Title = String.Format("Select {0} Q{1} Part 75 XML emission file", year, quarter)
         If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
-            filenameTexbox.Text = OpenFileDialog1.FileName
+            filenameTextbox.Text = OpenFileDialog1.FileName
         End If
     End Sub
 
