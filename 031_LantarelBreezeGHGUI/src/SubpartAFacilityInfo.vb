@@ -28,7 +28,7 @@ Public Class SubpartAFacilityInfo
     ''' </summary>
     ''' <returns>True/False if successful.</returns>
     Private Function LoadDataIntoControls() As Boolean
-        Dim controlData As ParentCompanyDataType
+        Dim parentCompanyData As ParentCompanyDataType
 
         Try
             FacilityIDTextbox.Text = mFSID.FacilitySiteDetails.FacilitySite.FacilitySiteIdentifier
@@ -50,8 +50,8 @@ Public Class SubpartAFacilityInfo
             'Load Parent Companies
             RemoveAllRows()
 
-            For Each controlData In mFSID.FacilitySiteDetails.ParentCompanyDetails
-                AddParentCompanyRow(controlData)
+            For Each parentCompanyData In mFSID.FacilitySiteDetails.ParentCompanyDetails
+                AddParentCompanyRow(parentCompanyData)
             Next
 
             Return True
