@@ -63,11 +63,11 @@ Public Class FacilitySiteAllDetails
                         iUnit.PlantCode = iUnit.GetOrisFromUnitDescription_
                     End If
                 End If
-                Dim iInt As Int32 = 0
+                Dim plantCodeNumber As Int32 = 0
                 ' This also runs for codes that were already set. "42" becomes "000042" and " 7 "
                 ' becomes "000007", while "1234567" keeps all seven digits. Text that does not
                 ' parse as Int32 is left unchanged.
-                If Int32.TryParse(iUnit.PlantCode, iInt) Then iUnit.PlantCode = String.Format("{0:000000}", iInt)
+                If Int32.TryParse(iUnit.PlantCode, plantCodeNumber) Then iUnit.PlantCode = String.Format("{0:000000}", plantCodeNumber)
             Next
         End If
         If Me.SubPartInformation.SubPartD IsNot Nothing Then
@@ -80,8 +80,8 @@ Public Class FacilitySiteAllDetails
                         iUnit.PlantCode = iUnit.GetOrisFromUnitDescription_
                     End If
                 End If
-                Dim iInt As Int32 = 0
-                If Int32.TryParse(iUnit.PlantCode, iInt) Then iUnit.PlantCode = String.Format("{0:000000}", iInt)
+                Dim plantCodeNumber As Int32 = 0
+                If Int32.TryParse(iUnit.PlantCode, plantCodeNumber) Then iUnit.PlantCode = String.Format("{0:000000}", plantCodeNumber)
             Next
         End If
     End Sub
