@@ -263,7 +263,7 @@ Public Class frmMain
 
         Dim unit As Integer = 0
         Dim lstParams As List(Of ParamInfo) = Nothing
-        Dim lstUnParams As List(Of Integer) = Nothing
+        Dim lstUnitsToDrop As List(Of Integer) = Nothing
 
         mdicUnitParams = New Dictionary(Of Integer, ParamInfo)
         mdicDowntimeParams = New Dictionary(Of Integer, List(Of ParamInfo))
@@ -300,14 +300,14 @@ Public Class frmMain
         Next
 
         ' Units to drop are collected first because removing keys while enumerating Keys throws.
-        lstUnParams = New List(Of Integer)
+        lstUnitsToDrop = New List(Of Integer)
         For Each unitid As Integer In mdicUnitParams.Keys
             If Not mdicDowntimeParams.ContainsKey(unitid) AndAlso Not mdicExceedParams.ContainsKey(unitid) Then
-                lstUnParams.Add(unitid)
+                lstUnitsToDrop.Add(unitid)
             End If
         Next
 
-        For Each unitid As Integer In lstUnParams
+        For Each unitid As Integer In lstUnitsToDrop
             mdicUnitParams.Remove(unitid)
         Next
         mlstQuarterlyReports = mREWrapper.GetQuarterReports()
