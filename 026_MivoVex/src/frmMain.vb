@@ -727,8 +727,8 @@ Public Class frmMain
         If prgrss IsNot Nothing Then prgrss.UpdateProgress(currProgress, 100, "Embedding attachments.")
         currProgress = 95
         Dim bm As Drawing.Bitmap, bmBase As Drawing.Bitmap
-        Dim msPDF As IO.MemoryStream
-        Dim baPDF As Byte()
+        Dim msIcon As IO.MemoryStream
+        Dim baIcon As Byte()
         Dim fsPDF As IO.FileStream 'create a stream object
 
 
@@ -761,7 +761,7 @@ Public Class frmMain
                         fsPDF.Read(btData, 0, CInt(fsPDF.Length))
                         fsPDF.Close()
 
-                        msPDF = New IO.MemoryStream
+                        msIcon = New IO.MemoryStream
                         bmBase = New Drawing.Bitmap(My.Resources.pdf2)
                         grphc = Graphics.FromImage(bmBase)
                         fnt = New Font("Tahoma", 20)
@@ -777,13 +777,13 @@ Public Class frmMain
                         grphc.DrawString(dicAttch(f), fnt, Brushes.White, 0, 0)
                         grphc = Graphics.FromImage(bm)
                         grphc.DrawImage(bmBase, New Point(((ImageWidth - bmBase.Width) \ 2), CInt(oSize.Height)))
-                        bm.Save(msPDF, Drawing.Imaging.ImageFormat.Jpeg)
-                        baPDF = msPDF.ToArray
+                        bm.Save(msIcon, Drawing.Imaging.ImageFormat.Jpeg)
+                        baIcon = msIcon.ToArray
 
-                        msPDF.Close()
+                        msIcon.Close()
                         ' Each object goes one row down and one column right of the one before, so
                         ' the embedded objects do not cover each other exactly.
-                        oleIndex = wrksht.OleObjects.Add(intRow, intCol, bm.Height, bm.Width, baPDF)
+                        oleIndex = wrksht.OleObjects.Add(intRow, intCol, bm.Height, bm.Width, baIcon)
                         wrksht.OleObjects(oleIndex).ObjectData = btData
                         wrksht.OleObjects(oleIndex).DisplayAsIcon = False
                         wrksht.OleObjects(oleIndex).FileFormatType = Aspose.Cells.FileFormatType.Pdf
