@@ -1084,8 +1084,7 @@ Public Module CPMarkingObjects
         Public Function Clone() As Object Implements System.ICloneable.Clone
             ' The clone is rebuilt through the full constructor, so the border width is validated
             ' again and the two colours are copied.
-            Dim r As New CPRectangle(Rectangle.X, Rectangle.Y, Rectangle.Width, Rectangle.Height, BorderWidth, BorderColor, FillColor)
-            Return r
+            Return New CPRectangle(Rectangle.X, Rectangle.Y, Rectangle.Width, Rectangle.Height, BorderWidth, BorderColor, FillColor)
         End Function
     End Class
     ''' <summary>Represents a collection of CPRectangle objects. Provides methods used to
