@@ -56,49 +56,49 @@ Public Class GHGWrapper
 
         ' Read the XML file.
         Dim sr As StringReader = Nothing
-        Dim s As String
+        Dim xmlText As String
         Dim readerSettings As New XmlReaderSettings
         Dim xmlReader As XmlReader = Nothing
-        Dim x As XmlSerializer = Nothing
+        Dim serializer As XmlSerializer = Nothing
         Try
             ' Read XML as raw text data so that we can fix storage of comment nodes.
-            s = File.ReadAllText(filename, System.Text.Encoding.UTF8)
+            xmlText = File.ReadAllText(filename, System.Text.Encoding.UTF8)
             ' When the file uses "ghg:" prefixes, the default namespace declaration is rewritten
             ' as a "ghg" prefix declaration so that the prefixed element names are bound to the
             ' schema namespace. Files without the prefix are left unchanged.
-            If s.Contains("<ghg:") Then
-                s = s.Replace("xmlns=""http://www.ccdsupport.com/schema/ghg""", "xmlns:ghg=""http://www.ccdsupport.com/schema/ghg""")
+            If xmlText.Contains("<ghg:") Then
+                xmlText = xmlText.Replace("xmlns=""http://www.ccdsupport.com/schema/ghg""", "xmlns:ghg=""http://www.ccdsupport.com/schema/ghg""")
             End If
             ' This reverses the wrapping done in WriteToStream. LantarelComment elements are saved
             ' inside XML comments, so they must be uncommented here before the serializer sees
             ' them. The two pairs of replacements must stay exact mirror images, or the extra data
             ' is lost on the next read.
-            s = s.Replace("<!--<LantarelComment>", "<LantarelComment>")
-            s = s.Replace("</LantarelComment>-->", "</LantarelComment>")
+            xmlText = xmlText.Replace("<!--<LantarelComment>", "<LantarelComment>")
+            xmlText = xmlText.Replace("</LantarelComment>-->", "</LantarelComment>")
 
-            sr = New StringReader(s)
+            sr = New StringReader(xmlText)
             xmlReader = XmlReader.Create(sr, readerSettings)
 
-            x = New XmlSerializer(GetType(GHGDataType))
+            serializer = New XmlSerializer(GetType(GHGDataType))
             ' CanDeserialize checks only whether the root element matches GHGDataType. A file with
             ' a different root is rejected here, without raising an exception.
-            If Not x.CanDeserialize(xmlReader) Then
+            If Not serializer.CanDeserialize(xmlReader) Then
                 RaiseMessage(SeverityLevel.ErrorSevereModerate, Reflection.Assembly.GetExecutingAssembly().GetName().Name & "-0002", String.Format("Can't deserialize XML GHG data in '{0}'.", filename))
                 Return False
             End If
             ' Unknown nodes are reported only as debug messages. They never cause the read to
             ' fail, and their content is not kept in GHG.
-            AddHandler x.UnknownNode, AddressOf DeserializationEventHandler_UnknownNode
+            AddHandler serializer.UnknownNode, AddressOf DeserializationEventHandler_UnknownNode
 
             RaiseMessage(SeverityLevel.DebugOnly, Reflection.Assembly.GetExecutingAssembly().GetName().Name & "-0003", String.Format("Deserializing '{0}'...", filename))
-            ghgField = CType(x.Deserialize(xmlReader), GHGDataType)
-            RemoveHandler x.UnknownNode, AddressOf DeserializationEventHandler_UnknownNode
+            ghgField = CType(serializer.Deserialize(xmlReader), GHGDataType)
+            RemoveHandler serializer.UnknownNode, AddressOf DeserializationEventHandler_UnknownNode
 
         Catch ex As Exception
             RaiseMessage(SeverityLevel.ErrorSevereModerate, Reflection.Assembly.GetExecutingAssembly().GetName().Name & "-0004", String.Format("Can't deserialize XML GHG data from '{0}'. {1}", filename, ex.Message), ex)
             Return False
         Finally
-            x = Nothing
+            serializer = Nothing
             If Not xmlReader Is Nothing Then
                 xmlReader.Close()
                 xmlReader = Nothing
@@ -196,7 +196,7 @@ Public Class GHGWrapper
     Private Function WriteToStream(s As Stream, Optional closeStreamWhenDone As Boolean = True) As Boolean
         If ghgField Is Nothing Then Return False
 
-        Dim x As XmlSerializer = Nothing
+        Dim serializer As XmlSerializer = Nothing
 
         Try
 
@@ -218,14 +218,14 @@ Public Class GHGWrapper
 
             ' Serialize the document in XML format to a temporary stream first.
             Dim tempStream As New MemoryStream
-            x = New XmlSerializer(GetType(GHGDataType))
+            serializer = New XmlSerializer(GetType(GHGDataType))
             ' Writing UTF8Encoding(False) means the output has no byte-order mark. The same
             ' encoding is used for the final output stream.
             Dim xw As New XmlTextWriter(tempStream, New System.Text.UTF8Encoding(False))
             xw.Formatting = Formatting.Indented
             xw.WriteStartDocument()
             xw.WriteComment(String.Format(" Generated at {0:yyyy/MM/dd HH:mm:ss} by {1} (assembly {2}). ", DateTime.Now, My.Application.Info.AssemblyName, My.Application.Info.Version))
-            x.Serialize(xw, ghgField)
+            serializer.Serialize(xw, ghgField)
 
             ' Read the text back before closing the writer, because closing the XmlTextWriter also
             ' closes tempStream. Reading from position 0 picks up the comment and the serialized
@@ -235,7 +235,7 @@ Public Class GHGWrapper
             xw.Close()
             xw = Nothing
 
-            x = Nothing
+            serializer = Nothing
 
             ' Save all the XML data to the output stream.
 
@@ -263,7 +263,7 @@ Public Class GHGWrapper
             Return False
 
         Finally
-            x = Nothing
+            serializer = Nothing
             ' When closing was requested, the caller's stream is closed on both success and
             ' failure, so it must not be used afterwards.
             If closeStreamWhenDone AndAlso Not s Is Nothing Then s.Close() : s = Nothing
