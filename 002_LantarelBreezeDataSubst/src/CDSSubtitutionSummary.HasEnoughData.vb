@@ -590,7 +590,7 @@ Partial Public Class CDSSubtitutionSummary
                                             'But we haven't reached the beginning of our targeted hour.
                                             bdone2 = True
                                         ElseIf intstarthourindex >= intTargetIndex Then
-                                            'We have gotten to our end of our look back.  CEM-1553
+                                            'We have gotten to our end of our look back.
                                             bdone2 = True
                                         Else
                                             intstarthourindex += 1
@@ -609,7 +609,7 @@ Partial Public Class CDSSubtitutionSummary
                                 'End the while, We have had 720 hours of both fuels in the year
                                 done = True
                             ElseIf intstarthourindex >= intTargetIndex Then
-                                'We have gotten to our end of our look back.  CEM-1553
+                                'We have gotten to our end of our look back.
                                 done = True
                             Else
                                 intNewStartIndex += 1
@@ -665,7 +665,7 @@ Partial Public Class CDSSubtitutionSummary
                                                 'But we haven't reached the beginning of our targeted hour.
                                                 bdone2 = True
                                             ElseIf intstarthourindex >= intTargetIndex Then
-                                                'We have gotten to our end of our look back.  CEM-1553
+                                                'We have gotten to our end of our look back.
                                                 bdone2 = True
                                             Else
                                                 intstarthourindex += 1
@@ -681,7 +681,7 @@ Partial Public Class CDSSubtitutionSummary
                                     'End the while, We have had 720 hours of both fuels in the year
                                     done = True
                                 ElseIf intstarthourindex >= intTargetIndex Then
-                                    'We have gotten to our end of our look back.  CEM-1553
+                                    'We have gotten to our end of our look back.
                                     done = True
                                 Else
                                     intNewStartIndex += 1
@@ -749,7 +749,7 @@ Partial Public Class CDSSubtitutionSummary
                                             'But we haven't reached the beginning of our targeted hour.
                                             bdone2 = True
                                         ElseIf intstarthourindex >= intTargetIndex Then
-                                            'We have gotten to our end of our look back.  CEM-1553
+                                            'We have gotten to our end of our look back.
                                             bdone2 = True
                                         Else
                                             intstarthourindex += 1
@@ -765,7 +765,7 @@ Partial Public Class CDSSubtitutionSummary
                                 'End the while, We have had 720 hours of both fuels in the year
                                 done = True
                             ElseIf intstarthourindex >= intTargetIndex Then
-                                'We have gotten to our end of our look back.  CEM-1553
+                                'We have gotten to our end of our look back.
                                 done = True
                             Else
                                 intNewStartIndex += 1
@@ -819,7 +819,7 @@ Partial Public Class CDSSubtitutionSummary
                                                 'But we haven't reached the beginning of our targeted hour.
                                                 bdone2 = True
                                             ElseIf intstarthourindex >= intTargetIndex Then
-                                                'We have gotten to our end of our look back.  CEM-1553
+                                                'We have gotten to our end of our look back.
                                                 bdone2 = True
                                             Else
                                                 intstarthourindex += 1
@@ -835,7 +835,7 @@ Partial Public Class CDSSubtitutionSummary
                                     'End the while, We have had 720 hours of both fuels in the year
                                     done = True
                                 ElseIf intstarthourindex >= intTargetIndex Then
-                                    'We have gotten to our end of our look back.  CEM-1553
+                                    'We have gotten to our end of our look back.
                                     done = True
                                 Else
                                     intNewStartIndex += 1
