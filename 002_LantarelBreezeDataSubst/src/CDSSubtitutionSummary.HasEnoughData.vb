@@ -543,7 +543,7 @@ Partial Public Class CDSSubtitutionSummary
                         Return True
                     End If
                 Case CDSSubstitutionRules.StandardFuel, CDSSubstitutionRules.OpBinFuel, CDSSubstitutionRules.NonOpBinFuel
-                    Dim intoildays As Integer, intcofiredays As Integer
+                    Dim intOilHours As Integer, intCoFiredHours As Integer
                     Dim intstarthourindex As Integer, bdone2 As Boolean
                     Dim bAnnual As Boolean
                     ' bAnnual is True only when more than one fuel is defined on the setup
@@ -556,8 +556,8 @@ Partial Public Class CDSSubtitutionSummary
                     If blnUseRawData Then
                         intNewStartIndex = 0
                         done = False
-                        intoildays = 0
-                        intcofiredays = 0
+                        intOilHours = 0
+                        intCoFiredHours = 0
                         While done = False  'Loop until enough good values are detected
                             ' Only Good blocks are walked value by value. Any other block is
                             ' skipped whole.
@@ -568,21 +568,21 @@ Partial Public Class CDSSubtitutionSummary
                                     While bdone2 = False
                                         ' A value whose fuel status equals CoFiredFuel counts
                                         ' as co-fired. Every other value counts toward
-                                        ' intoildays. Both counts stop at 720, so they can
+                                        ' intOilHours. Both counts stop at 720, so they can
                                         ' never pass it.
                                         If CInt(FindFuelStatus(intstarthourindex).Value) = CoFiredFuel Then
-                                            If intcofiredays < CDSDefs.CDSFuel_NeededOpHours Then
-                                                intcofiredays += 1
+                                            If intCoFiredHours < CDSDefs.CDSFuel_NeededOpHours Then
+                                                intCoFiredHours += 1
                                             End If
                                         Else
-                                            If intoildays < CDSDefs.CDSFuel_NeededOpHours Then
-                                                intoildays += 1
+                                            If intOilHours < CDSDefs.CDSFuel_NeededOpHours Then
+                                                intOilHours += 1
                                             End If
                                         End If
-                                        If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
+                                        If bAnnual = False AndAlso intOilHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                             'End the while, We have had moer than 720 consecutive hours of the same fuel type.
                                             bdone2 = True
-                                        ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
+                                        ElseIf intOilHours >= CDSDefs.CDSFuel_NeededOpHours AndAlso intCoFiredHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                             'End the while, We have had 720 hours of both fuels in the year
                                             bdone2 = True
                                         ElseIf intstarthourindex >= _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 Then
@@ -602,10 +602,10 @@ Partial Public Class CDSSubtitutionSummary
                                     ' the lookback.
                                     intstarthourindex = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1
                             End Select
-                            If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
+                            If bAnnual = False AndAlso intOilHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                 'exit the while.  We have had more than 720 consecutive hours of the same fuel type.
                                 done = True
-                            ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
+                            ElseIf intOilHours >= CDSDefs.CDSFuel_NeededOpHours AndAlso intCoFiredHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                 'End the while, We have had 720 hours of both fuels in the year
                                 done = True
                             ElseIf intstarthourindex >= intTargetIndex Then
@@ -620,9 +620,9 @@ Partial Public Class CDSSubtitutionSummary
                         End While
                         ' The result is True when several fuels are defined and 720
                         ' non-co-fired values were seen, or when both counts reached 720.
-                        If bAnnual AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
+                        If bAnnual AndAlso intOilHours >= CDSDefs.CDSFuel_NeededOpHours Then
                             Return True
-                        ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
+                        ElseIf intOilHours >= CDSDefs.CDSFuel_NeededOpHours AndAlso intCoFiredHours >= CDSDefs.CDSFuel_NeededOpHours Then
                             Return True
                         End If
                     Else
@@ -637,8 +637,8 @@ Partial Public Class CDSSubtitutionSummary
                             intNewStartIndex = 0
                             'Just setting up the loop
                             done = False
-                            intoildays = 0
-                            intcofiredays = 0
+                            intOilHours = 0
+                            intCoFiredHours = 0
                             While done = False  'Loop until enough good values are detected
                                 Select Case _sbaStatusBlocks(intNewStartIndex).intValidity 'Check where to start the loop
                                     Case Is = CDSValidityTags.Good 'Quarters with data don't calculate the first hour date of the block.
@@ -646,18 +646,18 @@ Partial Public Class CDSSubtitutionSummary
                                         bdone2 = False
                                         While bdone2 = False
                                             If CInt(FindFuelStatus(intstarthourindex).Value) = CoFiredFuel Then
-                                                If intcofiredays < CDSDefs.CDSFuel_NeededOpHours Then
-                                                    intcofiredays += 1
+                                                If intCoFiredHours < CDSDefs.CDSFuel_NeededOpHours Then
+                                                    intCoFiredHours += 1
                                                 End If
                                             Else
-                                                If intoildays < CDSDefs.CDSFuel_NeededOpHours Then
-                                                    intoildays += 1
+                                                If intOilHours < CDSDefs.CDSFuel_NeededOpHours Then
+                                                    intOilHours += 1
                                                 End If
                                             End If
-                                            If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
+                                            If bAnnual = False AndAlso intOilHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                                 'End the while, We have had moer than 720 consecutive hours of the same fuel type.
                                                 bdone2 = True
-                                            ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
+                                            ElseIf intOilHours >= CDSDefs.CDSFuel_NeededOpHours AndAlso intCoFiredHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                                 'End the while, We have had 720 hours of both fuels in the year
                                                 bdone2 = True
                                             ElseIf intstarthourindex >= _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 Then
@@ -674,10 +674,10 @@ Partial Public Class CDSSubtitutionSummary
                                     Case Else
                                         intstarthourindex = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1
                                 End Select
-                                If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
+                                If bAnnual = False AndAlso intOilHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                     'exit the while.  We have had more than 720 consecutive hours of the same fuel type.
                                     done = True
-                                ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
+                                ElseIf intOilHours >= CDSDefs.CDSFuel_NeededOpHours AndAlso intCoFiredHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                     'End the while, We have had 720 hours of both fuels in the year
                                     done = True
                                 ElseIf intstarthourindex >= intTargetIndex Then
@@ -690,11 +690,11 @@ Partial Public Class CDSSubtitutionSummary
                                     done = True
                                 End If
                             End While
-                            If bAnnual AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
+                            If bAnnual AndAlso intOilHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                 ' And True keeps the flag as it was, so one failing fuel makes
                                 ' the whole check fail.
                                 blnCountNonCoFireHours = blnCountNonCoFireHours And True
-                            ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
+                            ElseIf intOilHours >= CDSDefs.CDSFuel_NeededOpHours AndAlso intCoFiredHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                 blnCountNonCoFireHours = blnCountNonCoFireHours And True
                             Else
                                 blnCountNonCoFireHours = False
@@ -707,7 +707,7 @@ Partial Public Class CDSSubtitutionSummary
                 ' Same walk as the standard fuel rules. A value is counted only when
                 ' MonthIsOzoneSeason accepts the month taken at the start of its block.
                 Case CDSSubstitutionRules.OzoneOnlyFuel
-                    Dim intoildays As Integer, intcofiredays As Integer
+                    Dim intOilHours As Integer, intCoFiredHours As Integer
                     Dim intstarthourindex As Integer, dtmHour As Date, bdone2 As Boolean
                     Dim bAnnual As Boolean
                     If _intDefinedFuelCount <= 1 Then
@@ -718,8 +718,8 @@ Partial Public Class CDSSubtitutionSummary
                     If blnUseRawData Then
                         intNewStartIndex = 0
                         done = False
-                        intoildays = 0
-                        intcofiredays = 0
+                        intOilHours = 0
+                        intCoFiredHours = 0
                         While done = False  'Loop until enough good values are detected
                             Select Case _sbaStatusBlocks(intNewStartIndex).intValidity 'Check where to start the loop
                                 Case Is = CDSValidityTags.Good 'Quarters with data don't calculate the first hour date of the block.
@@ -730,18 +730,18 @@ Partial Public Class CDSSubtitutionSummary
                                     bdone2 = False
                                     While bdone2 = False
                                         If CInt(FindFuelStatus(intstarthourindex).Value) = CoFiredFuel Then
-                                            If intcofiredays < CDSDefs.CDSFuel_NeededOpHours AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
-                                                intcofiredays += 1
+                                            If intCoFiredHours < CDSDefs.CDSFuel_NeededOpHours AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
+                                                intCoFiredHours += 1
                                             End If
                                         Else
-                                            If intoildays < CDSDefs.CDSFuel_NeededOpHours AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
-                                                intoildays += 1
+                                            If intOilHours < CDSDefs.CDSFuel_NeededOpHours AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
+                                                intOilHours += 1
                                             End If
                                         End If
-                                        If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
+                                        If bAnnual = False AndAlso intOilHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                             'exit the while.  We have had moer than 720 consecutive hours of the same fuel type.
                                             bdone2 = True
-                                        ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
+                                        ElseIf intOilHours >= CDSDefs.CDSFuel_NeededOpHours AndAlso intCoFiredHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                             'End the while, We have had 720 hours of both fuels in the year
                                             bdone2 = True
                                         ElseIf intstarthourindex >= _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 Then
@@ -758,10 +758,10 @@ Partial Public Class CDSSubtitutionSummary
                                 Case Else
                                     intstarthourindex = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1
                             End Select
-                            If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
+                            If bAnnual = False AndAlso intOilHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                 'exit the while.  We have had moer than 720 consecutive hours of the same fuel type.
                                 done = True
-                            ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
+                            ElseIf intOilHours >= CDSDefs.CDSFuel_NeededOpHours AndAlso intCoFiredHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                 'End the while, We have had 720 hours of both fuels in the year
                                 done = True
                             ElseIf intstarthourindex >= intTargetIndex Then
@@ -776,9 +776,9 @@ Partial Public Class CDSSubtitutionSummary
                         End While
                         ' Same return rule as the standard fuel case, using only values
                         ' counted in ozone season.
-                        If bAnnual AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
+                        If bAnnual AndAlso intOilHours >= CDSDefs.CDSFuel_NeededOpHours Then
                             Return True
-                        ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
+                        ElseIf intOilHours >= CDSDefs.CDSFuel_NeededOpHours AndAlso intCoFiredHours >= CDSDefs.CDSFuel_NeededOpHours Then
                             Return True
                         End If
                     Else
@@ -790,8 +790,8 @@ Partial Public Class CDSSubtitutionSummary
                             intNewStartIndex = 0
                             'Just setting up the loop
                             done = False
-                            intoildays = 0
-                            intcofiredays = 0
+                            intOilHours = 0
+                            intCoFiredHours = 0
                             While done = False  'Loop until enough good values are detected
                                 Select Case _sbaStatusBlocks(intNewStartIndex).intValidity 'Check where to start the loop
                                     Case Is = CDSValidityTags.Good 'Quarters with data don't calculate the first hour date of the block.
@@ -800,18 +800,18 @@ Partial Public Class CDSSubtitutionSummary
                                         bdone2 = False
                                         While bdone2 = False
                                             If CInt(FindFuelStatus(intstarthourindex).Value) = CoFiredFuel Then
-                                                If intcofiredays < CDSDefs.CDSFuel_NeededOpHours AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
-                                                    intcofiredays += 1
+                                                If intCoFiredHours < CDSDefs.CDSFuel_NeededOpHours AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
+                                                    intCoFiredHours += 1
                                                 End If
                                             Else
-                                                If intoildays < CDSDefs.CDSFuel_NeededOpHours AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
-                                                    intoildays += 1
+                                                If intOilHours < CDSDefs.CDSFuel_NeededOpHours AndAlso MonthIsOzoneSeason(dtmHour.Month) Then
+                                                    intOilHours += 1
                                                 End If
                                             End If
-                                            If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
+                                            If bAnnual = False AndAlso intOilHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                                 'exit the while.  We have had moer than 720 consecutive hours of the same fuel type.
                                                 bdone2 = True
-                                            ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
+                                            ElseIf intOilHours >= CDSDefs.CDSFuel_NeededOpHours AndAlso intCoFiredHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                                 'End the while, We have had 720 hours of both fuels in the year
                                                 bdone2 = True
                                             ElseIf intstarthourindex >= _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1 Then
@@ -828,10 +828,10 @@ Partial Public Class CDSSubtitutionSummary
                                     Case Else
                                         intstarthourindex = _sbaStatusBlocks(intNewStartIndex).intStartIndex + _sbaStatusBlocks(intNewStartIndex).intBlockSize - 1
                                 End Select
-                                If bAnnual = False AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
+                                If bAnnual = False AndAlso intOilHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                     'exit the while.  We have had moer than 720 consecutive hours of the same fuel type.
                                     done = True
-                                ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
+                                ElseIf intOilHours >= CDSDefs.CDSFuel_NeededOpHours AndAlso intCoFiredHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                     'End the while, We have had 720 hours of both fuels in the year
                                     done = True
                                 ElseIf intstarthourindex >= intTargetIndex Then
@@ -844,9 +844,9 @@ Partial Public Class CDSSubtitutionSummary
                                     done = True
                                 End If
                             End While
-                            If bAnnual AndAlso intoildays >= CDSDefs.CDSFuel_NeededOpHours Then
+                            If bAnnual AndAlso intOilHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                 blnCountNonCoFireHours = blnCountNonCoFireHours And True
-                            ElseIf intoildays >= CDSDefs.CDSFuel_NeededOpHours AndAlso intcofiredays >= CDSDefs.CDSFuel_NeededOpHours Then
+                            ElseIf intOilHours >= CDSDefs.CDSFuel_NeededOpHours AndAlso intCoFiredHours >= CDSDefs.CDSFuel_NeededOpHours Then
                                 blnCountNonCoFireHours = blnCountNonCoFireHours And True
                             Else
                                 blnCountNonCoFireHours = False
