@@ -280,28 +280,28 @@ Partial Class EditorData
 
         ' CalGoodness2.0:  inform user if a sequence of
         ' consecutive duplicate cals then only the last one passes
-        Dim daysmatched As List(Of IDailyQAData)
+        Dim duplicateTests As List(Of IDailyQAData)
         Dim hasMatch As Boolean
         Dim indr As Xceed.Grid.DataRow
         ' This pass runs after the row loop because SetRowCellTags has by then set the ZERODUP and
         ' SPANDUP cells to True on every flagged row. The checks below read those cells across
         ' rows, so they need every row marked first.
         For Each onecr As OneCalConflict In miscConflicts
-            daysmatched = Nothing
+            duplicateTests = Nothing
             hasMatch = False
             indr = Nothing
             ' A group already has a pass when any listed duplicate, or the conflict's own test,
             ' still has its duplicate cell False. CBool of an empty cell value is False, so a cell
             ' that was never set also counts as a pass.
             If onecr.AffectedEntries.Contains(CalAffectedEntry.ZeroDuplicate) Then
-                daysmatched = onecr.DuplicateTests
+                duplicateTests = onecr.DuplicateTests
                 hasMatch = False
 
-                If daysmatched IsNot Nothing Then
+                If duplicateTests IsNot Nothing Then
                     indr = Nothing
-                    For Each dm As IDailyQAData In daysmatched
-                        If dm IsNot Nothing AndAlso calToGCIndexDict.ContainsKey(dm) Then
-                            indr = gcCalibrations.DataRows(calToGCIndexDict(dm))
+                    For Each dupTest As IDailyQAData In duplicateTests
+                        If dupTest IsNot Nothing AndAlso calToGCIndexDict.ContainsKey(dupTest) Then
+                            indr = gcCalibrations.DataRows(calToGCIndexDict(dupTest))
                         End If
                         If indr IsNot Nothing Then
                             hasMatch = Not CBool(indr.Cells(MCONST_CALCOLUMN_ZERODUP).Value)
@@ -329,8 +329,8 @@ Partial Class EditorData
                         ' from above, and that row is cleared instead.
                         Dim successCal As IDailyQAData = Nothing
 
-                        If daysmatched.Count > 0 Then
-                            successCal = daysmatched(daysmatched.Count - 1)
+                        If duplicateTests.Count > 0 Then
+                            successCal = duplicateTests(duplicateTests.Count - 1)
                         End If
 
                         If successCal IsNot Nothing AndAlso calToGCIndexDict.ContainsKey(successCal) Then
@@ -349,15 +349,15 @@ Partial Class EditorData
             ' This applies the same rule as the zero block above, to the SPANDUP column. A
             ' conflict carrying both entries is resolved in both columns.
             If onecr.AffectedEntries.Contains(CalAffectedEntry.SpanDuplicate) Then
-                daysmatched = onecr.DuplicateTests
+                duplicateTests = onecr.DuplicateTests
                 hasMatch = False
 
-                If daysmatched IsNot Nothing Then
+                If duplicateTests IsNot Nothing Then
                     indr = Nothing
 
-                    For Each dm As IDailyQAData In daysmatched
-                        If dm IsNot Nothing AndAlso calToGCIndexDict.ContainsKey(dm) Then
-                            indr = gcCalibrations.DataRows(calToGCIndexDict(dm))
+                    For Each dupTest As IDailyQAData In duplicateTests
+                        If dupTest IsNot Nothing AndAlso calToGCIndexDict.ContainsKey(dupTest) Then
+                            indr = gcCalibrations.DataRows(calToGCIndexDict(dupTest))
                         End If
                         If indr IsNot Nothing Then
                             hasMatch = Not CBool(indr.Cells(MCONST_CALCOLUMN_SPANDUP).Value)
@@ -381,8 +381,8 @@ Partial Class EditorData
                     If Not hasMatch Then
                         Dim successCal As IDailyQAData = Nothing
 
-                        If daysmatched.Count > 0 Then
-                            successCal = daysmatched(daysmatched.Count - 1)
+                        If duplicateTests.Count > 0 Then
+                            successCal = duplicateTests(duplicateTests.Count - 1)
                         End If
 
                         If successCal IsNot Nothing AndAlso calToGCIndexDict.ContainsKey(successCal) Then
