@@ -122,16 +122,16 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
                         Dim shutdowns = di.Utils_MATSShutdownCodes()
 
                         Dim normals As New List(Of Integer)
-                        For Each ie As PCFunctions.PCEnum In [Enum].GetValues(GetType(PCFunctions.PCEnum))
-                            If PCFunctions.IsProcessCode(ie) Then
+                        For Each pc As PCFunctions.PCEnum In [Enum].GetValues(GetType(PCFunctions.PCEnum))
+                            If PCFunctions.IsProcessCode(pc) Then
                                 ' Enum.GetValues returns every member, including aliases that
                                 ' share a value, so Contains keeps each numeric code once. Codes
                                 ' in the startup or shutdown lists are left out, so each code
                                 ' appears under one header only.
-                                If Not normals.Contains(CInt(ie)) _
-                                    AndAlso Not startups.Contains(CInt(ie)) _
-                                    AndAlso Not shutdowns.Contains(CInt(ie)) Then
-                                    normals.Add(CInt(ie))
+                                If Not normals.Contains(CInt(pc)) _
+                                    AndAlso Not startups.Contains(CInt(pc)) _
+                                    AndAlso Not shutdowns.Contains(CInt(pc)) Then
+                                    normals.Add(CInt(pc))
                                 End If
                             End If
                         Next
@@ -169,13 +169,13 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 
                     Case GridPCGrouping.Permit
                         Dim pcs As New List(Of PCFunctions.PCEnum)
-                        For Each ie As PCFunctions.PCEnum In [Enum].GetValues(GetType(PCFunctions.PCEnum))
-                            If PCFunctions.IsProcessCode(ie) Then
+                        For Each pc As PCFunctions.PCEnum In [Enum].GetValues(GetType(PCFunctions.PCEnum))
+                            If PCFunctions.IsProcessCode(pc) Then
                                 ' Aliased enum members share a value, and this check keeps each
                                 ' code to a single item.
-                                If Not pcs.Contains(ie) Then
-                                    pcs.Add(ie)
-                                    Dim item = New ProcessCodeGridComboBoxItem(ie, di.Utils_GetLongPCName(ie), False)
+                                If Not pcs.Contains(pc) Then
+                                    pcs.Add(pc)
+                                    Dim item = New ProcessCodeGridComboBoxItem(pc, di.Utils_GetLongPCName(pc), False)
                                     lst.Add(item)
                                 End If
                             End If
