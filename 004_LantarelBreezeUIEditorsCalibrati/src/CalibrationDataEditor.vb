@@ -58,10 +58,10 @@ Partial Public Class CalibrationDataEditor
             If mMP.IsSimplex_ Then
                 monitorLocIDs.Add(mMP.SimplexUnit_.ID_)
             Else
-                For Each t As UnitStackConfigurationData In mMP.UnitStackConfigurationData
-                    If t.IsConfigurationActive_(mFirstDateInQuarter, lastDateTimeInQuarter) Then
-                        If Not monitorLocIDs.Contains(t.StackPipeID) AndAlso Not String.IsNullOrEmpty(t.StackPipeID) Then monitorLocIDs.Add(t.StackPipeID)
-                        If Not monitorLocIDs.Contains(t.UnitID) AndAlso Not String.IsNullOrEmpty(t.UnitID) Then monitorLocIDs.Add(t.UnitID)
+                For Each usc As UnitStackConfigurationData In mMP.UnitStackConfigurationData
+                    If usc.IsConfigurationActive_(mFirstDateInQuarter, lastDateTimeInQuarter) Then
+                        If Not monitorLocIDs.Contains(usc.StackPipeID) AndAlso Not String.IsNullOrEmpty(usc.StackPipeID) Then monitorLocIDs.Add(usc.StackPipeID)
+                        If Not monitorLocIDs.Contains(usc.UnitID) AndAlso Not String.IsNullOrEmpty(usc.UnitID) Then monitorLocIDs.Add(usc.UnitID)
                     End If
                 Next
             End If
