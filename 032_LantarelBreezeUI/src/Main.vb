@@ -415,7 +415,7 @@ Public Class Main
     Public Sub UpdateQFURelatedStuff()
         Dim ok As Boolean
         Dim enableQuals As Boolean
-        Dim enableIsLKM As Boolean
+        Dim enableIsLME As Boolean
         Dim enableUsesFlow As Boolean
         Dim enableUsesLoad As Boolean
         Dim enableReportsMATS As Boolean
@@ -488,7 +488,7 @@ Public Class Main
                 ' define Appendix E, IsAppE ends False. An empty unit list leaves IsAppE True and
                 ' every other flag False.
                 enableQuals = False
-                enableIsLKM = False
+                enableIsLME = False
                 enableUsesFlow = False
                 enableUsesLoad = False
                 enableReportsMATS = False
@@ -528,7 +528,7 @@ Public Class Main
                 SubpartTTTTUnitsEditor.ResetDisplayedData()
 
                 ' Now enable the workspaces.
-                BreezeTaskPanel1.IsLME = enableIsLKM
+                BreezeTaskPanel1.IsLME = enableIsLME
                 BreezeTaskPanel1.IsAppE = enableAppE
                 BreezeTaskPanel1.UsesFlowMonitor = enableUsesFlow
                 BreezeTaskPanel1.CanUpdateQualifications = enableQuals
