@@ -195,32 +195,32 @@ Public Class AutoGenEM
     ''' Shows an error and returns Nothing if any part of the configuration cannot be read into the
     ''' QFU. SelectQFUDialog builds its QFU here too.
     ''' </summary>
-    Friend Shared Function GetQFU(ByVal firstDateInQtr As Date, ByVal f As BreezeConfigFacility, ByVal u As BreezeConfigFacilityUnit, ByVal d As BreezeConfigFacilityDahsInfo) As UserQFU
+    Friend Shared Function GetQFU(ByVal firstDateInQtr As Date, ByVal facility As BreezeConfigFacility, ByVal unit As BreezeConfigFacilityUnit, ByVal dahsInfo As BreezeConfigFacilityDahsInfo) As UserQFU
         Dim result As New UserQFU
         Try
             result.FirstDateInQuarter = firstDateInQtr
-            result.ORIS = CInt(f.ORIS)
-            result.FacilityName = f.FacilityName
-            result.UnitID = u.UnitID
-            result.UnitFolder = u.UnitFolder
-            result.MonPlanFileFromUser = u.UnitMonPlanFile
-            result.SubpartTTTTVisible = u.IsSubpartTTTTEnabled
+            result.ORIS = CInt(facility.ORIS)
+            result.FacilityName = facility.FacilityName
+            result.UnitID = unit.UnitID
+            result.UnitFolder = unit.UnitFolder
+            result.MonPlanFileFromUser = unit.UnitMonPlanFile
+            result.SubpartTTTTVisible = unit.IsSubpartTTTTEnabled
 
-            For Each aUsagePeriod As BreezeConfigFacilityUnitLKAnalyzerUsagePeriod In (u.LikeKindAnalyzerUsage)
+            For Each aUsagePeriod As BreezeConfigFacilityUnitLKAnalyzerUsagePeriod In (unit.LikeKindAnalyzerUsage)
                 result.LKAnalyzerUsagePeriods.Add(aUsagePeriod.Clone2)
             Next
 
-            For Each aPeriod As BreezeConfigFacilityUnitDataImportOverridePeriod In (u.DataImportOverridePeriods)
+            For Each aPeriod As BreezeConfigFacilityUnitDataImportOverridePeriod In (unit.DataImportOverridePeriods)
                 result.DataImportOverridePeriods.Add(aPeriod.Clone2)
             Next
 
-            For Each aTTTTUnit As BreezeConfigSubpartTTTTUnit In (u.SubpartTTTTUnits)
+            For Each aTTTTUnit As BreezeConfigSubpartTTTTUnit In (unit.SubpartTTTTUnits)
                 result.SubpartTTTTUnits.Add(aTTTTUnit.Clone2)
             Next
 
-            result.ConfigDB = d.CedarConfigDB
-            result.DataDB = d.CedarDataDB
-            result.UserDB = d.CedarUserDB
+            result.ConfigDB = dahsInfo.CedarConfigDB
+            result.DataDB = dahsInfo.CedarDataDB
+            result.UserDB = dahsInfo.CedarUserDB
 
             ' Without CeDAR 4 database names the data is CeDAR 5's: the site and connections of its
             ' first DAHS (Cedar5.INI).
