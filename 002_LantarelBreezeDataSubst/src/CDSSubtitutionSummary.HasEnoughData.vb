@@ -136,7 +136,7 @@ Partial Public Class CDSSubtitutionSummary
                     ' counting pass below.
                     If intNewStartIndex >= _mdaRawData.DataCount Then
                         Exit Select
-                    ElseIf intNewStartIndex >= 8760 * 3 Then
+                    ElseIf intNewStartIndex >= CDSDefs.CDSMaxLookBackHours Then
                         Return True 'The beginning of the lookback is now beyond the start of the file.
                     End If
                 Case CDSDefs.CDSSubstitutionRules.StandardFuel, CDSDefs.CDSSubstitutionRules.OzoneOnlyFuel, _
@@ -163,7 +163,7 @@ Partial Public Class CDSSubtitutionSummary
                         End Select
                         If intNewStartIndex >= _mdaRawData.DataCount Then
                             Exit Select
-                        ElseIf intNewStartIndex >= 8760 * 3 Then
+                        ElseIf intNewStartIndex >= CDSDefs.CDSMaxLookBackHours Then
                             Return True 'The beginning of the lookback is now beyond the start of the file.
                         End If
                     Else
@@ -239,7 +239,7 @@ Partial Public Class CDSSubtitutionSummary
 
                             ' A fuel passes only if its start lies inside the data and at or
                             ' past index 26280.
-                            If intNewStartIndex < _mdaaFuelData(0).DataCount AndAlso intNewStartIndex >= 8760 * 3 Then
+                            If intNewStartIndex < _mdaaFuelData(0).DataCount AndAlso intNewStartIndex >= CDSDefs.CDSMaxLookBackHours Then
                                 ' And True leaves the flag unchanged, so the result is True
                                 ' only if no fuel set it False.
                                 blnCountNonCoFireHours = blnCountNonCoFireHours And True
