@@ -17,7 +17,7 @@ Partial Public Class CDSSubtitutionSummary
         Dim dblMaxValue As Double
         Dim blHaveBeforeHourAverage As Boolean
         Dim blHaveAfterHourAverage As Boolean
-        Dim intStatCount As Integer
+        Dim intTargetIndex As Integer
         Dim sdCurr As CDSSubstitutionData
         Dim mdPrevHour As CDSMonitorData
         Dim mdCurrHour As CDSMonitorData
@@ -61,11 +61,11 @@ Partial Public Class CDSSubtitutionSummary
             End If
         End If
 
-        ' intStatCount is the index of the first requested hour, and the window runs to
-        ' intStatCount + intDataCount - 1. Example: index 100 with a count of 24 covers 100 to
+        ' intTargetIndex is the index of the first requested hour, and the window runs to
+        ' intTargetIndex + intDataCount - 1. Example: index 100 with a count of 24 covers 100 to
         ' 123. intEndIndex carries the same start value for the ozone season checks.
-        intStatCount = DateToIndex(dtmTargetDate)
-        intEndIndex = intStatCount
+        intTargetIndex = DateToIndex(dtmTargetDate)
+        intEndIndex = intTargetIndex
         ' Both checks return the empty array on failure.
         If CheckIndexRanges(dtmTargetDate, intDataCount, blnUseRawData) = False Then Return sdaSubbedData
         If CheckDataArraySetups(blnUseRawData) = False Then Return sdaSubbedData
@@ -77,7 +77,7 @@ Partial Public Class CDSSubtitutionSummary
         End If
         ' Its result is not used, so running past the end of supplied data does not stop
         ' processing.
-        CheckEndOfSuppliedData(intStatCount, intDataCount, blnUseRawData)
+        CheckEndOfSuppliedData(intTargetIndex, intDataCount, blnUseRawData)
 
         ' Decides every availability lookup below: with an hourly array the value comes from
         ' _mdaAvail, otherwise from _avsAvailSummary.
@@ -191,13 +191,13 @@ Partial Public Class CDSSubtitutionSummary
 
                 'Some of the blocks in this sub rule type (specific fuel) have different approaches to fuel designations.
                 'Make sure that switch goes here and again below this level.
-                intCurrBlockIndex = FindStatusBlockIndex(intStatCount)
+                intCurrBlockIndex = FindStatusBlockIndex(intTargetIndex)
                 ' The loop continues while a block starts inside the window, so a block that
                 ' begins in the window and ends after it is still processed. The fuel and
                 ' ReplaceWithMax loops further down require the whole block to end inside the
                 ' window.
                 Do While intCurrBlockIndex < _sbaStatusBlocks.Length AndAlso _
-                _sbaStatusBlocks(intCurrBlockIndex).intStartIndex <= intStatCount + intDataCount - 1
+                _sbaStatusBlocks(intCurrBlockIndex).intStartIndex <= intTargetIndex + intDataCount - 1
 
                     ' Only invalid blocks produce records. Each block is handled on its own, but
                     ' the run of adjacent invalid blocks around it decides the availability, the
@@ -563,13 +563,13 @@ Partial Public Class CDSSubtitutionSummary
                                     sdCurr.FuelID = intReportedFuelID
 
                                     ' Every hour of the block is computed, including hours before
-                                    ' intStatCount. Only hours inside the window whose raw tag is
+                                    ' intTargetIndex. Only hours inside the window whose raw tag is
                                     ' replaceable are stored. Hours before the window still matter
                                     ' in the lookback loop, where their availability can change
                                     ' the band and rebuild the substitution arrays for later
                                     ' hours.
-                                    If intCurrIndex < intStatCount + intDataCount AndAlso _
-                                    intCurrIndex >= intStatCount AndAlso _
+                                    If intCurrIndex < intTargetIndex + intDataCount AndAlso _
+                                    intCurrIndex >= intTargetIndex AndAlso _
                                     sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                         ' The count is raised first, so StoreByIndex writes into
                                         ' the new last slot.
@@ -786,8 +786,8 @@ Partial Public Class CDSSubtitutionSummary
                                     sdCurr.FuelID = intReportedFuelID
                                     sdCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
 
-                                    If intCurrIndex < intStatCount + intDataCount AndAlso _
-                                    intCurrIndex >= intStatCount AndAlso _
+                                    If intCurrIndex < intTargetIndex + intDataCount AndAlso _
+                                    intCurrIndex >= intTargetIndex AndAlso _
                                     sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                         sdaSubbedData.DataCount += 1
                                         sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
@@ -1030,8 +1030,8 @@ Partial Public Class CDSSubtitutionSummary
                                     sdCurr.IsCoFire = blnIsCoFire
                                     sdCurr.FuelID = intReportedFuelID
 
-                                    If intCurrIndex < intStatCount + intDataCount AndAlso _
-                                    intCurrIndex >= intStatCount AndAlso _
+                                    If intCurrIndex < intTargetIndex + intDataCount AndAlso _
+                                    intCurrIndex >= intTargetIndex AndAlso _
                                     sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                         sdaSubbedData.DataCount += 1
                                         sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
@@ -1408,8 +1408,8 @@ Partial Public Class CDSSubtitutionSummary
                                     sdCurr.IsCoFire = blnIsCoFire
                                     sdCurr.FuelID = intReportedFuelID
 
-                                    If intCurrIndex < intStatCount + intDataCount AndAlso _
-                                    intCurrIndex >= intStatCount AndAlso _
+                                    If intCurrIndex < intTargetIndex + intDataCount AndAlso _
+                                    intCurrIndex >= intTargetIndex AndAlso _
                                     sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                         sdaSubbedData.DataCount += 1
                                         sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
@@ -1425,11 +1425,11 @@ Partial Public Class CDSSubtitutionSummary
             ' are used.
             Case CDSSubstitutionRules.OpBinFuel, CDSSubstitutionRules.NonOpBinFuel, CDSSubstitutionRules.StandardFuel, CDSSubstitutionRules.OzoneOnlyFuel
                 If blnUseRawData = True Then
-                    intCurrBlockIndex = FindStatusBlockIndex(intStatCount)
+                    intCurrBlockIndex = FindStatusBlockIndex(intTargetIndex)
                     ' The whole block must end inside the window, so a block that runs past the
                     ' last requested hour gets no records at all.
                     Do While intCurrBlockIndex < _sbaStatusBlocks.Length AndAlso _sbaStatusBlocks(intCurrBlockIndex).intStartIndex + _
-                    _sbaStatusBlocks(intCurrBlockIndex).intBlockSize - 1 <= intStatCount + intDataCount - 1
+                    _sbaStatusBlocks(intCurrBlockIndex).intBlockSize - 1 <= intTargetIndex + intDataCount - 1
                         If _sbaStatusBlocks(intCurrBlockIndex).intValidity = CDSValidityTags.Invalid Then
                             intEndInvalidBlock = FindLastInvalidBlockAfter(intCurrBlockIndex)
                             intEndSubbedDataIndex = _sbaStatusBlocks(intEndInvalidBlock).intStartIndex + _
@@ -1545,8 +1545,8 @@ Partial Public Class CDSSubtitutionSummary
                                     sdCurr.IsCoFire = True
                                 End If
 
-                                If intCurrIndex < intStatCount + intDataCount AndAlso _
-                                intCurrIndex >= intStatCount AndAlso _
+                                If intCurrIndex < intTargetIndex + intDataCount AndAlso _
+                                intCurrIndex >= intTargetIndex AndAlso _
                                 sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                     sdaSubbedData.DataCount += 1
                                     sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
@@ -1566,13 +1566,13 @@ Partial Public Class CDSSubtitutionSummary
                             ' Read at the first requested hour. When the maxima array has no entry
                             ' for this fuel, dblMaxValue keeps the previous fuel's value, or 0 for
                             ' the first fuel.
-                            dblMaxValue = CDbl(_mdaaFuelMaxes(intFuelIndex).RetrieveByIndex(intStatCount).Value)
+                            dblMaxValue = CDbl(_mdaaFuelMaxes(intFuelIndex).RetrieveByIndex(intTargetIndex).Value)
                         End If
 
                         RecalculateStatusBlocks(intFuelIndex)
-                        intCurrBlockIndex = FindStatusBlockIndex(intStatCount)
+                        intCurrBlockIndex = FindStatusBlockIndex(intTargetIndex)
                         Do While intCurrBlockIndex < _sbaStatusBlocks.Length AndAlso _sbaStatusBlocks(intCurrBlockIndex).intStartIndex + _
-                        _sbaStatusBlocks(intCurrBlockIndex).intBlockSize - 1 <= intStatCount + intDataCount - 1
+                        _sbaStatusBlocks(intCurrBlockIndex).intBlockSize - 1 <= intTargetIndex + intDataCount - 1
                             If _sbaStatusBlocks(intCurrBlockIndex).intValidity = CDSValidityTags.Invalid Then
                                 intEndInvalidBlock = FindLastInvalidBlockAfter(intCurrBlockIndex)
                                 intEndSubbedDataIndex = _sbaStatusBlocks(intEndInvalidBlock).intStartIndex + _
@@ -1686,8 +1686,8 @@ Partial Public Class CDSSubtitutionSummary
                                         sdCurr.IsCoFire = True
                                     End If
 
-                                    If intCurrIndex < intStatCount + intDataCount AndAlso _
-                                    intCurrIndex >= intStatCount AndAlso _
+                                    If intCurrIndex < intTargetIndex + intDataCount AndAlso _
+                                    intCurrIndex >= intTargetIndex AndAlso _
                                     sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                         sdaSubbedData.DataCount += 1
                                         sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
@@ -1712,10 +1712,10 @@ Partial Public Class CDSSubtitutionSummary
                 'this process handles data of variable time periods as well as invalid data blocks 
                 'that don't have and information (it doesn't look for the previous data point, it just
                 'uses the current one.
-                intCurrBlockIndex = FindStatusBlockIndex(intStatCount)
+                intCurrBlockIndex = FindStatusBlockIndex(intTargetIndex)
                 ' Same whole-block-in-window rule as the fuel path.
                 Do While intCurrBlockIndex < _sbaStatusBlocks.Length AndAlso _sbaStatusBlocks(intCurrBlockIndex).intStartIndex + _
-                _sbaStatusBlocks(intCurrBlockIndex).intBlockSize - 1 <= intStatCount + intDataCount - 1
+                _sbaStatusBlocks(intCurrBlockIndex).intBlockSize - 1 <= intTargetIndex + intDataCount - 1
                     If _sbaStatusBlocks(intCurrBlockIndex).intValidity = CDSValidityTags.Invalid Then
                         'invalid, replace with the max value
                         For intCurrIndex = _sbaStatusBlocks(intCurrBlockIndex).intStartIndex To _sbaStatusBlocks(intCurrBlockIndex).intStartIndex + _
@@ -1742,8 +1742,8 @@ Partial Public Class CDSSubtitutionSummary
                             sdCurr.ReplacedData = mdPrevHour
                             sdCurr.TimeStamp = _mdaRawData.IndexToDate(intCurrIndex)
 
-                            If intCurrIndex < intStatCount + intDataCount AndAlso _
-                            intCurrIndex >= intStatCount AndAlso _
+                            If intCurrIndex < intTargetIndex + intDataCount AndAlso _
+                            intCurrIndex >= intTargetIndex AndAlso _
                             sdCurr.PreviousData.IsTagNonReplaceable = False Then
                                 sdaSubbedData.DataCount += 1
                                 sdaSubbedData.StoreByIndex(sdaSubbedData.DataCount - 1, sdCurr)
