@@ -13,7 +13,6 @@ Partial Public Class CDSSubtitutionSummary
     ByVal intDataCount As Integer, ByVal blnDisplayMODC10MsgToUser As Boolean, _
     ByVal dblAvailabilityOverride As Nullable(Of Double)) As CDSSubstitutionDataArray
         Dim sdaSubbedData As New CDSSubstitutionDataArray
-        Dim intEndIndex As Integer
         Dim dblMaxValue As Double
         Dim blHaveBeforeHourAverage As Boolean
         Dim blHaveAfterHourAverage As Boolean
@@ -63,9 +62,8 @@ Partial Public Class CDSSubtitutionSummary
 
         ' intTargetIndex is the index of the first requested hour, and the window runs to
         ' intTargetIndex + intDataCount - 1. Example: index 100 with a count of 24 covers 100 to
-        ' 123. intEndIndex carries the same start value for the ozone season checks.
+        ' 123.
         intTargetIndex = DateToIndex(dtmTargetDate)
-        intEndIndex = intTargetIndex
         ' Both checks return the empty array on failure.
         If CheckIndexRanges(dtmTargetDate, intDataCount, blnUseRawData) = False Then Return sdaSubbedData
         If CheckDataArraySetups(blnUseRawData) = False Then Return sdaSubbedData
@@ -110,13 +108,13 @@ Partial Public Class CDSSubtitutionSummary
             Case CDSSubstitutionRules.OzoneOnlyNOx, CDSSubstitutionRules.OzoneOnlySO2, CDSSubstitutionRules.OzoneOnlyO2
                 Dim blBadIndex As Boolean = False
                 Dim stBadData As String = ""
-                intCurrBlockIndex = FindStatusBlockIndex(intEndIndex)
+                intCurrBlockIndex = FindStatusBlockIndex(intTargetIndex)
                 ' Scans from the block holding the first requested hour. It stops at the first
                 ' out-of-season block or at the first block that ends after the window. A block
                 ' that runs past the window end is not checked, only each block's start month is
                 ' tested, and only the first offending date is reported.
                 Do While (blBadIndex = False) AndAlso (intCurrBlockIndex < _sbaStatusBlocks.Length) AndAlso _
-                _sbaStatusBlocks(intCurrBlockIndex).intStartIndex + _sbaStatusBlocks(intCurrBlockIndex).intBlockSize - 1 <= intEndIndex + intDataCount - 1
+                _sbaStatusBlocks(intCurrBlockIndex).intStartIndex + _sbaStatusBlocks(intCurrBlockIndex).intBlockSize - 1 <= intTargetIndex + intDataCount - 1
                     Dim testDate As Date = _mdaRawData.IndexToDate(_sbaStatusBlocks(intCurrBlockIndex).intStartIndex)
                     If MonthIsOzoneSeason(testDate.Month) = False Then
                         blBadIndex = True
@@ -134,9 +132,9 @@ Partial Public Class CDSSubtitutionSummary
                 If blnUseRawData = True Then
                     Dim blBadIndex As Boolean = False
                     Dim stBadData As String = ""
-                    intCurrBlockIndex = FindStatusBlockIndex(intEndIndex)
+                    intCurrBlockIndex = FindStatusBlockIndex(intTargetIndex)
                     Do While (blBadIndex = False) AndAlso (intCurrBlockIndex < _sbaStatusBlocks.Length) AndAlso _
-                    _sbaStatusBlocks(intCurrBlockIndex).intStartIndex + _sbaStatusBlocks(intCurrBlockIndex).intBlockSize - 1 <= intEndIndex + intDataCount - 1
+                    _sbaStatusBlocks(intCurrBlockIndex).intStartIndex + _sbaStatusBlocks(intCurrBlockIndex).intBlockSize - 1 <= intTargetIndex + intDataCount - 1
                         Dim testDate As Date = _mdaRawData.IndexToDate(_sbaStatusBlocks(intCurrBlockIndex).intStartIndex)
                         If MonthIsOzoneSeason(testDate.Month) = False Then
                             blBadIndex = True
@@ -157,9 +155,9 @@ Partial Public Class CDSSubtitutionSummary
                         RecalculateStatusBlocks(intFuelIndex)
                         Dim blBadIndex As Boolean = False
                         Dim stBadData As String = ""
-                        intCurrBlockIndex = FindStatusBlockIndex(intEndIndex)
+                        intCurrBlockIndex = FindStatusBlockIndex(intTargetIndex)
                         Do While (blBadIndex = False) AndAlso (intCurrBlockIndex < _sbaStatusBlocks.Length) AndAlso _
-                        _sbaStatusBlocks(intCurrBlockIndex).intStartIndex + _sbaStatusBlocks(intCurrBlockIndex).intBlockSize - 1 <= intEndIndex + intDataCount - 1
+                        _sbaStatusBlocks(intCurrBlockIndex).intStartIndex + _sbaStatusBlocks(intCurrBlockIndex).intBlockSize - 1 <= intTargetIndex + intDataCount - 1
                             Dim testDate As Date = _mdaaFuelData(0).IndexToDate(_sbaStatusBlocks(intCurrBlockIndex).intStartIndex)
                             If MonthIsOzoneSeason(testDate.Month) = False Then
                                 blBadIndex = True
