@@ -259,10 +259,10 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 		Shared Function CreateNewInstance(ByVal di As DIWrapper) As MonitorCodeGridComboBox
 
 			Dim theItems As New ArrayList
-			Dim lc As MonitorCodeGridComboBoxItem
+			Dim item As MonitorCodeGridComboBoxItem
 
-			lc = New MonitorCodeGridComboBoxItem(MCEnum.Valid_Section, "--- Monitor codes for VALID data ---", True)
-			theItems.Add(lc)
+			item = New MonitorCodeGridComboBoxItem(MCEnum.Valid_Section, "--- Monitor codes for VALID data ---", True)
+			theItems.Add(item)
 			For mc As MCEnum = MCFunctions.MinMonitorCode To MCFunctions.MaxMonitorCode
 
 				' Missing is excluded from the valid section.
@@ -271,30 +271,30 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 					Not MCFunctions.IsMonitorCodeSpecificToSCAQMD(mc) AndAlso
 					mc <> MCEnum.Missing Then
 
-					lc = New MonitorCodeGridComboBoxItem(mc, di.Utils_GetLongMCName(mc), False)
-					theItems.Add(lc)
+					item = New MonitorCodeGridComboBoxItem(mc, di.Utils_GetLongMCName(mc), False)
+					theItems.Add(item)
 
 				End If
 
 			Next
 
-			lc = New MonitorCodeGridComboBoxItem(MCEnum.Down_Section, "--- Monitor codes for DOWN data ---", True)
-			theItems.Add(lc)
+			item = New MonitorCodeGridComboBoxItem(MCEnum.Down_Section, "--- Monitor codes for DOWN data ---", True)
+			theItems.Add(item)
 			For mc As MCEnum = MCFunctions.MinMonitorCode To MCFunctions.MaxMonitorCode
 
 				If MCFunctions.IsMonitorCodeDown(mc) AndAlso
 					Not MCFunctions.IsMonitorCodeSubstitutedData(mc) AndAlso
 					Not MCFunctions.IsMonitorCodeSpecificToSCAQMD(mc) Then
 
-					lc = New MonitorCodeGridComboBoxItem(mc, di.Utils_GetLongMCName(mc), False)
-					theItems.Add(lc)
+					item = New MonitorCodeGridComboBoxItem(mc, di.Utils_GetLongMCName(mc), False)
+					theItems.Add(item)
 
 				End If
 
 			Next
 
-			lc = New MonitorCodeGridComboBoxItem(MCEnum.Invalid_Section, "--- Monitor codes for INVALID data ---", True)
-			theItems.Add(lc)
+			item = New MonitorCodeGridComboBoxItem(MCEnum.Invalid_Section, "--- Monitor codes for INVALID data ---", True)
+			theItems.Add(item)
 			For mc As MCEnum = MCFunctions.MinMonitorCode To MCFunctions.MaxMonitorCode
 
 				' The invalid section holds codes that are neither down nor good.
@@ -304,8 +304,8 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 					Not MCFunctions.IsMonitorCodeSubstitutedData(mc) AndAlso
 					Not MCFunctions.IsMonitorCodeSpecificToSCAQMD(mc) Then
 
-					lc = New MonitorCodeGridComboBoxItem(mc, di.Utils_GetLongMCName(mc), False)
-					theItems.Add(lc)
+					item = New MonitorCodeGridComboBoxItem(mc, di.Utils_GetLongMCName(mc), False)
+					theItems.Add(item)
 
 				End If
 
