@@ -30,10 +30,10 @@ Namespace Lantarel.Breeze.UI
 
         Public Function GenerateMATSComplianceFile() As MATSComplianceGenerationResult
             Dim result As MATSComplianceGenerationResult = MATSComplianceGenerationResult.Failed
-            Dim flag As Boolean
+            Dim pathOK As Boolean
             Dim logFileStream As System.IO.FileStream = Nothing
 
-            flag = True
+            pathOK = True
 
             Try
                 ' Attached inside the Try so the Finally always detaches it, even when setup
@@ -48,7 +48,7 @@ Namespace Lantarel.Breeze.UI
                 ' BUI-0010 message. A LogFile with no folder part gives an empty directory name,
                 ' which CreateDirectory rejects, so the run stops here. If any folder fails,
                 ' DoTheRealWork is skipped and result stays Failed.
-                If flag = True And CreateDirectoryIfNeeded(InputOptions.BreezeWorkingFolder) And CreateDirectoryIfNeeded(InputOptions.BreezeCandidateEDRsFolder) And CreateDirectoryIfNeeded(System.IO.Path.GetDirectoryName(InputOptions.LogFile)) Then
+                If pathOK = True And CreateDirectoryIfNeeded(InputOptions.BreezeWorkingFolder) And CreateDirectoryIfNeeded(InputOptions.BreezeCandidateEDRsFolder) And CreateDirectoryIfNeeded(System.IO.Path.GetDirectoryName(InputOptions.LogFile)) Then
                     UpdateProgress(2, "Creating log file...")
                     ' Append creates the log if it is missing and otherwise adds to the end, so a
                     ' reused log name keeps earlier runs.
