@@ -193,11 +193,11 @@ Public Class EmissionsGeneratorUI
 
         'setup files (create new log and XML file names each time you RE-run(second+)
 
-        Dim t As Date = Date.Now
-        ' The same timestamp t is used for both names so the XML file and its log can be matched
+        Dim nowTimestamp As Date = Date.Now
+        ' The same nowTimestamp is used for both names so the XML file and its log can be matched
         ' to one run.
-        Me.txtEmissionsFile.Text = EmissionsGenerator.GetNewXMLFilename(mSelectedQFU.FirstDateInQuarter, mSelectedQFU.CandidatesFolder, mSelectedQFU.ORIS, mSelectedQFU.UnitID, t)
-        Me.txtLogFile.Text = EmissionsGenerator.GetNewLogFilename(mSelectedQFU.LogsFolder, t)
+        Me.txtEmissionsFile.Text = EmissionsGenerator.GetNewXMLFilename(mSelectedQFU.FirstDateInQuarter, mSelectedQFU.CandidatesFolder, mSelectedQFU.ORIS, mSelectedQFU.UnitID, nowTimestamp)
+        Me.txtLogFile.Text = EmissionsGenerator.GetNewLogFilename(mSelectedQFU.LogsFolder, nowTimestamp)
 
         Dim inputs As New InputOptions
 
