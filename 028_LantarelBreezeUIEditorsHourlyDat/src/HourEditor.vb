@@ -136,7 +136,7 @@ Friend Class HourEditor
         Next
 
         'populate the grid
-        Dim prevUnitID As Integer = Nothing
+        Dim prevORIS As Integer = Nothing
         Dim prevUSPPCID As String = Nothing
         Dim prevFuelType As String = Nothing
         Dim mergedHdrCells As New ArrayList
@@ -145,9 +145,9 @@ Friend Class HourEditor
             Dim configRec As BreezeHourlyConfigRecord = CType(rp.ValueColumn.Tag, ColumnTag).ConfigRec
             ' Fuel type starts a new group only for fuel records, but it is tracked for every
             ' record.
-            If configRec.ORIS <> prevUnitID OrElse prevUSPPCID <> configRec.UnitStackPipeID OrElse (configRec.IsFuelRecord() AndAlso prevFuelType <> configRec.FuelType) Then
+            If configRec.ORIS <> prevORIS OrElse prevUSPPCID <> configRec.UnitStackPipeID OrElse (configRec.IsFuelRecord() AndAlso prevFuelType <> configRec.FuelType) Then
                 addSeparatorRow = True
-                prevUnitID = configRec.ORIS
+                prevORIS = configRec.ORIS
                 prevUSPPCID = configRec.UnitStackPipeID
                 prevFuelType = configRec.FuelType
             End If
