@@ -147,12 +147,12 @@ Public Class QACertGenerator
     Public CancelRequested As Boolean
 
     ''' <summary>
-    ''' Reduce repetitive messages      686
+    ''' Reduce repetitive messages
     ''' </summary>
     Public SuppressSimilarMessages As Boolean = True
 
     ''' <summary>
-    ''' Number of times message can be repeated before suppression     686
+    ''' Number of times message can be repeated before suppression
     ''' </summary>
     Private Const cMaxMsgs As Integer = 200
 
@@ -163,7 +163,7 @@ Public Class QACertGenerator
     Private mMsgSuppressionCounters As Dictionary(Of String, MsgSuppressionCounter)
 
     ''' <summary>
-    ''' Most recently used message suppression counter      686
+    ''' Most recently used message suppression counter
     ''' </summary>
     Private mMRUMsgCounter As MsgSuppressionCounter
 
@@ -290,7 +290,7 @@ Public Class QACertGenerator
             ' Writes the suppression summary for the last step while the writer is still open,
             ' then starts an empty dictionary.
             WriteSummaryOfSuppressedMsgsToLog()
-            Me.ResetMsgSuppressionCounters()      '686
+            Me.ResetMsgSuppressionCounters()
 
             ' Unhooked before the writer is closed below, so no later message is routed to a
             ' closed writer.
@@ -852,7 +852,7 @@ Public Class QACertGenerator
 
         Dim realMsg As MessageEventArgs = e
 
-        'Suppress repetitive, similar messages, so the log file size is reduced.   686
+        'Suppress repetitive, similar messages, so the log file size is reduced.
         If Me.SuppressSimilarMessages Then
 
             ' Consecutive messages from the same SourceLocation reuse mMRUMsgCounter and skip the
@@ -995,8 +995,8 @@ Public Class QACertGenerator
         ' Summary first, then reset. This makes cMaxMsgs a limit per source location per progress
         ' step, not per run, and the summary for a step is written just before that step's
         ' progress line.
-        WriteSummaryOfSuppressedMsgsToLog()   '686
-        Me.ResetMsgSuppressionCounters()      '686
+        WriteSummaryOfSuppressedMsgsToLog()
+        Me.ResetMsgSuppressionCounters()
 
         Me.mCurrentProgressDescription = description
         Me.WriteLogFileLine("--")
@@ -1018,7 +1018,7 @@ Public Class QACertGenerator
     End Sub
 
     ''' <summary>
-    ''' Clear any running stats for suppressing similar messages.    686
+    ''' Clear any running stats for suppressing similar messages.
     ''' </summary>
     Private Sub ResetMsgSuppressionCounters()
         ' The MRU reference must be cleared along with the dictionary. Otherwise the handler would
@@ -1035,7 +1035,7 @@ Public Class QACertGenerator
     ''' </summary>
     Private Sub WriteSummaryOfSuppressedMsgsToLog()
 
-        ' 686: If any messages were ignored, display a summary to the log file so the user 
+        ' If any messages were ignored, display a summary to the log file so the user 
         '      can see that additional 'similar' messages were raised but were not displayed
         '      in the ListView, due to possible performance problems.
 
@@ -1102,7 +1102,7 @@ Public Class QACertGenerator
     ' ************************************************************************************
 
     ''' <summary>
-    ''' Like a simplified Dictionary.    686
+    ''' Like a simplified Dictionary.
     ''' </summary>
     Private Class MsgSuppressionCounter
 
