@@ -328,10 +328,10 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 		Sub New()
 			MyBase.New()
 			InitializeComponent()
-			MyNew()
+			SetDefaults()
 		End Sub
 
-		Private Sub MyNew()
+		Private Sub SetDefaults()
 
 			Me.MaxDropDownItems = cDefaultMaxDropdownItems
 			Me.DropDownWidth = cDefaultDropDownWidth
