@@ -63,10 +63,10 @@ Partial Friend Class EditorData : Inherits UserControl
 			' Create a query for the injection values to save
 			Dim upscaleValues As New List(Of CalEdit)
 			Dim zeroValues As New List(Of CalEdit)
-			' cidFlag marks edits that require new upscale fail flags, and spanFlag marks edits
-			' that require new zero fail flags.
-			Dim cidFlag As Boolean = False
-			Dim spanFlag As Boolean = False
+			' upscaleFailsNeeded marks edits that require new upscale fail flags, and
+			' zeroFailsNeeded marks edits that require new zero fail flags.
+			Dim upscaleFailsNeeded As Boolean = False
+			Dim zeroFailsNeeded As Boolean = False
 			For Each edit As CalEdit In edits
 				Select Case edit.EditField
 					' A CID edit goes to every injection record the test has. The cylinder fields
@@ -77,7 +77,7 @@ Partial Friend Class EditorData : Inherits UserControl
 
 					Case CalEditField.CylinderExpiration
 						upscaleValues.Add(edit)
-						cidFlag = True
+						upscaleFailsNeeded = True
 
 					Case CalEditField.CylinderGasTypeCode
 						upscaleValues.Add(edit)
@@ -91,11 +91,11 @@ Partial Friend Class EditorData : Inherits UserControl
 					Case CalEditField.InstrumentSpan
 						If qaTest.HasUpscaleInjectionRecord() Then
 							upscaleValues.Add(edit)
-							cidFlag = True
+							upscaleFailsNeeded = True
 						End If
 						If qaTest.HasZeroInjectionRecord() Then
 							zeroValues.Add(edit)
-							spanFlag = True
+							zeroFailsNeeded = True
 						End If
 
 					Case CalEditField.Online
@@ -107,14 +107,14 @@ Partial Friend Class EditorData : Inherits UserControl
 
 					Case CalEditField.Upscale_ReferenceValue
 						upscaleValues.Add(edit)
-						cidFlag = True
+						upscaleFailsNeeded = True
 
 					Case CalEditField.Zero_InjectionTime
 						zeroValues.Add(edit)
 
 					Case CalEditField.Zero_ReferenceValue
 						zeroValues.Add(edit)
-						spanFlag = True
+						zeroFailsNeeded = True
 				End Select
 			Next
 			Dim numEditsTestProcessed As Integer = edits.Count
@@ -148,7 +148,7 @@ Partial Friend Class EditorData : Inherits UserControl
 			Dim zAllowableDrift As Decimal? = Nothing
 			Dim zFailExpired As Boolean? = Nothing
 			' Determine what the fails would be
-			If spanFlag Then
+			If zeroFailsNeeded Then
 				DetermineFails(qaTest, zeroValues, IDailyQAData.InjectionLevelEnum.Zero, zFailBelow, zFailAbove, zAllowableDrift, zFailExpired)
 
 				' Apply the changes to the zero fails if any exist
@@ -171,7 +171,7 @@ Partial Friend Class EditorData : Inherits UserControl
 			Dim uAllowableDrift As Decimal? = Nothing
 			Dim uFailExpired As Boolean? = Nothing
 			' Determine what the fails would be for the upscale
-			If cidFlag Then
+			If upscaleFailsNeeded Then
 				DetermineFails(qaTest, upscaleValues, IDailyQAData.InjectionLevelEnum.Upscale, uFailBelow, uFailAbove, uAllowableDrift, uFailExpired)
 
 				' Apply the changes to the upscale fails if any exist
@@ -251,26 +251,26 @@ Partial Friend Class EditorData : Inherits UserControl
 
 			Dim edits As List(Of CalEdit) = mUnsavedEdits.QATestEdits(qaTest)
 
-			Dim cidFlag As Boolean = False
-			Dim spanFlag As Boolean = False
+			Dim upscaleFailsNeeded As Boolean = False
+			Dim zeroFailsNeeded As Boolean = False
 			For Each edit As CalEdit In edits
 				Select Case edit.EditField
 					Case CalEditField.CylinderExpiration
-						cidFlag = True
+						upscaleFailsNeeded = True
 
 					Case CalEditField.InstrumentSpan
 						If qaTest.HasUpscaleInjectionRecord Then
-							cidFlag = True
+							upscaleFailsNeeded = True
 						End If
 						If qaTest.HasZeroInjectionRecord Then
-							spanFlag = True
+							zeroFailsNeeded = True
 						End If
 
 					Case CalEditField.Upscale_ReferenceValue
-						cidFlag = True
+						upscaleFailsNeeded = True
 
 					Case CalEditField.Zero_ReferenceValue
-						spanFlag = True
+						zeroFailsNeeded = True
 				End Select
 			Next
 			Dim numEditsTestProcessed As Integer = edits.Count
@@ -283,7 +283,7 @@ Partial Friend Class EditorData : Inherits UserControl
 			Dim zFailExpired As Boolean? = Nothing
 
 			' Get the new fail flags for the qaTest object itself
-			If spanFlag Then
+			If zeroFailsNeeded Then
 				' No SQL is built on this path. The full edit list goes to DetermineFails for both
 				' levels, and the flags decide which levels are recalculated.
 				DetermineFails(qaTest, edits, IDailyQAData.InjectionLevelEnum.Zero, zFailBelow, zFailAbove, zAllowableDrift, zFailExpired)
@@ -301,7 +301,7 @@ Partial Friend Class EditorData : Inherits UserControl
 			Dim uFailExpired As Boolean? = Nothing
 
 			' Get the new fail flags for the qaTest object itself
-			If cidFlag Then
+			If upscaleFailsNeeded Then
 				DetermineFails(qaTest, edits, IDailyQAData.InjectionLevelEnum.Upscale, uFailBelow, uFailAbove, uAllowableDrift, uFailExpired)
 
 				' Update the fail values on the injection object
