@@ -250,7 +250,7 @@ Partial Public Class CDSSubtitutionSummary
                                         CDSDefs.CDSSubstitutionRules.NonOpBinNOx, _
                                         CDSDefs.CDSSubstitutionRules.NonOpBinFuel
 
-                Dim blnTmp As Boolean = True
+                Dim blnValidInput As Boolean = True
 
                 ' The raw data and the MPC series are merged slot by slot, so they must agree
                 ' on start time, interval and count. On a mismatch nothing is merged and the
@@ -258,13 +258,13 @@ Partial Public Class CDSSubtitutionSummary
                 If mdaData.StartTime <> mdaMPCs.StartTime OrElse _
                    mdaData.SecondsInterval <> mdaMPCs.SecondsInterval OrElse _
                    mdaData.DataCount <> mdaMPCs.DataCount Then
-                    blnTmp = False
+                    blnValidInput = False
                     CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Error, "SubSummary: AddRawData", "CDS-S010", "Setup of input arrays are inconsistent." & _
                         "  Data Start: " & mdaData.StartTime & " Count: " & mdaData.DataCount & " Interval: " & mdaData.SecondsInterval & _
                         ".  MPC Start: " & mdaMPCs.StartTime & " Count: " & mdaMPCs.DataCount & " Interval: " & mdaMPCs.SecondsInterval & ".")
                 End If
 
-                If blnTmp Then
+                If blnValidInput Then
                     ' The first accepted call creates the stored arrays with the first input's
                     ' timing. Later calls merge into these same arrays and do not resize them.
                     If _mdaRawData Is Nothing Then
@@ -377,7 +377,7 @@ Partial Public Class CDSSubtitutionSummary
 
         Dim blnUseMaxControlled As Boolean = False
 
-        Dim blnTmp As Boolean
+        Dim blnValidInput As Boolean
         Dim blnSuccess As Boolean = False
 
         'Only support this method's functionality for NOx and Opacity
@@ -393,24 +393,24 @@ Partial Public Class CDSSubtitutionSummary
                                     CDSDefs.CDSSubstitutionRules.OpBinNOx, _
                                         CDSDefs.CDSSubstitutionRules.OpBinFuel
 
-                blnTmp = True
+                blnValidInput = True
 
                 If mdaData.StartTime <> mdaMPCs.StartTime OrElse _
                    mdaData.SecondsInterval <> mdaMPCs.SecondsInterval OrElse _
                    mdaData.DataCount <> mdaMPCs.DataCount Then
-                    blnTmp = False
+                    blnValidInput = False
                     CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Error, "SubSummary: AddRawLoadData", "CDS-S013", "Setup of input arrays are inconsistent." & _
                         "  Data Start: " & mdaData.StartTime & " Count: " & mdaData.DataCount & " Interval: " & mdaData.SecondsInterval & _
                         ".  MPC Start: " & mdaMPCs.StartTime & " Count: " & mdaMPCs.DataCount & " Interval: " & mdaMPCs.SecondsInterval & ".")
                 End If
 
-                If blnTmp Then
+                If blnValidInput Then
                     ' The load series is checked only after the MPC check passes, so at most
                     ' one of these two errors is raised.
                     If mdaData.StartTime <> mdaLoad.StartTime OrElse _
                        mdaData.SecondsInterval <> mdaLoad.SecondsInterval OrElse _
                        mdaData.DataCount <> mdaLoad.DataCount Then
-                        blnTmp = False
+                        blnValidInput = False
                         CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Error, "SubSummary: AddRawLoadData", "CDS-S014", "Setup of input arrays are inconsistent." & _
                             "  Data Start: " & mdaData.StartTime & " Count: " & mdaData.DataCount & " Interval: " & mdaData.SecondsInterval & _
                             ".  Load Start: " & mdaLoad.StartTime & " Count: " & mdaLoad.DataCount & " Interval: " & mdaLoad.SecondsInterval & ".")
@@ -420,7 +420,7 @@ Partial Public Class CDSSubtitutionSummary
                 ' Max-controlled values and add-on control status are used only under
                 ' StandardNOx, and only when both series are supplied. For any other rule they
                 ' are ignored without a message.
-                If blnTmp AndAlso _
+                If blnValidInput AndAlso _
                        Me._intSubRule = CDSDefs.CDSSubstitutionRules.StandardNOx AndAlso _
                        mdaMaxControlledValues IsNot Nothing AndAlso _
                        mdaAddOnControlsStatus IsNot Nothing Then
@@ -435,7 +435,7 @@ Partial Public Class CDSSubtitutionSummary
                     If mdaData.StartTime <> mdaMaxControlledValues.StartTime OrElse _
                        mdaData.SecondsInterval <> mdaMaxControlledValues.SecondsInterval OrElse _
                        mdaData.DataCount <> mdaMaxControlledValues.DataCount Then
-                        blnTmp = False
+                        blnValidInput = False
                         blnUseMaxControlled = False
                         CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Error, "SubSummary: AddRawLoadData", "CDS-S096", "Setup of input arrays are inconsistent." & _
                             "  Data Start: " & mdaData.StartTime & " Count: " & mdaData.DataCount & " Interval: " & mdaData.SecondsInterval & _
@@ -445,7 +445,7 @@ Partial Public Class CDSSubtitutionSummary
                     If mdaData.StartTime <> mdaAddOnControlsStatus.StartTime OrElse _
                        mdaData.SecondsInterval <> mdaAddOnControlsStatus.SecondsInterval OrElse _
                        mdaData.DataCount <> mdaAddOnControlsStatus.DataCount Then
-                        blnTmp = False
+                        blnValidInput = False
                         blnUseMaxControlled = False
                         CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Error, "SubSummary: AddRawLoadData", "CDS-S097", "Setup of input arrays are inconsistent." & _
                             "  Data Start: " & mdaData.StartTime & " Count: " & mdaData.DataCount & " Interval: " & mdaData.SecondsInterval & _
@@ -453,7 +453,7 @@ Partial Public Class CDSSubtitutionSummary
                     End If
                 End If
 
-                If blnTmp Then
+                If blnValidInput Then
                     ' The load array, like the raw and MPC arrays, is created only on the
                     ' first accepted call.
                     If _mdaRawData Is Nothing Then
