@@ -1883,34 +1883,34 @@ Module FuelRangeCheck
         End If
 
         ' get GCV (used with fuel flow to get the heat input rate)
-        Dim heatInputBreezeRec As BreezeHourlyConfigRecord
-        Dim heatInputKey As String
+        Dim gcvBreezeRec As BreezeHourlyConfigRecord
+        Dim gcvKey As String
         If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
-            heatInputKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
+            gcvKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                       fuelTimeBreezeRec.UnitStackPipeID, _
                                                                       BreezeHourlyParameterEnum.Gas_GCV, _
                                                                       fuelTimeBreezeRec.FuelType)
         Else
-            heatInputKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
+            gcvKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                       fuelTimeBreezeRec.UnitStackPipeID, _
                                                                       BreezeHourlyParameterEnum.Oil_GCV, _
                                                                       fuelTimeBreezeRec.FuelType)
         End If
-        heatInputBreezeRec = breezeRecords.ItemOrNothing(heatInputKey)
-        If heatInputBreezeRec Is Nothing Then
+        gcvBreezeRec = breezeRecords.ItemOrNothing(gcvKey)
+        If gcvBreezeRec Is Nothing Then
             MessageRaising.RaiseMessage(SeverityLevel.ProgErr, "BCC-0083",
                                         "Can't run consistency check (Appendix E parameter status / heat input rate) because BreezeHourly record is missing.",
-                                        New String() {"Key=" & heatInputKey})
+                                        New String() {"Key=" & gcvKey})
             Return False
         End If
 
         ' get data for GCV
-        Dim dpaHeatInput As IDPANumeric
-        dpaHeatInput = TryCast(rawHourlyData.ItemOrNothing(heatInputBreezeRec.ItemName), IDPANumeric)
-        If dpaHeatInput Is Nothing Then
+        Dim dpaGCV As IDPANumeric
+        dpaGCV = TryCast(rawHourlyData.ItemOrNothing(gcvBreezeRec.ItemName), IDPANumeric)
+        If dpaGCV Is Nothing Then
             MessageRaising.RaiseMessage(SeverityLevel.ProgErr, "BCC-0084",
                                         "Can't run consistency check (Appendix E parameter status / heat input rate) because DPA is missing.",
-                                        New String() {"Key=" & heatInputBreezeRec.ItemName})
+                                        New String() {"Key=" & gcvBreezeRec.ItemName})
             Return False
         End If
 
@@ -1918,10 +1918,10 @@ Module FuelRangeCheck
         ' check 5: if gcvDpaMC = 12 (Appendix E approach), paramStatusDpa = W, heatInput > "highest point", conflict
 
         ' get oil density, if necessary
-        Dim gcvBreezeRec As BreezeHourlyConfigRecord = Nothing
-        Dim gcvDpaName As String = Nothing
-        Dim requiresGCV As Boolean = False
-        Dim dpaGCV As IDPANumeric = Nothing
+        Dim densityBreezeRec As BreezeHourlyConfigRecord = Nothing
+        Dim densityDpaName As String = Nothing
+        Dim requiresDensity As Boolean = False
+        Dim dpaDensity As IDPANumeric = Nothing
 
         ' get fuel flow DPA
         ' get surrogate for gas flow
@@ -1958,7 +1958,7 @@ Module FuelRangeCheck
             Dim flowBreezeRec As BreezeHourlyConfigRecord = breezeRecords.ItemOrNothing(flowKey)
             If flowBreezeRec Is Nothing Then
                 ' reports wt
-                requiresGCV = True
+                requiresDensity = True
                 Dim massFlowKey As String = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                         fuelTimeBreezeRec.UnitStackPipeID, _
                                                                         BreezeHourlyParameterEnum.Oil_MassFlowVMC, _
@@ -1974,22 +1974,22 @@ Module FuelRangeCheck
                 ' flow.
                 flowKey = massFlowKey
                 ' get oil density
-                gcvDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
+                densityDpaName = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, _
                                                                         fuelTimeBreezeRec.UnitStackPipeID, _
                                                                         BreezeHourlyParameterEnum.Oil_Density, _
                                                                         fuelTimeBreezeRec.FuelType)
-                gcvBreezeRec = breezeRecords.ItemOrNothing(gcvDpaName)
-                If gcvBreezeRec Is Nothing Then
+                densityBreezeRec = breezeRecords.ItemOrNothing(densityDpaName)
+                If densityBreezeRec Is Nothing Then
                     MessageRaising.RaiseMessage(SeverityLevel.ProgErr, "BCC-0092",
                                                 "Can't run consistency check (Appendix E parameter status / heat input rate) because BreezeHourly record is missing. Oil density is needed because GCV is measured in Btu/lb",
-                                                {"Key=" & gcvDpaName})
+                                                {"Key=" & densityDpaName})
                     Return False
                 End If
-                dpaGCV = TryCast(rawHourlyData.ItemOrNothing(gcvBreezeRec.ItemName), IDPANumeric)
-                If dpaGCV Is Nothing Then
+                dpaDensity = TryCast(rawHourlyData.ItemOrNothing(densityBreezeRec.ItemName), IDPANumeric)
+                If dpaDensity Is Nothing Then
                     MessageRaising.RaiseMessage(SeverityLevel.ProgErr, "BCC-0093",
                                                 "Can't run consistency check (Appendix E parameter status / heat input rate) because DPA is missing. Oil density is needed because GCV is measured in Btu/lb",
-                                                {"Key=" & gcvBreezeRec.ItemName})
+                                                {"Key=" & densityBreezeRec.ItemName})
                     Return False
                 End If
             End If
@@ -2041,7 +2041,7 @@ Module FuelRangeCheck
 
         Dim ItemNames() As OneConflict.OneConflictItemName = _
                 {New OneConflict.OneConflictItemName(paramStatusBreezeRec.ItemName, True, False)}
-        ' This loop indexes dpaParamStatus, dpaFlow, dpaHeatInput and dpaTestSummaries with the
+        ' This loop indexes dpaParamStatus, dpaFlow, dpaGCV and dpaTestSummaries with the
         ' op-time index i. All of them must share the op-time DPA's begin date and interval, or
         ' hours will be matched to the wrong data.
         For i As Integer = 0 To dpaFuelTime.Count - 1
@@ -2100,26 +2100,26 @@ Module FuelRangeCheck
             ' get heat input value
             Dim flow As TermiteDecimalMC
             flow = dpaFlow.GetVMC_DecimalMC(i)
-            Dim hi As TermiteDecimal
-            hi = dpaHeatInput.GetValue_Decimal(i)
+            Dim gcv As TermiteDecimal
+            gcv = dpaGCV.GetValue_Decimal(i)
             Dim hourlyheatInput As TermiteDecimalMC
             hourlyheatInput = TermiteDecimalMC.Null
-            If Not flow.IsNull AndAlso Not hi.IsNull Then
+            If Not flow.IsNull AndAlso Not gcv.IsNull Then
                 ' Heat input rate in mmbtu/hr is flow times GCV divided by one million. For
                 ' example, 5000 × 102000 / 1000000 = 510.0. The value is computed only when both
                 ' flow and GCV are non-null for the hour. Otherwise hourlyheatInput stays null and
                 ' no Z/W conflict can be raised for that hour.
-                hourlyheatInput.Value = (flow.Value * hi.Value) / 1000000
-                If requiresGCV AndAlso Not dpaGCV Is Nothing Then
+                hourlyheatInput.Value = (flow.Value * gcv.Value) / 1000000
+                If requiresDensity AndAlso Not dpaDensity Is Nothing Then
                     ' get oil density
-                    Dim gcvV As TermiteDecimal
-                    gcvV = dpaGCV.GetValue_Decimal(i)
-                    If Not gcvV.IsNull Then
+                    Dim density As TermiteDecimal
+                    density = dpaDensity.GetValue_Decimal(i)
+                    If Not density.IsNull Then
                         ' On the oil mass-flow path, the product is also multiplied by the hour's
                         ' oil density value. If the density is null, the product is left
                         ' unmultiplied rather than nulled, and the hour is still compared against
                         ' the curve.
-                        hourlyheatInput.Value = hourlyheatInput.Value * gcvV.Value
+                        hourlyheatInput.Value = hourlyheatInput.Value * density.Value
                     End If
                 End If
                 ' The rate is rounded to one decimal before the curve comparisons and before it is
