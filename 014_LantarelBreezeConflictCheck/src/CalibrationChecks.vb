@@ -2403,7 +2403,7 @@ Public Module CalibrationChecks
 
         Dim resultKey As String = ""
         Dim resultCylinder As String = ""
-        Dim resultDict1 As New Dictionary(Of String, Dictionary(Of String, List(Of IDailyQAData)))
+        Dim combinationsByCylinder As New Dictionary(Of String, Dictionary(Of String, List(Of IDailyQAData)))
 
         For Each dailyQACal In rawQAData
 
@@ -2427,19 +2427,19 @@ Public Module CalibrationChecks
             End If
 
             If Not String.IsNullOrEmpty(resultKey) AndAlso Not String.IsNullOrEmpty(resultCylinder) Then
-                If Not resultDict1.ContainsKey(resultKey) Then
-                    resultDict1.Add(resultKey, New Dictionary(Of String, List(Of IDailyQAData)))
-                    resultDict1(resultKey).Add(resultCylinder, New List(Of IDailyQAData))
-                ElseIf Not resultDict1(resultKey).ContainsKey(resultCylinder) Then
-                    resultDict1(resultKey).Add(resultCylinder, New List(Of IDailyQAData))
+                If Not combinationsByCylinder.ContainsKey(resultKey) Then
+                    combinationsByCylinder.Add(resultKey, New Dictionary(Of String, List(Of IDailyQAData)))
+                    combinationsByCylinder(resultKey).Add(resultCylinder, New List(Of IDailyQAData))
+                ElseIf Not combinationsByCylinder(resultKey).ContainsKey(resultCylinder) Then
+                    combinationsByCylinder(resultKey).Add(resultCylinder, New List(Of IDailyQAData))
                 End If
-                resultDict1(resultKey)(resultCylinder).Add(dailyQACal)
+                combinationsByCylinder(resultKey)(resultCylinder).Add(dailyQACal)
             End If
 
         Next
 
-        For Each upscaleID As String In resultDict1.Keys
-            Dim combinations As Dictionary(Of String, List(Of IDailyQAData)) = resultDict1(upscaleID)
+        For Each upscaleID As String In combinationsByCylinder.Keys
+            Dim combinations As Dictionary(Of String, List(Of IDailyQAData)) = combinationsByCylinder(upscaleID)
             ' When a cylinder has more than one combination, every record for it is flagged,
             ' including those using the common one. Records A:x, A:x and A:y give three conflicts.
             If combinations.Keys.Count > 1 Then

@@ -39,7 +39,7 @@ Module MATSOpCodeCheck
             AndAlso br.Parameter = BreezeHourlyParameterEnum.Unit_MATSSUSDFlag _
             AndAlso br.CanLoadDPAForQuarter = True Then
 
-                Dim ok2 As Boolean = True
+                Dim dpasFound As Boolean = True
                 uopTimeKey = HourlyParameterFunctions.AssembleItemName(br.ORIS, br.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)
                 uopCodeKey = HourlyParameterFunctions.AssembleItemName(br.ORIS, br.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_MATSSUSDFlag, Nothing)
                 ' TryCast also gives Nothing when the item is not IDPANumeric, so that case is
@@ -52,7 +52,7 @@ Module MATSOpCodeCheck
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, "BCC-0436", _
                     "Can't check MATS operating code because unit op-time DPA is missing.", _
                     "Key=" & br.ItemName, "OpTimeKey=" & uopTimeKey)
-                    ok2 = False
+                    dpasFound = False
                 End If
 
                 ' Get op code data
@@ -60,16 +60,16 @@ Module MATSOpCodeCheck
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, "BCC-0437", _
                     "Can't check MATS operating code because unit op-code DPA is missing.", _
                     "Key=" & br.ItemName, "OpCodeKey=" & uopCodeKey)
-                    ok2 = False
+                    dpasFound = False
                 End If
 
-                If ok2 Then
+                If dpasFound Then
                     ' And does not short-circuit, so the hourly check still runs for this unit
                     ' after an earlier unit has already failed.
                     ok = ok And CheckHourlyOpCodes(di, br, uopTimeData, uopCodeData, conflicts)
                 End If
 
-                ok = ok And ok2
+                ok = ok And dpasFound
             End If
         Next
 
