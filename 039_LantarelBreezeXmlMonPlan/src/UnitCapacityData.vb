@@ -47,9 +47,9 @@ Public Class UnitCapacityData
     ''' whole minutes are added, so 23:59:30 on the end day falls after the returned value.
     ''' </summary>
     Public Function EndDateHour_() As Date
-        Dim hr As Date
-        If Date.TryParse(EndDate, hr) Then
-            Return hr.AddHours(23).AddMinutes(59) 'So that "2008-12-31" includes "2008-12-31 23:30".
+        Dim ed As Date
+        If Date.TryParse(EndDate, ed) Then
+            Return ed.AddHours(23).AddMinutes(59) 'So that "2008-12-31" includes "2008-12-31 23:30".
         Else
             Return Date.MaxValue
         End If
