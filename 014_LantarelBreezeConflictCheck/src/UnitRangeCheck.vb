@@ -530,25 +530,25 @@ Module UnitRangeCheck
     Private Function CheckRange_HIRateFormulaID(ByVal mp As MonitoringPlan, ByVal breezeRecords As DataImport.BreezeHourlyConfigDictionary, ByVal unitTimeBreezeRec As DataImport.BreezeHourlyConfigRecord, ByVal usp As IUnitStackPipe, ByVal rawHourlyData As Common.General.DPADictionary, ByVal dpaUnitTime As Common.General.IDPANumeric, ByVal unitOpDuringQuarter As Boolean, ByVal conflicts As ConflictCollection) As Boolean
         Dim recOK As Boolean = True
         Dim key As String = DataImport.HourlyParameterFunctions.AssembleItemName(unitTimeBreezeRec.ORIS, unitTimeBreezeRec.UnitStackPipeID, DataImport.BreezeHourlyParameterEnum.Unit_HIRateFormulaID, Nothing)
-        Dim heatInputBreezeRec As DataImport.BreezeHourlyConfigRecord = breezeRecords.ItemOrNothing(key)
+        Dim formulaIDBreezeRec As DataImport.BreezeHourlyConfigRecord = breezeRecords.ItemOrNothing(key)
 
         'first check that we have all the required info
-        If heatInputBreezeRec Is Nothing Then
+        If formulaIDBreezeRec Is Nothing Then
             'if missing, we shouldn't validate
             Return True
         End If
 
-        Dim dpaFormulaIDs As Common.General.DPA(Of String) = TryCast(rawHourlyData.ItemOrNothing(heatInputBreezeRec.ItemName), Common.General.DPA(Of String))
+        Dim dpaFormulaIDs As Common.General.DPA(Of String) = TryCast(rawHourlyData.ItemOrNothing(formulaIDBreezeRec.ItemName), Common.General.DPA(Of String))
         If dpaFormulaIDs Is Nothing Then
             'can't get values because DPA is missing
             Common.General.MessageRaising.RaiseMessage(Common.General.SeverityLevel.Error, _
              "BCC-0196", "Can't check unit heat input formula IDs because DPA is missing.", _
-             New String() {"Key=" & heatInputBreezeRec.ItemName})
+             New String() {"Key=" & formulaIDBreezeRec.ItemName})
             recOK = False
             Return False
         End If
 
-        Dim comboItems() As OneConflict.OneConflictItemName = {New OneConflict.OneConflictItemName(heatInputBreezeRec.ItemName, True)}
+        Dim comboItems() As OneConflict.OneConflictItemName = {New OneConflict.OneConflictItemName(formulaIDBreezeRec.ItemName, True)}
         Dim lastIndex As Integer = dpaUnitTime.Count - 1
         ' When all formula IDs are the same, conflicts carry DateTime.MinValue, and a formula must
         ' be active for the whole op time period, not just for each hour.
@@ -566,7 +566,7 @@ Module UnitRangeCheck
             ' hours pass silently.
             If StringRoutines.IsStringNZS(formulaID) Then
                 If operating Then
-                    conflicts.Add("BCC-0197", String.Format(cValueIsNull, heatInputBreezeRec.UserFriendlyItemName), _
+                    conflicts.Add("BCC-0197", String.Format(cValueIsNull, formulaIDBreezeRec.UserFriendlyItemName), _
                      ConflictSeverity.Serious, cUseTStamp, comboItems)
                 End If
             Else
@@ -579,7 +579,7 @@ Module UnitRangeCheck
 
                 Dim ff As MonitoringFormulaData = usp.FindFormula_(formulaID)
                 If ff Is Nothing Then
-                    conflicts.Add("BCC-0198", String.Format(cNotDefinedInMP, heatInputBreezeRec.UserFriendlyItemName, formulaID), _
+                    conflicts.Add("BCC-0198", String.Format(cNotDefinedInMP, formulaIDBreezeRec.UserFriendlyItemName, formulaID), _
                      cConflictSeverity, cUseTStamp, comboItems)
                 ElseIf ff.ParameterCode <> FormulaParameterCodeType.HI Then
                     conflicts.Add("BCC-0199", String.Format(cNotHIFormula, formulaID), _
