@@ -71,20 +71,20 @@ Module MIDandCIDCheck
                 If breezeRec.IsMID = True OrElse breezeRec.IsCID = True Then
                     ' The op-time key is built from the record's own plant and unit, so records of
                     ' different units read different op-time series.
-                    Dim currentOpTimeValue As String = HourlyParameterFunctions.AssembleItemName( _
+                    Dim opTimeKey As String = HourlyParameterFunctions.AssembleItemName( _
                         breezeRec.ORIS, breezeRec.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)
 
                     ' 38863 - I noticed we were using a little too much memory.  There's no need to
                     '   load up the optime DPA for every record, one DPA will do.
-                    If dpaOpTime Is Nothing OrElse dpaOpTime.Key <> currentOpTimeValue Then
-                        dpaOpTime = TryCast(rawHourlyData.ItemOrNothing(currentOpTimeValue), IDPANumeric)
+                    If dpaOpTime Is Nothing OrElse dpaOpTime.Key <> opTimeKey Then
+                        dpaOpTime = TryCast(rawHourlyData.ItemOrNothing(opTimeKey), IDPANumeric)
 
                         ' When the lookup fails dpaOpTime stays Nothing, so the next record tries
                         ' again even for the same key.
                         If dpaOpTime Is Nothing Then
                             MessageRaising.RaiseMessage(SeverityLevel.Error, "BCC-0124", "Can't check MIDs/CIDs because unit op-time DPA is missing.", _
                                 String.Format("Key={0}", breezeRec.ItemName), _
-                                String.Format("OpTimeKey={0}", currentOpTimeValue))
+                                String.Format("OpTimeKey={0}", opTimeKey))
                             ' A missing op-time series fails the run but lets the loop go on with
                             ' the remaining records.
                             retval = False
