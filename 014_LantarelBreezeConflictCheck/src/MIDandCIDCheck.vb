@@ -74,7 +74,7 @@ Module MIDandCIDCheck
                     Dim opTimeKey As String = HourlyParameterFunctions.AssembleItemName( _
                         breezeRec.ORIS, breezeRec.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)
 
-                    ' 38863 - I noticed we were using a little too much memory.  There's no need to
+                    ' I noticed we were using a little too much memory.  There's no need to
                     '   load up the optime DPA for every record, one DPA will do.
                     If dpaOpTime Is Nothing OrElse dpaOpTime.Key <> opTimeKey Then
                         dpaOpTime = TryCast(rawHourlyData.ItemOrNothing(opTimeKey), IDPANumeric)
