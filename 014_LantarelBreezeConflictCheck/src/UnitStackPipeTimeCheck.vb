@@ -177,11 +177,11 @@ Friend Module UnitStackPipeTimeCheck
                   End If
                 Next
 
-                Dim keyRecFuel = breezeRecords.ItemOrNothing(optimeInfo.FuelOpTimeDPAs(key).Key)
+                Dim fuelOpTimeRec = breezeRecords.ItemOrNothing(optimeInfo.FuelOpTimeDPAs(key).Key)
 
                 conflicts.Add("BCC-0336",
                               String.Format(cUnitFuelTimeExceedsPipeFuelTime,
-                                            keyRecFuel.UserFriendlyItemName,
+                                            fuelOpTimeRec.UserFriendlyItemName,
                                             testFuelVal.Value, optimeInfo.USPID, key.ToString(), checkSum),
                                             ConflictSeverity.Serious,
                                             timestamp,
@@ -237,11 +237,11 @@ Friend Module UnitStackPipeTimeCheck
                   End If
                 Next
 
-                Dim keyRecFuel = breezeRecords.ItemOrNothing(optimeInfo.FuelOpTimeDPAs(key).Key)
+                Dim fuelOpTimeRec = breezeRecords.ItemOrNothing(optimeInfo.FuelOpTimeDPAs(key).Key)
 
                 conflicts.Add("BCC-0239",
                               String.Format(cUsedPipeFuelNotFoundInUnits,
-                                            keyRecFuel.UserFriendlyItemName,
+                                            fuelOpTimeRec.UserFriendlyItemName,
                                             key.ToString(), optimeInfo.USPID),
                               ConflictSeverity.Serious, timestamp, suppressKeys.ToArray)
               End If
@@ -276,11 +276,11 @@ Friend Module UnitStackPipeTimeCheck
               End If
             Next
 
-            Dim keyUnit = breezeRecords.ItemOrNothing(optimeInfo.UnitOpTimeDPA.Key)
+            Dim unitOpTimeRec = breezeRecords.ItemOrNothing(optimeInfo.UnitOpTimeDPA.Key)
 
             conflicts.Add("BCC-0337",
                           String.Format(cStackTimeExceedsUnitTime,
-                                        keyUnit.UserFriendlyItemName,
+                                        unitOpTimeRec.UserFriendlyItemName,
                                         eligibleVal.Value, optimeInfo.USPID, checkSum),
                           ConflictSeverity.Serious, timestamp, suppressKeys.ToArray())
           End If
@@ -313,11 +313,11 @@ Friend Module UnitStackPipeTimeCheck
               End If
             Next
 
-            Dim keyUnit = breezeRecords.ItemOrNothing(optimeInfo.UnitOpTimeDPA.Key)
+            Dim unitOpTimeRec = breezeRecords.ItemOrNothing(optimeInfo.UnitOpTimeDPA.Key)
 
             conflicts.Add("BCC-0338",
                           String.Format(cUnitTimeExceedsStackTime,
-                                        keyUnit.UserFriendlyItemName,
+                                        unitOpTimeRec.UserFriendlyItemName,
                                         eligibleVal.Value, optimeInfo.USPID, checkSum),
                           ConflictSeverity.Serious, timestamp, suppressKeys.ToArray())
           End If
