@@ -743,16 +743,16 @@ Module FuelRangeCheck
         Dim success As Boolean = True
 
         Dim isGas As Boolean
-        Dim sodCodeIsBad As String
+        Dim sodCodeIsBadMsg As String
         Dim gcvSODCodeRecordKey As String
         If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             isGas = True
-            sodCodeIsBad = cGCVSODCodeIsBad_Gas
+            sodCodeIsBadMsg = cGCVSODCodeIsBad_Gas
             gcvSODCodeRecordKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, fuelTimeBreezeRec.UnitStackPipeID, _
                                                                BreezeHourlyParameterEnum.Gas_GCVSource, fuelTimeBreezeRec.FuelType)
         Else
             isGas = False
-            sodCodeIsBad = cGCVSODCodeIsBad_Oil
+            sodCodeIsBadMsg = cGCVSODCodeIsBad_Oil
             gcvSODCodeRecordKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, fuelTimeBreezeRec.UnitStackPipeID, _
                                                                BreezeHourlyParameterEnum.Oil_GCVSource, fuelTimeBreezeRec.FuelType)
         End If
@@ -808,7 +808,7 @@ Module FuelRangeCheck
                 ' A code that is not allowed is Serious regardless of fuel use. A Nothing
                 ' timestamp marks a quarter-wide conflict.
                 conflicts.Add("BCC-0040",
-                                String.Format(sodCodeIsBad, gcvSODCodeBreezeRec.UserFriendlyItemName, _
+                                String.Format(sodCodeIsBadMsg, gcvSODCodeBreezeRec.UserFriendlyItemName, _
                                                             gcvSODcode.ToString), _
                                 ConflictSeverity.Serious, _
                                 tstamp, _
@@ -1385,16 +1385,16 @@ Module FuelRangeCheck
         Dim success As Boolean = True
 
         Dim isGas As Boolean
-        Dim sodCodeIsBad As String
+        Dim sodCodeIsBadMsg As String
         Dim sulfurSODCodeRecordKey As String
         If fuelTimeBreezeRec.Parameter = BreezeHourlyParameterEnum.Gas_Time Then
             isGas = True
-            sodCodeIsBad = cSulfurContentSODCodeIsBad_Gas
+            sodCodeIsBadMsg = cSulfurContentSODCodeIsBad_Gas
             sulfurSODCodeRecordKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, fuelTimeBreezeRec.UnitStackPipeID, _
                                                                BreezeHourlyParameterEnum.Gas_SulfurSource, fuelTimeBreezeRec.FuelType)
         Else
             isGas = False
-            sodCodeIsBad = cSulfurContentSODCodeIsBad_Oil
+            sodCodeIsBadMsg = cSulfurContentSODCodeIsBad_Oil
             sulfurSODCodeRecordKey = HourlyParameterFunctions.AssembleItemName(fuelTimeBreezeRec.ORIS, fuelTimeBreezeRec.UnitStackPipeID, _
                                                                BreezeHourlyParameterEnum.Oil_SulfurSource, fuelTimeBreezeRec.FuelType)
         End If
@@ -1448,7 +1448,7 @@ Module FuelRangeCheck
                     tstamp = Nothing
                 End If
                 conflicts.Add("BCC-0213",
-                                String.Format(sodCodeIsBad, sulfurSODCodeBreezeRec.UserFriendlyItemName, _
+                                String.Format(sodCodeIsBadMsg, sulfurSODCodeBreezeRec.UserFriendlyItemName, _
                                                             sulfurSODcode.ToString), _
                                 ConflictSeverity.Serious, _
                                 tstamp, _

@@ -189,7 +189,7 @@ Friend Module FuelStatusTimeCheck
         For i As Integer = 0 To dpaFuelTime.Count - 1
             ' This hour is passed as both start and end of the system-defined lookup, so the
             ' test covers that single hour.
-            Dim cal As DateTime = dpaFuelFlow.TimestampForIndex(i)
+            Dim tstamp As DateTime = dpaFuelFlow.TimestampForIndex(i)
             ' Updated 2017-03-30 to handle uncertified GCV measured gas/oil flow using Part 75 Appendix D fuel 
             ' flow-to-load test approved in 2016.
             dpaFuelFlow.GetVMC_DecimalMC(i)
@@ -207,11 +207,11 @@ Friend Module FuelStatusTimeCheck
             ' message.
             If Not usp Is Nothing Then
                 If isCemMethod1_VolumeFlowFuel Then
-                    hasSystemDefined = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.GAS, fuelFlowBreezeRec.FuelType, cal, cal)
+                    hasSystemDefined = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.GAS, fuelFlowBreezeRec.FuelType, tstamp, tstamp)
                 ElseIf isCemParametricMethod2_UncertifiedGCV_GasOilFlow Then
-                    hasSystemDefined = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.GFM_UncertifiedGCV_ParametricMonitoring, fuelFlowBreezeRec.FuelType, cal, cal)
+                    hasSystemDefined = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.GFM_UncertifiedGCV_ParametricMonitoring, fuelFlowBreezeRec.FuelType, tstamp, tstamp)
                 Else
-                    hasSystemDefined = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.FFM_Thermal, fuelFlowBreezeRec.FuelType, cal, cal)
+                    hasSystemDefined = usp.IsMonitoringSystemDefined_(SystemTypeCodeType.FFM_Thermal, fuelFlowBreezeRec.FuelType, tstamp, tstamp)
                 End If
             End If
 

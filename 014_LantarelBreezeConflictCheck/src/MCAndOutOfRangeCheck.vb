@@ -294,7 +294,7 @@ Module MCAndOutOfRangeCheck
         ' Offline conflicts are held here and moved to conflicts only if their count passes the
         ' threshold after the loop.
         Dim offlineConflicts As New ConflictCollection    'So we can report 1 message for a bunch of conflicts.
-        Dim lastMC29 As Boolean
+        Dim hasMC29 As Boolean
         Dim numberOfPossibleOfflineChecks = 0
         Dim unexpectedParameterReported As Boolean
 
@@ -470,7 +470,7 @@ Module MCAndOutOfRangeCheck
                 ' themselves.
                 numberOfPossibleOfflineChecks += 1
                 If hourlyMC = MCFunctions.MCEnum.ScaleExceeded_29 Then
-                    lastMC29 = True
+                    hasMC29 = True
                 Else
                     Select Case breezeRecord.Parameter
                         Case BreezeHourlyParameterEnum.CO2_VMC
@@ -569,9 +569,9 @@ Module MCAndOutOfRangeCheck
         If offlineConflicts.Count > 0 Then
             'Get maximum number of exceptions allowed
             Dim maxExceptionPct As Decimal = cOfflineConflictsNoMC29MaxPct
-            ' lastMC29 stays True once any hour in the series had MC 29 and is never reset, so one
+            ' hasMC29 stays True once any hour in the series had MC 29 and is never reset, so one
             ' such hour tightens the threshold for the whole series.
-            If lastMC29 Then
+            If hasMC29 Then
                 maxExceptionPct = cOfflineConflictsWithMC29MaxPct
             End If
             ' Offline conflicts are all-or-nothing: they are added only when their count exceeds
