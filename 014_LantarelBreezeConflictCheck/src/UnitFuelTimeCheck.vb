@@ -65,12 +65,12 @@ Friend Module UnitFuelTimeCheck
         '--------------------------------------------------------------------------------
         'For each unit/stack/pipe, check that fuel times add up to unit time
         '--------------------------------------------------------------------------------
-        For Each one As OpTimeDPAInfo In optimeDpaList
+        For Each optimeInfo As OpTimeDPAInfo In optimeDpaList
             ' And, not AndAlso, so every unit is still checked after an earlier one fails.
             success = success _
                         And _
-                      CheckForConflicts(mp, breezeRecords, one, conflicts)
-        Next  'one
+                      CheckForConflicts(mp, breezeRecords, optimeInfo, conflicts)
+        Next  'optimeInfo
 
         Return success
     End Function
