@@ -30,19 +30,19 @@ Friend Module MCPrimaryBypassCheck
         'No sense looking at units with no stacks.
         If Not mp.IsMultiStack Then Return result
 
-        For Each bz As BreezeHourlyConfigRecord In breezeRecords.Values
-            If bz.ORIS <> mp.OrisCode Then Continue For
+        For Each breezeRec As BreezeHourlyConfigRecord In breezeRecords.Values
+            If breezeRec.ORIS <> mp.OrisCode Then Continue For
             ' Only monitoring-plan and QA configuration records take part.
-            If (bz.DataSourceType <> DataSourceTypeEnum.MonitoringPlan) AndAlso (bz.DataSourceType <> DataSourceTypeEnum.QA) Then Continue For
+            If (breezeRec.DataSourceType <> DataSourceTypeEnum.MonitoringPlan) AndAlso (breezeRec.DataSourceType <> DataSourceTypeEnum.QA) Then Continue For
 
-            Select Case bz.Parameter
+            Select Case breezeRec.Parameter
                 Case BreezeHourlyParameterEnum.NOXR_LBSMMBTU_CALC_RATE, BreezeHourlyParameterEnum.SO2_LBSMMBTU_CALC_RATE, BreezeHourlyParameterEnum.CO2_TONSMMBTU_CALC_RATE, BreezeHourlyParameterEnum.CO2_PCT
                     ' A duplicate ItemName makes Dictionary.Add throw.
-                    breezeRecordsPrimary.Add(bz.ItemName, bz)
+                    breezeRecordsPrimary.Add(breezeRec.ItemName, breezeRec)
 
                 Case BreezeHourlyParameterEnum.NOXR_LBSMMBTU_RATE_BYPASS, BreezeHourlyParameterEnum.SO2_LBSMMBTU_RATE_BYPASS, BreezeHourlyParameterEnum.CO2_TONSMMBTU_RATE_BYPASS, BreezeHourlyParameterEnum.CO2_PCT_BYPASS
-                    breezeRecordsBypass.Add(bz.ItemName, bz)
-                    If rec Is Nothing Then rec = bz
+                    breezeRecordsBypass.Add(breezeRec.ItemName, breezeRec)
+                    If rec Is Nothing Then rec = breezeRec
 
                 Case Else
                     'Parameter is not of interest.
