@@ -99,7 +99,7 @@ Friend Module MCPrimaryBypassCheck
                 ' is returned.
                 result = False
             Else
-                dpaListOneStack.Add(CType(dpa, IDPANumeric))
+                dpaListOneStack.Add(dpa)
             End If
         Next
 
