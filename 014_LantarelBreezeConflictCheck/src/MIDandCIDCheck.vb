@@ -63,8 +63,8 @@ Module MIDandCIDCheck
         
         ' We try to minimize the number of additional checks we have to do later, it's less confusing to the
         '   user if we only override one check with one conflict as opposed to override 10 checks w/1 conflict.
-        Dim missingMIDs As New BreezeHourlyConfigDictionary
-        Dim missingCIDs As New BreezeHourlyConfigDictionary
+        Dim conflictFreeMIDs As New BreezeHourlyConfigDictionary
+        Dim conflictFreeCIDs As New BreezeHourlyConfigDictionary
 
         For Each breezeRec In breezeRecords.Values()
             If breezeRec.ORIS = mp.ORISCode_ Then
@@ -95,19 +95,19 @@ Module MIDandCIDCheck
                     ' dictionaries, so they take no part in the pair checks.
                     If dpaOpTime IsNot Nothing Then
                         If breezeRec.IsMID Then
-                            Dim missingMid As Boolean = False
+                            Dim midConflictFound As Boolean = False
                             ' And, not AndAlso, so every check runs even after an earlier one
                             ' failed, and a False result sticks.
-                            retval = RunMIDCheck(mp, rawHourlyData, dpaOpTime, breezeRec, conflicts, missingMid) And retval
+                            retval = RunMIDCheck(mp, rawHourlyData, dpaOpTime, breezeRec, conflicts, midConflictFound) And retval
                             ' A record goes in only when its own check logged no conflict, so a
                             ' value already reported is not flagged again as a bad pair. The flag
                             ' also stays False when the check stopped early because its series or
                             ' unit was missing, so such records are added too.
-                            If missingMid = False Then missingMIDs.Add(breezeRec.ItemName, breezeRec)
+                            If midConflictFound = False Then conflictFreeMIDs.Add(breezeRec.ItemName, breezeRec)
                         ElseIf breezeRec.IsCID Then
-                            Dim missingCid As Boolean = False
-                            retval = RunCIDCheck(mp, rawHourlyData, dpaOpTime, breezeRec, conflicts, missingCid) And retval
-                            If missingCid = False Then missingCIDs.Add(breezeRec.ItemName, breezeRec)
+                            Dim cidConflictFound As Boolean = False
+                            retval = RunCIDCheck(mp, rawHourlyData, dpaOpTime, breezeRec, conflicts, cidConflictFound) And retval
+                            If cidConflictFound = False Then conflictFreeCIDs.Add(breezeRec.ItemName, breezeRec)
                         End If
                     End If
                 End If
@@ -120,7 +120,7 @@ Module MIDandCIDCheck
         If dpaOpTime IsNot Nothing Then
             ' The first date of the op-time series loaded last stands for the quarter start when
             ' deciding which systems use which components.
-            retval = FindMIDCIDRecordPairs(mp, dpaOpTime.BeginDate, missingCIDs, missingMIDs, midCidRecordPairs) And retval
+            retval = FindMIDCIDRecordPairs(mp, dpaOpTime.BeginDate, conflictFreeCIDs, conflictFreeMIDs, midCidRecordPairs) And retval
         End If
 
         If midCidRecordPairs IsNot Nothing AndAlso midCidRecordPairs.Count > 0 Then
