@@ -449,7 +449,7 @@ Namespace Lantarel.Breeze.OfficialData
                     Exit Select
             End Select
 
-            Dim usedAlternateField As Boolean = False
+            Dim foundAnyValue As Boolean = False
             For tryCount As Integer = 0 To 1
                 If passedVal = False Then Exit For
                 Dim rtc, yymmddhhStart, valueStart, valueTextStart, valueLength As Integer
@@ -496,7 +496,7 @@ Namespace Lantarel.Breeze.OfficialData
                                     ' the text field.
                                     If valueStart >= 1 AndAlso valueLength >= 1 Then
                                         setValue = EDRFunctions.ParseDecimal(line, valueStart, valueLength)
-                                        usedAlternateField = usedAlternateField OrElse (setValue.HasValue)
+                                        foundAnyValue = foundAnyValue OrElse (setValue.HasValue)
                                     ElseIf valueTextStart >= 1 AndAlso valueLength >= 1 Then
                                         setValueText = EDRFunctions.ParseString(line, valueTextStart, valueLength)
                                     End If
@@ -575,7 +575,7 @@ Namespace Lantarel.Breeze.OfficialData
                     TR.Close()
                 End If
 
-                If usedAlternateField OrElse historyParam <> HistoryLoadableHourlyParameter.Unit_Load Then Exit For
+                If foundAnyValue OrElse historyParam <> HistoryLoadableHourlyParameter.Unit_Load Then Exit For
             Next
 
             If Not historyDPATermiteMC Is Nothing Then
