@@ -1144,29 +1144,29 @@ Namespace Lantarel.Breeze.OfficialData
         ''' are chosen by parameter.
         ''' </summary>
         Private Function LoadMHVIntoDPA(ByVal orisCode As Integer, ByVal uspID As String, ByVal historyParam As HistoryLoadableHourlyParameter, ByVal targetDPA As IDPANumeric) As Boolean
-            Dim monitorParamIndex As MonitorHourlyParameterCodeType
+            Dim monitorParamCode As MonitorHourlyParameterCodeType
             Dim mHVMoistureBasis As MoistureBasisType = MoistureBasisType.Item
             Dim needsMoistureBasis As Boolean = False
 
             Select Case historyParam
                 Case HistoryLoadableHourlyParameter.CO2_ValueWithMC
-                    monitorParamIndex = MonitorHourlyParameterCodeType.CO2C
+                    monitorParamCode = MonitorHourlyParameterCodeType.CO2C
                 Case HistoryLoadableHourlyParameter.Flow_ValueAdjWithMC, HistoryLoadableHourlyParameter.Flow_ValueRawWithMC
-                    monitorParamIndex = MonitorHourlyParameterCodeType.FLOW
+                    monitorParamCode = MonitorHourlyParameterCodeType.FLOW
                 Case HistoryLoadableHourlyParameter.Moisture_ValueWithMC
-                    monitorParamIndex = MonitorHourlyParameterCodeType.H2O
+                    monitorParamCode = MonitorHourlyParameterCodeType.H2O
                 Case HistoryLoadableHourlyParameter.NOxppm_ValueAdjWithMC, HistoryLoadableHourlyParameter.NOxppm_ValueRawWithMC
-                    monitorParamIndex = MonitorHourlyParameterCodeType.NOXC
+                    monitorParamCode = MonitorHourlyParameterCodeType.NOXC
                 Case HistoryLoadableHourlyParameter.O2Dry_ValueWithMC
-                    monitorParamIndex = MonitorHourlyParameterCodeType.O2C
+                    monitorParamCode = MonitorHourlyParameterCodeType.O2C
                     needsMoistureBasis = True
                     mHVMoistureBasis = MoistureBasisType.D 'D (Dry)
                 Case HistoryLoadableHourlyParameter.O2Wet_ValueWithMC
-                    monitorParamIndex = MonitorHourlyParameterCodeType.O2C
+                    monitorParamCode = MonitorHourlyParameterCodeType.O2C
                     needsMoistureBasis = True
                     mHVMoistureBasis = MoistureBasisType.W 'W (Wet)
                 Case HistoryLoadableHourlyParameter.SO2ppm_ValueAdjWithMC, HistoryLoadableHourlyParameter.SO2ppm_ValueRawWithMC
-                    monitorParamIndex = MonitorHourlyParameterCodeType.SO2C
+                    monitorParamCode = MonitorHourlyParameterCodeType.SO2C
                 Case Else
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Normal, "BOD-0062", String.Format("Can't load MonitorHourlyValueData from official data file."), "Param=" & historyParam.ToString, "Key=" & targetDPA.Key, "BeginDate=" & targetDPA.BeginDate, "EndDate=" & targetDPA.EndDate)
                     Return False
@@ -1181,7 +1181,7 @@ Namespace Lantarel.Breeze.OfficialData
                     ' code.
                     Dim setMC As MCFunctions.MCEnum = MCFunctions.MCEnum.SubstitutedData_NONUMC
                     For Each monitorHourlyValueDatum In hourlyOperatingDatum.MonitorHourlyValueData
-                        If monitorHourlyValueDatum.ParameterCode = monitorParamIndex Then
+                        If monitorHourlyValueDatum.ParameterCode = monitorParamCode Then
                             ' A record with no moisture basis (Item) is accepted for both dry and
                             ' wet O2. When several records match, the last one wins.
                             If Not needsMoistureBasis OrElse monitorHourlyValueDatum.MoistureBasis = mHVMoistureBasis OrElse monitorHourlyValueDatum.MoistureBasis = MoistureBasisType.Item Then
@@ -1230,25 +1230,25 @@ Namespace Lantarel.Breeze.OfficialData
         ''' usable record.
         ''' </summary>
         Private Function LoadMHVMODCIntoDPA(ByVal orisCode As Integer, ByVal uspID As String, ByVal historyParam As HistoryLoadableHourlyParameter, ByVal targetDPA As IDPA) As Boolean
-            Dim monitorParamIndex As MonitorHourlyParameterCodeType
+            Dim monitorParamCode As MonitorHourlyParameterCodeType
             Dim mHVMoistureBasis As MoistureBasisType = MoistureBasisType.Item
             Dim needsMoistureBasis As Boolean = False
 
             Select Case historyParam
                 Case HistoryLoadableHourlyParameter.CO2_MODC
-                    monitorParamIndex = MonitorHourlyParameterCodeType.CO2C
+                    monitorParamCode = MonitorHourlyParameterCodeType.CO2C
                 Case HistoryLoadableHourlyParameter.NOxppm_MODC
-                    monitorParamIndex = MonitorHourlyParameterCodeType.NOXC
+                    monitorParamCode = MonitorHourlyParameterCodeType.NOXC
                 Case HistoryLoadableHourlyParameter.O2Dry_MODC
-                    monitorParamIndex = MonitorHourlyParameterCodeType.O2C
+                    monitorParamCode = MonitorHourlyParameterCodeType.O2C
                     needsMoistureBasis = True
                     mHVMoistureBasis = MoistureBasisType.D 'D (Dry)
                 Case HistoryLoadableHourlyParameter.O2Wet_MODC
-                    monitorParamIndex = MonitorHourlyParameterCodeType.O2C
+                    monitorParamCode = MonitorHourlyParameterCodeType.O2C
                     needsMoistureBasis = True
                     mHVMoistureBasis = MoistureBasisType.W 'W (Wet)
                 Case HistoryLoadableHourlyParameter.SO2ppm_MODC
-                    monitorParamIndex = MonitorHourlyParameterCodeType.SO2C
+                    monitorParamCode = MonitorHourlyParameterCodeType.SO2C
                 Case Else
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Normal, "BOD-0122", String.Format("Can't load MonitorHourlyValueData from official data file."), "Param=" & historyParam.ToString, "Key=" & targetDPA.Key, "BeginDate=" & targetDPA.BeginDate, "EndDate=" & targetDPA.EndDate)
                     Return False
@@ -1260,7 +1260,7 @@ Namespace Lantarel.Breeze.OfficialData
                     Dim setMODC As Nullable(Of MODCFunctions.MODCEnum) = Nothing
 
                     For Each monitorHourlyValueDatum In hourlyOperatingDatum.MonitorHourlyValueData
-                        If monitorHourlyValueDatum.ParameterCode = monitorParamIndex Then
+                        If monitorHourlyValueDatum.ParameterCode = monitorParamCode Then
                             If Not needsMoistureBasis OrElse monitorHourlyValueDatum.MoistureBasis = mHVMoistureBasis OrElse monitorHourlyValueDatum.MoistureBasis = MoistureBasisType.Item Then
                                 theMODC = monitorHourlyValueDatum.MODCCode
                                 ' LMEI codes are dropped, so an hour whose only matching record is
@@ -1283,16 +1283,16 @@ Namespace Lantarel.Breeze.OfficialData
         ''' keep the prefill.
         ''' </summary>
         Private Function LoadDHVIntoDPA(ByVal orisCode As Integer, ByVal uspID As String, ByVal historyParam As HistoryLoadableHourlyParameter, ByVal targetDPA As IDPANumeric) As Boolean
-            Dim derivedParamIndex As DerivedHourlyParameterCodeType
+            Dim derivedParamCode As DerivedHourlyParameterCodeType
             Select Case historyParam
                 Case HistoryLoadableHourlyParameter.CO2_ValueWithMC
-                    derivedParamIndex = DerivedHourlyParameterCodeType.CO2C
+                    derivedParamCode = DerivedHourlyParameterCodeType.CO2C
                 Case HistoryLoadableHourlyParameter.Moisture_ValueWithMC
-                    derivedParamIndex = DerivedHourlyParameterCodeType.H2O
+                    derivedParamCode = DerivedHourlyParameterCodeType.H2O
                 Case HistoryLoadableHourlyParameter.NOxRate_ValueAdjWithMC
-                    derivedParamIndex = DerivedHourlyParameterCodeType.NOXR
+                    derivedParamCode = DerivedHourlyParameterCodeType.NOXR
                 Case HistoryLoadableHourlyParameter.Unit_HIRate
-                    derivedParamIndex = DerivedHourlyParameterCodeType.HI
+                    derivedParamCode = DerivedHourlyParameterCodeType.HI
                 Case Else
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Normal, "BOD-0065", String.Format("Can't load DerivedHourlyValueData from official data file."), "Param=" & historyParam.ToString, "Key=" & targetDPA.Key, "BeginDate=" & targetDPA.BeginDate, "EndDate=" & targetDPA.EndDate)
                     Return False
@@ -1303,7 +1303,7 @@ Namespace Lantarel.Breeze.OfficialData
                 ' values for every listed hour are written. The adjusted value is used.
                 If hourlyOperatingDatum.UnitStackPipeID_ = uspID Then
                     For Each derivedHourlyValueDatum In hourlyOperatingDatum.DerivedHourlyValueData
-                        If derivedHourlyValueDatum.ParameterCode = derivedParamIndex Then
+                        If derivedHourlyValueDatum.ParameterCode = derivedParamCode Then
                             Dim setVal As Nullable(Of Decimal) = derivedHourlyValueDatum.AdjustedHourlyValue_
                             Dim setMC As MCFunctions.MCEnum = MODCFunctions.ConvertMODCToMC(derivedHourlyValueDatum.MODCCode)
                             targetDPA.SetVMC(hourlyOperatingDatum.DateHour_, New TermiteDecimalMC(setVal, setMC))
@@ -1314,10 +1314,10 @@ Namespace Lantarel.Breeze.OfficialData
             Return True
         End Function
         Private Function LoadDHVIntoDPA(ByVal orisCode As Integer, ByVal uspID As String, ByVal historyParam As HistoryLoadableHourlyParameter, ByVal targetDPA As DPA(Of String)) As Boolean
-            Dim derivedParamIndex As DerivedHourlyParameterCodeType
+            Dim derivedParamCode As DerivedHourlyParameterCodeType
             Select Case historyParam
                 Case HistoryLoadableHourlyParameter.NOxRate_MID
-                    derivedParamIndex = DerivedHourlyParameterCodeType.NOXR
+                    derivedParamCode = DerivedHourlyParameterCodeType.NOXR
                 Case Else
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Normal, "BOD-0145", String.Format("Can't load DerivedHourlyValueData from official data file."), "Param=" & historyParam.ToString, "Key=" & targetDPA.Key, "BeginDate=" & targetDPA.BeginDate, "EndDate=" & targetDPA.EndDate)
                     Return False
@@ -1326,7 +1326,7 @@ Namespace Lantarel.Breeze.OfficialData
             For Each hourlyOperatingDatum In EmissionsData.HourlyOperatingData
                 If hourlyOperatingDatum.UnitStackPipeID_ = uspID Then
                     For Each derivedHourlyValueDatum In hourlyOperatingDatum.DerivedHourlyValueData
-                        If derivedHourlyValueDatum.ParameterCode = derivedParamIndex Then
+                        If derivedHourlyValueDatum.ParameterCode = derivedParamCode Then
                             Dim setVal As String = derivedHourlyValueDatum.MonitoringSystemID
                             targetDPA.SetValue(hourlyOperatingDatum.DateHour_, setVal)
                         End If
@@ -1336,12 +1336,12 @@ Namespace Lantarel.Breeze.OfficialData
             Return True
         End Function
         Private Function LoadMATSDHVIntoDPA(ByVal orisCode As Integer, ByVal uspID As String, ByVal historyParam As HistoryLoadableHourlyParameter, ByVal targetDPA As IDPANumeric) As Boolean
-            Dim derivedParamIndex As MATSDerivedHourlyParameterCodeType
+            Dim derivedParamCode As MATSDerivedHourlyParameterCodeType
             Select Case historyParam
                 Case HistoryLoadableHourlyParameter.SO2MATSlbmmBtu_ValueRawWithMC
-                    derivedParamIndex = MATSDerivedHourlyParameterCodeType.SO2RH
+                    derivedParamCode = MATSDerivedHourlyParameterCodeType.SO2RH
                 Case HistoryLoadableHourlyParameter.SO2MATSlbMW_ValueRawWithMC
-                    derivedParamIndex = MATSDerivedHourlyParameterCodeType.SO2RE
+                    derivedParamCode = MATSDerivedHourlyParameterCodeType.SO2RE
                 Case Else
                     MessageRaising.RaiseMessage(SeverityLevel.Warning, "BOD-0138", String.Format("Can't load MATSDerivedHourlyValue data from official data file."), "Param=" & historyParam.ToString, "Key=" & targetDPA.Key, "BeginDate=" & targetDPA.BeginDate, "EndDate=" & targetDPA.EndDate)
                     Return False
@@ -1354,7 +1354,7 @@ Namespace Lantarel.Breeze.OfficialData
                     Dim setVal As Nullable(Of Decimal) = Nothing
                     Dim setMC As MCFunctions.MCEnum = MCFunctions.MCEnum.SubstitutedData_NONUMC
                     For Each MATSDerivedHourlyValueDatum In hourlyOperatingDatum.MATSDerivedHourlyValueData
-                        If MATSDerivedHourlyValueDatum.ParameterCode = derivedParamIndex Then
+                        If MATSDerivedHourlyValueDatum.ParameterCode = derivedParamCode Then
                             setVal = MATSDerivedHourlyValueDatum.UnadjustedHourlyValue_
                             setMC = MODCFunctions.ConvertMODCToMC(MATSDerivedHourlyValueDatum.MODCCode)
                             Exit For
