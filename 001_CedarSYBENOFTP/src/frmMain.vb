@@ -562,7 +562,7 @@ Public Class frmMain
     Private Function GetSYBENOFileContents(ByVal site As String, ByVal reportDate As Date, ByVal di As Lantarel.Common.CedarAxBridge.DIWrapper, ByVal pids As Dictionary(Of Integer, SYBENOParameterArguments)) As String
         Dim dpaData As Lantarel.Common.General.IDPA
         Dim sb As New System.Text.StringBuilder
-        Dim tmpint As Integer
+        Dim intPid As Integer
         Dim datestr As String
         Dim pidstr As String
         Dim intFlagCharLength As Integer
@@ -584,22 +584,22 @@ Public Class frmMain
         sb.AppendLine("#PARAMETER,DATE(mm-dd-yyyy),HOUR,VALUE,FLAG")
         If di IsNot Nothing AndAlso pids IsNot Nothing Then
             di.Params_FlushCache()
-            For Each tmpint In pids.Keys
+            For Each intPid In pids.Keys
 
-                pidstr = pids(tmpint).SYBENOParamName
-                blncommaseperated = pids(tmpint).ValueFlagCommaSeperated
-                intinterval = pids(tmpint).Interval
+                pidstr = pids(intPid).SYBENOParamName
+                blncommaseperated = pids(intPid).ValueFlagCommaSeperated
+                intinterval = pids(intPid).Interval
                 If intinterval = 86400 Then 'daily reading
-                    dpaData = di.Param_GetDPA_StringMC(tmpint, reportDate.Date, 1, Lantarel.Common.General.TimeInterval.OneHour, "")
+                    dpaData = di.Param_GetDPA_StringMC(intPid, reportDate.Date, 1, Lantarel.Common.General.TimeInterval.OneHour, "")
                 Else 'hourly
-                    dpaData = di.Param_GetDPA_StringMC(tmpint, reportDate.Date, 24, Lantarel.Common.General.TimeInterval.OneHour, "")
+                    dpaData = di.Param_GetDPA_StringMC(intPid, reportDate.Date, 24, Lantarel.Common.General.TimeInterval.OneHour, "")
                 End If
 
-                For tmpx As Integer = 0 To dpaData.Count - 1 Step 1
-                    valueAndFlag = dpaData.GetValue(tmpx).ToString()
+                For intHour As Integer = 0 To dpaData.Count - 1 Step 1
+                    valueAndFlag = dpaData.GetValue(intHour).ToString()
                     If blncommaseperated Then
                         'value and flag has been seperated with a comma.
-                        sb.AppendLine(String.Format("{0},{1},{2:00},{3}", pidstr, datestr, tmpx, valueAndFlag))
+                        sb.AppendLine(String.Format("{0},{1},{2:00},{3}", pidstr, datestr, intHour, valueAndFlag))
                     Else
                         'value and flag is one continuious string
                         'put in flag last.
@@ -611,7 +611,7 @@ Public Class frmMain
                             flag = ""
                             value = ""
                         End If
-                        sb.AppendLine(String.Format("{0},{1},{2:00},{3},{4}", pidstr, datestr, tmpx, value, flag))
+                        sb.AppendLine(String.Format("{0},{1},{2:00},{3},{4}", pidstr, datestr, intHour, value, flag))
                     End If
                 Next
             Next
