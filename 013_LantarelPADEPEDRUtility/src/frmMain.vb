@@ -1062,7 +1062,7 @@ Public Class frmMain
             Dim hasSubstitutions As Boolean = (monitorPID <> 0) AndAlso (Not (emissionPID = monitorPID))
 
             'The following will be valued in loop
-            Dim MC As TermiteDecimalMC = Nothing
+            Dim emMC As TermiteDecimalMC = Nothing
             Dim substitutedMC As TermiteDecimalMC = Nothing
             Dim MODCMC As TermiteDecimalMC = Nothing
             Dim pcMC As TermiteDecimalMC = Nothing
@@ -1112,7 +1112,7 @@ Public Class frmMain
                 For dataIDX As Integer = 0 To emMCBuffer.Count - 1
                     'Get requisit data
                     Dim lTStamp As DateTime = emMCBuffer.TimestampForIndex(dataIDX)
-                    MC = emMCBuffer.GetVMC_DecimalMC(dataIDX)
+                    emMC = emMCBuffer.GetVMC_DecimalMC(dataIDX)
                     substitutedMC = monMCBuffer.GetVMC_DecimalMC(dataIDX)
                     MODCMC = modcMCBuffer.GetVMC_DecimalMC(dataIDX)
                     pcMC = pcMCBuffer.GetVMC_DecimalMC(dataIDX)
@@ -1186,11 +1186,11 @@ Public Class frmMain
                     ' A good monitor code takes the emission value. A down monitor code leaves the
                     ' hour at zero. Any other code goes to the substitution branch.
                     If MCFunctions.IsMonitorCodeGood(substitutedMC.MC) Then
-                        hourValue = MC.ValueOrZero
+                        hourValue = emMC.ValueOrZero
                     ElseIf Not MCFunctions.IsMonitorCodeDown(substitutedMC.MC) Then
                         ' This is raised when substitutions are configured and neither the monitor
                         ' nor the emission code is good. The hour is still written.
-                        If (hasSubstitutions) AndAlso Not MCFunctions.IsMonitorCodeGood(MC.MC) Then
+                        If (hasSubstitutions) AndAlso Not MCFunctions.IsMonitorCodeGood(emMC.MC) Then
                             success = False
                             General.MessageRaising.RaiseMessage(SeverityLevel.Severe, "PADEP-0055", "Substituted MC expected.", _
                                                                 "TStamp=" + lTStamp.ToString(), "PID=" + PIDFunctions.PIDToStr(emissionPID))
@@ -1201,8 +1201,8 @@ Public Class frmMain
                             Dim overrideMC As TermiteDecimalMC = overrideBuffer.GetVMC_DecimalMC(dataIDX)
                             hourValue = overrideMC.ValueOrZero
                             modcCodeText = MCPCConversions.CedarMCToPadepMODC(overrideMC.MC, modcDetermination)
-                        ElseIf MCFunctions.IsMonitorCodeGood(MC.MC) Then
-                            hourValue = MC.ValueOrZero
+                        ElseIf MCFunctions.IsMonitorCodeGood(emMC.MC) Then
+                            hourValue = emMC.ValueOrZero
                         End If
                     End If
 
