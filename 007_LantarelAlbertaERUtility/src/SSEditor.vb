@@ -156,13 +156,13 @@ Public Class SSEditor
         If r.DataPointBasic.DataPointBasic Is Nothing Then
             ' CDate parses the text written by tstamp.ToString when the grid was filled, so the
             ' timestamp column must stay in a format CDate can read back.
-            Dim pctdb As Lantarel.Common.CedarAxBridge.DataPointBasicWrapper = mDI.MakeDataPointBasic(CDate(dr.Cells(MCONST_SSCOLUMN_TSTAMP).Value))
-            If pctdb Is Nothing Then
+            Dim dpb As Lantarel.Common.CedarAxBridge.DataPointBasicWrapper = mDI.MakeDataPointBasic(CDate(dr.Cells(MCONST_SSCOLUMN_TSTAMP).Value))
+            If dpb Is Nothing Then
                 MsgBox("Error in creating storage for new commenting data.", MsgBoxStyle.Critical, Application.ProductName)
                 e.Cancel = True
                 Return
             End If
-            r.DataPointBasic = New AERDataImport.DataPointBasic_AERData(pctdb)
+            r.DataPointBasic = New AERDataImport.DataPointBasic_AERData(dpb)
         End If
     End Sub
 
