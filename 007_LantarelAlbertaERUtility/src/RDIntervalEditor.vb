@@ -14,11 +14,11 @@ Public Class RDIntervalEditor
         Friend ConfigSource As AERConfigDefs.AERConfigItem.ReportingTypeEnum
 
         Friend Sub New(ByVal type As ColumnCategoryEnum, ByVal opconfig As AERConfigDefs.AERConfigItem, _
-                       ByVal config As AERConfigDefs.AERConfigItem, ByVal subconfig As VMVModifierEnum, ByVal source As AERConfigDefs.AERConfigItem.ReportingTypeEnum)
+                       ByVal config As AERConfigDefs.AERConfigItem, ByVal vmvModifier As VMVModifierEnum, ByVal source As AERConfigDefs.AERConfigItem.ReportingTypeEnum)
             ColumnType = type
             StatusConfig = opconfig
             Configuration = config
-            VMVSubType = subconfig
+            VMVSubType = vmvModifier
             ConfigSource = source
         End Sub
     End Class
