@@ -127,20 +127,20 @@ Public Class frmSubmitterSettings
         ' save that could not start.
         If mLUWrapper Is Nothing OrElse mDIWrapper Is Nothing OrElse Not mDIWrapper.SetupIsOK Then Return False
 
-        Dim desc As String = ""
+        Dim LTSItemName As String = ""
         Dim itemwork As LTSItemRecord = Nothing
         Dim siteid As String
 
         ' The site ID is read once, so all fourteen values are stored under the same site.
         siteid = mDIWrapper.SelectedDahs_SiteID
         'city
-        desc = "PaDEP:City"
+        LTSItemName = "PaDEP:City"
         ' The existing record is looked up first so that its ItemValue is updated in place. A new
         ' record is built only when none exists for this site and name.
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             ' "Required" appears only in the stored description text; nothing here rejects an
             ' empty value.
             itemwork.ItemDescription = "Submitter City Required"
@@ -151,104 +151,104 @@ Public Class frmSubmitterSettings
 
         ' The item is read back after saving so the stored value can be compared with the box. A
         ' mismatch sets status to False, but the remaining fields are still saved.
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         ' In this string comparison, Nothing equals "", so an empty box matches a value that reads
         ' back as Nothing.
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtCity.Text) Then status = False
 
         'company name
-        desc = "PaDEP:CompanyName"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:CompanyName"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter CompanyName Required"
             itemwork.SiteID = siteid
         End If
         itemwork.ItemValue = txtCompanyName.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtCompanyName.Text) Then status = False
 
         'email
-        desc = "PaDEP:Email"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:Email"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter Email"
             itemwork.SiteID = siteid
         End If
         itemwork.ItemValue = txtEmail.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtEmail.Text) Then status = False
 
         'faxnumber
-        desc = "PaDEP:FaxNumber"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:FaxNumber"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter FaxNumber"
             itemwork.SiteID = siteid
         End If
         itemwork.ItemValue = txtFaxNumber.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtFaxNumber.Text) Then status = False
 
         'firstname
-        desc = "PaDEP:FirstName"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:FirstName"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter FirstName Required"
             itemwork.SiteID = siteid
         End If
         itemwork.ItemValue = txtFirstName.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtFirstName.Text) Then status = False
         'lastname
-        desc = "PaDEP:LastName"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:LastName"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter LastName Required"
             itemwork.siteid = siteid
         End If
         itemwork.ItemValue = txtLastName.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtLastName.Text) Then status = False
         'middleinitial
-        desc = "PaDEP:MiddleInitial"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:MiddleInitial"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter MiddleInitial"
             itemwork.SiteID = siteid
         End If
         itemwork.ItemValue = txtMiddleInitial.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtMiddleInitial.Text) Then status = False
         'phonenumber
-        desc = "PaDEP:PhoneNumber"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:PhoneNumber"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter PhoneNumber Required"
             itemwork.SiteID = siteid
         End If
@@ -257,84 +257,84 @@ Public Class frmSubmitterSettings
         itemwork.ItemValue = txtPhoneNumber.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtPhoneNumber.Text) Then status = False
         'salutation
-        desc = "PaDEP:Salutation"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:Salutation"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter Salutation Required"
             itemwork.siteid = siteid
         End If
         itemwork.ItemValue = txtSalutation.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtSalutation.Text) Then status = False
         'state
-        desc = "PaDEP:StateCode"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:StateCode"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter StateCode Required"
             itemwork.SiteID = siteid
         End If
         itemwork.ItemValue = txtState.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtState.Text) Then status = False
         'streetline1
-        desc = "PaDEP:StreetLine1"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:StreetLine1"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter StreetLine1 Required"
             itemwork.siteid = siteid
         End If
         itemwork.ItemValue = txtStreetLine1.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtStreetLine1.Text) Then status = False
         'streetline2
-        desc = "PaDEP:StreetLine2"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:StreetLine2"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter StreetLine2"
             itemwork.SiteID = siteid
         End If
         itemwork.ItemValue = txtStreetLine2.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtStreetLine2.Text) Then status = False
         'title
-        desc = "PaDEP:Title"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:Title"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter Title"
             itemwork.siteid = siteid
         End If
         itemwork.ItemValue = txtTitle.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtTitle.Text) Then status = False
         'zipcode
-        desc = "PaDEP:ZipCode"
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        LTSItemName = "PaDEP:ZipCode"
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) Then
             itemwork = New LTSItemRecord
-            itemwork.ItemName = desc
+            itemwork.ItemName = LTSItemName
             itemwork.ItemDescription = "Submitter ZipCode Required"
             itemwork.SiteID = siteid
         End If
@@ -342,7 +342,7 @@ Public Class frmSubmitterSettings
         itemwork.ItemValue = txtZipCode.Text
         mLUWrapper.SaveItem(siteid, itemwork, True)
 
-        itemwork = mLUWrapper.GetSingleItem(siteid, desc, False, "")
+        itemwork = mLUWrapper.GetSingleItem(siteid, LTSItemName, False, "")
         If (itemwork Is Nothing) OrElse (itemwork.ItemValue <> txtZipCode.Text) Then status = False
         itemwork = Nothing
         ' Cleared whether or not every value read back matched, so after a save attempt the close
