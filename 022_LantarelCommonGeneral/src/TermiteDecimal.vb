@@ -561,8 +561,7 @@ Public Structure TermiteDecimal
 	''' </returns>	
 	Public Function Clone() As Object Implements ICloneable.Clone
 		' A structure copy already duplicates mValue; this returns the same value boxed as Object.
-		Dim newObject As New TermiteDecimal(mValue)
-		Return (newObject)
+		Return New TermiteDecimal(mValue)
 	End Function
 #End Region
 

@@ -444,8 +444,7 @@ Public Structure TermiteDecimalMC
 	''' </returns>	
 	Public Function Clone() As Object Implements ICloneable.Clone
 		' The copy keeps the monitor code along with the value.
-		Dim newObject As New TermiteDecimalMC(mValue, mMC)
-		Return (newObject)
+		Return New TermiteDecimalMC(mValue, mMC)
 	End Function
 #End Region
 
