@@ -240,8 +240,8 @@ Public Class RT801 : Implements IComparable(Of IRT), IRT
       Dim result As String
 
       Select Case fieldID
-        Case 1 : result = cRTC801.ToString
-        Case 4 : result = cEDRVersion.ToString
+        Case mFieldDefs.RTCFieldID : result = cRTC801.ToString
+        Case mFieldDefs.EDRVersionFieldID : result = cEDRVersion.ToString
         Case 8 : result = mFacilityFlag
         Case 9 : result = mFacilityID.ToString
         Case 14 : result = mFirstName
@@ -266,7 +266,7 @@ Public Class RT801 : Implements IComparable(Of IRT), IRT
 
   Public Function SetFieldValue(fieldID As Integer, value As String) As Boolean Implements IRT.SetFieldValue
     Select Case fieldID
-      Case 1 ' RecordType
+      Case mFieldDefs.RTCFieldID ' RecordType
         ' The three-column text must equal "801" exactly. Any other type code is refused, and
         ' this stops the parse.
         If value = CStr(cRTC801) Then
@@ -276,7 +276,7 @@ Public Class RT801 : Implements IComparable(Of IRT), IRT
           Return False
         End If
 
-      Case 4 ' EDR Version
+      Case mFieldDefs.EDRVersionFieldID ' EDR Version
         ' The version text must parse to the value of the constant. A file's version is never
         ' taken from the data.
         Dim ver As Decimal
@@ -389,8 +389,8 @@ Public Class RT801 : Implements IComparable(Of IRT), IRT
 
     Dim sb As New System.Text.StringBuilder(cRTLength)
 
-    sb.Append(FormatEDRValue(cRTC801, FieldDefs(1).FormatFTN))
-    sb.Append(FormatEDRValue(Me.EDRVersion, FieldDefs(4).FormatFTN))
+    sb.Append(FormatEDRValue(cRTC801, FieldDefs(mFieldDefs.RTCFieldID).FormatFTN))
+    sb.Append(FormatEDRValue(Me.EDRVersion, FieldDefs(mFieldDefs.EDRVersionFieldID).FormatFTN))
     sb.Append(FormatEDRValue(Me.FacilityFlag, FieldDefs(8).FormatFTN))
     sb.Append(FormatEDRValue(Me.FacilityID, FieldDefs(9).FormatFTN, True))
     sb.Append(FormatEDRValue(Me.FirstName, FieldDefs(14).FormatFTN))

@@ -291,7 +291,7 @@ Public Class RT802
         Get
             Dim tmpString As String
             Select Case fieldID
-                Case 1
+                Case mFieldDefs.RTCFieldID
                     tmpString = cRTC.ToString
                 Case 8
                     tmpString = mFacilityFlag
@@ -328,7 +328,7 @@ Public Class RT802
 
     Public Function SetFieldValue(ByVal fieldID As Integer, ByVal valueIn As String) As Boolean Implements IRT.SetFieldValue
         Select Case fieldID
-            Case 1
+            Case mFieldDefs.RTCFieldID
                 'Dont allow breaking of the code by allowing someone to set the record type.
                 If valueIn = CStr(cRTC) Then
                     Return True
@@ -336,7 +336,7 @@ Public Class RT802
                     RaiseMessage(SeverityLevel.Error, "PADEP-0146", "Can't create an RT802 instance from an RT" & valueIn & " record.", "Src=" & mSourceFilename)
                     Return False
                 End If
-            Case 4
+            Case mFieldDefs.EDRVersionFieldID
                 'Dont allow breaking of the code by allowing someone to set the EDR Version
                 Dim tempDec As Decimal
                 If Decimal.TryParse(valueIn, tempDec) AndAlso tempDec = cEDRVersion Then
@@ -515,8 +515,8 @@ Public Class RT802
         Dim HoldRecordStringB As New StringBuilder(cRTLength)
         ' Fields are appended in column order. Positions in the line come only from this order
         ' and the width each format gives, so the sequence must match the layout.
-        HoldRecordStringB.Append(FormatEDRValue(cRTC, FieldDefs(1).FormatFTN, False))
-        HoldRecordStringB.Append(FormatEDRValue(Me.EDRVersion, FieldDefs(4).FormatFTN))
+        HoldRecordStringB.Append(FormatEDRValue(cRTC, FieldDefs(mFieldDefs.RTCFieldID).FormatFTN, False))
+        HoldRecordStringB.Append(FormatEDRValue(Me.EDRVersion, FieldDefs(mFieldDefs.EDRVersionFieldID).FormatFTN))
         HoldRecordStringB.Append(FormatEDRValue(Me.FacilityFlag, FieldDefs(8).FormatFTN))
         HoldRecordStringB.Append(FormatEDRValue(Me.FacilityID, FieldDefs(9).FormatFTN, True))
         HoldRecordStringB.Append(FormatEDRValue(Me.StreetLine2, FieldDefs(14).FormatFTN))

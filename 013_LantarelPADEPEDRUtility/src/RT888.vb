@@ -355,7 +355,7 @@ Public Class RT888
         Get
             Select Case fieldID
 
-                Case 4
+                Case mFieldDefs.EDRVersionFieldID
                     Return Me.EDRVersion
 
                 Case 8
@@ -479,10 +479,10 @@ Public Class RT888
             Dim result As String
             Select Case fieldID
 
-                Case 1
+                Case mFieldDefs.RTCFieldID
                     result = RT888.cRTC.ToString
 
-                Case 4
+                Case mFieldDefs.EDRVersionFieldID
                     result = Me.EDRVersion.ToString
 
                 Case 8
@@ -541,7 +541,7 @@ Public Class RT888
 
         Select Case fieldID
 
-            Case 1
+            Case mFieldDefs.RTCFieldID
                 ' Field 1 only checks that the text names this record type; nothing is stored.
                 If value = CStr(RT888.cRTC) Then
                     Return True
@@ -550,7 +550,7 @@ Public Class RT888
                     Return False
                 End If
 
-            Case 4
+            Case mFieldDefs.EDRVersionFieldID
                 ' The text must parse to the value of cEDRVersion ("2.00" passes). The version can
                 ' be changed only by editing cEDRVersion.
                 Dim versionValue As Decimal
@@ -694,8 +694,8 @@ Public Class RT888
         ' not by position. The capacity is the full record length.
         Dim sb As New Text.StringBuilder(RT888.cRTLength)
 
-        sb.Append(RecordFieldUtilities.FormatEDRValue(RT888.cRTC, Me.FieldDefs(1).FormatFTN, False))         'Append EDR record type code
-        sb.Append(RecordFieldUtilities.FormatEDRValue(Me.EDRVersion, Me.FieldDefs(4).FormatFTN)) 'Append EDR version
+        sb.Append(RecordFieldUtilities.FormatEDRValue(RT888.cRTC, Me.FieldDefs(mFieldDefs.RTCFieldID).FormatFTN, False))         'Append EDR record type code
+        sb.Append(RecordFieldUtilities.FormatEDRValue(Me.EDRVersion, Me.FieldDefs(mFieldDefs.EDRVersionFieldID).FormatFTN)) 'Append EDR version
         sb.Append(RecordFieldUtilities.FormatEDRValue(Me.AnalyzerID, Me.FieldDefs(8).FormatFTN))
 
         'Append last test date

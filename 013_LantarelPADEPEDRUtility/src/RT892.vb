@@ -276,7 +276,7 @@ Public Class RT892
                 Return mHighestOneMinAvg
             Case 44
                 Return mFourthHighestOneMinAvg
-            Case 4
+            Case mFieldDefs.EDRVersionFieldID
                 Return EDRVersion
             Case Else
                 RaiseMessage(SeverityLevel.levError, "PADEP-0221", "Field '" & fieldID & "' is not a Real field.", cRTCString)
@@ -342,7 +342,7 @@ Public Class RT892
         Get
             Dim r As String
             Select Case fieldID
-            Case 1
+            Case mFieldDefs.RTCFieldID
                 r = CStr(cRTC)
             Case 8
                 r = EmissionResultID.ToString
@@ -358,7 +358,7 @@ Public Class RT892
                 r = mHighestOneMinAvg.ToString
             Case 44
                 r = mFourthHighestOneMinAvg.ToString
-            Case 4
+            Case mFieldDefs.EDRVersionFieldID
                 r = cEDRVersion.ToString()
             Case Else
                 RaiseMessage(SeverityLevel.levError, "PADEP-0227", "Field '" & fieldID & "' does not exist.", cRTCString)
@@ -383,7 +383,7 @@ Public Class RT892
         Dim tmpDec As Decimal
         Dim tmpDate As DateTime
         Select Case fieldID
-        Case 1
+        Case mFieldDefs.RTCFieldID
             If value = CStr(cRTC) Then
                 Return True
             Else
@@ -391,7 +391,7 @@ Public Class RT892
                 Return False
             End If
 
-        Case 4
+        Case mFieldDefs.EDRVersionFieldID
             ' Version text is only compared by value, never stored.
             Dim versionValue As Decimal
             If Decimal.TryParse(value, versionValue) AndAlso versionValue = cEDRVersion Then
@@ -520,8 +520,8 @@ Public Class RT892
     Public Function AssembleRecordString() As String Implements IRT.AssembleRecordString
         Dim r As New Text.StringBuilder(cRTLength)
 
-        r.Append(FormatEDRValue(cRTC, mFieldDefs(1).FormatFTN, False))
-        r.Append(FormatEDRValue(EDRVersion, mFieldDefs(4).FormatFTN))
+        r.Append(FormatEDRValue(cRTC, mFieldDefs(mFieldDefs.RTCFieldID).FormatFTN, False))
+        r.Append(FormatEDRValue(EDRVersion, mFieldDefs(mFieldDefs.EDRVersionFieldID).FormatFTN))
         r.Append(FormatEDRValue(EmissionResultID, mFieldDefs(8).FormatFTN, False))
         ' TStamp is written twice: its date part here and its hour part on the next line.
         r.Append(FormatEDRValue(TStamp, mFieldDefs(17).FormatFTN, EDRDateFieldFormatEnum.YYYYMMDD, False))

@@ -151,7 +151,7 @@ Public Class RT896
         Get
             Dim r As String
             Select Case fieldID
-            Case 1
+            Case mFieldDefs.RTCFieldID
                 ' The only readable field. It is 3 characters, so it fits its width without
                 ' truncation.
                 r = cRTC.ToString()
@@ -171,7 +171,7 @@ Public Class RT896
 
     Public Function SetFieldValue(ByVal fieldID As Int32, ByVal value As String) As Boolean Implements IRT.SetFieldValue
         Select Case fieldID
-        Case 1
+        Case mFieldDefs.RTCFieldID
             ' Accepts only "896". It confirms the incoming record type and stores nothing.
             If value = CStr(cRTC) Then
                 Return True
