@@ -160,7 +160,7 @@ Public Class RT892
         Get
             Select Case fieldID
 
-                Case 17
+                Case mFieldDefs.DateFieldID
                     Return mTStamp
 
                 Case Else
@@ -191,16 +191,16 @@ Public Class RT892
     Public ReadOnly Property FieldValueInt(ByVal fieldID As Int32) As Nullable(Of Int32) Implements IRT.FieldValueInt
         Get
             Select Case fieldID
-            Case 8
+            Case mFieldDefs.EmissionResultIDFieldID
                 Return mEmissionResultID
             Case 27
                 Return mNumIncidentsBetween1And2
             Case 29
                 Return mNumIncidentsAbove2
-            Case 17
+            Case mFieldDefs.DateFieldID
                 ' The date is rendered as yyyyMMdd and then converted with CInt.
                 Return CInt(mTStamp.Date.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture))
-            Case 25
+            Case mFieldDefs.HourFieldID
                 ' Hour of TStamp, always 0 to 23, which fits the two-character column.
                 Return mTStamp.Hour
             Case Else
@@ -214,7 +214,7 @@ Public Class RT892
     Public Function SetFieldValue(ByVal fieldID As Int32, ByVal value As Nullable(Of Int32)) As Boolean Implements IRT.SetFieldValue
 
         Select Case fieldID
-        Case 8
+        Case mFieldDefs.EmissionResultIDFieldID
             If value.HasValue Then
                 ' 999999999 is the largest value with nine digits, matching the I9 width of column
                 ' 8-16.
@@ -344,11 +344,11 @@ Public Class RT892
             Select Case fieldID
             Case mFieldDefs.RTCFieldID
                 r = CStr(cRTC)
-            Case 8
+            Case mFieldDefs.EmissionResultIDFieldID
                 r = EmissionResultID.ToString
-            Case 17
+            Case mFieldDefs.DateFieldID
                 r = CStr(TStamp.Date)
-            Case 25
+            Case mFieldDefs.HourFieldID
                 r = CStr(TStamp.Hour)
             Case 27
                 r = mNumIncidentsBetween1And2.ToString()
@@ -522,10 +522,10 @@ Public Class RT892
 
         r.Append(FormatEDRValue(cRTC, mFieldDefs(mFieldDefs.RTCFieldID).FormatFTN, False))
         r.Append(FormatEDRValue(EDRVersion, mFieldDefs(mFieldDefs.EDRVersionFieldID).FormatFTN))
-        r.Append(FormatEDRValue(EmissionResultID, mFieldDefs(8).FormatFTN, False))
+        r.Append(FormatEDRValue(EmissionResultID, mFieldDefs(mFieldDefs.EmissionResultIDFieldID).FormatFTN, False))
         ' TStamp is written twice: its date part here and its hour part on the next line.
-        r.Append(FormatEDRValue(TStamp, mFieldDefs(17).FormatFTN, EDRDateFieldFormatEnum.YYYYMMDD, False))
-        r.Append(FormatEDRValue(TStamp, mFieldDefs(25).FormatFTN, EDRDateFieldFormatEnum.HH, False))
+        r.Append(FormatEDRValue(TStamp, mFieldDefs(mFieldDefs.DateFieldID).FormatFTN, EDRDateFieldFormatEnum.YYYYMMDD, False))
+        r.Append(FormatEDRValue(TStamp, mFieldDefs(mFieldDefs.HourFieldID).FormatFTN, EDRDateFieldFormatEnum.HH, False))
         r.Append(FormatEDRValue(NumIncidentsBetween1And2, mFieldDefs(27).FormatFTN, False))
         r.Append(FormatEDRValue(NumIncidentsAbove2, mFieldDefs(29).FormatFTN, False))
         r.Append(FormatEDRValue(HighestOneMinAvg, mFieldDefs(31).FormatFTN))

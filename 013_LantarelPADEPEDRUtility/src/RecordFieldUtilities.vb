@@ -168,7 +168,7 @@ Public Module RecordFieldUtilities
     Public Class RTFieldDefs
         Inherits Generic.List(Of RTFieldDef)
 
-        ' Field IDs (start columns) that RT880 and RT884 name; every record type has the first two.
+        ' Field IDs (start columns) that RT880, RT884 and RT892 name; every record type has the first two.
         Public Const RTCFieldID As Integer = 1
         Public Const EDRVersionFieldID As Integer = 4
         Public Const EmissionResultIDFieldID As Integer = 8
