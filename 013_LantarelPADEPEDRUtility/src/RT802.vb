@@ -311,7 +311,7 @@ Public Class RT802
                     tmpString = mFaxNumber
                 Case 145
                     tmpString = mEmailAddress
-                Case 220
+                Case cRTLength
                     tmpString = mSubmittalType
                 Case Else
                     RaiseMessage(SeverityLevel.Error, "PADEP-0145", "Field '" & fieldID & "' does not exist.", cRTCString, "Src=" & mSourceFilename)
