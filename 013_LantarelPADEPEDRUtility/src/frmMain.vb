@@ -900,20 +900,20 @@ Public Class frmMain
 
         'Build a list of config items from which to travese and add records
         Dim configItems As List(Of PADEPConfigDefs.PADEPConfigItem) = New List(Of PADEPConfigDefs.PADEPConfigItem)
-        Dim pids As List(Of Integer) = Nothing
-        pids = paConfig.HourlyEmissionCodeIDs(unit)
-        If (pids IsNot Nothing) Then
-            For Each pid As Integer In pids
-                Dim item As PADEPConfigDefs.PADEPConfigItem = paConfig.HourlyEmissionDefinition(unit, pid)
+        Dim resultCodeIDs As List(Of Integer) = Nothing
+        resultCodeIDs = paConfig.HourlyEmissionCodeIDs(unit)
+        If (resultCodeIDs IsNot Nothing) Then
+            For Each resultCodeID As Integer In resultCodeIDs
+                Dim item As PADEPConfigDefs.PADEPConfigItem = paConfig.HourlyEmissionDefinition(unit, resultCodeID)
                 If item IsNot Nothing Then
                     configItems.Add(item)
                 End If
             Next
         End If
-        pids = paConfig.OpacityEmissionCodeIDs(unit)
-        If (pids IsNot Nothing) Then
-            For Each pid As Integer In pids
-                Dim item As PADEPConfigDefs.PADEPConfigItem = paConfig.OpacityDefinition(unit, pid)
+        resultCodeIDs = paConfig.OpacityEmissionCodeIDs(unit)
+        If (resultCodeIDs IsNot Nothing) Then
+            For Each resultCodeID As Integer In resultCodeIDs
+                Dim item As PADEPConfigDefs.PADEPConfigItem = paConfig.OpacityDefinition(unit, resultCodeID)
                 If item IsNot Nothing Then
                     configItems.Add(item)
                 End If
@@ -968,8 +968,8 @@ Public Class frmMain
 
         prog.UpdateProgress(100, 100)
 
-        If pids IsNot Nothing Then pids.Clear()
-        pids = Nothing
+        If resultCodeIDs IsNot Nothing Then resultCodeIDs.Clear()
+        resultCodeIDs = Nothing
         configItems.Clear()
         configItems = Nothing
 
@@ -1005,20 +1005,20 @@ Public Class frmMain
 
         'Build a list of config items from which to travese and add records
         Dim configItems As List(Of PADEPConfigDefs.PADEPConfigItem) = New List(Of PADEPConfigDefs.PADEPConfigItem)
-        Dim pids As List(Of Integer) = Nothing
-        pids = paConfig.HourlyEmissionCodeIDs(unit)
-        If (pids IsNot Nothing) Then
-            For Each pid As Integer In pids
-                Dim item As PADEPConfigDefs.PADEPConfigItem = paConfig.HourlyEmissionDefinition(unit, pid)
+        Dim resultCodeIDs As List(Of Integer) = Nothing
+        resultCodeIDs = paConfig.HourlyEmissionCodeIDs(unit)
+        If (resultCodeIDs IsNot Nothing) Then
+            For Each resultCodeID As Integer In resultCodeIDs
+                Dim item As PADEPConfigDefs.PADEPConfigItem = paConfig.HourlyEmissionDefinition(unit, resultCodeID)
                 If item IsNot Nothing Then
                     configItems.Add(item)
                 End If
             Next
         End If
-        pids = paConfig.OpacityEmissionCodeIDs(unit)
-        If (pids IsNot Nothing) Then
-            For Each pid As Integer In pids
-                Dim item As PADEPConfigDefs.PADEPConfigItem = paConfig.OpacityDefinition(unit, pid)
+        resultCodeIDs = paConfig.OpacityEmissionCodeIDs(unit)
+        If (resultCodeIDs IsNot Nothing) Then
+            For Each resultCodeID As Integer In resultCodeIDs
+                Dim item As PADEPConfigDefs.PADEPConfigItem = paConfig.OpacityDefinition(unit, resultCodeID)
                 If item IsNot Nothing Then
                     configItems.Add(item)
                 End If
@@ -1234,8 +1234,8 @@ Public Class frmMain
 
         prog.UpdateProgress(100, 100)
 
-        If pids IsNot Nothing Then pids.Clear()
-        pids = Nothing
+        If resultCodeIDs IsNot Nothing Then resultCodeIDs.Clear()
+        resultCodeIDs = Nothing
         configItems.Clear()
         configItems = Nothing
 
@@ -1265,11 +1265,11 @@ Public Class frmMain
         'Build a list of config items from which to travese and add records
         Dim configItems As List(Of PADEPConfigDefs.PADEPConfigItem) = New List(Of PADEPConfigDefs.PADEPConfigItem)
         ' One 888 record is written per valid test, not per configured analyzer.
-        Dim pids As List(Of Long) = Nothing
-        pids = paConfig.LinearityAnalyzerIDs(unit)
-        If (pids IsNot Nothing) Then
-            For Each pid As Long In pids
-                Dim item As PADEPConfigDefs.PADEPConfigItem = paConfig.LinearityDefinition(unit, pid)
+        Dim analyzerIDs As List(Of Long) = Nothing
+        analyzerIDs = paConfig.LinearityAnalyzerIDs(unit)
+        If (analyzerIDs IsNot Nothing) Then
+            For Each analyzerID As Long In analyzerIDs
+                Dim item As PADEPConfigDefs.PADEPConfigItem = paConfig.LinearityDefinition(unit, analyzerID)
                 If item IsNot Nothing Then
                     configItems.Add(item)
                 End If
@@ -1416,8 +1416,8 @@ Public Class frmMain
 
         prog.UpdateProgress(100, 100)
 
-        If pids IsNot Nothing Then pids.Clear()
-        pids = Nothing
+        If analyzerIDs IsNot Nothing Then analyzerIDs.Clear()
+        analyzerIDs = Nothing
         configItems.Clear()
         configItems = Nothing
 
@@ -1445,11 +1445,11 @@ Public Class frmMain
 
         'Build a list of config items from which to travese and add records
         Dim configItems As List(Of PADEPConfigDefs.PADEPConfigItem) = New List(Of PADEPConfigDefs.PADEPConfigItem)
-        Dim pids As List(Of Integer) = Nothing
-        pids = paConfig.OpacityEmissionCodeIDs(unit)
-        If (pids IsNot Nothing) Then
-            For Each pid As Integer In pids
-                Dim item As PADEPConfigDefs.PADEPConfigItem = paConfig.OpacityDefinition(unit, pid)
+        Dim resultCodeIDs As List(Of Integer) = Nothing
+        resultCodeIDs = paConfig.OpacityEmissionCodeIDs(unit)
+        If (resultCodeIDs IsNot Nothing) Then
+            For Each resultCodeID As Integer In resultCodeIDs
+                Dim item As PADEPConfigDefs.PADEPConfigItem = paConfig.OpacityDefinition(unit, resultCodeID)
                 If item IsNot Nothing Then
                     configItems.Add(item)
                 End If
@@ -1506,8 +1506,8 @@ Public Class frmMain
 
         prog.UpdateProgress(100, 100)
 
-        If pids IsNot Nothing Then pids.Clear()
-        pids = Nothing
+        If resultCodeIDs IsNot Nothing Then resultCodeIDs.Clear()
+        resultCodeIDs = Nothing
         configItems.Clear()
         configItems = Nothing
 
