@@ -62,8 +62,7 @@ Public Class FieldNameInfoLoader
             If pid = 0 Then Continue For
 
             Dim info As New FieldNameInfo With {.Name = name, .PID = pid, .Suffix = suffix}
-            Dim mcName As String = names.FirstOrDefault(Function(n) String.Equals(n, name & cMCFieldEnding, StringComparison.OrdinalIgnoreCase))
-            info.NameOfPairedMCField = mcName
+            info.NameOfPairedMCField = names.FirstOrDefault(Function(n) String.Equals(n, name & cMCFieldEnding, StringComparison.OrdinalIgnoreCase))
             result(name) = info
 
             If Not suffixesOfPID.ContainsKey(pid) Then suffixesOfPID(pid) = New List(Of Integer)
