@@ -249,10 +249,9 @@ Public Class ReportCreate
             End If
 
             If records.WriteToFile(txtSubmissionFolder.Text) Then
-                Dim filename As String = records.FileName
                 ' The folder and file name are joined with a backslash; the folder text is used
                 ' exactly as entered.
-                txtFileName.Text = String.Format("{0}\{1}", txtSubmissionFolder.Text, filename)
+                txtFileName.Text = String.Format("{0}\{1}", txtSubmissionFolder.Text, records.FileName)
                 ' Submit is enabled only when the FTP site and user are configured; an empty
                 ' password is allowed.
                 If Not String.IsNullOrEmpty(My.Settings.FTPSite) AndAlso Not String.IsNullOrEmpty(My.Settings.FTPUser) Then
