@@ -408,9 +408,9 @@ Public Module AERConfigDefs
         Dim rt As TransactionTypeEnum
         If System.Enum.IsDefined(GetType(TransactionTypeEnum), temp) Then
             rt = CType([Enum].Parse(GetType(TransactionTypeEnum), temp), TransactionTypeEnum)
-            ' The value 0 and EOF are valid enum members but are rejected as configuration record
+            ' HH and EOF are valid enum members but are rejected as configuration record
             ' types.
-            If CInt(rt) = 0 OrElse rt = TransactionTypeEnum.EOF Then
+            If rt = TransactionTypeEnum.HH OrElse rt = TransactionTypeEnum.EOF Then
                 RaiseMessage(SeverityLevel.Warning, "AER-0029", String.Format("Record type {0} is not a configurable type.", temp))
                 Return Nothing
             End If
