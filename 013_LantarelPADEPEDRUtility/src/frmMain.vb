@@ -464,23 +464,23 @@ Public Class frmMain
         Me.Cursor = Cursors.WaitCursor
 
         'Create file in memory
-        Dim createIn As Boolean = CreateRecords(pRecords) AndAlso pRecords IsNot Nothing
+        Dim createdOK As Boolean = CreateRecords(pRecords) AndAlso pRecords IsNot Nothing
 
         'write collection file
-        Dim saveFile As Boolean = False
+        Dim savedOK As Boolean = False
         If pRecords IsNot Nothing Then
             ' The file is written whenever a collection exists, even if some records failed
             ' validation.
-            saveFile = pRecords.WriteToFile(Me.txtFile.Text)
+            savedOK = pRecords.WriteToFile(Me.txtFile.Text)
         End If
 
         Me.Cursor = Cursors.Default
 
         ' A failed write is reported ahead of generation errors. Only a written file gets the
         ' "created with errors" warning.
-        If Not saveFile Then
+        If Not savedOK Then
             MsgBox(String.Format("Error saving file {0}.", IO.Path.GetFileName(Me.txtFile.Text)), MsgBoxStyle.Critical, "PADEP Utility")
-        ElseIf Not createIn Then
+        ElseIf Not createdOK Then
             MsgBox("File created with errors." + vbCrLf + "Check message log for error details.", MsgBoxStyle.Exclamation, "PADEP Utility")
         End If
     End Sub
