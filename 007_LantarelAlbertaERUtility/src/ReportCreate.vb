@@ -473,9 +473,9 @@ Public Class ReportCreate
                                             Dim aerValue As AERDataImport.DataPointBasic_AERData = CType(aerData.DataPointData(editedPID), Common.General.DPACyclicBase(Of AERDataImport.DataPointBasic_AERData)).GetValue(timeStamp)
                                             If Not analyzerCommCode.HasValue OrElse analyzerCommCode.Value <> AERReportDefs.AERTable6Enum.UOL Then
                                                 If Not aerValue Is Nothing AndAlso (aerValue.XValueAERFlagging And AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.AnalyzerCode) <> 0 Then
-                                                    Dim fromRE As String = aerValue(AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.AnalyzerCode)
-                                                    If Not String.IsNullOrEmpty(fromRE) AndAlso [Enum].IsDefined(GetType(AERReportDefs.AERTable6Enum), fromRE) Then
-                                                        Dim newCode As AERReportDefs.AERTable6Enum = CType([Enum].Parse(GetType(AERReportDefs.AERTable6Enum), fromRE), AERReportDefs.AERTable6Enum)
+                                                    Dim storedCode As String = aerValue(AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.AnalyzerCode)
+                                                    If Not String.IsNullOrEmpty(storedCode) AndAlso [Enum].IsDefined(GetType(AERReportDefs.AERTable6Enum), storedCode) Then
+                                                        Dim newCode As AERReportDefs.AERTable6Enum = CType([Enum].Parse(GetType(AERReportDefs.AERTable6Enum), storedCode), AERReportDefs.AERTable6Enum)
                                                         If newCode <> AERReportDefs.AERTable6Enum.PAR Then
                                                             analyzerCommCode = newCode
                                                         End If
@@ -510,9 +510,9 @@ Public Class ReportCreate
                                         If Not Common.General.MCFunctions.IsMonitorCodeDown(dataMC.MC) AndAlso aerData.DataPointData.ContainsKey(editedPID) Then
                                             Dim aerValue As AERDataImport.DataPointBasic_AERData = CType(aerData.DataPointData(editedPID), Common.General.DPACyclicBase(Of AERDataImport.DataPointBasic_AERData)).GetValue(timeStamp)
                                             If Not aerValue Is Nothing AndAlso (aerValue.XValueAERFlagging And AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.DataQualityFlag) <> 0 Then
-                                                Dim fromRE As String = aerValue(AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.DataQualityFlag)
-                                                If Not String.IsNullOrEmpty(fromRE) AndAlso [Enum].IsDefined(GetType(AERReportDefs.AERTable10Enum), fromRE) Then
-                                                    Dim newCode As AERReportDefs.AERTable10Enum = CType([Enum].Parse(GetType(AERReportDefs.AERTable10Enum), fromRE), AERReportDefs.AERTable10Enum)
+                                                Dim storedFlag As String = aerValue(AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.DataQualityFlag)
+                                                If Not String.IsNullOrEmpty(storedFlag) AndAlso [Enum].IsDefined(GetType(AERReportDefs.AERTable10Enum), storedFlag) Then
+                                                    Dim newCode As AERReportDefs.AERTable10Enum = CType([Enum].Parse(GetType(AERReportDefs.AERTable10Enum), storedFlag), AERReportDefs.AERTable10Enum)
                                                     If Common.General.MCFunctions.IsMCGoodAndNotSubstituted(dataMC.MC) Then
                                                         If newCode <> AERReportDefs.AERTable10Enum.MDA AndAlso newCode <> AERReportDefs.AERTable10Enum.CTP AndAlso newCode <> AERReportDefs.AERTable10Enum.OTP Then
                                                             dataQualityFlag = newCode
