@@ -363,7 +363,7 @@ Public Class ReportCreate
                                             With TryCast(report.AddNew(AERReportDefs.TransactionTypeEnum.SS, stationID, Nothing, Nothing, Nothing, Nothing, dt), AERReportDefs.SSRecord)
                                                 .StationStatusCode = aerStatus.Value
                                                 Dim usrComment As String = ""
-                                                Dim aerValue As AERDataImport.DataPointBasic_AERData = CType(aerData.DataPointData(statusPID), Common.General.DPACyclicBase(Of AERDataImport.DataPointBasic_AERData)).GetValue(dt)
+                                                Dim aerValue As AERDataImport.DataPointBasic_AERData = aerData.DataPointData(statusPID).GetValue(dt)
                                                 If Not aerValue Is Nothing AndAlso (aerValue.XValueAERFlagging And AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.Comment) <> 0 Then
                                                     usrComment = aerValue(AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.Comment)
                                                 End If
@@ -470,7 +470,7 @@ Public Class ReportCreate
                                             summaryValue = Nothing
                                         End If
                                         If aerData.DataPointData.ContainsKey(editedPID) Then
-                                            Dim aerValue As AERDataImport.DataPointBasic_AERData = CType(aerData.DataPointData(editedPID), Common.General.DPACyclicBase(Of AERDataImport.DataPointBasic_AERData)).GetValue(timeStamp)
+                                            Dim aerValue As AERDataImport.DataPointBasic_AERData = aerData.DataPointData(editedPID).GetValue(timeStamp)
                                             If Not analyzerCommCode.HasValue OrElse analyzerCommCode.Value <> AERReportDefs.AERTable6Enum.UOL Then
                                                 If Not aerValue Is Nothing AndAlso (aerValue.XValueAERFlagging And AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.AnalyzerCode) <> 0 Then
                                                     Dim storedCode As String = aerValue(AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.AnalyzerCode)
@@ -508,7 +508,7 @@ Public Class ReportCreate
                                         'Set the DataQualityFlag
                                         dataQualityFlag = Nothing
                                         If Not Common.General.MCFunctions.IsMonitorCodeDown(dataMC.MC) AndAlso aerData.DataPointData.ContainsKey(editedPID) Then
-                                            Dim aerValue As AERDataImport.DataPointBasic_AERData = CType(aerData.DataPointData(editedPID), Common.General.DPACyclicBase(Of AERDataImport.DataPointBasic_AERData)).GetValue(timeStamp)
+                                            Dim aerValue As AERDataImport.DataPointBasic_AERData = aerData.DataPointData(editedPID).GetValue(timeStamp)
                                             If Not aerValue Is Nothing AndAlso (aerValue.XValueAERFlagging And AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.DataQualityFlag) <> 0 Then
                                                 Dim storedFlag As String = aerValue(AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.DataQualityFlag)
                                                 If Not String.IsNullOrEmpty(storedFlag) AndAlso [Enum].IsDefined(GetType(AERReportDefs.AERTable10Enum), storedFlag) Then
@@ -584,7 +584,7 @@ Public Class ReportCreate
 
                                         'Set the User portion of the Qualifier5 (replacing any from cedar occurrence record actiontext)
                                         If aerData.DataPointData.ContainsKey(editedPID) Then
-                                            Dim aerValue As AERDataImport.DataPointBasic_AERData = CType(aerData.DataPointData(editedPID), Common.General.DPACyclicBase(Of AERDataImport.DataPointBasic_AERData)).GetValue(timeStamp)
+                                            Dim aerValue As AERDataImport.DataPointBasic_AERData = aerData.DataPointData(editedPID).GetValue(timeStamp)
                                             If Not aerValue Is Nothing AndAlso (aerValue.XValueAERFlagging And AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.Comment) <> 0 Then
                                                 Dim userComment As String = aerValue(AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.Comment)
                                                 If Not String.IsNullOrEmpty(userComment) Then   'override cedar occurrence comment, if any.
@@ -642,7 +642,7 @@ Public Class ReportCreate
 
                                         'Report the user attached CEDARSAMS occurrence number from the pt.
                                         If aerData.DataPointData.ContainsKey(editedPID) Then
-                                            Dim aerValue As AERDataImport.DataPointBasic_AERData = CType(aerData.DataPointData(editedPID), Common.General.DPACyclicBase(Of AERDataImport.DataPointBasic_AERData)).GetValue(timeStamp)
+                                            Dim aerValue As AERDataImport.DataPointBasic_AERData = aerData.DataPointData(editedPID).GetValue(timeStamp)
                                             If Not aerValue Is Nothing AndAlso (aerValue.XValueAERFlagging And AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.ERCCallReference) <> 0 Then
                                                 Dim cedarSamsOccurrence As String = aerValue(AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.ERCCallReference)
                                                 If IsNumeric(cedarSamsOccurrence) Then
@@ -730,7 +730,7 @@ Public Class ReportCreate
                                             qualifier5 = ""
                                             'Report the Availability comment as qualifier5
                                             If aerData.DataPointData.ContainsKey(detailDefinition.PID(AERConfigDefs.AERConfigItem.ReportingTypeEnum.AvailabilityReporting)) Then
-                                                Dim aerValue As AERDataImport.DataPointBasic_AERData = CType(aerData.DataPointData(detailDefinition.PID(AERConfigDefs.AERConfigItem.ReportingTypeEnum.AvailabilityReporting)), Common.General.DPACyclicBase(Of AERDataImport.DataPointBasic_AERData)).GetValue(timeStamp)
+                                                Dim aerValue As AERDataImport.DataPointBasic_AERData = aerData.DataPointData(detailDefinition.PID(AERConfigDefs.AERConfigItem.ReportingTypeEnum.AvailabilityReporting)).GetValue(timeStamp)
                                                 If Not aerValue Is Nothing AndAlso (aerValue.XValueAERFlagging And AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.Comment) <> 0 Then
                                                     Dim userComment As String = aerValue(AERDataImport.DataPointBasic_AERData.AERXValueFieldsEnum.Comment)
                                                     If Not String.IsNullOrEmpty(userComment) Then   'override cedar occurrence comment, if any.
