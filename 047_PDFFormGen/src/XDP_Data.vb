@@ -705,7 +705,7 @@ Public Class XDP_Data
     Private Sub PerformCalculations()
 
         'Sort config fields by tagname and create array of pointers a long data summation variable
-        Dim al As New ArrayList
+        Dim sortTextList As New ArrayList
         Dim keys As New ArrayList
 
 #Region " REVISED CODE "
@@ -720,12 +720,12 @@ Public Class XDP_Data
             Dim sci() As String = Split(item.ConfigField.SourceArgs, ";")
 
             'store calculation target names and Key values in arraylist
-            al.Add(sci(0) & "_" & item.Key)
+            sortTextList.Add(sci(0) & "_" & item.Key)
             keys.Add(item.Key)
         Next
 
         'sort calculation sequence order
-        Dim sortText() As Object = al.ToArray
+        Dim sortText() As Object = sortTextList.ToArray
         Dim sortedKeys() As Object = keys.ToArray
         Array.Sort(sortText, sortedKeys)
 
@@ -733,13 +733,13 @@ Public Class XDP_Data
 
 
         'create enumerator
-        Dim enum1 As System.Collections.IEnumerator = sortedKeys.GetEnumerator
+        Dim keyEnumerator As System.Collections.IEnumerator = sortedKeys.GetEnumerator
 
         'iterate thru each calculation
-        While (enum1.MoveNext())
+        While (keyEnumerator.MoveNext())
 
             'save pointer to calculation configfield using the stored key
-            Dim calcConfigfield As XDP_ConfigField = mCalcDictionary.Item(enum1.Current.ToString).ConfigField
+            Dim calcConfigfield As XDP_ConfigField = mCalcDictionary.Item(keyEnumerator.Current.ToString).ConfigField
 
             Try
 
