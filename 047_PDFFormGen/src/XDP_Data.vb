@@ -717,10 +717,10 @@ Public Class XDP_Data
         For Each item In mCalcDictionary.Values
 
             'save the configfields being used for this calculation
-            Dim sci() As String = Split(item.ConfigField.SourceArgs, ";")
+            Dim strParts() As String = Split(item.ConfigField.SourceArgs, ";")
 
             'store calculation target names and Key values in arraylist
-            sortTextList.Add(sci(0) & "_" & item.Key)
+            sortTextList.Add(strParts(0) & "_" & item.Key)
             keys.Add(item.Key)
         Next
 
@@ -744,10 +744,10 @@ Public Class XDP_Data
             Try
 
             'save the configfields being used for this calculation
-            Dim sci() As String = Split(calcConfigfield.SourceArgs, ";")
+            Dim strParts() As String = Split(calcConfigfield.SourceArgs, ";")
 
             'save the data and calculation type [ifs]
-            Dim parms() As String = Split(StringRoutines.ExtractEnclosedString(sci(1), Chr(34), Chr(34), 0, True), "|")
+            Dim parms() As String = Split(StringRoutines.ExtractEnclosedString(strParts(1), Chr(34), Chr(34), 0, True), "|")
 
             Dim cfA As XDP_ConfigField      'current config field
             Dim cfB As XDP_ConfigField      'last config field
