@@ -283,7 +283,7 @@ Friend Module DataImport
             Dim result As New Dictionary(Of Integer, Dictionary(Of Date, SortedList(Of Date, QARecordWrapper)))
             Dim i, n As Integer
             Dim pid As Integer
-            Dim pids2 As List(Of Integer)
+            Dim pidList As List(Of Integer)
             Dim calID As String
             Dim qaTestList As List(Of QARecordWrapper)
             Dim completeTime As Nullable(Of Date)
@@ -302,14 +302,14 @@ Friend Module DataImport
                 pid = pids(i)
 
                 ' GetQATests takes a list of PIDs, so a one-item list is built for each PID.
-                pids2 = New List(Of Integer)
-                pids2.Add(pid)
+                pidList = New List(Of Integer)
+                pidList.Add(pid)
                 calID = di.Param_GetSpecialValue_String(pid, SpecialValueIntegerEnum.viCALID)
                 'Get all linearity tests completing in our time window, regardless
                 'of test status (for non-passing details)
-                qaTestList = di.GetQATests(periodStart, periodEnd, calID, Nothing, pids2, "", "", "")
-                pids2.Clear()
-                pids2 = Nothing
+                qaTestList = di.GetQATests(periodStart, periodEnd, calID, Nothing, pidList, "", "", "")
+                pidList.Clear()
+                pidList = Nothing
 
                 If qaTestList IsNot Nothing AndAlso qaTestList.Count > 0 Then
                     For Each qaRec As QARecordWrapper In qaTestList
@@ -569,7 +569,7 @@ Friend Module DataImport
             Return Nothing
         Else
             Dim result As New Dictionary(Of Integer, SortedDictionary(Of Date, OpacityExcessEmissionData))
-            Dim n, n2 As Integer
+            Dim n, occPIDCount As Integer
             Dim occPID As Integer
             Dim occPIDList As List(Of Integer)
             Dim occurrences As List(Of OccurrenceRecordWrapper)
@@ -579,10 +579,10 @@ Friend Module DataImport
             End If
 
             n = 0
-            n2 = occPIDs.Keys.Count
+            occPIDCount = occPIDs.Keys.Count
             For Each occPID In occPIDs.Keys
                 If progress IsNot Nothing Then
-                    progress.UpdateProgress(CInt((n * 100) / n2), 100)
+                    progress.UpdateProgress(CInt((n * 100) / occPIDCount), 100)
                 End If
 
                 'Get the list of qualifying excess opacity incidents from the occurrence engine
