@@ -777,7 +777,7 @@ Public Module AERReportDefs
         Private mQualifier7 As Integer?
         Private mDataQuality As AERTable10Enum?
         Private mQualifier9 As Object
-        Private mQualifer10 As Object
+        Private mQualifier10 As Object
 
         Public ReadOnly Property DelimitedText() As String Implements IAERRecord.DelimitedText
             Get
@@ -1047,7 +1047,7 @@ Public Module AERReportDefs
                 End If
             End Set
         End Property
-        Private Property Qualifer4() As Decimal?
+        Private Property Qualifier4() As Decimal?
             Get
                 Return mQualifier4
             End Get
@@ -1120,10 +1120,10 @@ Public Module AERReportDefs
         End Property
         Private Property Qualifier10() As Object
             Get
-                Return mQualifer10
+                Return mQualifier10
             End Get
             Set(ByVal Value As Object)
-                mQualifer10 = Value
+                mQualifier10 = Value
             End Set
         End Property
     End Class
