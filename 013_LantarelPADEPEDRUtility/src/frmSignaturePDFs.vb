@@ -7,7 +7,7 @@ Imports Lantarel.Common.CedarAxBridge
 ''' </summary>
 Public Class frmSignaturePDFs
 
-    Private mLUWraper As LTSMainWrapper
+    Private mLUWrapper As LTSMainWrapper
     Private mDIWrapper As DIWrapper
     Private mSettings As Dictionary(Of String, String)
 
@@ -38,7 +38,7 @@ Public Class frmSignaturePDFs
         End If
 
 
-        mLUWraper = lu
+        mLUWrapper = lu
         mDIWrapper = di
 
         cboEmissionResults.Enabled = True
@@ -101,12 +101,12 @@ Public Class frmSignaturePDFs
         Dim savedOK As Boolean = False
 
         'save the file name to LU setting db
-        If Not mLUWraper Is Nothing AndAlso Not mDIWrapper Is Nothing AndAlso mDIWrapper.SetupIsOK Then
+        If Not mLUWrapper Is Nothing AndAlso Not mDIWrapper Is Nothing AndAlso mDIWrapper.SetupIsOK Then
             Me.Cursor = Cursors.WaitCursor
 
 
             'set up siteID item name
-            siteIDItem = mLUWraper.GetSingleItem(mDIWrapper.SelectedDahs_SiteID, keyVal, False, "")
+            siteIDItem = mLUWrapper.GetSingleItem(mDIWrapper.SelectedDahs_SiteID, keyVal, False, "")
             If siteIDItem Is Nothing Then 'no data yet
                 siteIDItem = New LTSItemRecord()
                 siteIDItem.ItemName = keyVal
@@ -115,10 +115,10 @@ Public Class frmSignaturePDFs
             End If
 
             siteIDItem.ItemValue = txtPDFName.Text
-            mLUWraper.SaveItem(mDIWrapper.SelectedDahs_SiteID, siteIDItem, True)
+            mLUWrapper.SaveItem(mDIWrapper.SelectedDahs_SiteID, siteIDItem, True)
 
             'test if save worked by reading back setting
-            siteIDItem = mLUWraper.GetSingleItem(mDIWrapper.SelectedDahs_SiteID, keyVal, False, "")
+            siteIDItem = mLUWrapper.GetSingleItem(mDIWrapper.SelectedDahs_SiteID, keyVal, False, "")
             If Not siteIDItem Is Nothing AndAlso siteIDItem.ItemValue = txtPDFName.Text Then
 
                 ' Updating the cache makes the saved name show when the user switches results.
