@@ -269,11 +269,11 @@ Public Class frmMain
         Dim dl As DataLoader = GetNewDataLoader()
         dl.ADFuelCode = txtADFuelCode.Text
         dl.ADFuelVolFlowInfo.Init(String.Format("{0} vol flow", dl.ADFuelCode), PIDFunctions.StrToPID(txtADFuelVolFlowPID.Text, False), CDec(txtADFuelVolFlowFactor.Text))
-        Dim volFlowMultipler As Nullable(Of Decimal) = dl.FindGasFlowMultiplier(True)
+        Dim volFlowMultiplier As Nullable(Of Decimal) = dl.FindGasFlowMultiplier(True)
         ' The factor box changes only when a multiplier was found. Its Text is bound to the
         ' settings with OnPropertyChanged, so the new value also updates the saved setting.
-        If volFlowMultipler.HasValue Then
-            txtADFuelVolFlowFactor.Text = volFlowMultipler.ToString
+        If volFlowMultiplier.HasValue Then
+            txtADFuelVolFlowFactor.Text = volFlowMultiplier.ToString
         End If
 
         Catch ex As Exception
@@ -291,9 +291,9 @@ Public Class frmMain
         Dim dl As DataLoader = GetNewDataLoader()
         dl.ADFuelCode = txtADFuelCode.Text
         dl.ADFuelGCVInfo.Init(String.Format("{0} GCV", dl.ADFuelCode), PIDFunctions.StrToPID(txtADFuelGCVPID.Text, False), CDec(txtADFuelGCVFactor.Text))
-        Dim gcvMultipler As Nullable(Of Decimal) = dl.FindGCVMultiplier(True)
-        If gcvMultipler.HasValue Then
-            txtADFuelGCVFactor.Text = gcvMultipler.ToString
+        Dim gcvMultiplier As Nullable(Of Decimal) = dl.FindGCVMultiplier(True)
+        If gcvMultiplier.HasValue Then
+            txtADFuelGCVFactor.Text = gcvMultiplier.ToString
         End If
 
         Catch ex As Exception
