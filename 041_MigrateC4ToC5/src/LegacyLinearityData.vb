@@ -48,9 +48,9 @@ Public Class LegacyLinearityData
                     Dim iOrdinal_TestType As Integer = dtReader.GetOrdinal("TestType")
                     Dim iOrdinal_IsAborted As Integer = dtReader.GetOrdinal("IsAborted")
                     Dim iOrdinal_Reasons As Integer = dtReader.GetOrdinal("Reasons")
-                    Dim iOrdinal_CGALinAnalyzser_Type As Integer = dtReader.GetOrdinal("Type")
-                    Dim iOrdinal_CGALinAnalyzser_Model As Integer = dtReader.GetOrdinal("Model")
-                    Dim iOrdinal_CGALinAnalyzser_SerialNum As Integer = dtReader.GetOrdinal("SerialNum")
+                    Dim iOrdinal_CGALinAnalyzer_Type As Integer = dtReader.GetOrdinal("Type")
+                    Dim iOrdinal_CGALinAnalyzer_Model As Integer = dtReader.GetOrdinal("Model")
+                    Dim iOrdinal_CGALinAnalyzer_SerialNum As Integer = dtReader.GetOrdinal("SerialNum")
                     Dim iOrdinal_CompID As Integer = dtReader.GetOrdinal("CompID")
                     Dim iOrdinal_SysID As Integer = dtReader.GetOrdinal("SysID")
                     Dim iOrdinal_CylVendIDL As Integer = -1
@@ -162,14 +162,14 @@ Public Class LegacyLinearityData
                                 If Not IsDBNull(dtReader.Item(iOrdinal_Reasons)) Then
                                     objLinearity.Reasons = CStr(dtReader.Item(iOrdinal_Reasons))
                                 End If
-                                If Not IsDBNull(dtReader.Item(iOrdinal_CGALinAnalyzser_Type)) Then
-                                    objLinearity.AnalyzerManufacturer = CStr(dtReader.Item(iOrdinal_CGALinAnalyzser_Type))
+                                If Not IsDBNull(dtReader.Item(iOrdinal_CGALinAnalyzer_Type)) Then
+                                    objLinearity.AnalyzerManufacturer = CStr(dtReader.Item(iOrdinal_CGALinAnalyzer_Type))
                                 End If
-                                If Not IsDBNull(dtReader.Item(iOrdinal_CGALinAnalyzser_Model)) Then
-                                    objLinearity.AnalyzerModel = CStr(dtReader.Item(iOrdinal_CGALinAnalyzser_Model))
+                                If Not IsDBNull(dtReader.Item(iOrdinal_CGALinAnalyzer_Model)) Then
+                                    objLinearity.AnalyzerModel = CStr(dtReader.Item(iOrdinal_CGALinAnalyzer_Model))
                                 End If
-                                If Not IsDBNull(dtReader.Item(iOrdinal_CGALinAnalyzser_SerialNum)) Then
-                                    objLinearity.AnalyzerSerialNumber = CStr(dtReader.Item(iOrdinal_CGALinAnalyzser_SerialNum))
+                                If Not IsDBNull(dtReader.Item(iOrdinal_CGALinAnalyzer_SerialNum)) Then
+                                    objLinearity.AnalyzerSerialNumber = CStr(dtReader.Item(iOrdinal_CGALinAnalyzer_SerialNum))
                                 End If
                                 If Not IsDBNull(dtReader.Item(iOrdinal_CompID)) Then
                                     objLinearity.CID = CStr(dtReader.Item(iOrdinal_CompID))
