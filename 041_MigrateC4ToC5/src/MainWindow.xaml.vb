@@ -363,14 +363,14 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub UserDB_UnselectAll_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles UserDB_UnselectAll.Click
-        SetUserBCheckboxes(False)
+        SetUserDBCheckboxes(False)
     End Sub
 
     Private Sub UserDB_SelectAll_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles UserDB_SelectAll.Click
-        SetUserBCheckboxes(True)
+        SetUserDBCheckboxes(True)
     End Sub
 
-    Private Sub SetUserBCheckboxes(ByVal isChecked As Boolean)
+    Private Sub SetUserDBCheckboxes(ByVal isChecked As Boolean)
         UserDBCheckBox_AnalyzerConstants.IsChecked = isChecked
         UserDBCheckBox_AutoReports2.IsChecked = isChecked
         UserDBCheckBox_ConstantsLookup.IsChecked = isChecked
