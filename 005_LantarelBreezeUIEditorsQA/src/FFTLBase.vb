@@ -750,8 +750,7 @@ Public Class FFTLBase
             txtTestEnd_Validating(sender, cea)
             If Not cea.Cancel Then
                 'Push the new value to the test data.
-                Dim ea As New EventArgs
-                txtTestEnd_Validated(sender, ea)
+                txtTestEnd_Validated(sender, New EventArgs)
             End If
         End If
     End Sub
@@ -797,8 +796,7 @@ Public Class FFTLBase
             txtTestStart_Validating(sender, cea)
             If Not cea.Cancel Then
                 'Push the new value to the test data.
-                Dim ea As New EventArgs
-                txtTestStart_Validated(sender, ea)
+                txtTestStart_Validated(sender, New EventArgs)
             End If
         End If
     End Sub
