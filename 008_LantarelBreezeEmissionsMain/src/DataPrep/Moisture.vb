@@ -512,17 +512,17 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             lastDateTimeInQuarter = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
 
             Dim isO2Rate As Boolean
-            Dim isFlow As Boolean
+            Dim isO2Conc As Boolean
 
             isO2Rate = usp.IsMonMethodDefined_(MonMethodCategory.ARM_O2Rate, firstDateInQuarter, lastDateTimeInQuarter)
-            isFlow = usp.IsMonMethodDefined_(MonMethodCategory.StackFlowMoistureO2, firstDateInQuarter, lastDateTimeInQuarter)
+            isO2Conc = usp.IsMonMethodDefined_(MonMethodCategory.StackFlowMoistureO2, firstDateInQuarter, lastDateTimeInQuarter)
 
-            If isO2Rate OrElse isFlow Then
+            If isO2Rate OrElse isO2Conc Then
 
-                ' isFlow in this method tests StackFlowMoistureO2, i.e. moisture calculated from
-                ' O2, unlike the flag of the same name in PrepareData1_OneUSP. The bypass NOX rate
+                ' isO2Conc tests StackFlowMoistureO2, i.e. moisture calculated from O2, as the flag of
+                ' the same name in PrepareData1_OneUSP does. The bypass NOX rate
                 ' system is only looked for at the first and last hour of the quarter.
-                If isFlow AndAlso (Not usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstDateInQuarter) Is Nothing OrElse Not usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastDateTimeInQuarter) Is Nothing) Then
+                If isO2Conc AndAlso (Not usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, firstDateInQuarter) Is Nothing OrElse Not usp.FindPrimaryBypassMonSystem_(SystemTypeCodeType.NOX, lastDateTimeInQuarter) Is Nothing) Then
                     RaiseMessage(SeverityLevel.Error, "BEM-1177", "Primary Bypass NOX rate system is defined, and moisture is calculated from O2. The software is not prepared to handle this combination.")
                     success = False
                     ' Returns before Setup, so no PMA array is created or saved for this
@@ -706,10 +706,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 lastDateTimeInQuarter = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
 
                 Dim isO2Rate As Boolean
-                Dim isFlow As Boolean
+                Dim isO2Conc As Boolean
 
                 isO2Rate = usp.IsMonMethodDefined_(MonMethodCategory.ARM_O2Rate, firstDateInQuarter, lastDateTimeInQuarter)
-                isFlow = usp.IsMonMethodDefined_(MonMethodCategory.StackFlowMoistureO2, firstDateInQuarter, lastDateTimeInQuarter)
+                isO2Conc = usp.IsMonMethodDefined_(MonMethodCategory.StackFlowMoistureO2, firstDateInQuarter, lastDateTimeInQuarter)
 
                 keyVMC = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Moisture_VMC)
                 keyCID = HourlyParameterFunctions.AssembleItemName(mp.ORISCode_, usp.ID_, BreezeHourlyParameterEnum.Moisture_CID)
@@ -724,7 +724,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
                 ' VMC is required when either O2-related moisture method is defined, CID only for
                 ' the moisture sensor (the only method whose CID is copied); MID is always required.
-                If (isO2Rate OrElse isFlow) AndAlso dpaVMC Is Nothing Then
+                If (isO2Rate OrElse isO2Conc) AndAlso dpaVMC Is Nothing Then
                     RaiseMessage(SeverityLevel.Error, "BEM-0755", "Moisture VMC data does not exist.", "Key=" & keyVMC)
                     success = False
                 End If
