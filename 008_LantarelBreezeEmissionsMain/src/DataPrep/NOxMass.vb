@@ -43,11 +43,11 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             Dim lastDateInQuarter As Date = CalendarRoutines.GetLastDateTimeInQuarter(firstDateInQuarter)
 
             'Only calculate NOx mass emissions if monitoring plan has a NOx concentration or NOx rate method defined for the quarter.
-            Dim monMethodExists As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxConcentration, firstDateInQuarter, lastDateInQuarter)
-            Dim monSysExists As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate_any, firstDateInQuarter, lastDateInQuarter)
+            Dim noxConcMethodExists As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxConcentration, firstDateInQuarter, lastDateInQuarter)
+            Dim noxRateMethodExists As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate_any, firstDateInQuarter, lastDateInQuarter)
             ' This returns True with no arrays created when neither method appears anywhere in the
             ' quarter. The per-hour checks below then decide which method applies to each hour.
-            If Not monMethodExists AndAlso Not monSysExists Then Return retval 'Not enough info to calc NOx mass emissions
+            If Not noxConcMethodExists AndAlso Not noxRateMethodExists Then Return retval 'Not enough info to calc NOx mass emissions
 
             'Instantiate an object to hold all the report-level keys and DPAs in this report.
             Dim rkd As New ReportKeysAndDPAs()
@@ -69,13 +69,13 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     Dim timestamp As Date = rkd.dpaUnitTime.TimestampForIndex(hourIndex)
 
                     'Figure out what F equation to use for calculating NOx mass rates for this hour.  Call specific routine to code actual calcs.
-                    monMethodExists = usp.IsMonMethodDefined_(MonMethodCategory.NOxConcentration, timestamp)
-                    monSysExists = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate_any, timestamp)
+                    noxConcMethodExists = usp.IsMonMethodDefined_(MonMethodCategory.NOxConcentration, timestamp)
+                    noxRateMethodExists = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate_any, timestamp)
                     ' When both a NOx concentration method and a NOx rate method are defined for
                     ' the same hour, the concentration method wins and F-24A is never tried. An
                     ' operating hour with neither method defined is skipped silently, with no
                     ' rate, no formula ID and no error.
-                    If monMethodExists Then
+                    If noxConcMethodExists Then
                         If usp.IsFormulaDefined_(EquationCodeType.F_26A, timestamp) Then
                             ' Non-short-circuit And again: the remaining hours are still
                             ' calculated after a failed hour, and the report arrays are saved
@@ -89,7 +89,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                 "Key=" & rkd.keyNOxMassRate)
                             retval = False
                         End If
-                    ElseIf monSysExists Then
+                    ElseIf noxRateMethodExists Then
                         If usp.IsFormulaDefined_(EquationCodeType.F_24A, timestamp) Then
                             retval = retval And PrepareNOxMassRateUsingF24A_OneHour(usp, rkd, hourIndex)
                         Else
