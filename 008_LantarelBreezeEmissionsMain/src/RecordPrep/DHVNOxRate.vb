@@ -72,14 +72,14 @@ Public Class DHVNOxRate
 
          ' Methods are checked per hour, so a method change inside the quarter switches the branch
          ' from that hour on. Setup, by contrast, checks the whole quarter.
-         Dim isNOxRateMODCDefined As Boolean
-         isNOxRateMODCDefined = usp.IsMonMethodDefined_(Breeze.XmlMonPlan.MonMethodCategory.TotalNOx, timestamp)
+         Dim isNOxRateDefined As Boolean
+         isNOxRateDefined = usp.IsMonMethodDefined_(Breeze.XmlMonPlan.MonMethodCategory.TotalNOx, timestamp)
          Dim isNOxRateAEDefined As Boolean
          isNOxRateAEDefined = usp.IsMonMethodDefined_(Breeze.XmlMonPlan.MonMethodCategory.TotalNOx_AE, timestamp)
 
          ' When both TotalNOx and TotalNOx_AE are defined for an hour, only this branch runs. As a
          ' result, each hour gets at most one NOXR record.
-         If (isNOxRateMODCDefined = True) Then ' NOx rate without APPE-E
+         If (isNOxRateDefined = True) Then ' NOx rate without APPE-E
             If (keysAndDPAs.dpaNOxRateMODC Is Nothing) OrElse (keysAndDPAs.dpaNOxRateValue Is Nothing) OrElse _
                (keysAndDPAs.dpaNOxRateMID Is Nothing) OrElse (keysAndDPAs.dpaNOxRateFormulaID Is Nothing) OrElse _
                (keysAndDPAs.dpaNOxRateValueAdj Is Nothing) OrElse (keysAndDPAs.dpaNOxRatePMA Is Nothing) Then
