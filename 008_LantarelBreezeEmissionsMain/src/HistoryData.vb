@@ -82,15 +82,15 @@ Namespace Lantarel.Breeze.EmissionsMain
       ' The parameter name must contain an underscore: with none, IndexOf gives -1 and
       ' Substring(0, -1) throws. Only the first underscore splits the name, so any later ones stay
       ' in the second part.
-      Dim underscore As Integer = paramString.IndexOf("_"c)
+      Dim underscorePos As Integer = paramString.IndexOf("_"c)
       If String.IsNullOrEmpty(fuelCode) Then
         ' ORIS is zero-padded to six digits. Example: oris 123, uspID CS1 and a parameter named
         ' Ab_Cd give hist:000123.CS1.AB.CD.
-        key = String.Format("hist:{0:000000}.{1}.{2}.{3}", oris, uspID, paramString.Substring(0, underscore), paramString.Substring(underscore + 1))
+        key = String.Format("hist:{0:000000}.{1}.{2}.{3}", oris, uspID, paramString.Substring(0, underscorePos), paramString.Substring(underscorePos + 1))
       Else
         ' The fuel code goes in parentheses after the first part. With fuelCode G the example
         ' gives hist:000123.CS1.AB(G).CD.
-        key = String.Format("hist:{0:000000}.{1}.{2}({3}).{4}", oris, uspID, paramString.Substring(0, underscore), fuelCode, paramString.Substring(underscore + 1))
+        key = String.Format("hist:{0:000000}.{1}.{2}({3}).{4}", oris, uspID, paramString.Substring(0, underscorePos), fuelCode, paramString.Substring(underscorePos + 1))
       End If
 
       Return key
