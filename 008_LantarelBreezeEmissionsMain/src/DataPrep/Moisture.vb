@@ -177,7 +177,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             ' other type.
             dpaMonSystemType = usp.FindMonSystemsDPA_(CType(dpaMID, DPA(Of String)))
 
-            Dim countMonCodeDown As Integer
+            Dim countInvalid As Integer
             Dim countMCDownForOpHours As Integer
             Dim firstMCDownForOpHour As DateTime
             Dim countValueInvalid As Integer
@@ -205,19 +205,19 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                         If countMCDownForOpHours = 1 Then
                             firstMCDownForOpHour = reportKD.dpaUnitTime.TimestampForIndex(i)
                         End If
-                        ' countMonCodeDown totals every hour sent to substitution for any reason:
+                        ' countInvalid totals every hour sent to substitution for any reason:
                         ' down or bad code, missing MID, unknown system type, or null value.
                         ' Negative hours are not included.
-                        countMonCodeDown += 1
+                        countInvalid += 1
                     ElseIf Not IsMonitorCodeGood(mc) Then
-                        countMonCodeDown += 1
+                        countInvalid += 1
                     Else
                         Dim substituteBecauseInvalid As Boolean = False
                         Dim monSystem As MonitoringSystemData = dpaMonSystemType.GetValue(i)
 
                         If monSystem Is Nothing OrElse monSystem.SystemDesignationCode = SystemDesignationCodeType.undefined Then
                             countMissingMID += 1
-                            countMonCodeDown += 1
+                            countInvalid += 1
                             substituteBecauseInvalid = True
                         Else
                             ' Primary, backup and DAHS systems map to MODC 01, 02 and 04. Any
@@ -231,7 +231,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                     modc = MODCEnum.MODC04
                                 Case Else
                                     countSystemTypeUnknown += 1
-                                    countMonCodeDown += 1
+                                    countInvalid += 1
                                     substituteBecauseInvalid = True
                             End Select
 
@@ -246,7 +246,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                     ' The Select above has already set 01/02/04, so this puts the
                                     ' hour back to 99.
                                     modc = MODCEnum.MODC99
-                                    countMonCodeDown += 1
+                                    countInvalid += 1
                                     substituteBecauseInvalid = True
                                 End If
                             End If
@@ -276,8 +276,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 success = False
             End If
 
-            If countMonCodeDown > 0 Then
-                RaiseMessage(SeverityLevel.Information, "BEM-0774", "Moisture % data is invalid for " & countMonCodeDown & " hours. Data will be substituted for these hours.", "Key=" & dpaValue.Key)
+            If countInvalid > 0 Then
+                RaiseMessage(SeverityLevel.Information, "BEM-0774", "Moisture % data is invalid for " & countInvalid & " hours. Data will be substituted for these hours.", "Key=" & dpaValue.Key)
             End If
 
             If countNegativeValue > 0 Then
