@@ -81,10 +81,10 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordPrep
           End If
 
 
-          Dim NoXMassRateMethodDefined As Boolean
+          Dim noxMassRateMethodDefined As Boolean
 
-          NoXMassRateMethodDefined = usp.IsMonMethodDefined_(MonMethodCategory.NOxMassRate, dtHour)
-          If NoXMassRateMethodDefined Then
+          noxMassRateMethodDefined = usp.IsMonMethodDefined_(MonMethodCategory.NOxMassRate, dtHour)
+          If noxMassRateMethodDefined Then
 
             ' No MODC is set on this value, unlike the moisture and NOx concentration values.
             Dim dhv As DerivedHourlyValueData = New DerivedHourlyValueData
