@@ -44,8 +44,8 @@ Public Module PDFCommon
         ''' <summary>
         ''' Letter in points is 792 by 612 landscape and 612 by 792 portrait.
         ''' </summary>
-        Public Shared ReadOnly Letter_Landscape As New PDFRectangleF(0, 0, 72 * 11, 72 * 8.5)
-        Public Shared ReadOnly Letter_Portrait As New PDFRectangleF(0, 0, 72 * 8.5, 72 * 11)
+        Public Shared ReadOnly Letter_Landscape As New PDFRectangleF(0, 0, PDFConversionConstants.CP_PointsPerInch * 11, PDFConversionConstants.CP_PointsPerInch * 8.5)
+        Public Shared ReadOnly Letter_Portrait As New PDFRectangleF(0, 0, PDFConversionConstants.CP_PointsPerInch * 8.5, PDFConversionConstants.CP_PointsPerInch * 11)
         Public Shared ReadOnly Empty As PDFRectangleF
 
         Public Property X() As Single
