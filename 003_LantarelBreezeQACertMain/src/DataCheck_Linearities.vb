@@ -605,7 +605,7 @@ Namespace Lantarel.Breeze.QACertMain
                 ' expiration date.
                 If strGasCode = GasTypeCodeUtilities.CylinderGasComponentsEnum.AIR.ToString() Then
                     If Not String.IsNullOrEmpty(pg.CylinderIdentifier) OrElse Not String.IsNullOrEmpty(pg.VendorIdentifier) OrElse Not String.IsNullOrEmpty(pg.ExpirationDate) Then
-                        strMsg = String.Format("'{0}' gas types cannot have cylinder information, test '{1}' component '{2}.", pg.GasTypeCode.ToString(), tsd.TestNumber, cd.ComponentID)
+                        strMsg = String.Format("'{0}' gas types cannot have cylinder information, test '{1}' component '{2}.", pg.GasTypeCode, tsd.TestNumber, cd.ComponentID)
                         MessageRaising.RaiseMessage(SeverityLevel.Moderate, "BQAM-0418", strMsg)
                         If errors IsNot Nothing Then
                             errors.Add(New LinearityConflicts(LinearityConflicts.LinConflictSeverityEnum.Warning, tsd.USPID, tsd.ComponentID, LinearityConflicts.LinConflictUserDisplayLevelEnum.Yes, strMsg))
