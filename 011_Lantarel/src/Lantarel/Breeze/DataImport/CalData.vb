@@ -38,7 +38,7 @@ Partial Public Class CalData
         Dim lastDateTimeInQtr As Date = CalendarRoutines.GetLastDateTimeInQuarter(anyDateInQtr)
 
         ' The fetch window starts one hour before the quarter. Summaries from that window that
-        ' fall outside the quarter come back with calsRejected set and are counted as
+        ' fall outside the quarter come back with rejectedCalInOtherQuarter set and are counted as
         ' other-quarter.
         Dim begDate As Date = firstDateInQtr.AddHours(-1)
         Dim endDate As Date = lastDateTimeInQtr
@@ -70,7 +70,7 @@ Partial Public Class CalData
 
         Dim activeDPAs As New DPADictionary
         Dim calsAdded As Integer = 0
-        Dim calsRejected As Boolean = False
+        Dim rejectedCalInOtherQuarter As Boolean = False
         Dim calsRejectedCount_Errors As Integer = 0
         Dim calsRejectedCount_OtherQtr As Integer = 0
         Dim calsRejectedCount_Blanks As Integer = 0
@@ -130,12 +130,12 @@ Partial Public Class CalData
                     If zeroCalRecord IsNot Nothing Then
                         'Create the record for the prev cal (with no Up Scale injection).
                         If GetCalsForQuarter_CreateDTS(mp, firstDateInQtr, lastDateTimeInQtr _
-                        , activeDPAs, zeroCalRecord, Nothing, dts, calsRejected) Then
+                        , activeDPAs, zeroCalRecord, Nothing, dts, rejectedCalInOtherQuarter) Then
                             GetXXXXForQuarter_CheckForDuplicatesAndAddDTSToDict(reportedDailyCals, dts, calsAdded, calsRejectedCount_Duplicates)
                         Else
-                            ' On failure, calsRejected tells an out-of-quarter cal apart from a
+                            ' On failure, rejectedCalInOtherQuarter tells an out-of-quarter cal apart from a
                             ' real error. Only errors make the result False.
-                            If calsRejected Then
+                            If rejectedCalInOtherQuarter Then
                                 calsRejectedCount_OtherQtr += 1
                             Else
                                 calsRejectedCount_Errors += 1
@@ -166,11 +166,11 @@ Partial Public Class CalData
                         Then
                             ' So this Zero was the last of a pair but none of its Upscale got collected.  Create a record for the Zero alone.
                             If GetCalsForQuarter_CreateDTS(mp, firstDateInQtr, lastDateTimeInQtr _
-                            , activeDPAs, zeroCalRecord, Nothing, dts, calsRejected) Then
+                            , activeDPAs, zeroCalRecord, Nothing, dts, rejectedCalInOtherQuarter) Then
                                 GetXXXXForQuarter_CheckForDuplicatesAndAddDTSToDict(reportedDailyCals, dts, calsAdded, calsRejectedCount_Duplicates)
 
                             Else
-                                If calsRejected Then
+                                If rejectedCalInOtherQuarter Then
                                     calsRejectedCount_OtherQtr += 1
                                 Else
                                     calsRejectedCount_Errors += 1
@@ -183,10 +183,10 @@ Partial Public Class CalData
                     'If zero was not held, create record for injection without Zero
                     If zeroCalRecord Is Nothing Then
                         If GetCalsForQuarter_CreateDTS(mp, firstDateInQtr, lastDateTimeInQtr _
-                        , activeDPAs, Nothing, curRecord, dts, calsRejected) Then
+                        , activeDPAs, Nothing, curRecord, dts, rejectedCalInOtherQuarter) Then
                             GetXXXXForQuarter_CheckForDuplicatesAndAddDTSToDict(reportedDailyCals, dts, calsAdded, calsRejectedCount_Duplicates)
                         Else
-                            If calsRejected Then
+                            If rejectedCalInOtherQuarter Then
                                 calsRejectedCount_OtherQtr += 1
                             Else
                                 calsRejectedCount_Errors += 1
@@ -202,10 +202,10 @@ Partial Public Class CalData
                 ' paired with the held zero.
                 If zeroCalRecord IsNot Nothing AndAlso curRecord IsNot Nothing Then
                     If GetCalsForQuarter_CreateDTS(mp, firstDateInQtr, lastDateTimeInQtr _
-                    , activeDPAs, zeroCalRecord, curRecord, dts, calsRejected) Then
+                    , activeDPAs, zeroCalRecord, curRecord, dts, rejectedCalInOtherQuarter) Then
                         GetXXXXForQuarter_CheckForDuplicatesAndAddDTSToDict(reportedDailyCals, dts, calsAdded, calsRejectedCount_Duplicates)
                     Else
-                        If calsRejected Then
+                        If rejectedCalInOtherQuarter Then
                             calsRejectedCount_OtherQtr += 1
                         Else
                             calsRejectedCount_Errors += 1
@@ -226,12 +226,12 @@ Partial Public Class CalData
         If zeroCalRecord IsNot Nothing Then
             'Create the record for the prev cal (with no Up Scale injection).
             If GetCalsForQuarter_CreateDTS(mp, firstDateInQtr, lastDateTimeInQtr _
-            , activeDPAs, zeroCalRecord, Nothing, dts, calsRejected) Then
+            , activeDPAs, zeroCalRecord, Nothing, dts, rejectedCalInOtherQuarter) Then
                 ' A zero still held after the last record never got an upscale partner, so it is
                 ' reported alone.
                 GetXXXXForQuarter_CheckForDuplicatesAndAddDTSToDict(reportedDailyCals, dts, calsAdded, calsRejectedCount_Duplicates)
             Else
-                If calsRejected Then
+                If rejectedCalInOtherQuarter Then
                     calsRejectedCount_OtherQtr += 1
                 Else
                     calsRejectedCount_Errors += 1
