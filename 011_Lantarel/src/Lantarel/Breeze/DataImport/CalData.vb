@@ -391,8 +391,8 @@ Partial Public Class CalData
         Dim calsWhileOffline As New List(Of DailyTestSummaryData)
 
         Dim calsRemovedCount_Offline As Integer = 0
-        Dim calsRemovedCount_UnitTime1 As Integer = 0
-        Dim calsRemovedCount_UnitTime0 As Integer = 0
+        Dim calsMarkedOfflineCount_UnitTime1 As Integer = 0
+        Dim calsMarkedOnlineCount_UnitTime0 As Integer = 0
 
         ' Verify that the cal's online/offline flag matches the op time.
         For Each testSumData As DailyTestSummaryData In calData
@@ -422,7 +422,7 @@ Partial Public Class CalData
                         ElseIf testSumData.DailyCalibrationData_.IsOnlineCal_ Then
                             'Change the online/offline setting to offline.
                             testSumData.DailyCalibrationData_.IsOnlineCal_ = False
-                            calsRemovedCount_UnitTime0 += 1
+                            calsMarkedOnlineCount_UnitTime0 += 1
                         End If
 
                     Case 1D
@@ -430,7 +430,7 @@ Partial Public Class CalData
                         If Not testSumData.DailyCalibrationData_.IsOnlineCal_ Then
                             ' An offline-flagged cal in a full op-time hour keeps its offline
                             ' flag. It is removed only when the plan does not report offline cals.
-                            calsRemovedCount_UnitTime1 += 1
+                            calsMarkedOfflineCount_UnitTime1 += 1
                             If Not mp.ReportsOfflineCals_ Then
                                 calsWhileOffline.Add(testSumData)
                                 calsRemovedCount_Offline += 1
@@ -458,14 +458,14 @@ Partial Public Class CalData
                  , String.Format("{0} daily cal records correspond to hours when the unit was offline. These cals will not be reported.", calsRemovedCount_Offline) _
                  , "DailyTestSummaryData records")
         End If
-        If calsRemovedCount_UnitTime1 > 0 Then
+        If calsMarkedOfflineCount_UnitTime1 > 0 Then
             MessageRaising.RaiseMessage(SeverityLevel.Information, UserDisplayLevel.Technical, "BDI-0350" _
-                 , String.Format("{0} daily cal records are marked as offline, but the unit op-time is 1.00. These cals will still be treated as offline cals.", calsRemovedCount_UnitTime1) _
+                 , String.Format("{0} daily cal records are marked as offline, but the unit op-time is 1.00. These cals will still be treated as offline cals.", calsMarkedOfflineCount_UnitTime1) _
                  , "DailyTestSummaryData records")
         End If
-        If calsRemovedCount_UnitTime0 > 0 Then
+        If calsMarkedOnlineCount_UnitTime0 > 0 Then
             MessageRaising.RaiseMessage(SeverityLevel.Warning, UserDisplayLevel.Technical, "BDI-0351" _
-                                            , String.Format("{0} daily cal records are marked as online, but the unit op-time is 0.00. These cals will be treated as *offline* cals.", calsRemovedCount_UnitTime0) _
+                                            , String.Format("{0} daily cal records are marked as online, but the unit op-time is 0.00. These cals will be treated as *offline* cals.", calsMarkedOnlineCount_UnitTime0) _
                                             , "DailyTestSummaryData records")
         End If
         ' Past the missing-data check, this always returns True.
