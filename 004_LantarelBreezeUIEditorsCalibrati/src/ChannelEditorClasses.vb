@@ -23,7 +23,7 @@ Public Class CustomTimeViewer
 
         Dim isSerious As Boolean = False
         Dim isWarning As Boolean = False
-        Dim shouldShow As Boolean = True
+        Dim unEditable As Boolean = True
         Dim groupBackColor As Color? = Nothing
 
         Dim tag As CellTag = TryCast(cell.Tag, CellTag)
@@ -39,13 +39,13 @@ Public Class CustomTimeViewer
                 If rowTag IsNot Nothing AndAlso rowTag.Calibration IsNot Nothing Then
                     ' Hatched unless the calibration has a zero injection record and is not an
                     ' interference test.
-                    shouldShow = Not rowTag.Calibration.HasZeroInjectionRecord OrElse rowTag.Calibration.IsInterferenceTest
+                    unEditable = Not rowTag.Calibration.HasZeroInjectionRecord OrElse rowTag.Calibration.IsInterferenceTest
                 End If
                 groupBackColor = cell.ParentColumn.BackColor
 
             Case "SpanInjTime"
                 If rowTag IsNot Nothing AndAlso rowTag.Calibration IsNot Nothing Then
-                    shouldShow = Not rowTag.Calibration.HasUpscaleInjectionRecord OrElse rowTag.Calibration.IsInterferenceTest
+                    unEditable = Not rowTag.Calibration.HasUpscaleInjectionRecord OrElse rowTag.Calibration.IsInterferenceTest
                 End If
                 groupBackColor = cell.ParentColumn.BackColor
 
@@ -53,7 +53,7 @@ Public Class CustomTimeViewer
                 If rowTag IsNot Nothing AndAlso rowTag.Calibration IsNot Nothing Then
                     ' SpanCylExp is hatched when there is no usable upscale injection, and also
                     ' for REC, REC_OUT and SO2_OUT components even when an upscale record exists.
-                    shouldShow = Not (rowTag.Calibration.HasUpscaleInjectionRecord AndAlso Not rowTag.Calibration.IsInterferenceTest) OrElse
+                    unEditable = Not (rowTag.Calibration.HasUpscaleInjectionRecord AndAlso Not rowTag.Calibration.IsInterferenceTest) OrElse
                                  (rowTag.Calibration.ComponentType.HasValue AndAlso
                                   (rowTag.Calibration.ComponentType.Value = ComponentTypeCodeType.REC OrElse
                                    rowTag.Calibration.ComponentType.Value = ComponentTypeCodeType.REC_OUT OrElse
@@ -113,10 +113,10 @@ Public Class CustomTimeViewer
             brush.Dispose()
         End If
 
-        ' The hatch marks a cell that does not apply. It is drawn whenever shouldShow is True,
+        ' The hatch marks a cell that does not apply. It is drawn whenever unEditable is True,
         ' which includes rows with no CalibrationRowTag or no calibration, and every field other
         ' than the three injection columns.
-        If shouldShow Then
+        If unEditable Then
             Dim brush As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.DiagonalCross, Color.FromArgb(95, Color.Black), Color.Transparent)
             e.Graphics.FillRectangle(brush, e.DisplayRectangle)
             brush.Dispose()

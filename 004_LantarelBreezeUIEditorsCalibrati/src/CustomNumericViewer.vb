@@ -26,7 +26,7 @@ Public Class CustomNumericViewer
 		Dim showSerious As Boolean = False
 		Dim showWarning As Boolean = False
 		Dim showInfoCircle As Boolean = False
-		Dim showEditable As Boolean = True
+		Dim unEditable As Boolean = True
 		Dim fixedParamColor As Color? = Nothing    'If this is set to something else than nothing, it must be a color.
 
 		Dim ct As CellTag = TryCast(cell.Tag, CellTag)
@@ -46,23 +46,23 @@ Public Class CustomNumericViewer
 				If rt IsNot Nothing AndAlso rt.Calibration IsNot Nothing Then
 					' Zero cells are hatched only when no zero injection record exists. Without a
 					' row tag or calibration, they stay hatched.
-					showEditable = (Not rt.Calibration.HasZeroInjectionRecord)
+					unEditable = (Not rt.Calibration.HasZeroInjectionRecord)
 				End If
 				fixedParamColor = cell.ParentColumn.BackColor
 
 			Case "SpanRef", "SpanMeas"
 				If rt IsNot Nothing AndAlso rt.Calibration IsNot Nothing Then
 					' Span cells follow the same rule, based on the upscale injection record.
-					showEditable = (Not rt.Calibration.HasUpscaleInjectionRecord)
+					unEditable = (Not rt.Calibration.HasUpscaleInjectionRecord)
 				End If
 				fixedParamColor = cell.ParentColumn.BackColor
 
 			Case "InstSpan"
 				' InstSpan is hatched only for interference tests.
-				showEditable = False
+				unEditable = False
 
 				If rt IsNot Nothing AndAlso rt.Calibration IsNot Nothing AndAlso rt.Calibration.IsInterferenceTest Then
-					showEditable = True
+					unEditable = True
 				End If
 
 				If showInfoCircle Then
@@ -119,8 +119,8 @@ Public Class CustomNumericViewer
 			lineBrush.Dispose()
 		End If
 
-		' Hatched whenever showEditable is True, including every column not named above.
-		If showEditable Then
+		' Hatched whenever unEditable is True, including every column not named above.
+		If unEditable Then
 			Dim uneditableBrush As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.DiagonalCross, Color.FromArgb(95, Color.Black), Color.Transparent)
 			e.Graphics.FillRectangle(uneditableBrush, e.DisplayRectangle)
 			uneditableBrush.Dispose()

@@ -28,7 +28,7 @@ Public Class CustomTextViewer
 	Protected Overrides Sub PaintCellBackground(ByVal cell As Cell, ByVal e As GridPaintEventArgs, ByRef handled As Boolean)
 		Dim showSerious As Boolean = False
 		Dim showWarning As Boolean = False
-		Dim showEditable As Boolean = True
+		Dim unEditable As Boolean = True
 		Dim fixedParamColor As Color? = Nothing    'If this is set to something else than nothing, it must be a color.
 
 		Dim ct As CellTag = TryCast(cell.Tag, CellTag)
@@ -46,7 +46,7 @@ Public Class CustomTextViewer
 			' The parameter name never shows markers. It gets the row's parameter colour when a
 			' row tag exists.
 			Case "ParamName"
-				showEditable = False
+				unEditable = False
 				showSerious = False
 				showWarning = False
 
@@ -55,14 +55,14 @@ Public Class CustomTextViewer
 				End If
 
 			Case "Online", "CID", "Passed"
-				showEditable = False
+				unEditable = False
 
 			' When an upscale injection record exists outside an interference test, the hatch is
 			' kept only for oxygen, CO2 and SO2 components. Otherwise it stays on. Without a row
 			' tag or calibration, the hatch stays and no stripe is drawn.
 			Case "SpanCylVendor", "SpanCylID", "SpanCylGasType"
 				If rt IsNot Nothing AndAlso rt.Calibration IsNot Nothing Then
-					showEditable = If(rt.Calibration.HasUpscaleInjectionRecord _
+					unEditable = If(rt.Calibration.HasUpscaleInjectionRecord _
 					  AndAlso Not rt.Calibration.IsInterferenceTest, _
 					  rt.Calibration.ComponentType.HasValue _
 					  AndAlso (rt.Calibration.ComponentType.Value = Lantarel.Breeze.XmlMonPlan.ComponentTypeCodeType.O2 _
@@ -123,9 +123,9 @@ Public Class CustomTextViewer
 			lineBrush.Dispose()
 		End If
 
-		' The hatch is drawn whenever showEditable is True, which is the default for columns not
+		' The hatch is drawn whenever unEditable is True, which is the default for columns not
 		' listed above.
-		If showEditable Then
+		If unEditable Then
 			Dim uneditableBrush As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.DiagonalCross, Color.FromArgb(95, Color.Black), Color.Transparent)
 			e.Graphics.FillRectangle(uneditableBrush, e.DisplayRectangle)
 			uneditableBrush.Dispose()
