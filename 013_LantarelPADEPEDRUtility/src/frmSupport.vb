@@ -6,11 +6,11 @@ Public Class frmSupport
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        Dim structWindowsInstallerInfo As General.WindowsInstallerInfo
-        structWindowsInstallerInfo = New General.WindowsInstallerInfo(General.WindowsInstallerInfo.ProductEnum.PADEPEDRUtility)
-        If structWindowsInstallerInfo IsNot Nothing Then
-            Me.lblSupportFile.Text = structWindowsInstallerInfo.InstalledProductName
-            Me.lblSupportInstall.Text = structWindowsInstallerInfo.InstallDate
+        Dim installerInfo As General.WindowsInstallerInfo
+        installerInfo = New General.WindowsInstallerInfo(General.WindowsInstallerInfo.ProductEnum.PADEPEDRUtility)
+        If installerInfo IsNot Nothing Then
+            Me.lblSupportFile.Text = installerInfo.InstalledProductName
+            Me.lblSupportInstall.Text = installerInfo.InstallDate
         Else
             Me.lblSupportFile.Text = "Common Files"
             Me.lblSupportInstall.Text = "Not Installed"
@@ -22,16 +22,16 @@ Public Class frmSupport
             Me.lblSupportInstall.Text = "Not Installed"
         End If
 
-        structWindowsInstallerInfo = Nothing
+        installerInfo = Nothing
         ' The same variable is reused for the second product, which also supplies the publisher
         ' and help contact shown below.
-        structWindowsInstallerInfo = New General.WindowsInstallerInfo(General.WindowsInstallerInfo.ProductEnum.Cedar_7_5)
-        If structWindowsInstallerInfo IsNot Nothing Then
-            Me.lblCedarFile.Text = structWindowsInstallerInfo.InstalledProductName
-            Me.lblCedarInstall.Text = structWindowsInstallerInfo.InstallDate
-            Me.lblPublisher.Text = structWindowsInstallerInfo.Publisher
-            Me.lblPhone.Text = structWindowsInstallerInfo.HelpTelephone
-            Me.llblWWW.Text = structWindowsInstallerInfo.HelpLink
+        installerInfo = New General.WindowsInstallerInfo(General.WindowsInstallerInfo.ProductEnum.Cedar_7_5)
+        If installerInfo IsNot Nothing Then
+            Me.lblCedarFile.Text = installerInfo.InstalledProductName
+            Me.lblCedarInstall.Text = installerInfo.InstallDate
+            Me.lblPublisher.Text = installerInfo.Publisher
+            Me.lblPhone.Text = installerInfo.HelpTelephone
+            Me.llblWWW.Text = installerInfo.HelpLink
         Else
             Me.lblCedarFile.Text = "Cedar"
             Me.lblCedarInstall.Text = "Not Installed"
@@ -56,7 +56,7 @@ Public Class frmSupport
             Me.llblWWW.Text = "www.vendor.example"
         End If
 
-        structWindowsInstallerInfo = Nothing
+        installerInfo = Nothing
     End Sub
 
     Private Sub cmdClose_Click(sender As System.Object, e As System.EventArgs) Handles cmdClose.Click
