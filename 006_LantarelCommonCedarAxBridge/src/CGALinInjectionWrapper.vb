@@ -127,7 +127,7 @@ Public Class CGALinInjectionWrapper
             Try
                 ' Zero is sent as an empty string instead of its name. Any other value goes
                 ' through ToString, so an undefined value is sent as its digits.
-                If value <> 0 Then
+                If value <> CGALinGasLevelEnum.UNKNOWN Then
                     mcomCGALinInjWrapper.GasLevel = value.ToString
                 Else
                     mcomCGALinInjWrapper.GasLevel = ""

@@ -126,7 +126,7 @@ Public Class CGALinProtocolGasWrapper
             Try
                 ' Zero is written as an empty string. Any other value, defined or not, is
                 ' written with ToString.
-                If value <> 0 Then
+                If value <> CGALinGasLevelEnum.UNKNOWN Then
                     mcomCGALinBottleRecordWrapper.GasLevel = value.ToString
                 Else
                     mcomCGALinBottleRecordWrapper.GasLevel = ""

@@ -61,7 +61,7 @@ Public Class CGALinRecordWrapper
             Return CGALinAnalyzerScaleEnum.UNKNOWN
         End Get
         Set(ByVal value As CGALinAnalyzerScaleEnum)
-            SetField("AnalyzerScale", If(value <> 0, value.ToString, ""), "CCAXB-0366")
+            SetField("AnalyzerScale", If(value <> CGALinAnalyzerScaleEnum.UNKNOWN, value.ToString, ""), "CCAXB-0366")
         End Set
     End Property
 
@@ -95,7 +95,7 @@ Public Class CGALinRecordWrapper
             Return CGALinTestReasonEnum.UNKNOWN
         End Get
         Set(ByVal value As CGALinTestReasonEnum)
-            SetField("Reasons", If(value <> 0, value.ToString, ""), "CCAXB-0372")
+            SetField("Reasons", If(value <> CGALinTestReasonEnum.UNKNOWN, value.ToString, ""), "CCAXB-0372")
         End Set
     End Property
 
