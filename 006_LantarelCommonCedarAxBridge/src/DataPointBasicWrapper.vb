@@ -74,16 +74,16 @@ Public Class DataPointBasicWrapper
         Get
             MC = Nothing
             Try
-                Dim myInt As Nullable(Of Integer) = Nothing
+                Dim mcCode As Nullable(Of Integer) = Nothing
                 ' CInt rounds to even, so a stored 2.5 reads as 2 and 3.5 reads as 4.
-                If Not mcomDPSWrapper.IsMCNull AndAlso IsNumeric(mcomDPSWrapper.MC) Then myInt = CInt(mcomDPSWrapper.MC)
-                If myInt.HasValue Then
+                If Not mcomDPSWrapper.IsMCNull AndAlso IsNumeric(mcomDPSWrapper.MC) Then mcCode = CInt(mcomDPSWrapper.MC)
+                If mcCode.HasValue Then
                     ' An undefined code only raises a warning and is still returned. Callers
                     ' can therefore receive values outside MCEnum.
-                    If Not [Enum].IsDefined(GetType(Lantarel.Common.General.MCFunctions.MCEnum), myInt.Value) Then
-                        MessageRaising.RaiseMessage(SeverityLevel.Warning, "CCAXB-0342", String.Format("Attempting to read the undefined MC {0}.", myInt.Value))
+                    If Not [Enum].IsDefined(GetType(Lantarel.Common.General.MCFunctions.MCEnum), mcCode.Value) Then
+                        MessageRaising.RaiseMessage(SeverityLevel.Warning, "CCAXB-0342", String.Format("Attempting to read the undefined MC {0}.", mcCode.Value))
                     End If
-                    MC = myInt.Value
+                    MC = mcCode.Value
                 End If
             Catch ex As System.Exception
                 MessageRaising.RaiseMessage(SeverityLevel.Error, "CCAXB-0335", "Failed late bound call.", ex.Message)
