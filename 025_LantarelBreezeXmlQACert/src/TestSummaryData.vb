@@ -1288,10 +1288,10 @@ Public Class TestSummaryData
    <System.Xml.Serialization.XmlIgnore()> _
    Public Property EndDateTime_() As Nullable(Of Date)
       Get
-         Dim _bdt As Date = Date.MinValue
+         Dim _edt As Date = Date.MinValue
          Dim _h As Integer = 0
          Dim _m As Integer = 0
-         If ((Date.TryParse(Me.EndDate, _bdt) = False) OrElse _
+         If ((Date.TryParse(Me.EndDate, _edt) = False) OrElse _
             (Integer.TryParse(Me.EndHour, _h) = False) OrElse _
             (Integer.TryParse(Me.EndMinute, _m) = False) _
            ) _
@@ -1300,7 +1300,7 @@ Public Class TestSummaryData
          End If
 
          If ((_h < 0) OrElse (_h > 23) OrElse (_m < 0) OrElse (_m > 59)) Then Return Nothing
-         Return _bdt.AddHours(_h).AddMinutes(_m)
+         Return _edt.AddHours(_h).AddMinutes(_m)
       End Get
       Set(ByVal value As Nullable(Of Date))
          If (value.HasValue) Then
@@ -1320,9 +1320,9 @@ Public Class TestSummaryData
    <System.Xml.Serialization.XmlIgnore()> _
    Public Property EndDateHour_() As Nullable(Of Date)
       Get
-         Dim _bdt As Date = Date.MinValue
+         Dim _edt As Date = Date.MinValue
          Dim _h As Integer = 0
-         If ((Date.TryParse(Me.EndDate, _bdt) = False) OrElse _
+         If ((Date.TryParse(Me.EndDate, _edt) = False) OrElse _
              (Integer.TryParse(Me.EndHour, _h) = False) _
             ) _
          Then
@@ -1330,7 +1330,7 @@ Public Class TestSummaryData
          End If
 
          If ((_h < 0) OrElse (_h > 23)) Then Return Nothing
-         Return _bdt.AddHours(_h)
+         Return _edt.AddHours(_h)
       End Get
       Set(ByVal value As Nullable(Of Date))
          If (value.HasValue) Then
