@@ -46,13 +46,13 @@ Friend Class DataPointSTFileItem
         Try
 
             Dim strFileNameWithoutPath As String
-            Dim strAllowedIntervalTypes As String
+            Dim strFileNamePrefix As String
 
             Dim strStartDateGetFromFileName As String
             Dim strYear, strMonth, strDay As String
 
             strFileNameWithoutPath = ""
-            strAllowedIntervalTypes = ""
+            strFileNamePrefix = ""
             strStartDateGetFromFileName = ""
 
             strYear = ""
@@ -81,12 +81,12 @@ Friend Class DataPointSTFileItem
                 strStartDateGetFromFileName = strFileNameWithoutPath.Substring(startIndex:=0, length:=8)     'yyyymmdd_DataPointsST_23001_1m.dat
             End If
 
-            strAllowedIntervalTypes = strStartDateGetFromFileName & "_" & DBUtilityConstants.cDBTable_DataPointsST & "_"
+            strFileNamePrefix = strStartDateGetFromFileName & "_" & DBUtilityConstants.cDBTable_DataPointsST & "_"
 
-            mTagID = CLng(ExtractEnclosedString(strFileNameWithoutPath, strAllowedIntervalTypes, "_", 0, -1, True))
-            strAllowedIntervalTypes = strAllowedIntervalTypes & mTagID & "_"
+            mTagID = CLng(ExtractEnclosedString(strFileNameWithoutPath, strFileNamePrefix, "_", 0, -1, True))
+            strFileNamePrefix = strFileNamePrefix & mTagID & "_"
 
-            mIntervalType = ExtractEnclosedString(strFileNameWithoutPath, strAllowedIntervalTypes, ".", 0, -1, True)
+            mIntervalType = ExtractEnclosedString(strFileNameWithoutPath, strFileNamePrefix, ".", 0, -1, True)
 
             strYear = strStartDateGetFromFileName.Substring(0, 4)
             strMonth = strStartDateGetFromFileName.Substring(4, 2)
