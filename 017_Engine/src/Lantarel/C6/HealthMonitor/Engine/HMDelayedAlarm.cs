@@ -10,7 +10,7 @@ namespace Lantarel.C6.HealthMonitor.Engine
     {
         // //
         internal HMDelayedAlarm(string nameForMessages, DBILMain dbil, string siteID,
-            int initialDelay, int reRepeatDelay, string source, AlarmSeverityEnum severity, string alarmDesc
+            int initialDelay, int reRepeatDelay, string category, AlarmSeverityEnum severity, string alarmDesc
             )
         {
             AlarmDescription = nameForMessages;  // fixed
@@ -18,7 +18,7 @@ namespace Lantarel.C6.HealthMonitor.Engine
             this.SiteID = siteID;  // fixed
             this.InitialDelaySeconds = initialDelay;  // fixed
             this.ResetIntervalSeconds = reRepeatDelay; // fixed
-            this.Category = source;  // fixed
+            this.Category = category;  // fixed
             this.Severity = severity;  // fixed
             // Not marked fixed: Update can replace the message while the condition is active.
             this.AlarmMsg = alarmDesc;

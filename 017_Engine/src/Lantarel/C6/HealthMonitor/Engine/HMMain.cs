@@ -205,7 +205,7 @@ namespace Lantarel.C6.HealthMonitor.Engine
       SyncFailedAlarmLocal = new HMDelayedAlarm( nameForMessages: "Sync Failed - Local", dbil: mDBILLocal, siteID: mSelectedLocalDas.SiteID,
                                             initialDelay: 900,
                                             reRepeatDelay: 3600,
-                                            source: "DAS", severity: AlarmSeverityEnum.High, 
+                                            category: "DAS", severity: AlarmSeverityEnum.High, 
                                             alarmDesc: alarmDesc);
 
       MessageRaising.RaiseMessage(SeverityLevel.Informational, "C6HM-0027", "Health Monitor setup completed successfully.");
@@ -529,7 +529,7 @@ namespace Lantarel.C6.HealthMonitor.Engine
           SyncFailedAlarmRemote = new HMDelayedAlarm( nameForMessages: "Sync Failed - Remote", dbil: mDBILRemote, siteID: mSelectedLocalDas.SiteID,
                                                  initialDelay: 900,
                                                  reRepeatDelay: 3600,
-                                                 source: "DAS", severity: AlarmSeverityEnum.High, 
+                                                 category: "DAS", severity: AlarmSeverityEnum.High, 
                                                  alarmDesc: alarmDesc);
         }
 
