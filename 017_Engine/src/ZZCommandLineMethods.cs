@@ -55,7 +55,7 @@ internal class ZZCommandLineMethods {
 		try {
 			// A missing, empty or non-integer /DAHSID= value yields 0, so 0 stands for "not
 			// given". Matching ignores case, so "/dahsid=3" also gives 3.
-			return Convert.ToInt32(ParseCmdLineArgInteger(cmdLine, "/DAHSID=") ?? 0);
+			return ParseCmdLineArgInteger(cmdLine, "/DAHSID=") ?? 0;
 		} catch {
 			return 0;
 		}
