@@ -64,7 +64,7 @@ Friend Class ZZCommandLineMethods
     Public Shared Function GetDAHSIDFromCommandLine(cmdLine As String) As Integer
         Try
             Dim dahsID As Integer? = ParseCmdLineArgInteger(cmdLine, "/DAHSID=")
-            Return Convert.ToInt32(dahsID.GetValueOrDefault())
+            Return dahsID.GetValueOrDefault()
         Catch ex As Exception
             Return 0
         End Try
