@@ -196,7 +196,7 @@ Friend Class ZZLogFile : Implements IDisposable
         ' The logPathAndFilename parameter MUST be a fully qualified filename.
         '
         Dim sw As StreamWriter
-        Dim iCount As Integer = 0
+        Dim intRetryCount As Integer = 0
 
         Do
             Try
@@ -209,13 +209,13 @@ Friend Class ZZLogFile : Implements IDisposable
                 ' Oops, couldn't open 'er up.....try again in 50 ms
                 '
                 sw = Nothing
-                iCount += 1
+                intRetryCount += 1
                 Thread.Sleep(50)
             End Try
 
-            ' Checked after every attempt; a successful open leaves iCount unchanged and ends the
+            ' Checked after every attempt; a successful open leaves intRetryCount unchanged and ends the
             ' loop.
-            If iCount > maxRetryAttempts Then
+            If intRetryCount > maxRetryAttempts Then
                 '
                 ' Just give up...
                 '
