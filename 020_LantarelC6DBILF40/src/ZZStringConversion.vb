@@ -69,8 +69,7 @@ Friend Class ZZStringConversion
         Try
 
             ' A null or badly formed s throws here, and the catch turns that into defaultValue.
-            Dim myGuid As New Guid(s)
-            Return myGuid
+            Return New Guid(s)
 
         Catch ex As Exception
 
