@@ -53,8 +53,7 @@ Friend Class ZZStringConversion
         Try
             ' The constructor throws on Nothing or a bad format, and either case returns
             ' defaultValue.
-            Dim g As New Guid(s)
-            Return g
+            Return New Guid(s)
         Catch ex As Exception
             Return defaultValue
         End Try
