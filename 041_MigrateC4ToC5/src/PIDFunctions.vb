@@ -238,23 +238,23 @@ Public Class PIDFunctions
     <DebuggerStepThrough()> _
     Public Shared Function AssemblePID(ByVal inputUnit As Integer, ByVal inputParamGroup As Integer, ByVal inputTimeType As Integer, ByVal inputRegs As Integer, ByVal inputGroupItem As Integer) As Integer
 
-        Dim hasErrors As Boolean
+        Dim isOkay As Boolean
 
-        hasErrors = True
+        isOkay = True
 
         If inputUnit < 0 OrElse inputUnit > cMaxUnitNumber Then
-            hasErrors = False
+            isOkay = False
         ElseIf inputParamGroup < 0 OrElse inputParamGroup > 999 Then
-            hasErrors = False
+            isOkay = False
         ElseIf inputGroupItem < 0 OrElse inputGroupItem > 99 Then
-            hasErrors = False
+            isOkay = False
         ElseIf inputRegs < 0 OrElse inputRegs > 99 Then
-            hasErrors = False
+            isOkay = False
         ElseIf inputTimeType < 0 OrElse inputTimeType > 9 Then
-            hasErrors = False
+            isOkay = False
         End If
 
-        If hasErrors Then
+        If isOkay Then
             Dim pid As Integer
 
             pid = _
@@ -309,7 +309,7 @@ Public Class PIDFunctions
     Public Shared Function IsPID(ByVal pid As Integer) As Boolean
 
         Dim isOkay As Boolean
-        Dim tempInt As Integer
+        Dim timeType As Integer
 
 
         '0 is not a PID.
@@ -321,9 +321,9 @@ Public Class PIDFunctions
         If pid < cSmallestPID OrElse pid > cLargestPID Then
             isOkay = False
         Else
-            tempInt = GetPIDPart(pid, PIDPartEnum.PIDPart_TimeType)
+            timeType = GetPIDPart(pid, PIDPartEnum.PIDPart_TimeType)
             ' The empty Case arms accept the listed values; 5, 6 and 9 fall through to Else.
-            Select Case tempInt
+            Select Case timeType
                 Case PIDTimeTypeEnum.PIDTimeType_None
                 Case PIDTimeTypeEnum.PIDTimeType_RT
                 Case PIDTimeTypeEnum.PIDTimeType_ShortAvg
