@@ -260,10 +260,10 @@ Public Class CedarLegacyDataImporter
 
     Private Shared Function GetRegs(ByVal regs As Integer) As String
         Select Case regs
-            Case 60 : Return "40CFR60"
-            Case 75 : Return "40CFR75"
-            Case 61 : Return "PADEP"
-            Case 20 : Return "SCAQMD218"
+            Case CalRegs.Part60 : Return "40CFR60"
+            Case CalRegs.Part75 : Return "40CFR75"
+            Case CalRegs.PADEP : Return "PADEP"
+            Case CalRegs.SCAQMD : Return "SCAQMD218"
             Case Else : Return ""
         End Select
     End Function
