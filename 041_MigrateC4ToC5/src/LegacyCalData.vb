@@ -201,18 +201,18 @@ Public Class LegacyCalData
                                                  ByVal endTime As Date, _
                                                  ByVal analyzerTypes As String) _
       As String
-    Dim strTStamp As New StringBuilder
+    Dim sWhere As New StringBuilder
     If (startTime <> Date.MinValue) Then
       If ((endTime <> Date.MinValue) AndAlso (endTime <> Date.MaxValue)) Then
         ' Between is inclusive at both ends. For example, 1 Jan 00:00 to 2 Jan 00:00 matches rows
         ' stamped exactly 2 Jan 00:00.
-        strTStamp.AppendFormat("([TStamp] Between #{0}# And #{1}#) ", startTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), endTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
+        sWhere.AppendFormat("([TStamp] Between #{0}# And #{1}#) ", startTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), endTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
       Else
-        strTStamp.AppendFormat("([TStamp] >= #{0}#) ", startTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
+        sWhere.AppendFormat("([TStamp] >= #{0}#) ", startTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
       End If
     Else
       If ((endTime <> Date.MinValue) AndAlso (endTime <> Date.MaxValue)) Then
-        strTStamp.AppendFormat("([TStamp] <= #{0}#) ", endTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
+        sWhere.AppendFormat("([TStamp] <= #{0}#) ", endTime.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
       End If
     End If
     ' analyzer scales are numeric codes; only whole numbers go into the query
@@ -227,11 +227,11 @@ Public Class LegacyCalData
     sql.Append("SELECT DISTINCTROW * FROM [Calibration] ")
     ' The scale filter is added only together with a time bound. With no bound on either side, the
     ' query has no WHERE clause and returns every scale.
-    If (strTStamp.Length > 0) Then
+    If (sWhere.Length > 0) Then
       If (safeTypes.Count > 0) Then
-        sql.AppendFormat("WHERE ({0} AND ([AnalyzerScale] IN ({1}))) ", strTStamp.ToString(), String.Join(",", safeTypes))
+        sql.AppendFormat("WHERE ({0} AND ([AnalyzerScale] IN ({1}))) ", sWhere.ToString(), String.Join(",", safeTypes))
       Else
-        sql.AppendFormat("WHERE ({0}) ", strTStamp.ToString())
+        sql.AppendFormat("WHERE ({0}) ", sWhere.ToString())
       End If
     End If
     ' The order groups each timestamp's rows by parameter, scale and gas level, and records are
