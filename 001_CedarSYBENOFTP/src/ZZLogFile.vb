@@ -368,10 +368,10 @@ Friend Class ZZLogFile : Implements IDisposable
 
       ary(8) = "Log Filename:       " & logFilename
 
-      Dim a As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-      ary(9) = "Assembly Location:  " & a.Location
-      ary(10) = "Assembly Full Name: " & a.GetName.FullName
-      a = Nothing
+      Dim thisAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
+      ary(9) = "Assembly Location:  " & thisAssembly.Location
+      ary(10) = "Assembly Full Name: " & thisAssembly.GetName.FullName
+      thisAssembly = Nothing
 
       ary(11) = "Machine Name:       " & System.Environment.MachineName
       ary(12) = "O/S:                " & System.Environment.OSVersion.ToString
