@@ -30,19 +30,19 @@ Friend Module MCPrimaryBypassCheck
         'No sense looking at units with no stacks.
         If Not mp.IsMultiStack Then Return result
 
-        For Each breezeRec As BreezeHourlyConfigRecord In breezeRecords.Values
-            If breezeRec.ORIS <> mp.OrisCode Then Continue For
+        For Each bz As BreezeHourlyConfigRecord In breezeRecords.Values
+            If bz.ORIS <> mp.OrisCode Then Continue For
             ' Only monitoring-plan and QA configuration records take part.
-            If (breezeRec.DataSourceType <> DataSourceTypeEnum.MonitoringPlan) AndAlso (breezeRec.DataSourceType <> DataSourceTypeEnum.QA) Then Continue For
+            If (bz.DataSourceType <> DataSourceTypeEnum.MonitoringPlan) AndAlso (bz.DataSourceType <> DataSourceTypeEnum.QA) Then Continue For
 
-            Select Case breezeRec.Parameter
+            Select Case bz.Parameter
                 Case BreezeHourlyParameterEnum.NOXR_LBSMMBTU_CALC_RATE, BreezeHourlyParameterEnum.SO2_LBSMMBTU_CALC_RATE, BreezeHourlyParameterEnum.CO2_TONSMMBTU_CALC_RATE, BreezeHourlyParameterEnum.CO2_PCT
                     ' A duplicate ItemName makes Dictionary.Add throw.
-                    breezeRecordsPrimary.Add(breezeRec.ItemName, breezeRec)
+                    breezeRecordsPrimary.Add(bz.ItemName, bz)
 
                 Case BreezeHourlyParameterEnum.NOXR_LBSMMBTU_RATE_BYPASS, BreezeHourlyParameterEnum.SO2_LBSMMBTU_RATE_BYPASS, BreezeHourlyParameterEnum.CO2_TONSMMBTU_RATE_BYPASS, BreezeHourlyParameterEnum.CO2_PCT_BYPASS
-                    breezeRecordsBypass.Add(breezeRec.ItemName, breezeRec)
-                    If rec Is Nothing Then rec = breezeRec
+                    breezeRecordsBypass.Add(bz.ItemName, bz)
+                    If rec Is Nothing Then rec = bz
 
                 Case Else
                     'Parameter is not of interest.
@@ -99,7 +99,7 @@ Friend Module MCPrimaryBypassCheck
                 ' is returned.
                 result = False
             Else
-                dpaListOneStack.Add(dpa)
+                dpaListOneStack.Add(CType(dpa, IDPANumeric))
             End If
         Next
 

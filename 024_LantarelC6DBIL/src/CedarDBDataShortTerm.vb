@@ -201,7 +201,7 @@ Public Class CedarDBDataShortTerm
                                         As System.Nullable(Of System.Guid)
 
         'This code plagerised from the CroloDBData.vb
-        Dim guidResult As System.Nullable(Of System.Guid) = Nothing
+        Dim guidGuid As System.Nullable(Of System.Guid) = Nothing
 
         Dim cn As System.Data.IDbConnection = Nothing
         Dim rd As System.Data.IDataReader = Nothing
@@ -232,17 +232,17 @@ Public Class CedarDBDataShortTerm
             If ZZDatabaseMethods.ExecuteCommandAndReturnDataReader(cmd, GetConnectionString(siteID), cn, rd, System.Data.CommandBehavior.Default) = False Then Return Nothing
 
             ' Only the first row is used: column 0 holds the new group Guid returned by the
-            ' sproc. The loop exits after one pass. If no row comes back, guidResult stays
+            ' sproc. The loop exits after one pass. If no row comes back, guidGuid stays
             ' Nothing.
             While rd.Read()
                 'read the new guid that sproc returns
-                guidResult = rd.GetGuidSafe(0)
+                guidGuid = rd.GetGuidSafe(0)
                 rd.Close()
                 Exit While
             End While
 
             ' Nothing here means the sproc returned no row, not that an exception occurred.
-            Return guidResult
+            Return guidGuid
 
         Catch ex As Exception
             MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0132", "Cannot InsertNewIOAuditGroup.", ex)

@@ -147,14 +147,14 @@ Public Class CedarDBRealtime
             End If
 
             Dim cmd As IDbCommand = GetNewCommandForStoredProcedure(cn, "csp_GetCurrentHealth_Basic")
-            Dim pClockOut As SqlParameter
+            Dim par2 As SqlParameter
             With cmd
                 .AddNewParameter("@siteID", DbType.AnsiString, 10, siteID, ParameterDirection.Input, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceEmptyStringWithNull)
                 .AddNewParameter("@clock", DbType.DateTime, Date.MinValue, ParameterDirection.Output, ZZIDbCommandExtensions.ZeroValueReplacementOption.ReplaceMinDateWithNull)
             End With
             ' The cast to SqlParameter ties this method to SqlClient. A parameter from any other
             ' provider fails the cast, and the outer catch returns Nothing.
-            pClockOut = CType(cmd.Parameters("@clock"), SqlParameter)
+            par2 = CType(cmd.Parameters("@clock"), SqlParameter)
 
             ' records is created inside the helper before the procedure runs. After a failed load
             ' this method still returns a dictionary, either empty or partly filled. Nothing comes
@@ -169,7 +169,7 @@ Public Class CedarDBRealtime
                 ' read must therefore follow LoadCurrentHealthRecordsIntoList, whose Finally
                 ' closes the reader. If the value cannot be converted, CDate throws and the clock
                 ' stays at its default.
-                serverClock = CDate(pClockOut.Value)
+                serverClock = CDate(par2.Value)
             Catch ex As Exception
                 MessageRaising.RaiseMessage(SeverityLevel.Error, "C6DBIL-0165", "Cannot get server clock from csp_GetCurrentHealth_Basic stored proc", ex)
                 serverClock = Nothing
@@ -1035,16 +1035,18 @@ Public Class CedarDBRealtime
     Private Function LoadSyncLogRecordObjectFromCurrentRecord(ByVal dr As IDataReader) As RealtimeSyncLogRecord
         ' Column 0 is not read. Columns 1 to 8 are all taken as strings and passed in this order
         ' to the constructor, so any change in the procedure's column order shifts every field.
-        Dim tStamp As String = dr.GetStringSafe(1)
-        Dim process As String = dr.GetStringSafe(2)
-        Dim jobID As String = dr.GetStringSafe(3)
-        Dim procID As String = dr.GetStringSafe(4)
-        Dim jobTime As String = dr.GetStringSafe(5)
-        Dim timeDelta As String = dr.GetStringSafe(6)
-        Dim severity As String = dr.GetStringSafe(7)
-        Dim logEntry As String = dr.GetStringSafe(8)
+        Dim tstampGMT As String = dr.GetStringSafe(1)
+        Dim tstamp As String = dr.GetStringSafe(2)
+        Dim cdtGMT As String = dr.GetStringSafe(3)
+        Dim cdt As String = dr.GetStringSafe(4)
+        Dim syncStreams As String = dr.GetStringSafe(5)
+        Dim scheduleMsgStatus As String = dr.GetStringSafe(6)
+        Dim ioMsgStatus As String = dr.GetStringSafe(7)
+        Dim offsetScheduleDate As String = dr.GetStringSafe(8)
 
-        Return New RealtimeSyncLogRecord(tStamp, process, jobID, procID, jobTime, timeDelta, severity, logEntry)
+        Dim thisObj As New RealtimeSyncLogRecord(tstampGMT, tstamp, cdtGMT, cdt, syncStreams, scheduleMsgStatus, ioMsgStatus, offsetScheduleDate)
+
+        Return thisObj
     End Function
 
 #End Region 'SyncLog

@@ -48,8 +48,10 @@ namespace Lantarel.Breeze.OfficialData
             //      try to find the survey for the unit in at least the quarter
             DateTime firstDateInQuarter = Common.General.CalendarRoutines.GetFirstDateInQuarter(anyDateInQuarter);
             // Linear scan over every stored document. The first match in key order wins.
-            foreach (HistoryEmissionDoc hEDoc in Values)
+            foreach (HistoryEmissionDoc when in Values)
             {
+                HistoryEmissionDoc hEDoc;
+                hEDoc = when;
                 // ContainsUSPID compares case-sensitively and without trimming, unlike the key, so
                 // an id differing only in case or spaces matches here but not by key.
                 if (hEDoc.ORIS == oris && hEDoc.FirstDateInQuarter == firstDateInQuarter && hEDoc.ContainsUSPID(uspID))

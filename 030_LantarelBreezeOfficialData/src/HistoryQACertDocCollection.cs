@@ -124,21 +124,21 @@ namespace Lantarel.Breeze.OfficialData
                                                         // component and span scale, tempOtherTest ends up as
                                                         // the last of them in key order, and only that one
                                                         // is compared and can be removed.
-                                                        foreach (TestSummary otherTest in tempSL.Values)
+                                                        foreach (TestSummary otheTest in tempSL.Values)
                                                         {
                                                             string thisUSPID = thisTS.UnitId ?? "";
-                                                            string thatUSPID = otherTest.UnitId ?? "";
+                                                            string thatUSPID = otheTest.UnitId ?? "";
                                                             if (thisUSPID == thatUSPID)
                                                             {
                                                                 string thisMID = thisTS.MonitoringSystemId ?? "";
-                                                                string thatMID = otherTest.MonitoringSystemId ?? "";
+                                                                string thatMID = otheTest.MonitoringSystemId ?? "";
                                                                 if (thisMID == thatMID)
                                                                 {
                                                                     string thisCID = thisTS.ComponentId ?? "";
-                                                                    string thatCID = otherTest.ComponentId ?? "";
+                                                                    string thatCID = otheTest.ComponentId ?? "";
                                                                     if (thisCID == thatCID)
                                                                     {
-                                                                        if (thisTS.SpanScaleCode == otherTest.SpanScaleCode)
+                                                                        if (thisTS.SpanScaleCode == otheTest.SpanScaleCode)
                                                                         {
                                                                             // For fuel flowmeter accuracy tests, two tests count
                                                                             // as the same test only when each has a first
@@ -173,25 +173,25 @@ namespace Lantarel.Breeze.OfficialData
                                                                                     }
                                                                                 }
 
-                                                                                if (otherTest.FlowToLoadReferenceData.Count == 0)
+                                                                                if (otheTest.FlowToLoadReferenceData.Count == 0)
                                                                                 {
-                                                                                    MessageRaising.RaiseMessage(SeverityLevel.Minor, UserDisplayLevel.UserOption, "BOD-0074", string.Format("QA/Cert test ID '{0}' is does not have any Flow-to-Load reference data.", otherTest.TestNumber));
+                                                                                    MessageRaising.RaiseMessage(SeverityLevel.Minor, UserDisplayLevel.UserOption, "BOD-0074", string.Format("QA/Cert test ID '{0}' is does not have any Flow-to-Load reference data.", otheTest.TestNumber));
                                                                                 }
-                                                                                else if (otherTest.FlowToLoadReferenceData.Count == 1)
+                                                                                else if (otheTest.FlowToLoadReferenceData.Count == 1)
                                                                                 {
-                                                                                    otherFLReference = otherTest.FlowToLoadReferenceData[0];
+                                                                                    otherFLReference = otheTest.FlowToLoadReferenceData[0];
                                                                                     if ((object)otherFLReference == null)
                                                                                     {
-                                                                                        MessageRaising.RaiseMessage(SeverityLevel.Minor, UserDisplayLevel.UserOption, "BOD-0075", string.Format("Unable to determine Flow-to-Load reference data for test '{0}'.", otherTest.TestNumber));
+                                                                                        MessageRaising.RaiseMessage(SeverityLevel.Minor, UserDisplayLevel.UserOption, "BOD-0075", string.Format("Unable to determine Flow-to-Load reference data for test '{0}'.", otheTest.TestNumber));
                                                                                     }
                                                                                 }
                                                                                 else
                                                                                 {
-                                                                                    MessageRaising.RaiseMessage(SeverityLevel.Minor, UserDisplayLevel.UserOption, "BOD-0076", string.Format("QA/Cert test ID '{0}' contains to many Flow-to-Load reference records.", otherTest.TestNumber));
-                                                                                    otherFLReference = otherTest.FlowToLoadReferenceData[0];
+                                                                                    MessageRaising.RaiseMessage(SeverityLevel.Minor, UserDisplayLevel.UserOption, "BOD-0076", string.Format("QA/Cert test ID '{0}' contains to many Flow-to-Load reference records.", otheTest.TestNumber));
+                                                                                    otherFLReference = otheTest.FlowToLoadReferenceData[0];
                                                                                     if ((object)otherFLReference == null)
                                                                                     {
-                                                                                        MessageRaising.RaiseMessage(SeverityLevel.Minor, UserDisplayLevel.UserOption, "BOD-0077", string.Format("Unable to determine Flow-to-Load reference data for test '{0}'.", otherTest.TestNumber));
+                                                                                        MessageRaising.RaiseMessage(SeverityLevel.Minor, UserDisplayLevel.UserOption, "BOD-0077", string.Format("Unable to determine Flow-to-Load reference data for test '{0}'.", otheTest.TestNumber));
                                                                                     }
                                                                                 }
 
@@ -200,14 +200,14 @@ namespace Lantarel.Breeze.OfficialData
                                                                                 {
                                                                                     if (thisFLReference.OperatingLevelCode == otherFLReference.OperatingLevelCode)
                                                                                     {
-                                                                                        tempOtherTest = otherTest;
+                                                                                        tempOtherTest = otheTest;
                                                                                         SetStartEndTimesFromTest(tempOtherTest, ref tempOtherStartTime, ref tempOtherEndTime);
                                                                                     }
                                                                                 }
                                                                             }
                                                                             else
                                                                             {
-                                                                                tempOtherTest = otherTest;
+                                                                                tempOtherTest = otheTest;
                                                                                 SetStartEndTimesFromTest(tempOtherTest, ref tempOtherStartTime, ref tempOtherEndTime);
                                                                             }
                                                                         }
@@ -470,7 +470,7 @@ namespace Lantarel.Breeze.OfficialData
             }
 
             TestSummary theTest;
-            DateTime thisTimestamp;
+            DateTime thisTimestmap;
             theTest = tempTestSummaries[dateTimeSort.Values[index]];
 
             // Tests that complete at or after the quarter's last hour are skipped, so the walk
@@ -488,21 +488,21 @@ namespace Lantarel.Breeze.OfficialData
                 }
             }
 
-            thisTimestamp = ret.EndDate;
+            thisTimestmap = ret.EndDate;
             // The outer loop only requires the test to complete in this quarter or an earlier one.
             // Tests completed inside the quarter still cover the hours from their end time onward.
             while (theTest != null && CalendarRoutines.GetFirstDateInQuarter(theTest.EndDateHourMinute_.GetValueOrDefault()) <= ret.BeginDate)
             {
                 // Hours are filled from the quarter end backwards while they are at or after this
                 // test's end time. Each hour gets the most recent test completed by that hour.
-                while (thisTimestamp >= ret.BeginDate && thisTimestamp >= (theTest.EndDateHourMinute_ ?? new DateTime()))
+                while (thisTimestmap >= ret.BeginDate && thisTimestmap >= (theTest.EndDateHourMinute_ ?? new DateTime()))
                 {
-                    ret.SetValue(thisTimestamp, theTest);
+                    ret.SetValue(thisTimestmap, theTest);
 
-                    thisTimestamp = thisTimestamp.AddHours(-1); // Enumerate last to first.
+                    thisTimestmap = thisTimestmap.AddHours(-1); // Enumerate last to first.
                 }
 
-                if (thisTimestamp < ret.BeginDate)
+                if (thisTimestmap < ret.BeginDate)
                 {
                     break;
                 }
@@ -514,7 +514,7 @@ namespace Lantarel.Breeze.OfficialData
                     // An older test whose end time is not before the next unfilled hour overlaps
                     // the span already assigned, so it is reported as a conflict but processing
                     // continues.
-                    if ((theTest.EndDateHourMinute_ ?? DateTime.MinValue) >= thisTimestamp)
+                    if ((theTest.EndDateHourMinute_ ?? DateTime.MinValue) >= thisTimestmap)
                     {
                         MessageRaising.RaiseMessage(SeverityLevel.Fatal, UserDisplayLevel.None, "BOD-0068", string.Format("Appendix E Correlation test summary '{0}' has a completion date that conflicts with other tests.", theTest.EndDateHourMinute_.GetValueOrDefault()));
                     }
@@ -732,7 +732,7 @@ namespace Lantarel.Breeze.OfficialData
             }
 
             TestSummary theTest;
-            DateTime thisTimestamp;
+            DateTime thisTimestmap;
             theTest = tempTestSummaries[dateTimeSort.Values[index]];
 
             while (theTest != null && (theTest.EndDateHourMinute_ ?? new DateTime()) >= ret.EndDate)
@@ -750,19 +750,19 @@ namespace Lantarel.Breeze.OfficialData
 
             // Filling starts at the timestamp of the last slot in the array, which is the final
             // hour of the quarter.
-            thisTimestamp = ret.TimestampForIndex(ret.Count - 1);
+            thisTimestmap = ret.TimestampForIndex(ret.Count - 1);
             // This check only requires the test to complete in this quarter or an earlier one.
             // Tests completed inside the quarter still cover the hours from their end time onward.
             while (theTest != null && CalendarRoutines.GetFirstDateInQuarter(theTest.EndDateHourMinute_.GetValueOrDefault()) <= ret.BeginDate)
             {
-                while (thisTimestamp >= ret.BeginDate && thisTimestamp >= (theTest.EndDateHourMinute_ ?? new DateTime()))
+                while (thisTimestmap >= ret.BeginDate && thisTimestmap >= (theTest.EndDateHourMinute_ ?? new DateTime()))
                 {
-                    ret.SetValue(thisTimestamp, theTest);
+                    ret.SetValue(thisTimestmap, theTest);
 
-                    thisTimestamp = thisTimestamp.AddHours(-1); // Enumerate last to first.
+                    thisTimestmap = thisTimestmap.AddHours(-1); // Enumerate last to first.
                 }
 
-                if (thisTimestamp < ret.BeginDate)
+                if (thisTimestmap < ret.BeginDate)
                 {
                     break;
                 }
@@ -771,7 +771,7 @@ namespace Lantarel.Breeze.OfficialData
                 if (index >= 0)
                 {
                     theTest = tempTestSummaries[dateTimeSort.Values[index]];
-                    if ((theTest.EndDateHourMinute_ ?? DateTime.MinValue) >= thisTimestamp)
+                    if ((theTest.EndDateHourMinute_ ?? DateTime.MinValue) >= thisTimestmap)
                     {
                         MessageRaising.RaiseMessage(SeverityLevel.Fatal, UserDisplayLevel.None, "BOD-0091", string.Format("Appendix E Correlation test summary '{0}' has a completion date that conflicts with other tests.", theTest.EndDateHourMinute_.GetValueOrDefault()));
                     }
@@ -877,21 +877,21 @@ namespace Lantarel.Breeze.OfficialData
                 }
             }
 
-            DateTime thisTimestamp;
-            thisTimestamp = ret.TimestampForIndex(ret.Count - 1);
+            DateTime thisTimestmap;
+            thisTimestmap = ret.TimestampForIndex(ret.Count - 1);
             while (theTest != null && CalendarRoutines.GetFirstDateInQuarter(theTest.EndDateHourMinute_.GetValueOrDefault()) <= ret.BeginDate)
             {
-                while (thisTimestamp >= ret.BeginDate && thisTimestamp >= (theTest.EndDateHourMinute_ ?? new DateTime()))
+                while (thisTimestmap >= ret.BeginDate && thisTimestmap >= (theTest.EndDateHourMinute_ ?? new DateTime()))
                 {
                     // Every hour from the quarter end back to this RATA's end time gets its
                     // overall bias adjustment factor. Earlier hours take the factor of older
                     // RATAs.
-                    ret.SetValue(thisTimestamp, lastValue);
+                    ret.SetValue(thisTimestmap, lastValue);
 
-                    thisTimestamp = thisTimestamp.AddHours(-1); // Enumerate last to first.
+                    thisTimestmap = thisTimestmap.AddHours(-1); // Enumerate last to first.
                 }
 
-                if (thisTimestamp < ret.BeginDate)
+                if (thisTimestmap < ret.BeginDate)
                 {
                     break;
                 }

@@ -362,17 +362,17 @@ namespace Lantarel.Breeze.OfficialData
         public List<Lantarel.Breeze.JsonQA.TestSummary> GetTestSummaryData(int oris, string uspID)
         {
             List<Lantarel.Breeze.JsonQA.TestSummary> results = new List<Lantarel.Breeze.JsonQA.TestSummary>();
-            QualityAssuranceAndCert qaCert = this.QACertData;
-            if (qaCert == null)
+            QualityAssuranceAndCert qarq = this.QACertData;
+            if (qarq == null)
             {
                 return results;
             }
             // A document for another facility yields an empty list rather than an error.
-            if (qaCert.OrisCode != oris)
+            if (qarq.OrisCode != oris)
             {
                 return results;
             }
-            foreach (TestSummary tSummary in qaCert.TestSummaryData)
+            foreach (TestSummary tSummary in qarq.TestSummaryData)
             {
                 // Null and empty unit ids are treated as equal. Otherwise the comparison is exact
                 // and case-sensitive.

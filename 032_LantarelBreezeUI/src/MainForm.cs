@@ -1390,7 +1390,7 @@ namespace Lantarel.Breeze.UI
             SplashScreenFunctions.HideSplashScreen();
         }
 
-        private void SubpartTTTTUnitsEditor_SaveConfigChanges(object sender, EventArgs e)
+        private void TTTTAnnualOutputEditor_SaveConfigChanges(object sender, EventArgs e)
         {
             ConfigUpdateMethods.SaveConfigChanges(mSelectedQFU, ConfigUpdateMethods.ConfigSaveOptions.SubpartTTTTUnits);
         }
@@ -1435,7 +1435,7 @@ namespace Lantarel.Breeze.UI
             this.TitlePanel1 = new TitlePanel();
             this.WorkspacePanel = new System.Windows.Forms.Panel();
             this.SubpartTTTTUnitsEditor = new SubpartTTTTEditor();
-            this.SubpartTTTTUnitsEditor.SaveConfigChanges += SubpartTTTTUnitsEditor_SaveConfigChanges;
+            this.SubpartTTTTUnitsEditor.SaveConfigChanges += TTTTAnnualOutputEditor_SaveConfigChanges;
             this.CalibrationDataEditor1 = new CalibrationDataEditor();
             this.LTFFEditor1 = new LTFFEditor();
             this.QaGeneratorUI1 = new QAGeneratorUI();
