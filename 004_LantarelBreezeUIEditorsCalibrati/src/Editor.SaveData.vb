@@ -364,9 +364,9 @@ Partial Friend Class EditorData : Inherits UserControl
 					If IsNumeric(edit.NewValue) Then
 						' Online is stored as the code 14 when true and 29 when false.
 						If CBool(edit.NewValue) Then
-							updateSubString &= "Online" & " = " & CInt(CalOnlineStatus.Online)
+							updateSubString &= "Online" & " = " & 14
 						ElseIf Not CBool(edit.NewValue) Then
-							updateSubString &= "Online" & " = " & CInt(CalOnlineStatus.Offline)
+							updateSubString &= "Online" & " = " & 29
 						Else
 							updateSubString &= "Online" & " = NULL"
 						End If

@@ -137,9 +137,9 @@ Friend Class Cedar5CalRecord
         ' Without calibration data, Online is written with an empty value.
         If EcmpsDailyTestSummary.DailyCalibrationData_ IsNot Nothing Then
             If EcmpsDailyTestSummary.DailyCalibrationData_.IsOnlineCal_ Then
-                onlineString = CInt(CalOnlineStatus.Online).ToString()
+                onlineString = "14"
             Else
-                onlineString = CInt(CalOnlineStatus.Offline).ToString()
+                onlineString = "29"
             End If
         End If
         sb.AppendLine(String.Format("<Online>{0}</Online>", onlineString))
