@@ -299,11 +299,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 Dim needNOxRateData As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate_any, firstDateInQuarter, lastDateInQuarter)
                 Dim aeFormulaExists As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxRateAE, firstDateInQuarter, lastDateInQuarter)
                 Dim hiFormulaExists As Boolean = usp.IsFormulaDefined_(EquationCodeType.F_26B, firstDateInQuarter, lastDateInQuarter)
-                ' Moisture data is needed only when F-26B appears in the quarter together with a
-                ' gas/oil adjust or gas heat input method. Only then is the moisture key built and
-                ' its array checked below.
-                If hiFormulaExists Then hiFormulaExists = usp.IsMonMethodDefined_(MonMethodCategory.GasOilAdjust, firstDateInQuarter, lastDateInQuarter) _
-                                                     OrElse usp.IsMonMethodDefined_(MonMethodCategory.GasHeatInput, firstDateInQuarter, lastDateInQuarter)
+                ' Moisture data is needed only when F-26B appears in the quarter together with an
+                ' hourly moisture method (measured, or from wet and dry O2). Only then is the
+                ' moisture key built and its array checked below.
+                If hiFormulaExists Then hiFormulaExists = usp.IsMonMethodDefined_(MonMethodCategory.MoistureCEM, firstDateInQuarter, lastDateInQuarter)
 
                 Dim needsHIRate As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.UnitStackPipeHIRate, firstDateInQuarter, lastDateInQuarter)
 

@@ -1,0 +1,56 @@
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports System.Xml.Linq
+Imports O2DiluentTurbine
+
+''' <summary>
+''' Data preparation cases on plans of the O2-diluent turbine of O2DiluentTurbine.
+''' </summary>
+<Collection("Host")>
+Public Class DataPrepFaultTests
+    Implements IDisposable
+
+    Private ReadOnly mPlant As New PlantFixture()
+    Private Const PidO2Wet As Integer = 130620001
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mPlant.Dispose()
+    End Sub
+
+    Private Sub EditPlan(ByVal oldText As String, ByVal newText As String)
+        Dim planFile As String = Path.Combine(mPlant.Root, "plan.xml")
+        Dim plan As String = File.ReadAllText(planFile)
+        Assert.Contains(oldText, plan)
+        File.WriteAllText(planFile, plan.Replace(oldText, newText))
+    End Sub
+
+    <Fact>
+    Public Sub NOxMassByF26BTakesTheHourlyMoistureFromWetAndDryO2()
+        ' NOx by CEM (system NOXC 200) with F-26B; moisture from dry O2 14.0 % and wet O2 12.6 %
+        ' (MWD, F-31): 10.0 %.
+        O2DiluentTurbine.Write(mPlant)
+        Dim planFile As String = Path.Combine(mPlant.Root, "plan.xml")
+        Dim plan As String = File.ReadAllText(planFile).Replace("<ParameterCode>NOXR</ParameterCode><MonitoringMethodCode>CEM", "<ParameterCode>NOX</ParameterCode><MonitoringMethodCode>CEM")
+        plan = Regex.Replace(plan, "<(MonitoringMethodData|MonitoringFormulaData)>((?!</\1>).)*NOXR((?!</\1>).)*</\1>", "")
+        File.WriteAllText(planFile, plan.Replace("F-24A", "F-26B").Replace(">200</MonitoringSystemID><SystemTypeCode>NOX<", ">200</MonitoringSystemID><SystemTypeCode>NOXC<"))
+        EditPlan("<MonitoringMethodCode>MDF</MonitoringMethodCode>", "<MonitoringMethodCode>MWD</MonitoringMethodCode><SubstituteDataCode>SPTS</SubstituteDataCode>")
+        EditPlan("</UnitData>", AppendixDERunTests.Formula("F06", "H2O", "F-31") & Component("A06", "O2", "W") & MonSystem("600", "H2O", "A05", "A06") &
+                 Tag("MonitoringDefaultData", Field("ParameterCode", "H2OX"), Field("DefaultValue", "15.0"), Field("DefaultUnitsOfMeasureCode", "PCT"),
+                     Field("DefaultPurposeCode", "MD"), Field("FuelCode", "NFS"), Field("DefaultSourceCode", "DEF")) & "</UnitData>")
+        File.AppendAllLines(Path.Combine(mPlant.DataFolder(1), "params.txt"), {"PID=" & PidO2Wet & vbTab & "Name=P" & PidO2Wet & vbTab & "IntervalType=h" & vbTab & "Lists=75Cal"})
+        mPlant.WriteTable("breezeecmps", File.ReadAllLines(Path.Combine(mPlant.DataFolder(1), "breezeecmps.txt")).Where(Function(l) Not l.Contains(".NOXRATE.")).ToArray())
+        mPlant.AddConfig({"NOXPPM.BIAS", "1.000"}, {"NOXPPM.MDPSTART", "2020-01-01"}, {"O2WET.VMC", "1-306-2-00-01"}, {"O2WET.CID", "A06"},
+                         {"MOISTURE.VMC", "1-305-2-00-01"}, {"MOISTURE.MID", "600"}, {"MOISTURE.MDPSTART", "2020-01-01"})
+        mPlant.WriteValues(PidO2Wet, PlantFixture.OpHours, Function(h) 12.6D, Function(h) 0)
+        Dim cals As String = Path.Combine(mPlant.DataFolder(1), "dailyqa.txt")
+        Dim count As Integer = File.ReadAllLines(cals).Length
+        File.AppendAllLines(cals, Enumerable.Range(0, PlantFixture.OpHours \ 24).Select(Function(d) DailyCal(count + 1 + d, PlantFixture.Quarter.AddDays(d).AddHours(8), PidO2Wet, "A06", "HIGH", "25", {"0", "0.1"}, {"21", "21.1"}, "O2,BALN")))
+        Dim doc As XDocument = AppendixDERunTests.RunQuarter(mPlant, mPlant.Options().BreezeOfficialDataFolder)
+
+        ' F-26B: 1.194E-7 * 18 ppm * 3.0E7 scfh * (100 - 10.0) / 100 = 58.0 lb/h.
+        Dim nox As XElement = AppendixDERunTests.Hour(doc, 30).Elements("DerivedHourlyValueData").Single(Function(d) d.Element("ParameterCode").Value = "NOX")
+        Assert.Equal(58D, AppendixDERunTests.Dec(nox, "AdjustedHourlyValue"))
+        Assert.Equal("F03", nox.Element("FormulaIdentifier").Value)
+    End Sub
+
+End Class
