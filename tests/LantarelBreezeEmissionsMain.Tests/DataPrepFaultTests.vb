@@ -53,4 +53,13 @@ Public Class DataPrepFaultTests
         Assert.Equal("F03", nox.Element("FormulaIdentifier").Value)
     End Sub
 
+    <Fact>
+    Public Sub HeatInputByF18WithoutThePlansDefaultMoistureFailsTheRun()
+        ' Moisture method MDF, but the plan gives no H2O default of purpose PM.
+        O2DiluentTurbine.Write(mPlant)
+        EditPlan(Tag("MonitoringDefaultData", Field("ParameterCode", "H2O"), Field("DefaultValue", "10.0"), Field("DefaultPurposeCode", "PM"), Field("FuelCode", "NFS"), Field("OperatingConditionCode", "A")), "")
+        Assert.NotNull(Record.Exception(Sub() AppendixDERunTests.RunQuarter(mPlant, mPlant.Options().BreezeOfficialDataFolder)))
+        Assert.True(mPlant.HasMessage("BEM-1452"))
+    End Sub
+
 End Class

@@ -203,11 +203,19 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
 
             Dim moistureValue As TermiteDecimal
             ' A moisture default method takes precedence over hourly moisture data. If no matching
-            ' default is found, moistureValue is never assigned here.
+            ' default is found, moistureValue is never assigned here and the hour fails.
             If usp.IsMonMethodDefined_(MonMethodCategory.MoistureDefault, timestamp) Then
                 Dim defMoisture As MonitoringDefaultData = usp.GetMonitoringDefault_(timestamp, DefaultParameterCodeType.MOIS, "NFS",
                                                                                      DefaultPurposeCodeType.MS, Nothing)
-                If defMoisture IsNot Nothing Then moistureValue = CType(defMoisture.DefaultValue, TermiteDecimal)
+                If defMoisture IsNot Nothing Then
+                    moistureValue = CType(defMoisture.DefaultValue, TermiteDecimal)
+                Else
+                    MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-1453",
+                                                "Can't find the default moisture in the monitoring plan for this hour.",
+                                                "Key=" & reportKD.keyNOxMassRate,
+                                                "TStamp=" & timestamp)
+                    retval = False
+                End If
             Else
                 moistureValue = reportKD.dpaMoistureValue.GetValue_Decimal(hourIndex)
             End If

@@ -233,6 +233,12 @@ Public Class UnitHIRateFromCEM
                                     DefaultParameterCodeType.MOIS, "NFS", DefaultPurposeCodeType.PM, Nothing) '26-oct-2005 "NFS" is accepted as mon loc scenario
       If mdef IsNot Nothing Then
         moist = New TermiteDecimal(mdef.DefaultValue)
+      Else
+        MessageRaising.RaiseMessage(SeverityLevel.Severe, "BEM-1451", _
+                                    "Can't find the default moisture in the monitoring plan for this hour.", _
+                                    New String() {"Key=" & reportKD.dpaUnitHIRate.Key, _
+                                                  "TStamp=" & tstamp})
+        success = False
       End If
     Else
       moist = reportKD.dpaMoisture.GetValue_Decimal(hourIndex)
@@ -282,6 +288,12 @@ Public Class UnitHIRateFromCEM
                               DefaultParameterCodeType.MOIS, "NFS", DefaultPurposeCodeType.PM, Nothing) '26-oct-2005 "NFS" is accepted as mon loc scenario
       If mdef IsNot Nothing Then
         moist = New TermiteDecimal(mdef.DefaultValue)
+      Else
+        MessageRaising.RaiseMessage(SeverityLevel.Severe, "BEM-1452", _
+                                    "Can't find the default moisture in the monitoring plan for this hour.", _
+                                    New String() {"Key=" & reportKD.dpaUnitHIRate.Key, _
+                                                  "TStamp=" & tstamp})
+        success = False
       End If
     Else
       moist = reportKD.dpaMoisture.GetValue_Decimal(hourIndex)
