@@ -1,6 +1,9 @@
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports System.Xml.Linq
+Imports Lantarel.Breeze.EmissionsMain
+Imports Lantarel.Breeze.EmissionsMain.DataPrep
+Imports Lantarel.Breeze.XmlMonPlan
 Imports O2DiluentTurbine
 
 ''' <summary>
@@ -60,6 +63,31 @@ Public Class DataPrepFaultTests
         EditPlan(Tag("MonitoringDefaultData", Field("ParameterCode", "H2O"), Field("DefaultValue", "10.0"), Field("DefaultPurposeCode", "PM"), Field("FuelCode", "NFS"), Field("OperatingConditionCode", "A")), "")
         Assert.NotNull(Record.Exception(Sub() AppendixDERunTests.RunQuarter(mPlant, mPlant.Options().BreezeOfficialDataFolder)))
         Assert.True(mPlant.HasMessage("BEM-1452"))
+    End Sub
+
+    <Fact>
+    Public Sub MATSLoadIsFoundInEveryOperatingHourOfTwoOverlappingMATSMethods()
+        ' Hg rate (HGRE) until 2 January 23:00, SO2 rate (SO2RE) from 1 January 12:00 on; the load
+        ' of each of the three days' hours is the heat input rate, 1000 mmBtu/h, times 0.293.
+        O2DiluentTurbine.Write(mPlant)
+        EditPlan("<MonitoringFormulaData><FormulaID>F01<",
+            "<MonitoringMethodData><ParameterCode>HGRE</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour><EndDate>2020-01-02</EndDate><EndHour>23</EndHour></MonitoringMethodData>" &
+            "<MonitoringMethodData><ParameterCode>SO2RE</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2020-01-01</BeginDate><BeginHour>12</BeginHour></MonitoringMethodData>" &
+            "<MonitoringFormulaData><FormulaID>F01<")
+        Dim wrapper As New MonPlanWrapper()
+        Assert.True(wrapper.ReadFromFile(Path.Combine(mPlant.Root, "plan.xml")))
+        Dim key = Function(p As ReportedHourlyDataParameterEnum) ReportedHourlyData.AssembleKey(1234, "1", p)
+        Dim opTime As New DPANumeric(Of TermiteDecimal)("op time", PlantFixture.Quarter, key(ReportedHourlyDataParameterEnum.Unit_Time))
+        Dim hiRate As New DPANumeric(Of TermiteDecimal)("heat input rate", PlantFixture.Quarter, key(ReportedHourlyDataParameterEnum.Unit_HIRate))
+        For h As Integer = 0 To PlantFixture.OpHours - 1
+            opTime.SetValue(h, 1D)
+            hiRate.SetValue(h, 1000D)
+        Next
+        Dim report As New DPADictionary() From {{opTime.Key, opTime}, {hiRate.Key, hiRate}}
+
+        Assert.True(UnitMATSLoad.PrepareData(wrapper.RawMP, PlantFixture.Quarter, New DPADictionary(), report))
+        Dim load As IDPANumeric = CType(report(key(ReportedHourlyDataParameterEnum.Unit_MATSLoad)), IDPANumeric)
+        Assert.Equal(293D, load.GetValue_Decimal(PlantFixture.OpHours - 1).Value)
     End Sub
 
 End Class

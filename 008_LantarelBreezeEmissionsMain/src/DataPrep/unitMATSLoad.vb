@@ -135,9 +135,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                   If hrTimeStamp > mwReportEnd Then
                      'get to the right MW index
                      idxMWReportTime += 1
-                     ' Spans beginning before the current hour are skipped, so hours already
-                     ' filled are not filled again.
-                     Do While idxMWReportTime < mwReportingTime.Count AndAlso mwReportingTime.Keys(idxMWReportTime) < hrTimeStamp
+                     ' Spans ending before the current hour are skipped. A span that began
+                     ' earlier goes on from the current hour, so hours already filled are not
+                     ' filled again.
+                     Do While idxMWReportTime < mwReportingTime.Count AndAlso mwReportingTime.Keys(idxMWReportTime).Add(mwReportingTime.Values(idxMWReportTime)) < hrTimeStamp
                         idxMWReportTime += 1
                      Loop
                      If idxMWReportTime >= mwReportingTime.Count Then
@@ -146,8 +147,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                      Else
                         mwReportBegin = mwReportingTime.Keys(idxMWReportTime)
                         mwReportEnd = mwReportBegin.Add(mwReportingTime.Values(idxMWReportTime))
-                        ' Jumps to the new span's begin hour, so hours between spans stay null.
-                        hrIDX = opHrsDPA.IndexForTimestamp(mwReportBegin)
+                        ' Jumps ahead to the new span's begin hour, so hours between spans stay null.
+                        If mwReportBegin > hrTimeStamp Then hrIDX = opHrsDPA.IndexForTimestamp(mwReportBegin)
                      End If
                   End If
                Loop
