@@ -157,7 +157,9 @@ Namespace Lantarel.Breeze.EmissionsMain.RecordCheck
         Else
           summ = summDict.Item(summKey)
         End If
-        summ.CheckHour(hod.DateHour_, hod.HourLoad_.GetValueOrDefault)
+        For Each dhv As XmlEmissions.DerivedHourlyValueData In hod.DerivedHourlyValueData
+          If (dhv.ParameterCode = XmlEmissions.DerivedHourlyParameterCodeType.HI) Then summ.CheckHour(hod.DateHour_, dhv.AdjustedHourlyValue_)
+        Next
       End If
     End Sub
 
