@@ -1437,7 +1437,7 @@ Public Module DataCheck_RATA
       If Not frrd.RATATraverseData Is Nothing Then
          For Each rtd As XmlQACert.RATATraverseData In frrd.RATATraverseData
             If rtd Is Nothing Then Continue For
-            CheckTraverseData(mp, tsd, rsd, rrd, frrd, rtd, usp, sys, errors)
+            Passed = Passed And CheckTraverseData(mp, tsd, rsd, rrd, frrd, rtd, usp, sys, errors)
          Next
 
          ' The reported count must equal the number of traverse records. With no records it must

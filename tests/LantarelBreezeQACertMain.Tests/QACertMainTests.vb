@@ -80,6 +80,53 @@ Public Class QACertMainTests
         Return tsd
     End Function
 
+    ''' <summary>
+    ''' A method 2F RATA of flow system 400 on 7 May, in a stack of 100 sq ft: nine 5-minute runs at
+    ''' 150 MW (a single-load claim), each over three traverse points at 300 F (CO2 10%, O2 5%,
+    ''' moisture 10%), the monitor reading the given flow (scfh) low. Worked out as the RATA editor
+    ''' does.
+    ''' </summary>
+    Private Function FlowRATA(ByVal cemBelowReference As Decimal) As TestSummaryData
+        mPlant.Plan.FindUnitStackPipe_("1").MonitoringSystemData.Add(New Lantarel.Breeze.XmlMonPlan.MonitoringSystemData With {.MonitoringSystemID = "400",
+            .SystemTypeCode = Lantarel.Breeze.XmlMonPlan.SystemTypeCodeType.FLOW, .SystemDesignationCode = Lantarel.Breeze.XmlMonPlan.SystemDesignationCodeType.P,
+            .FuelCode = Lantarel.Breeze.XmlMonPlan.SystemFuelCodeType.NFS, .BeginDate = "2019-01-01", .BeginHour = "0"})
+        Dim tsd As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.RATA, .MonitoringSystemID = "400",
+                                             .TestNumber = "FLOW-1", .TestReasonCode = TestReasonCodeType.QA, .GracePeriodIndicator = IndicatorType.Item0}
+        tsd.TestQualificationData.Add(New TestQualificationData With {.TestClaimCode = TestClaimCodeType.SINGLELOAD, .BeginDate_ = New Date(2023, 4, 1),
+                                      .EndDate_ = New Date(2024, 3, 31), .HighLoadPercentage_ = 90D, .MidLoadPercentage_ = 10D, .LowLoadPercentage_ = 0D})
+        Dim rsd As New RATASummaryData With {.OperatingLevelCode = OperatingLevelCodeType.H, .ReferenceMethodCode = RefMethodCodeType.Item2F,
+                                             .CO2OrO2ReferenceMethodCode = CO2OrO2ReferenceMethodType.Item3, .StackArea_ = 100D, .StackDiameter_ = 11.28D}
+        For run As Integer = 1 To 9
+            Dim start As Date = New Date(2024, 5, 7, 8, 0, 0).AddMinutes(30 * run)
+            Dim flow As New FlowRATARunData With {.NumberOfTraversePoints_ = 3, .BarometricPressure_ = 29.92D, .StaticStackPressure_ = 0D,
+                                                  .PercentCO2_ = 10D, .PercentO2_ = 5D, .PercentMoisture_ = 10D}
+            For point As Integer = 1 To 3
+                Dim rtd As New RATATraverseData With {.ProbeID = "PR1", .ProbeTypeCode = ProbeTypeCodeType.PRANDT1, .PressureMeasureCode = PressureMeasureCodeType.ELEC,
+                                                      .MethodTraversePointID = "A-" & point, .VelocityCalibrationCoefficient_ = 0.84D, .LastProbeDate_ = New Date(2024, 1, 15),
+                                                      .AvgVelDiffPressure_ = 0.01D + 0.001D * (point + run Mod 3), .TStackTemperature_ = 300D, .YawAngle_ = 0D, .PitchAngle_ = 0D}
+                DataPrep_RATA.RecalculateRATATraverseData(flow, rtd)
+                flow.RATATraverseData.Add(rtd)
+            Next
+            DataPrep_RATA.RecalculateFlowRATARunData(rsd, flow)
+            rsd.RATARunData.Add(New RATARunData With {.RunNumber = run, .BeginDateTime_ = start, .EndDateTime_ = start.AddMinutes(5), .FlowRATARunData = flow,
+                                                      .RATAReferenceValue_ = flow.AverageStackFlowRate_, .CemValue_ = flow.AverageStackFlowRate_ - cemBelowReference,
+                                                      .GrossUnitLoad_ = 150D, .RunStatusCode = RunStatusCodeType.RUNUSED})
+        Next
+        Dim rd As New RATAData()
+        rd.RATASummaryData.Add(rsd)
+        tsd.Items.Add(rd)
+        tsd.AirEmissionTestingData.Add(New AirEmissionTestingData With {.QIFirstName = "Ann", .QILastName = "Lee", .AETBName = "Stack Testers",
+                                       .AETBPhoneNumber = "555-0100", .AETBEmail = "qi@testers.example", .ExamDate = New Date(2023, 3, 1),
+                                       .ProviderName = "QSTI Board", .ProviderEmail = "board@qsti.example"})
+
+        Dim usp = mPlant.Plan.FindUnitStackPipe_("1")
+        Dim msd = usp.FindMonSystem_("400")
+        DataPrep_RATA.RecalculateRATASummaryData(msd, rsd)
+        DataPrep_RATA.RecalculateRATAData(msd, usp.FindMonitorLoad_(New Date(2024, 5, 7, 12, 0, 0)), rd)
+        DataPrep_RATA.RecalulateTestSummaryForRATA(tsd)
+        Return tsd
+    End Function
+
     Private Function NewQACert(ByVal tests As List(Of TestSummaryData)) As Main
         Return New Main(1234, "1", QAPlantFixture.Quarter, Nothing, mPlant.Plan, mPlant.RawData, New DPADictionary, mPlant.History(), tests, Nothing, Nothing)
     End Function
@@ -251,6 +298,16 @@ Public Class QACertMainTests
 
         Assert.NotNull(baseline)
         Assert.Equal(10D, DirectCast(Assert.Single(baseline.Items), FuelFlowToLoadBaselineData).BaselineFuelFlowToLoadRatio_.Value)
+    End Sub
+
+    <Fact>
+    Public Sub AFlowRATAWithABadTraversePointDoesNotPass()
+        ' The first run's first traverse point has a two-character ID.
+        Dim tsd As TestSummaryData = FlowRATA(0D)
+        DirectCast(tsd.Items(0), RATAData).RATASummaryData(0).RATARunData(0).FlowRATARunData.RATATraverseData(0).MethodTraversePointID = "A1"
+
+        Assert.False(DataCheck_RATA.CheckRATAs(mPlant.Plan, tsd))
+        Assert.Single(mPlant.Raised("BQAM-0540"))
     End Sub
 
     ''' <summary>The quarter's first 400 hours on pipeline gas at unit 1: 1500 hscf/h at 150 MW.</summary>
