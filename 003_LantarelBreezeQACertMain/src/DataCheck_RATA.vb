@@ -241,12 +241,13 @@ Public Module DataCheck_RATA
                            dMeanDiffPass = False
                         Else
                            Dim dRefVel As Decimal, dRata As Decimal
-                           ' The scaled reference value is compared with 10 and the scaled mean
+                           ' The reference value and mean difference in scfh become ft/s over
+                           ' 3600 times the stack area; the velocity is compared with 10 and the
                            ' difference with 1.5. Above 10 this alternative cannot pass. Example:
-                           ' reference 0.01, difference 0.002 and area 5 give 7.2 and 1.44, which
+                           ' reference 90,000, difference 27,000 and area 5 give 5 and 1.5, which
                            ' passes.
-                           dRefVel = rsd.MeanRATAReferenceValue_.Value * 3600 / rsd.StackArea_.Value
-                           dRata = rsd.MeanDifference_.Value * 3600 / rsd.StackArea_.Value
+                           dRefVel = rsd.MeanRATAReferenceValue_.Value / (3600 * rsd.StackArea_.Value)
+                           dRata = rsd.MeanDifference_.Value / (3600 * rsd.StackArea_.Value)
                            If dRefVel <= CONST_LowEmitter_fps Then
                               dMeanDiffPass = Math.Abs(dRata) <= CONST_FreqLimit_APS_Flow
                            Else
@@ -1146,10 +1147,10 @@ Public Module DataCheck_RATA
                   ' CheckRATAs ends checking of the remaining tests.
                   If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanDifference_.HasValue AndAlso rsd.StackArea_.HasValue Then
                      Dim dRefVel As Decimal, dRata As Decimal
-                     dRefVel = rsd.MeanRATAReferenceValue_.Value * 3600 / rsd.StackArea_.Value
-                     dRata = rsd.MeanDifference_.Value * 3600 / rsd.StackArea_.Value
+                     dRefVel = rsd.MeanRATAReferenceValue_.Value / (3600 * rsd.StackArea_.Value)
+                     dRata = rsd.MeanDifference_.Value / (3600 * rsd.StackArea_.Value)
                      If dRefVel <= CONST_LowEmitter_fps Then
-                        dMeanDiffAPSPass = Math.Abs(dRata) <= 1.5D
+                        dMeanDiffAPSPass = Math.Abs(dRata) <= CONST_PassLimit_APS_Flow
                         dMeanDiffAPSInitPass = Math.Abs(dRata) <= CONST_FreqLimit_APS_Flow
                      End If
                   End If
@@ -1216,7 +1217,7 @@ Public Module DataCheck_RATA
                End If
             Case SystemTypeCodeType.Flow 'Flow
                If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.StackArea_.HasValue Then
-                  If rsd.MeanRATAReferenceValue_.Value * 3600 / rsd.StackArea_.Value <= CONST_LowEmitter_fps Then dSpecialBAF = CONST_LowEmitter_BAFMax
+                  If rsd.MeanRATAReferenceValue_.Value / (3600 * rsd.StackArea_.Value) <= CONST_LowEmitter_fps Then dSpecialBAF = CONST_LowEmitter_BAFMax
                End If
          End Select
       End If

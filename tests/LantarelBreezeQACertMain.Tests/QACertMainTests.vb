@@ -310,6 +310,19 @@ Public Class QACertMainTests
         Assert.Single(mPlant.Raised("BQAM-0540"))
     End Sub
 
+    <Fact>
+    Public Sub ALowFlowRATAPassesOnTheAlternateSpecificationUpToTwoFeetPerSecond()
+        ' The monitor reads 630,000 scfh low in a stack of 100 sq ft: 1.75 ft/s, a relative
+        ' accuracy above 10% but within the 2 ft/s of the low-flow alternative.
+        Dim tsd As TestSummaryData = FlowRATA(630000D)
+        Dim rsd As RATASummaryData = DirectCast(tsd.Items(0), RATAData).RATASummaryData(0)
+        Assert.True(rsd.RelativeAccuracy_.Value > 10D)
+        Assert.Equal(IndicatorType.Y, rsd.APSIndicator)
+
+        Assert.True(NewQACert(New List(Of TestSummaryData) From {tsd}).Step_CheckRATAs())
+        Assert.Empty(mPlant.Raised("BQAM-0511"))
+    End Sub
+
     ''' <summary>The quarter's first 400 hours on pipeline gas at unit 1: 1500 hscf/h at 150 MW.</summary>
     Private Shared Function GasHours() As DPADictionary
         Dim hours As Integer = CInt((QAPlantFixture.Quarter.AddMonths(3) - QAPlantFixture.Quarter).TotalHours)
