@@ -903,7 +903,7 @@ Public Class EditorSFTLCheck
 
                 ' Step 21: Prepare Hourly CEM Data with History
                 If Not bgwThis.CancellationPending Then
-                    bOK = (bOK = emmMain.Step21_PrepareHourlyData_CEM())
+                    bOK = (bOK And emmMain.Step21_PrepareHourlyData_CEM())
                     bgwThis.ReportProgress(100)
                 Else
                     e.Cancel = True
