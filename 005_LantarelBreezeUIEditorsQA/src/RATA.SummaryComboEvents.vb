@@ -355,11 +355,11 @@ Partial Public Class RATA
                                 ' strDefaultWAF stays empty.
                                 If mla IsNot Nothing AndAlso mla.MaterialCode <> MaterialCodeType.NOTSET Then
 
-                                    ' The value is kept as text with four decimals: COAL gives
+                                    ' The value is kept as text with four decimals: BRICK gives
                                     ' "0.9900" and any other material gives "0.9950".
                                     Select Case mla.MaterialCode
-                                        Case MaterialCodeType.COAL
-                                            ' "Bituminous" is a just a coal here also.
+                                        Case MaterialCodeType.BRICK
+                                            ' Brick and mortar.
                                             strDefaultWAF = "0.9900"
                                         Case Else
                                             strDefaultWAF = "0.9950"

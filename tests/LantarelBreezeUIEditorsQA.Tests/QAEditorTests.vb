@@ -258,6 +258,27 @@ Public Class QAEditorTests
     End Sub
 
     <Fact>
+    Public Sub MethodD2HDefaultsTheWallEffectsFactorOfABrickStackTo0_99()
+        ' Unit 1's stack is of brick and mortar; a RATA of flow system 400 by method 2F, whose load
+        ' summary is then set to D2H.
+        mPlan.FindUnit_("1").MonitoringLocationAttribData = New List(Of MonitoringLocationAttribData) From {
+            New MonitoringLocationAttribData With {.MaterialCode = MaterialCodeType.BRICK, .BeginDate = New Date(2019, 1, 1)}}
+        Dim summary As New RATASummaryData With {.OperatingLevelCode = OperatingLevelCodeType.H, .ReferenceMethodCode = RefMethodCodeType.Item2F}
+        Dim test As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.RATA, .MonitoringSystemID = "400", .TestNumber = "R-1"}
+        test.Items.Add(New RATAData())
+        DirectCast(test.Items(0), RATAData).RATASummaryData.Add(summary)
+        Dim control As New RATA
+        Show(control)
+        control.Setup(test, mPlan)
+        AllControls(control).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).Single(Function(i) i.Tag Is summary).PerformClick()
+        Find(Of ComboBox)(control, "cmbLoadRefMethod").Text = "D2H"
+        control.ValidateChildren()
+
+        Assert.Equal(RefMethodCodeType.D2H, summary.ReferenceMethodCode)
+        Assert.Equal("0.9900", summary.DefaultWAF)
+    End Sub
+
+    <Fact>
     Public Sub AFuelFlowToLoadCheckWithoutABaselineIsNotCreated()
         ' The plant's plan with a pipeline gas system; the official data folder holds no baseline.
         Dim planFile As String = Path.Combine(mPlant.Root, "plan.xml")
