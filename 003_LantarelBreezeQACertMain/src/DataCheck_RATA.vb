@@ -715,7 +715,7 @@ Public Module DataCheck_RATA
       End If
 
       'Check the protocol gasses
-      CheckProtocolGasses(mp, usp, sys, tsd, rd, tsd.ProtocolGasData, errors)
+      Passed = Passed And CheckProtocolGasses(mp, usp, sys, tsd, rd, tsd.ProtocolGasData, errors)
 
       'Check the data on the Air Emission Testing Body used for the RATA test
       If tsd.AirEmissionTestingData Is Nothing OrElse tsd.AirEmissionTestingData.Count = 0 Then

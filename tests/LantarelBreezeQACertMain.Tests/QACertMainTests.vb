@@ -301,6 +301,16 @@ Public Class QACertMainTests
     End Sub
 
     <Fact>
+    Public Sub ARATAMissingAProtocolGasLevelDoesNotPass()
+        ' The SO2 RATA's mid-level cylinder is not reported.
+        Dim tsd As TestSummaryData = RATA("RATA-1", 3D)
+        tsd.ProtocolGasData.RemoveAll(Function(g) g.GasLevelCode = GasLevelCodeType.MID)
+
+        Assert.False(DataCheck_RATA.CheckRATAs(mPlant.Plan, tsd))
+        Assert.NotEmpty(mPlant.Raised("BQAM-0556"))
+    End Sub
+
+    <Fact>
     Public Sub AFlowRATAWithABadTraversePointDoesNotPass()
         ' The first run's first traverse point has a two-character ID.
         Dim tsd As TestSummaryData = FlowRATA(0D)
