@@ -402,17 +402,17 @@ Public Class ZZDahsIniMain
                         ' The optional second comma part is a timeout. It defaults to 60 and
                         ' negative values become 0. For example, "YES,30" gives Enabled with 30,
                         ' and "YES,-5" gives 0.
-                        mlngAutoOutputEnabledTimeout = 60
+                        objDahs.SetAutoOutputEnabledTimeout(60)
                         If UBound(strParts) >= 1 Then
                             If IsNumeric(strParts(1)) Then
                                 ' A number too large for Integer makes CInt fail. Resume Next then
                                 ' skips the assignment, so the timeout stays at 60.
                                 On Error Resume Next
-                                mlngAutoOutputEnabledTimeout = CInt(strParts(1))
+                                objDahs.SetAutoOutputEnabledTimeout(CInt(strParts(1)))
                                 On Error GoTo 0
-                                If mlngAutoOutputEnabledTimeout < 0 Then mlngAutoOutputEnabledTimeout = 0
+                                If objDahs.AutoOutputEnabledTimeout < 0 Then objDahs.SetAutoOutputEnabledTimeout(0)
                             Else
-                                AddCedarINIProblem("ZZ-0172: '" & strINI & "', DAHS " & objDahs.DahsID & ": 'AutoOutputEnabled' timeout is not valid. Will use " & mlngAutoOutputEnabledTimeout & ".")
+                                AddCedarINIProblem("ZZ-0172: '" & strINI & "', DAHS " & objDahs.DahsID & ": 'AutoOutputEnabled' timeout is not valid. Will use " & objDahs.AutoOutputEnabledTimeout & ".")
                             End If
                         End If
                     End If

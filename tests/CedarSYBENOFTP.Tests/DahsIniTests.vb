@@ -69,6 +69,16 @@ Public Class DahsIniTests
         Assert.Equal("c3", ini.SqlConnectionString_Config)
     End Sub
 
+    <Fact>
+    Public Sub AnAutoOutputTimeoutReachesTheSelectedDahs()
+        Dim ini As ZZDahsIniMain = Load({"[Dahs1]", "SiteID=plant1", "DahsComputerName=cems1", "CedarDir=" & mRoot & "/p1",
+            "AutoOutputEnabled=AutoPrimary,30"}.Concat(Sql("Data Source=p1")).ToArray())
+
+        Assert.True(ini.ReadCedarINI2(AppCategoryForProcessorAffinityEnum.NotApplicable, False))
+        Assert.Equal(AutoOutputEnabledCompleteEnum.AutoPrimaryDas, ini.AutoOutputEnabledComplete)
+        Assert.Equal(30, ini.AutoOutputEnabledTimeout)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Nothing)
         Directory.Delete(mRoot, True)
