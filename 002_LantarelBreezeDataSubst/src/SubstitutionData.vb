@@ -406,6 +406,7 @@ Public Class CDSMonitorDataArray
 
         If mdaData Is Nothing OrElse mdaData.DataCount = 0 Then
             CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Warning, "MDArray: MergeDataArrays", "CDS-D006", "Attempting to merge data array without any data.")
+            Return False
         End If
 
         Dim i As Integer

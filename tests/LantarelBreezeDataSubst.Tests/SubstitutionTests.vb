@@ -167,4 +167,14 @@ Public Class SubstitutionTests
         Assert.Equal(98.9, CDbl(pma.RetrieveByIndex(n - 1).Value))
     End Sub
 
+    <Fact>
+    Public Sub MergingAnArrayWithoutPointsLeavesTheDataAsItWas()
+        Dim start As New Date(2021, 7, 1)
+        Dim mda = Series(start, 3, Function(i) 50D)
+
+        Assert.False(mda.MergeDataArrays(New CDSMonitorDataArray(start.AddHours(1), 3600, 0, "")))
+        Assert.Equal(3, mda.DataCount)
+        Assert.Equal(start, mda.StartTime)
+    End Sub
+
 End Class
