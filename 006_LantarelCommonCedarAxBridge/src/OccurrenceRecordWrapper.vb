@@ -428,7 +428,7 @@ Public Class OccurrenceRecordWrapper
       End Get
    End Property
 
-   Public Overloads ReadOnly Property Category(ByVal occType As OccurrenceTypeEnum) As Boolean
+   Public Overloads ReadOnly Property Category(ByVal occType As OccurrenceTypeEnum) As String
       Get
          Dim catString As String = ""
 

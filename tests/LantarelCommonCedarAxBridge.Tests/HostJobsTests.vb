@@ -210,4 +210,10 @@ Public Class HostJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheTypedCategoryGivesTheCategoryText()
+        Dim occ As New OccurrenceRecordWrapper(New CWrapperDN.OccurrenceRecord With {.Excursion_Category = "Startup"}, True, False)
+        Assert.Equal("Startup", occ.Category(OccurrenceRecordWrapper.OccurrenceTypeEnum.Excursion))
+    End Sub
+
 End Class
