@@ -183,6 +183,29 @@ Public Class DataImportTests
     End Sub
 
     <Fact>
+    Public Sub AStartupAfterAnOfflineCalHasNoGracePeriod()
+        mPlant.Plan.ReportsOfflineCals_ = True
+        Dim config As New BreezeHourlyConfigDictionary
+        Dim calStatus As New BreezeHourlyConfigRecord("001234.1.SO2PPM.QACALSTATUSHIGHRANGE", "FROMCALDATA")
+        config.Add(calStatus.ItemName, calStatus)
+        Dim raw As DPADictionary = OpTimes()
+        ' An online cal in hour 0, the unit off from hour 1 to 39 with an offline cal in hour 1.
+        Dim opTime As IDPANumeric = DirectCast(raw.Values.Single(), IDPANumeric)
+        For hour As Integer = 1 To 39
+            opTime.SetValue(mQuarter.AddHours(hour), New TermiteDecimal(0D))
+        Next
+        Dim status As New DPA(Of String)("test", mQuarter, calStatus.ItemName)
+        status.SetValue(mQuarter, "00:05-00:12")
+        status.SetValue(mQuarter.AddHours(1), "(01:05-01:12)")
+        raw.Add(status.Key, status)
+
+        Assert.True(CalData.GetHourlyCalStatusDataForQuarter(mPlant.Plan, config, mQuarter, Nothing, raw))
+
+        ' The online cal has expired at the startup in hour 40, and the most recent cal was offline.
+        Assert.Equal("OOC-expired-noSGP", status.GetValue(mQuarter.AddHours(40)))
+    End Sub
+
+    <Fact>
     Public Sub RecordsTheChecksIgnoreFailNoCheckAndABadTTTTStartIsDropped()
         Dim records As New BreezeHourlyConfigDictionary
         For Each rec In {New BreezeHourlyConfigRecord("001234.CS001.FLOW.MDPSTART", "2019-01-01"),

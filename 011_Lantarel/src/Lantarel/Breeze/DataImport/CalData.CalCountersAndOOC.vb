@@ -209,6 +209,9 @@ Namespace Lantarel.Breeze.DataImport
                   previousOOCOpHrs = True
                End If
             End If
+            ' An offline cal kept as the hour's last cal takes away the startup grace period until
+            ' the next online cal. A grace period already running (D not -1) keeps counting.
+            If previousHourFinalOnlineCal IsNot Nothing AndAlso previousDCalStatus = -1 Then previousOOCOpHrs = False
 
             'set E (eCalStatus), the count of hours since any cal
             If currentHour IsNot Nothing _
@@ -378,8 +381,8 @@ Namespace Lantarel.Breeze.DataImport
 
                'handle exceptional cases of OOC expired
                If currentHourOOC = OOCStatus.OOC_Expired AndAlso Not previousOOCOpHrs Then
-                  ' An expired status within the first 8 operating hours of a run becomes the
-                  ' no-startup-grace-period variant.
+                  ' An expired status within the first 8 operating hours of a run, with the grace
+                  ' period taken away by an offline cal, becomes the no-startup-grace-period variant.
                   If opHoursSinceStartup > 0 AndAlso opHoursSinceStartup <= 8 Then
                      ' set OOC-expired-nosgp variation
                      currentHourOOC = OOCStatus.OOC_Expired_NoSGP
