@@ -352,7 +352,7 @@ Public Module CalibrationChecks
             ' monitor code already accounts for the offline test.
             Dim isTestOfflineButConsistentWithMC As Boolean = False
             If hasBypassStack Then
-                status = status AndAlso OnlineStatusCheck_MonitoredBypassStack(mp, qaUSP, rawQACal, rawHourlyData, conflicts, zeroEntry, upscaleEntry, isTestOfflineButConsistentWithMC)
+                status = OnlineStatusCheck_MonitoredBypassStack(mp, qaUSP, rawQACal, rawHourlyData, conflicts, zeroEntry, upscaleEntry, isTestOfflineButConsistentWithMC) AndAlso status
             End If
 
             ' Zero operating time with a test reported online raises both the zero and the upscale

@@ -365,4 +365,30 @@ Public Class ConflictCheckTests
         Assert.Equal(CalConflictSeverity.Warning, conflicts(1).Severity)
     End Sub
 
+    <Fact>
+    Public Sub TheBypassStackCheckRunsAfterAUnitWithoutOperatingTime()
+        ' Unit 1 has a NOx bypass stack and its NOx analyzer N01 in main system 300, whose monitor
+        ' code is down all quarter; a cal of N01 is online. The common stack has no operating time.
+        Dim unit As UnitData = mPlant.Plan.FindUnit_("1")
+        unit.ComponentData.Add(New ComponentData With {.ComponentID = "N01", .ComponentTypeCode = ComponentTypeCodeType.NOX})
+        Dim main As New MonitoringSystemData With {.MonitoringSystemID = "300", .SystemTypeCode = SystemTypeCodeType.NOX, .SystemDesignationCode = SystemDesignationCodeType.P, .BeginDate = "2019-01-01", .BeginHour = "0"}
+        main.MonitoringSystemComponentData.Add(New MonitoringSystemComponentData With {.ComponentID = "N01", .BeginDate = "2019-01-01", .BeginHour = "0"})
+        unit.MonitoringSystemData.Add(main)
+        unit.MonitoringSystemData.Add(New MonitoringSystemData With {.MonitoringSystemID = "301", .SystemTypeCode = SystemTypeCodeType.NOX, .SystemDesignationCode = SystemDesignationCodeType.PB, .BeginDate = "2019-01-01", .BeginHour = "0"})
+        Dim raw As New DPADictionary
+        Dim opTime As New DPANumeric(Of TermiteDecimal)("test", mQuarter, Key(BreezeHourlyParameterEnum.Unit_Time))
+        opTime.SetAllValues(New TermiteDecimal(1D))
+        Dim mc As New DPANumeric(Of TermiteDecimalMC)("test", mQuarter, Key(BreezeHourlyParameterEnum.NOXM))
+        mc.SetAllValues(New TermiteDecimalMC(0D, MCFunctions.MCEnum.MC_ProcessDown))
+        raw.Add(opTime.Key, opTime)
+        raw.Add(mc.Key, mc)
+        Dim zero As New Lantarel.Common.CedarAxBridge.CalRecord(1) With {.TStamp = New Date(2020, 2, 10, 8, 0, 0), .CID = "N01", .OnlineStatus = Lantarel.Common.CedarAxBridge.CalOnlineStatus.Online}
+        Dim cal As New CalData.RawAccessDBDailyQAData("1", "NOX", zero, ComponentTypeCodeType.NOX, Nothing)
+        Dim conflicts As New CalConflictList
+
+        Assert.False(CalibrationChecks.OnlineStatusCheck_Run(mPlant.Plan, mQuarter, New List(Of IDailyQAData)({cal}), raw, conflicts))
+
+        Assert.Equal({"BCC-0453", "BCC-0454"}, conflicts.Select(Function(c) c.SourceLocation).ToArray())
+    End Sub
+
 End Class
