@@ -206,14 +206,9 @@ Module MIDandCIDCheck
                 Dim ms As MonitoringSystemData = unit.FindMonSystem_(mid)
 
                 If String.IsNullOrEmpty(mid) Then
-                    conflicts.Add("BCC-0127", cMIDIsBlank, ConflictSeverity.Serious, _
-                        tstampLogged, itemNames)
-                    foundConflict = True
-                ElseIf ms Is Nothing Then
-                    ' Reached only for a non-blank MID that the plan does not define. For an oil
-                    ' fuel that the unit burns only for ignition at that hour, this is logged as
-                    ' Info instead of Serious. It still counts as a conflict and keeps the record
-                    ' out of the pair checks.
+                    ' For an oil fuel that the unit burns only for ignition at that hour, a blank
+                    ' MID is logged as Info instead of Serious. It still counts as a conflict and
+                    ' keeps the record out of the pair checks.
                     If breezeRecordMID.IsFuelRecord AndAlso FuelCodes.IsOil(breezeRecordMID.FuelType) AndAlso _
                         unit.IsFuelForIgnitionOnly_(breezeRecordMID.FuelType, dpa.TimestampForIndex(intIndex)) Then
 
@@ -223,10 +218,14 @@ Module MIDandCIDCheck
                             tstampLogged, itemNames)
                         foundConflict = True
                     Else
-                        conflicts.Add("BCC-0128", String.Format(cMIDNotInMonPlan, mid), ConflictSeverity.Serious, _
+                        conflicts.Add("BCC-0127", cMIDIsBlank, ConflictSeverity.Serious, _
                             tstampLogged, itemNames)
                         foundConflict = True
                     End If
+                ElseIf ms Is Nothing Then
+                    conflicts.Add("BCC-0128", String.Format(cMIDNotInMonPlan, mid), ConflictSeverity.Serious, _
+                        tstampLogged, itemNames)
+                    foundConflict = True
                 ElseIf IsMonSysOKForParameter(ms, breezeRecordMID) = False Then
                     conflicts.Add("BCC-0129", _
                         String.Format(cMonSysNotAppropriate, mid, ms.SystemTypeCode.ToString, breezeRecordMID.UserFriendlyItemName), _

@@ -366,6 +366,22 @@ Public Class ConflictCheckTests
     End Sub
 
     <Fact>
+    Public Sub ABlankOilMIDIsOnlyInfoForAnIgnitionOnlyFuel()
+        ' Unit 1 burns diesel for ignition only, with no oil system; OIL(DSL).MID is blank.
+        mPlant.Plan.FindUnit_("1").UnitFuelData.Add(New UnitFuelData With {.FuelCode = UnitFuelCodeType.DSL, .IndicatorCode = IndicatorCodeType.I, .BeginDate = New Date(2019, 1, 1)})
+        Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Unit_Time, "1")
+        Dim rec As New BreezeHourlyConfigRecord(Key(BreezeHourlyParameterEnum.Oil_MID, "DSL"), "")
+        records.Add(rec.ItemName, rec)
+        raw.Add(rec.ItemName, New DPA(Of String)("test", mQuarter, rec.ItemName))
+
+        Dim conflicts As ConflictCollection = FindHourlyConflicts(records, raw)
+
+        Assert.Equal({"BCC-0313 Info"}, conflicts.Where(Function(c) c.SourceLocation.StartsWith("BCC-012") OrElse c.SourceLocation = "BCC-0313") _
+                                                 .Select(Function(c) c.SourceLocation & " " & c.Severity.ToString()).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub TheBypassStackCheckRunsAfterAUnitWithoutOperatingTime()
         ' Unit 1 has a NOx bypass stack and its NOx analyzer N01 in main system 300, whose monitor
         ' code is down all quarter; a cal of N01 is online. The common stack has no operating time.
