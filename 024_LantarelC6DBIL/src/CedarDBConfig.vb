@@ -933,8 +933,8 @@ Public Class CedarDBConfig
 
     ''' <summary>
     ''' Returns the given GUID unchanged unless it is empty and both the record ID and the node
-    ''' name are set. In that case the GUID comes from column 1 of the first row returned, or
-    ''' stays as given when no row comes back.
+    ''' name are set. In that case the GUID comes from column 1 of the row whose record ID node
+    ''' holds strRecordID, or stays as given when no row matches.
     ''' </summary>
     Private Function FindGuidForExistingRecord(ByVal cn As System.Data.IDbConnection, _
                                                 ByVal siteID As String, _
@@ -960,9 +960,15 @@ Public Class CedarDBConfig
 
             If ZZDatabaseMethods.ExecuteCommandAndReturnDataReader(cmd, GetConnectionString(siteID), cn, rs) Then
 
-                If rs.Read Then
-                    recordGUID = rs.GetGuidSafe(1)
-                End If
+                ' The procedure returns every record of the class, so the one whose record ID
+                ' node holds strRecordID is looked for.
+                Do While rs.Read
+                    Dim idNode As XElement = XElement.Parse("<r>" & rs.GetStringSafe(0) & "</r>").Element(strXValueRecordIdNodeName)
+                    If idNode IsNot Nothing AndAlso String.Equals(idNode.Value, strRecordID, StringComparison.OrdinalIgnoreCase) Then
+                        recordGUID = rs.GetGuidSafe(1)
+                        Exit Do
+                    End If
+                Loop
 
                 rs.Close()
                 rs = Nothing
