@@ -63,12 +63,12 @@ Public Class ChannelWriterLogixString
             Select Case mChannel.HWDataType
                 Case HardwareDataTypeID.String
                     ' Number of DATA bytes always written for this type. For example, a
-                    ' String32 channel always gets 24 bytes regardless of the value's length.
+                    ' String32 channel always gets 32 bytes regardless of the value's length.
                     intStringDataLength = 16
                 Case HardwareDataTypeID.String32
-                    intStringDataLength = 24
+                    intStringDataLength = 32
                 Case HardwareDataTypeID.String96
-                    intStringDataLength = 48
+                    intStringDataLength = 96
 
                 Case Else
                     RaiseMessage(SeverityLevel.Error, "C6IOSCORE-0211", String.Format("Cannot write '{1}' to channel '{0}'. Data type '{2}' is not supported by this writer.", mChannel.ChannelID, value, mChannel.HWDataType.ToString))

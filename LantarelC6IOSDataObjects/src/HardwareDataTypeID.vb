@@ -12,7 +12,7 @@ Public Enum HardwareDataTypeID
     DINT = 6
     DoubleWord = 7
     Float = 8
-    ''' <summary>Logix strings: 16, 24 and 48 data bytes.</summary>
+    ''' <summary>Logix strings: 16, 32 and 96 data bytes.</summary>
     [String] = 10
     String32 = 11
     String96 = 12
