@@ -45,8 +45,8 @@ Public Class IOSWorker
     ' Use elevated priority
     System.Diagnostics.Process.GetCurrentProcess.PriorityClass = System.Diagnostics.ProcessPriorityClass.AboveNormal
 
-    ' The engine is only built when none exists. If construction fails the field stays Nothing,
-    ' the wait loop is skipped, and the thread ends.
+    ' The engine is only built when none exists. If construction fails the process ends with exit
+    ' code 1, so the service is not left reporting Running without an engine.
     If mIOSEngineMain Is Nothing Then
       Try
 
@@ -58,6 +58,7 @@ Public Class IOSWorker
       Catch ex As Exception
         WriteToEventLog("Can't instantiate Lantarel.C6.IOS.Engine.IOSMain class. [C6IOSVC-0003] " & GetExceptionMessages(ex), EventLogEntryType.Error)
         mIOSEngineMain = Nothing
+        Environment.Exit(1)
       End Try
 
     End If

@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Threading
 Imports Lantarel.C6.IOS.Engine
 
@@ -57,6 +58,23 @@ Public Class ServiceTests
             Finally
                 Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", Nothing)
             End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ServiceWhoseEngineCannotBeSetUpEndsWithAFailureCode()
+        Using sql As New SqlServerStandIn()
+            ' The INI holds no DAHS 9, so the engine's constructor throws at once.
+            Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Lantarel.C6.IOS.Service.exe")
+            Dim info As New ProcessStartInfo("mono-service", String.Format("--no-daemon -l:{0} {1} /DAHSID=9", Path.Combine(sql.Folder, "ios.lock"), exe)) With {.UseShellExecute = False}
+            info.EnvironmentVariables("CEDAR5_SYSTEM_FOLDER") = sql.Folder
+            info.EnvironmentVariables("MONO_EVENTLOG_TYPE") = "local:" & sql.Folder
+            Using service As Process = Process.Start(info)
+                Dim ended As Boolean = service.WaitForExit(30000)
+                If Not ended Then service.Kill()
+                Assert.True(ended)
+                Assert.Equal(1, service.ExitCode)
+            End Using
         End Using
     End Sub
 
