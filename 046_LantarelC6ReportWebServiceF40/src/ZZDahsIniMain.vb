@@ -407,7 +407,7 @@ Public Class ZZDahsIniMain
                         End Select
 
                         'new to version 4.0 - can specify an optional timeout
-                        mlngAutoOutputEnabledTimeout = 60
+                        TempObj.SetAutoOutputEnabledTimeout(60)
                         ' When the second field is numeric, it becomes the timeout. CInt rounds
                         ' fractions, and negatives become 0. A value too large for Integer leaves
                         ' 60, because On Error Resume Next skips the failed conversion. Fields
@@ -415,11 +415,11 @@ Public Class ZZDahsIniMain
                         If UBound(arrEnableControls) >= 1 Then
                             If IsNumeric(arrEnableControls(1)) Then
                                 On Error Resume Next
-                                mlngAutoOutputEnabledTimeout = CInt(arrEnableControls(1))
+                                TempObj.SetAutoOutputEnabledTimeout(CInt(arrEnableControls(1)))
                                 On Error GoTo 0
-                                If mlngAutoOutputEnabledTimeout < 0 Then mlngAutoOutputEnabledTimeout = 0
+                                If TempObj.AutoOutputEnabledTimeout < 0 Then TempObj.SetAutoOutputEnabledTimeout(0)
                             Else
-                                AddCedarINIProblem("ZZ-0172: '" & strINI & "', DAHS " & TempObj.DahsID & ": 'AutoOutputEnabled' timeout is not valid. Will use " & mlngAutoOutputEnabledTimeout & ".")
+                                AddCedarINIProblem("ZZ-0172: '" & strINI & "', DAHS " & TempObj.DahsID & ": 'AutoOutputEnabled' timeout is not valid. Will use " & TempObj.AutoOutputEnabledTimeout & ".")
                             End If
                         End If
 
