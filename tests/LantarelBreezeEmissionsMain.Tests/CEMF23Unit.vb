@@ -10,9 +10,9 @@ Partial Public Class EmissionsRunTests
 
     <Fact>
     Public Sub ACEMF23UnitTakesF23InItsGasOnlyHoursAndTheSO2CEMOtherwise()
-        EditPlan("<MonitoringMethodCode>CEM</MonitoringMethodCode><SubstituteDataCode>SPTS</SubstituteDataCode><BypassApproachCode>BYMAX</BypassApproachCode>",
+        mPlant.EditPlan("<MonitoringMethodCode>CEM</MonitoringMethodCode><SubstituteDataCode>SPTS</SubstituteDataCode><BypassApproachCode>BYMAX</BypassApproachCode>",
                  "<MonitoringMethodCode>CEMF23</MonitoringMethodCode><SubstituteDataCode>SPTS</SubstituteDataCode>")
-        EditPlan("<MonitoringLoadData>", AppendixDERunTests.Formula("F06", "SO2", "F-23") &
+        mPlant.EditPlan("<MonitoringLoadData>", AppendixDERunTests.Formula("F06", "SO2", "F-23") &
                  Tag("MonitoringDefaultData", Field("ParameterCode", "SO2R"), Field("DefaultValue", "0.0006"), Field("DefaultUnitsOfMeasureCode", "LBMMBTU"),
                      Field("DefaultPurposeCode", "F23"), Field("FuelCode", "PNG"), Field("OperatingConditionCode", "A")) & "<MonitoringLoadData>")
         Const PidCEMTime As Integer = 130820001, PidF23Time As Integer = 130920001

@@ -8,17 +8,9 @@ Imports System.Xml.Linq
 ''' </summary>
 Partial Public Class EmissionsRunTests
 
-    ''' <summary>Replaces a part of the fixture's plan.</summary>
-    Private Sub EditPlan(ByVal oldText As String, ByVal newText As String)
-        Dim planFile As String = Path.Combine(mPlant.Root, "plan.xml")
-        Dim plan As String = File.ReadAllText(planFile)
-        Assert.Contains(oldText, plan)
-        File.WriteAllText(planFile, plan.Replace(oldText, newText))
-    End Sub
-
     <Fact>
     Public Sub AnSO2CEMUnitWithoutABypassStackGetsItsValuesEveryHour()
-        EditPlan("<BypassApproachCode>BYMAX</BypassApproachCode>", "")
+        mPlant.EditPlan("<BypassApproachCode>BYMAX</BypassApproachCode>", "")
         Dim config As String = Path.Combine(mPlant.DataFolder(1), "breezeecmps.txt")
         File.WriteAllLines(config, File.ReadAllLines(config).Where(Function(l) Not l.Contains(".UNIT.SO2BYPASS")).ToArray())
         Dim doc As XDocument = RunQuarter()
@@ -37,8 +29,8 @@ Partial Public Class EmissionsRunTests
     <Fact>
     Public Sub CO2MassByF2UnderParameterCO2GetsItsValueAndFormulaID()
         ' F-2 with the plan's moisture default of 10.0 % (H2O, purpose MO, as 008's CO2 mass reads it).
-        EditPlan("<FormulaID>F04</FormulaID><FormulaCode>F-11</FormulaCode>", "<FormulaID>F04</FormulaID><ParameterCode>CO2</ParameterCode><FormulaCode>F-2</FormulaCode>")
-        EditPlan("<MonitoringFormulaData><FormulaID>F01<",
+        mPlant.EditPlan("<FormulaID>F04</FormulaID><FormulaCode>F-11</FormulaCode>", "<FormulaID>F04</FormulaID><ParameterCode>CO2</ParameterCode><FormulaCode>F-2</FormulaCode>")
+        mPlant.EditPlan("<MonitoringFormulaData><FormulaID>F01<",
             "<MonitoringMethodData><ParameterCode>H2O</ParameterCode><MonitoringMethodCode>MDF</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringMethodData>" &
             "<MonitoringDefaultData><ParameterCode>H2O</ParameterCode><DefaultValue>10.0</DefaultValue><DefaultPurposeCode>MO</DefaultPurposeCode><FuelCode>NFS</FuelCode><OperatingConditionCode>A</OperatingConditionCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour></MonitoringDefaultData>" &
             "<MonitoringFormulaData><FormulaID>F01<")

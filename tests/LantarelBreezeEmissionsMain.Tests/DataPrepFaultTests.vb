@@ -20,13 +20,6 @@ Public Class DataPrepFaultTests
         mPlant.Dispose()
     End Sub
 
-    Private Sub EditPlan(ByVal oldText As String, ByVal newText As String)
-        Dim planFile As String = Path.Combine(mPlant.Root, "plan.xml")
-        Dim plan As String = File.ReadAllText(planFile)
-        Assert.Contains(oldText, plan)
-        File.WriteAllText(planFile, plan.Replace(oldText, newText))
-    End Sub
-
     <Fact>
     Public Sub NOxMassByF26BTakesTheHourlyMoistureFromWetAndDryO2()
         ' NOx by CEM (system NOXC 200) with F-26B; moisture from dry O2 14.0 % and wet O2 12.6 %
@@ -36,8 +29,8 @@ Public Class DataPrepFaultTests
         Dim plan As String = File.ReadAllText(planFile).Replace("<ParameterCode>NOXR</ParameterCode><MonitoringMethodCode>CEM", "<ParameterCode>NOX</ParameterCode><MonitoringMethodCode>CEM")
         plan = Regex.Replace(plan, "<(MonitoringMethodData|MonitoringFormulaData)>((?!</\1>).)*NOXR((?!</\1>).)*</\1>", "")
         File.WriteAllText(planFile, plan.Replace("F-24A", "F-26B").Replace(">200</MonitoringSystemID><SystemTypeCode>NOX<", ">200</MonitoringSystemID><SystemTypeCode>NOXC<"))
-        EditPlan("<MonitoringMethodCode>MDF</MonitoringMethodCode>", "<MonitoringMethodCode>MWD</MonitoringMethodCode><SubstituteDataCode>SPTS</SubstituteDataCode>")
-        EditPlan("</UnitData>", AppendixDERunTests.Formula("F06", "H2O", "F-31") & Component("A06", "O2", "W") & MonSystem("600", "H2O", "A05", "A06") &
+        mPlant.EditPlan("<MonitoringMethodCode>MDF</MonitoringMethodCode>", "<MonitoringMethodCode>MWD</MonitoringMethodCode><SubstituteDataCode>SPTS</SubstituteDataCode>")
+        mPlant.EditPlan("</UnitData>", AppendixDERunTests.Formula("F06", "H2O", "F-31") & Component("A06", "O2", "W") & MonSystem("600", "H2O", "A05", "A06") &
                  Tag("MonitoringDefaultData", Field("ParameterCode", "H2OX"), Field("DefaultValue", "15.0"), Field("DefaultUnitsOfMeasureCode", "PCT"),
                      Field("DefaultPurposeCode", "MD"), Field("FuelCode", "NFS"), Field("DefaultSourceCode", "DEF")) & "</UnitData>")
         File.AppendAllLines(Path.Combine(mPlant.DataFolder(1), "params.txt"), {"PID=" & PidO2Wet & vbTab & "Name=P" & PidO2Wet & vbTab & "IntervalType=h" & vbTab & "Lists=75Cal"})
@@ -60,7 +53,7 @@ Public Class DataPrepFaultTests
     Public Sub HeatInputByF18WithoutThePlansDefaultMoistureFailsTheRun()
         ' Moisture method MDF, but the plan gives no H2O default of purpose PM.
         O2DiluentTurbine.Write(mPlant)
-        EditPlan(Tag("MonitoringDefaultData", Field("ParameterCode", "H2O"), Field("DefaultValue", "10.0"), Field("DefaultPurposeCode", "PM"), Field("FuelCode", "NFS"), Field("OperatingConditionCode", "A")), "")
+        mPlant.EditPlan(Tag("MonitoringDefaultData", Field("ParameterCode", "H2O"), Field("DefaultValue", "10.0"), Field("DefaultPurposeCode", "PM"), Field("FuelCode", "NFS"), Field("OperatingConditionCode", "A")), "")
         Assert.NotNull(Record.Exception(Sub() AppendixDERunTests.RunQuarter(mPlant, mPlant.Options().BreezeOfficialDataFolder)))
         Assert.True(mPlant.HasMessage("BEM-1452"))
     End Sub
@@ -70,7 +63,7 @@ Public Class DataPrepFaultTests
         ' Hg rate (HGRE) until 2 January 23:00, SO2 rate (SO2RE) from 1 January 12:00 on; the load
         ' of each of the three days' hours is the heat input rate, 1000 mmBtu/h, times 0.293.
         O2DiluentTurbine.Write(mPlant)
-        EditPlan("<MonitoringFormulaData><FormulaID>F01<",
+        mPlant.EditPlan("<MonitoringFormulaData><FormulaID>F01<",
             "<MonitoringMethodData><ParameterCode>HGRE</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour><EndDate>2020-01-02</EndDate><EndHour>23</EndHour></MonitoringMethodData>" &
             "<MonitoringMethodData><ParameterCode>SO2RE</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2020-01-01</BeginDate><BeginHour>12</BeginHour></MonitoringMethodData>" &
             "<MonitoringFormulaData><FormulaID>F01<")

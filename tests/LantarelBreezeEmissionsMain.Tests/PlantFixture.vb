@@ -138,6 +138,14 @@ Public Class PlantFixture
             .SubmissionComment = "Test quarter"}
     End Function
 
+    ''' <summary>Replaces a part of the plan.</summary>
+    Public Sub EditPlan(ByVal oldText As String, ByVal newText As String)
+        Dim planFile As String = Path.Combine(Root, "plan.xml")
+        Dim plan As String = File.ReadAllText(planFile)
+        Assert.Contains(oldText, plan)
+        File.WriteAllText(planFile, plan.Replace(oldText, newText))
+    End Sub
+
     Public Function HasMessage(ByVal id As String) As Boolean
         Return Messages.Any(Function(m) m.SourceLocation = id)
     End Function

@@ -6,7 +6,7 @@ Partial Public Class EmissionsRunTests
 
     <Fact>
     Public Sub HeatInputAboveThePlansCapacityIsReported()
-        EditPlan("<MaximumHourlyHeatInputCapacity>2500<", "<MaximumHourlyHeatInputCapacity>500<")
+        mPlant.EditPlan("<MaximumHourlyHeatInputCapacity>2500<", "<MaximumHourlyHeatInputCapacity>500<")
         RunQuarter()
 
         Assert.Contains(mPlant.Messages.Where(Function(m) m.SourceLocation = "BEM-0915").Select(Function(m) m.BasicText),
