@@ -426,6 +426,7 @@ Public Class DBILMain
             Else
                 ' Test all connections for all Sites.
                 For Each s As String In mConnectionStrings_ConfigDB.Keys
+                    If s.EndsWith(cstrOriginalSuffix) Then Continue For
                     result = result And TestConnections_OneSiteID(s, testReadWriteConnections, testConfigDBConnection, testAlarmDBConnection, testDataDBConnection, testDataSTDBConnection, testRealtimeDBConnection)
                 Next
             End If

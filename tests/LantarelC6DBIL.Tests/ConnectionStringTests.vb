@@ -1,4 +1,5 @@
 Imports Lantarel.C6.DBIL.F40
+Imports Lantarel.C6.Messages
 
 ''' <summary>
 ''' Connection strings as the DAS INI file gives them, handed to SetupSiteID; nothing here reaches a
@@ -76,6 +77,24 @@ Public Class ConnectionStringTests
             Assert.True(dbil.TestConnections2("SITE1", testConfigDBConnection:=False, testAlarmDBConnection:=False, testDataDBConnection:=False,
                                               testDataSTDBConnection:=False, testRealtimeDBConnection:=False))
             Assert.False(dbil.TestConfigDBReadOnlyConnection("SITE1"))
+        End Using
+    End Sub
+
+    ' The site's original strings, kept beside it, still hold their placeholders: the all-sites test tests the site alone.
+    <Fact>
+    Public Sub AllSitesTestTestsEachSiteOnce()
+        Using sql As New SqlServerStandIn(), dbil As New DBILMain("C6 IOS")
+            Assert.True(dbil.SetupSiteID("S1", sql.ConnectionString("Config").Replace("Password=cedar", "Password={PWD1}"), "", "", "", ""))
+            Dim tested As Integer = 0
+            Dim handler As MessageRaising.LantarelMessageEventHandler =
+                Sub(sender, e) If e.SourceLocation = "C6DBIL-0036" Then tested += 1
+            AddHandler MessageRaising.LantarelMessage, handler
+            Try
+                Assert.True(dbil.TestConnections2(testAlarmDBConnection:=False, testDataDBConnection:=False, testDataSTDBConnection:=False, testRealtimeDBConnection:=False))
+            Finally
+                RemoveHandler MessageRaising.LantarelMessage, handler
+            End Try
+            Assert.Equal(1, tested)
         End Using
     End Sub
 
