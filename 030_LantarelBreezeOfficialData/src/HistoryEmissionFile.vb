@@ -562,6 +562,7 @@ Namespace Lantarel.Breeze.OfficialData
                             End If
                             line = TR.ReadLine
                         Loop
+                        passedVal = True
 
                     Catch ex As Exception
                         MessageRaising.RaiseMessage(SeverityLevel.Error, "BOD-0104", _

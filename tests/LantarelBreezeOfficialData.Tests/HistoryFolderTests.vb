@@ -167,6 +167,18 @@ Public Class HistoryFolderTests
         Assert.Equal(New Decimal() {0D, 0.75D, 0D}, Enumerable.Range(0, 3).Select(Function(i) opTime.GetValue_Decimal(i).ValueOrZero).ToArray())
     End Sub
 
+    ' The first load column (22) is blank, so the load is read from the second one (28).
+    <Fact>
+    Public Sub ReadsLoadFromTheSecondColumnOfAFlatEDRFileWhenTheFirstIsBlank()
+        File.WriteAllLines(Path.Combine(mFolder, "q3.edr"), {"100" & "001234" & "3" & "2024", "504" & "1     ",
+                                                              "300" & "1     " & "24070101" & "1.00" & "      " & "   150"})
+        Dim loader As New HistoryDataLoader(mFolder)
+        Assert.True(loader.Folder.ParseFiles())
+        Dim load As IDPANumeric = DirectCast(loader.LoadHourlyData(1234, "1", New Date(2024, 7, 1, 1, 0, 0), New Date(2024, 7, 1, 1, 0, 0),
+                                             "load", True, HistoryLoadableHourlyParameter.Unit_Load), IDPANumeric)
+        Assert.Equal(150D, load.GetValue_Decimal(0).ValueOrZero)
+    End Sub
+
     <Fact>
     Public Sub ScanFolderTellsPlansAndEmissionsFiles()
         WriteEmissionsFile("q3.xml", QuarterType.Quarter3, {"CS001", "1"})
