@@ -225,14 +225,16 @@ Public Class LegacyCalData
     End If
     Dim sql As New StringBuilder
     sql.Append("SELECT DISTINCTROW * FROM [Calibration] ")
-    ' The scale filter is added only together with a time bound. With no bound on either side, the
-    ' query has no WHERE clause and returns every scale.
+    ' The scale filter is added with or without a time bound. With no bound and no scale, the
+    ' query has no WHERE clause and returns every row.
     If (sWhere.Length > 0) Then
       If (safeTypes.Count > 0) Then
         sql.AppendFormat("WHERE ({0} AND ([AnalyzerScale] IN ({1}))) ", sWhere.ToString(), String.Join(",", safeTypes))
       Else
         sql.AppendFormat("WHERE ({0}) ", sWhere.ToString())
       End If
+    ElseIf (safeTypes.Count > 0) Then
+      sql.AppendFormat("WHERE ([AnalyzerScale] IN ({0})) ", String.Join(",", safeTypes))
     End If
     ' The order groups each timestamp's rows by parameter, scale and gas level, and records are
     ' added in this order.

@@ -14,4 +14,11 @@ Public Class LegacyQueryTests
         Assert.Contains("WHERE ([OccurrenceType]=4)", sql)
     End Sub
 
+    <Fact>
+    Public Sub CalibrationQueryWithoutDatesKeepsTheScales()
+        Dim build As MethodInfo = GetType(LegacyCalData).GetMethod("GetCalRecords_BuildSQL", BindingFlags.NonPublic Or BindingFlags.Static)
+        Dim sql As String = CStr(build.Invoke(Nothing, New Object() {Date.MinValue, Date.MaxValue, "0,1"}))
+        Assert.Contains("WHERE ([AnalyzerScale] IN (0,1))", sql)
+    End Sub
+
 End Class
