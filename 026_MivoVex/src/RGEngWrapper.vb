@@ -103,7 +103,7 @@ Friend Class RGEngWrapper
             End Get
         End Property
 
-        Public ReadOnly Property Reason() As DateTime
+        Public ReadOnly Property Reason() As String
             Get
                 Return mReason
             End Get

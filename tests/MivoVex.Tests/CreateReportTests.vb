@@ -155,4 +155,27 @@ Public Class CreateReportTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub OccurrenceReasonIsItsText()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "MivoVexTest" & Guid.NewGuid().ToString("N"))
+        Dim oldSystem As String = Environment.GetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER")
+        Dim qstart As New Date(Now.Year - 1, 4, 1)
+        Try
+            Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", dir)
+            WriteHostData(dir, qstart)
+            Using form As New frmMain, answers As New DialogAnswers
+                GetType(frmMain).GetField("mSuppressMsgBox", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(form, True)
+                answers.AnswerButton("OK")
+                form.Show()
+                Dim wrapper As Object = GetType(frmMain).GetField("mREWrapper", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(form)
+                ' Downtime = 4; the reason "Other" is no date.
+                Assert.Equal("Other", wrapper.GetOccurrences(DowntimePID, 4, qstart)(0).Reason)
+                form.Close()
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("CEDAR5_SYSTEM_FOLDER", oldSystem)
+            If Directory.Exists(dir) Then Directory.Delete(dir, True)
+        End Try
+    End Sub
+
 End Class
