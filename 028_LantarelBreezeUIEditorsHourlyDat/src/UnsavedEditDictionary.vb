@@ -253,9 +253,8 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
 
             Next
 
-            ' The dictionary is cleared even when writes failed. Failures are only reported
-            ' through RaiseMessage, so failed edits are no longer held here.
-            Me.Dictionary.Clear()
+            ' Each written edit has been removed from the dictionary; the failed ones stay here as
+            ' unsaved edits, so a later save writes them again.
             ProgressWindow.HideProgressWindow(pw)
 
         End Sub
@@ -285,6 +284,8 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
                 If Not ok Then
                     RaiseMessage(SeverityLevel.Error, "BUIHR-0021",
                                  "Failed while writing unsaved edit to CeDAR database.")
+                Else
+                    Me.Dictionary.Remove(ue.Key)
                 End If
 
             Next
@@ -382,10 +383,14 @@ Namespace Lantarel.Breeze.UI.Editors.HourlyData
             Next
 
             ' All edits for the PID are written in one call, so a failure is reported once for the
-            ' whole group.
+            ' whole group, and the whole group stays unsaved.
             If Not mDI.Param_WriteValues(start.PID, dpa, flags) Then
                 RaiseMessage(SeverityLevel.Error, "BUIHR-0016",
                              "Failed while writing unsaved edits to CeDAR database.")
+            Else
+                For Each ue As UnsavedEdit In col
+                    Me.Dictionary.Remove(ue.Key)
+                Next
             End If
 
         End Sub

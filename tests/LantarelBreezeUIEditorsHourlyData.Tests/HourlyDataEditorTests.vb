@@ -95,6 +95,26 @@ Public Class HourlyDataEditorTests
     End Sub
 
     <Fact>
+    Public Sub AnEditWhoseWriteFailsStaysUnsaved()
+        Using di As DIWrapper = OpenPlant()
+            Assert.True(mEditor.LoadData(di, mQuarter, UnitPlan(), "1", mPlant.Root, New List(Of ILKAnalyzerUsagePeriod), New List(Of IDataImportOverridePeriod)))
+            Dim cell As Xceed.Grid.Cell = Grid("gcHours").DataRows(10).Cells("001234.1.UNIT.LOAD")
+            Assert.True(cell.EnterEdit())
+            Grid("gcHours").Controls.OfType(Of Xceed.Editors.WinTextBox)().Single().Text = "87.5"
+            cell.LeaveEdit(True)
+
+            ' The load's values file is held open for reading while the user saves, so the write fails.
+            Using IO.File.Open(IO.Path.Combine(mPlant.DataFolder(1), "values", cLoad & ".txt"), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+                mEditor.SaveAllEdits()
+            End Using
+            Assert.True(mEditor.HasUnsavedEdits)
+            mEditor.SaveAllEdits()
+            Assert.False(mEditor.HasUnsavedEdits)
+            Assert.Equal("87.5", di.Param_GetDPA_StringMC(cLoad, mQuarter.AddHours(10), 1, New TimeInterval(1, DateInterval.Hour)).GetValue(0).Value)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AQuarterWithoutDailyCalsOpensWithTheIncompleteChecksWarning()
         ' Unit 1 monitors SO2, CO2 and flow (analyzers A01, A03, A04); none has a daily
         ' calibration in the quarter.
