@@ -224,9 +224,9 @@ Public Class SubpartCType6
             mSubpartCUnit.Part75Details.UIAnnualBiogenicCO2ShortTons_ = TotalAnnualBioCO2ShortTonsTextbox.Text
 
             mSubpartCUnit.Part75Details.AnnualCO2EmissionsMeasuredByPart75Method.CalculatedValue = TotalAnnualCO2MetricTonsTextbox.Text
-            mSubpartCUnit.Part75Details.AnnualCO2EmissionsMeasuredByPart75Method.massUOM = XmlEggrt.massUOM.Item2000pounds
+            mSubpartCUnit.Part75Details.AnnualCO2EmissionsMeasuredByPart75Method.massUOM = XmlEggrt.massUOM.MetricTons
             mSubpartCUnit.CO2EmissionsAllBiomassFuelsCombined.CalculatedValue = TotalAnnualBioCO2MetricTonsTextbox.Text
-            mSubpartCUnit.CO2EmissionsAllBiomassFuelsCombined.massUOM = XmlEggrt.massUOM.Item2000pounds
+            mSubpartCUnit.CO2EmissionsAllBiomassFuelsCombined.massUOM = XmlEggrt.massUOM.MetricTons
 
             'Save the Appendix D & G fields only when that method is being used.
             With mSubpartCUnit.Part75Details

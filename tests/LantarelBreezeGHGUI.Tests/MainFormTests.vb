@@ -142,6 +142,17 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub Type6UnitSavesItsCO2TotalsInMetricTons()
+        AddPart75Unit("radPart75GasOilOnly")
+        Dim editor = Find(Of SubpartCType6)(mForm, "SubpartCType6Info")
+        Find(Of TextBox)(editor, "TotalAnnualCO2MetricTonsTextbox").Text = "1000"
+        Find(Of TextBox)(editor, "TotalAnnualBioCO2MetricTonsTextbox").Text = "10"
+        Assert.True(editor.Save())
+        Assert.Equal(massUOM.MetricTons, editor.Unit.Part75Details.AnnualCO2EmissionsMeasuredByPart75Method.massUOM)
+        Assert.Equal(massUOM.MetricTons, editor.Unit.CO2EmissionsAllBiomassFuelsCombined.massUOM)
+    End Sub
+
+    <Fact>
     Public Sub AddUnitAsksForTheOrisOfAPart75Unit()
         mDialogs.Answers.Enqueue(Sub(d)
                                      Find(Of RadioButton)(d, "radPart75CO2TonsG4").Checked = True
