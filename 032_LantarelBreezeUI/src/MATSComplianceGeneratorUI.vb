@@ -361,6 +361,10 @@ Public Class MATSComplianceGeneratorUI
         '-not calling ReportProgress(e.PercentDone), in order to see the actual
         'description of a record
         CreateFileBackgroundWorker.ReportProgress(e.PercentDone, e.Description)
+        ' Cancel reaches the generator through e.Cancel, so it stops at its next progress report.
+        If CreateFileBackgroundWorker.CancellationPending Then
+            e.Cancel = True
+        End If
     End Sub
 
 #End Region  '" PROGRESS OF CORRECTIONS HANDLERS "
