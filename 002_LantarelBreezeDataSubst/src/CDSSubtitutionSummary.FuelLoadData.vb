@@ -454,8 +454,9 @@ DoneProcedureError:
 
         If Not booFailure Then GoTo DoneProcedureError ' Checking to see if errors were found in the consistency checks above
 
-        ' Allocation depends only on the load array. If it already exists, the fuel and
-        ' maximum-rate arrays are not rebuilt and must already have intFuelCount + 1 slots.
+        ' Allocation depends only on the load array. If it already exists, the fuel arrays are
+        ' not rebuilt; a maximum-rate array built with one slot (AddRawLoadFuelData's
+        ' per-parameter rules) gets a slot for each further fuel, with that fuel array's span.
         If _mdaLoadData Is Nothing Then
             _mdaLoadData = New CDSMonitorDataArray(mdaLoad.StartTime, mdaLoad.SecondsInterval, mdaLoad.DataCount, "")
             ReDim _mdaaFuelData(intFuelCount)
@@ -465,6 +466,11 @@ DoneProcedureError:
             For idx = 0 To intFuelCount
                 _mdaaFuelData(idx) = New CDSMonitorDataArray(mdaaFuel(idx).StartTime, mdaaFuel(idx).SecondsInterval, mdaaFuel(idx).DataCount, "")
                 _mdaaFuelMaxes(idx) = New CDSMonitorDataArray(mdaaMPCs(idx).StartTime, mdaaMPCs(idx).SecondsInterval, mdaaMPCs(idx).DataCount, "")
+            Next
+        ElseIf _mdaaFuelMaxes.Length <= intFuelCount Then
+            ReDim Preserve _mdaaFuelMaxes(intFuelCount)
+            For idx = 0 To intFuelCount
+                If _mdaaFuelMaxes(idx) Is Nothing Then _mdaaFuelMaxes(idx) = New CDSMonitorDataArray(_mdaaFuelData(idx).StartTime, _mdaaFuelData(idx).SecondsInterval, _mdaaFuelData(idx).DataCount, "")
             Next
         End If
 

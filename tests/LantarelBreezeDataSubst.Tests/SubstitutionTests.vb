@@ -177,4 +177,16 @@ Public Class SubstitutionTests
         Assert.Equal(start, mda.StartTime)
     End Sub
 
+    <Fact>
+    Public Sub FuelLoadDataAfterRawLoadFuelDataTakesAMaximumForEachFuel()
+        Dim start As New Date(2021, 7, 1)
+        Dim later As Date = start.AddHours(24)
+        Dim sbs As New CDSSubtitutionSummary(CDSSubstitutionRules.StandardFuel, start, Nothing)
+        Assert.True(sbs.AddRawLoadFuelData(Series(start, 24, Function(i) 30D), {Series(start, 24, Function(i) 100D)}, Series(start, 24, Function(i) 3D),
+                                           {Series(start, 24, Function(i) 10D), Series(start, 24, Function(i) 20D)}))
+
+        Assert.True(sbs.AddFuelLoadData({Series(later, 24, Function(i) 10D), Series(later, 24, Function(i) 20D)},
+                                        {Series(later, 24, Function(i) 100D), Series(later, 24, Function(i) 200D)}, Series(later, 24, Function(i) 3D)))
+    End Sub
+
 End Class
