@@ -415,13 +415,14 @@ Public Class CDSMonitorDataArray
         Dim mdNew As CDSMonitorData
         Dim mdaNew() As CDSMonitorData = Nothing
 
-        ' Determine all first and last datetimes from the two arrays
-        If StartTime <= mdaData.StartTime Then
+        ' Determine all first and last datetimes from the two arrays; an array without points
+        ' has no span of its own, so the input's span is taken.
+        If DataCount > 0 AndAlso StartTime <= mdaData.StartTime Then
             dtmStart = dtmStartTime
         Else
             dtmStart = mdaData.StartTime
         End If
-        If EndTime >= mdaData.EndTime Then
+        If DataCount > 0 AndAlso EndTime >= mdaData.EndTime Then
             dtmStop = EndTime
         Else
             dtmStop = mdaData.EndTime

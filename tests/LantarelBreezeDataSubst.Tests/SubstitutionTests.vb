@@ -189,4 +189,14 @@ Public Class SubstitutionTests
                                         {Series(later, 24, Function(i) 100D), Series(later, 24, Function(i) 200D)}, Series(later, 24, Function(i) 3D)))
     End Sub
 
+    <Fact>
+    Public Sub MergingIntoAnArrayMadeWithOnlyAKeyTakesTheInputsSpan()
+        Dim start As New Date(2021, 7, 1)
+        Dim mda As New CDSMonitorDataArray("key")
+
+        Assert.True(mda.MergeDataArrays(Series(start, 3, Function(i) 50D)))
+        Assert.Equal(start, mda.StartTime)
+        Assert.Equal(3, mda.DataCount)
+    End Sub
+
 End Class
