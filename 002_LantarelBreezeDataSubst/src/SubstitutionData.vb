@@ -430,7 +430,7 @@ Public Class CDSMonitorDataArray
 
         ' Return false is the input is not in sync with the stored data.  In this case we don't mix
         ' oil and water...we need to log an error somewhere.
-        If CInt(dtmStop.Subtract(dtmStart).TotalSeconds) Mod intSecondsInterval <> 0 OrElse mdaData.SecondsInterval <> intSecondsInterval Then
+        If CInt(dtmStop.Subtract(dtmStart).TotalSeconds) Mod intSecondsInterval <> 0 OrElse mdaData.SecondsInterval <> intSecondsInterval OrElse (DataCount > 0 AndAlso CInt(mdaData.StartTime.Subtract(dtmStartTime).TotalSeconds) Mod intSecondsInterval <> 0) Then
             CDSMessageRaising.RaiseCDSMessage(CDSMessageTypes.Error, "MDArray: MergeDataArrays", "CDS-D003", "Interval periods between input arrays are inconsistent.  Start times: " & StartTime & "-" & mdaData.StartTime & ".  Intervals: " & SecondsInterval & "-" & mdaData.SecondsInterval & ".")
             Return False
         End If

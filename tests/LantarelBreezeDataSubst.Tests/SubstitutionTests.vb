@@ -199,4 +199,13 @@ Public Class SubstitutionTests
         Assert.Equal(3, mda.DataCount)
     End Sub
 
+    <Fact>
+    Public Sub MergingAnInputHalfAnIntervalOffIsRefused()
+        Dim start As New Date(2021, 7, 1)
+        Dim mda = Series(start, 3, Function(i) 50D)
+
+        Assert.False(mda.MergeDataArrays(Series(start.AddMinutes(30), 1, Function(i) 80D)))
+        Assert.Equal(50D, CDec(mda.RetrieveByIndex(0).Value))
+    End Sub
+
 End Class
