@@ -133,6 +133,8 @@ Partial Public Class CalData
                             RaiseMessage(SeverityLevel.Warning, "BDI-0269", String.Format("Analyzer scale '{0}' in cal record is not consistent with monitor plan. Mon plan defines a default high range and a low range. Software cannot report this daily cal.", cedarCalRecord.AnalyzerScale.ToString), New String() {"CID=" & comp.CID_, "ComponentType=" & comp.ComponentTypeCode.ToString, "TStamp=" & cedarCalRecord.TStamp.ToString, "CalRecordID=" & CStr(cedarCalRecord.RecordID)})
                             Return False
                         End If
+                    ElseIf isLowRangeDefined Then
+                        spanScale = Lantarel.Breeze.XmlQACert.SpanScaleCodeType.LOW
                     End If
 
                 Case Else
