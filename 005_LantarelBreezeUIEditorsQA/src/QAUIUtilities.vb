@@ -103,7 +103,7 @@ Module QAUIUtilities
                         ' are skipped even when active.
                         Case SystemTypeCodeType.FLOW, SystemTypeCodeType.CO2, SystemTypeCodeType.DP, SystemTypeCodeType.HG,
                           SystemTypeCodeType.HCL, SystemTypeCodeType.HF, SystemTypeCodeType.O2, SystemTypeCodeType.H2O,
-                          SystemTypeCodeType.NH3, SystemTypeCodeType.OP, SystemTypeCodeType.SO2
+                          SystemTypeCodeType.NH3, SystemTypeCodeType.NOX, SystemTypeCodeType.NOXC, SystemTypeCodeType.SO2
                             Dim muspSelection As New MonSysUSP_Selection : muspSelection.UnitStackPipe = usp : muspSelection.MonitorSystem = ms
                             If blnSimplex Then
                                 listItemsForSelection.Add(New frmSelectOneItem.ComboElement(String.Format("{0} ({1})", ms.MID_, ms.SystemTypeCode.ToString), muspSelection))

@@ -302,4 +302,22 @@ Public Class QAEditorTests
         Assert.Empty(editor.QATests)
     End Sub
 
+    <Fact>
+    Public Sub ARataCanBeCreatedForTheNOxSystem()
+        Dim editor As New EditorRATA
+        Show(editor)
+        Using di As DIWrapper = OpenDI()
+            editor.SetUp(di, mPlan, mPlant.Options())
+            ' Select System: the NOx system 200.
+            mDialogs.Answers.Enqueue(Sub(d)
+                                         Dim systems As ComboBox = AllControls(d).OfType(Of ComboBox)().Single()
+                                         systems.SelectedIndex = systems.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = "200 (NOX)")
+                                         Click(d, "OK")
+                                     End Sub)
+            Item(editor, "tsbCreate").PerformClick()
+        End Using
+        Assert.Null(mDialogs.Unexpected)
+        Assert.Equal("200", Assert.Single(editor.QATests).MonitoringSystemID)
+    End Sub
+
 End Class
