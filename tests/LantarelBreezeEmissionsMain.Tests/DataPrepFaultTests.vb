@@ -83,4 +83,27 @@ Public Class DataPrepFaultTests
         Assert.Equal(293D, load.GetValue_Decimal(PlantFixture.OpHours - 1).Value)
     End Sub
 
+    <Fact>
+    Public Sub MATSLoadIsNotPreparedForAMATSMethodThatEndsBeforeTheLoadData()
+        ' Hg rate (HGRE) until 1 January 23:00; the plan's load data begins on 2 January.
+        O2DiluentTurbine.Write(mPlant)
+        mPlant.EditPlan("<NormalLevelCode>H</NormalLevelCode><BeginDate>2019-01-01</BeginDate>", "<NormalLevelCode>H</NormalLevelCode><BeginDate>2020-01-02</BeginDate>")
+        mPlant.EditPlan("<MonitoringFormulaData><FormulaID>F01<",
+            "<MonitoringMethodData><ParameterCode>HGRE</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour><EndDate>2020-01-01</EndDate><EndHour>23</EndHour></MonitoringMethodData>" &
+            "<MonitoringFormulaData><FormulaID>F01<")
+        Dim wrapper As New MonPlanWrapper()
+        Assert.True(wrapper.ReadFromFile(Path.Combine(mPlant.Root, "plan.xml")))
+        Dim key = Function(p As ReportedHourlyDataParameterEnum) ReportedHourlyData.AssembleKey(1234, "1", p)
+        Dim opTime As New DPANumeric(Of TermiteDecimal)("op time", PlantFixture.Quarter, key(ReportedHourlyDataParameterEnum.Unit_Time))
+        Dim hiRate As New DPANumeric(Of TermiteDecimal)("heat input rate", PlantFixture.Quarter, key(ReportedHourlyDataParameterEnum.Unit_HIRate))
+        For h As Integer = 0 To PlantFixture.OpHours - 1
+            opTime.SetValue(h, 1D)
+            hiRate.SetValue(h, 1000D)
+        Next
+        Dim report As New DPADictionary() From {{opTime.Key, opTime}, {hiRate.Key, hiRate}}
+
+        Assert.True(UnitMATSLoad.PrepareData(wrapper.RawMP, PlantFixture.Quarter, New DPADictionary(), report))
+        Assert.False(report.ContainsKey(key(ReportedHourlyDataParameterEnum.Unit_MATSLoad)))
+    End Sub
+
 End Class

@@ -47,8 +47,10 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 md.ParameterCode = MethodParameterCodeType.HFRE OrElse md.ParameterCode = MethodParameterCodeType.SO2RE) Then
                If md.BeginDateHour_ <= lastDateInQuarter AndAlso md.EndDateHour_ >= firstDateInQuarter Then
                   For Each ld As MonitoringLoadData In usp.MonitoringLoadData
-                     ' Load data whose maximum load is in mmBtu/hr adds no span.
-                     If ld.BeginDateHour_ <= lastDateInQuarter AndAlso firstDateInQuarter <= ld.EndDateHour_ AndAlso ld.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.MMBTUHR Then
+                     ' Load data whose maximum load is in mmBtu/hr, or that doesn't overlap the method
+                     ' period, adds no span.
+                     If ld.BeginDateHour_ <= lastDateInQuarter AndAlso firstDateInQuarter <= ld.EndDateHour_ AndAlso ld.MaximumLoadUnitsOfMeasureCode <> MaximumLoadUnitsOfMeasureCodeType.MMBTUHR _
+                        AndAlso ld.BeginDateHour_ <= md.EndDateHour_ AndAlso md.BeginDateHour_ <= ld.EndDateHour_ Then
                         'calculate MW time
                         Dim mwBeginDate As Date = md.BeginDateHour_
                         Dim mwEndDate As Date = md.EndDateHour_
