@@ -84,6 +84,39 @@ Public Class DataPrepFaultTests
     End Sub
 
     <Fact>
+    Public Sub NOxMassByF24ATakesTheAdjustedRateInTheHoursBeforeAnAppendixEMethod()
+        ' NOx rate by CEM until 1 January 23:00, by Appendix E from 2 January on; adjusted rate
+        ' 0.100 lb/mmBtu, AE rate 0.200 lb/mmBtu, heat input rate 1000 mmBtu/h.
+        O2DiluentTurbine.Write(mPlant)
+        mPlant.EditPlan("<ParameterCode>NOXR</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><SubstituteDataCode>SPTS</SubstituteDataCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour>",
+            "<ParameterCode>NOXR</ParameterCode><MonitoringMethodCode>CEM</MonitoringMethodCode><SubstituteDataCode>SPTS</SubstituteDataCode><BeginDate>2019-01-01</BeginDate><BeginHour>0</BeginHour><EndDate>2020-01-01</EndDate><EndHour>23</EndHour></MonitoringMethodData>" &
+            "<MonitoringMethodData><ParameterCode>NOXR</ParameterCode><MonitoringMethodCode>AE</MonitoringMethodCode><BeginDate>2020-01-02</BeginDate><BeginHour>0</BeginHour>")
+        Dim wrapper As New MonPlanWrapper()
+        Assert.True(wrapper.ReadFromFile(Path.Combine(mPlant.Root, "plan.xml")))
+        Dim key = Function(p As ReportedHourlyDataParameterEnum) ReportedHourlyData.AssembleKey(1234, "1", p)
+        Dim series = Function(p As ReportedHourlyDataParameterEnum, v As Decimal)
+                         Dim dpa As New DPANumeric(Of TermiteDecimal)(p.ToString(), PlantFixture.Quarter, key(p))
+                         For h As Integer = 0 To PlantFixture.OpHours - 1
+                             dpa.SetValue(h, v)
+                         Next
+                         Return dpa
+                     End Function
+        Dim report As New DPADictionary()
+        For Each s As DPANumeric(Of TermiteDecimal) In {series(ReportedHourlyDataParameterEnum.Unit_Time, 1D), series(ReportedHourlyDataParameterEnum.Unit_HIRate, 1000D),
+                                                        series(ReportedHourlyDataParameterEnum.NOxRate_ValueAdj, 0.1D), series(ReportedHourlyDataParameterEnum.NOxRate_MODC, 1D),
+                                                        series(ReportedHourlyDataParameterEnum.NOxRateAESummary_Value, 0.2D)}
+            report.Add(s.Key, s)
+        Next
+        Dim hiFormula As New DPA(Of String)("HI formula", PlantFixture.Quarter, key(ReportedHourlyDataParameterEnum.Unit_HIFormulaID))
+        report.Add(hiFormula.Key, hiFormula)
+
+        Assert.True(NOxMass.PrepareData(wrapper.RawMP, PlantFixture.Quarter, report))
+        Dim mass As IDPANumeric = CType(report(key(ReportedHourlyDataParameterEnum.NOxMass_MassRate)), IDPANumeric)
+        Assert.Equal(100D, mass.GetValue_Decimal(0).Value)
+        Assert.Equal(200D, mass.GetValue_Decimal(24).Value)
+    End Sub
+
+    <Fact>
     Public Sub MATSLoadIsNotPreparedForAMATSMethodThatEndsBeforeTheLoadData()
         ' Hg rate (HGRE) until 1 January 23:00; the plan's load data begins on 2 January.
         O2DiluentTurbine.Write(mPlant)

@@ -125,7 +125,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
             'Value associated with NOx rate
             Dim noxRateValue As TermiteDecimal
             ' The per-hour choice of AE summary or adjusted rate relies on Setup having loaded the
-            ' matching array, and Setup chooses based on the whole quarter.
+            ' matching array; Setup loads each one whose method appears in the quarter.
             If usp.IsMonMethodDefined_(MonMethodCategory.NOxRateAE, timestamp) Then
                 noxRateValue = reportKD.dpaNOxRateAESummaryValue.GetValue_Decimal(hourIndex)
             Else
@@ -306,6 +306,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 Dim needNOxppmData As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxConcentration, firstDateInQuarter, lastDateInQuarter)
                 Dim needNOxRateData As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxRate_any, firstDateInQuarter, lastDateInQuarter)
                 Dim aeFormulaExists As Boolean = usp.IsMonMethodDefined_(MonMethodCategory.NOxRateAE, firstDateInQuarter, lastDateInQuarter)
+                ' The adjusted rate, which NOxRate prepares for a CEM method, is needed in that method's hours.
+                Dim needNOxRateAdj As Boolean = needNOxRateData AndAlso (Not aeFormulaExists OrElse usp.IsMonMethodDefined_(MonMethodCategory.NOxEmissionRate, firstDateInQuarter, lastDateInQuarter))
                 Dim hiFormulaExists As Boolean = usp.IsFormulaDefined_(EquationCodeType.F_26B, firstDateInQuarter, lastDateInQuarter)
                 ' Moisture data is needed only when F-26B appears in the quarter together with an
                 ' hourly moisture method (measured, or from wet and dry O2). Only then is the
@@ -324,17 +326,16 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                     keyFlowValueAdj = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.Flow_ValueAdj, Nothing)
                     If hiFormulaExists Then keyMoistureValue = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.Moisture_Value, Nothing)
                 End If
-                ' The adjusted NOx rate and its MODC are loaded only when no AE method appears in
-                ' the quarter. With an AE method, the AE summary value is loaded instead and no
-                ' MODC is checked.
-                If needNOxRateData AndAlso Not aeFormulaExists Then
+                ' The adjusted NOx rate and its MODC are loaded for the hours of a CEM method, or
+                ' when no AE method appears in the quarter. With an AE method, the AE summary
+                ' value is loaded as well.
+                If needNOxRateAdj Then
                     keyNOxRateValueAdj = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.NOxRate_ValueAdj, Nothing)
                     keyNOxRateMODC = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.NOxRate_MODC, Nothing)
                 End If
                 If needNOxRateData Then
                     If aeFormulaExists Then
                         keyNOxRateAESummaryValue = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.NOxRateAESummary_Value, Nothing)
-                        keyNOxRateMODC = Nothing
                     End If
                 End If
                 keyNOxMassRate = ReportedHourlyData.AssembleKey(mp.ORISCode_, usp.ID_, ReportedHourlyDataParameterEnum.NOxMass_MassRate, Nothing)
@@ -413,7 +414,7 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                 End If
 
                 If needNOxRateData Then
-                    If Not aeFormulaExists Then
+                    If needNOxRateAdj Then
                         If dpaNOxRateValueAdj Is Nothing Then
                             MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-0479", _
                                 "NOx emission rate data is missing. Can't prepare NOx mass emissions data.",
@@ -426,7 +427,8 @@ Namespace Lantarel.Breeze.EmissionsMain.DataPrep
                                 "Key=" & keyNOxRateMODC)
                             retval = False
                         End If
-                    Else
+                    End If
+                    If aeFormulaExists Then
                         If dpaNOxRateAESummaryValue Is Nothing Then
                             MessageRaising.RaiseMessage(SeverityLevel.Warning, "BEM-0739", _
                                 "NOx emission rate data is missing. Can't prepare NOx mass emissions data.",
