@@ -457,6 +457,8 @@ Module MIDandCIDCheck
 
         For Each breezeCidRecord As BreezeHourlyConfigRecord In breezeCIDRecords.Values
             Dim unit As IUnitStackPipe = mp.FindUnitStackPipe_(breezeCidRecord.UnitStackPipeID)
+            ' A unit not in the plan was already reported by the CID check and has no pairs.
+            If unit Is Nothing Then Continue For
             ' We have to make sure the MID parameter that matches the CID parameter is not missing.
             Dim breezeMidRecord As BreezeHourlyConfigRecord = Nothing
 

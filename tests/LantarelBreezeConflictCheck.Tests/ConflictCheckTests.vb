@@ -108,6 +108,26 @@ Public Class ConflictCheckTests
     End Sub
 
     <Fact>
+    Public Sub MIDAndCIDOfAUnitNotInThePlanDoNotAbortTheHourlyCheck()
+        ' Unit 9 is not in the plan; its SO2PPM.MID and SO2PPM.CID name system 100 and analyzer A01.
+        Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
+        For Each item In {(BreezeHourlyParameterEnum.SO2ppm_MID, "100"), (BreezeHourlyParameterEnum.SO2ppm_CID, "A01")}
+            Dim rec As New BreezeHourlyConfigRecord(HourlyParameterFunctions.AssembleItemName(1234, "9", item.Item1), item.Item2)
+            records.Add(rec.ItemName, rec)
+            Dim values As New DPA(Of String)("test", mQuarter, rec.ItemName)
+            values.SetAllValues(item.Item2)
+            raw.Add(values.Key, values)
+        Next
+        Dim opTime As New DPANumeric(Of TermiteDecimal)("test", mQuarter, HourlyParameterFunctions.AssembleItemName(1234, "9", BreezeHourlyParameterEnum.Unit_Time))
+        opTime.SetAllValues(New TermiteDecimal(1D))
+        raw.Add(opTime.Key, opTime)
+
+        Assert.NotNull(FindHourlyConflicts(records, raw))
+        Assert.True(mPlant.HasMessage("BCC-0126", ""))
+        Assert.False(mPlant.HasMessage("BCC-0104", ""))
+    End Sub
+
+    <Fact>
     Public Sub AMoistureCIDMustNameAMoistureSensor()
         ' Unit 1 has a load-level component A07 and no moisture sensor; MOISTURE.CID names A07.
         Dim planFile As String = System.IO.Path.Combine(mPlant.Root, "loadlevel.xml")
