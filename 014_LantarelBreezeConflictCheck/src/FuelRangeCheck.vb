@@ -30,7 +30,7 @@ Module FuelRangeCheck
     Private Const cDownWithHighValue As String = "{0} is rather high ({1} {2}) but the monitor code (MC {3:00}) indicates the fuel is offline."
     Private Const cGCVSODCodeIsBad_Gas As String = "{0} ({1}) is not one of the allowed gas GCV Source Of Data codes (0,2,3,4,6,7,8)."
     Private Const cGCVSODCodeIsBad_Oil As String = "{0} ({1}) is not one of the allowed oil GCV Source Of Data codes (1,2,5,6,7,8)."
-    Private Const cOilDensitySODCodeIsBad As String = "{0} is not one of the allowed Source Of Data codes (0,1,2,4,5,6,7,8,10)."
+    Private Const cOilDensitySODCodeIsBad As String = "{0} is not one of the allowed Source Of Data codes (1,2,5,6,7,8)."
     Private Const cSulfurContentSODCodeIsBad_Gas As String = "{0} ({1}) is not one of the allowed gas sulfur content Source Of Data codes (0,2,4,5,6,7,8)."
     Private Const cSulfurContentSODCodeIsBad_Oil As String = "{0} ({1}) is not one of the allowed oil sulfur content Source Of Data codes (1,2,5,6,7,8)."
     Private Const cGCVChangesTooMuch_MonthlySampling As String = "{0} changed {1} times during the quarter, but the Source Of Data code ({2}) indicates that monthly fuel sampling is used."

@@ -240,6 +240,20 @@ Public Class ConflictCheckTests
     End Sub
 
     <Fact>
+    Public Sub AnOilDensitySourceCodeOutsideTheOilCodesIsNamedSo()
+        ' Diesel burns every hour; its density source of data reads 0, a gas sampling code.
+        Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Unit_Time, "1")
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Oil_Time, "1", "DSL")
+        AddRecord(records, raw, BreezeHourlyParameterEnum.Oil_DensitySource, "0", "DSL")
+
+        Dim conflicts As ConflictCollection = FindHourlyConflicts(records, raw)
+
+        Assert.Equal("1.OIL(DSL).DENSITYSOURCE is not one of the allowed Source Of Data codes (1,2,5,6,7,8).",
+                     Assert.Single(conflicts, Function(c) c.SourceLocation = "BCC-0078").Desc)
+    End Sub
+
+    <Fact>
     Public Sub MATSStartupCodeInAnOfflineHourIsFound()
         Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
         Dim hour As Date = mQuarter.AddHours(7)
