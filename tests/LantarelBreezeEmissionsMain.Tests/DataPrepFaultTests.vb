@@ -70,13 +70,7 @@ Public Class DataPrepFaultTests
         Dim wrapper As New MonPlanWrapper()
         Assert.True(wrapper.ReadFromFile(Path.Combine(mPlant.Root, "plan.xml")))
         Dim key = Function(p As ReportedHourlyDataParameterEnum) ReportedHourlyData.AssembleKey(1234, "1", p)
-        Dim opTime As New DPANumeric(Of TermiteDecimal)("op time", PlantFixture.Quarter, key(ReportedHourlyDataParameterEnum.Unit_Time))
-        Dim hiRate As New DPANumeric(Of TermiteDecimal)("heat input rate", PlantFixture.Quarter, key(ReportedHourlyDataParameterEnum.Unit_HIRate))
-        For h As Integer = 0 To PlantFixture.OpHours - 1
-            opTime.SetValue(h, 1D)
-            hiRate.SetValue(h, 1000D)
-        Next
-        Dim report As New DPADictionary() From {{opTime.Key, opTime}, {hiRate.Key, hiRate}}
+        Dim report As DPADictionary = OperatingHoursAt1000mmBtu()
 
         Assert.True(UnitMATSLoad.PrepareData(wrapper.RawMP, PlantFixture.Quarter, New DPADictionary(), report))
         Dim load As IDPANumeric = CType(report(key(ReportedHourlyDataParameterEnum.Unit_MATSLoad)), IDPANumeric)
@@ -127,6 +121,15 @@ Public Class DataPrepFaultTests
         Dim wrapper As New MonPlanWrapper()
         Assert.True(wrapper.ReadFromFile(Path.Combine(mPlant.Root, "plan.xml")))
         Dim key = Function(p As ReportedHourlyDataParameterEnum) ReportedHourlyData.AssembleKey(1234, "1", p)
+        Dim report As DPADictionary = OperatingHoursAt1000mmBtu()
+
+        Assert.True(UnitMATSLoad.PrepareData(wrapper.RawMP, PlantFixture.Quarter, New DPADictionary(), report))
+        Assert.False(report.ContainsKey(key(ReportedHourlyDataParameterEnum.Unit_MATSLoad)))
+    End Sub
+
+    ''' <summary>Operating time 1 and heat input rate 1000 mmBtu/h in every operating hour.</summary>
+    Private Shared Function OperatingHoursAt1000mmBtu() As DPADictionary
+        Dim key = Function(p As ReportedHourlyDataParameterEnum) ReportedHourlyData.AssembleKey(1234, "1", p)
         Dim opTime As New DPANumeric(Of TermiteDecimal)("op time", PlantFixture.Quarter, key(ReportedHourlyDataParameterEnum.Unit_Time))
         Dim hiRate As New DPANumeric(Of TermiteDecimal)("heat input rate", PlantFixture.Quarter, key(ReportedHourlyDataParameterEnum.Unit_HIRate))
         For h As Integer = 0 To PlantFixture.OpHours - 1
@@ -134,9 +137,7 @@ Public Class DataPrepFaultTests
             hiRate.SetValue(h, 1000D)
         Next
         Dim report As New DPADictionary() From {{opTime.Key, opTime}, {hiRate.Key, hiRate}}
-
-        Assert.True(UnitMATSLoad.PrepareData(wrapper.RawMP, PlantFixture.Quarter, New DPADictionary(), report))
-        Assert.False(report.ContainsKey(key(ReportedHourlyDataParameterEnum.Unit_MATSLoad)))
-    End Sub
+        Return report
+    End Function
 
 End Class
