@@ -402,12 +402,14 @@ Public Class RT892
             End If
         Case -1000
             tmpDate = Nothing
-            ' Text that does not parse is stored as DateTime.MinValue, and the call still reports
-            ' success.
+            ' Text that does not parse is stored as DateTime.MinValue, and the call reports
+            ' failure.
             If DateTime.TryParse(value, tmpDate) Then
                 Return SetFieldValue(fieldID, tmpDate)
             Else
-                Return SetFieldValue(fieldID, DateTime.MinValue)
+                SetFieldValue(fieldID, DateTime.MinValue)
+                RaiseMessage(SeverityLevel.levError, "PADEP-0232", """" & value & """ is not valid for field " & fieldID & " (timestamp).", cRTCString, "Src=" & mSourceFilename)
+                Return False
             End If
 
         Case 8, 27, 29
