@@ -350,8 +350,9 @@ Public Class CDSMonitorDataArray
 
         ' If this array has not be initialized (uses "Nothing" as flag),
         ' then initialize with tags set to Down and values Nothing.
-        ' Otherwise we can just go through the array and set the tag.
-        If mdaMonitorData(0) Is Nothing Then
+        ' Otherwise we can just go through the array and set the tag, filling any slot still
+        ' Nothing (SetUp or DataCount may have grown the array).
+        If DataCount = 0 OrElse mdaMonitorData(0) Is Nothing Then
             Dim mdTemp As CDSMonitorData
             For i = 0 To DataCount - 1
                 mdTemp = New CDSMonitorData
@@ -361,9 +362,10 @@ Public Class CDSMonitorDataArray
                 StoreByIndex(i, mdTemp)
             Next i
         Else
-            For Each mdData As CDSMonitorData In mdaMonitorData
-                mdData.Validity = CDSValidityTags.Down
-            Next
+            For i = 0 To DataCount - 1
+                If mdaMonitorData(i) Is Nothing Then mdaMonitorData(i) = New CDSMonitorData
+                mdaMonitorData(i).Validity = CDSValidityTags.Down
+            Next i
         End If
 
     End Sub

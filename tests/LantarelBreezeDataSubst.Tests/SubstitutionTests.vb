@@ -178,6 +178,18 @@ Public Class SubstitutionTests
     End Sub
 
     <Fact>
+    Public Sub TaggingDownTagsTheHoursSetUpAddedAndAnArrayWithoutHours()
+        Dim start As New Date(2021, 7, 1)
+        Dim mda = Series(start, 2, Function(i) 50D)
+        mda.SetUp(start, 3600, 4)
+        mda.ChangeAllTagsToDown()
+        Call New CDSMonitorDataArray(start, 3600, 0, "").ChangeAllTagsToDown()
+
+        Assert.True(mda.RetrieveByIndex(0).IsTagDown AndAlso mda.RetrieveByIndex(3).IsTagDown)
+        Assert.Equal(50D, CDec(mda.RetrieveByIndex(0).Value))
+    End Sub
+
+    <Fact>
     Public Sub FuelLoadDataAfterRawLoadFuelDataTakesAMaximumForEachFuel()
         Dim start As New Date(2021, 7, 1)
         Dim later As Date = start.AddHours(24)
