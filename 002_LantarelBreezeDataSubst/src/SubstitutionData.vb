@@ -726,8 +726,8 @@ Public Class CDSSubstitutionDataArray
     Implements System.Collections.IEnumerable
     ' Substitution data array length
     Private intDataCount As Integer
-    ' Substitution data array
-    Private sdaSubstitutionData() As CDSSubstitutionData
+    ' Substitution data array, empty until DataCount is set, so a new array enumerates as empty
+    Private sdaSubstitutionData() As CDSSubstitutionData = {}
 
     ''' <summary>
     '''     Basic class methods.

@@ -154,6 +154,17 @@ Public Class SubstitutionTests
     End Sub
 
     <Fact>
+    Public Sub SO2WithoutGapsGivesAResultThatEnumeratesEmpty()
+        Dim start As New Date(2021, 7, 1)
+        Dim mds As New SO2StandardSubst(start)
+        Assert.True(mds.AddData(Series(start, 1000, Function(i) 50D), Series(start, 1000, Function(i) 2000D)))
+        Dim subst = mds.GetSubstitutedValues(start.AddHours(800), 200)
+
+        Assert.Equal(0, subst.DataCount)
+        Assert.Null(HourOf(subst, start.AddHours(900)))
+    End Sub
+
+    <Fact>
     Public Sub OzoneOnlyAvailabilityCountsMissingHoursAfterTheWindowIsFull()
         ' Three ozone seasons of good hours, except 100 missing hours from 1 September 2021.
         Dim start As New Date(2019, 5, 1)
