@@ -1763,10 +1763,11 @@ Public Class EditorFFTLCheck : Implements IQATestEditor
     ''' <summary>
     ''' Re-evaluates a check after its exclusion flags change. It rewrites
     ''' CheckSummary.TestResultCode and the first FuelFlowToLoadTestData item in place, and may set
-    ''' CheckSummary to Nothing. It needs Data, UnitPipe and FuelSystem set on the row.
+    ''' CheckSummary to Nothing. It needs Data, UnitPipe and FuelSystem set on the row. A row
+    ''' whose CheckSummary was already set to Nothing is not recalculated.
     ''' </summary>
     Private Sub RecalculateSummary(ByRef fftlData As QAUI_FFTL_RowTagData)
-        If fftlData IsNot Nothing Then
+        If fftlData IsNot Nothing AndAlso fftlData.CheckSummary IsNot Nothing Then
             ' Calculate new end of data
             Dim maxdate As Date
             If fftlData.BaselineSummary IsNot Nothing AndAlso fftlData.BaselineSummary.EndDateHour_.HasValue Then
