@@ -1098,9 +1098,9 @@ Partial Public Class EditorFFTLBase
     End Function
 
     ''' <summary>
-    ''' Picks the latest FF test that either falls in a component's active period or ends within 30
-    ''' days either side of the accuracy test. With no accuracy date, only the first condition can
-    ''' match.
+    ''' Picks the latest FF test of one of the system's components that either falls in the
+    ''' component's active period or ends within 30 days either side of the accuracy test. With no
+    ''' accuracy date, only the first condition can match.
     ''' </summary>
     Private Function FindHistoryMeterPEITest(ByVal mp As XmlMonPlan.MonitoringPlan, ByVal usp As XmlMonPlan.IUnitStackPipe,
                                               ByVal MID As String, ByVal inputs As EmissionsMain.InputOptions,
@@ -1138,7 +1138,7 @@ Partial Public Class EditorFFTLBase
                     'we need to make sure the test date matches the component date by no more than 30 days
                     If (sumData.ComponentID = c.ComponentID AndAlso sumData.EndDateTime_.HasValue AndAlso
                         (sumData.EndDateTime_.Value >= c.BeginDateHour_ AndAlso sumData.EndDateTime_.Value <= c.EndDateHour_)) OrElse
-                       (sumData.EndDateTime_.HasValue AndAlso
+                       (sumData.ComponentID = c.ComponentID AndAlso sumData.EndDateTime_.HasValue AndAlso
                         (sumData.EndDateTime_.Value <= c.EndDateHour_ AndAlso
                          dateOfAccuracyTest.HasValue AndAlso
                          Math.Abs(DateDiff(DateInterval.Day, dateOfAccuracyTest.Value, sumData.EndDateTime_.Value)) <= 30)) Then

@@ -90,4 +90,27 @@ Public Class FuelFlowToLoadFaultTests
         Assert.Empty(editor.QATests)
     End Sub
 
+    <Fact>
+    Public Sub ThePEITestOfAnotherSystemsMeterIsNotTakenForTheBaseline()
+        ' Meter G02 of gas system 501 had its PEI test after G01's, both within 30 days of the
+        ' accuracy test on 5 Dec 2019.
+        Dim plan As MonitoringPlan = GasPlan("MW", GasSystem("501", "G02"))
+        Dim options As InputOptions = mPlant.Options()
+        Directory.CreateDirectory(options.BreezeOfficialDataFolder)
+        Dim qa As New QualityAssuranceAndCert With {.ORISCode = "1234", .Version_ = QualityAssuranceAndCert.QASchemaVersionType_.V13}
+        For Each t In {("G01", 1), ("G02", 10)}
+            qa.TestSummaryData.Add(New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.PEI, .ComponentID = t.Item1, .TestNumber = "PEI-" & t.Item1,
+                                                            .BeginDateTime_ = New Date(2019, 12, t.Item2, 8, 0, 0), .EndDateTime_ = New Date(2019, 12, t.Item2, 10, 0, 0)})
+        Next
+        Assert.True(New QACertWrapper(qa).WriteToFile(Path.Combine(options.BreezeOfficialDataFolder, "pei.xml")))
+        Dim folder As New Lantarel.Breeze.OfficialData.HistoryFolder(options.BreezeOfficialDataFolder)
+        Assert.True(folder.ParseFiles())
+
+        Using editor As New EditorFFTLBase
+            Dim pei As TestSummaryData = DirectCast(GetType(EditorFFTLBase).GetMethod("FindHistoryMeterPEITest", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(
+                editor, {plan, plan.FindUnitStackPipe_("1"), "500", options, New Date?(New Date(2019, 12, 5)), folder}), TestSummaryData)
+            Assert.Equal("PEI-G01", pei.TestNumber)
+        End Using
+    End Sub
+
 End Class
