@@ -1175,17 +1175,18 @@ Public Class EditorSFTLCheck
 
     Private Sub LoadHourlyDataGrid()
         If mSFTLAnalysisToCheck IsNot Nothing AndAlso mSFTLAnalysisToCheck.Data IsNot Nothing Then
-            ' Series keys are built from the plan's ORIS code and the input UnitID. A series that
-            ' is absent or of another type yields Nothing here.
-            Dim dpaAtLoad As DPA(Of Boolean) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.IsAtReferenceLoad)), DPA(Of Boolean))
-            Dim dpaLoad As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.LoadValue)), DPANumeric(Of TermiteDecimal))
-            Dim dpaFlowMODC As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.MODC)), DPANumeric(Of TermiteDecimal))
-            Dim dpaAdjustedFlow As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.AdjustedValue)), DPANumeric(Of TermiteDecimal))
-            Dim dpaAdjustedError As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.AdjustedError)), DPANumeric(Of TermiteDecimal))
-            Dim dpaUnadjustedFlow As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.UnadjustedValue)), DPANumeric(Of TermiteDecimal))
-            Dim dpaUnadjustedError As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.UnadjustedError)), DPANumeric(Of TermiteDecimal))
-            Dim dpaRamping As DPA(Of Boolean) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.IsRamping)), DPA(Of Boolean))
-            Dim dpaPreRata As DPA(Of Boolean) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, memmInputs.UnitID, StackFlowToLoadParamEnum.IsPreRata)), DPA(Of Boolean))
+            ' Series keys are built from the plan's ORIS code and the check's unit or stack ID, as
+            ' the evaluation stored them. A series that is absent or of another type yields
+            ' Nothing here.
+            Dim dpaAtLoad As DPA(Of Boolean) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, mSFTLAnalysisToCheck.UnitStack.ID_, StackFlowToLoadParamEnum.IsAtReferenceLoad)), DPA(Of Boolean))
+            Dim dpaLoad As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, mSFTLAnalysisToCheck.UnitStack.ID_, StackFlowToLoadParamEnum.LoadValue)), DPANumeric(Of TermiteDecimal))
+            Dim dpaFlowMODC As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, mSFTLAnalysisToCheck.UnitStack.ID_, StackFlowToLoadParamEnum.MODC)), DPANumeric(Of TermiteDecimal))
+            Dim dpaAdjustedFlow As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, mSFTLAnalysisToCheck.UnitStack.ID_, StackFlowToLoadParamEnum.AdjustedValue)), DPANumeric(Of TermiteDecimal))
+            Dim dpaAdjustedError As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, mSFTLAnalysisToCheck.UnitStack.ID_, StackFlowToLoadParamEnum.AdjustedError)), DPANumeric(Of TermiteDecimal))
+            Dim dpaUnadjustedFlow As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, mSFTLAnalysisToCheck.UnitStack.ID_, StackFlowToLoadParamEnum.UnadjustedValue)), DPANumeric(Of TermiteDecimal))
+            Dim dpaUnadjustedError As DPANumeric(Of TermiteDecimal) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, mSFTLAnalysisToCheck.UnitStack.ID_, StackFlowToLoadParamEnum.UnadjustedError)), DPANumeric(Of TermiteDecimal))
+            Dim dpaRamping As DPA(Of Boolean) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, mSFTLAnalysisToCheck.UnitStack.ID_, StackFlowToLoadParamEnum.IsRamping)), DPA(Of Boolean))
+            Dim dpaPreRata As DPA(Of Boolean) = TryCast(mSFTLAnalysisToCheck.Data.ItemOrNothing(AssembleSFTLDataKey(mmpMonPlan.ORISCode_, mSFTLAnalysisToCheck.UnitStack.ID_, StackFlowToLoadParamEnum.IsPreRata)), DPA(Of Boolean))
             xgcSFTLHourlyData.DataRows.Clear()
             If dpaLoad IsNot Nothing Then
                 ' Rows follow the indexes of the Load series. The other series are read at the
