@@ -1737,13 +1737,13 @@ Public Class EditorSFTLCheck
             End Select
             If SecondLevelCode IsNot Nothing AndAlso SecondLevelCode.HasValue AndAlso SecondLevelCode.GetValueOrDefault <> Lantarel.Breeze.XmlMonPlan.LevelCodeType.NotDefined Then
                 Select Case SecondLevelCode.GetValueOrDefault
-                    Case Lantarel.Breeze.XmlMonPlan.LevelCodeType.Low
-                        If lvl.Value <> OperatingLevelCodeType.Low Then
-                            lvl = OperatingLevelCodeType.Low
+                    Case Lantarel.Breeze.XmlMonPlan.LevelCodeType.Medium
+                        If lvl.Value = OperatingLevelCodeType.Low Then
+                            lvl = OperatingLevelCodeType.Medium
                         End If
                     Case Lantarel.Breeze.XmlMonPlan.LevelCodeType.High
-                        ' A second level of High raises a Medium normal level to High.
-                        If lvl.Value = OperatingLevelCodeType.Medium Then
+                        ' A second level of High raises a Low or Medium normal level to High.
+                        If lvl.Value <> OperatingLevelCodeType.High Then
                             lvl = OperatingLevelCodeType.High
                         End If
                 End Select
@@ -1779,12 +1779,12 @@ Public Class EditorSFTLCheck
             If NormalLevelCode IsNot Nothing AndAlso NormalLevelCode.HasValue AndAlso NormalLevelCode.GetValueOrDefault <> Lantarel.Breeze.XmlMonPlan.LevelCodeType.NotDefined Then
                 Select Case NormalLevelCode.GetValueOrDefault
                     Case Lantarel.Breeze.XmlMonPlan.LevelCodeType.Medium
-                        If lvl.Value <> OperatingLevelCodeType.Medium Then
+                        If lvl.Value = OperatingLevelCodeType.High Then
                             lvl = OperatingLevelCodeType.Medium
                         End If
-                    Case Lantarel.Breeze.XmlMonPlan.LevelCodeType.High
-                        If lvl.Value = OperatingLevelCodeType.Low Then
-                            lvl = OperatingLevelCodeType.High
+                    Case Lantarel.Breeze.XmlMonPlan.LevelCodeType.Low
+                        If lvl.Value <> OperatingLevelCodeType.Low Then
+                            lvl = OperatingLevelCodeType.Low
                         End If
                 End Select
             End If

@@ -58,4 +58,12 @@ Public Class StackFlowToLoadFaultTests
         Assert.Equal(1, Find(Of GridControl)(mEditor, "xgcSFTLHourlyData").DataRows.Count)
     End Sub
 
+    <Fact>
+    Public Sub TheHighCheckTakesTheHigherAndTheLowCheckTheLowerOfTheTwoNormalLevels()
+        Dim load As New MonitoringLoadData With {.NormalLevelCode = LevelCodeType.H, .SecondLevelCode = LevelCodeType.L}
+
+        Assert.Equal(OperatingLevelCodeType.High, Call_("FindHighestNormalOperatingLevel", load))
+        Assert.Equal(OperatingLevelCodeType.Low, Call_("FindLowestNormalOperatingLevel", load))
+    End Sub
+
 End Class
