@@ -1799,9 +1799,9 @@ Public Class EditorSFTLCheck
 
         ' look up the qualifications in effect at the given time
         For Each mqd As Lantarel.Breeze.XmlMonPlan.MonitoringQualificationData In usp.MonitoringQualificationData
-            ' Both bounds are inclusive, so a qualification ending at dtm still counts. Either PK
-            ' or PM counts as peaking.
-            If mqd.BeginDate <= dtm AndAlso mqd.EndDate_ >= dtm Then
+            ' Both bounds are inclusive dates, so a qualification ending on dtm's day still counts.
+            ' Either PK or PM counts as peaking.
+            If mqd.BeginDate <= dtm AndAlso mqd.EndDate_ >= dtm.Date Then
                 If mqd.QualificationTypeCode = Lantarel.Breeze.XmlMonPlan.QualTypeCodeType.PK OrElse mqd.QualificationTypeCode = Lantarel.Breeze.XmlMonPlan.QualTypeCodeType.PM Then
                     Return True
                 End If

@@ -66,4 +66,12 @@ Public Class StackFlowToLoadFaultTests
         Assert.Equal(OperatingLevelCodeType.Low, Call_("FindLowestNormalOperatingLevel", load))
     End Sub
 
+    <Fact>
+    Public Sub APeakingQualificationEndingOnTheQuartersLastDayMakesThePeakingCheck()
+        mStack.MonitoringQualificationData.Add(New MonitoringQualificationData With {.QualificationTypeCode = QualTypeCodeType.PK, .BeginDate = New Date(2019, 1, 1), .EndDate = "2020-03-31"})
+
+        ' The check is made at the last hour of the quarter.
+        Assert.True(CBool(Call_("IsPeakingUnitStack", mPlan, mStack, New Date(2020, 3, 31, 23, 0, 0))))
+    End Sub
+
 End Class
