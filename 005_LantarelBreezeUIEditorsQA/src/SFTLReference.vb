@@ -373,9 +373,11 @@ Public Class SFTLReference
 
     Private Sub cmbLoadLevel_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles cmbLoadLevel.Validating
         ' Empty text also fails this check, so focus cannot leave the combo until a defined level
-        ' name is entered or picked. The check matches enum names only. Only a loaded test is
-        ' checked: Mono validates every control when the form closes, not just the active one.
-        If mtsdTestData IsNot Nothing AndAlso Not [Enum].IsDefined(GetType(OperatingLevelCodeType), cmbLoadLevel.Text) Then
+        ' name is entered or picked. The check matches enum names only. Only a loaded test with a
+        ' reference record, which alone holds the level, is checked: Mono validates every control
+        ' when the form closes, not just the active one.
+        If mtsdTestData IsNot Nothing AndAlso mtsdTestData.Items.Count > 0 AndAlso TypeOf mtsdTestData.Items.Item(0) Is FlowToLoadReferenceData AndAlso _
+           Not [Enum].IsDefined(GetType(OperatingLevelCodeType), cmbLoadLevel.Text) Then
             MsgBox(String.Format("{0} is not a valid operating level code.", cmbLoadLevel.Text))
             e.Cancel = True
         End If

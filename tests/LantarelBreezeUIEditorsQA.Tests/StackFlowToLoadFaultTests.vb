@@ -74,4 +74,16 @@ Public Class StackFlowToLoadFaultTests
         Assert.True(CBool(Call_("IsPeakingUnitStack", mPlan, mStack, New Date(2020, 3, 31, 23, 0, 0))))
     End Sub
 
+    <Fact>
+    Public Sub TheLevelOfAReferenceWithoutAReferenceRecordDoesNotHoldTheFocus()
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim view As New SFTLReference With {.Dock = DockStyle.Fill}
+        mForm.Controls.Add(view)
+        mForm.Show()
+        view.Setup(New TestSummaryData With {.TestTypeCode = TestTypeCodeType.SFTL, .USPID = "CS001", .MonitoringSystemID = "400"}, mPlan)
+
+        Assert.True(view.ValidateChildren())
+        Assert.Null(mDialogs.Unexpected)
+    End Sub
+
 End Class
