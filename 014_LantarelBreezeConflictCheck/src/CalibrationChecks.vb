@@ -231,8 +231,9 @@ Public Module CalibrationChecks
                                 dpaCID = TryCast(rawHourlyData(key), DPA(Of String))
                                 If Not dpaCID Is Nothing Then
                                     ' listOfDPAs is still Nothing here when the first series above
-                                    ' was missing or was not a string series.
-                                    If Not listOfDPAs Is Nothing Then
+                                    ' was not a string series; the unit's list is then taken from
+                                    ' pollutantDict when an earlier component made one.
+                                    If Not listOfDPAs Is Nothing OrElse pollutantDict.TryGetValue(usp.ID_(), listOfDPAs) Then
                                         listOfDPAs.Add(dpaCID)
                                     Else
                                         listOfDPAs = New List(Of DPA(Of String))

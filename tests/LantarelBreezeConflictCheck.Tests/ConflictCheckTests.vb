@@ -416,6 +416,30 @@ Public Class ConflictCheckTests
     End Sub
 
     <Fact>
+    Public Sub AnOfflineCalOfAWetAndDryO2AnalyzerBesideAnotherAnalyzerIsFound()
+        ' Unit 1 runs every hour; its SO2 CID series names A01, its O2 dry series holds no
+        ' component IDs and its O2 wet series names O01, an O2 analyzer on a wet and dry basis.
+        mPlant.Plan.FindUnit_("1").ComponentData.Add(New ComponentData With {.ComponentID = "O01", .ComponentTypeCode = ComponentTypeCodeType.O2, .BasisCode = BasisCodeType.B})
+        Dim raw As New DPADictionary
+        Dim opTime As New DPANumeric(Of TermiteDecimal)("test", mQuarter, Key(BreezeHourlyParameterEnum.Unit_Time))
+        opTime.SetAllValues(New TermiteDecimal(1D))
+        raw.Add(opTime.Key, opTime)
+        raw.Add(Key(BreezeHourlyParameterEnum.O2CNC), New DPANumeric(Of TermiteDecimal)("test", mQuarter, Key(BreezeHourlyParameterEnum.O2CNC)))
+        For Each item In {(BreezeHourlyParameterEnum.SO2CNC, "A01"), (BreezeHourlyParameterEnum.O2WCNC, "O01")}
+            Dim cids As New DPA(Of String)("test", mQuarter, Key(item.Item1))
+            cids.SetAllValues(item.Item2)
+            raw.Add(cids.Key, cids)
+        Next
+        Dim zero As New Lantarel.Common.CedarAxBridge.CalRecord(1) With {.TStamp = New Date(2020, 2, 10, 8, 0, 0), .CID = "O01", .OnlineStatus = Lantarel.Common.CedarAxBridge.CalOnlineStatus.Offline}
+        Dim cal As New CalData.RawAccessDBDailyQAData("1", "O2", zero, ComponentTypeCodeType.O2, Nothing)
+        Dim conflicts As New CalConflictList
+
+        CalibrationChecks.OnlineStatusCheck_Run(mPlant.Plan, mQuarter, New List(Of IDailyQAData)({cal}), raw, conflicts)
+
+        Assert.Equal({"BCC-0354", "BCC-0355"}, conflicts.Select(Function(c) c.SourceLocation).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub TheBypassStackCheckRunsAfterAUnitWithoutOperatingTime()
         ' Unit 1 has a NOx bypass stack and its NOx analyzer N01 in main system 300, whose monitor
         ' code is down all quarter; a cal of N01 is online. The common stack has no operating time.
