@@ -125,8 +125,11 @@ Module MIDandCIDCheck
 
         If midCidRecordPairs IsNot Nothing AndAlso midCidRecordPairs.Count > 0 Then
             For Each midCidRecordPair As MIDCIDBreezeRecordPair In midCidRecordPairs
-                ' Every pair is checked against the op-time series that the loop above loaded
-                ' last.
+                ' Each pair is checked against its own unit's op-time series, which the loop
+                ' above found, as only records with one are paired.
+                Dim opTimeKey As String = HourlyParameterFunctions.AssembleItemName( _
+                    midCidRecordPair.CIDRecord.ORIS, midCidRecordPair.CIDRecord.UnitStackPipeID, BreezeHourlyParameterEnum.Unit_Time, Nothing)
+                If dpaOpTime.Key <> opTimeKey Then dpaOpTime = TryCast(rawHourlyData.ItemOrNothing(opTimeKey), IDPANumeric)
                 retval = RunMIDCIDCheck(mp, rawHourlyData, dpaOpTime, midCidRecordPair.MIDRecord, midCidRecordPair.CIDRecord, conflicts) And retval
             Next
         End If

@@ -128,6 +128,30 @@ Public Class ConflictCheckTests
     End Sub
 
     <Fact>
+    Public Sub MIDCIDPairsOfAUnitAreCheckedInItsOwnOperatingHours()
+        ' Unit 1 runs every hour and in one hour names SO2 analyzer A02, which is in no system;
+        ' the common stack, whose CID record comes last, does not run.
+        mPlant.Plan.FindUnit_("1").ComponentData.Add(New ComponentData With {.ComponentID = "A02", .ComponentTypeCode = ComponentTypeCodeType.SO2, .BasisCode = BasisCodeType.W})
+        Dim records As New BreezeHourlyConfigDictionary, raw As New DPADictionary
+        For Each item In {("1", BreezeHourlyParameterEnum.SO2ppm_MID, "100"), ("1", BreezeHourlyParameterEnum.SO2ppm_CID, "A01"), ("CS001", BreezeHourlyParameterEnum.SO2ppm_CID, "A01")}
+            Dim rec As New BreezeHourlyConfigRecord(HourlyParameterFunctions.AssembleItemName(1234, item.Item1, item.Item2), item.Item3)
+            records.Add(rec.ItemName, rec)
+            Dim values As New DPA(Of String)("test", mQuarter, rec.ItemName)
+            values.SetAllValues(item.Item3)
+            raw.Add(values.Key, values)
+        Next
+        For Each usp In {("1", 1D), ("CS001", 0D)}
+            Dim opTime As New DPANumeric(Of TermiteDecimal)("test", mQuarter, HourlyParameterFunctions.AssembleItemName(1234, usp.Item1, BreezeHourlyParameterEnum.Unit_Time))
+            opTime.SetAllValues(New TermiteDecimal(usp.Item2))
+            raw.Add(opTime.Key, opTime)
+        Next
+        Dim hour As Date = mQuarter.AddHours(20)
+        raw.ItemOrNothing(Key(BreezeHourlyParameterEnum.SO2ppm_CID)).SetValue(hour, "A02")
+
+        Assert.Equal(hour, Assert.Single(FindHourlyConflicts(records, raw), Function(c) c.SourceLocation = "BCC-0145").TStamp)
+    End Sub
+
+    <Fact>
     Public Sub AMoistureCIDMustNameAMoistureSensor()
         ' Unit 1 has a load-level component A07 and no moisture sensor; MOISTURE.CID names A07.
         Dim planFile As String = System.IO.Path.Combine(mPlant.Root, "loadlevel.xml")
