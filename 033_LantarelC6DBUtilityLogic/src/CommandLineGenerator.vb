@@ -360,7 +360,7 @@ Public Class CommandLineGenerator
 
     ' Return the SqlCmdLine to delete all of the rows from the given table in the given time range.
     '
-    ' Only the names of the short-term data tables (DataPointsST, IOAuditDataST) vary by tagID.
+    ' Only the rows of the short-term data table DataPointsST are chosen by tagID.
     Public Function GetSQLCMDCommandLine(startDate As String, endDate As String, tableType As TableNameEnum, Optional tableName As String = "", Optional ByVal PurgeData As Boolean = False, Optional TagID As String = "", Optional intervalType As String = "") As String
         Dim bcpCommandLine As String = ""
         Dim errorString As String = ""
@@ -410,7 +410,7 @@ Public Class CommandLineGenerator
                                   "WITH (PAGLOCK) " &
                                   "WHERE ([SiteID]= '{SITEID}') AND ([StartDate] < '{ENDDATE}' OR [StartDate] IS NULL) AND ([EndDate] >= '{STARTDATE}' OR [EndDate] IS NULL) " &
                                   "OPTION(MAXDOP 1);"
-                    Case TableNameEnum.IOAuditDataST, TableNameEnum.DataPointsST
+                    Case TableNameEnum.DataPointsST
                         fullSQL = "DELETE FROM [{DATABASENAME}].[dbo].[{TABLENAME}] " &
                                   "WITH (PAGLOCK) " &
                                   "WHERE ([SiteID]= '{SITEID}') AND ([TagID] = '{TAGVALUE}') AND ([IntervalType]='{INTERVALTYPE}') AND ([{TIMEFIELD}] >= '{STARTDATE}' AND [{TIMEFIELD}] < '{ENDDATE}') " &

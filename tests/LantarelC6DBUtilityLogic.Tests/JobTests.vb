@@ -134,6 +134,15 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub IOAuditDataSTMergeDeletesTheSitesRowsOfThePeriod()
+        ' Merge asks for the delete as for every normal-merge table, with no tag: audit rows carry none.
+        Dim gen As New CommandLineGenerator(mLog, ReadIni(), "S1")
+        Assert.True(gen.Setup())
+        Assert.Equal("sqlcmd -S " & mServer & " -d C6DataST -Q ""DELETE FROM [C6DataST].[dbo].[IOAuditDataST] WITH (PAGLOCK) WHERE ([SiteID]= 'S1') AND ([TStamp] >= '20240301 00:00:00' AND [TStamp] < '20240302 00:00:00') OPTION(MAXDOP 1);"" -t 600 -I -b -X",
+                     gen.GetSQLCMDCommandLine("20240301 00:00:00", "20240302 00:00:00", TableNameEnum.None, "IOAuditDataST", False, "", ""))
+    End Sub
+
+    <Fact>
     Public Sub SettingsOfAnUnknownDahsStayUnreadOnASecondCall()
         ReadIni()
         Dim ini As New C5IniFileWrapper
