@@ -1127,9 +1127,7 @@ Public Module DataCheck_RATA
                   End If
 
                Case SystemTypeCodeType.NOxC, SystemTypeCodeType.SO2 'NOxC, SO2
-                  ' The reference-value ceiling here is 15, while the frequency check in
-                  ' CheckRATAOneTest uses 250 for the same systems.
-                  If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= 15 Then
+                  If rsd.MeanRATAReferenceValue_.HasValue AndAlso rsd.MeanRATAReferenceValue_.Value <= CONST_LowEmitter_ppm Then
                      dMeanDiffAPSPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_PassLimit_APS_ppm
                      dMeanDiffAPSInitPass = rsd.MeanDifference_.HasValue AndAlso Math.Abs(rsd.MeanDifference_.Value) <= CONST_FreqLimit_APS_ppm
                   End If

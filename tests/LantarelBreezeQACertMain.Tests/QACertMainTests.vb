@@ -47,16 +47,17 @@ Public Class QACertMainTests
 
     ''' <summary>
     ''' A method 6C SO2 RATA of system 100 on 7 May: nine 21-minute runs at 150 MW against
-    ''' reference values of 300 to 302 ppm, each reading the given amount low. Its summary,
-    ''' frequency, bias factor and result are worked out as the RATA editor does.
+    ''' reference values of 300 to 302 ppm (or from the given base up), each reading the given
+    ''' amount low. Its summary, frequency, bias factor and result are worked out as the RATA
+    ''' editor does.
     ''' </summary>
-    Private Function RATA(ByVal number As String, ByVal cemBelowReference As Decimal) As TestSummaryData
+    Private Function RATA(ByVal number As String, ByVal cemBelowReference As Decimal, Optional ByVal baseReference As Decimal = 300D) As TestSummaryData
         Dim tsd As New TestSummaryData With {.USPID = "1", .TestTypeCode = TestTypeCodeType.RATA, .MonitoringSystemID = "100",
                                              .TestNumber = number, .TestReasonCode = TestReasonCodeType.QA, .GracePeriodIndicator = IndicatorType.Item0}
         Dim rsd As New RATASummaryData With {.OperatingLevelCode = OperatingLevelCodeType.H, .ReferenceMethodCode = RefMethodCodeType.Item6C}
         For run As Integer = 1 To 9
             Dim start As Date = New Date(2024, 5, 7, 8, 0, 0).AddMinutes(30 * run)
-            Dim reference As Decimal = 300D + run Mod 3
+            Dim reference As Decimal = baseReference + run Mod 3
             rsd.RATARunData.Add(New RATARunData With {.RunNumber = run, .BeginDateTime_ = start, .EndDateTime_ = start.AddMinutes(21),
                                                       .RATAReferenceValue_ = reference, .CemValue_ = reference - cemBelowReference - (run Mod 2),
                                                       .GrossUnitLoad_ = 150D, .RunStatusCode = RunStatusCodeType.RUNUSED})
@@ -330,6 +331,19 @@ Public Class QACertMainTests
         Assert.Equal(IndicatorType.Y, rsd.APSIndicator)
 
         Assert.True(NewQACert(New List(Of TestSummaryData) From {tsd}).Step_CheckRATAs())
+        Assert.Empty(mPlant.Raised("BQAM-0511"))
+    End Sub
+
+    <Fact>
+    Public Sub ALowEmitterSO2RATAPassesOnTheMeanDifferenceAlternative()
+        ' References of 100 to 102 ppm read 10 or 11 low: a relative accuracy above 10% but a mean
+        ' difference within 12 ppm, below the 250 ppm low-emitter ceiling.
+        Dim tsd As TestSummaryData = RATA("RATA-LOW", 10D, 100D)
+        Dim rsd As RATASummaryData = DirectCast(tsd.Items(0), RATAData).RATASummaryData(0)
+        Assert.True(rsd.RelativeAccuracy_.Value > 10D)
+        Assert.Equal(IndicatorType.Y, rsd.APSIndicator)
+
+        Assert.True(DataCheck_RATA.CheckRATAs(mPlant.Plan, tsd))
         Assert.Empty(mPlant.Raised("BQAM-0511"))
     End Sub
 
