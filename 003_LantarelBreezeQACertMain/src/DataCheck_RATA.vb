@@ -1516,7 +1516,7 @@ Public Module DataCheck_RATA
             ByVal errors As List(Of RATAConflict)) As Boolean
       Dim Passed As Boolean = True, sErr As String = ""
       ' bPointUsed is set only for the J methods: M2FJ, M2GJ and M2J.
-      Dim bPointUsed As Boolean = False, bUsesYaw As Boolean = True, bUsesPitch As Boolean = False
+      Dim bPointUsed As Boolean = False, bUsesYaw As Boolean = True, bUsesPitch As Boolean = True
       Select Case rsd.ReferenceMethodCode
          Case RefMethodCodeType.M2FJ
             bPointUsed = True
@@ -1565,13 +1565,13 @@ Public Module DataCheck_RATA
          Passed = False
       End If
 
-      If (bUsesYaw AndAlso Not rtd.YawAngle_.HasValue) OrElse (Not rtd.YawAngle_.HasValue) Then
+      If (bUsesYaw AndAlso Not rtd.YawAngle_.HasValue) OrElse (Not bUsesYaw AndAlso rtd.YawAngle_.HasValue) Then
          sErr = String.Format("Yaw angle on RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} is inconsistent with reference method.", rtd.MethodTraversePointID, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
          RaiseMessage(SeverityLevel.Error, "BQAM-0541", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))
          Passed = False
       End If
-      If (bUsesPitch AndAlso Not rtd.PitchAngle_.HasValue) OrElse (Not rtd.PitchAngle_.HasValue) Then
+      If (bUsesPitch AndAlso Not rtd.PitchAngle_.HasValue) OrElse (Not bUsesPitch AndAlso rtd.PitchAngle_.HasValue) Then
          sErr = String.Format("Pitch angle on RATA traverse data ID '{0}' for test '{1}' load '{2}' run {3} is inconsistent with reference method.", rtd.MethodTraversePointID, tsd.TestNumber, FirstEnumName(rsd.OperatingLevelCode), rrd.RunNumber)
          RaiseMessage(SeverityLevel.Error, "BQAM-0542", sErr)
          If errors IsNot Nothing Then errors.Add(New RATAConflict(RATAConflict.RATAConflictSeverityEnum.Serious, tsd.USPID, tsd.MonitoringSystemID, RATAConflict.RATAConflictUserDisplayLevelEnum.Yes, sErr))

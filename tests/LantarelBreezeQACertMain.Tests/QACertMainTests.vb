@@ -347,6 +347,25 @@ Public Class QACertMainTests
         Assert.Empty(mPlant.Raised("BQAM-0511"))
     End Sub
 
+    <Fact>
+    Public Sub TraversePointsNeedOnlyTheAnglesTheirMethodTakes()
+        ' 2G takes no pitch angle and 2J no yaw angle.
+        Dim tsd As TestSummaryData = FlowRATA(0D)
+        Dim rsd As RATASummaryData = DirectCast(tsd.Items(0), RATAData).RATASummaryData(0)
+        Dim rrd As RATARunData = rsd.RATARunData(0)
+        Dim rtd As RATATraverseData = rrd.FlowRATARunData.RATATraverseData(0)
+        Dim usp = mPlant.Plan.FindUnitStackPipe_("1")
+        rsd.ReferenceMethodCode = RefMethodCodeType.Item2G
+        rtd.PitchAngle_ = Nothing
+        Assert.True(DataCheck_RATA.CheckTraverseData(mPlant.Plan, tsd, rsd, rrd, rrd.FlowRATARunData, rtd, usp, usp.FindMonSystem_("400"), Nothing))
+        rsd.ReferenceMethodCode = RefMethodCodeType.Item2J
+        rtd.PitchAngle_ = 0D
+        rtd.YawAngle_ = Nothing
+        Assert.True(DataCheck_RATA.CheckTraverseData(mPlant.Plan, tsd, rsd, rrd, rrd.FlowRATARunData, rtd, usp, usp.FindMonSystem_("400"), Nothing))
+        Assert.Empty(mPlant.Raised("BQAM-0541"))
+        Assert.Empty(mPlant.Raised("BQAM-0542"))
+    End Sub
+
     ''' <summary>The quarter's first 400 hours on pipeline gas at unit 1: 1500 hscf/h at 150 MW.</summary>
     Private Shared Function GasHours() As DPADictionary
         Dim hours As Integer = CInt((QAPlantFixture.Quarter.AddMonths(3) - QAPlantFixture.Quarter).TotalHours)
