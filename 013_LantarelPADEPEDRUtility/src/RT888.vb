@@ -581,8 +581,12 @@ Public Class RT888
                 Dim tstmp As DateTime = #12:00:00 AM#
                 If Not DateTime.TryParse(value, tstmp) Then
                     ' This literal carries no date part, so it equals DateTime.MinValue, and any
-                    ' unparseable timestamp is stored as that.
+                    ' unparseable timestamp is stored as that and reported as not valid.
                     tstmp = #12:00:00 AM#
+                    Me.SetFieldValue(fieldID, tstmp)
+                    RaiseMessage(SeverityLevel.Error, "PADEP-0192", "Field '" & fieldID & "' is not a valid date.", _
+                        cRTCString, "Src=" & mSourceFilename)
+                    Return False
                 End If
 
                 Return Me.SetFieldValue(fieldID, tstmp)

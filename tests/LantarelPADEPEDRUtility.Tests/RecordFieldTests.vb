@@ -6,10 +6,13 @@ Imports Lantarel.PADEPEDRUtility
 Public Class RecordFieldTests
 
     <Fact>
-    Public Sub OpacityRecordTimestampThatIsNoDateIsReportedAsFailure()
+    Public Sub RecordTimestampThatIsNoDateIsReportedAsFailure()
         Dim rt As New RT892()
         Assert.True(rt.SetFieldValue(-1000, "2021-07-01 13:00"))
         Assert.False(rt.SetFieldValue(-1000, "not a date"))
+        Dim rt888 As New RT888()
+        Assert.True(rt888.SetFieldValue(-1000, "2021-07-01 13:00"))
+        Assert.False(rt888.SetFieldValue(-1000, "not a date"))
     End Sub
 
 End Class
